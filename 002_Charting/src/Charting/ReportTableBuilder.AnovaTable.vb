@@ -4,12 +4,12 @@ Partial Friend NotInheritable Class ReportTableBuilder
 #Region "6170"
 
     Private Sub WriteAnovaTable()
-        TotalArea = InitialArea
-        ' Subtracts n times Depth2 squared from MeanRank. For example, 100 - 10*3*3 = 10.
-        LowerFence = MeanRank - (_sampleCount * Depth2 * Depth2)
-        EnergyValue = LowerFence
+        TotalSS = ResidualSS
+        ' Subtracts n times GrandMean squared from ResponseSumSquares. For example, 100 - 10*3*3 = 10.
+        CorrectedTotalSS = ResponseSumSquares - (_sampleCount * GrandMean * GrandMean)
+        SavedCorrectedTotal = CorrectedTotalSS
         HighlightIndex = 0
-        AccumulatedArea = 0
+        PooledEffectSS = 0
         Tolerances.PageLayout.ColumnCount = ItemCount + 8
         ReportPrinter.PrintReport(Chart)
         With Chart
@@ -38,66 +38,66 @@ Partial Friend NotInheritable Class ReportTableBuilder
             ' Effect sum of squares is n/4 times the item value squared. The "/" is floating
             ' division, so an odd n is not truncated. For example, n=16 and value 0.5 give
             ' 16/4*0.25 = 1.
-            Opacity = _sampleCount / 4 * InputValues(FirstRank) * InputValues(FirstRank)
-            Discharge = Opacity
-            TotalArea = TotalArea + Opacity
+            EffectSS = _sampleCount / 4 * InputValues(FirstRank) * InputValues(FirstRank)
+            EffectMeanSquare = EffectSS
+            TotalSS = TotalSS + EffectSS
             ' Only items whose description contains the pooled marker feed the pooled row printed
             ' after the loop.
-            If InStr(Descriptions2(FirstRank), ResourceStrings.GetString(714283)) > 0 Then AccumulatedArea = AccumulatedArea + Opacity
-            If BaseArea > 0 Then
-                FlowArea = BaseArea
-                AxisMaxY = 1
-                AxisMinY = OutlierCount
-                ' With zero error degrees of freedom no F-ratio is computed, even when BaseArea is
+            If InStr(Descriptions2(FirstRank), ResourceStrings.GetString(714283)) > 0 Then PooledEffectSS = PooledEffectSS + EffectSS
+            If ErrorMeanSquare > 0 Then
+                FDenominator = ErrorMeanSquare
+                NumeratorDf = 1
+                DenominatorDf = ErrorDf
+                ' With zero error degrees of freedom no F-ratio is computed, even when ErrorMeanSquare is
                 ' positive.
-                If AxisMinY = 0 Then FlowArea = 0
-                If FlowArea > 0 Then
+                If DenominatorDf = 0 Then FDenominator = 0
+                If FDenominator > 0 Then
                     ' F is the item's sum of squares over the error mean square, with one
                     ' numerator degree of freedom. For example, 12/3 gives F = 4.
-                    AxisMaxX = Discharge / FlowArea
-                    AxisMaxY = ActiveFlag
-                    If AxisMaxX > 0 Then
+                    FRatio = EffectMeanSquare / FDenominator
+                    NumeratorDf = ActiveFlag
+                    If FRatio > 0 Then
                         ' Upper-tail probability. An F of zero or less skips the lookup and gets p
                         ' = 1.
-                        AxisMinX = 1 - MathHelper2.FDistribution(AxisMaxX, AxisMaxY, AxisMinY)
+                        PValue = 1 - MathHelper2.FDistribution(FRatio, NumeratorDf, DenominatorDf)
                     Else
-                        AxisMinX = 1
+                        PValue = 1
                     End If
                 End If
             Else
                 ' With no error term, both F and p get a huge negative value instead of a real
                 ' result.
-                AxisMaxX = -1.7E+308
-                AxisMinX = -1.7E+308
+                FRatio = -1.7E+308
+                PValue = -1.7E+308
             End If
             NormalizeItem()
             ' The F check runs first, so p decides the label only when F reaches MinimumWeight.
-            If (AxisMaxX < Tolerances.MinimumWeight) Then
+            If (FRatio < Tolerances.MinimumWeight) Then
                 GroupLabel = ResourceStrings.GetString(806892)
             Else
-                If (AxisMinX < LowerBound) Then
+                If (PValue < Alpha) Then
                     GroupLabel = ResourceStrings.GetString(275725)
                 Else
                     GroupLabel = ResourceStrings.GetString(275732)
                 End If
             End If
-            ReportPrinter.WriteCell(CStr(FirstRank), 0, Caption2, 0, ResourceStrings.GetString(28068), 0, FormatHelpers.FormatNumber(Discharge, LeftLabel), Alignment, FormatHelpers.FormatNumber(AxisMaxX, ResourceStrings.GetString(804256)), Alignment, FormatHelpers.FormatNumber(AxisMinX, ResourceStrings.GetString(802534)), Alignment, GroupLabel, 0, Chart)
+            ReportPrinter.WriteCell(CStr(FirstRank), 0, Caption2, 0, ResourceStrings.GetString(28068), 0, FormatHelpers.FormatNumber(EffectMeanSquare, LeftLabel), Alignment, FormatHelpers.FormatNumber(FRatio, ResourceStrings.GetString(804256)), Alignment, FormatHelpers.FormatNumber(PValue, ResourceStrings.GetString(802534)), Alignment, GroupLabel, 0, Chart)
         Next FirstRank
         ' This guard skips the pooled row when Level is 1, which also avoids dividing by zero. For
         ' example, 6/(4-1) = 2.
         If Level > 1 Then
-            Opacity = AccumulatedArea / (Level - 1)
-            ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(714283), 0, CStr(Level - 1), 0, FormatHelpers.FormatNumber(Opacity, LeftLabel), Alignment, Chart)
+            EffectSS = PooledEffectSS / (Level - 1)
+            ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(714283), 0, CStr(Level - 1), 0, FormatHelpers.FormatNumber(EffectSS, LeftLabel), Alignment, Chart)
         End If
-        ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(267634), 0, CStr(OutlierCount), 0, FormatHelpers.FormatNumber(BaseArea, LeftLabel), Alignment, Chart)
-        ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(505461), 0, CStr(_sampleCount - 1), 0, FormatHelpers.FormatNumber(TotalArea, LeftLabel), Alignment, Chart)
+        ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(267634), 0, CStr(ErrorDf), 0, FormatHelpers.FormatNumber(ErrorMeanSquare, LeftLabel), Alignment, Chart)
+        ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(505461), 0, CStr(_sampleCount - 1), 0, FormatHelpers.FormatNumber(TotalSS, LeftLabel), Alignment, Chart)
 
         ReportPrinter.Commit(Chart)
-        ' At most one note is written, and OverflowArea takes precedence over OverflowCount.
-        If OverflowArea > 0 Then
+        ' At most one note is written, and EnteredErrorVariance takes precedence over DroppedCount.
+        If EnteredErrorVariance > 0 Then
             ReportPrinter.WriteCell(ResourceStrings.GetString(910360), 0, Chart)
             ReportPrinter.Commit(Chart)
-        ElseIf OverflowCount > 0 Then
+        ElseIf DroppedCount > 0 Then
             ReportPrinter.WriteCell(ResourceStrings.GetString(910487), 0, Chart)
             ReportPrinter.Commit(Chart)
         End If

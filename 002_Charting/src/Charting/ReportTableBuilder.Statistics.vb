@@ -11,15 +11,15 @@ Partial Friend NotInheritable Class ReportTableBuilder
         ReDim LowerBounds(ItemCount)
         ReDim StdDevs(ItemCount)
 
-        Depth2 = 0
-        MeanRank = 0
+        GrandMean = 0
+        ResponseSumSquares = 0
 
-        ' MeanRank collects the sum of squared responses and Depth2 their sum, which becomes the
+        ' ResponseSumSquares collects the sum of squared responses and GrandMean their sum, which becomes the
         ' grand mean further down.
         For LastRank = 1 To _sampleCount
 
-            MeanRank = MeanRank + (Residuals(LastRank) * Residuals(LastRank))
-            Depth2 = Depth2 + Residuals(LastRank)
+            ResponseSumSquares = ResponseSumSquares + (Responses(LastRank) * Responses(LastRank))
+            GrandMean = GrandMean + Responses(LastRank)
 
             For FirstRank = 1 To ItemCount
                 MaxRank = 1
@@ -54,10 +54,10 @@ Partial Friend NotInheritable Class ReportTableBuilder
 
                 If MaxRank = 1 Then
 
-                    StdDevs(FirstRank) = StdDevs(FirstRank) + Residuals(LastRank)
+                    StdDevs(FirstRank) = StdDevs(FirstRank) + Responses(LastRank)
                 Else
 
-                    LowerBounds(FirstRank) = LowerBounds(FirstRank) + Residuals(LastRank)
+                    LowerBounds(FirstRank) = LowerBounds(FirstRank) + Responses(LastRank)
                 End If
             Next FirstRank
         Next LastRank
@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
         ' Starts at the most negative usable value so the first absolute mean always replaces it.
         Correlation = 1.7E+308 * -1
 
-        Depth2 = Depth2 / _sampleCount
+        GrandMean = GrandMean / _sampleCount
 
 
         For FirstRank = 1 To ItemCount
@@ -86,11 +86,11 @@ Partial Friend NotInheritable Class ReportTableBuilder
 
         Next FirstRank
 
-        BaseArea = 0
+        ErrorMeanSquare = 0
 
         If ValueCount > 1 Then
 
-            InitialArea = 0
+            ResidualSS = 0
             ReDim RawValues(_sampleCount)
 
             For LastRank = 1 To _sampleCount
@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
                     AppHelpers.Tick()
                 End If
 
-                Bias = Residuals(LastRank) - Depth2
+                ResidualValue = Responses(LastRank) - GrandMean
                 For FirstRank = 1 To ItemCount
                     ' MaxRank holds 2 × sign, so Effect / MaxRank adds sign × Effect / 2 to the
                     ' fitted value taken off the response.
@@ -114,23 +114,23 @@ Partial Friend NotInheritable Class ReportTableBuilder
 
                     Next _charIndex
 
-                    Bias = Bias - InputValues(FirstRank) / MaxRank
+                    ResidualValue = ResidualValue - InputValues(FirstRank) / MaxRank
                 Next FirstRank
 
-                RawValues(LastRank) = Bias
-                InitialArea = InitialArea + (Bias * Bias)
+                RawValues(LastRank) = ResidualValue
+                ResidualSS = ResidualSS + (ResidualValue * ResidualValue)
             Next LastRank
 
             ' Example: a squared-residual sum of 12, ItemCount 3 and ValueCount 2 gives 12 / 4 / 1
             ' = 3. The ValueCount > 1 guard keeps the last divisor from being zero.
-            BaseArea = InitialArea / (ItemCount + 1) / (ValueCount - 1)
+            ErrorMeanSquare = ResidualSS / (ItemCount + 1) / (ValueCount - 1)
         End If
 
     End Sub
 
 
     Private Sub LoadData()
-        ReDim Residuals(StartColumn)
+        ReDim Responses(StartColumn)
         ReDim Frequencies(StartColumn)
         If Horizon > 0 Then
             ReDim Scratch(StartColumn)
@@ -168,14 +168,14 @@ Partial Friend NotInheritable Class ReportTableBuilder
                     Scratch(_sampleCount) = Cells(Horizon)
                 End If
 
-                Residuals(_sampleCount) = CDbl(Cells(LabelIndex))
+                Responses(_sampleCount) = CDbl(Cells(LabelIndex))
 
-                If Residuals(_sampleCount) < Scatter.GrandMin Then
-                    Scatter.GrandMin = Residuals(_sampleCount)
+                If Responses(_sampleCount) < Scatter.GrandMin Then
+                    Scatter.GrandMin = Responses(_sampleCount)
                 End If
 
-                If Residuals(_sampleCount) > Scatter.GrandMax Then
-                    Scatter.GrandMax = Residuals(_sampleCount)
+                If Responses(_sampleCount) > Scatter.GrandMax Then
+                    Scatter.GrandMax = Responses(_sampleCount)
                 End If
 
 

@@ -90,16 +90,16 @@ Partial Friend NotInheritable Class ReportTableBuilder
 		ReportPrinter.SetPosition(Chart, 0, 0)
 		' With no samples the first scale is printed as 0 instead of dividing by zero.
 		If _sampleCount > 0 Then
-			Scale = Math.Sqrt(BaseArea / _sampleCount)
+			Scale = Math.Sqrt(ErrorMeanSquare / _sampleCount)
 		Else
 			Scale = 0
 		End If
-		ReportPrinter.WriteCell(StringTable2.GetText(5584), 0, StringTable2.GetText(910156), 0, "", 0, "", 0, FormatHelpers.FormatNumber(Depth2, NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Chart)
-		If BaseArea > 0 Then
-			' This is twice the scale printed above, from the same BaseArea and _sampleCount. For
-			' example, BaseArea 50 and 8 samples give 2.5 above and 5 here. Every ranked row
+		ReportPrinter.WriteCell(StringTable2.GetText(5584), 0, StringTable2.GetText(910156), 0, "", 0, "", 0, FormatHelpers.FormatNumber(GrandMean, NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Chart)
+		If ErrorMeanSquare > 0 Then
+			' This is twice the scale printed above, from the same ErrorMeanSquare and _sampleCount. For
+			' example, ErrorMeanSquare 50 and 8 samples give 2.5 above and 5 here. Every ranked row
 			' repeats this value.
-			Scale = Math.Sqrt(4 * BaseArea / _sampleCount)
+			Scale = Math.Sqrt(4 * ErrorMeanSquare / _sampleCount)
 		Else
 			Scale = 0
 		End If

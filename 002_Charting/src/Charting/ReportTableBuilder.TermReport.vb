@@ -2,7 +2,7 @@ Namespace Charting
 Partial Friend NotInheritable Class ReportTableBuilder
 
     ''' <summary>
-    ''' Writes the heading, the R row, then one row per model term. Uses the BaseArea and
+    ''' Writes the heading, the R row, then one row per model term. Uses the ErrorMeanSquare and
     ''' _sampleCount values that ComputeSection leaves behind.
     ''' </summary>
     Private Sub WriteReport()
@@ -29,19 +29,19 @@ Partial Friend NotInheritable Class ReportTableBuilder
         ReportPrinter.WriteCell(StringTable2.GetText(528569), 0, StringTable2.GetText(64941), 0, StringTable2.GetText(910130), 0, StringTable2.GetText(910143), 0, StringTable2.GetText(713192), 0, StringTable2.GetText(267634), 0, Chart)
         ReportPrinter.SetPosition(Chart, 0, 0)
 
-        ' The guard keeps a zero sample count from dividing by zero. For example, BaseArea 8 and 2
+        ' The guard keeps a zero sample count from dividing by zero. For example, ErrorMeanSquare 8 and 2
         ' samples give a Scale of 2.
         If (_sampleCount > 0) Then
-            Scale = Math.Sqrt(BaseArea / _sampleCount)
+            Scale = Math.Sqrt(ErrorMeanSquare / _sampleCount)
         Else
             Scale = 0#
         End If
-        ReportPrinter.WriteCell(StringTable2.GetText(5584), 0, StringTable2.GetText(910156), 0, "", 0, "", 0, FormatHelpers.FormatNumber(Depth2, NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Chart)
+        ReportPrinter.WriteCell(StringTable2.GetText(5584), 0, StringTable2.GetText(910156), 0, "", 0, "", 0, FormatHelpers.FormatNumber(GrandMean, NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Chart)
 
-        If (BaseArea > 0) Then
-            ' Every term row shares this one deviation. For example, BaseArea 8 and 8 samples give
+        If (ErrorMeanSquare > 0) Then
+            ' Every term row shares this one deviation. For example, ErrorMeanSquare 8 and 8 samples give
             ' sqrt(4*8/8) = 2.
-            Scale = Math.Sqrt(4 * BaseArea / _sampleCount)
+            Scale = Math.Sqrt(4 * ErrorMeanSquare / _sampleCount)
         Else
             Scale = 0#
         End If
@@ -75,9 +75,9 @@ Partial Friend NotInheritable Class ReportTableBuilder
             End If
         End If
         'note that FirstRank = current column(variable) being checked
-        If (OverflowCount > 0) Then
+        If (DroppedCount > 0) Then
             ' The loop stops at the first match, so a term listed twice is still marked only once.
-            For Padding = 1 To OverflowCount
+            For Padding = 1 To DroppedCount
                 If (OrderIndices(Padding) = FirstRank) Then
                     Caption2 = Caption2 & StringTable2.GetText(181313)
                     Exit For
@@ -90,8 +90,8 @@ Partial Friend NotInheritable Class ReportTableBuilder
     Private Sub ComputeSection()
         'Check to see if any variables were removed from the model
 
-        OverflowCount = 0
-        ' An empty list means no terms were dropped, so OverflowCount stays 0.
+        DroppedCount = 0
+        ' An empty list means no terms were dropped, so DroppedCount stays 0.
         If (Len(ExportName) > 0) Then
             'Need to translate these items to model variables
             ExportName = UCase(ExportName)
@@ -104,48 +104,48 @@ Partial Friend NotInheritable Class ReportTableBuilder
             ReDim Names(1)
             ColorIndex = LineParser.SplitFields(ExportName, Names)
             ReDim OrderIndices(ItemCount + 5000) 'Keep track of which were removed
-            OverflowCount = 0
+            DroppedCount = 0
             AppHelpers.Tick()
             For Padding = 1 To ColorIndex
-                Q3 = MathHelper.ParseIntegerPart(Names(Padding))
+                TermNumber = MathHelper.ParseIntegerPart(Names(Padding))
                 ' An out-of-range entry stops here with a message in DataSetName. The variance
                 ' step below is then skipped.
-                If (Q3 < 1 Or Q3 > ItemCount) Then
+                If (TermNumber < 1 Or TermNumber > ItemCount) Then
                     DataSetName = StringTable2.GetText(910177) & Names(Padding) & StringTable2.GetText(910204)
                     Exit Sub
                 Else
-                    OverflowCount = OverflowCount + 1
-                    OrderIndices(OverflowCount) = CInt(Q3)
+                    DroppedCount = DroppedCount + 1
+                    OrderIndices(DroppedCount) = CInt(TermNumber)
                 End If
             Next
         End If
 
         'calculate error degrees of freedom (uses knowledge of number parameters in Reduced model)
-        Q1 = 0#
-        If (OverflowCount > 0) Then
+        DroppedTermsSS = 0#
+        If (DroppedCount > 0) Then
             For FirstRank = 1 To ItemCount
                 ' Each term adds n/4 times its value squared. For example, 16 samples and a value
                 ' of 0.5 add 1.
-                Q1 = Q1 + _sampleCount / 4 * InputValues(OrderIndices(FirstRank)) * InputValues(OrderIndices(FirstRank))
+                DroppedTermsSS = DroppedTermsSS + _sampleCount / 4 * InputValues(OrderIndices(FirstRank)) * InputValues(OrderIndices(FirstRank))
             Next
         End If
         ' Error degrees of freedom are samples minus terms minus one. For example, 16 samples and
         ' 7 terms give 8.
-        OutlierCount = _sampleCount - (ItemCount + 1)
-        If (OutlierCount = 0) Then BaseArea = 0#
-        If (OverflowArea > 0) Then
+        ErrorDf = _sampleCount - (ItemCount + 1)
+        If (ErrorDf = 0) Then ErrorMeanSquare = 0#
+        If (EnteredErrorVariance > 0) Then
             'use this variance instead of calculating it from the data
-            BaseArea = OverflowArea
+            ErrorMeanSquare = EnteredErrorVariance
             ' The degrees of freedom are taken as the absolute value of the stored cell, rounded
             ' by CInt.
-            OutlierCount = CInt(Math.Abs(MathHelper.ReadDouble(PlotCells(131).Values(0))))
+            ErrorDf = CInt(Math.Abs(MathHelper.ReadDouble(PlotCells(131).Values(0))))
         Else
-            If (OverflowCount > 0) Then
+            If (DroppedCount > 0) Then
                 ' This pools the dropped terms into the error. For example, (2*8 + 6) / (8 + 2) =
                 ' 2.2.
-                BaseArea = BaseArea * OutlierCount + Q1
-                OutlierCount = OutlierCount + OverflowCount
-                BaseArea = BaseArea / OutlierCount
+                ErrorMeanSquare = ErrorMeanSquare * ErrorDf + DroppedTermsSS
+                ErrorDf = ErrorDf + DroppedCount
+                ErrorMeanSquare = ErrorMeanSquare / ErrorDf
             End If
         End If
     End Sub

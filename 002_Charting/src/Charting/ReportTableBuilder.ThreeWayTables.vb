@@ -37,9 +37,9 @@ Partial Friend NotInheritable Class ReportTableBuilder
                         Else
                             ThirdLevel = 1
                         End If
-                        ' Each cell totals the residuals of its cases. The matching CubeCounts
+                        ' Each cell totals the responses of its cases. The matching CubeCounts
                         ' cell counts how many cases fell there.
-                        CubeSums(FirstLevel, SecondLevel, ThirdLevel) = CubeSums(FirstLevel, SecondLevel, ThirdLevel) + Residuals(LastRank)
+                        CubeSums(FirstLevel, SecondLevel, ThirdLevel) = CubeSums(FirstLevel, SecondLevel, ThirdLevel) + Responses(LastRank)
                         CubeCounts(FirstLevel, SecondLevel, ThirdLevel) = CubeCounts(FirstLevel, SecondLevel, ThirdLevel) + 1
                     Next LastRank
                     ' ItemHeight is reset per triple, because the table below is written only if

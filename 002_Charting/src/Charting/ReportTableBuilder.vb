@@ -49,24 +49,24 @@ Namespace Charting
         Private FirstFactor As Integer
         Private LegendColumns As Integer
         Private LegendRows As Integer
-        Private AxisMinX As Double
-        Private AxisMaxX As Double
-        Private AxisMinY As Double
-        Private AxisMaxY As Double
-        Private FlowArea As Double
-        Private Discharge As Double
-        Private Opacity As Double
+        Private PValue As Double
+        Private FRatio As Double
+        Private DenominatorDf As Double
+        Private NumeratorDf As Double
+        Private FDenominator As Double
+        Private EffectMeanSquare As Double
+        Private EffectSS As Double
         Private ActiveFlag As Integer
-        Private AccumulatedArea As Double
+        Private PooledEffectSS As Double
         Private HighlightIndex As Integer
-        Private EnergyValue As Object
-        Private LowerFence As Double
-        Private TotalArea As Double
-        Private OutlierCount As Integer
-        Private Q1 As Double
-        Private Q3 As Double
+        Private SavedCorrectedTotal As Object
+        Private CorrectedTotalSS As Double
+        Private TotalSS As Double
+        Private ErrorDf As Integer
+        Private DroppedTermsSS As Double
+        Private TermNumber As Double
         Private ColorIndex As Integer
-        Private OverflowCount As Integer
+        Private DroppedCount As Integer
         Private Alignment2 As Integer
         Private Padding As Integer
         Private Caption2 As String
@@ -99,9 +99,9 @@ Namespace Charting
         Private Width As Integer
         Private Height As Integer
         Private Depth As Integer
-        Private Bias As Double
-        Private InitialArea As Double
-        Private BaseArea As Double
+        Private ResidualValue As Double
+        Private ResidualSS As Double
+        Private ErrorMeanSquare As Double
         Private Correlation As Double
         Private GroupLabel As String
         Private _charIndex As Integer
@@ -110,8 +110,8 @@ Namespace Charting
         Private MaxRank As Integer
         Private FirstRank As Integer
         Private LastRank As Integer
-        Private MeanRank As Double
-        Private Depth2 As Double
+        Private ResponseSumSquares As Double
+        Private GrandMean As Double
         Private _sampleCount As Integer
         Private ValueCount As Integer
         Private RowIndex As Integer
@@ -133,8 +133,8 @@ Namespace Charting
         Private DisplayPrecision As Integer
         Private MaxIterations As Integer
         Private Mode As Integer
-        Private LowerBound As Double
-        Private OverflowArea As Double
+        Private Alpha As Double
+        Private EnteredErrorVariance As Double
         Private ExportName As String
         Private CurrentRank As Integer
         Private DataSetName As String
@@ -177,7 +177,7 @@ Namespace Charting
         Private Ranks() As Integer
         Private RankedValues() As Double
         Private InputValues() As Double
-        Private Residuals() As Double
+        Private Responses() As Double
         Private Descriptions2() As String
         Private _signMatrix(,) As Integer
         Private ColumnNames() As String
