@@ -205,22 +205,22 @@ Partial Friend NotInheritable Class ReportBuilder3
             ' _shiftedRow counts from zero, so the first row uses OffsetRow and SecondBlockSize
             ' unchanged. Each later row lowers both by one, and they go negative once the row
             ' passes them.
-            _baseline = OffsetRow - _shiftedRow
-            _varianceValue = SecondBlockSize - _shiftedRow
+            _pRemaining = OffsetRow - _shiftedRow
+            _qRemaining = SecondBlockSize - _shiftedRow
 
-            _scatterWidth = _fitted(ColumnCounter)
+            _wilksLambda = _fitted(ColumnCounter)
 
             ' This call must follow the three assignments above and come before cells 4 to 7 are
             ' formatted.
-            ComputePlotGeometry()
+            ComputeRaoFTest()
             Cells(1) = ColumnCounter
 
             Cells(2) = FormatHelpers.FormatNumber(_dataValues(ColumnCounter), ResourceStrings.GetString(802553))
             Cells(3) = FormatHelpers.FormatNumber(_barHeights(ColumnCounter), ResourceStrings.GetString(802553))
-            Cells(4) = FormatHelpers.FormatNumber(_offsetY, ResourceStrings.GetString(804256))
-            Cells(5) = FormatHelpers.FormatNumber(_marginLeft, ResourceStrings.GetString(819470))
-            Cells(6) = FormatHelpers.FormatNumber(_marginRight, ResourceStrings.GetString(819470))
-            Cells(7) = FormatHelpers.FormatNumber(_zoomLevel, ResourceStrings.GetString(802553))
+            Cells(4) = FormatHelpers.FormatNumber(_raoF, ResourceStrings.GetString(804256))
+            Cells(5) = FormatHelpers.FormatNumber(_df1, ResourceStrings.GetString(819470))
+            Cells(6) = FormatHelpers.FormatNumber(_df2, ResourceStrings.GetString(819470))
+            Cells(7) = FormatHelpers.FormatNumber(_fProbability, ResourceStrings.GetString(802553))
             Cells(8) = FormatHelpers.FormatNumber(_fitted(ColumnCounter), ResourceStrings.GetString(802553))
 
             ReportPrinter.WriteCell(Cells(1), 0, Cells(2), DoubleSpacing, Cells(3), DoubleSpacing, Cells(4), DoubleSpacing, Cells(5), DoubleSpacing, Cells(6), DoubleSpacing, Cells(7), DoubleSpacing, Cells(8), DoubleSpacing, Header)

@@ -193,69 +193,69 @@ Partial Friend NotInheritable Class ReportBuilder3
 
 	End Sub
 
-	Private Sub ComputePlotGeometry()
+	Private Sub ComputeRaoFTest()
 
 		AppHelpers.Tick()
-		_meanValue = _baseline * _varianceValue
+		_pq = _pRemaining * _qRemaining
 		If OffsetRow < SecondBlockSize Then
 			_plotWidth = CriterionLimit - MaxBlock - OffsetRow - 1
 		Else
 			_plotWidth = CriterionLimit - MaxBlock - SecondBlockSize - 1
 		End If
-		_minValueX = (Math.Abs(_baseline - _varianceValue) - 1) / 2
-		_rangeX = (_plotWidth - _baseline - 1) / 2
-		If _baseline < _varianceValue Then
-			_yScale = _baseline
-			_xScale = _varianceValue
+		_minValueX = (Math.Abs(_pRemaining - _qRemaining) - 1) / 2
+		_rangeX = (_plotWidth - _pRemaining - 1) / 2
+		If _pRemaining < _qRemaining Then
+			_yScale = _pRemaining
+			_xScale = _qRemaining
 		Else
-			_yScale = _varianceValue
-			_xScale = _baseline
+			_yScale = _qRemaining
+			_xScale = _pRemaining
 		End If
-		_lowerBound = (_meanValue - 2) / 4
-		_upperBound = _plotWidth - (_baseline - _varianceValue + 1) / 2
-		_logLikelihood = _baseline * _baseline + _varianceValue * _varianceValue - 5
+		_pqTerm = (_pq - 2) / 4
+		_raoM = _plotWidth - (_pRemaining - _qRemaining + 1) / 2
+		_raoS = _pRemaining * _pRemaining + _qRemaining * _qRemaining - 5
 		' When p² + q² - 5 is zero or negative the root is undefined, so s falls back to 1.
-		If _logLikelihood > 0 Then
-			' With p = _baseline and q = _varianceValue this is s = sqrt((p²q² - 4) / (p² + q² -
+		If _raoS > 0 Then
+			' With p = _pRemaining and q = _qRemaining this is s = sqrt((p²q² - 4) / (p² + q² -
 			' 5)); for p = 2, q = 3 it gives sqrt(32 / 8) = 2.
-			_logLikelihood = Math.Sqrt((_meanValue * _meanValue - 4) / _logLikelihood)
+			_raoS = Math.Sqrt((_pq * _pq - 4) / _raoS)
 		Else
-			_logLikelihood = 1
+			_raoS = 1
 		End If
-		_marginLeft = _meanValue
-		_marginRight = _upperBound * _logLikelihood - 2 * _lowerBound
-		If _logLikelihood > 0 Then
-			If _scatterWidth > 0 Then
-				_offsetY = _scatterWidth ^ (1 / _logLikelihood)
+		_df1 = _pq
+		_df2 = _raoM * _raoS - 2 * _pqTerm
+		If _raoS > 0 Then
+			If _wilksLambda > 0 Then
+				_raoF = _wilksLambda ^ (1 / _raoS)
 				' The statistic is (1 - L^(1/s)) / L^(1/s) times df2 / df1, with L =
-				' _scatterWidth, df1 = pq and df2 = _upperBound * s - 2 * _lowerBound.
-				_offsetY = (1 - _offsetY) / _offsetY * (_marginRight / _marginLeft)
-			ElseIf _scatterWidth = 0 Then
-				_offsetY = 0
+				' _wilksLambda, df1 = pq and df2 = _raoM * s - 2 * _pqTerm.
+				_raoF = (1 - _raoF) / _raoF * (_df2 / _df1)
+			ElseIf _wilksLambda = 0 Then
+				_raoF = 0
 			Else
 				' A negative L has no real fractional power, so the statistic is zeroed and a
 				' message is kept in _separator.
-				_offsetY = 0
+				_raoF = 0
 				_separator = StringTable2.GetText(819834)
 			End If
 		Else
-			_offsetY = 0
+			_raoF = 0
 		End If
 		' A negative statistic or degrees of freedom are clamped to zero before the probability
 		' call.
-		If _offsetY < 0 Then
-			_offsetY = 0
+		If _raoF < 0 Then
+			_raoF = 0
 		End If
-		If _marginLeft < 0 Then
-			_marginLeft = 0
+		If _df1 < 0 Then
+			_df1 = 0
 		End If
-		If _marginRight < 0 Then
-			_marginRight = 0
+		If _df2 < 0 Then
+			_df2 = 0
 		End If
-		_marginBottom = _marginLeft
-		_tickSpacing = _marginRight
+		_fDf1 = _df1
+		_fDf2 = _df2
 		' One minus the cumulative F gives the upper-tail probability of the statistic.
-		_zoomLevel = 1 - MathHelper2.CumulativeF(_offsetY, _marginBottom, _tickSpacing)
+		_fProbability = 1 - MathHelper2.CumulativeF(_raoF, _fDf1, _fDf2)
 
 	End Sub
 

@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     Dim InputCount As Integer
     Dim _columnCount As Integer
     Dim ColumnIndex2 As Integer
-    Dim _lowerBound As Double
+    Dim _pqTerm As Double
     Dim _minValueX As Double
     Dim Epsilon As Double
     Dim _rangeX As Double
@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     Dim BlockRowStart As Integer
     Dim ObservationCount As Integer
     Dim PredictorCount As Integer
-    Dim _upperBound As Double
+    Dim _raoM As Double
     Dim _axisLabel As String
     Dim DoubleSpacing As Integer
 
@@ -49,11 +49,11 @@ Partial Friend NotInheritable Class ReportBuilder3
     '**************************************************************
 
 
-    Dim _marginLeft As Double
-    Dim _marginRight As Double
+    Dim _df1 As Double
+    Dim _df2 As Double
     Dim PivotValue As Double
-    Dim _marginBottom As Double
-    Dim _tickSpacing As Double
+    Dim _fDf1 As Double
+    Dim _fDf2 As Double
     Dim _tickIndices() As Integer
 
     '**************************************************************
@@ -73,9 +73,9 @@ Partial Friend NotInheritable Class ReportBuilder3
     '**************************************************************
 
 
-    Dim _offsetY As Double
+    Dim _raoF As Double
     Dim ErrorMessage As String
-    Dim _zoomLevel As Double
+    Dim _fProbability As Double
     Dim OutputPanel As BRAVATRO.PanelFrm
 
     '**************************************************************
@@ -140,7 +140,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     '*      Ttest_Vars class
     '**************************************************************
 
-    Dim _baseline As Double
+    Dim _pRemaining As Double
     Dim _factorArray() As StatisticalTypes.FactorType
     ''' <summary>
     ''' Allocated as MaxBlock by MaxBlock in BuildSubMatrices, only when MaxBlock &gt; 1.
@@ -148,8 +148,8 @@ Partial Friend NotInheritable Class ReportBuilder3
     Dim InputMatrix(,) As Double
     Dim _mode As Integer
 
-    Dim _meanValue As Double
-    Dim _varianceValue As Double
+    Dim _pq As Double
+    Dim _qRemaining As Double
     Dim ShiftedIndex As Integer
 
     Dim OneMinusEntryXSquared As Double
@@ -247,7 +247,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     '*      Ttest_Stuff class
     '**************************************************************
 
-    Dim _logLikelihood As Double
+    Dim _raoS As Double
     Dim CrossMatrix(,) As Double
     Dim FactorSeed As Integer
 
@@ -284,7 +284,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     Dim _fitted() As Double
     Dim Rates() As Double
 
-    Dim _scatterWidth As Double
+    Dim _wilksLambda As Double
     Dim _groupLabels() As String
 
     Dim Amount As Double
