@@ -225,14 +225,14 @@ ByRef items() As RegressionTypes.CompDataType2) As Integer
 
         ' The selectors for ApplicationContexts are set just above, and their first values are
         ' passed as plot settings.
-        BarChartRenderer.ConfigurePlotAndShowDialog(50, 0, _doubledRowCount, _boxPlot, _stressLimit, _labelList, ApplicationContexts(_stepCount).Values(0), CInt(ApplicationContexts(_boxCount).Values(0)), _panel, _isClosed)
+        BarChartRenderer.ConfigurePlotAndShowDialog(50, 0, _doubledRowCount, _boxPlot, _adjustmentChartFileCount, _labelList, ApplicationContexts(_stepCount).Values(0), CInt(ApplicationContexts(_boxCount).Values(0)), _panel, _isClosed)
     End Sub
 
     Private Sub WriteSectionHeader()
 
-        ' Nothing is written unless _stressLimit is above zero. The title is built the same way as
+        ' Nothing is written unless _adjustmentChartFileCount is above zero. The title is built the same way as
         ' the box plot group title, so the heading matches the chart.
-        If _stressLimit > 0 Then
+        If _adjustmentChartFileCount > 0 Then
             Sheet.PictureSizeFlag = 1
             Sheet.FirstSectionTitle = 1
             If LabelCount > 1 Then
@@ -241,7 +241,7 @@ ByRef items() As RegressionTypes.CompDataType2) As Integer
                 _sectionTitle = StringTable2.GetText(688920)
             End If
 
-            ReportPrinter.WriteSections(_stressLimit, _sectionTitle, "", "", 1, 2, 14, _labelList, _scaleIndex, _itemNames, Rulers, _sectionLists, Sheet)
+            ReportPrinter.WriteSections(_adjustmentChartFileCount, _sectionTitle, "", "", 1, 2, 14, _labelList, _scaleIndex, _itemNames, Rulers, _sectionLists, Sheet)
         End If
     End Sub
 
@@ -287,13 +287,13 @@ ByRef items() As RegressionTypes.CompDataType2) As Integer
 
         BarChartRenderer.InitTwoFactorDataWithT3Label(EndIndex + 1, 2, adj, rowLabels, columnLabels, chartTitle, seriesTitle, axisTitle, groupTitle, footnote, _boxPlot)
 
-        BarChartRenderer.ConfigurePlotAndShowDialog(50, 0, _doubledRowCount, _boxPlot, _stressFlag, _labelListB, ApplicationContexts(_resultLimit).Values(0), CInt(ApplicationContexts(_boxIndex).Values(0)), _panel, _isClosed)
+        BarChartRenderer.ConfigurePlotAndShowDialog(50, 0, _doubledRowCount, _boxPlot, _priceChartFileCount, _labelListB, ApplicationContexts(_resultLimit).Values(0), CInt(ApplicationContexts(_boxIndex).Values(0)), _panel, _isClosed)
     End Sub
 
     Private Sub WriteSalePriceHeader()
-        ' Same rule as WriteSectionHeader, but this one uses the sale price chart's _stressFlag
+        ' Same rule as WriteSectionHeader, but this one uses the sale price chart's _priceChartFileCount
         ' and _labelListB.
-        If _stressFlag > 0 Then
+        If _priceChartFileCount > 0 Then
             Sheet.PictureSizeFlag = 1
             Sheet.FirstSectionTitle = 1
             If LabelCount > 1 Then
@@ -302,7 +302,7 @@ ByRef items() As RegressionTypes.CompDataType2) As Integer
                 _sectionTitle = StringTable2.GetText(689048)
             End If
 
-            ReportPrinter.WriteSections(_stressFlag, _sectionTitle, "", "", 1, 2, 14, _labelListB, _scaleIndex, _itemNames, Rulers, _sectionLists, Sheet)
+            ReportPrinter.WriteSections(_priceChartFileCount, _sectionTitle, "", "", 1, 2, 14, _labelListB, _scaleIndex, _itemNames, Rulers, _sectionLists, Sheet)
         End If
     End Sub
 End Class

@@ -245,17 +245,17 @@ Namespace Charting
                     ' price. A sale at 200,000 adjusted to 210,000 gives 10,000, and 100 * 10,000
                     ' / 200,000 = 5 percent. A zero sale price shows 0 percent rather than
                     ' dividing by zero.
-                    _resultMax = Comparables(GroupOrder(ColumnMap(CurrentIndex))).SalePriceAdj(AdjustmentSlots) -
+                    _netAdjustment = Comparables(GroupOrder(ColumnMap(CurrentIndex))).SalePriceAdj(AdjustmentSlots) -
                                  Comparables(GroupOrder(ColumnMap(CurrentIndex))).SalePrice
                     If Comparables(GroupOrder(ColumnMap(CurrentIndex))).SalePrice <> 0 Then
-                        _resultMin = 100 * _resultMax / Comparables(GroupOrder(ColumnMap(CurrentIndex))).SalePrice
+                        _netAdjustmentPercent = 100 * _netAdjustment / Comparables(GroupOrder(ColumnMap(CurrentIndex))).SalePrice
                     Else
-                        _resultMin = 0
+                        _netAdjustmentPercent = 0
                     End If
                     CellValues(CurrentIndex + CurrentIndex + 2) = EmptyValue &
-                        FormatHelpers.FormatNumber(_resultMin, ReportSettings.NumberFormats(_passCount)) &
+                        FormatHelpers.FormatNumber(_netAdjustmentPercent, ReportSettings.NumberFormats(_percentFormatIndex)) &
                         StringTable2.GetText(29083)
-                    CellValues(CurrentIndex + CurrentIndex + 3) = FormatHelpers.FormatNumber(_resultMax, PriceFormat)
+                    CellValues(CurrentIndex + CurrentIndex + 3) = FormatHelpers.FormatNumber(_netAdjustment, PriceFormat)
                 End If
             Next
             If _sectionTag <> 0 Then
@@ -282,12 +282,12 @@ Namespace Charting
                     _absDollarDiff = Comparables(GroupOrder(ColumnMap(CurrentIndex))).AbsDollarAdj
                     ' A zero sale price shows 0 percent instead of dividing by zero.
                     If Comparables(GroupOrder(ColumnMap(CurrentIndex))).SalePrice <> 0 Then
-                        _minValue = 100 * _absDollarDiff / Comparables(GroupOrder(ColumnMap(CurrentIndex))).SalePrice
+                        _grossAdjustmentPercent = 100 * _absDollarDiff / Comparables(GroupOrder(ColumnMap(CurrentIndex))).SalePrice
                     Else
-                        _minValue = 0
+                        _grossAdjustmentPercent = 0
                     End If
                     CellValues(CurrentIndex + CurrentIndex + 2) = EmptyValue &
-                        FormatHelpers.FormatNumber(_minValue, ReportSettings.NumberFormats(_passCount)) &
+                        FormatHelpers.FormatNumber(_grossAdjustmentPercent, ReportSettings.NumberFormats(_percentFormatIndex)) &
                         StringTable2.GetText(29083)
                     CellValues(CurrentIndex + CurrentIndex + 3) = FormatHelpers.FormatNumber(_absDollarDiff, PriceFormat)
                 End If

@@ -28,7 +28,7 @@ Partial Friend NotInheritable Class ReportWriter
         _sectionGroup = ApplicationContexts(302).Values(0)
         _flagMask = ApplicationContexts(90).Values(0)
         DistanceFormatIndex = ApplicationContexts(91).Values(0)
-        _passCount = ApplicationContexts(92).Values(0)
+        _percentFormatIndex = ApplicationContexts(92).Values(0)
         FirstFormatIndex = ApplicationContexts(93).Values(0)
         SecondFormatIndex = ApplicationContexts(333).Values(0)
         ThirdFormatIndex = ApplicationContexts(334).Values(0)
@@ -197,28 +197,28 @@ Partial Friend NotInheritable Class ReportWriter
         PrimaryRecord.VarNumber = AdjustmentPass
         PrimaryRecord.Caption = ExportHelpers.BuildLabel(_componentCount, 0, 0, AdjustmentPass)
         BoundsParser.AddValue(_sectionStep, AdjustmentPass, _sectionCount, _varSlot, 2, _valueList)
-        ' Marks the slot just added for key 20 as a date. _pivotValue parses the same key again
+        ' Marks the slot just added for key 20 as a date. _dateItem parses the same key again
         ' and is marked the same way.
         _valueList(_sectionStep).InternalType = BRAVATRO.Enums._InternalType.Date
-        _pivotValue.VarNo = ParserHelpers.ParseVariable(0, ApplicationContexts(20).Values(0))
-        _pivotValue.InternalType = BRAVATRO.Enums._InternalType.Date
+        _dateItem.VarNo = ParserHelpers.ParseVariable(0, ApplicationContexts(20).Values(0))
+        _dateItem.InternalType = BRAVATRO.Enums._InternalType.Date
         ShowDates = 0
-        If _pivotValue.VarNo > 0 Then
+        If _dateItem.VarNo > 0 Then
             _cellStep = ApplicationContexts(121).Values(0)
             _cellLimit = ApplicationContexts(123).Values(0)
             If _cellStep = 1 Then
-                _curvature = ApplicationContexts(122).Values(0)
+                _startDateSetting = ApplicationContexts(122).Values(0)
                 ' Date.FromOADate throws for serial numbers outside the OLE Automation range.
-                If IsDate(Date.FromOADate(_curvature)) Then
+                If IsDate(Date.FromOADate(_startDateSetting)) Then
                     _hasStartDate = 1
-                    _startDate = _curvature
+                    _startDate = _startDateSetting
                 End If
             End If
             If _cellLimit = 1 Then
-                _rotation = ApplicationContexts(124).Values(0)
-                If IsDate(Date.FromOADate(_rotation)) Then
+                _finishDateSetting = ApplicationContexts(124).Values(0)
+                If IsDate(Date.FromOADate(_finishDateSetting)) Then
                     _hasFinishDate = 1
-                    _finishDate = _rotation
+                    _finishDate = _finishDateSetting
                 End If
             End If
             ReportDate = ApplicationContexts(24).Values(0)

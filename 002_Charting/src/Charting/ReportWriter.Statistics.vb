@@ -13,10 +13,10 @@ Partial Friend NotInheritable Class ReportWriter
         ReDim _compValues(_varSlot)
         ' Starting capacities for Groups and Comparables. They are passed with the arrays to
         ' AddValidSampleWithSimulation.
-        _strainFlag = 10
-        _strainLimit = 50
-        ReDim Comparables(_strainLimit)
-        ReDim Groups(_strainFlag)
+        _groupCapacity = 10
+        _comparableCapacity = 50
+        ReDim Comparables(_comparableCapacity)
+        ReDim Groups(_groupCapacity)
         LabelCount = 0
         RecordCount = 0
         If AdjustmentMode <> 0 Then
@@ -39,10 +39,10 @@ Partial Friend NotInheritable Class ReportWriter
                     ' 0 for comparables.
                     _sampleOffset = 1
                     BoundsParser.AddValidSampleWithSimulation(AdjustmentSlots, Adjustments, DateColumnIndex, FeatureRules, _compValues, _
-                        LabelCount, _strainFlag, Groups, _stressStep, ShowDates, _sampleOffset)
-                    ' The entry at LabelCount is labelled only when _stressStep is still zero
+                        LabelCount, _groupCapacity, Groups, _missingCount, ShowDates, _sampleOffset)
+                    ' The entry at LabelCount is labelled only when _missingCount is still zero
                     ' after the add.
-                    If _stressStep = 0 Then
+                    If _missingCount = 0 Then
                         With Groups(LabelCount)
                             .Row = CurrentIndex
                             ReDim .Label(BaseOffset)
@@ -77,23 +77,23 @@ Partial Friend NotInheritable Class ReportWriter
                 Else
                     _sampleOffset = 0
                     ' The date column is read only when a start or finish limit is set. Otherwise
-                    ' _thickness keeps its last value.
+                    ' _dateValue keeps its last value.
                     If _hasStartDate <> 0 Or _hasFinishDate <> 0 Then
-                        _pivotValue.Row = CurrentIndex
-                        _thickness = CDbl(ExportHelpers.GetRowValue(_pivotValue))
+                        _dateItem.Row = CurrentIndex
+                        _dateValue = CDbl(ExportHelpers.GetRowValue(_dateItem))
                     End If
                     If BoundsParser.CheckDateRange(_momentIndex, _componentListB, _compValues, _hasStartDate, _hasFinishDate, _
-                           _startDate, _finishDate, _thickness) <> 0 Then
+                           _startDate, _finishDate, _dateValue) <> 0 Then
                         BoundsParser.AddValidSampleWithSimulation(AdjustmentSlots, Adjustments, DateColumnIndex, FeatureRules, _compValues, _
-                            RecordCount, _strainLimit, Comparables, _stressStep, ShowDates, _sampleOffset)
-                        ' A non-numeric total bumps _stressStep, which skips the labels, price and
+                            RecordCount, _comparableCapacity, Comparables, _missingCount, ShowDates, _sampleOffset)
+                        ' A non-numeric total bumps _missingCount, which skips the labels, price and
                         ' days below for this row.
                         If IsNumeric(_compValues(Total.Column)) Then
                             _scaleOffset = CDbl(_compValues(Total.Column))
                         Else
-                            _stressStep = _stressStep + 1
+                            _missingCount = _missingCount + 1
                         End If
-                        If _stressStep = 0 Then
+                        If _missingCount = 0 Then
                             With Comparables(RecordCount)
                                 .Row = CurrentIndex
                                 ReDim .Label(BaseOffset)
@@ -123,14 +123,14 @@ Partial Friend NotInheritable Class ReportWriter
                                 ' nonzero, and the value is neither zero nor -1.7E+308. Otherwise
                                 ' Days stays unset.
                                 If FooterEnabled = 1 Then
-                                    _pivotValue.Row = CurrentIndex
-                                    _thickness = CDbl(ExportHelpers.GetRowValue(_pivotValue))
-                                    If Not _pivotValue.IsMissing AndAlso (CompletionRatio <> 0 And _thickness <> 0 And _thickness <> -1.7E+308) Then
-                                        .Days = _thickness
+                                    _dateItem.Row = CurrentIndex
+                                    _dateValue = CDbl(ExportHelpers.GetRowValue(_dateItem))
+                                    If Not _dateItem.IsMissing AndAlso (CompletionRatio <> 0 And _dateValue <> 0 And _dateValue <> -1.7E+308) Then
+                                        .Days = _dateValue
                                     End If
                                 End If
-                                ' For example, _shearX 2 and _inertiaX 3 give 27.
-                                .Months = CInt(_shearX * 12 + _inertiaX)
+                                ' For example, _years 2 and _months 3 give 27.
+                                .Months = CInt(_years * 12 + _months)
                                 .SalePrice = _scaleOffset
                                 ' Running sums. They are divided by RecordCount after the loop to
                                 ' give the means.

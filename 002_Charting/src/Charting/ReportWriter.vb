@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class ReportWriter
     Dim EmptyValue As String
     Dim _stepCount As Integer
     Dim _areaGross As Double
-    Dim _inertiaX As Double
+    Dim _months As Double
     Dim MinAbsDollarAdj As Double
     Dim BaseValue As Double
     Dim ValidCellCount As Integer
@@ -24,18 +24,18 @@ Partial Friend NotInheritable Class ReportWriter
     Dim _lineCount As Integer
     Dim Suffix As String
     Dim _loadCase As Integer
-    Dim _shearX As Double
+    Dim _years As Double
     Dim Difference As Double
-    Dim _curvature As Double
-    Dim _rotation As Double
+    Dim _startDateSetting As Double
+    Dim _finishDateSetting As Double
     Dim _unitLabel As String
     Dim _selectedIndex As Integer
-    Dim _thickness As Double
-    Dim _pivotValue As ValueModule.ValueType
+    Dim _dateValue As Double
+    Dim _dateItem As ValueModule.ValueType
     Dim _maxIterations As Integer
     Dim DateFormat As String
     Dim Label As String
-    Dim _passCount As Integer
+    Dim _percentFormatIndex As Integer
     Dim _flagMask As Integer
     Dim DistanceFormatIndex As Integer
     Dim FirstFormatIndex As Integer
@@ -57,7 +57,7 @@ Partial Friend NotInheritable Class ReportWriter
     Dim FirstPassDone As Integer
     Dim PriceFormat As String
     Dim _comment As String
-    Dim _minValue As Double
+    Dim _grossAdjustmentPercent As Double
     Dim _absDollarDiff As Double
     Dim Sheet As PlotData.HeType
     Dim _heLabel As String
@@ -103,19 +103,19 @@ Partial Friend NotInheritable Class ReportWriter
     Dim _resultLimit As Integer
     Dim _resultValue As Double
     Dim _activeSectionIndex As Integer
-    Dim _resultMin As Double
-    Dim _resultMax As Double
+    Dim _netAdjustmentPercent As Double
+    Dim _netAdjustment As Double
     Dim _doubledRowCount As Integer
     Dim ClampedCount As Integer
-    Dim _stressStep As Integer
+    Dim _missingCount As Integer
     Dim TimeFraction As Double
-    Dim _stressLimit As Integer
-    Dim _stressFlag As Integer
+    Dim _adjustmentChartFileCount As Integer
+    Dim _priceChartFileCount As Integer
     Dim _pageCount As Integer
     Dim LabelCount As Integer
     Dim RecordCount As Integer
-    Dim _strainLimit As Integer
-    Dim _strainFlag As Integer
+    Dim _comparableCapacity As Integer
+    Dim _groupCapacity As Integer
     Dim EndIndex As Integer
     Dim Sequence As Integer
     Dim DistanceColumnIndex As Integer
