@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class ReportBuilder12
             ' IntArray06 maps the loop position to the data row that is read and written.
             IntOption34 = IntArray06(IntOption75)
 
-            ExportHelpers.ApplyRowValues(IntOption34, IntOption86, ValueArray, ObjectArray02, IntOption33)
+            ExportHelpers.ApplyRowValues(IntOption34, _slotCount, ValueArray, ObjectArray02, IntOption33)
 
             CopyVariableValues()
             ParseTermCodes()
@@ -124,9 +124,9 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         IntOption15 = 0
 
-        ' The first IntOption85 terms are left out here; they are copied as they are, not built
+        ' The first _listedCount terms are left out here; they are copied as they are, not built
         ' from codes.
-        For IntOption104 = 1 + IntOption85 To IntOption72
+        For IntOption104 = 1 + _listedCount To IntOption72
 
             If Assignments(IntOption104) > -1 Then
 
@@ -148,9 +148,9 @@ Partial Friend NotInheritable Class ReportBuilder12
 
     Private Sub CopyVariableValues()
 
-        If IntOption85 > 0 Then
-            For IntOption104 = 1 To IntOption85
-                SeriesArray26(IntArray07(IntOption104)) = ObjectArray02(IntArray07(IntOption104))
+        If _listedCount > 0 Then
+            For IntOption104 = 1 To _listedCount
+                SeriesArray26(_listedVars(IntOption104)) = ObjectArray02(_listedVars(IntOption104))
             Next
         End If
 
@@ -164,10 +164,10 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         IntOption47 = 0
 
-        If IntOption85 > 0 Then
-            For IntOption104 = 1 To IntOption85
+        If _listedCount > 0 Then
+            For IntOption104 = 1 To _listedCount
                 IntOption47 += 1
-                SeriesArray25(IntOption47) = SeriesArray26(IntArray07(IntOption104))
+                SeriesArray25(IntOption47) = SeriesArray26(_listedVars(IntOption104))
             Next
         End If
 

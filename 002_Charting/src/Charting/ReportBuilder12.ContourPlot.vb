@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 		ScatterPlotArray(2).NumItems = 400
 		TextOption23 = TextArray07(IntOption78)
 		TextOption22 = TextArray07(IntOption79)
-		TextOption21 = TextArray07(IntOption86)
+		TextOption21 = TextArray07(_slotCount)
 		ScatterPlotArray(2).SunFlower.NumXBins = IntOption90
 		ScatterPlotArray(2).SunFlower.NumYBins = IntOption89
 		ScatterPlotArray(2).SunFlower.NumZBins = IntOption88
@@ -176,7 +176,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
 			' The probability plot is drawn only when at least two values remain.
 			If IntOption64 > 1 Then
-				PlotDialogs.ShowProbabilityPlot(GraphItemArray(IntOption116), GraphItemArray(IntOption117), IntOption105, IntOption112, TextArray09, IntOption64, SeriesArray22, TextArray07(IntOption86), _panelForm, 1, 0)
+				PlotDialogs.ShowProbabilityPlot(GraphItemArray(IntOption116), GraphItemArray(IntOption117), IntOption105, IntOption112, TextArray09, IntOption64, SeriesArray22, TextArray07(_slotCount), _panelForm, 1, 0)
 			End If
 		End If
 		AppHelpers.Tick()

@@ -10,8 +10,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 		' count and the last filled index, so more than 130 labels would overflow.
 		IntOption47 = 0 : '//starter
 
-		If IntOption85 > 0 Then
-			For IntOption103 = 1 To IntOption85
+		If _listedCount > 0 Then
+			For IntOption103 = 1 To _listedCount
 				IntOption47 = IntOption47 + 1
 				Labels(IntOption47) = StringTable2.GetText(413408) & Format(IntOption103)
 			Next

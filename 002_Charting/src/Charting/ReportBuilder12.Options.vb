@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 		ReDim IntArray12(0)
 		ReDim IntArray12(6)
 		ReDim IntArray10(21)
-		IntOption109 = ParserHelpers.ParseVariable(1, GraphItemArray(1).Values(0))
+		_dependentVar = ParserHelpers.ParseVariable(1, GraphItemArray(1).Values(0))
 		IntOption108 = ParserHelpers.ParseVariable(0, GraphItemArray(129).Values(0))
 		IntOption107 = ParserHelpers.ParseVariable(0, GraphItemArray(128).Values(0))
 		IntArray12(1) = ParserHelpers.ParseVariable(0, GraphItemArray(2).Values(0))
@@ -127,55 +127,55 @@ Partial Friend NotInheritable Class ReportBuilder12
 		If Len(_errorMessage) > 0 Then Exit Sub
 
 		AppHelpers.Tick()
-		' Slots are the chosen variables, then the index list, then IntOption109 last, e.g. 3
+		' Slots are the chosen variables, then the index list, then _dependentVar last, e.g. 3
 		' chosen and 2 listed gives 6 slots.
-		IntOption86 = 1 + _size
-		ParserHelpers.ParseIndexList(0, GraphItemArray(35).Values(0), ReportSettings.SortColumnIndex, IntOption85, IntArray07, False, "")
+		_slotCount = 1 + _size
+		ParserHelpers.ParseIndexList(0, GraphItemArray(35).Values(0), ReportSettings.SortColumnIndex, _listedCount, _listedVars, False, "")
 		ReDim IntArray04(0)
 		ParserHelpers.ParseIndexList(0, GraphItemArray(130).Values(0), ReportSettings.SortColumnIndex, IntOption84, IntArray04, False, "")
-		IntOption86 = IntOption86 + IntOption85
-		ReDim IntArray08(IntOption86)
+		_slotCount = _slotCount + _listedCount
+		ReDim _slotVarNumbers(_slotCount)
 		For IntOption104 = 1 To _size
-			IntArray08(IntOption104) = IntArray12(IntOption104)
+			_slotVarNumbers(IntOption104) = IntArray12(IntOption104)
 		Next 
-		If IntOption85 > 0 Then
-			For IntOption104 = 1 To IntOption85
-				IntArray08(_size + IntOption104) = IntArray07(IntOption104)
+		If _listedCount > 0 Then
+			For IntOption104 = 1 To _listedCount
+				_slotVarNumbers(_size + IntOption104) = _listedVars(IntOption104)
 			Next 
 		End If
-		ReDim TextArray07(IntOption86)
-		ReDim SeriesArray16(IntOption86)
-		IntArray08(IntOption86) = IntOption109
-		IntOption83 = 0
-		ReDim ValueArray(IntOption86)
-		For IntOption104 = 1 To IntOption86
+		ReDim TextArray07(_slotCount)
+		ReDim SeriesArray16(_slotCount)
+		_slotVarNumbers(_slotCount) = _dependentVar
+		_maxVarNumber = 0
+		ReDim ValueArray(_slotCount)
+		For IntOption104 = 1 To _slotCount
 			SeriesArray16(IntOption104) = RandomSource.NextDouble()
 			'get data for all objects by their variable names
-			TextArray07(IntOption104) = Trim(ExportHelpers.BuildLabel(IntOption105, 0, 0, IntArray08(IntOption104)))
-			ValueArray(IntOption104).VarNo = IntArray08(IntOption104)
+			TextArray07(IntOption104) = Trim(ExportHelpers.BuildLabel(IntOption105, 0, 0, _slotVarNumbers(IntOption104)))
+			ValueArray(IntOption104).VarNo = _slotVarNumbers(IntOption104)
 			' The label tables are indexed by variable number, so they are sized to the largest
 			' one; a repeated number overwrites the same slot.
-			If IntOption83 < IntArray08(IntOption104) Then
-				IntOption83 = IntArray08(IntOption104)
+			If _maxVarNumber < _slotVarNumbers(IntOption104) Then
+				_maxVarNumber = _slotVarNumbers(IntOption104)
 			End If
 		Next 
-		ReDim TextArray10(IntOption83)
-		ReDim TextArray11(IntOption83)
-		For IntOption104 = 1 To IntOption86
-			TextArray10(IntArray08(IntOption104)) = TextArray07(IntOption104)
-			TextArray11(IntArray08(IntOption104)) = Trim(ExportHelpers.BuildLabel(0, 0, 0, IntArray08(IntOption104)))
+		ReDim TextArray10(_maxVarNumber)
+		ReDim TextArray11(_maxVarNumber)
+		For IntOption104 = 1 To _slotCount
+			TextArray10(_slotVarNumbers(IntOption104)) = TextArray07(IntOption104)
+			TextArray11(_slotVarNumbers(IntOption104)) = Trim(ExportHelpers.BuildLabel(0, 0, 0, _slotVarNumbers(IntOption104)))
 		Next 
 
 		ReDim SeriesArray12(_size)
 		ReDim SeriesArray17(_size)
 
 		AppHelpers.Tick()
-		IntOption82 = ExportHelpers.GetLastDataRow()
+		_lastDataRow = ExportHelpers.GetLastDataRow()
 		AppHelpers.Tick()
 
-		IntOption81 = 1
-		IntOption80 = IntOption82
-		If IntOption82 < _size Then
+		_firstRow = 1
+		_lastRow = _lastDataRow
+		If _lastDataRow < _size Then
 			_errorMessage = _messageTexts(28)
 			Exit Sub
 		End If

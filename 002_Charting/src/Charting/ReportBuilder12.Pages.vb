@@ -153,7 +153,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
 
     ''' <summary>
-    ''' Writes one line for each row from 1 to IntOption86 and repeats the column headers whenever
+    ''' Writes one line for each row from 1 to _slotCount and repeats the column headers whenever
     ''' the rows on a page reach MaxCount.
     ''' </summary>
     Private Sub WriteDataRows()
@@ -166,7 +166,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         ReportPrinter.AddSection(PI, PD, IntOption110, SectionListArray)
         Me.IntOption18 = 0
         HeatTypeValue.FirstSectionTitle = 1
-        For IntOption103 = 1 To IntOption86
+        For IntOption103 = 1 To _slotCount
             ' IntOption18 starts at zero, so the first row always gets headers.
             If Me.IntOption18 = 0 Then Call WriteColumnHeaders()
             Me.IntOption18 = Me.IntOption18 + 1
@@ -174,7 +174,7 @@ Partial Friend NotInheritable Class ReportBuilder12
             ' Resetting the counter makes the next pass write fresh column headers. With MaxCount
             ' 40 and 100 rows, headers come before rows 1, 41 and 81. The last row never resets
             ' it, so no header block follows the final row.
-            If IntOption103 < IntOption86 And IntOption18 >= ReportSettings.LayoutSettings.MaxCount Then IntOption18 = 0
+            If IntOption103 < _slotCount And IntOption18 >= ReportSettings.LayoutSettings.MaxCount Then IntOption18 = 0
         Next
         ReportPrinter.Commit(HeatTypeValue)
 
@@ -183,11 +183,11 @@ Partial Friend NotInheritable Class ReportBuilder12
 
     ''' <summary>
     ''' Starts a new report page with its title and column headings. The style depends on
-    ''' IntOption86.
+    ''' _slotCount.
     ''' </summary>
     Private Sub WriteColumnHeaders()
 
-        ReportSettings.LayoutSettings.ReportStyle = 4 + IntOption86
+        ReportSettings.LayoutSettings.ReportStyle = 4 + _slotCount
         AppHelpers.Tick()
 
         HeatTypeValue.TitleRuler = _rulers(6)

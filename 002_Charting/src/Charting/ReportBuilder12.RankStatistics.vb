@@ -17,38 +17,38 @@ Partial Friend NotInheritable Class ReportBuilder12
         ' Column 0 of each row counts the distinct values seen for that grouping column, and
         ' columns 1 to 4 hold those values, so at most four are recorded.
         ReDim Matrix01(_size, 4)
-        IntOption13 = IntOption86
-        ReDim SeriesArray13(IntOption80)
-        ReDim SeriesArray07(IntOption80) 'data value
-        ReDim SeriesArray11(IntOption86)
-        ReDim SeriesArray14(IntOption86) 'minimum
-        ReDim SeriesArray15(IntOption86) 'maximum
-        For IntOption103 = 1 To IntOption86
+        IntOption13 = _slotCount
+        ReDim SeriesArray13(_lastRow)
+        ReDim SeriesArray07(_lastRow) 'data value
+        ReDim SeriesArray11(_slotCount)
+        ReDim SeriesArray14(_slotCount) 'minimum
+        ReDim SeriesArray15(_slotCount) 'maximum
+        For IntOption103 = 1 To _slotCount
             ' Start at the extremes so the first real value always replaces them.
             SeriesArray14(IntOption103) = 1.7E+308
             SeriesArray15(IntOption103) = -1.7E+308
         Next IntOption103
         IntOption66 = 0
-        IntOption12 = IntOption86 - 1
-        ReDim ObjectArray02(IntOption83)
-        ReDim IntArray06(IntOption80) 'row number
+        IntOption12 = _slotCount - 1
+        ReDim ObjectArray02(_maxVarNumber)
+        ReDim IntArray06(_lastRow) 'row number
         IntOption66 = 0
         IntOption11 = 0
         IntOption65 = 0
-        For IntOption75 = IntOption81 To IntOption80
+        For IntOption75 = _firstRow To _lastRow
             If IntOption75 Mod 1000 = 0 Then
                 AppHelpers.Tick()
                 RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(1174727) & IntOption75)
             End If
 
             ' Only rows with IntOption33 = 0 feed the sums. Rows with 1 and a missing
-            ' ValueArray(IntOption86) are kept as missing, and any other outcome drops the row.
+            ' ValueArray(_slotCount) are kept as missing, and any other outcome drops the row.
             If ConditionChecker.TryAdvance(IntOption75) Then
-                Call ExportHelpers.ApplyRowValues(IntOption75, IntOption86, ValueArray, ObjectArray02, IntOption33)
+                Call ExportHelpers.ApplyRowValues(IntOption75, _slotCount, ValueArray, ObjectArray02, IntOption33)
                 If IntOption33 = 0 Then
                     IntOption66 = IntOption66 + 1
                     IntArray06(IntOption66) = IntOption75
-                    SeriesArray07(IntOption66) = CDbl(ObjectArray02(IntOption109))
+                    SeriesArray07(IntOption66) = CDbl(ObjectArray02(_dependentVar))
                     For IntOption103 = 1 To _size
                         RealOption06 = CDbl(ObjectArray02(IntArray12(IntOption103)))
                         If Matrix01(IntOption103, 0) = 0 Then
@@ -70,20 +70,20 @@ Partial Friend NotInheritable Class ReportBuilder12
                         End If
                     Next IntOption103
                     SeriesArray13(IntOption66) = 0.0
-                    ' The score covers columns 1 to IntOption86 - 1 only, while the sums below
-                    ' cover all IntOption86 columns.
+                    ' The score covers columns 1 to _slotCount - 1 only, while the sums below
+                    ' cover all _slotCount columns.
                     For IntOption103 = 1 To IntOption12
-                        SeriesArray13(IntOption66) = SeriesArray13(IntOption66) + ObjectArray02(IntArray08(IntOption103)) * SeriesArray16(IntOption103)
+                        SeriesArray13(IntOption66) = SeriesArray13(IntOption66) + ObjectArray02(_slotVarNumbers(IntOption103)) * SeriesArray16(IntOption103)
                     Next IntOption103
                     ' Slot 0 counts the rows used, and it becomes the divisor for the means.
                     SeriesArray11(0) = SeriesArray11(0) + 1.0
-                    For IntOption103 = 1 To IntOption86
-                        RealOption09 = CDbl(ObjectArray02(IntArray08(IntOption103)))
+                    For IntOption103 = 1 To _slotCount
+                        RealOption09 = CDbl(ObjectArray02(_slotVarNumbers(IntOption103)))
                         SeriesArray11(IntOption103) = SeriesArray11(IntOption103) + RealOption09
                         If RealOption09 < SeriesArray14(IntOption103) Then SeriesArray14(IntOption103) = RealOption09
                         If RealOption09 > SeriesArray15(IntOption103) Then SeriesArray15(IntOption103) = RealOption09
                     Next IntOption103
-                ElseIf IntOption33 = 1 AndAlso ValueArray(IntOption86).IsMissing Then
+                ElseIf IntOption33 = 1 AndAlso ValueArray(_slotCount).IsMissing Then
                     'x-value is not numeric, so we assume it is missing.
                     'If we have a missing value in x, then we have missing in y by default.
                     IntOption66 = IntOption66 + 1
@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         AppHelpers.Tick()
         'Determine if there are enough observations to continue.
-        If (IntOption66 - IntOption65) < IntOption86 Then
+        If (IntOption66 - IntOption65) < _slotCount Then
             'Not enough observations in each group so terminate.
             _errorMessage = _messageTexts(28)
             Exit Sub

@@ -6,12 +6,12 @@ Partial Friend NotInheritable Class ReportBuilder12
         ' Decodes Labels(IntOption103) into the row label TextOption05 and, when IntOption106 is
         ' nonzero, the equation label TextOption04 from TextArray11. A code that starts with the
         ' marker text holds a numeric index after its first character, looked up through
-        ' IntArray07.
+        ' _listedVars.
         If Left$(Labels(IntOption103), 1) = StringTable2.GetText(413408) Then
             IntOption104 = Val(Right$(Labels(IntOption103), Len(Labels(IntOption103)) - 1))
-            TextOption05 = TextArray10(IntArray07(IntOption104))
+            TextOption05 = TextArray10(_listedVars(IntOption104))
             If IntOption106 Then
-                TextOption04 = TextArray11(IntArray07(IntOption104))
+                TextOption04 = TextArray11(_listedVars(IntOption104))
             End If
         ElseIf Mid(Labels(IntOption103), 2, 3) = StringTable2.GetText(5766) Then
             ' In the other forms, the index is only the first character, so Val reads a single

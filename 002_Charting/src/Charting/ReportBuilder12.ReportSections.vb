@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         WriteSummaryBlock()
 
-        If IntOption85 > 0 Then
+        If _listedCount > 0 Then
             ' Mode 1 pairs RealOption60 with AvailableCapacity. Mode 2 pairs LastRatio with
             ' RealOption55. WriteHeaderBlock uses the same pairing.
             If IntOption05 = 1 Then
@@ -163,7 +163,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     Private Sub WriteDetailFields()
 
         'Write out the quartiles N mean median SD Min Max
-        If IntOption85 > 0 Then CalculateResults(StringTable2.GetText(50052) & _messageTexts(8), RealOption48, RealOption38, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)
+        If _listedCount > 0 Then CalculateResults(StringTable2.GetText(50052) & _messageTexts(8), RealOption48, RealOption38, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)
         CalculateResults(StringTable2.GetText(50052) & _messageTexts(52), RealOption47, RealOption37, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)
         CalculateResults(StringTable2.GetText(50052) & _messageTexts(53), RealOption46, RealOption36, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)
         CalculateResults(StringTable2.GetText(50052) & _messageTexts(60), RealOption45, RealOption35, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)

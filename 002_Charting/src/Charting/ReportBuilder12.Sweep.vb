@@ -111,8 +111,8 @@ Partial Friend NotInheritable Class ReportBuilder12
         ' entries of SeriesArray11.
         RealOption18 = SeriesArray16(0)
 
-        If IntOption85 > 0 Then
-            For IntOption104 = 1 To IntOption85
+        If _listedCount > 0 Then
+            For IntOption104 = 1 To _listedCount
 
                 RealOption18 = RealOption18 + SeriesArray11(_size + IntOption104) * SeriesArray16(IntOption104)
             Next IntOption104

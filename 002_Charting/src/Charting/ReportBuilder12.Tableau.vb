@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 		ReDim IntArray13(ColumnCount)
 		ReDim Matrix03(IntOption36, IntOption35)
 		ReDim Matrix02(IntOption36, IntOption35)
-		ReDim SeriesArray26(IntOption83)
+		ReDim SeriesArray26(_maxVarNumber)
 		RealOption27 = 0
 		For IntOption34 = 1 To IntOption66
 			If IntOption34 Mod 1000 = 0 Then
@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 			IntOption75 = IntArray06(IntOption34)
 			' Rows holding -1.7E+308 are skipped and not counted in n.
 			If SeriesArray07(IntOption34) <> -1.7E+308 Then
-				ExportHelpers.ApplyRowValues(IntOption75, IntOption86, ValueArray, ObjectArray02, IntOption33)
+				ExportHelpers.ApplyRowValues(IntOption75, _slotCount, ValueArray, ObjectArray02, IntOption33)
 				' The row's dependent value goes in the last column, so its running mean ends up
 				' in SeriesArray21(ColumnCount) for the intercept.
 				SeriesArray25(ColumnCount) = SeriesArray07(IntOption34)

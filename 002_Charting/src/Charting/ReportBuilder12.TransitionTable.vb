@@ -172,7 +172,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         ReportPrinter.SetTabStops(_rulers(13), 4, 0.5, 2, 3.4, 4.8, 6, 0, 0, 1, 1, 1, 1, 1, 1, 1)
         ReportPrinter.ApplyTabsToSelection(_rulers(13), HeatTypeValue)
 
-        ReportPrinter.WriteCell(_messageTexts(83), 0, TextArray10(IntOption109), 0, _messageTexts(84), 0, _messageTexts(85), 0, HeatTypeValue)
+        ReportPrinter.WriteCell(_messageTexts(83), 0, TextArray10(_dependentVar), 0, _messageTexts(84), 0, _messageTexts(85), 0, HeatTypeValue)
 
         ' The position is reset after the headings so data rows are not written at the heading's
         ' position.

@@ -5,11 +5,11 @@ Partial Friend NotInheritable Class ReportBuilder12
     ''' The "Data Summary" WriteReport2 writes first, before any section: the report's page title.
     ''' No other step sets it, and every section's heading (ReportPrinter.PrintReport) prints it.
     ''' The title is message 1, as in the other reports; the line under it names the response,
-    ''' the last of the variables read (IntArray08(IntOption86) is the dependent).
+    ''' the last of the variables read (_slotVarNumbers(_slotCount) is the dependent).
     ''' </summary>
     Private Sub WriteSummary()
         HeatTypeValue.PageTitle.Title = _messageTexts(1)
-        HeatTypeValue.PageTitle.Line1b = TextArray07(IntOption86)
+        HeatTypeValue.PageTitle.Line1b = TextArray07(_slotCount)
     End Sub
 
 End Class

@@ -201,13 +201,13 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim TextOption23 As String
     Dim IntOption78 As Integer
     Dim IntOption79 As Integer
-    Dim IntOption80 As Integer
-    Dim IntOption81 As Integer
-    Dim IntOption82 As Integer
-    Dim IntOption83 As Integer
+    Dim _lastRow As Integer
+    Dim _firstRow As Integer
+    Dim _lastDataRow As Integer
+    Dim _maxVarNumber As Integer
     Dim IntOption84 As Integer
-    Dim IntOption85 As Integer
-    Dim IntOption86 As Integer
+    Dim _listedCount As Integer
+    Dim _slotCount As Integer
     Dim _errorMessage As String
     Dim _size As Integer
     Dim IntOption88 As Integer
@@ -234,7 +234,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim IntOption106 As Integer
     Dim IntOption107 As Integer
     Dim IntOption108 As Integer
-    Dim IntOption109 As Integer
+    Dim _dependentVar As Integer
     Dim IntOption110 As Integer
     Dim IntOption111 As Integer
     Dim IntOption112 As Integer
@@ -279,8 +279,8 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim SeriesArray07 As Double()
     Dim SeriesArray08 As Double()
     Dim SeriesArray09 As Double()
-    Dim IntArray07 As Integer()
-    Dim IntArray08 As Integer()
+    Dim _listedVars As Integer()
+    Dim _slotVarNumbers As Integer()
     Dim Assignments As Integer()
     Dim IntArray10 As Integer()
     Dim IntArray11 As Integer()
