@@ -28,8 +28,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 
             End If
 
-            ' IntArray06 maps the loop position to the data row that is read and written.
-            IntOption34 = IntArray06(IntOption75)
+            ' _rowNumbers maps the loop position to the data row that is read and written.
+            IntOption34 = _rowNumbers(IntOption75)
 
             ExportHelpers.ApplyRowValues(IntOption34, _slotCount, ValueArray, ObjectArray02, IntOption33)
 
@@ -52,8 +52,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 
             ' -1.7E+308 marks a missing observed value. A residual is computed only when the value
             ' is present; otherwise the residual keeps the same marker and is not written back.
-            If SeriesArray07(IntOption75) <> -1.7E+308 Then
-                SeriesArray09(IntOption75) = SeriesArray07(IntOption75) - RealOption10
+            If _dependentValues(IntOption75) <> -1.7E+308 Then
+                SeriesArray09(IntOption75) = _dependentValues(IntOption75) - RealOption10
                 If IntOption108 > 0 Then ExportHelpers.SetCellValue(SeriesArray09(IntOption75), IntOption34, IntOption108)
             Else
                 SeriesArray09(IntOption75) = -1.7E+308

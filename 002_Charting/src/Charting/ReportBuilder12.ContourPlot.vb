@@ -33,10 +33,10 @@ Partial Friend NotInheritable Class ReportBuilder12
 		ScatterInputB.vdecimals = GraphItemArray(IntOption79 * 4 + 10).Options(0)
 		ScatterInputB.hdecimals = GraphItemArray(IntOption78 * 4 + 10).Options(0)
 
-		ScatterPlotArray(2).PlotData.XMin = SeriesArray14(IntOption78)
-		ScatterPlotArray(2).PlotData.XMax = SeriesArray15(IntOption78)
-		ScatterPlotArray(2).PlotData.YMin = SeriesArray14(IntOption79)
-		ScatterPlotArray(2).PlotData.YMax = SeriesArray15(IntOption79)
+		ScatterPlotArray(2).PlotData.XMin = _slotMinimums(IntOption78)
+		ScatterPlotArray(2).PlotData.XMax = _slotMaximums(IntOption78)
+		ScatterPlotArray(2).PlotData.YMin = _slotMinimums(IntOption79)
+		ScatterPlotArray(2).PlotData.YMax = _slotMaximums(IntOption79)
 		PlotCalculations.ComputeAxisScale(ScatterPlotArray(2).PlotData.XMin, ScatterPlotArray(2).PlotData.XMax, ScatterPlotArray(2).PlotData.XMin, ScatterPlotArray(2).PlotData.XMax, 0)
 		PlotCalculations.ComputeAxisScale(ScatterPlotArray(2).PlotData.YMin, ScatterPlotArray(2).PlotData.YMax, ScatterPlotArray(2).PlotData.YMin, ScatterPlotArray(2).PlotData.YMax, 0)
 		ScatterPlotArray(2).PlotData.XAxisSet = 0

@@ -170,7 +170,7 @@ Partial Friend NotInheritable Class ReportBuilder12
             ' IntOption18 starts at zero, so the first row always gets headers.
             If Me.IntOption18 = 0 Then Call WriteColumnHeaders()
             Me.IntOption18 = Me.IntOption18 + 1
-            ReportPrinter.WriteCell(TextArray07(IntOption103), 0, RealOption27, IntOption91, SeriesArray11(IntOption103), IntOption91, SeriesArray14(IntOption103), IntOption91, SeriesArray15(IntOption103), IntOption91, HeatTypeValue)
+            ReportPrinter.WriteCell(TextArray07(IntOption103), 0, RealOption27, IntOption91, _slotMeans(IntOption103), IntOption91, _slotMinimums(IntOption103), IntOption91, _slotMaximums(IntOption103), IntOption91, HeatTypeValue)
             ' Resetting the counter makes the next pass write fresh column headers. With MaxCount
             ' 40 and 100 rows, headers come before rows 1, 41 and 81. The last row never resets
             ' it, so no header block follows the final row.

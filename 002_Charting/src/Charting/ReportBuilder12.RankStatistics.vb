@@ -18,20 +18,20 @@ Partial Friend NotInheritable Class ReportBuilder12
         ' columns 1 to 4 hold those values, so at most four are recorded.
         ReDim Matrix01(_size, 4)
         IntOption13 = _slotCount
-        ReDim SeriesArray13(_lastRow)
-        ReDim SeriesArray07(_lastRow) 'data value
-        ReDim SeriesArray11(_slotCount)
-        ReDim SeriesArray14(_slotCount) 'minimum
-        ReDim SeriesArray15(_slotCount) 'maximum
+        ReDim _rowScores(_lastRow)
+        ReDim _dependentValues(_lastRow) 'data value
+        ReDim _slotMeans(_slotCount)
+        ReDim _slotMinimums(_slotCount) 'minimum
+        ReDim _slotMaximums(_slotCount) 'maximum
         For IntOption103 = 1 To _slotCount
             ' Start at the extremes so the first real value always replaces them.
-            SeriesArray14(IntOption103) = 1.7E+308
-            SeriesArray15(IntOption103) = -1.7E+308
+            _slotMinimums(IntOption103) = 1.7E+308
+            _slotMaximums(IntOption103) = -1.7E+308
         Next IntOption103
         IntOption66 = 0
         IntOption12 = _slotCount - 1
         ReDim ObjectArray02(_maxVarNumber)
-        ReDim IntArray06(_lastRow) 'row number
+        ReDim _rowNumbers(_lastRow) 'row number
         IntOption66 = 0
         IntOption11 = 0
         IntOption65 = 0
@@ -47,8 +47,8 @@ Partial Friend NotInheritable Class ReportBuilder12
                 Call ExportHelpers.ApplyRowValues(IntOption75, _slotCount, ValueArray, ObjectArray02, IntOption33)
                 If IntOption33 = 0 Then
                     IntOption66 = IntOption66 + 1
-                    IntArray06(IntOption66) = IntOption75
-                    SeriesArray07(IntOption66) = CDbl(ObjectArray02(_dependentVar))
+                    _rowNumbers(IntOption66) = IntOption75
+                    _dependentValues(IntOption66) = CDbl(ObjectArray02(_dependentVar))
                     For IntOption103 = 1 To _size
                         RealOption06 = CDbl(ObjectArray02(IntArray12(IntOption103)))
                         If Matrix01(IntOption103, 0) = 0 Then
@@ -69,19 +69,19 @@ Partial Friend NotInheritable Class ReportBuilder12
                             End If
                         End If
                     Next IntOption103
-                    SeriesArray13(IntOption66) = 0.0
+                    _rowScores(IntOption66) = 0.0
                     ' The score covers columns 1 to _slotCount - 1 only, while the sums below
                     ' cover all _slotCount columns.
                     For IntOption103 = 1 To IntOption12
-                        SeriesArray13(IntOption66) = SeriesArray13(IntOption66) + ObjectArray02(_slotVarNumbers(IntOption103)) * SeriesArray16(IntOption103)
+                        _rowScores(IntOption66) = _rowScores(IntOption66) + ObjectArray02(_slotVarNumbers(IntOption103)) * SeriesArray16(IntOption103)
                     Next IntOption103
                     ' Slot 0 counts the rows used, and it becomes the divisor for the means.
-                    SeriesArray11(0) = SeriesArray11(0) + 1.0
+                    _slotMeans(0) = _slotMeans(0) + 1.0
                     For IntOption103 = 1 To _slotCount
                         RealOption09 = CDbl(ObjectArray02(_slotVarNumbers(IntOption103)))
-                        SeriesArray11(IntOption103) = SeriesArray11(IntOption103) + RealOption09
-                        If RealOption09 < SeriesArray14(IntOption103) Then SeriesArray14(IntOption103) = RealOption09
-                        If RealOption09 > SeriesArray15(IntOption103) Then SeriesArray15(IntOption103) = RealOption09
+                        _slotMeans(IntOption103) = _slotMeans(IntOption103) + RealOption09
+                        If RealOption09 < _slotMinimums(IntOption103) Then _slotMinimums(IntOption103) = RealOption09
+                        If RealOption09 > _slotMaximums(IntOption103) Then _slotMaximums(IntOption103) = RealOption09
                     Next IntOption103
                 ElseIf IntOption33 = 1 AndAlso ValueArray(_slotCount).IsMissing Then
                     'x-value is not numeric, so we assume it is missing.
@@ -91,9 +91,9 @@ Partial Friend NotInheritable Class ReportBuilder12
                     ' Missing rows get the lowest possible score, and the tie search starts after
                     ' the first IntOption65 sorted positions on the assumption that the sort puts
                     ' them there.
-                    SeriesArray07(IntOption66) = -1.7E+308
-                    IntArray06(IntOption66) = IntOption75
-                    SeriesArray13(IntOption66) = -1.7E+308
+                    _dependentValues(IntOption66) = -1.7E+308
+                    _rowNumbers(IntOption66) = IntOption75
+                    _rowScores(IntOption66) = -1.7E+308
                 End If
             End If
         Next IntOption75
@@ -109,14 +109,14 @@ Partial Friend NotInheritable Class ReportBuilder12
         'Calculate the column means
         For IntOption103 = 1 To IntOption13
             ' Guard against dividing by a zero row count.
-            If SeriesArray11(0) > 0 Then SeriesArray11(IntOption103) = SeriesArray11(IntOption103) / SeriesArray11(0)
+            If _slotMeans(0) > 0 Then _slotMeans(IntOption103) = _slotMeans(IntOption103) / _slotMeans(0)
         Next IntOption103
 
         'Sort data values
         ReDim IntArray02(IntOption66)
         ' Trim to the rows actually collected so the sort sees no unused trailing entries.
-        ReDim Preserve SeriesArray13(IntOption66)
-        Call RankUtilities.SortIndices2(IntOption66, SeriesArray13, IntArray02)
+        ReDim Preserve _rowScores(IntOption66)
+        Call RankUtilities.SortIndices2(IntOption66, _rowScores, IntArray02)
 
         'Initialize temporary variables
         IntOption08 = 0
@@ -127,7 +127,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         ReDim SeriesArray06(CInt(IntOption66 / 2.0)) 'sum of squared values
         ReDim IntArray05(CInt(IntOption66 / 2.0)) 'number of elements
         ' This is the score of the first non-missing row in sorted order.
-        RealOption05 = SeriesArray13(IntArray02(IntOption65 + 1))
+        RealOption05 = _rowScores(IntArray02(IntOption65 + 1))
         IntOption07 = -1
         'Find tied values
 
@@ -138,7 +138,7 @@ Partial Friend NotInheritable Class ReportBuilder12
             End If
 
             IntOption75 = IntArray02(IntOption34)
-            If SeriesArray13(IntOption75) = RealOption05 Then
+            If _rowScores(IntOption75) = RealOption05 Then
                 'This value is the same as the last value.
                 'Add 1 to the count of values that are the same and update the sums appropriately.
                 If IntOption07 = -1 Then
@@ -149,7 +149,7 @@ Partial Friend NotInheritable Class ReportBuilder12
                     IntArray05(IntOption08) = 1
                     ' The first member of a group is only added when its second member is found,
                     ' and it is read from the previous sorted position.
-                    RealOption04 = SeriesArray07(IntArray02(IntOption34 - 1))
+                    RealOption04 = _dependentValues(IntArray02(IntOption34 - 1))
                     SeriesArray05(IntOption08) = RealOption04
                     SeriesArray06(IntOption08) = RealOption04 * RealOption04
                 End If
@@ -158,11 +158,11 @@ Partial Friend NotInheritable Class ReportBuilder12
                 IntOption07 = 0
                 'Update the counters and sums
                 IntArray05(IntOption08) = IntArray05(IntOption08) + 1
-                SeriesArray05(IntOption08) = SeriesArray05(IntOption08) + SeriesArray07(IntOption75)
-                SeriesArray06(IntOption08) = SeriesArray06(IntOption08) + SeriesArray07(IntOption75) * SeriesArray07(IntOption75)
+                SeriesArray05(IntOption08) = SeriesArray05(IntOption08) + _dependentValues(IntOption75)
+                SeriesArray06(IntOption08) = SeriesArray06(IntOption08) + _dependentValues(IntOption75) * _dependentValues(IntOption75)
             Else
                 'This is a new group, so update the variables as appropriate.
-                RealOption05 = SeriesArray13(IntOption75)
+                RealOption05 = _rowScores(IntOption75)
                 IntOption07 = -1
             End If
 
@@ -187,7 +187,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         SeriesArray05 = Nothing
         SeriesArray06 = Nothing
         IntArray02 = Nothing
-        SeriesArray13 = Nothing
+        _rowScores = Nothing
 
     End Sub
 

@@ -108,18 +108,18 @@ Partial Friend NotInheritable Class ReportBuilder12
         ReDim SeriesArray12(_size)
         ReDim SeriesArray17(_size)
         ' The intercept plus the weighted extra terms, which are read after the first _size
-        ' entries of SeriesArray11.
+        ' entries of _slotMeans.
         RealOption18 = SeriesArray16(0)
 
         If _listedCount > 0 Then
             For IntOption104 = 1 To _listedCount
 
-                RealOption18 = RealOption18 + SeriesArray11(_size + IntOption104) * SeriesArray16(IntOption104)
+                RealOption18 = RealOption18 + _slotMeans(_size + IntOption104) * SeriesArray16(IntOption104)
             Next IntOption104
         End If
 
         For IntOption104 = 1 To _size
-            SeriesArray12(IntOption104) = SeriesArray11(IntOption104)
+            SeriesArray12(IntOption104) = _slotMeans(IntOption104)
         Next IntOption104
 
         ' The step starts at 1 and shrinks tenfold. The 10 is the offset used by the resolution

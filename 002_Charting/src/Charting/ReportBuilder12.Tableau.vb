@@ -18,14 +18,14 @@ Partial Friend NotInheritable Class ReportBuilder12
 				AppHelpers.Tick()
 				RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(1174657) & CStr(IntOption34))
 			End If
-			IntOption75 = IntArray06(IntOption34)
+			IntOption75 = _rowNumbers(IntOption34)
 			' Rows holding -1.7E+308 are skipped and not counted in n.
-			If SeriesArray07(IntOption34) <> -1.7E+308 Then
+			If _dependentValues(IntOption34) <> -1.7E+308 Then
 				ExportHelpers.ApplyRowValues(IntOption75, _slotCount, ValueArray, ObjectArray02, IntOption33)
 				' The row's dependent value goes in the last column, so its running mean ends up
 				' in SeriesArray21(ColumnCount) for the intercept.
-				SeriesArray25(ColumnCount) = SeriesArray07(IntOption34)
-				If SeriesArray07(IntOption34) <> -1.7E+308 Then
+				SeriesArray25(ColumnCount) = _dependentValues(IntOption34)
+				If _dependentValues(IntOption34) <> -1.7E+308 Then
 					CopyVariableValues()
 					ParseTermCodes()
 					RealOption27 += 1

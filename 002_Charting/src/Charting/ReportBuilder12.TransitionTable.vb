@@ -215,9 +215,9 @@ Partial Friend NotInheritable Class ReportBuilder12
             ' below is therefore written as an empty cell and does not carry over from the
             ' previous row.
             ReDim ObjectArray03(4)
-            ObjectArray03(1) = Format(IntArray06(IntOption75), "")
+            ObjectArray03(1) = Format(_rowNumbers(IntOption75), "")
             ' -1.7E+308 marks a missing value, which is left blank instead of formatted.
-            If SeriesArray07(IntOption75) <> -1.7E+308 Then ObjectArray03(2) = FormatHelpers.FormatNumber(SeriesArray07(IntOption75), TextOption27)
+            If _dependentValues(IntOption75) <> -1.7E+308 Then ObjectArray03(2) = FormatHelpers.FormatNumber(_dependentValues(IntOption75), TextOption27)
             If SeriesArray08(IntOption75) <> -1.7E+308 Then ObjectArray03(3) = FormatHelpers.FormatNumber(SeriesArray08(IntOption75), TextOption27)
             If SeriesArray09(IntOption75) <> -1.7E+308 Then ObjectArray03(4) = FormatHelpers.FormatNumber(SeriesArray09(IntOption75), TextOption27)
 

@@ -275,8 +275,8 @@ Partial Friend NotInheritable Class ReportBuilder12
     ''' row index and GetUpperBound(1) the last column index.
     ''' </summary>
     Dim Matrix01 As Double(,)
-    Dim IntArray06 As Integer()
-    Dim SeriesArray07 As Double()
+    Dim _rowNumbers As Integer()
+    Dim _dependentValues As Double()
     Dim SeriesArray08 As Double()
     Dim SeriesArray09 As Double()
     Dim _listedVars As Integer()
@@ -292,12 +292,12 @@ Partial Friend NotInheritable Class ReportBuilder12
     ''' Preserve may change only its last dimension.
     ''' </summary>
     Dim Cube01 As Integer(,,)
-    Dim SeriesArray11 As Double()
+    Dim _slotMeans As Double()
     Dim SeriesArray12 As Double()
     Dim IntArray12 As Integer()
-    Dim SeriesArray13 As Double()
-    Dim SeriesArray14 As Double()
-    Dim SeriesArray15 As Double()
+    Dim _rowScores As Double()
+    Dim _slotMinimums As Double()
+    Dim _slotMaximums As Double()
     Dim SeriesArray16 As Double()
     Dim TextArray04 As String()
     Dim TextArray05 As String()
