@@ -431,7 +431,7 @@ Partial Module AppHelpers
                     wholeDays = CInt(dateValue.ToOADate)
                     julianDay = wholeDays + 2415019
                 ElseIf IsNumeric(text) Then
-                    MathHelper.SplitNumericDate(text, serial, digits)
+                    MathHelper.ReadNumberAndStatus(text, serial, digits)
                     ' Only serials strictly between 0 and 1234325 are converted; any other number
                     ' gives 0.
                     If serial < 1234325 And serial > 0 Then

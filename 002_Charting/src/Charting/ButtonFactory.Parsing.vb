@@ -39,8 +39,8 @@ Partial Module ButtonFactory
                 Exit Sub
             End If
             If VB.Trim(X(2)) = StringTable2.GetText(509830) And VB.Trim(X(4)) = StringTable2.GetText(509825) Then
-                MathHelper.SplitNumericDate(X(1), P, NaNStatus)
-                MathHelper.SplitNumericDate(X(3), p2, NaNStatus2)
+                MathHelper.ReadNumberAndStatus(X(1), P, NaNStatus)
+                MathHelper.ReadNumberAndStatus(X(3), p2, NaNStatus2)
                 If NaNStatus + NaNStatus2 + NaNStatus3 > 0 Then Exit Sub
                 ' Bounds are strict, so a proportion of exactly 0 or 1 leaves sfrac unchanged.
                 If 0 >= P Or P >= 1 Then Exit Sub
@@ -60,7 +60,7 @@ Partial Module ButtonFactory
             ' PValues is used from index 1; element 0 stays unused.
             ReDim PValues(Num)
             For i = 1 To Num
-                MathHelper.SplitNumericDate(X(i), PValues(i), NaNstat)
+                MathHelper.ReadNumberAndStatus(X(i), PValues(i), NaNstat)
                 If NaNstat = 1 Then Exit Sub
             Next i
             sfrac = ""

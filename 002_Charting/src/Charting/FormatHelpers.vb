@@ -16,9 +16,9 @@ Partial Module FormatHelpers
                     If (IsNumeric(value)) Then
                         Dim numericValue As Double
                         Dim extraPart As Integer
-                        ' Only the numeric part from SplitNumericDate is formatted, and extraPart
+                        ' Only the numeric part from ReadNumberAndStatus is formatted, and extraPart
                         ' is discarded.
-                        Call MathHelper.SplitNumericDate(value, numericValue, extraPart)
+                        Call MathHelper.ReadNumberAndStatus(value, numericValue, extraPart)
 
                         FormatValue = FormatNumber(numericValue, formatText)
                     Else

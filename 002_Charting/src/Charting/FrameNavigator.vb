@@ -167,13 +167,13 @@ Partial Module FrameNavigator
             ErrMsg = StringTable2.GetText(509918) + UpStr
             GoTo LZ
          End If
-         Call MathHelper.SplitNumericDate(Part1, StartPtr, GtZero)
-         Call MathHelper.SplitNumericDate(Part2, EndPtr, GtZero)
+         Call MathHelper.ReadNumberAndStatus(Part1, StartPtr, GtZero)
+         Call MathHelper.ReadNumberAndStatus(Part2, EndPtr, GtZero)
          If EndPtr = StartPtr Then
             ErrMsg = StringTable2.GetText(509983) + UpStr
             GoTo LZ
          End If
-         Call MathHelper.SplitNumericDate(Part3, IncrPtr, GtZero)
+         Call MathHelper.ReadNumberAndStatus(Part3, IncrPtr, GtZero)
          ' Reversed bounds are accepted by swapping them, and the step's sign is dropped below, so
          ' the sequence always ascends.
          If StartPtr > EndPtr Then
@@ -214,7 +214,7 @@ Lp5:
          End If
          ReDim FirstArray(ElemCnt)
          For CntrI = 1 To ElemCnt
-            Call MathHelper.SplitNumericDate(OutStr(CntrI), FirstArray(CntrI), GtZero)
+            Call MathHelper.ReadNumberAndStatus(OutStr(CntrI), FirstArray(CntrI), GtZero)
             ' ParseSequence is already 0 here, so leaving at once still reports failure, with
             ' ErrMsg set.
             If GtZero = 1 Then

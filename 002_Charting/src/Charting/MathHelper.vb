@@ -547,7 +547,7 @@ Namespace Charting
         ''' Reads a number from a cell or argument: number gets its value and status 0, or 0 and
         ''' status 1 when the value is not a number.
         ''' </summary>
-        Public Sub SplitNumericDate(ByVal value As Object, ByRef number As Double, ByRef status As Integer)
+        Public Sub ReadNumberAndStatus(ByVal value As Object, ByRef number As Double, ByRef status As Integer)
             If value IsNot Nothing AndAlso Not IsDBNull(value) AndAlso IsNumeric(value) Then
                 number = CDbl(value)
                 status = 0

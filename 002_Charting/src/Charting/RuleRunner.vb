@@ -36,7 +36,7 @@ Partial Module RuleRunner
                 Else
                     ' Every VarType other than 1 is parsed as a number (or date) into csng. sts is
                     ' not checked here.
-                    Call MathHelper.SplitNumericDate(Crdat(.VarIndex).Answers(0), [csng], sts)
+                    Call MathHelper.ReadNumberAndStatus(Crdat(.VarIndex).Answers(0), [csng], sts)
                 End If
 
                 'compare value of answer with recorded condition
@@ -313,7 +313,7 @@ Partial Module RuleRunner
                                                 .CompareText = prt2
                                             Else
                                                 .VarType = 0
-                                                Call MathHelper.SplitNumericDate(prt2, .CompareValue, sts)
+                                                Call MathHelper.ReadNumberAndStatus(prt2, .CompareValue, sts)
                                             End If
                                         End With
                                     ElseIf InStr(wrd, StringTable2.GetText(185432)) > 0 Then
@@ -327,7 +327,7 @@ Partial Module RuleRunner
                                                 .CompareText = prt2
                                             Else
                                                 .VarType = 0
-                                                Call MathHelper.SplitNumericDate(prt2, .CompareValue, sts)
+                                                Call MathHelper.ReadNumberAndStatus(prt2, .CompareValue, sts)
                                             End If
                                         End With
                                     ElseIf InStr(wrd, StringTable2.GetText(185437)) > 0 Then
@@ -341,7 +341,7 @@ Partial Module RuleRunner
                                                 .CompareText = prt2
                                             Else
                                                 .VarType = 0
-                                                Call MathHelper.SplitNumericDate(prt2, .CompareValue, sts)
+                                                Call MathHelper.ReadNumberAndStatus(prt2, .CompareValue, sts)
                                             End If
                                         End With
                                     ElseIf InStr(wrd, StringTable2.GetText(180016)) > 0 Then
@@ -355,7 +355,7 @@ Partial Module RuleRunner
                                                 .CompareText = prt2
                                             Else
                                                 .VarType = 0
-                                                Call MathHelper.SplitNumericDate(prt2, .CompareValue, sts)
+                                                Call MathHelper.ReadNumberAndStatus(prt2, .CompareValue, sts)
                                             End If
                                         End With
                                     ElseIf InStr(wrd, StringTable2.GetText(180519)) > 0 Then
@@ -369,7 +369,7 @@ Partial Module RuleRunner
                                                 .CompareText = prt2
                                             Else
                                                 .VarType = 0
-                                                Call MathHelper.SplitNumericDate(prt2, .CompareValue, sts)
+                                                Call MathHelper.ReadNumberAndStatus(prt2, .CompareValue, sts)
                                             End If
                                         End With
                                     Else
@@ -383,7 +383,7 @@ Partial Module RuleRunner
                                                 .CompareText = prt2
                                             Else
                                                 .VarType = 0
-                                                Call MathHelper.SplitNumericDate(prt2, .CompareValue, sts)
+                                                Call MathHelper.ReadNumberAndStatus(prt2, .CompareValue, sts)
                                             End If
                                         End With
                                     End If
