@@ -51,8 +51,8 @@ Partial Friend NotInheritable Class ReportTableBuilder
       Loop Until LastRank >= ItemCount
 
       ReDim Xs(_sampleCount)
-      ReDim Categories(Index)
-      ReDim Keys(Index)
+      ReDim DefiningWords(Index)
+      ReDim GeneratorWords(Index)
       ReDim Ys(LastIndex)
       ReDim Zs(ItemCount)
       ReDim Widths(DefaultMaxLength)
@@ -112,10 +112,10 @@ Partial Friend NotInheritable Class ReportTableBuilder
          For FirstRank = 1 To ItemCount
             ' Exact comparison works because both sums add the same products in the same run
             ' order, and a negated column gives the exact negation. A match means the extra factor
-            ' is aliased with that effect. Keys gets the effect label followed by the factor's
+            ' is aliased with that effect. GeneratorWords gets the effect label followed by the factor's
             ' letter, e.g. ABC and the fourth factor give ABCD.
             If Math.Abs(Zs(FirstRank)) = Math.Abs(Widths(_charIndex)) Then
-               Keys(Page) = ColumnNames(FirstRank) & Chr(_charIndex + 64)
+               GeneratorWords(Page) = ColumnNames(FirstRank) & Chr(_charIndex + 64)
                ' Forces the loop to end. After Next the counter is ItemCount + 11, while no match
                ' leaves it at ItemCount + 1, which the check below treats as failure.
                FirstRank = ItemCount + 10
@@ -209,11 +209,11 @@ Partial Friend NotInheritable Class ReportTableBuilder
       '  Of 0 (Zero).
       '  System Process Step 5.1
       '************************************************
-      Gap = 2 ^ Index - 1
+      MaxDefiningWords = 2 ^ Index - 1
       ' Index generators give at most 2^Index - 1 distinct words, and the duplicate check below
-      ' keeps ItemLimit within that.
-      ReDim Categories(Gap)
-      ItemLimit = 0
+      ' keeps DefiningWordCount within that.
+      ReDim DefiningWords(MaxDefiningWords)
+      DefiningWordCount = 0
 
       'ACCUMULATE EACH PREVIOUS TERM
 
@@ -221,33 +221,33 @@ Partial Friend NotInheritable Class ReportTableBuilder
          If FirstRank Mod 20 = 0 Then
             AppHelpers.Tick()
          End If
-         ItemLimit = ItemLimit + 1
-         Categories(ItemLimit) = Keys(FirstRank)
+         DefiningWordCount = DefiningWordCount + 1
+         DefiningWords(DefiningWordCount) = GeneratorWords(FirstRank)
 
-         If ItemLimit > 1 Then
+         If DefiningWordCount > 1 Then
 
-            ' Anchor is fixed before words are added, so only words present before this generator
+            ' EarlierWordCount is fixed before words are added, so only words present before this generator
             ' are combined with it.
-            Anchor = ItemLimit - 1
+            EarlierWordCount = DefiningWordCount - 1
 
-            For HistogramBins = 1 To Anchor
+            For ListIndex = 1 To EarlierWordCount
                'ADD COMPLETION TO SECOND-ORDER MODEL TERM
-               CandidateWord = Categories(HistogramBins) & Keys(FirstRank)
+               CandidateWord = DefiningWords(ListIndex) & GeneratorWords(FirstRank)
                Call RotationEncoder.ReduceEffectWord(CandidateWord)
                'CHECK FOR MODEL TERM OCCURRING MORE THAN ONCE
-               TickCount = 0   'EQUALS 0 IF UNIQUE
-               For LabelRotation = 1 To ItemLimit
-                  If Categories(LabelRotation) = CandidateWord Then
-                     TickCount = 1
-                     LabelRotation = ItemLimit
+               DuplicateFound = 0   'EQUALS 0 IF UNIQUE
+               For SearchIndex = 1 To DefiningWordCount
+                  If DefiningWords(SearchIndex) = CandidateWord Then
+                     DuplicateFound = 1
+                     SearchIndex = DefiningWordCount
                   End If
-               Next LabelRotation
+               Next SearchIndex
                'FORM NEW SYSTEM
-               If TickCount = 0 Then
-                  ItemLimit = ItemLimit + 1
-                  Categories(ItemLimit) = CandidateWord
+               If DuplicateFound = 0 Then
+                  DefiningWordCount = DefiningWordCount + 1
+                  DefiningWords(DefiningWordCount) = CandidateWord
                End If
-            Next HistogramBins
+            Next ListIndex
 
          End If
       Next FirstRank

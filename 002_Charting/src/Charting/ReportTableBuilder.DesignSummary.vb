@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
 
     Private Sub WriteDesignSummary()
         ' local statistics
-        ReportSettings.LayoutSettings.ReportStyle = 12 + ItemLimit
+        ReportSettings.LayoutSettings.ReportStyle = 12 + DefiningWordCount
         ' output variables
         ReportPrinter.PrintReport(Chart)
         ReportPrinter.SetPosition(Chart, 1, 1)
@@ -41,9 +41,9 @@ Partial Friend NotInheritable Class ReportTableBuilder
             Caption2 = StringTable2.GetText(910705)
 
             ' CurrentRank is a field, so its value stays after the loop.
-            For CurrentRank = 1 To ItemLimit
-                Caption2 = Caption2 + Categories(CurrentRank)
-                If CurrentRank < ItemLimit Then
+            For CurrentRank = 1 To DefiningWordCount
+                Caption2 = Caption2 + DefiningWords(CurrentRank)
+                If CurrentRank < DefiningWordCount Then
                     Caption2 = Caption2 + StringTable2.GetText(519221)
                 End If
                 ' Each factor name is added before the length test, so a flushed line can run past
@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
                 ' Extra terms continue the lettering after the factors: with Total 3, the first
                 ' term is "D". Each key loses its last character, so every key must have at least
                 ' one character.
-                Caption2 = Caption2 + Chr(Total + 64 + FirstRank) + StringTable2.GetText(180058) + Left(Keys(FirstRank), Len(Keys(FirstRank)) - 1) + StringTable2.GetText(50052)
+                Caption2 = Caption2 + Chr(Total + 64 + FirstRank) + StringTable2.GetText(180058) + Left(GeneratorWords(FirstRank), Len(GeneratorWords(FirstRank)) - 1) + StringTable2.GetText(50052)
             Next FirstRank
             ReportPrinter.WriteCell(Caption2, 0, Chart)
             ReportPrinter.Commit(Chart)

@@ -21,16 +21,16 @@ Partial Friend NotInheritable Class ReportTableBuilder
 			MaxLength = DefaultMaxLength
 		End If
 		ReDim Descriptions2(ItemCount)
-		' Slot 1 holds the term's own name, and at most ItemLimit encoded alternatives follow it.
-		ReDim Candidates(ItemLimit + 1)
+		' Slot 1 holds the term's own name, and at most DefiningWordCount encoded alternatives follow it.
+		ReDim Candidates(DefiningWordCount + 1)
 		ColumnWidth = 6
 		For FirstRank = 1 To ItemCount
 			GridColumns = 1
 			Candidates(1) = ColumnNames(FirstRank)
 			' Candidates is not cleared between terms. Only slots 1 to GridColumns are read, so
 			' entries left from an earlier term are never shown.
-			For GridRows = 1 To ItemLimit
-				CandidateWord = Categories(GridRows) & ColumnNames(FirstRank)
+			For GridRows = 1 To DefiningWordCount
+				CandidateWord = DefiningWords(GridRows) & ColumnNames(FirstRank)
 				RotationEncoder.ReduceEffectWord(CandidateWord)
 				' An encoded alternative equal to the term's own name is skipped so it is not
 				' listed twice.
@@ -106,14 +106,14 @@ Partial Friend NotInheritable Class ReportTableBuilder
 		ReDim Breaks(ItemCount)
 		ReDim AbsoluteValues(ItemCount)
 		' Ranking uses magnitude only, so an effect of -3 is placed as 3, ahead of one of 2.
-		For HistogramBins = 1 To ItemCount
-			AbsoluteValues(HistogramBins) = Math.Abs(InputValues(HistogramBins))
+		For ListIndex = 1 To ItemCount
+			AbsoluteValues(ListIndex) = Math.Abs(InputValues(ListIndex))
 		Next
 		RankUtilities.SortIndices2(ItemCount, AbsoluteValues, Breaks)
-		For HistogramBins = 1 To ItemCount
+		For ListIndex = 1 To ItemCount
 			' Breaks is read from its last slot back to its first, so rows come out in the reverse
 			' of the order SortIndices2 leaves.
-			FirstRank = Breaks(ItemCount - HistogramBins + 1)
+			FirstRank = Breaks(ItemCount - ListIndex + 1)
 			NormalizeItem()
 			' Caption2 is printed right after NormalizeItem runs for this FirstRank.
 			ReportPrinter.WriteCell(CStr(FirstRank), 0, Caption2, 0, FormatHelpers.FormatNumber(LowerBounds(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(StdDevs(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(InputValues(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Chart)

@@ -78,12 +78,12 @@ Namespace Charting
         Private GridColumns As Integer
         Private ColumnWidth As Integer
         Private ItemHeight As Integer
-        Private LabelRotation As Integer
-        Private TickCount As Integer
-        Private HistogramBins As Integer
-        Private Anchor As Integer
-        Private ItemLimit As Integer
-        Private Gap As Integer
+        Private SearchIndex As Integer
+        Private DuplicateFound As Integer
+        Private ListIndex As Integer
+        Private EarlierWordCount As Integer
+        Private DefiningWordCount As Integer
+        Private MaxDefiningWords As Integer
         Private Weight As Double
         Private Caption As String
         Private Page As Integer
@@ -167,12 +167,12 @@ Namespace Charting
         Private DataValues() As ValueModule.ValueType
         Private Buffer() As Object
         Private Scratch() As Object
-        Private Keys() As String
+        Private GeneratorWords() As String
         Private Names() As String
         Private OrderIndices() As Integer
         Private Samples() As Double
         Private Breaks() As Integer
-        Private Categories() As String
+        Private DefiningWords() As String
         Private RawValues() As Double
         Private Ranks() As Integer
         Private RankedValues() As Double
