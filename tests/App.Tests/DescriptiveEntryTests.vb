@@ -114,10 +114,10 @@ Public Class DescriptiveEntryTests
         Next
         SetField(tb, "DataValues", vars)
         SetField(tb, "StartColumn", 4)
-        SetField(tb, "DefaultMaxLength", 2)
+        SetField(tb, "FactorCount", 2)
         SetField(tb, "LayoutIndex", 3)
         SetField(tb, "LabelIndex", 79)
-        SetField(tb, "ValueCount", 1)
+        SetField(tb, "ReplicateCount", 1)
         SetField(tb, "Chart", Report("Factorial"))
         SetField(tb, "ColumnFactors", New StatisticalTypes.FactorType(2) {})
         SetField(tb, "Factors", New StatisticalTypes.FactorType(1) {})
@@ -138,7 +138,7 @@ Public Class DescriptiveEntryTests
         End Try
         ' The effects A, B and AB, in the order of their names.
         Assert.Equal(New String() {"A", "B", "AB"}, CType(GetField(tb, "ColumnNames"), String()).Skip(1).Take(3).ToArray())
-        Assert.Equal(New Double() {6, 4, 2}, CType(GetField(tb, "InputValues"), Double()).Skip(1).ToArray())
+        Assert.Equal(New Double() {6, 4, 2}, CType(GetField(tb, "EffectEstimates"), Double()).Skip(1).ToArray())
     End Sub
 
     <Fact>

@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
             ' Effect sum of squares is n/4 times the item value squared. The "/" is floating
             ' division, so an odd n is not truncated. For example, n=16 and value 0.5 give
             ' 16/4*0.25 = 1.
-            EffectSS = _sampleCount / 4 * InputValues(FirstRank) * InputValues(FirstRank)
+            EffectSS = _sampleCount / 4 * EffectEstimates(FirstRank) * EffectEstimates(FirstRank)
             EffectMeanSquare = EffectSS
             TotalSS = TotalSS + EffectSS
             ' Only items whose description contains the pooled marker feed the pooled row printed

@@ -11,16 +11,16 @@ Partial Friend NotInheritable Class ReportTableBuilder
    Private Sub ComputeCodes()
 
       ' With one value, the base factor count is the one solved in ValidateParameters. Otherwise
-      ' every factor is a base factor, Index becomes 0 and no generators are sought.
-      If ValueCount = 1 Then
-         Total = SubtotalCount
+      ' every factor is a base factor, GeneratorCount becomes 0 and no generators are sought.
+      If ReplicateCount = 1 Then
+         BaseFactorCount = SolvedBaseFactorCount
       Else
-         Total = DefaultMaxLength
+         BaseFactorCount = FactorCount
       End If
 
-      Index = DefaultMaxLength - Total
-      ' Number of effects from Total base factors, e.g. 3 factors give 2^3 - 1 = 7.
-      ItemCount = 2 ^ Total - 1
+      GeneratorCount = FactorCount - BaseFactorCount
+      ' Number of effects from BaseFactorCount base factors, e.g. 3 factors give 2^3 - 1 = 7.
+      ItemCount = 2 ^ BaseFactorCount - 1
 
       '**********************************************************************************
       '  FINALLY, we come to the fun part -- generate all of the possible combinations
@@ -50,19 +50,19 @@ Partial Friend NotInheritable Class ReportTableBuilder
 
       Loop Until LastRank >= ItemCount
 
-      ReDim Xs(_sampleCount)
-      ReDim DefiningWords(Index)
-      ReDim GeneratorWords(Index)
-      ReDim Ys(LastIndex)
-      ReDim Zs(ItemCount)
-      ReDim Widths(DefaultMaxLength)
+      ReDim RunWeights(_sampleCount)
+      ReDim DefiningWords(GeneratorCount)
+      ReDim GeneratorWords(GeneratorCount)
+      ReDim RunTermWeightedSums(LastIndex)
+      ReDim EffectWeightedSums(ItemCount)
+      ReDim FactorWeightedSums(FactorCount)
       ReDim Groups(ItemCount)
 
       If Level > 1 Then
          BuildDesignMatrix(LastVisible, Counts)
       End If
 
-      ReDim Covariance(_sampleCount, ItemCount)
+      ReDim EffectSigns(_sampleCount, ItemCount)
 
       For LastRank = 1 To _sampleCount
          If LastRank Mod 10 = 0 Then
@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
 
          ' Random weights reduce each ±1 column to one number, so columns that are equal or
          ' opposite give sums of equal magnitude.
-         Xs(LastRank) = RandomSource.NextDouble()
+         RunWeights(LastRank) = RandomSource.NextDouble()
 
          For FirstRank = 1 To ItemCount
             MaxRank = 1
@@ -85,18 +85,18 @@ Partial Friend NotInheritable Class ReportTableBuilder
             Next _charIndex
             ' The effect's sign is the product of its factors' signs, flipping once for each -1
             ' factor.
-            Covariance(LastRank, FirstRank) = MaxRank
-            Zs(FirstRank) = Zs(FirstRank) + MaxRank * Xs(LastRank)
+            EffectSigns(LastRank, FirstRank) = MaxRank
+            EffectWeightedSums(FirstRank) = EffectWeightedSums(FirstRank) + MaxRank * RunWeights(LastRank)
          Next FirstRank
 
-         For _charIndex = 1 To DefaultMaxLength
-            Widths(_charIndex) = Widths(_charIndex) + Xs(LastRank) * _signMatrix(LastRank, _charIndex)
+         For _charIndex = 1 To FactorCount
+            FactorWeightedSums(_charIndex) = FactorWeightedSums(_charIndex) + RunWeights(LastRank) * _signMatrix(LastRank, _charIndex)
          Next _charIndex
 
          If Level > 1 Then
             For _charIndex = 1 To LastIndex
                MaxRank = Counts(Ends(LastRank), _charIndex)
-               Ys(_charIndex) = Ys(_charIndex) + MaxRank * Xs(LastRank)
+               RunTermWeightedSums(_charIndex) = RunTermWeightedSums(_charIndex) + MaxRank * RunWeights(LastRank)
             Next _charIndex
          End If
 
@@ -107,15 +107,15 @@ Partial Friend NotInheritable Class ReportTableBuilder
       '  Check the Highest Order effects first.
       '************************************************
 
-      For Page = 1 To Index
-         _charIndex = Page + Total
+      For GeneratorIndex = 1 To GeneratorCount
+         _charIndex = GeneratorIndex + BaseFactorCount
          For FirstRank = 1 To ItemCount
             ' Exact comparison works because both sums add the same products in the same run
             ' order, and a negated column gives the exact negation. A match means the extra factor
             ' is aliased with that effect. GeneratorWords gets the effect label followed by the factor's
             ' letter, e.g. ABC and the fourth factor give ABCD.
-            If Math.Abs(Zs(FirstRank)) = Math.Abs(Widths(_charIndex)) Then
-               GeneratorWords(Page) = ColumnNames(FirstRank) & Chr(_charIndex + 64)
+            If Math.Abs(EffectWeightedSums(FirstRank)) = Math.Abs(FactorWeightedSums(_charIndex)) Then
+               GeneratorWords(GeneratorIndex) = ColumnNames(FirstRank) & Chr(_charIndex + 64)
                ' Forces the loop to end. After Next the counter is ItemCount + 11, while no match
                ' leaves it at ItemCount + 1, which the check below treats as failure.
                FirstRank = ItemCount + 10
@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
             DataSetName = StringTable2.GetText(909661)
             Exit Sub
          End If
-      Next Page
+      Next GeneratorIndex
 
       Caption = ""
 
@@ -136,8 +136,8 @@ Partial Friend NotInheritable Class ReportTableBuilder
       '************************************************
 
       If Level > 1 Then
-         ReDim CorrelationMatrix(_sampleCount, _sampleCount)
-         ReDim Lows(LastIndex)
+         ReDim RunTermProjection(_sampleCount, _sampleCount)
+         ReDim RunTermSumSquares(LastIndex)
 
          'Calculate S for each Factor.
 
@@ -148,7 +148,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
             End If
             For FirstRank = 1 To LastIndex
                ' Sum of squares of each run-term column, used to normalise the projection below.
-               Lows(FirstRank) = Lows(FirstRank) + (Counts(Ends(LastRank), FirstRank)) ^ 2
+               RunTermSumSquares(FirstRank) = RunTermSumSquares(FirstRank) + (Counts(Ends(LastRank), FirstRank)) ^ 2
             Next FirstRank
          Next LastRank
 
@@ -163,7 +163,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
                For FirstRank = 1 To LastIndex
                   ' Builds the projection onto the run-term columns as the sum over columns of c_i
                   ' * c_j / S.
-                  CorrelationMatrix(LastRank, Depth) = CorrelationMatrix(LastRank, Depth) + (CDbl(Counts(Ends(LastRank), FirstRank)) * Counts(Ends(Depth), FirstRank)) / Lows(FirstRank)
+                  RunTermProjection(LastRank, Depth) = RunTermProjection(LastRank, Depth) + (CDbl(Counts(Ends(LastRank), FirstRank)) * Counts(Ends(Depth), FirstRank)) / RunTermSumSquares(FirstRank)
                Next FirstRank
             Next Depth
          Next LastRank
@@ -184,7 +184,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
                For Depth = 1 To _sampleCount
                   ' Weight is the effect's sign column multiplied on both sides by that
                   ' projection, so it measures how much of the effect lies in the run terms.
-                  Weight = Weight + Covariance(LastRank, FirstRank) * Covariance(Depth, FirstRank) * CorrelationMatrix(LastRank, Depth)
+                  Weight = Weight + EffectSigns(LastRank, FirstRank) * EffectSigns(Depth, FirstRank) * RunTermProjection(LastRank, Depth)
                Next Depth
             Next LastRank
             ' Groups lists passing effects in positions 1 to FirstIndex, and Indices flags them by
@@ -209,15 +209,15 @@ Partial Friend NotInheritable Class ReportTableBuilder
       '  Of 0 (Zero).
       '  System Process Step 5.1
       '************************************************
-      MaxDefiningWords = 2 ^ Index - 1
-      ' Index generators give at most 2^Index - 1 distinct words, and the duplicate check below
+      MaxDefiningWords = 2 ^ GeneratorCount - 1
+      ' GeneratorCount generators give at most 2^GeneratorCount - 1 distinct words, and the duplicate check below
       ' keeps DefiningWordCount within that.
       ReDim DefiningWords(MaxDefiningWords)
       DefiningWordCount = 0
 
       'ACCUMULATE EACH PREVIOUS TERM
 
-      For FirstRank = 1 To Index
+      For FirstRank = 1 To GeneratorCount
          If FirstRank Mod 20 = 0 Then
             AppHelpers.Tick()
          End If
@@ -261,20 +261,20 @@ Partial Friend NotInheritable Class ReportTableBuilder
 
       'Solve For NG
 
-      SubtotalCount = 0
+      SolvedBaseFactorCount = 0
       ' Solves 2^NG = runs per value. For example, 32 runs with 2 values give 16, so NG is 4. A
       ' ratio that is not a power of two never matches.
-      For _charIndex = 0 To DefaultMaxLength + LastVisible
-         If 2.0 ^ _charIndex = _sampleCount / ValueCount Then
-            SubtotalCount = _charIndex
+      For _charIndex = 0 To FactorCount + LastVisible
+         If 2.0 ^ _charIndex = _sampleCount / ReplicateCount Then
+            SolvedBaseFactorCount = _charIndex
             ' Ends the search at the first matching power.
-            _charIndex = DefaultMaxLength + LastVisible
+            _charIndex = FactorCount + LastVisible
          End If
       Next _charIndex
 
       ' A ratio of 1 also leaves 0 and is rejected here. Each check sets only the first failing
       ' message and returns.
-      If SubtotalCount = 0 Then
+      If SolvedBaseFactorCount = 0 Then
          DataSetName = StringTable2.GetText(909851)
          Exit Sub
       End If

@@ -17,22 +17,22 @@ Partial Friend NotInheritable Class ReportTableBuilder
         ReportPrinter.AddSection(1, 7, _sectionIndex, Sections)
         ReportPrinter.SetPosition(Chart, 0, 0)
         ' numbers
-        Caption2 = Trim(CStr(ValueCount)) + StringTable2.GetText(175667) + CStr(2 ^ Index) + StringTable2.GetText(910619) + CStr(DefaultMaxLength) + StringTable2.GetText(910652)
+        Caption2 = Trim(CStr(ReplicateCount)) + StringTable2.GetText(175667) + CStr(2 ^ GeneratorCount) + StringTable2.GetText(910619) + CStr(FactorCount) + StringTable2.GetText(910652)
         ' A single level skips the per-level figures, so the division below runs only when Level
         ' is not 1.
         If Level = 1 Then
             Caption2 = Caption2 + StringTable2.GetText(172067)
         Else
             ' The "/" operator on Integers gives a Double, so the per-level count can be
-            ' fractional: 50 samples, Level 2 and ValueCount 8 print 3.125. Level and ValueCount
+            ' fractional: 50 samples, Level 2 and ReplicateCount 8 print 3.125. Level and ReplicateCount
             ' must be nonzero for a finite figure.
-            Caption2 = Caption2 + StringTable2.GetText(510189) + CStr(Level) + StringTable2.GetText(910669) + CStr(_sampleCount / Level / ValueCount) + StringTable2.GetText(910692)
+            Caption2 = Caption2 + StringTable2.GetText(510189) + CStr(Level) + StringTable2.GetText(910669) + CStr(_sampleCount / Level / ReplicateCount) + StringTable2.GetText(910692)
         End If
         ReportPrinter.WriteCell(Caption2, 0, Chart)
         Caption2 = ""
         ReportPrinter.Commit(Chart)
         ' main effects
-        If Index > 0 Then
+        If GeneratorCount > 0 Then
             ReportPrinter.SetPosition(Chart, 1, 1)
             ReportPrinter.WriteCell(_labels(8), 0, Chart)
             ReportPrinter.AddSection(1, 8, _sectionIndex, Sections)
@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
             ' Values line
             Caption2 = StringTable2.GetText(910714)
 
-            For CurrentRank = 1 To Total
+            For CurrentRank = 1 To BaseFactorCount
                 ' Factors get letters in order, so rank 1 is "A" and rank 26 is "Z".
                 Caption2 = Caption2 + Chr(CurrentRank + 64) + StringTable2.GetText(50052)
             Next CurrentRank
@@ -75,11 +75,11 @@ Partial Friend NotInheritable Class ReportTableBuilder
             ReportPrinter.WriteCell(StringTable2.GetText(910776), 0, Chart)
             ReportPrinter.WriteCell(StringTable2.GetText(910881), 0, Chart)
             Caption2 = ""
-            For FirstRank = 1 To Index
-                ' Extra terms continue the lettering after the factors: with Total 3, the first
+            For FirstRank = 1 To GeneratorCount
+                ' Extra terms continue the lettering after the factors: with BaseFactorCount 3, the first
                 ' term is "D". Each key loses its last character, so every key must have at least
                 ' one character.
-                Caption2 = Caption2 + Chr(Total + 64 + FirstRank) + StringTable2.GetText(180058) + Left(GeneratorWords(FirstRank), Len(GeneratorWords(FirstRank)) - 1) + StringTable2.GetText(50052)
+                Caption2 = Caption2 + Chr(BaseFactorCount + 64 + FirstRank) + StringTable2.GetText(180058) + Left(GeneratorWords(FirstRank), Len(GeneratorWords(FirstRank)) - 1) + StringTable2.GetText(50052)
             Next FirstRank
             ReportPrinter.WriteCell(Caption2, 0, Chart)
             ReportPrinter.Commit(Chart)

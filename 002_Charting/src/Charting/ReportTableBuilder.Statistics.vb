@@ -7,9 +7,9 @@ Partial Friend NotInheritable Class ReportTableBuilder
     ''' </summary>
     Private Sub ComputeStatistics()
 
-        ReDim InputValues(ItemCount)
-        ReDim LowerBounds(ItemCount)
-        ReDim StdDevs(ItemCount)
+        ReDim EffectEstimates(ItemCount)
+        ReDim MinusMeans(ItemCount)
+        ReDim PlusMeans(ItemCount)
 
         GrandMean = 0
         ResponseSumSquares = 0
@@ -54,16 +54,16 @@ Partial Friend NotInheritable Class ReportTableBuilder
 
                 If MaxRank = 1 Then
 
-                    StdDevs(FirstRank) = StdDevs(FirstRank) + Responses(LastRank)
+                    PlusMeans(FirstRank) = PlusMeans(FirstRank) + Responses(LastRank)
                 Else
 
-                    LowerBounds(FirstRank) = LowerBounds(FirstRank) + Responses(LastRank)
+                    MinusMeans(FirstRank) = MinusMeans(FirstRank) + Responses(LastRank)
                 End If
             Next FirstRank
         Next LastRank
 
         ' Starts at the most negative usable value so the first absolute mean always replaces it.
-        Correlation = 1.7E+308 * -1
+        LargestHalfMean = 1.7E+308 * -1
 
         GrandMean = GrandMean / _sampleCount
 
@@ -73,22 +73,22 @@ Partial Friend NotInheritable Class ReportTableBuilder
 
             ' Sum / n * 2 is the mean of one half only when each sign covers n / 2 runs. With n =
             ' 8 and a plus sum of 40, the plus mean is 40 / 8 * 2 = 10.
-            LowerBounds(FirstRank) = (LowerBounds(FirstRank) / _sampleCount) * 2
-            StdDevs(FirstRank) = (StdDevs(FirstRank) / _sampleCount) * 2
-            InputValues(FirstRank) = StdDevs(FirstRank) - LowerBounds(FirstRank)
+            MinusMeans(FirstRank) = (MinusMeans(FirstRank) / _sampleCount) * 2
+            PlusMeans(FirstRank) = (PlusMeans(FirstRank) / _sampleCount) * 2
+            EffectEstimates(FirstRank) = PlusMeans(FirstRank) - MinusMeans(FirstRank)
 
-            If System.Math.Abs(LowerBounds(FirstRank)) > Correlation Then
-                Correlation = System.Math.Abs(LowerBounds(FirstRank))
+            If System.Math.Abs(MinusMeans(FirstRank)) > LargestHalfMean Then
+                LargestHalfMean = System.Math.Abs(MinusMeans(FirstRank))
             End If
-            If System.Math.Abs(StdDevs(FirstRank)) > Correlation Then
-                Correlation = System.Math.Abs(StdDevs(FirstRank))
+            If System.Math.Abs(PlusMeans(FirstRank)) > LargestHalfMean Then
+                LargestHalfMean = System.Math.Abs(PlusMeans(FirstRank))
             End If
 
         Next FirstRank
 
         ErrorMeanSquare = 0
 
-        If ValueCount > 1 Then
+        If ReplicateCount > 1 Then
 
             ResidualSS = 0
             ReDim RawValues(_sampleCount)
@@ -114,16 +114,16 @@ Partial Friend NotInheritable Class ReportTableBuilder
 
                     Next _charIndex
 
-                    ResidualValue = ResidualValue - InputValues(FirstRank) / MaxRank
+                    ResidualValue = ResidualValue - EffectEstimates(FirstRank) / MaxRank
                 Next FirstRank
 
                 RawValues(LastRank) = ResidualValue
                 ResidualSS = ResidualSS + (ResidualValue * ResidualValue)
             Next LastRank
 
-            ' Example: a squared-residual sum of 12, ItemCount 3 and ValueCount 2 gives 12 / 4 / 1
-            ' = 3. The ValueCount > 1 guard keeps the last divisor from being zero.
-            ErrorMeanSquare = ResidualSS / (ItemCount + 1) / (ValueCount - 1)
+            ' Example: a squared-residual sum of 12, ItemCount 3 and ReplicateCount 2 gives 12 / 4 / 1
+            ' = 3. The ReplicateCount > 1 guard keeps the last divisor from being zero.
+            ErrorMeanSquare = ResidualSS / (ItemCount + 1) / (ReplicateCount - 1)
         End If
 
     End Sub
@@ -138,11 +138,11 @@ Partial Friend NotInheritable Class ReportTableBuilder
             ReDim Scratch(1)
         End If
 
-        ReDim Starts(DefaultMaxLength)
+        ReDim Starts(FactorCount)
         ' Signs are stored by sample number (LastRank = _sampleCount), not by source row. Unfilled
         ' entries stay 0.
-        ReDim _signMatrix(StartColumn, DefaultMaxLength)
-        ReDim ObjectGrid(StartColumn, DefaultMaxLength)
+        ReDim _signMatrix(StartColumn, FactorCount)
+        ReDim ObjectGrid(StartColumn, FactorCount)
         _sampleCount = 0
         ReDim Cells(ReportSettings.SortColumnIndex)
         LastRank = 0
@@ -179,7 +179,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
                 End If
 
 
-                For _charIndex = 1 To DefaultMaxLength
+                For _charIndex = 1 To FactorCount
 
                     _currentValue = Cells(DataValues(_charIndex).VarNo)
                     Width = Starts(_charIndex)
@@ -231,7 +231,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
     Private Sub CheckSignPatterns()
         Group = 2
         ' Group becomes the level count of the first factor that does not have exactly two levels.
-        For _charIndex = 1 To DefaultMaxLength
+        For _charIndex = 1 To FactorCount
             If Starts(_charIndex) = 2 Then
             Else
                 Group = Starts(_charIndex)
@@ -243,8 +243,8 @@ Partial Friend NotInheritable Class ReportTableBuilder
             DataSetName = StringTable2.GetText(909432) & Group
             Exit Sub
         End If
-        ReDim SecondaryGrid(DefaultMaxLength, 2)
-        For _charIndex = 1 To DefaultMaxLength
+        ReDim SecondaryGrid(FactorCount, 2)
+        For _charIndex = 1 To FactorCount
 
             ' After this swap, -1 always marks the smaller value, which is stored in slot 1.
             If ObjectGrid(1, _charIndex) > ObjectGrid(2, _charIndex) Then

@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
 		ReportPrinter.WriteCell(StringTable2.GetText(528569), 0, StringTable2.GetText(910094), 0, Chart)
 		ReportPrinter.SetPosition(Chart, 0, 0)
 		If MaxLength = 100 Then
-			MaxLength = DefaultMaxLength
+			MaxLength = FactorCount
 		End If
 		ReDim Descriptions2(ItemCount)
 		' Slot 1 holds the term's own name, and at most DefiningWordCount encoded alternatives follow it.
@@ -107,7 +107,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
 		ReDim AbsoluteValues(ItemCount)
 		' Ranking uses magnitude only, so an effect of -3 is placed as 3, ahead of one of 2.
 		For ListIndex = 1 To ItemCount
-			AbsoluteValues(ListIndex) = Math.Abs(InputValues(ListIndex))
+			AbsoluteValues(ListIndex) = Math.Abs(EffectEstimates(ListIndex))
 		Next
 		RankUtilities.SortIndices2(ItemCount, AbsoluteValues, Breaks)
 		For ListIndex = 1 To ItemCount
@@ -116,7 +116,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
 			FirstRank = Breaks(ItemCount - ListIndex + 1)
 			NormalizeItem()
 			' Caption2 is printed right after NormalizeItem runs for this FirstRank.
-			ReportPrinter.WriteCell(CStr(FirstRank), 0, Caption2, 0, FormatHelpers.FormatNumber(LowerBounds(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(StdDevs(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(InputValues(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Chart)
+			ReportPrinter.WriteCell(CStr(FirstRank), 0, Caption2, 0, FormatHelpers.FormatNumber(MinusMeans(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(PlusMeans(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(EffectEstimates(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Chart)
 		Next
 		Array.Clear(AbsoluteValues, 0, AbsoluteValues.Length)
 		Erase Breaks

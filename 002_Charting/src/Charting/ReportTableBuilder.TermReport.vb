@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
         For FirstRank = 1 To ItemCount
             NormalizeItem()
 
-            ReportPrinter.WriteCell(CStr(FirstRank), 0, Caption2, 0, FormatHelpers.FormatNumber(LowerBounds(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(StdDevs(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(InputValues(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Chart)
+            ReportPrinter.WriteCell(CStr(FirstRank), 0, Caption2, 0, FormatHelpers.FormatNumber(MinusMeans(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(PlusMeans(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(EffectEstimates(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Chart)
         Next
         'Generate the line below the bottom of the table:
         ReportPrinter.Commit(Chart)
@@ -126,7 +126,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
             For FirstRank = 1 To ItemCount
                 ' Each term adds n/4 times its value squared. For example, 16 samples and a value
                 ' of 0.5 add 1.
-                DroppedTermsSS = DroppedTermsSS + _sampleCount / 4 * InputValues(OrderIndices(FirstRank)) * InputValues(OrderIndices(FirstRank))
+                DroppedTermsSS = DroppedTermsSS + _sampleCount / 4 * EffectEstimates(OrderIndices(FirstRank)) * EffectEstimates(OrderIndices(FirstRank))
             Next
         End If
         ' Error degrees of freedom are samples minus terms minus one. For example, 16 samples and

@@ -4,16 +4,16 @@ Partial Friend NotInheritable Class ReportTableBuilder
     Private Sub WriteThreeWayTables()
         Dim clsn1, clsn2, clsn3 As Integer
         ' With fewer than three factors there is no triple to tabulate, so no table is written.
-        If DefaultMaxLength < 3 Then Exit Sub
+        If FactorCount < 3 Then Exit Sub
         ReDim Formats(3)
         ' The loops visit each triple once, with FirstFactor < SecondFactor < ThirdFactor. For
         ' example, 4 factors give 4 triples: 123, 124, 134 and 234.
-        For FirstFactor = 1 To DefaultMaxLength - 1
+        For FirstFactor = 1 To FactorCount - 1
             AppHelpers.Tick()
             Formats(1) = ColumnFactors(FirstFactor).VarName
-            For SecondFactor = FirstFactor + 1 To DefaultMaxLength
+            For SecondFactor = FirstFactor + 1 To FactorCount
                 Formats(2) = ColumnFactors(SecondFactor).VarName
-                For ThirdFactor = SecondFactor + 1 To DefaultMaxLength
+                For ThirdFactor = SecondFactor + 1 To FactorCount
                     Formats(3) = ColumnFactors(ThirdFactor).VarName
                     ' Both cubes are re-created for every triple. Without this, sums and counts
                     ' would carry over from the previous triple.
@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
     End Sub
     Private Sub WriteSummaryReport()
         ' The style grows with the number of factors. For example, 4 factors give style 16.
-        ReportSettings.LayoutSettings.ReportStyle = 12 + DefaultMaxLength
+        ReportSettings.LayoutSettings.ReportStyle = 12 + FactorCount
         ReportPrinter.PrintReport(Chart)
         ReportPrinter.SetPosition(Chart, 1, 1)
         Chart.FirstSectionTitle = 1
@@ -135,7 +135,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
         ReportPrinter.ApplyTabsToSelection(_rulers(5), Chart)
         ReportPrinter.WriteCell(StringTable2.GetText(558814), 0, Factors(1).VarName, 0, Chart)
         ReportPrinter.WriteCell(StringTable2.GetText(121035), 0, CStr(_sampleCount), 0, Chart)
-        ReportPrinter.WriteCell(StringTable2.GetText(911026), 0, CStr(ValueCount), 0, Chart)
+        ReportPrinter.WriteCell(StringTable2.GetText(911026), 0, CStr(ReplicateCount), 0, Chart)
         If Horizon > 0 Then
             ReportPrinter.WriteCell(StringTable2.GetText(911037), 0, LayerFactors(1).VarName, 0, Chart)
             Caption2 = ""
@@ -154,7 +154,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
         ReportPrinter.WriteCell(StringTable2.GetText(730510), 0, StringTable2.GetText(730510), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(527484), 0, Chart)
         ReportPrinter.WriteCell(StringTable2.GetText(64941), 0, StringTable2.GetText(185100), 0, StringTable2.GetText(911079), 0, StringTable2.GetText(911086), 0, Chart)
         ReportPrinter.SetPosition(Chart, 0, 0)
-        For _charIndex = 1 To DefaultMaxLength
+        For _charIndex = 1 To FactorCount
             ' The group letter comes from the index: 1 gives "A", 2 gives "B", and so on.
             GroupLabel = Chr(_charIndex + 64) & StringTable2.GetText(37187) & _charIndex & StringTable2.GetText(36886)
             ReportPrinter.WriteCell(GroupLabel, 0, ColumnFactors(_charIndex).VarName, 0, SecondaryGrid(_charIndex, 1), 0, SecondaryGrid(_charIndex, 2), 0, Chart)

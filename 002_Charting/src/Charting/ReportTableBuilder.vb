@@ -86,10 +86,10 @@ Namespace Charting
         Private MaxDefiningWords As Integer
         Private Weight As Double
         Private Caption As String
-        Private Page As Integer
-        Private Index As Integer
-        Private Total As Integer
-        Private SubtotalCount As Integer
+        Private GeneratorIndex As Integer
+        Private GeneratorCount As Integer
+        Private BaseFactorCount As Integer
+        Private SolvedBaseFactorCount As Integer
         Private FirstVisible As Integer
         Private LastVisible As Integer
         Private Level As Integer
@@ -102,7 +102,7 @@ Namespace Charting
         Private ResidualValue As Double
         Private ResidualSS As Double
         Private ErrorMeanSquare As Double
-        Private Correlation As Double
+        Private LargestHalfMean As Double
         Private GroupLabel As String
         Private _charIndex As Integer
         Private CandidateWord As String
@@ -113,7 +113,7 @@ Namespace Charting
         Private ResponseSumSquares As Double
         Private GrandMean As Double
         Private _sampleCount As Integer
-        Private ValueCount As Integer
+        Private ReplicateCount As Integer
         Private RowIndex As Integer
         Private ColumnIndex As Integer
         Private SeriesIndex As Integer
@@ -141,7 +141,7 @@ Namespace Charting
         Private LabelIndex As Integer
         Private Horizon As Integer
         Private Cursor As Integer
-        Private DefaultMaxLength As Integer
+        Private FactorCount As Integer
         Private Status As Integer
         Private Alignment As Integer
         Private Chart As PlotData.HeType
@@ -176,7 +176,7 @@ Namespace Charting
         Private RawValues() As Double
         Private Ranks() As Integer
         Private RankedValues() As Double
-        Private InputValues() As Double
+        Private EffectEstimates() As Double
         Private Responses() As Double
         Private Descriptions2() As String
         Private _signMatrix(,) As Integer
@@ -194,17 +194,17 @@ Namespace Charting
         Private Permutation() As Integer
         Private PlotCells() As PlotData.VariableInfo
         Private Panel As BRAVATRO.PanelFrm
-        Private LowerBounds() As Double
-        Private StdDevs() As Double
+        Private MinusMeans() As Double
+        Private PlusMeans() As Double
         Private Starts() As Integer
         Private Ends() As Integer
-        Private Xs() As Double
-        Private Ys() As Double
-        Private Zs() As Double
-        Private Widths() As Double
-        Private Covariance(,) As Double
-        Private CorrelationMatrix(,) As Double
-        Private Lows() As Double
+        Private RunWeights() As Double
+        Private RunTermWeightedSums() As Double
+        Private EffectWeightedSums() As Double
+        Private FactorWeightedSums() As Double
+        Private EffectSigns(,) As Double
+        Private RunTermProjection(,) As Double
+        Private RunTermSumSquares() As Double
         Private AbsoluteValues() As Double
         Private Formats() As String
         Private _cellCounts(,) As Integer
@@ -234,16 +234,16 @@ Namespace Charting
             ' ReDim without Preserve gives fresh zeroed arrays of ItemCount + 1 slots. Only slots
             ' 1 to ItemCount get filled, so slot 0 stays at zero when RankedValues is passed on.
             ReDim RankedValues(ItemCount)
-            ' InputValues is read through Ranks, so Ranks must come back holding 1-based indices
-            ' into InputValues.
-            Call RankUtilities.SortIndices2(ItemCount, InputValues, Ranks)
+            ' EffectEstimates is read through Ranks, so Ranks must come back holding 1-based indices
+            ' into EffectEstimates.
+            Call RankUtilities.SortIndices2(ItemCount, EffectEstimates, Ranks)
             ' CurrentRank is a class field, not a local. Both ranking routines share it, and when
             ' the loop ends normally it is left at ItemCount + 1. With ItemCount of zero the loop
             ' does not run and the plot gets a zero count.
             For CurrentRank = 1 To ItemCount
-                ' This copies the values into rank order. For example, if InputValues(1 to 3) is
+                ' This copies the values into rank order. For example, if EffectEstimates(1 to 3) is
                 ' 5, 2, 9 and Ranks comes back as 2, 1, 3, then RankedValues(1 to 3) is 2, 5, 9.
-                RankedValues(CurrentRank) = InputValues(Ranks(CurrentRank))
+                RankedValues(CurrentRank) = EffectEstimates(Ranks(CurrentRank))
             Next CurrentRank
 
             Call PlotDialogs.ShowProbabilityPlot(PlotCells(StartCellIndex), PlotCells(EndCellIndex), PlotStyle, _
@@ -266,9 +266,9 @@ Namespace Charting
 
             ' With fewer than two values the second sample is skipped. No arrays are built and no
             ' plot is shown.
-            If ValueCount < 2 Then Exit Sub
+            If ReplicateCount < 2 Then Exit Sub
 
-            ' The arrays are sized by _sampleCount, not ValueCount, so _sampleCount sets both the
+            ' The arrays are sized by _sampleCount, not ReplicateCount, so _sampleCount sets both the
             ' array bounds and the number of ranks filled. Slot 0 again stays unused.
             ReDim Ranks(_sampleCount)
             ReDim RankedValues(_sampleCount)
