@@ -19,9 +19,9 @@ Public Class ReportBuilder12Tests
         SetField(rb, "RealOption37", 2.0)
         SetField(rb, "RealOption01", 2.0)
         SetField(rb, "RealOption02", 6.0)
-        SetField(rb, "RealOption66", 24.0)
-        SetField(rb, "RealOption64", 12.0)
-        SetField(rb, "AvailableCapacity", 6.0)
+        SetField(rb, "_totalSS", 24.0)
+        SetField(rb, "_residualSS", 12.0)
+        SetField(rb, "_errorDf", 6.0)
         RunStep(rb, "WriteDetailFields")
         ReportPrinter.Commit(CType(GetField(rb, "HeatTypeValue"), PlotData.HeType))
         Dim text As String = frm.textControl1.Text

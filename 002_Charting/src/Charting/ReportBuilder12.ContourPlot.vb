@@ -203,7 +203,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 			RealOption67 = -1
 		End If
 		ProcessCodes()
-		RealOption65 = 1 - Matrix03(IntOption60, IntOption59) / RealOption66
+		_rSquared = 1 - Matrix03(IntOption60, IntOption59) / _totalSS
 		InitializeMatrices()
 		ClampSmallDifferences()
 		Solve()

@@ -68,10 +68,10 @@ Partial Friend NotInheritable Class ReportBuilder12
         ReportPrinter.SetPosition(HeatTypeValue, 0, 0)
         ReportPrinter.ApplyTabsToSelection(_rulers(3), HeatTypeValue)
 
-        ReportPrinter.WriteCell(_messageTexts(32), 0, CStr(Me.IntOption72 - BaseCapacity), IntOption91, HeatTypeValue)
-        ReportPrinter.WriteCell(_messageTexts(33), 0, CStr(BaseCapacity), IntOption91, HeatTypeValue)
+        ReportPrinter.WriteCell(_messageTexts(32), 0, CStr(Me.IntOption72 - _keptTermCount), IntOption91, HeatTypeValue)
+        ReportPrinter.WriteCell(_messageTexts(33), 0, CStr(_keptTermCount), IntOption91, HeatTypeValue)
         ReportPrinter.WriteCell(_messageTexts(34), 0, FormatHelpers.FormatNumber(Me.RealOption74, StringTable2.GetText(802534)), IntOption91, HeatTypeValue)
-        ReportPrinter.WriteCell(_messageTexts(35), 0, FormatHelpers.FormatNumber(Me.RealOption65, StringTable2.GetText(802534)), IntOption91, HeatTypeValue)
+        ReportPrinter.WriteCell(_messageTexts(35), 0, FormatHelpers.FormatNumber(Me._rSquared, StringTable2.GetText(802534)), IntOption91, HeatTypeValue)
         ReportPrinter.Commit(HeatTypeValue)
         ReportPrinter.ApplyTabsToSelection(_rulers(4), HeatTypeValue)
         ReportPrinter.SetPosition(HeatTypeValue, 1, 1)

@@ -10,11 +10,11 @@ Namespace Charting
                 InvertBasis()
             Next
             AppHelpers.Tick()
-            ' RealOption66 is the divisor for every relative change below, and RealOption52 is the
+            ' _totalSS is the divisor for every relative change below, and RealOption52 is the
             ' value that the changes are measured from.
-            RealOption66 = Matrix04(IntOption60, IntOption59)
+            _totalSS = Matrix04(IntOption60, IntOption59)
             RealOption52 = Matrix03(IntOption60, IntOption59)
-            BaseCapacity = IntOption72
+            _keptTermCount = IntOption72
 
 DO_OVER_4:
             Do
@@ -29,7 +29,7 @@ DO_OVER_4:
                         ' For example, a cell of 12, a reference of 10 and a divisor of 40 give
                         ' |12 - 10| / 40 = 0.05. The cell is read between the two calls, so this
                         ' is the value seen after the first call.
-                        RealOption50 = Math.Abs(Matrix03(IntOption60, IntOption59) - RealOption52) / RealOption66
+                        RealOption50 = Math.Abs(Matrix03(IntOption60, IntOption59) - RealOption52) / _totalSS
                         If RealOption50 < RealOption51 Then
                             RealOption51 = RealOption50
                             IntOption39 = IntOption58
@@ -45,9 +45,9 @@ DO_OVER_4:
 
                 TextOption10 = Labels(IntOption39)
                 ComposeLabel(TextOption10, TextOption09, TextArray07)
-                ' BaseCapacity starts at IntOption72 and drops by one for each accepted term, so
+                ' _keptTermCount starts at IntOption72 and drops by one for each accepted term, so
                 ' at least one term is always kept.
-                If BaseCapacity <= 1 Then
+                If _keptTermCount <= 1 Then
                     Exit Do
                 End If
                 If RealOption51 > RealOption67 Then
@@ -56,7 +56,7 @@ DO_OVER_4:
 
                 IntOption58 = IntOption39
                 InvertBasis()
-                BaseCapacity = BaseCapacity - 1
+                _keptTermCount = _keptTermCount - 1
                 RealOption52 = Matrix03(IntOption60, IntOption59)
                 ' At -1 the term is no longer a candidate, because candidates need 0, and
                 ' InitializeMatrices also skips it.
@@ -227,10 +227,10 @@ DO_OVER_4:
             AppHelpers.Tick()
             Demands = New Double(ColumnCount) {}
             Demands(ColumnCount) = Matrix03(IntOption60, IntOption59)
-            RealOption64 = Matrix03(IntOption60, IntOption59)
+            _residualSS = Matrix03(IntOption60, IntOption59)
             ' This test is signed, so a negative final value also becomes 0.
-            If RealOption64 < ReportSettings.Tolerance Then
-                RealOption64 = 0.0#
+            If _residualSS < ReportSettings.Tolerance Then
+                _residualSS = 0.0#
             End If
         End Sub
     End Class

@@ -169,16 +169,16 @@ Partial Friend NotInheritable Class ReportBuilder12
         Next IntOption34
 
         'Calculate the tie correction adjustment
-        PreviousValue = 0.0
-        RealOption55 = 0.0
+        _pureErrorSS = 0.0
+        _pureErrorDf = 0.0
         If IntOption08 > 0 Then
             For IntOption06 = 1 To IntOption08
                 ' Accumulate the group size minus 1 for each tied group.
-                RealOption55 = RealOption55 + IntArray05(IntOption06) - 1.0
+                _pureErrorDf = _pureErrorDf + IntArray05(IntOption06) - 1.0
                 ' The sum of squares minus the sum squared over the count gives the squared
                 ' deviation within the group. For example, the values 2 and 4 give 20 - 6/2*6 = 2.
                 RealOption49 = SeriesArray06(IntOption06) - SeriesArray05(IntOption06) / IntArray05(IntOption06) * SeriesArray05(IntOption06)
-                PreviousValue = PreviousValue + RealOption49
+                _pureErrorSS = _pureErrorSS + RealOption49
             Next IntOption06
         End If
 

@@ -102,9 +102,9 @@ Partial Friend NotInheritable Class ReportBuilder12
 
     Private Sub WriteReportBody()
 
-        ' This mode with a zero RealOption55 has no rows to report, so not even the title is
+        ' This mode with a zero _pureErrorDf has no rows to report, so not even the title is
         ' written.
-        If IntOption04 = 2 And RealOption55 = 0 Then Exit Sub
+        If IntOption04 = 2 And _pureErrorDf = 0 Then Exit Sub
 
         ' The style is 4 plus one per term in use, plus 2 when the equation line is written. For
         ' example, 3 terms in use with the equation gives 9.
@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
                     ' Passing -1 for both ratio arguments marks the index 0 row, which has no
                     ' ratio values.
-                    CalculateSqrtResults(_messageTexts(12), SeriesArray16(0), Demands(0), -1, -1, RealOption66, TextOption26, HeatTypeValue, IntOption91)
+                    CalculateSqrtResults(_messageTexts(12), SeriesArray16(0), Demands(0), -1, -1, _totalSS, TextOption26, HeatTypeValue, IntOption91)
                     IntOption03 = 0
                 End If
 
@@ -180,12 +180,12 @@ Partial Friend NotInheritable Class ReportBuilder12
                 ' These argument pairs match the title chosen by IntOption04 in WriteTitleBlock.
                 If IntOption04 = 1 Then
                     CalculateSqrtResults(TextOption05, _
-                                         SeriesArray16(IntOption103), Demands(IntOption103), RealOption60, _
-                                         AvailableCapacity, RealOption66, TextOption26, HeatTypeValue, IntOption91)
+                                         SeriesArray16(IntOption103), Demands(IntOption103), _errorMS, _
+                                         _errorDf, _totalSS, TextOption26, HeatTypeValue, IntOption91)
                 Else
                     CalculateSqrtResults(TextOption05, _
-                                         SeriesArray16(IntOption103), Demands(IntOption103), LastRatio, _
-                                         RealOption55, RealOption66, TextOption26, HeatTypeValue, IntOption91)
+                                         SeriesArray16(IntOption103), Demands(IntOption103), _pureErrorMS, _
+                                         _pureErrorDf, _totalSS, TextOption26, HeatTypeValue, IntOption91)
                 End If
                 If IntOption18 = ReportSettings.LayoutSettings.MaxCount Or IntOption103 = IntOption72 Then IntOption18 = 0
             End If

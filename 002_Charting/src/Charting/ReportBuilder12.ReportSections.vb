@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
     ''' <summary>
     ''' Writes the condition rows as one table. It is called twice, with IntOption05 set to 1 and
-    ''' then 2, and the second pass is skipped when RealOption55 is zero.
+    ''' then 2, and the second pass is skipped when _pureErrorDf is zero.
     ''' </summary>
     Private Sub WriteItemRows()
 
@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
 
         'Return if nothing on.
-        If IntOption05 = 2 And RealOption55 = 0.0 Then
+        If IntOption05 = 2 And _pureErrorDf = 0.0 Then
             Return
         End If
         ' Sets the row count to seven fixed rows plus one per condition, so a _size of 3 gives 10.
@@ -22,12 +22,12 @@ Partial Friend NotInheritable Class ReportBuilder12
         WriteSummaryBlock()
 
         If _listedCount > 0 Then
-            ' Mode 1 pairs RealOption60 with AvailableCapacity. Mode 2 pairs LastRatio with
-            ' RealOption55. WriteHeaderBlock uses the same pairing.
+            ' Mode 1 pairs _errorMS with _errorDf. Mode 2 pairs _pureErrorMS with
+            ' _pureErrorDf. WriteHeaderBlock uses the same pairing.
             If IntOption05 = 1 Then
-                CalculateResults(_messageTexts(8), RealOption48, RealOption38, RealOption60, AvailableCapacity, RealOption66, HeatTypeValue, IntOption91)
+                CalculateResults(_messageTexts(8), RealOption48, RealOption38, _errorMS, _errorDf, _totalSS, HeatTypeValue, IntOption91)
             Else
-                CalculateResults(_messageTexts(8), RealOption48, RealOption38, LastRatio, RealOption55, RealOption66, HeatTypeValue, IntOption91)
+                CalculateResults(_messageTexts(8), RealOption48, RealOption38, _pureErrorMS, _pureErrorDf, _totalSS, HeatTypeValue, IntOption91)
             End If
         End If
 
@@ -35,21 +35,21 @@ Partial Friend NotInheritable Class ReportBuilder12
         ' each condition to its label in TextArray10.
         For IntOption103 = 1 To _size
             If IntOption05 = 1 Then
-                CalculateResults(TextArray10(IntArray12(IntOption103)), Deltas(IntOption103), Potentials(IntOption103), RealOption60, AvailableCapacity, RealOption66, HeatTypeValue, IntOption91)
+                CalculateResults(TextArray10(IntArray12(IntOption103)), Deltas(IntOption103), Potentials(IntOption103), _errorMS, _errorDf, _totalSS, HeatTypeValue, IntOption91)
             Else
-                CalculateResults(TextArray10(IntArray12(IntOption103)), Deltas(IntOption103), Potentials(IntOption103), LastRatio, RealOption55, RealOption66, HeatTypeValue, IntOption91)
+                CalculateResults(TextArray10(IntArray12(IntOption103)), Deltas(IntOption103), Potentials(IntOption103), _pureErrorMS, _pureErrorDf, _totalSS, HeatTypeValue, IntOption91)
             End If
         Next IntOption103
 
         ' This row passes -1.0 for both values of the pair instead of the mode-specific ones, so
         ' it is the same in both passes.
-        CalculateResults(_messageTexts(61), RealOption64, AvailableCapacity, -1.0, -1.0, RealOption66, HeatTypeValue, IntOption91)
+        CalculateResults(_messageTexts(61), _residualSS, _errorDf, -1.0, -1.0, _totalSS, HeatTypeValue, IntOption91)
 
-        ' The two extra rows appear only when RealOption55 is positive. The row below passes -2.0
+        ' The two extra rows appear only when _pureErrorDf is positive. The row below passes -2.0
         ' and -1.0, which differs from the -1.0 pair above.
-        If RealOption55 > 0.0 Then
-            CalculateResults(StringTable2.GetText(50052) & _messageTexts(62), RealOption56, RealOption54, LastRatio, RealOption55, RealOption66, HeatTypeValue, IntOption91)
-            CalculateResults(StringTable2.GetText(50052) & _messageTexts(63), PreviousValue, RealOption55, -2.0, -1.0, RealOption66, HeatTypeValue, IntOption91)
+        If _pureErrorDf > 0.0 Then
+            CalculateResults(StringTable2.GetText(50052) & _messageTexts(62), _lackOfFitSS, _lackOfFitDf, _pureErrorMS, _pureErrorDf, _totalSS, HeatTypeValue, IntOption91)
+            CalculateResults(StringTable2.GetText(50052) & _messageTexts(63), _pureErrorSS, _pureErrorDf, -2.0, -1.0, _totalSS, HeatTypeValue, IntOption91)
         End If
 
         ' The optional note goes after all rows and before Commit, so it stays in the same table.
@@ -114,7 +114,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
 
         'Return if nothing on.
-        If IntOption02 = 2 And RealOption55 = 0.0 Then
+        If IntOption02 = 2 And _pureErrorDf = 0.0 Then
             Return
         End If
 
@@ -135,22 +135,22 @@ Partial Friend NotInheritable Class ReportBuilder12
         WriteTitleSection()
 
         If IntOption02 = 1 Then
-            CalculateResults(_messageTexts(51), Difference, MinimumCapacity, RealOption60, AvailableCapacity, RealOption66, HeatTypeValue, IntOption91)
+            CalculateResults(_messageTexts(51), _modelSS, _modelDf, _errorMS, _errorDf, _totalSS, HeatTypeValue, IntOption91)
             ' RealOption01 and RealOption02 must be set before WriteDetailFields, which passes
             ' them as the pair on every row.
-            RealOption02 = AvailableCapacity
-            RealOption01 = RealOption60
+            RealOption02 = _errorDf
+            RealOption01 = _errorMS
             WriteDetailFields()
         Else
-            CalculateResults(_messageTexts(51), Difference, MinimumCapacity, LastRatio, RealOption55, RealOption66, HeatTypeValue, IntOption91)
-            RealOption02 = RealOption55
-            RealOption01 = LastRatio
+            CalculateResults(_messageTexts(51), _modelSS, _modelDf, _pureErrorMS, _pureErrorDf, _totalSS, HeatTypeValue, IntOption91)
+            RealOption02 = _pureErrorDf
+            RealOption01 = _pureErrorMS
             WriteDetailFields()
         End If
 
-        If RealOption55 > 0.0 Then
-            CalculateResults(StringTable2.GetText(50052) & _messageTexts(62), RealOption56, RealOption54, LastRatio, RealOption55, RealOption66, HeatTypeValue, IntOption91)
-            CalculateResults(StringTable2.GetText(50052) & _messageTexts(63), PreviousValue, RealOption55, -2.0, -1.0, RealOption66, HeatTypeValue, IntOption91)
+        If _pureErrorDf > 0.0 Then
+            CalculateResults(StringTable2.GetText(50052) & _messageTexts(62), _lackOfFitSS, _lackOfFitDf, _pureErrorMS, _pureErrorDf, _totalSS, HeatTypeValue, IntOption91)
+            CalculateResults(StringTable2.GetText(50052) & _messageTexts(63), _pureErrorSS, _pureErrorDf, -2.0, -1.0, _totalSS, HeatTypeValue, IntOption91)
         End If
 
         If TextOption06 <> "" Then
@@ -163,17 +163,17 @@ Partial Friend NotInheritable Class ReportBuilder12
     Private Sub WriteDetailFields()
 
         'Write out the quartiles N mean median SD Min Max
-        If _listedCount > 0 Then CalculateResults(StringTable2.GetText(50052) & _messageTexts(8), RealOption48, RealOption38, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)
-        CalculateResults(StringTable2.GetText(50052) & _messageTexts(52), RealOption47, RealOption37, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)
-        CalculateResults(StringTable2.GetText(50052) & _messageTexts(53), RealOption46, RealOption36, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)
-        CalculateResults(StringTable2.GetText(50052) & _messageTexts(60), RealOption45, RealOption35, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)
-        CalculateResults(StringTable2.GetText(50052) & _messageTexts(54), RealOption44, RealOption34, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)
-        CalculateResults(StringTable2.GetText(50052) & _messageTexts(55), RealOption43, RealOption33, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)
-        CalculateResults(StringTable2.GetText(50052) & _messageTexts(57), RealOption40, RealOption30, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)
-        CalculateResults(StringTable2.GetText(50052) & _messageTexts(56), RealOption42, RealOption32, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)
-        CalculateResults(StringTable2.GetText(50052) & _messageTexts(58), RealOption41, RealOption31, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)
-        CalculateResults(StringTable2.GetText(50052) & _messageTexts(59), RealOption39, RealOption29, RealOption01, RealOption02, RealOption66, HeatTypeValue, IntOption91)
-        CalculateResults(_messageTexts(61), RealOption64, AvailableCapacity, -1.0, -1.0, RealOption66, HeatTypeValue, IntOption91)
+        If _listedCount > 0 Then CalculateResults(StringTable2.GetText(50052) & _messageTexts(8), RealOption48, RealOption38, RealOption01, RealOption02, _totalSS, HeatTypeValue, IntOption91)
+        CalculateResults(StringTable2.GetText(50052) & _messageTexts(52), RealOption47, RealOption37, RealOption01, RealOption02, _totalSS, HeatTypeValue, IntOption91)
+        CalculateResults(StringTable2.GetText(50052) & _messageTexts(53), RealOption46, RealOption36, RealOption01, RealOption02, _totalSS, HeatTypeValue, IntOption91)
+        CalculateResults(StringTable2.GetText(50052) & _messageTexts(60), RealOption45, RealOption35, RealOption01, RealOption02, _totalSS, HeatTypeValue, IntOption91)
+        CalculateResults(StringTable2.GetText(50052) & _messageTexts(54), RealOption44, RealOption34, RealOption01, RealOption02, _totalSS, HeatTypeValue, IntOption91)
+        CalculateResults(StringTable2.GetText(50052) & _messageTexts(55), RealOption43, RealOption33, RealOption01, RealOption02, _totalSS, HeatTypeValue, IntOption91)
+        CalculateResults(StringTable2.GetText(50052) & _messageTexts(57), RealOption40, RealOption30, RealOption01, RealOption02, _totalSS, HeatTypeValue, IntOption91)
+        CalculateResults(StringTable2.GetText(50052) & _messageTexts(56), RealOption42, RealOption32, RealOption01, RealOption02, _totalSS, HeatTypeValue, IntOption91)
+        CalculateResults(StringTable2.GetText(50052) & _messageTexts(58), RealOption41, RealOption31, RealOption01, RealOption02, _totalSS, HeatTypeValue, IntOption91)
+        CalculateResults(StringTable2.GetText(50052) & _messageTexts(59), RealOption39, RealOption29, RealOption01, RealOption02, _totalSS, HeatTypeValue, IntOption91)
+        CalculateResults(_messageTexts(61), _residualSS, _errorDf, -1.0, -1.0, _totalSS, HeatTypeValue, IntOption91)
 
     End Sub
 

@@ -83,38 +83,38 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         'Calculating the p values
 
-        RealOption66 = Matrix04(IntOption60, IntOption59)
+        _totalSS = Matrix04(IntOption60, IntOption59)
 
         ' Demands must reach index IntOption72 + 1.
-        RealOption64 = Demands(IntOption72 + 1)
+        _residualSS = Demands(IntOption72 + 1)
 
         ' For example, 50 and 3 give (50 - 1) - 3 = 46.
-        RealOption63 = (IntOption66 - 1) - IntOption65
+        _totalDf = (IntOption66 - 1) - IntOption65
         'plus 1 is for contant
-        MinimumCapacity = BaseCapacity
-        AvailableCapacity = RealOption63 - MinimumCapacity
+        _modelDf = _keptTermCount
+        _errorDf = _totalDf - _modelDf
 
-        If AvailableCapacity > 0 Then
+        If _errorDf > 0 Then
             ' Adding 0.01 before truncating keeps a value like 2.9999 from dropping to 2.
-            RealOption60 = RealOption64 / Int(AvailableCapacity + 0.01)
+            _errorMS = _residualSS / Int(_errorDf + 0.01)
         Else
-            RealOption60 = 0
+            _errorMS = 0
         End If
 
-        If RealOption63 > 0 Then
-            AverageCost = RealOption66 / RealOption63
+        If _totalDf > 0 Then
+            _totalMS = _totalSS / _totalDf
         Else
-            AverageCost = 0
+            _totalMS = 0
         End If
 
-        Difference = RealOption66 - RealOption64
-        RealOption56 = RealOption64 - PreviousValue
-        RealOption54 = AvailableCapacity - RealOption55
+        _modelSS = _totalSS - _residualSS
+        _lackOfFitSS = _residualSS - _pureErrorSS
+        _lackOfFitDf = _errorDf - _pureErrorDf
 
-        If RealOption55 > 0 Then
-            LastRatio = PreviousValue / RealOption55
+        If _pureErrorDf > 0 Then
+            _pureErrorMS = _pureErrorSS / _pureErrorDf
         Else
-            LastRatio = 0
+            _pureErrorMS = 0
         End If
 
     End Sub

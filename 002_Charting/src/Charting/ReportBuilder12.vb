@@ -132,23 +132,23 @@ Partial Friend NotInheritable Class ReportBuilder12
     ''' Double fields start at 0.0. Dividing by one before it is set gives Infinity or NaN instead
     ''' of an exception, so a divisor has to be checked explicitly.
     ''' </summary>
-    Dim LastRatio As Double
-    Dim RealOption54 As Double
-    Dim RealOption55 As Double
-    Dim RealOption56 As Double
-    Dim PreviousValue As Double
-    Dim Difference As Double
-    Dim AverageCost As Double
-    Dim RealOption60 As Double
-    Dim AvailableCapacity As Double
-    Dim MinimumCapacity As Double
+    Dim _pureErrorMS As Double
+    Dim _lackOfFitDf As Double
+    Dim _pureErrorDf As Double
+    Dim _lackOfFitSS As Double
+    Dim _pureErrorSS As Double
+    Dim _modelSS As Double
+    Dim _totalMS As Double
+    Dim _errorMS As Double
+    Dim _errorDf As Double
+    Dim _modelDf As Double
     ''' <summary>
     ''' Storing a Double result in this Integer field needs a narrowing conversion. In Visual Basic
     ''' that rounds half to even, so 2.5 becomes 2 and 3.5 becomes 4.
     ''' </summary>
-    Dim BaseCapacity As Integer
-    Dim RealOption63 As Double
-    Dim RealOption64 As Double
+    Dim _keptTermCount As Integer
+    Dim _totalDf As Double
+    Dim _residualSS As Double
     Dim IntOption49 As Integer
     Dim IntOption50 As Integer
     Dim IntOption51 As Integer
@@ -159,8 +159,8 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim IntOption56 As Integer
     Dim IntOption57 As Integer
     Dim IntOption58 As Integer
-    Dim RealOption65 As Double
-    Dim RealOption66 As Double
+    Dim _rSquared As Double
+    Dim _totalSS As Double
     Dim IntOption59 As Integer
     Dim IntOption60 As Integer
     Dim RealOption67 As Double
