@@ -8,8 +8,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _messageTexts(20))
 
-        ReDim SeriesArray09(IntOption66)
-        ReDim SeriesArray08(IntOption66)
+        ReDim SeriesArray09(_rowCount)
+        ReDim SeriesArray08(_rowCount)
 
         If IntOption107 > 0 Or IntOption84 > 0 Or IntOption108 > 0 Then
             IntOption111 = 1
@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class ReportBuilder12
             IntOption111 = 0
         End If
 
-        For IntOption75 = 1 To IntOption66
+        For IntOption75 = 1 To _rowCount
 
             ' A progress note is added every 1000 rows.
             If IntOption75 Mod 1000 = 0 Then

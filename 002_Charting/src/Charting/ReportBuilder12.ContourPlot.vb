@@ -150,13 +150,13 @@ Partial Friend NotInheritable Class ReportBuilder12
 			IntOption116 = 84
 			IntOption117 = 85
 			RunRecursion()
-			ReDim IntArray02(IntOption66)
+			ReDim _sortOrder(_rowCount)
 
-			RankUtilities.SortIndices2(IntOption66, SeriesArray09, IntArray02)
+			RankUtilities.SortIndices2(_rowCount, SeriesArray09, _sortOrder)
 
-			ReDim SeriesArray22(IntOption66 - IntOption65)
+			ReDim SeriesArray22(_rowCount - _missingRowCount)
 			IntOption64 = 0
-			For IntOption75 = 1 To IntOption66
+			For IntOption75 = 1 To _rowCount
 				' Progress is reported every 1000 rows, which keeps long sorts responsive.
 				If IntOption75 Mod 1000 = 0 Then
 					AppHelpers.Tick()
@@ -168,9 +168,9 @@ Partial Friend NotInheritable Class ReportBuilder12
 
 				' Missing results are skipped, so SeriesArray22 holds only real values, in sorted
 				' order.
-				If SeriesArray09(IntArray02(IntOption75)) <> -1.7E+308 Then
+				If SeriesArray09(_sortOrder(IntOption75)) <> -1.7E+308 Then
 					IntOption64 = IntOption64 + 1
-					SeriesArray22(IntOption64) = SeriesArray09(IntArray02(IntOption75))
+					SeriesArray22(IntOption64) = SeriesArray09(_sortOrder(IntOption75))
 				End If
 			Next IntOption75
 

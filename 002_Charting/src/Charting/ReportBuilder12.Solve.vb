@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         _residualSS = Demands(IntOption72 + 1)
 
         ' For example, 50 and 3 give (50 - 1) - 3 = 46.
-        _totalDf = (IntOption66 - 1) - IntOption65
+        _totalDf = (_rowCount - 1) - _missingRowCount
         'plus 1 is for contant
         _modelDf = _keptTermCount
         _errorDf = _totalDf - _modelDf

@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 		ReDim Matrix02(IntOption36, IntOption35)
 		ReDim SeriesArray26(_maxVarNumber)
 		RealOption27 = 0
-		For IntOption34 = 1 To IntOption66
+		For IntOption34 = 1 To _rowCount
 			If IntOption34 Mod 1000 = 0 Then
 				AppHelpers.Tick()
 				RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(1174657) & CStr(IntOption34))

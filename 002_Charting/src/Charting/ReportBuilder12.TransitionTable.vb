@@ -183,16 +183,16 @@ Partial Friend NotInheritable Class ReportBuilder12
     Private Sub WriteReport()
 
         ' If there are more rows than a page allows, nothing is written at all.
-        If IntOption66 > ReportSettings.PageLineMax Then Exit Sub
+        If _rowCount > ReportSettings.PageLineMax Then Exit Sub
 
-        ReportSettings.LayoutSettings.ReportStyle = 4 + IntOption66
+        ReportSettings.LayoutSettings.ReportStyle = 4 + _rowCount
         IntOption18 = 0
 
         ReportPrinter.AddSection(89, 82, IntOption110, SectionListArray)
 
 
         ' The data arrays are 1-based, so row n of the report comes from index n of each series.
-        For IntOption75 = 1 To IntOption66
+        For IntOption75 = 1 To _rowCount
 
             ' A progress note is added every 1000 rows so long reports show activity.
             If IntOption75 Mod 1000 = 0 Then

@@ -25,11 +25,11 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim TextOption03 As String
     Dim TextOption04 As String
     Dim TextOption05 As String
-    Dim IntOption06 As Integer
+    Dim _tieGroup As Integer
     Dim RealOption04 As Double
-    Dim IntOption07 As Integer
-    Dim RealOption05 As Double
-    Dim IntOption08 As Integer
+    Dim _tieState As Integer
+    Dim _previousScore As Double
+    Dim _tieGroupCount As Integer
     Dim IntOption09 As Integer
     Dim IntOption10 As Integer
     Dim RealOption06 As Double
@@ -169,8 +169,8 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim IntOption63 As Integer
     Dim TextOption18 As String
     Dim IntOption64 As Integer
-    Dim IntOption65 As Integer
-    Dim IntOption66 As Integer
+    Dim _missingRowCount As Integer
+    Dim _rowCount As Integer
     Dim TextOption19 As String
     Dim IntOption67 As Integer
     Dim RealOption68 As Double
@@ -264,12 +264,12 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim SeriesArray03 As Double()
     Dim SeriesArray04 As Double()
     Dim IntArray01 As Integer()
-    Dim SeriesArray05 As Double()
-    Dim IntArray02 As Integer()
+    Dim _tieSums As Double()
+    Dim _sortOrder As Integer()
     Dim IntArray03 As Integer()
-    Dim SeriesArray06 As Double()
+    Dim _tieSumSquares As Double()
     Dim IntArray04 As Integer()
-    Dim IntArray05 As Integer()
+    Dim _tieSizes As Integer()
     ''' <summary>
     ''' Matrix01 is rectangular, so every row has the same length. GetUpperBound(0) gives the last
     ''' row index and GetUpperBound(1) the last column index.
