@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     ''' WriteTitleBlock: term, degrees of freedom (1), coefficient (in numberFormat), standard
     ''' error, t ratio, its two-sided probability, and the term's share of the total sum of
     ''' squares. termSs is the drop in the residual sum of squares when the term leaves the model
-    ''' (Demands, from ClampSmallDifferences), so t is the signed square root of termSs / errorMs
+    ''' (_termSS, from ClampSmallDifferences), so t is the signed square root of termSs / errorMs
     ''' and the standard error is coefficient / t. The constant's row (errorMs and errorDf -1)
     ''' shows only the coefficient.
     ''' </summary>

@@ -215,10 +215,10 @@ Partial Friend NotInheritable Class ReportBuilder12
 				' The read sits between two InvertBasis calls. Keep them paired so each pass
 				' starts from the same state.
 				InvertBasis()
-				Demands(IntOption58) = Math.Abs(Matrix03(IntOption60, IntOption59) - Matrix02(IntOption60, IntOption59))
+				_termSS(IntOption58) = Math.Abs(Matrix03(IntOption60, IntOption59) - Matrix02(IntOption60, IntOption59))
 				' Differences below the tolerance count as exactly zero.
-				If Demands(IntOption58) < ReportSettings.Tolerance Then
-					Demands(IntOption58) = 0
+				If _termSS(IntOption58) < ReportSettings.Tolerance Then
+					_termSS(IntOption58) = 0
 				End If
 				InvertBasis()
 			End If

@@ -225,8 +225,8 @@ DO_OVER_4:
             Next
 
             AppHelpers.Tick()
-            Demands = New Double(ColumnCount) {}
-            Demands(ColumnCount) = Matrix03(IntOption60, IntOption59)
+            _termSS = New Double(ColumnCount) {}
+            _termSS(ColumnCount) = Matrix03(IntOption60, IntOption59)
             _residualSS = Matrix03(IntOption60, IntOption59)
             ' This test is signed, so a negative final value also becomes 0.
             If _residualSS < ReportSettings.Tolerance Then

@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
                     ' Passing -1 for both ratio arguments marks the index 0 row, which has no
                     ' ratio values.
-                    CalculateSqrtResults(_messageTexts(12), SeriesArray16(0), Demands(0), -1, -1, _totalSS, TextOption26, HeatTypeValue, IntOption91)
+                    CalculateSqrtResults(_messageTexts(12), SeriesArray16(0), _termSS(0), -1, -1, _totalSS, TextOption26, HeatTypeValue, IntOption91)
                     IntOption03 = 0
                 End If
 
@@ -180,11 +180,11 @@ Partial Friend NotInheritable Class ReportBuilder12
                 ' These argument pairs match the title chosen by IntOption04 in WriteTitleBlock.
                 If IntOption04 = 1 Then
                     CalculateSqrtResults(TextOption05, _
-                                         SeriesArray16(IntOption103), Demands(IntOption103), _errorMS, _
+                                         SeriesArray16(IntOption103), _termSS(IntOption103), _errorMS, _
                                          _errorDf, _totalSS, TextOption26, HeatTypeValue, IntOption91)
                 Else
                     CalculateSqrtResults(TextOption05, _
-                                         SeriesArray16(IntOption103), Demands(IntOption103), _pureErrorMS, _
+                                         SeriesArray16(IntOption103), _termSS(IntOption103), _pureErrorMS, _
                                          _pureErrorDf, _totalSS, TextOption26, HeatTypeValue, IntOption91)
                 End If
                 If IntOption18 = ReportSettings.LayoutSettings.MaxCount Or IntOption103 = IntOption72 Then IntOption18 = 0

@@ -35,9 +35,9 @@ Partial Friend NotInheritable Class ReportBuilder12
         ' each condition to its label in TextArray10.
         For IntOption103 = 1 To _size
             If IntOption05 = 1 Then
-                CalculateResults(TextArray10(IntArray12(IntOption103)), Deltas(IntOption103), Potentials(IntOption103), _errorMS, _errorDf, _totalSS, HeatTypeValue, IntOption91)
+                CalculateResults(TextArray10(IntArray12(IntOption103)), _variableSS(IntOption103), _variableDf(IntOption103), _errorMS, _errorDf, _totalSS, HeatTypeValue, IntOption91)
             Else
-                CalculateResults(TextArray10(IntArray12(IntOption103)), Deltas(IntOption103), Potentials(IntOption103), _pureErrorMS, _pureErrorDf, _totalSS, HeatTypeValue, IntOption91)
+                CalculateResults(TextArray10(IntArray12(IntOption103)), _variableSS(IntOption103), _variableDf(IntOption103), _pureErrorMS, _pureErrorDf, _totalSS, HeatTypeValue, IntOption91)
             End If
         Next IntOption103
 

@@ -16,9 +16,9 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         'Calcuting the loadings and p values
 
-        ReDim Deltas(_size)
+        ReDim _variableSS(_size)
         ' Both arrays are filled from index 1 to _size; index 0 stays unused.
-        ReDim Potentials(_size)
+        ReDim _variableDf(_size)
 
         'Make sure factor1, factor2 ... are set to 0 (ok to initialize all global variables).  
         AppHelpers.Tick()
@@ -62,22 +62,22 @@ Partial Friend NotInheritable Class ReportBuilder12
                         ' A pair naming the same factor in both places still counts only once.
                         If IntOption50 = IntOption55 Or IntOption49 = IntOption55 Then
                             InvertBasis()
-                            Potentials(IntOption55) = Potentials(IntOption55) + 1
+                            _variableDf(IntOption55) = _variableDf(IntOption55) + 1
                         End If
                     End If
                 End If
             Next
 
             'Store the loads that were rotated in array c_old
-            Deltas(IntOption55) = Math.Abs(Matrix03(
+            _variableSS(IntOption55) = Math.Abs(Matrix03(
                                                                 IntOption60,
                                                                 IntOption59) -
                                                                 Matrix02(
                                                                 IntOption60,
                                                                 IntOption59))
             ' Changes below the tolerance are stored as exactly zero.
-            If Deltas(IntOption55) < ReportSettings.Tolerance Then
-                Deltas(IntOption55) = 0
+            If _variableSS(IntOption55) < ReportSettings.Tolerance Then
+                _variableSS(IntOption55) = 0
             End If
         Next IntOption55
 
@@ -85,8 +85,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         _totalSS = Matrix04(IntOption60, IntOption59)
 
-        ' Demands must reach index IntOption72 + 1.
-        _residualSS = Demands(IntOption72 + 1)
+        ' _termSS must reach index IntOption72 + 1.
+        _residualSS = _termSS(IntOption72 + 1)
 
         ' For example, 50 and 3 give (50 - 1) - 3 = 46.
         _totalDf = (_rowCount - 1) - _missingRowCount

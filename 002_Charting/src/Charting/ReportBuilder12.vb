@@ -285,7 +285,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim IntArray10 As Integer()
     Dim IntArray11 As Integer()
     Dim Matrix02 As Double(,)
-    Dim Demands As Double()
+    Dim _termSS As Double()
     Dim Labels As String()
     ''' <summary>
     ''' Cube01 has three dimensions, so ReDim Cube01(2, 3, 4) holds 3 × 4 × 5 = 60 integers. ReDim
@@ -327,8 +327,8 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim TextArray11 As String()
     Dim ObjectValue04 As Object
     Dim SeriesArray22 As Double()
-    Dim Deltas As Double()
-    Dim Potentials As Double()
+    Dim _variableSS As Double()
+    Dim _variableDf As Double()
     Dim SeriesArray25 As Double()
     Dim SeriesArray26 As Double()
     Dim IntArray17 As Integer()
