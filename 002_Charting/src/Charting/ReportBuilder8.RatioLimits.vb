@@ -57,47 +57,47 @@ Partial Friend NotInheritable Class ReportBuilder8
         End If
         ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, ElementType)
         ' For example, 10 and 15 valid rows give (0.1 + 0.0667) / 4 = 0.0417.
-        Bias = (1 / Cells(1).Stats(1).validRowsCount + 1 / Cells(2).Stats(1).validRowsCount) / 4
+        MeanVarianceFactor = (1 / Cells(1).Stats(1).validRowsCount + 1 / Cells(2).Stats(1).validRowsCount) / 4
         ' This is the same expression as AverageLow.
-        Spread = (Cells(1).Stats(1).Mean + Cells(2).Stats(2).Mean) / 2
-        Curvature = (Cells(1).Stats(2).Mean + Cells(2).Stats(1).Mean) / 2
-        ' With 10 and 15 rows this gives 23 degrees of freedom. If the two counts sum to 2, Gamma,
-        ' Delta and Epsilon divide by zero.
-        Increment = Cells(1).Stats(1).validRowsCount + Cells(2).Stats(1).validRowsCount - 2
-        Gamma = (Cells(1).Stats(1).SumSqX + Cells(2).Stats(1).SumSqY) / Increment
-        Delta = (Cells(2).Stats(1).SumSqY + Cells(1).Stats(1).SumSqX) / Increment
-        Epsilon = (Cells(2).Stats(1).SumXY + Cells(1).Stats(1).SumXY) / Increment
-        Zeta = MathHelper2.TInverse(1 - Ratio, Increment)
-        Smoothing = Spread / Math.Sqrt(Bias * Gamma)
-        Exponent = Curvature / Math.Sqrt(Bias * Delta)
+        MeanLow = (Cells(1).Stats(1).Mean + Cells(2).Stats(2).Mean) / 2
+        MeanHigh = (Cells(1).Stats(2).Mean + Cells(2).Stats(1).Mean) / 2
+        ' With 10 and 15 rows this gives 23 degrees of freedom. If the two counts sum to 2, PooledVarLow,
+        ' PooledVarHigh and PooledCov divide by zero.
+        PooledDf = Cells(1).Stats(1).validRowsCount + Cells(2).Stats(1).validRowsCount - 2
+        PooledVarLow = (Cells(1).Stats(1).SumSqX + Cells(2).Stats(1).SumSqY) / PooledDf
+        PooledVarHigh = (Cells(2).Stats(1).SumSqY + Cells(1).Stats(1).SumSqX) / PooledDf
+        PooledCov = (Cells(2).Stats(1).SumXY + Cells(1).Stats(1).SumXY) / PooledDf
+        CriticalTRatio = MathHelper2.TInverse(1 - Ratio, PooledDf)
+        TLow = MeanLow / Math.Sqrt(MeanVarianceFactor * PooledVarLow)
+        THigh = MeanHigh / Math.Sqrt(MeanVarianceFactor * PooledVarHigh)
         ReDim FormatArgs(7)
         FormatArgs(1) = StringTable2.GetText(856585)
         FormatArgs(2) = FormatHelpers.FormatNumber((LowerEquivalenceLimit / AverageLow + 1) * 100, FactorName)
         FormatArgs(5) = FormatHelpers.FormatNumber((UpperEquivalenceLimit / AverageLow + 1) * 100, FactorName)
-        ' This row is filled only when both Spread and Curvature exceed their critical t values.
+        ' This row is filled only when both MeanLow and MeanHigh exceed their critical t values.
         ' Otherwise slots 3, 4 and 6 stay Nothing from the ReDim, so those cells print blank.
-        ' Precision, Spacing and Rho then keep whatever they held before.
-        If Zeta < Smoothing And Zeta < Exponent Then
-            Quota = Bias * Zeta * Zeta
-            ' When Zeta is non-negative, the guard above makes Spread positive with Spread^2 >
-            ' Quota*Gamma. MinX is then positive, so Spacing is the smaller root.
-            MinX = Spread * Spread - Quota * Gamma
-            MaxX = Quota * Epsilon - Spread * Curvature
-            MaxY = Curvature * Curvature - Quota * Delta
-            ' MinX is the divisor for both roots, so a zero value leaves the row blank instead of
+        ' Precision, RatioLower and RatioUpper then keep whatever they held before.
+        If CriticalTRatio < TLow And CriticalTRatio < THigh Then
+            TSquaredFactor = MeanVarianceFactor * CriticalTRatio * CriticalTRatio
+            ' When CriticalTRatio is non-negative, the guard above makes MeanLow positive with MeanLow^2 >
+            ' TSquaredFactor*PooledVarLow. QuadA is then positive, so RatioLower is the smaller root.
+            QuadA = MeanLow * MeanLow - TSquaredFactor * PooledVarLow
+            QuadHalfB = TSquaredFactor * PooledCov - MeanLow * MeanHigh
+            QuadC = MeanHigh * MeanHigh - TSquaredFactor * PooledVarHigh
+            ' QuadA is the divisor for both roots, so a zero value leaves the row blank instead of
             ' dividing by zero.
-            If MinX <> 0 Then
-                ' The limits are the roots of MinX*r^2 + 2*MaxX*r + MaxY = 0. Abs keeps the square
-                ' root real, so a negative discriminant is used by its magnitude. Spacing and Rho
+            If QuadA <> 0 Then
+                ' The limits are the roots of QuadA*r^2 + 2*QuadHalfB*r + QuadC = 0. Abs keeps the square
+                ' root real, so a negative discriminant is used by its magnitude. RatioLower and RatioUpper
                 ' are ratios (1.0 = equal), which is why they are printed as value*100 without the
                 ' AverageLow scaling.
-                Spacing = (-MaxX - Math.Sqrt(Math.Abs(MaxX * MaxX - MinX * MaxY))) / MinX
-                Rho = (-MaxX + Math.Sqrt(Math.Abs(MaxX * MaxX - MinX * MaxY))) / MinX
-                FormatArgs(3) = FormatHelpers.FormatNumber(Spacing * 100, FactorName)
-                FormatArgs(4) = FormatHelpers.FormatNumber(Rho * 100, FactorName)
-                ' LowerEquivalenceLimit and UpperEquivalenceLimit are turned into ratios here to match Spacing and
-                ' Rho. For example, LowerEquivalenceLimit -20 with AverageLow 100 gives 0.8.
-                If LowerEquivalenceLimit / AverageLow + 1 < Spacing And UpperEquivalenceLimit / AverageLow + 1 > Rho Then
+                RatioLower = (-QuadHalfB - Math.Sqrt(Math.Abs(QuadHalfB * QuadHalfB - QuadA * QuadC))) / QuadA
+                RatioUpper = (-QuadHalfB + Math.Sqrt(Math.Abs(QuadHalfB * QuadHalfB - QuadA * QuadC))) / QuadA
+                FormatArgs(3) = FormatHelpers.FormatNumber(RatioLower * 100, FactorName)
+                FormatArgs(4) = FormatHelpers.FormatNumber(RatioUpper * 100, FactorName)
+                ' LowerEquivalenceLimit and UpperEquivalenceLimit are turned into ratios here to match RatioLower and
+                ' RatioUpper. For example, LowerEquivalenceLimit -20 with AverageLow 100 gives 0.8.
+                If LowerEquivalenceLimit / AverageLow + 1 < RatioLower And UpperEquivalenceLimit / AverageLow + 1 > RatioUpper Then
                     FormatArgs(6) = StringTable2.GetText(275725)
                     Precision = 1
                 Else : FormatArgs(6) = StringTable2.GetText(275732)
@@ -172,8 +172,8 @@ Partial Friend NotInheritable Class ReportBuilder8
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(533850), FormatHelpers.FormatNumber(Ratio, GroupName), "")
             ' These are the ratio limits from the third row, so they use value*100 like the table
             ' cells.
-            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857450), FormatHelpers.FormatNumber(Spacing * 100, FactorName), "")
-            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857459), FormatHelpers.FormatNumber(Rho * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857450), FormatHelpers.FormatNumber(RatioLower * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857459), FormatHelpers.FormatNumber(RatioUpper * 100, FactorName), "")
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber((LowerEquivalenceLimit / AverageLow + 1) * 100, FactorName), "")
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber((UpperEquivalenceLimit / AverageLow + 1) * 100, FactorName), "")
             RulerReport2.WriteTitleSection(0, "", 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)

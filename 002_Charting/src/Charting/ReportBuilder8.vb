@@ -7,10 +7,10 @@ Partial Friend NotInheritable Class ReportBuilder8
     ''' These are instance fields, not Shared, so each report object keeps its own limits and
     ''' settings. Numeric fields start at zero until another part of the class assigns them.
     ''' </summary>
-    Private MinX As Double
-    Private MaxX As Double
+    Private QuadA As Double
+    Private QuadHalfB As Double
     Private MinY As Double
-    Private MaxY As Double
+    Private QuadC As Double
     ''' <summary>
     ''' String fields start as Nothing; concatenation treats that as empty, but calling a member
     ''' such as Length on it throws.
@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 
     Private DataRange As CurveFit.RulerOptions
     Private Padding As Integer
-    Private Increment As Double
+    Private PooledDf As Double
     Private Values As Double()
     Private PercentLabel As String
     Private YLabel As String
@@ -57,7 +57,7 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private Stride As Integer
     Private Tolerance As Double
     Private Ratio2 As Double
-    Private Spacing As Double
+    Private RatioLower As Double
     Private Index As Integer
     Private LowerEquivalenceLimit As Double
     Private Gap As Integer
@@ -125,28 +125,28 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private PlotMakers() As PlotData.ScatPlotMakeType
     Private Sigma As Double
     Private Lambda As Double
-    Private Gamma As Double
-    Private Epsilon As Double
+    Private PooledVarLow As Double
+    Private PooledCov As Double
     Private _footnotes() As String
-    Private Delta As Double
+    Private PooledVarHigh As Double
     Private Iterations As Integer
     Private CriticalT As Double
-    Private Zeta As Double
+    Private CriticalTRatio As Double
     Private LowerTestT As Double
     Private StartRange As CurveFit.RulerOptions
     Private EndRange As CurveFit.RulerOptions
     Private AverageHigh As Double
     Private UpperTestT As Double
-    Private Rho As Double
+    Private RatioUpper As Double
     Private UpperEquivalenceLimit As Double
     Private Bins As Integer
     Private _variableLabels As Integer
     Private Readings() As ValueModule.ValueType
-    Private Bias As Double
+    Private MeanVarianceFactor As Double
     Private Slack As Double
     Private Legends() As String
     Private _footnoteFlag As Integer
-    Private Quota As Double
+    Private TSquaredFactor As Double
     Private _dataPoints() As CurveFit.DataPoint
     ''' <summary>
     ''' Declared As Object, so any value can be stored here and reading it back needs a cast, which
@@ -163,11 +163,11 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private Matrix(,) As Double
     Private Extras() As Object
     Private Comment As String
-    Private Spread As Double
-    Private Curvature As Double
+    Private MeanLow As Double
+    Private MeanHigh As Double
     Private _factors() As StatisticalTypes.FactorType
-    Private Smoothing As Double
-    Private Exponent As Double
+    Private TLow As Double
+    Private THigh As Double
 #End Region
 
 
