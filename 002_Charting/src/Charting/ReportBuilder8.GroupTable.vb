@@ -125,16 +125,16 @@ Partial Friend NotInheritable Class ReportBuilder8
         ' the row prints only its labels and count, because FormatArgs(5) to FormatArgs(7) stay
         ' empty after the ReDim above.
         If Not (Cells(1).Periods(1).Mean = -1.7E+308) And Not (Cells(2).Periods(2).Mean = -1.7E+308) Then
-            ' Ceiling is read right after this call as the row's standard error, so this call must
+            ' PooledStdError is read right after this call as the row's standard error, so this call must
             ' come before FormatArgs(7) is set.
-            IntervalCalculator.ComputePooledStdError(Cells(1).Periods(1).Count, Cells(1).Periods(1).StdDev, Cells(2).Periods(2).Count, Cells(2).Periods(2).StdDev, Scaling, Ceiling)
+            IntervalCalculator.ComputePooledStdError(Cells(1).Periods(1).Count, Cells(1).Periods(1).StdDev, Cells(2).Periods(2).Count, Cells(2).Periods(2).StdDev, PooledStdDev, PooledStdError)
             ' This is an unweighted average of the two cell means. For example, means 10 and 14
             ' give 12 whatever the counts are, while the count column adds the counts, as in 8 + 7
             ' = 15.
             Alpha = (Cells(1).Periods(1).Mean + Cells(2).Periods(2).Mean) / 2
             FormatArgs(5) = FormatHelpers.FormatNumber(Alpha, FactorName)
             FormatArgs(6) = FormatHelpers.FormatNumber(-1.7E+308, Footnote)
-            FormatArgs(7) = FormatHelpers.FormatNumber(Ceiling, Footnote)
+            FormatArgs(7) = FormatHelpers.FormatNumber(PooledStdError, Footnote)
         Else
             ' Alpha keeps the marker value so the footnote below still has a value to put into its
             ' placeholder.
@@ -152,9 +152,9 @@ Partial Friend NotInheritable Class ReportBuilder8
             ' Alpha, it stays set after this row for the footnote.
             Beta = (Cells(1).Periods(2).Mean + Cells(2).Periods(1).Mean) / 2
             FormatArgs(5) = FormatHelpers.FormatNumber(Beta, FactorName)
-            IntervalCalculator.ComputePooledStdError(Cells(1).Periods(2).Count, Cells(1).Periods(2).StdDev, Cells(2).Periods(1).Count, Cells(2).Periods(1).StdDev, Scaling, Ceiling)
+            IntervalCalculator.ComputePooledStdError(Cells(1).Periods(2).Count, Cells(1).Periods(2).StdDev, Cells(2).Periods(1).Count, Cells(2).Periods(1).StdDev, PooledStdDev, PooledStdError)
             FormatArgs(6) = FormatHelpers.FormatNumber(-1.7E+308, Footnote)
-            FormatArgs(7) = FormatHelpers.FormatNumber(Ceiling, Footnote)
+            FormatArgs(7) = FormatHelpers.FormatNumber(PooledStdError, Footnote)
         Else
             Beta = -1.7E+308
         End If
@@ -194,10 +194,10 @@ Partial Friend NotInheritable Class ReportBuilder8
         ' ComputePooledStdError.
         FormatArgs(4) = Cells(1).Periods(1).Count + Cells(2).Periods(1).Count
         If Not (Cells(1).Periods(1).Mean = -1.7E+308) And Not (Cells(2).Periods(1).Mean = -1.7E+308) Then
-            IntervalCalculator.ComputePooledStdError(Cells(1).Periods(1).Count, Cells(1).Periods(1).StdDev, Cells(2).Periods(1).Count, Cells(2).Periods(1).StdDev, Scaling, Ceiling)
+            IntervalCalculator.ComputePooledStdError(Cells(1).Periods(1).Count, Cells(1).Periods(1).StdDev, Cells(2).Periods(1).Count, Cells(2).Periods(1).StdDev, PooledStdDev, PooledStdError)
             FormatArgs(5) = FormatHelpers.FormatNumber((Cells(1).Periods(1).Mean + Cells(2).Periods(1).Mean) / 2, FactorName)
             FormatArgs(6) = FormatHelpers.FormatNumber(-1.7E+308, Footnote)
-            FormatArgs(7) = FormatHelpers.FormatNumber(Ceiling, Footnote)
+            FormatArgs(7) = FormatHelpers.FormatNumber(PooledStdError, Footnote)
         End If
         ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
 
@@ -207,10 +207,10 @@ Partial Friend NotInheritable Class ReportBuilder8
         FormatArgs(3) = StringTable2.GetText(172067)
         FormatArgs(4) = Cells(1).Periods(2).Count + Cells(2).Periods(2).Count
         If Not (Cells(1).Periods(2).Mean = -1.7E+308) And Not (Cells(2).Periods(2).Mean = -1.7E+308) Then
-            IntervalCalculator.ComputePooledStdError(Cells(1).Periods(2).Count, Cells(1).Periods(2).StdDev, Cells(2).Periods(2).Count, Cells(2).Periods(2).StdDev, Scaling, Ceiling)
+            IntervalCalculator.ComputePooledStdError(Cells(1).Periods(2).Count, Cells(1).Periods(2).StdDev, Cells(2).Periods(2).Count, Cells(2).Periods(2).StdDev, PooledStdDev, PooledStdError)
             FormatArgs(5) = FormatHelpers.FormatNumber((Cells(1).Periods(2).Mean + Cells(2).Periods(2).Mean) / 2, FactorName)
             FormatArgs(6) = FormatHelpers.FormatNumber(-1.7E+308, Footnote)
-            FormatArgs(7) = FormatHelpers.FormatNumber(Ceiling, Footnote)
+            FormatArgs(7) = FormatHelpers.FormatNumber(PooledStdError, Footnote)
         End If
         ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
 

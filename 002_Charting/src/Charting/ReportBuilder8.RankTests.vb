@@ -28,8 +28,8 @@ NotInheritable Partial Friend Class ReportBuilder8
 
         ReportPrinter.SetPosition(ElementType, 0, 0)
 
-        Sigma = SecondTest.SumRanks(1)
-        Lambda = FirstTest.SumRanks(1)
+        SecondRankSum = SecondTest.SumRanks(1)
+        FirstRankSum = FirstTest.SumRanks(1)
 
         ' With no tie sets the exact probability is used, otherwise zProbcc. LowerLimit takes the
         ' Upper value of SecondTest.
@@ -49,9 +49,9 @@ NotInheritable Partial Friend Class ReportBuilder8
         ' Only slots 1 to 6 are filled; slot 0 stays unused.
         ReDim FormatArgs(7)
         FormatArgs(1) = StringTable2.GetText(860106)
-        FormatArgs(2) = FormatHelpers.FormatNumber(Sigma, Caption)
+        FormatArgs(2) = FormatHelpers.FormatNumber(SecondRankSum, Caption)
         FormatArgs(3) = FormatHelpers.FormatNumber(LowerLimit, GroupName)
-        FormatArgs(4) = FormatHelpers.FormatNumber(Lambda, Caption)
+        FormatArgs(4) = FormatHelpers.FormatNumber(FirstRankSum, Caption)
         FormatArgs(5) = FormatHelpers.FormatNumber(UpperLimit, GroupName)
 
 

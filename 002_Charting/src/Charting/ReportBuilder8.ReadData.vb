@@ -46,18 +46,18 @@ Namespace Charting
                         If IsNumeric(Buffer(Readings(3).VarNo)) Then
                             If IsNumeric(Buffer(Readings(1).VarNo)) Then
                                 If IsNumeric(Buffer(Readings(2).VarNo)) Then
-                                    Padding2 = CDbl(Buffer(Readings(3).VarNo))
+                                    GroupCode = CDbl(Buffer(Readings(3).VarNo))
                                     ' Only group codes 1 and 2 are kept; any other numeric code
                                     ' drops the row without a message.
-                                    If Padding2 = 1 Or Padding2 = 2 Then
+                                    If GroupCode = 1 Or GroupCode = 2 Then
                                         Order = Order + 1
                                         With _dataPoints(Order)
-                                            .Cells = CInt(Padding2)
+                                            .Cells = CInt(GroupCode)
                                             .modelHeader = CDbl(Buffer(Readings(1).VarNo))
                                             .modelFooter = CDbl(Buffer(Readings(2).VarNo))
                                             .obsIndex = Stride
 
-                                            If Padding2 = 1 Then
+                                            If GroupCode = 1 Then
                                                 ' This stores half the period difference, so periods
                                                 ' 10 and 14 give 2. The plot data doubles it back to
                                                 ' 4.

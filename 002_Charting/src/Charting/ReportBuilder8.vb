@@ -104,10 +104,10 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private Headers() As String
     Private Notes() As String
     Private _rulers() As PlotData.RulerType
-    Private Padding2 As Double
+    Private GroupCode As Double
     Private Anchor As Integer
-    Private Scaling As Double
-    Private Ceiling As Double
+    Private PooledStdDev As Double
+    Private PooledStdError As Double
     Private Direction As Integer
     Private _sectionLists() As PlotData.SectionListType
     Private Cells() As CurveFit.SectionInfo
@@ -123,8 +123,8 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private PlotTypes() As ChartStructures.ScatterPlotType
     Private Format As String
     Private PlotMakers() As PlotData.ScatPlotMakeType
-    Private Sigma As Double
-    Private Lambda As Double
+    Private SecondRankSum As Double
+    Private FirstRankSum As Double
     Private PooledVarLow As Double
     Private PooledCov As Double
     Private _footnotes() As String
