@@ -14,31 +14,31 @@ Partial Friend NotInheritable Class ReportBuilder3
         End If
         ' Sizing by the larger block lets the square work arrays hold products for either block.
         If SecondBlockSize > OffsetRow Then
-            _yAxisIndex = SecondBlockSize
+            _largerBlockSize = SecondBlockSize
         Else
-            _yAxisIndex = OffsetRow
+            _largerBlockSize = OffsetRow
         End If
 
 
         'Reserve space for working variables
-        _binCount = OffsetRow + SecondBlockSize
-        ReDim _coefficientGrid(_binCount, _binCount)        'Working variables
-        ReDim Coefficients(_yAxisIndex)
-        ReDim _barHeights(_yAxisIndex)
-        ReDim _dataValues(_yAxisIndex)                                'Square roots of eigenvalues
-        ReDim _rotationMatrix(_yAxisIndex, _yAxisIndex)
-        ReDim FirstMatrix(_yAxisIndex, _yAxisIndex)
-        ReDim CrossMatrix(_yAxisIndex, _yAxisIndex)
-        ReDim Quantities(_yAxisIndex + 1)
-        ReDim _fitted(_yAxisIndex + 1)
-        ReDim Amounts(_yAxisIndex + 1)
-        ReDim Values(_yAxisIndex + 1)
-        ReDim SourceMatrix(_binCount, _binCount)
-        ReDim Rates(_yAxisIndex + 1)
+        _variableTotal = OffsetRow + SecondBlockSize
+        ReDim _coefficientGrid(_variableTotal, _variableTotal)        'Working variables
+        ReDim Coefficients(_largerBlockSize)
+        ReDim _barHeights(_largerBlockSize)
+        ReDim _dataValues(_largerBlockSize)                                'Square roots of eigenvalues
+        ReDim _rotationMatrix(_largerBlockSize, _largerBlockSize)
+        ReDim FirstMatrix(_largerBlockSize, _largerBlockSize)
+        ReDim CrossMatrix(_largerBlockSize, _largerBlockSize)
+        ReDim Quantities(_largerBlockSize + 1)
+        ReDim _fitted(_largerBlockSize + 1)
+        ReDim Amounts(_largerBlockSize + 1)
+        ReDim Values(_largerBlockSize + 1)
+        ReDim SourceMatrix(_variableTotal, _variableTotal)
+        ReDim Rates(_largerBlockSize + 1)
 
         ' The inversion works on this copy, so Basis keeps its values.
-        For ColumnCounter = 1 To _binCount
-            For Index = 1 To _binCount
+        For ColumnCounter = 1 To _variableTotal
+            For Index = 1 To _variableTotal
                 _coefficientGrid(Index, ColumnCounter) = Basis(Index, ColumnCounter)
             Next Index
         Next ColumnCounter
@@ -57,7 +57,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 
         AppHelpers.Tick()
 
-        _residualGrid = New Double(_binCount, _binCount) {}
+        _residualGrid = New Double(_variableTotal, _variableTotal) {}
         For ColumnCounter = 1 To SecondBlockSize
             ' Progress ticks every fourth column so long loops still update the display.
             If ColumnCounter Mod 4 = 0 Then AppHelpers.Tick()
@@ -252,7 +252,7 @@ Partial Friend NotInheritable Class ReportBuilder3
         Next ColumnCounter
 
         ' Slot SecondBlockSize + 1 seeds the product, which is why these arrays are sized one past
-        ' _yAxisIndex.
+        ' _largerBlockSize.
         _fitted(SecondBlockSize + 1) = 1.0#
         For ColumnCounter = SecondBlockSize To 1 Step -1
             ' Running product of (1 - eigenvalue) from this root to the last, so each entry is

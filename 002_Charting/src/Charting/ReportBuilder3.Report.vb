@@ -27,21 +27,21 @@ Partial Friend NotInheritable Class ReportBuilder3
         End If
 
         If _fontWeight <> 0 Then
-            _gridSize = 34
-            _fontSize = 35
+            _plotTextItem = 34
+            _editItem = 35
             ' Resetting the counter numbers the plots from 1. The nested loops give
             ' HalfColumnCount squared plots, so 3 gives plots 1 to 9.
-            _columnCount = 0
-            For _precision = 1 To HalfColumnCount
-                For _sampleCount = 1 To HalfColumnCount
-                    _columnCount += 1
-                    RichTextHelper.AppendNote(OutputPanel.RichTextBox_Notes, Messages(3) & ResourceStrings.GetString(50052) & _columnCount)
+            _plotNumber = 0
+            For _yColumn = 1 To HalfColumnCount
+                For _xColumn = 1 To HalfColumnCount
+                    _plotNumber += 1
+                    RichTextHelper.AppendNote(OutputPanel.RichTextBox_Notes, Messages(3) & ResourceStrings.GetString(50052) & _plotNumber)
                     BuildScatterPlot()
                     ' The first error stops the whole report at once, including the remaining
                     ' plots and FillGroupCells.
                     If Len(ErrorMessage) > 0 Then Exit Sub
-                Next _sampleCount
-            Next _precision
+                Next _xColumn
+            Next _yColumn
 
             AppHelpers.Tick()
 

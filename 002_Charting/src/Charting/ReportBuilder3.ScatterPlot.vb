@@ -28,15 +28,15 @@ Partial Friend NotInheritable Class ReportBuilder3
 		SP.VariableLabels = FactorSeed
 
 		'Set up SPin fields:
-		SP.EditInteractive = CInt(_plotSeriesArray(_fontSize).Settings(0))
+		SP.EditInteractive = CInt(_plotSeriesArray(_editItem).Settings(0))
 		SP.Overlay = 0
 		SP.NumGroups = 1
 		' GroupName is used 1-based, so slot 0 stays unused.
 		ReDim SP.GroupName(SP.NumGroups)
 		SP.GroupName(1) = StringTable2.GetText(118774)
 
-		SP.Labels.XVar = Label & Format(_sampleCount, "")
-		SP.Labels.YVar = ColumnLabelPrefix & Format(_precision, "")
+		SP.Labels.XVar = Label & Format(_xColumn, "")
+		SP.Labels.YVar = ColumnLabelPrefix & Format(_yColumn, "")
 		SP.DataLabelVar = 0
 
 		SP.Labels.X = SP.Labels.XVar
@@ -48,7 +48,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 		SP.OutMsg = StringTable2.GetText(533594) & SP.Labels.Y & StringTable2.GetText(512479) & SP.Labels.X
 
 		Dim d() As ChartStructures.PlotArrayType
-		With _plotSeriesArray(_gridSize)
+		With _plotSeriesArray(_plotTextItem)
 			SP.PlotSubType = .PlotSubType
 			SP.ShowRadiusPct = .ShowRadiusPct
 			SP.ShowAlpha = .ShowAlpha
@@ -71,8 +71,8 @@ Partial Friend NotInheritable Class ReportBuilder3
 					.F = 1.0#
 					.Group = 1             'ONLY ONE GROUP
 					' X reads from the second half of each result row, Y from the first half.
-					.X = ResultMatrix(_dimensionLimit, HalfColumnCount + _sampleCount)
-					.Y = ResultMatrix(_dimensionLimit, _precision)
+					.X = ResultMatrix(_dimensionLimit, HalfColumnCount + _xColumn)
+					.Y = ResultMatrix(_dimensionLimit, _yColumn)
 				End With
 			End If
 		Next
@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 
 		If _markerStyle > 0 Then
 			SP.NumRows = _markerStyle
-			ChartHelpers.ShowScatterPlot(SP, d, _minSeries, _groupLabels, _plotSeriesArray(_gridSize).Settings(0), OutputPanel)
+			ChartHelpers.ShowScatterPlot(SP, d, _minSeries, _groupLabels, _plotSeriesArray(_plotTextItem).Settings(0), OutputPanel)
 		End If
 		AppHelpers.Tick()
 

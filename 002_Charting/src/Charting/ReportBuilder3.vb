@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     Dim Scale As Double
 
     Dim InputCount As Integer
-    Dim _columnCount As Integer
+    Dim _plotNumber As Integer
     Dim ColumnIndex2 As Integer
     Dim _pqTerm As Double
     Dim _minValueX As Double
@@ -90,7 +90,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     Dim BlockStart As Integer
     Dim _scatterInType As PlotData.ScatPlotInType
 
-    Dim _fontSize As Integer
+    Dim _editItem As Integer
     Dim BlockFirst As Integer
     Dim BlockLast As Integer
     Dim ColumnCounter As Integer
@@ -100,9 +100,9 @@ Partial Friend NotInheritable Class ReportBuilder3
     Dim _dimensionLimit As Integer
     Dim _groupCount As Integer
     Dim _labelIndex As Integer
-    Dim _precision As Integer
-    Dim _sampleCount As Integer
-    Dim _binCount As Integer
+    Dim _yColumn As Integer
+    Dim _xColumn As Integer
+    Dim _variableTotal As Integer
 
     Dim _residualGrid(,) As Double
     Dim SourceMatrix(,) As Double
@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     Dim _lastIndex As Integer
     Dim _cellValues() As Double
     Dim ErrorCode As Integer
-    Dim _yAxisIndex As Integer
+    Dim _largerBlockSize As Integer
     Dim ColumnOffset As Integer
 
     Dim PrintSettings As MatrixPrinter.MatPrintType
@@ -188,7 +188,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     Dim ValueJ As Double
 
     Dim _rotationMatrix(,) As Double
-    Dim _gridSize As Integer
+    Dim _plotTextItem As Integer
     Dim ResultMatrix(,) As Double
 
     Dim CompletedFlag As Integer
