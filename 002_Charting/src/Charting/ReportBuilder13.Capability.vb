@@ -16,11 +16,11 @@ Namespace Charting
             RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _columnLabels(135))
             For _segmentNumber = 1 To _segmentCount
                 If _chartParams.FixedMeanInt Then
-                    _chartParams.Mean(_segmentNumber) = _meanTable(_segmentNumber, 0)
+                    _chartParams.Mean(_segmentNumber) = _centerTable(_segmentNumber, 0)
                 Else
-                    _chartParams.Mean(_segmentNumber) = _meanTable(_segmentNumber, 1)
+                    _chartParams.Mean(_segmentNumber) = _centerTable(_segmentNumber, 1)
                 End If
-                _chartParams.Sigma(_segmentNumber) = _rangeValues(_segmentNumber, _limitMode)
+                _chartParams.Sigma(_segmentNumber) = _sigmaTable(_segmentNumber, _sigmaColumn)
                 _chartParams.PrcntUs(_segmentNumber) = 0
                 _chartParams.PrcntLs(_segmentNumber) = 0
                 ' The 3-sigma limits are only set for a positive sigma. The 4-sigma limits are

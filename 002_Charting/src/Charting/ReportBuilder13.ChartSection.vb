@@ -41,10 +41,10 @@ Partial Friend NotInheritable Class ReportBuilder13
             ReportPrinter.SetPosition(TitleBlock, 1, 1)
             ReportPrinter.WriteCell(StringTable2.GetText(820233), 0, StringTable2.GetText(725179), 0, TitleBlock)
             ReportPrinter.SetPosition(TitleBlock, 0, 0)
-            ReportPrinter.WriteCell(StringTable2.GetText(820264), 0, _meanTable(_segmentNumber, 1), _decimalPlaces2, TitleBlock)
+            ReportPrinter.WriteCell(StringTable2.GetText(820264), 0, _centerTable(_segmentNumber, 1), _decimalPlaces2, TitleBlock)
             ' If Fixed Mean then Enter, Else Skip
             If _chartParams.FixedMeanInt = 1 Then
-                ReportPrinter.WriteCell(StringTable2.GetText(820311), 0, _meanTable(_segmentNumber, 0), _decimalPlaces2, TitleBlock)
+                ReportPrinter.WriteCell(StringTable2.GetText(820311), 0, _centerTable(_segmentNumber, 0), _decimalPlaces2, TitleBlock)
             End If
             ReportPrinter.Commit(TitleBlock)
             ReportPrinter.ApplyTabsToSelection(_rulers(11), TitleBlock)
@@ -62,39 +62,39 @@ Partial Friend NotInheritable Class ReportBuilder13
             ReportPrinter.WriteCell(StringTable2.GetText(290665), 0, StringTable2.GetText(318728), 0, StringTable2.GetText(755524), 0, TitleBlock)
             ReportPrinter.SetPosition(TitleBlock, 0, 0)
 
-            ' The mark goes only on the row whose column index equals _limitMode (1, 2 or 3). Each
+            ' The mark goes only on the row whose column index equals _sigmaColumn (1, 2 or 3). Each
             ' row resets _rowMark to "" so a mark from an earlier row is not carried over.
-            If _limitMode = 2 Then
+            If _sigmaColumn = 2 Then
                 _rowMark = StringTable2.GetText(181313)
             Else
                 _rowMark = ""
             End If
-            ReportPrinter.WriteCell(StringTable2.GetText(820417) & _rowMark, 0, _controlFactorMatrix(_segmentNumber, 2), _decimalPlaces2, _rangeValues(_segmentNumber, 2), _decimalPlaces2, TitleBlock)
+            ReportPrinter.WriteCell(StringTable2.GetText(820417) & _rowMark, 0, _rangeTable(_segmentNumber, 2), _decimalPlaces2, _sigmaTable(_segmentNumber, 2), _decimalPlaces2, TitleBlock)
 
             ' When _sequenceNumber is 2, the column 3 row is left out and the column 1 row takes a
             ' different label.
             If _sequenceNumber <> 2 Then
-                If _limitMode = 3 Then
+                If _sigmaColumn = 3 Then
                     _rowMark = StringTable2.GetText(181313)
                 Else
                     _rowMark = ""
                 End If
-                ReportPrinter.WriteCell(StringTable2.GetText(820446) & _rowMark, 0, _covariance(_segmentNumber, 3), _decimalPlaces2, _rangeValues(_segmentNumber, 3), _decimalPlaces2, TitleBlock)
+                ReportPrinter.WriteCell(StringTable2.GetText(820446) & _rowMark, 0, _sdTable(_segmentNumber, 3), _decimalPlaces2, _sigmaTable(_segmentNumber, 3), _decimalPlaces2, TitleBlock)
             End If
-            If _limitMode = 1 Then
+            If _sigmaColumn = 1 Then
                 _rowMark = StringTable2.GetText(181313)
             Else
                 _rowMark = ""
             End If
 
             If _sequenceNumber = 2 Then
-                ReportPrinter.WriteCell(StringTable2.GetText(751054) & _rowMark, 0, _covariance(_segmentNumber, 1), _decimalPlaces2, _rangeValues(_segmentNumber, 1), _decimalPlaces2, TitleBlock)
+                ReportPrinter.WriteCell(StringTable2.GetText(751054) & _rowMark, 0, _sdTable(_segmentNumber, 1), _decimalPlaces2, _sigmaTable(_segmentNumber, 1), _decimalPlaces2, TitleBlock)
             Else
-                ReportPrinter.WriteCell(StringTable2.GetText(820501) & _rowMark, 0, _covariance(_segmentNumber, 1), _decimalPlaces2, _rangeValues(_segmentNumber, 1), _decimalPlaces2, TitleBlock)
+                ReportPrinter.WriteCell(StringTable2.GetText(820501) & _rowMark, 0, _sdTable(_segmentNumber, 1), _decimalPlaces2, _sigmaTable(_segmentNumber, 1), _decimalPlaces2, TitleBlock)
             End If
             ' This row appears only for display modes 2 and 3. Its middle cell is left blank and
             ' only the column 0 value is shown.
-            If _displayMode = 2 Or _displayMode = 3 Then ReportPrinter.WriteCell(StringTable2.GetText(820552), 0, "", 0, _rangeValues(_segmentNumber, 0), _decimalPlaces2, TitleBlock)
+            If _displayMode = 2 Or _displayMode = 3 Then ReportPrinter.WriteCell(StringTable2.GetText(820552), 0, "", 0, _sigmaTable(_segmentNumber, 0), _decimalPlaces2, TitleBlock)
             ReportPrinter.Commit(TitleBlock)
             ReportPrinter.WriteCell(StringTable2.GetText(820583), 0, TitleBlock)
             ReportPrinter.Commit(TitleBlock)

@@ -130,13 +130,13 @@ Partial Friend NotInheritable Class ReportBuilder13
             If _bars(_observationIndex).Count > 0 And _segmentNumber > 0 Then
                 ' This is the X-bar sigma for the subgroup size. For example, a table value of 2
                 ' with Count 4 gives 1, and a multiplier of 3 then puts the limits at Mean ± 3.
-                _aspectRatio = _rangeValues(_segmentNumber, _limitMode) / Math.Sqrt(_bars(_observationIndex).Count)
+                _aspectRatio = _sigmaTable(_segmentNumber, _sigmaColumn) / Math.Sqrt(_bars(_observationIndex).Count)
                 ' FixedMeanInt = 0 takes column 1 of the mean table as the centre line; any other
                 ' value takes column 0.
                 If _chartParams.FixedMeanInt = 0 Then
-                    _chartParams.Mean(_segmentNumber) = _meanTable(_segmentNumber, 1)
+                    _chartParams.Mean(_segmentNumber) = _centerTable(_segmentNumber, 1)
                 Else
-                    _chartParams.Mean(_segmentNumber) = _meanTable(_segmentNumber, 0)
+                    _chartParams.Mean(_segmentNumber) = _centerTable(_segmentNumber, 0)
                 End If
                 If _chartParams.PrimaryFlag = 1 Then
                     _limitWidth = _chartParams.PrimaryMult * _aspectRatio
@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                 ' must therefore be computed before this point; the X centre is restored on the
                 ' next pass.
                 If _chartParams.RangeChart = 0 Then
-                    _chartParams.Mean(_segmentNumber) = _controlFactorMatrix(_segmentNumber, _limitMode)
+                    _chartParams.Mean(_segmentNumber) = _rangeTable(_segmentNumber, _sigmaColumn)
                     ' A subgroup of MaxCount uses the precomputed constant instead of looking up a
                     ' factor by count.
                     If _bars(_observationIndex).Count = _chartParams.MaxCount Then
@@ -165,7 +165,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                         _d3Factor = MathHelper2.LookupFactor(_bars(_observationIndex).Count, ControlFactorTable)
                     End If
                     ' _aspectRatio is reused as the R/S limit width base.
-                    _aspectRatio = _d3Factor * _rangeValues(_segmentNumber, _limitMode)
+                    _aspectRatio = _d3Factor * _sigmaTable(_segmentNumber, _sigmaColumn)
                 Else
                     If _bars(_observationIndex).Count = _chartParams.MaxCount Then
                         CurrentFactor = _chartParams.FirstMeanConstant
@@ -173,8 +173,8 @@ Partial Friend NotInheritable Class ReportBuilder13
                         AdjustedSigma = MathHelper2.AdjustCount(_bars(_observationIndex).Count)
                         CurrentFactor = MathHelper2.SigmaFactor(_bars(_observationIndex).Count, AdjustedSigma)
                     End If
-                    _chartParams.Mean(_segmentNumber) = _covariance(_segmentNumber, _limitMode)
-                    _aspectRatio = CurrentFactor * _rangeValues(_segmentNumber, _limitMode)
+                    _chartParams.Mean(_segmentNumber) = _sdTable(_segmentNumber, _sigmaColumn)
+                    _aspectRatio = CurrentFactor * _sigmaTable(_segmentNumber, _sigmaColumn)
                 End If
                 If _chartParams.PrimaryFlag = 1 Then
                     _limitWidth = _chartParams.PrimaryMult * _aspectRatio

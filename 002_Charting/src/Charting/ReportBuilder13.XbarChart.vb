@@ -49,26 +49,26 @@ Namespace Charting
             ReDim _xValues(_segmentCount)
             ReDim _yValues(_segmentCount)
             ReDim _cellCodes(_segmentCount)
-            ReDim _vectorValues(_segmentCount)
-            ReDim _controlFactorMatrix(_segmentCount, 3)
-            ReDim _matrixB(_segmentCount, 3)
+            ReDim _rangeSum(_segmentCount)
+            ReDim _rangeTable(_segmentCount, 3)
+            ReDim _rangeWork(_segmentCount, 3)
             ReDim _matrixC(_segmentCount, 3)
-            ReDim _weights(_segmentCount)
-            ReDim _covariance(_segmentCount, 3)
-            ReDim _transitionMatrix(_segmentCount, 3)
+            ReDim _sdSum(_segmentCount)
+            ReDim _sdTable(_segmentCount, 3)
+            ReDim _sdWork(_segmentCount, 3)
             ReDim _designMatrix(_segmentCount, 3)
-            ReDim _rangeValues(_segmentCount, 3)
+            ReDim _sigmaTable(_segmentCount, 3)
             ReDim _residualGrid(_segmentCount, 3)
-            ReDim _knotVector(_segmentCount)
-            ReDim _xCoords(_segmentCount)
-            ReDim _yCoords(_segmentCount)
+            ReDim _pooledVariance(_segmentCount)
+            ReDim _pooledSumSquares(_segmentCount)
+            ReDim _pooledDf(_segmentCount)
             If _passMode = 1 Then
-                ReDim _smoothedGrid(_segmentCount, 3)
-                ReDim _pairMatrix(_segmentCount, 3)
+                ReDim _sigmaWork(_segmentCount, 3)
+                ReDim _centerWork(_segmentCount, 3)
             End If
-            ReDim _pointSizes(_segmentCount)
-            ReDim _zCoords(_segmentCount)
-            ReDim _meanTable(_segmentCount, 3)
+            ReDim _sumSubgroupDf(_segmentCount)
+            ReDim _sumVariances(_segmentCount)
+            ReDim _centerTable(_segmentCount, 3)
             ReDim _quadMatrix(_segmentCount, 3)
             ReDim _symbolIndices(_segmentCount)
             ReDim _groupSizes(_segmentCount)
@@ -256,8 +256,8 @@ Namespace Charting
                             ' Per-segment totals: subgroup count, value count, sum of values and
                             ' sum of ranges. Rows outside a segment are left out.
                             _cellCodes(_segmentNumber) += _columnCount
-                            _meanTable(_segmentNumber, 1) += _factorD
-                            _vectorValues(_segmentNumber) += _bars(_observationIndex).Range
+                            _centerTable(_segmentNumber, 1) += _factorD
+                            _rangeSum(_segmentNumber) += _bars(_observationIndex).Range
                         End If
 
                         _bars(_observationIndex).Count = _columnCount
@@ -305,22 +305,22 @@ Namespace Charting
 
                                 If Not _flags(_itemIndex) Then
                                     ' Sum of squared deviations from the subgroup mean.
-                                    ' _labelCount skips the first present value, so _yCoords gains
+                                    ' _labelCount skips the first present value, so _pooledDf gains
                                     ' n-1 per subgroup, its degrees of freedom. For values 2, 4
                                     ' and 6 the mean is 4, the squared deviations total 8, and 2
-                                    ' is added to _yCoords.
+                                    ' is added to _pooledDf.
                                     _lambda = _kernelWeights(_itemIndex) - _factorD
                                     _lambda *= _lambda
                                     _bars(_observationIndex).SSTotal += _lambda
 
                                     If _segmentNumber > 0 Then
-                                        _xCoords(_segmentNumber) += _lambda
+                                        _pooledSumSquares(_segmentNumber) += _lambda
                                     End If
                                     _bars(_observationIndex).StandardDeviation += _lambda
 
                                     If _labelCount = 1 Then
                                         _bars(_observationIndex).SsTotalCount += 1
-                                        If _segmentNumber > 0 Then _yCoords(_segmentNumber) += 1.0#
+                                        If _segmentNumber > 0 Then _pooledDf(_segmentNumber) += 1.0#
                                     End If
 
                                     _labelCount = 1
@@ -329,17 +329,17 @@ Namespace Charting
                             If _bars(_observationIndex).StandardDeviation > 0.0# Then
                                 ' Sample standard deviation with divisor n-1. For 2, 4 and 6 this
                                 ' is Sqrt(8 / 2) = 2. Subgroups with zero spread skip this block,
-                                ' so they add nothing to _weights but still count in Count, which
+                                ' so they add nothing to _sdSum but still count in Count, which
                                 ' lowers the average s.
                                 _bars(_observationIndex).StandardDeviation = Math.Sqrt(_bars(_observationIndex).StandardDeviation / (_columnCount - 1))
 
                                 ' s squared times (n-1) gives back the subgroup's sum of squares,
-                                ' and _pointSizes gains the matching n-1. Their ratio later gives
+                                ' and _sumSubgroupDf gains the matching n-1. Their ratio later gives
                                 ' the pooled variance across subgroups.
-                                _zCoords(_segmentNumber) += _bars(_observationIndex).StandardDeviation * _bars(_observationIndex).StandardDeviation * (_columnCount - 1)
-                                _pointSizes(_segmentNumber) += _columnCount - 1
+                                _sumVariances(_segmentNumber) += _bars(_observationIndex).StandardDeviation * _bars(_observationIndex).StandardDeviation * (_columnCount - 1)
+                                _sumSubgroupDf(_segmentNumber) += _columnCount - 1
                                 MathHelper.TrackMinMax(_bars(_observationIndex).StandardDeviation, _omega, _psi)
-                                If _segmentNumber > 0 Then _weights(_segmentNumber) += _bars(_observationIndex).StandardDeviation
+                                If _segmentNumber > 0 Then _sdSum(_segmentNumber) += _bars(_observationIndex).StandardDeviation
                             End If
                         Else
                             ' A single-value subgroup feeds the individuals totals: count, sum and
@@ -453,8 +453,8 @@ Namespace Charting
                                 If _segmentNumber > 0 Then
                                     _chartParams.Count(_segmentNumber) += 1
                                     _cellCodes(_segmentNumber) += _columnCount
-                                    _meanTable(_segmentNumber, 1) += _factorD
-                                    _vectorValues(_segmentNumber) += _bars(_observationIndex).Range
+                                    _centerTable(_segmentNumber, 1) += _factorD
+                                    _rangeSum(_segmentNumber) += _bars(_observationIndex).Range
                                 End If
 
                                 _bars(_observationIndex).Count = _columnCount
@@ -504,13 +504,13 @@ Namespace Charting
                                             _bars(_observationIndex).SSTotal += _lambda
 
                                             If _segmentNumber > 0 Then
-                                                _xCoords(_segmentNumber) += _lambda
+                                                _pooledSumSquares(_segmentNumber) += _lambda
                                             End If
                                             _bars(_observationIndex).StandardDeviation += _lambda
 
                                             If _labelCount = 1 Then
                                                 _bars(_observationIndex).SsTotalCount += 1
-                                                If _segmentNumber > 0 Then _yCoords(_segmentNumber) += 1.0#
+                                                If _segmentNumber > 0 Then _pooledDf(_segmentNumber) += 1.0#
                                             End If
 
                                             _labelCount = 1
@@ -520,10 +520,10 @@ Namespace Charting
                                     If _bars(_observationIndex).StandardDeviation > 0.0# Then
                                         _bars(_observationIndex).StandardDeviation = Math.Sqrt(_bars(_observationIndex).StandardDeviation / (_columnCount - 1))
 
-                                        _zCoords(_segmentNumber) += _bars(_observationIndex).StandardDeviation * _bars(_observationIndex).StandardDeviation * (_columnCount - 1)
-                                        _pointSizes(_segmentNumber) += _columnCount - 1
+                                        _sumVariances(_segmentNumber) += _bars(_observationIndex).StandardDeviation * _bars(_observationIndex).StandardDeviation * (_columnCount - 1)
+                                        _sumSubgroupDf(_segmentNumber) += _columnCount - 1
                                         MathHelper.TrackMinMax(_bars(_observationIndex).StandardDeviation, _omega, _psi)
-                                        If _segmentNumber > 0 Then _weights(_segmentNumber) += _bars(_observationIndex).StandardDeviation
+                                        If _segmentNumber > 0 Then _sdSum(_segmentNumber) += _bars(_observationIndex).StandardDeviation
                                     End If
                                 Else
 
@@ -558,28 +558,28 @@ Namespace Charting
                 ' largest size of 1 uses n = 2, the span of a moving range. The result is the same
                 ' on every pass of this loop.
                 If _chartParams.MaxCount > 1 Then
-                    _maximumStep = MathHelper2.GetD2Factor(_chartParams.MaxCount, _coefficients)
+                    _d2Factor = MathHelper2.GetD2Factor(_chartParams.MaxCount, _coefficients)
                     _d3Factor = MathHelper2.GetD3Factor(_chartParams.MaxCount, ControlFactorTable)
                     AdjustedSigma = MathHelper2.GetC4Factor(_chartParams.MaxCount)
                     _chartParams.FirstMeanConstant = MathHelper2.GetFirstMeanConstant(_chartParams.MaxCount, AdjustedSigma)
                 Else
-                    _maximumStep = MathHelper2.GetD2Factor(2, _coefficients)
+                    _d2Factor = MathHelper2.GetD2Factor(2, _coefficients)
                     _d3Factor = MathHelper2.GetD3Factor(2, ControlFactorTable)
                     AdjustedSigma = MathHelper2.GetC4Factor(2.0#)
                     _chartParams.FirstMeanConstant = MathHelper2.GetFirstMeanConstant(2, AdjustedSigma)
                 End If
 
-                If _yCoords(_segmentNumber) > 1.0# Then
+                If _pooledDf(_segmentNumber) > 1.0# Then
                     ' Pooled variance is the summed squares divided by the summed degrees of
                     ' freedom. It is taken only when the segment has more than one degree of
                     ' freedom in total; otherwise it is set to 0.
-                    _knotVector(_segmentNumber) = _xCoords(_segmentNumber) / _yCoords(_segmentNumber)
+                    _pooledVariance(_segmentNumber) = _pooledSumSquares(_segmentNumber) / _pooledDf(_segmentNumber)
                     If _passMode = 1 Then
-                        _smoothedGrid(_segmentNumber, 1) = Math.Sqrt(_zCoords(_segmentNumber) / _pointSizes(_segmentNumber))
+                        _sigmaWork(_segmentNumber, 1) = Math.Sqrt(_sumVariances(_segmentNumber) / _sumSubgroupDf(_segmentNumber))
                     End If
                 Else
-                    _knotVector(_segmentNumber) = 0.0#
-                    _smoothedGrid(_segmentNumber, 1) = 0.0#
+                    _pooledVariance(_segmentNumber) = 0.0#
+                    _sigmaWork(_segmentNumber, 1) = 0.0#
                 End If
 
                 ' With only one value per subgroup, the range is replaced by the moving range
@@ -624,9 +624,9 @@ Namespace Charting
                 ' over 2 values and another summing to 30 over 3 values give 40 / 5 = 8, not the
                 ' mean of 5 and 10.
                 If _cellCodes(_segmentNumber) > 0 Then
-                    _pairMatrix(_segmentNumber, 1) = _meanTable(_segmentNumber, 1) / _cellCodes(_segmentNumber)
-                    _pairMatrix(_segmentNumber, 2) = _pairMatrix(_segmentNumber, 1)
-                    _pairMatrix(_segmentNumber, 3) = _pairMatrix(_segmentNumber, 1)
+                    _centerWork(_segmentNumber, 1) = _centerTable(_segmentNumber, 1) / _cellCodes(_segmentNumber)
+                    _centerWork(_segmentNumber, 2) = _centerWork(_segmentNumber, 1)
+                    _centerWork(_segmentNumber, 3) = _centerWork(_segmentNumber, 1)
                 End If
 
                 If _chartParams.Count(_segmentNumber) > 0 Then
@@ -634,92 +634,92 @@ Namespace Charting
                         ' R-bar is the sum of ranges divided by the number of subgroups in the
                         ' segment. Column 3 holds s-bar the same way, and column 1 holds the
                         ' pooled sd.
-                        _matrixB(_segmentNumber, 2) = _vectorValues(_segmentNumber) / _chartParams.Count(_segmentNumber)
-                        _matrixB(_segmentNumber, 3) = _matrixB(_segmentNumber, 2)
-                        _matrixB(_segmentNumber, 1) = _matrixB(_segmentNumber, 2)
-                        _transitionMatrix(_segmentNumber, 3) = _weights(_segmentNumber) / _chartParams.Count(_segmentNumber)
-                        _transitionMatrix(_segmentNumber, 2) = _transitionMatrix(_segmentNumber, 3)
-                        _transitionMatrix(_segmentNumber, 1) = _smoothedGrid(_segmentNumber, 1)
+                        _rangeWork(_segmentNumber, 2) = _rangeSum(_segmentNumber) / _chartParams.Count(_segmentNumber)
+                        _rangeWork(_segmentNumber, 3) = _rangeWork(_segmentNumber, 2)
+                        _rangeWork(_segmentNumber, 1) = _rangeWork(_segmentNumber, 2)
+                        _sdWork(_segmentNumber, 3) = _sdSum(_segmentNumber) / _chartParams.Count(_segmentNumber)
+                        _sdWork(_segmentNumber, 2) = _sdWork(_segmentNumber, 3)
+                        _sdWork(_segmentNumber, 1) = _sigmaWork(_segmentNumber, 1)
                     Else
-                        _matrixB(_segmentNumber, 2) = _powerValue
-                        _matrixB(_segmentNumber, 3) = _powerValue
-                        _matrixB(_segmentNumber, 1) = _powerValue
-                        _transitionMatrix(_segmentNumber, 3) = 0.0#
-                        _transitionMatrix(_segmentNumber, 2) = 0.0#
+                        _rangeWork(_segmentNumber, 2) = _powerValue
+                        _rangeWork(_segmentNumber, 3) = _powerValue
+                        _rangeWork(_segmentNumber, 1) = _powerValue
+                        _sdWork(_segmentNumber, 3) = 0.0#
+                        _sdWork(_segmentNumber, 2) = 0.0#
                         If _xValues(_segmentNumber) > 0.0# Then
                             _zValues(_segmentNumber) = _zValues(_segmentNumber) / _xValues(_segmentNumber)
                             ' Sample variance of single values from running sums: (sum of x
                             ' squared - n * mean squared) / (n - 1). For 2, 4 and 6 this is (56 -
                             ' 48) / 2 = 4, giving an sd of 2. Negative results from rounding are
                             ' clamped to 0 before the square root.
-                            _transitionMatrix(_segmentNumber, 1) = (_yValues(_segmentNumber) - _zValues(_segmentNumber) * _zValues(_segmentNumber) * _xValues(_segmentNumber)) / (_xValues(_segmentNumber) - 1.0#)
+                            _sdWork(_segmentNumber, 1) = (_yValues(_segmentNumber) - _zValues(_segmentNumber) * _zValues(_segmentNumber) * _xValues(_segmentNumber)) / (_xValues(_segmentNumber) - 1.0#)
 
-                            If _transitionMatrix(_segmentNumber, 1) < 0.0# Then _transitionMatrix(_segmentNumber, 1) = 0.0#
-                            _transitionMatrix(_segmentNumber, 1) = Math.Sqrt(_transitionMatrix(_segmentNumber, 1))
-                            _yScale = MathHelper2.GetC4Factor(_xValues(_segmentNumber))
+                            If _sdWork(_segmentNumber, 1) < 0.0# Then _sdWork(_segmentNumber, 1) = 0.0#
+                            _sdWork(_segmentNumber, 1) = Math.Sqrt(_sdWork(_segmentNumber, 1))
+                            _c4Individuals = MathHelper2.GetC4Factor(_xValues(_segmentNumber))
                             ' The individuals sigma estimate is the sd divided by c4 for the
                             ' number of single values.
-                            _smoothedGrid(_segmentNumber, 1) = _transitionMatrix(_segmentNumber, 1) / _yScale
+                            _sigmaWork(_segmentNumber, 1) = _sdWork(_segmentNumber, 1) / _c4Individuals
                         End If
                     End If
                 End If
 
-                ' _limitMode picks which sigma column feeds the limits. Column 0 is the fixed
+                ' _sigmaColumn picks which sigma column feeds the limits. Column 0 is the fixed
                 ' sigma, column 1 the pooled or individuals sd, column 2 R-bar / d2, and column 3
                 ' s-bar / c4.
                 Select Case _displayMode
                     Case 0
                         If _chartParams.RangeChart = 0 Then
-                            _limitMode = 2
+                            _sigmaColumn = 2
                         Else
-                            _limitMode = 3
+                            _sigmaColumn = 3
                         End If
                     Case 1
-                        _limitMode = 1
+                        _sigmaColumn = 1
                     Case 2, 3
-                        _limitMode = 0
+                        _sigmaColumn = 0
                 End Select
 
-                ' _yOffset holds c4 and _scaleFactor holds d2 for the fixed-sigma and estimate
+                ' _c4 and _d2 take the c4 and d2 constants for the fixed-sigma and estimate
                 ' steps below.
-                _yOffset = AdjustedSigma
+                _c4 = AdjustedSigma
                 _chartParams.ThirdMeanConstant = _d3Factor
-                _scaleFactor = _maximumStep
+                _d2 = _d2Factor
 
                 ' Column 0 holds the fixed sigma. It is 0 when none is set, one value for
                 ' StageType 0, and otherwise one value per segment; segments past _groupCount
                 ' reuse the entry at _levelCount.
                 If _passMode = 1 Then
                     If _isCompact = 0 Then
-                        _smoothedGrid(_segmentNumber, 0) = 0.0#
+                        _sigmaWork(_segmentNumber, 0) = 0.0#
                     ElseIf _chartParams.StageType = 0 Then
-                        _smoothedGrid(_segmentNumber, 0) = _chartParams.FixedSigma
+                        _sigmaWork(_segmentNumber, 0) = _chartParams.FixedSigma
                     ElseIf _segmentNumber <= _groupCount Then
-                        _smoothedGrid(_segmentNumber, 0) = _rightSeries(_segmentNumber)
+                        _sigmaWork(_segmentNumber, 0) = _rightSeries(_segmentNumber)
                     Else
-                        _smoothedGrid(_segmentNumber, 0) = _rightSeries(_levelCount)
+                        _sigmaWork(_segmentNumber, 0) = _rightSeries(_levelCount)
                     End If
                 End If
 
                 ' From a fixed sigma, the expected range is sigma * d2. The expected s is sigma *
                 ' c4 unless _replicateCount is 1, in which case it is sigma itself.
-                _matrixB(_segmentNumber, 0) = _smoothedGrid(_segmentNumber, 0) * _scaleFactor
+                _rangeWork(_segmentNumber, 0) = _sigmaWork(_segmentNumber, 0) * _d2
 
                 If _replicateCount = 1 Then
-                    _transitionMatrix(_segmentNumber, 0) = _smoothedGrid(_segmentNumber, 0)
+                    _sdWork(_segmentNumber, 0) = _sigmaWork(_segmentNumber, 0)
                 Else
-                    _transitionMatrix(_segmentNumber, 0) = _smoothedGrid(_segmentNumber, 0) * _yOffset
+                    _sdWork(_segmentNumber, 0) = _sigmaWork(_segmentNumber, 0) * _c4
                 End If
 
                 If _passMode = 1 Then
                     If _chartParams.FixedMeanInt = 0 Then
-                        _pairMatrix(_segmentNumber, 0) = 0.0#
+                        _centerWork(_segmentNumber, 0) = 0.0#
                     ElseIf _chartParams.StageType = 0 Then
-                        _pairMatrix(_segmentNumber, 0) = _chartParams.fixedxbar
+                        _centerWork(_segmentNumber, 0) = _chartParams.fixedxbar
                     ElseIf _segmentNumber <= _levelCount Then
-                        _pairMatrix(_segmentNumber, 0) = _leftSeries(_segmentNumber)
+                        _centerWork(_segmentNumber, 0) = _leftSeries(_segmentNumber)
                     Else
-                        _pairMatrix(_segmentNumber, 0) = _leftSeries(_levelCount)
+                        _centerWork(_segmentNumber, 0) = _leftSeries(_levelCount)
                     End If
                 End If
 
@@ -727,21 +727,21 @@ Namespace Charting
 
                 ' The result arrays copy columns 0 to 3: fixed values in column 0 and estimates in
                 ' columns 1 to 3.
-                _rangeValues(_segmentNumber, 0) = _smoothedGrid(_segmentNumber, 0)
-                _controlFactorMatrix(_segmentNumber, 0) = _matrixB(_segmentNumber, 0)
-                _covariance(_segmentNumber, 0) = _transitionMatrix(_segmentNumber, 0)
-                _meanTable(_segmentNumber, 0) = _pairMatrix(_segmentNumber, 0)
+                _sigmaTable(_segmentNumber, 0) = _sigmaWork(_segmentNumber, 0)
+                _rangeTable(_segmentNumber, 0) = _rangeWork(_segmentNumber, 0)
+                _sdTable(_segmentNumber, 0) = _sdWork(_segmentNumber, 0)
+                _centerTable(_segmentNumber, 0) = _centerWork(_segmentNumber, 0)
                 ' Sigma estimates from R-bar / d2 and s-bar / c4. With subgroups of 5 (d2 =
                 ' 2.326), an R-bar of 4.652 gives a sigma of 2.
-                _smoothedGrid(_segmentNumber, 2) = _matrixB(_segmentNumber, 2) / _scaleFactor
-                _smoothedGrid(_segmentNumber, 3) = _transitionMatrix(_segmentNumber, 3) / _yOffset
-                _smoothedGrid(_segmentNumber, 1) = _transitionMatrix(_segmentNumber, 1)
+                _sigmaWork(_segmentNumber, 2) = _rangeWork(_segmentNumber, 2) / _d2
+                _sigmaWork(_segmentNumber, 3) = _sdWork(_segmentNumber, 3) / _c4
+                _sigmaWork(_segmentNumber, 1) = _sdWork(_segmentNumber, 1)
 
                 For _itemIndex = 1 To 3
-                    _rangeValues(_segmentNumber, _itemIndex) = _smoothedGrid(_segmentNumber, _itemIndex)
-                    _covariance(_segmentNumber, _itemIndex) = _transitionMatrix(_segmentNumber, _itemIndex)
-                    _meanTable(_segmentNumber, _itemIndex) = _pairMatrix(_segmentNumber, _itemIndex)
-                    _controlFactorMatrix(_segmentNumber, _itemIndex) = _matrixB(_segmentNumber, _itemIndex)
+                    _sigmaTable(_segmentNumber, _itemIndex) = _sigmaWork(_segmentNumber, _itemIndex)
+                    _sdTable(_segmentNumber, _itemIndex) = _sdWork(_segmentNumber, _itemIndex)
+                    _centerTable(_segmentNumber, _itemIndex) = _centerWork(_segmentNumber, _itemIndex)
+                    _rangeTable(_segmentNumber, _itemIndex) = _rangeWork(_segmentNumber, _itemIndex)
                 Next
             Next
 
@@ -749,11 +749,11 @@ Namespace Charting
                 For _segmentNumber = 1 To _segmentCount
                     ' The selected sigma column replaces column 0. The center uses the grand mean
                     ' unless a fixed mean is set.
-                    _smoothedGrid(_segmentNumber, 0) = _rangeValues(_segmentNumber, _limitMode)
+                    _sigmaWork(_segmentNumber, 0) = _sigmaTable(_segmentNumber, _sigmaColumn)
                     If _chartParams.FixedMeanInt = 0 Then
-                        _pairMatrix(_segmentNumber, 0) = _meanTable(_segmentNumber, 1)
+                        _centerWork(_segmentNumber, 0) = _centerTable(_segmentNumber, 1)
                     Else
-                        _pairMatrix(_segmentNumber, 0) = _meanTable(_segmentNumber, 0)
+                        _centerWork(_segmentNumber, 0) = _centerTable(_segmentNumber, 0)
                     End If
                 Next
             End If

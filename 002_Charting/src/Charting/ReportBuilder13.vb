@@ -17,9 +17,9 @@ Partial Friend NotInheritable Class ReportBuilder13
     ''' collapses to the offset. An integer division ("\") by an unset scale throws
     ''' DivideByZeroException instead of returning Infinity.
     ''' </summary>
-    Private _yScale As Double
+    Private _c4Individuals As Double
     Private _xScale As Double
-    Private _yOffset As Double
+    Private _c4 As Double
     Private _xOffset As Double
     Private AdjustedSigma As Double
     Private _sampleCount As Integer
@@ -56,9 +56,9 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _offsetValue As Double
     Private _coefficients() As Double
     Private _ratio As Double
-    Private _scaleFactor As Double
+    Private _d2 As Double
     Private _minimumStep As Double
-    Private _maximumStep As Double
+    Private _d2Factor As Double
     Private ControlFactorTable() As Double
 
     Private _deltaX As Double
@@ -245,14 +245,14 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _sigmaY As Double
     Private _weight As Double
     Private _countLimit As Integer
-    Private _vectorValues() As Double
+    Private _rangeSum() As Double
     ''' <summary>
     ''' ReDim Preserve on a two-dimensional array can only resize the last dimension. Changing the
     ''' row count of this or any other (,) field needs a fresh ReDim, which loses the contents, or a
     ''' manual copy.
     ''' </summary>
-    Private _controlFactorMatrix(,) As Double
-    Private _matrixB(,) As Double
+    Private _rangeTable(,) As Double
+    Private _rangeWork(,) As Double
     Private _constant As Double
     Private _matrixC(,) As Double
     Private _rUpperExtreme As Double
@@ -270,12 +270,12 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _minRows As Integer
     Private _maxRows As Integer
     Private _lambda As Double
-    Private _weights() As Double
-    Private _covariance(,) As Double
+    Private _sdSum() As Double
+    Private _sdTable(,) As Double
 
     Private _kappa As Double
     Private _theta As Double
-    Private _transitionMatrix(,) As Double
+    Private _sdWork(,) As Double
     Private _phi As Double
     Private _designMatrix(,) As Double
     Private _psi As Double
@@ -288,8 +288,8 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _segmentNumber As Integer
     Private _lastSection As Integer
 
-    Private _rangeValues(,) As Double
-    Private _smoothedGrid(,) As Double
+    Private _sigmaTable(,) As Double
+    Private _sigmaWork(,) As Double
     Private _residualGrid(,) As Double
     Private _aspectRatio As Double
     Private _scatterPlots() As ChartStructures.ScatterPlotType
@@ -297,15 +297,15 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _plotTitle As String
     Private _scatterMaker As PlotData.ScatPlotMakeType
     Private _jitter As Double
-    Private _xCoords() As Double
-    Private _yCoords() As Double
-    Private _zCoords() As Double
-    Private _pointSizes() As Double
+    Private _pooledSumSquares() As Double
+    Private _pooledDf() As Double
+    Private _sumVariances() As Double
+    Private _sumSubgroupDf() As Double
 
     Private _pointGroups() As Integer
     Private _markerAlpha As Double
     Private _markerBeta As Double
-    Private _limitMode As Integer
+    Private _sigmaColumn As Integer
     Private _seriesOffset As Double
     Private _cellMatrix(,) As Integer
 
@@ -314,7 +314,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _logBase As Double
     Private _curvature As Double
     Private _torsion As Double
-    Private _knotVector() As Double
+    Private _pooledVariance() As Double
 
     Private _splineTension As Double
     Private _dampingFactor As Double
@@ -343,8 +343,8 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _factorD As Double
     Private _factorE As Double
     Private _factorF As Double
-    Private _pairMatrix(,) As Double
-    Private _meanTable(,) As Double
+    Private _centerWork(,) As Double
+    Private _centerTable(,) As Double
     Private _quadMatrix(,) As Double
     Private _stepIndex As Integer
     Private _cumulative() As Double
@@ -410,7 +410,7 @@ Partial Friend NotInheritable Class ReportBuilder13
         ReDim _colorIndices(2)
         SetReportTitles()
         ' Level 1 estimates the limits and reports the segments; level 2 reuses its tables
-        ' (_smoothedGrid, _pairMatrix) to draw the histograms (its notes hold them) and write the
+        ' (_sigmaWork, _centerWork) to draw the histograms (its notes hold them) and write the
         ' sections.
         For _passMode = 1 To 2
             CalculateXbarChart()
