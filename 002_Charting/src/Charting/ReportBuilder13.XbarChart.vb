@@ -48,7 +48,7 @@ Namespace Charting
             ReDim _zValues(_segmentCount)
             ReDim _xValues(_segmentCount)
             ReDim _yValues(_segmentCount)
-            ReDim _cellCodes(_segmentCount)
+            ReDim _segmentValueCounts(_segmentCount)
             ReDim _rangeSum(_segmentCount)
             ReDim _rangeTable(_segmentCount, 3)
             ReDim _rangeWork(_segmentCount, 3)
@@ -72,7 +72,7 @@ Namespace Charting
             ReDim _quadMatrix(_segmentCount, 3)
             ReDim _symbolIndices(_segmentCount)
             ReDim _groupSizes(_segmentCount)
-            ReDim _kernelWeights(_chartParams.NumVars)
+            ReDim _subgroupValues(_chartParams.NumVars)
             ReDim _sortKeys(_segmentCount)
             ReDim _sortOrders(_segmentCount)
             ReDim _chartParams.mincount(_segmentCount)
@@ -125,10 +125,10 @@ Namespace Charting
             ' Minimum trackers start at +1.7E+308 and maximum trackers at -1.7E+308, so the first
             ' TrackMinMax call replaces both. -1.7E+308 also serves below as the "no value"
             ' marker.
-            _weight = 1.7E+308
-            _sigmaY = -1.7E+308
-            _factorF = _weight
-            _factorE = _sigmaY
+            _minRange = 1.7E+308
+            _maxRange = -1.7E+308
+            _factorF = _minRange
+            _factorE = _maxRange
             _omega = 1.7E+308
             _psi = -1.7E+308
 
@@ -139,8 +139,8 @@ Namespace Charting
             Next
 
             _chartParams.MaxCount = 0
-            _variance = -1.7E+308
-            _residual = 1.7E+308
+            _dataHigh = -1.7E+308
+            _dataLow = 1.7E+308
 
             RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _columnLabels(34))
 
@@ -227,7 +227,7 @@ Namespace Charting
                         End If
 
                         _columnCount = 0
-                        _factorD = 0
+                        _subgroupMean = 0
                         _subgroupLow = 1.7E+308
                         _subgroupHigh = -1.7E+308
                         ' RawData is sized for every variable, then trimmed at 221 to the count
@@ -236,13 +236,13 @@ Namespace Charting
 
                         For _itemIndex = 1 To _chartParams.NumVars
                             If Not _flags(_itemIndex) Then
-                                _factorA = CDbl(_pendingValues(_itemIndex))
-                                _kernelWeights(_itemIndex) = _factorA
-                                MathHelper.TrackMinMax(_factorA, _residual, _variance)
-                                MathHelper.TrackMinMax(_factorA, _subgroupLow, _subgroupHigh)
-                                _factorD = _factorD + _kernelWeights(_itemIndex)
+                                _rawValue = CDbl(_pendingValues(_itemIndex))
+                                _subgroupValues(_itemIndex) = _rawValue
+                                MathHelper.TrackMinMax(_rawValue, _dataLow, _dataHigh)
+                                MathHelper.TrackMinMax(_rawValue, _subgroupLow, _subgroupHigh)
+                                _subgroupMean = _subgroupMean + _subgroupValues(_itemIndex)
                                 _columnCount = _columnCount + 1
-                                _bars(_observationIndex).RawData(_columnCount) = _factorA
+                                _bars(_observationIndex).RawData(_columnCount) = _rawValue
                             End If
                         Next
 
@@ -255,14 +255,14 @@ Namespace Charting
                             _chartParams.Count(_segmentNumber) += 1
                             ' Per-segment totals: subgroup count, value count, sum of values and
                             ' sum of ranges. Rows outside a segment are left out.
-                            _cellCodes(_segmentNumber) += _columnCount
-                            _centerTable(_segmentNumber, 1) += _factorD
+                            _segmentValueCounts(_segmentNumber) += _columnCount
+                            _centerTable(_segmentNumber, 1) += _subgroupMean
                             _rangeSum(_segmentNumber) += _bars(_observationIndex).Range
                         End If
 
                         _bars(_observationIndex).Count = _columnCount
-                        _factorD = _factorD / _columnCount
-                        _bars(_observationIndex).xbar = _factorD
+                        _subgroupMean = _subgroupMean / _columnCount
+                        _bars(_observationIndex).xbar = _subgroupMean
 
                         ' Moving-average and EWMA values are marked unset with the sentinel before
                         ' any are computed.
@@ -284,7 +284,7 @@ Namespace Charting
 
                         ' Overall extremes of ranges and means across all subgroups, regardless of
                         ' segment.
-                        MathHelper.TrackMinMax(_bars(_observationIndex).Range, _weight, _sigmaY)
+                        MathHelper.TrackMinMax(_bars(_observationIndex).Range, _minRange, _maxRange)
                         MathHelper.TrackMinMax(_bars(_observationIndex).xbar, _factorF, _factorE)
 
                         If _columnCount > 0 And _segmentNumber > 0 Then
@@ -309,14 +309,14 @@ Namespace Charting
                                     ' n-1 per subgroup, its degrees of freedom. For values 2, 4
                                     ' and 6 the mean is 4, the squared deviations total 8, and 2
                                     ' is added to _pooledDf.
-                                    _lambda = _kernelWeights(_itemIndex) - _factorD
-                                    _lambda *= _lambda
-                                    _bars(_observationIndex).SSTotal += _lambda
+                                    _squaredDeviation = _subgroupValues(_itemIndex) - _subgroupMean
+                                    _squaredDeviation *= _squaredDeviation
+                                    _bars(_observationIndex).SSTotal += _squaredDeviation
 
                                     If _segmentNumber > 0 Then
-                                        _pooledSumSquares(_segmentNumber) += _lambda
+                                        _pooledSumSquares(_segmentNumber) += _squaredDeviation
                                     End If
-                                    _bars(_observationIndex).StandardDeviation += _lambda
+                                    _bars(_observationIndex).StandardDeviation += _squaredDeviation
 
                                     If _labelCount = 1 Then
                                         _bars(_observationIndex).SsTotalCount += 1
@@ -347,8 +347,8 @@ Namespace Charting
                             If Not (_flags(1)) Then
                                 If _segmentNumber > 0 Then
                                     _xValues(_segmentNumber) += 1.0#
-                                    _zValues(_segmentNumber) += _kernelWeights(1)
-                                    _yValues(_segmentNumber) += _kernelWeights(1) * _kernelWeights(1)
+                                    _zValues(_segmentNumber) += _subgroupValues(1)
+                                    _yValues(_segmentNumber) += _subgroupValues(1) * _subgroupValues(1)
                                 End If
                             End If
                         End If
@@ -428,7 +428,7 @@ Namespace Charting
                                 End If
 
                                 _columnCount = 0
-                                _factorD = 0
+                                _subgroupMean = 0
                                 _subgroupLow = 1.7E+308
                                 _subgroupHigh = -1.7E+308
                                 ReDim Preserve _bars(_observationIndex).RawData(_chartParams.NumVars)
@@ -437,13 +437,13 @@ Namespace Charting
                                     If Not _valueItems(_itemIndex).IsMissing Then
                                         ' Values are read through VarNo, so a variable's position
                                         ' need not match its column.
-                                        _factorA = CDbl(_pendingValues(_valueItems(_itemIndex).VarNo))
-                                        _kernelWeights(_itemIndex) = _factorA
-                                        MathHelper.TrackMinMax(_factorA, _residual, _variance)
-                                        MathHelper.TrackMinMax(_factorA, _subgroupLow, _subgroupHigh)
-                                        _factorD = _factorD + _kernelWeights(_itemIndex)
+                                        _rawValue = CDbl(_pendingValues(_valueItems(_itemIndex).VarNo))
+                                        _subgroupValues(_itemIndex) = _rawValue
+                                        MathHelper.TrackMinMax(_rawValue, _dataLow, _dataHigh)
+                                        MathHelper.TrackMinMax(_rawValue, _subgroupLow, _subgroupHigh)
+                                        _subgroupMean = _subgroupMean + _subgroupValues(_itemIndex)
                                         _columnCount = _columnCount + 1
-                                        _bars(_observationIndex).RawData(_columnCount) = _factorA
+                                        _bars(_observationIndex).RawData(_columnCount) = _rawValue
                                     End If
                                 Next
                                 _bars(_observationIndex).NumRawData = _columnCount
@@ -452,14 +452,14 @@ Namespace Charting
 
                                 If _segmentNumber > 0 Then
                                     _chartParams.Count(_segmentNumber) += 1
-                                    _cellCodes(_segmentNumber) += _columnCount
-                                    _centerTable(_segmentNumber, 1) += _factorD
+                                    _segmentValueCounts(_segmentNumber) += _columnCount
+                                    _centerTable(_segmentNumber, 1) += _subgroupMean
                                     _rangeSum(_segmentNumber) += _bars(_observationIndex).Range
                                 End If
 
                                 _bars(_observationIndex).Count = _columnCount
-                                _factorD = _factorD / _columnCount
-                                _bars(_observationIndex).xbar = _factorD
+                                _subgroupMean = _subgroupMean / _columnCount
+                                _bars(_observationIndex).xbar = _subgroupMean
 
                                 If _chartParams.ShowMA = 1 Then
                                     _bars(_observationIndex).Ewmaxbar = -1.7E+308
@@ -478,7 +478,7 @@ Namespace Charting
                                     _bars(_observationIndex).ErLimits.Lower = -1.7E+308
                                 End If
 
-                                MathHelper.TrackMinMax(_bars(_observationIndex).Range, _weight, _sigmaY)
+                                MathHelper.TrackMinMax(_bars(_observationIndex).Range, _minRange, _maxRange)
                                 MathHelper.TrackMinMax(_bars(_observationIndex).xbar, _factorF, _factorE)
 
                                 If _columnCount > 0 And _segmentNumber > 0 Then
@@ -499,14 +499,14 @@ Namespace Charting
                                     For _itemIndex = 1 To _chartParams.NumVars
 
                                         If Not _valueItems(_itemIndex).IsMissing Then
-                                            _lambda = _kernelWeights(_itemIndex) - _factorD
-                                            _lambda *= _lambda
-                                            _bars(_observationIndex).SSTotal += _lambda
+                                            _squaredDeviation = _subgroupValues(_itemIndex) - _subgroupMean
+                                            _squaredDeviation *= _squaredDeviation
+                                            _bars(_observationIndex).SSTotal += _squaredDeviation
 
                                             If _segmentNumber > 0 Then
-                                                _pooledSumSquares(_segmentNumber) += _lambda
+                                                _pooledSumSquares(_segmentNumber) += _squaredDeviation
                                             End If
-                                            _bars(_observationIndex).StandardDeviation += _lambda
+                                            _bars(_observationIndex).StandardDeviation += _squaredDeviation
 
                                             If _labelCount = 1 Then
                                                 _bars(_observationIndex).SsTotalCount += 1
@@ -530,8 +530,8 @@ Namespace Charting
                                     If Not _valueItems(1).IsMissing Then
                                         If _segmentNumber > 0 Then
                                             _xValues(_segmentNumber) += 1.0#
-                                            _zValues(_segmentNumber) += _kernelWeights(1)
-                                            _yValues(_segmentNumber) += _kernelWeights(1) * _kernelWeights(1)
+                                            _zValues(_segmentNumber) += _subgroupValues(1)
+                                            _yValues(_segmentNumber) += _subgroupValues(1) * _subgroupValues(1)
                                         End If
                                     End If
                                 End If
@@ -589,42 +589,42 @@ Namespace Charting
                 If _chartParams.MaxCount = 1 Then
                     _chartParams.RangeChart = 0
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _columnLabels(133))
-                    _mode = 0
-                    _zScore = 0.0#
-                    _upperBound = -1.7E+308
+                    _movingRangeCount = 0
+                    _movingRangeSum = 0.0#
+                    _previousMean = -1.7E+308
 
                     For _observationIndex = 1 To _chartParams.obscount
                         If _observationIndex Mod 1000 = 0 Then
                             AppHelpers.Tick()
                             RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & _observationIndex)
                         End If
-                        _densityValue = _bars(_observationIndex).xbar
+                        _currentMean = _bars(_observationIndex).xbar
 
                         ' Only pairs where both values are real are used, so sentinel means never
                         ' produce a moving range.
-                        If _upperBound <> -1.7E+308 And _densityValue <> -1.7E+308 Then
-                            _mode = _mode + 1
-                            _bars(_observationIndex).Range = Math.Abs(_upperBound - _densityValue)
-                            MathHelper.TrackMinMax(_bars(_observationIndex).Range, _weight, _sigmaY)
-                            _zScore = _zScore + _bars(_observationIndex).Range
+                        If _previousMean <> -1.7E+308 And _currentMean <> -1.7E+308 Then
+                            _movingRangeCount = _movingRangeCount + 1
+                            _bars(_observationIndex).Range = Math.Abs(_previousMean - _currentMean)
+                            MathHelper.TrackMinMax(_bars(_observationIndex).Range, _minRange, _maxRange)
+                            _movingRangeSum = _movingRangeSum + _bars(_observationIndex).Range
                         Else
                             _bars(_observationIndex).Range = -1.7E+308
                         End If
-                        If _densityValue <> -1.7E+308 Then _upperBound = _densityValue
+                        If _currentMean <> -1.7E+308 Then _previousMean = _currentMean
                     Next
                     AppHelpers.Tick()
-                    If _mode > 0 Then
-                        _powerValue = _zScore / _mode
+                    If _movingRangeCount > 0 Then
+                        _averageMovingRange = _movingRangeSum / _movingRangeCount
                     Else
-                        _powerValue = 0.0#
+                        _averageMovingRange = 0.0#
                     End If
                 End If
 
                 ' The grand mean is weighted by values, not subgroups. A subgroup summing to 10
                 ' over 2 values and another summing to 30 over 3 values give 40 / 5 = 8, not the
                 ' mean of 5 and 10.
-                If _cellCodes(_segmentNumber) > 0 Then
-                    _centerWork(_segmentNumber, 1) = _centerTable(_segmentNumber, 1) / _cellCodes(_segmentNumber)
+                If _segmentValueCounts(_segmentNumber) > 0 Then
+                    _centerWork(_segmentNumber, 1) = _centerTable(_segmentNumber, 1) / _segmentValueCounts(_segmentNumber)
                     _centerWork(_segmentNumber, 2) = _centerWork(_segmentNumber, 1)
                     _centerWork(_segmentNumber, 3) = _centerWork(_segmentNumber, 1)
                 End If
@@ -641,9 +641,9 @@ Namespace Charting
                         _sdWork(_segmentNumber, 2) = _sdWork(_segmentNumber, 3)
                         _sdWork(_segmentNumber, 1) = _sigmaWork(_segmentNumber, 1)
                     Else
-                        _rangeWork(_segmentNumber, 2) = _powerValue
-                        _rangeWork(_segmentNumber, 3) = _powerValue
-                        _rangeWork(_segmentNumber, 1) = _powerValue
+                        _rangeWork(_segmentNumber, 2) = _averageMovingRange
+                        _rangeWork(_segmentNumber, 3) = _averageMovingRange
+                        _rangeWork(_segmentNumber, 1) = _averageMovingRange
                         _sdWork(_segmentNumber, 3) = 0.0#
                         _sdWork(_segmentNumber, 2) = 0.0#
                         If _xValues(_segmentNumber) > 0.0# Then

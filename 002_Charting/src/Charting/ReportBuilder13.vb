@@ -64,8 +64,8 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _deltaX As Double
     Private _deltaY As Double
     Private _d3Factor As Double
-    Private _variance As Double
-    Private _residual As Double
+    Private _dataHigh As Double
+    Private _dataLow As Double
     Private _decimalPlaces2 As Integer
     Private _endIndex As Integer
     Private _groupIndices() As Integer
@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _processedCount As Integer
     Private _skippedCount As Integer
     Private _lowerBound As Double
-    Private _upperBound As Double
+    Private _previousMean As Double
 
     ''' <summary>
     ''' Each factor list is a separate array of the same type. Resizing or clearing one leaves the
@@ -149,7 +149,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _tableIndex As Integer
     Private _recordCount As Integer
 
-    Private _powerValue As Double
+    Private _averageMovingRange As Double
     ''' <summary>
     ''' The Integer mode fields start at 0, so 0 is the mode any check sees before one is chosen.
     ''' </summary>
@@ -224,7 +224,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _optionNames() As String
     Private _cells() As Object
     Private _rawParams() As Object
-    Private _cellCodes() As Integer
+    Private _segmentValueCounts() As Integer
     Private _alphaLevel As Double
     Private _betaLevel As Double
     Private _gammaLevel As Double
@@ -240,10 +240,10 @@ Partial Friend NotInheritable Class ReportBuilder13
 
     Private _isDirty As Boolean
     Private _flags() As Boolean
-    Private _mode As Integer
+    Private _movingRangeCount As Integer
     Private _sigmaX As Double
-    Private _sigmaY As Double
-    Private _weight As Double
+    Private _maxRange As Double
+    Private _minRange As Double
     Private _countLimit As Integer
     Private _rangeSum() As Double
     ''' <summary>
@@ -264,12 +264,12 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _dataRow As Integer
     Private _segmentLabel As String
     Private _chartLabel As String
-    Private _zScore As Double
+    Private _movingRangeSum As Double
     Private _columnLabels() As String
     Private _rulers() As PlotData.RulerType
     Private _minRows As Integer
     Private _maxRows As Integer
-    Private _lambda As Double
+    Private _squaredDeviation As Double
     Private _sdSum() As Double
     Private _sdTable(,) As Double
 
@@ -327,7 +327,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _tempValue As Double
 
     Private _displayMode As Integer
-    Private _densityValue As Double
+    Private _currentMean As Double
     Private _lagCount As Integer
 
     Private _factorBuffer() As StatisticalTypes.FactorType
@@ -336,11 +336,11 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _valueCache() As ValueModule.ValueType
     Private _rowLabelTable() As String
     Private _keyNames() As String
-    Private _factorA As Double
+    Private _rawValue As Double
 
     Private _factorB As Double
     Private _factorC As Double
-    Private _factorD As Double
+    Private _subgroupMean As Double
     Private _factorE As Double
     Private _factorF As Double
     Private _centerWork(,) As Double
@@ -357,7 +357,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _subgroupLow As Double
     Private _pendingValues() As Object
     Private _histogram() As Double
-    Private _kernelWeights() As Double
+    Private _subgroupValues() As Double
     Private _formulaNames() As String
     Private _unitNames() As String
     Private _sourceName As String
