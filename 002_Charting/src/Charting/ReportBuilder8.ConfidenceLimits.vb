@@ -1,26 +1,26 @@
 Namespace Charting
     Partial Friend NotInheritable Class ReportBuilder8
         Private Sub WriteConfidenceLimits()
-            ElementType.FirstSectionTitle = 1
+            Report.FirstSectionTitle = 1
             ' The line spacing depends on whether notes will follow.
             ReportSettings.LayoutSettings.LineSpacing = If(_footnoteFlag <> 0, 19, 8)
-            ElementType.TitleRuler = _rulers(1)
-            ReportPrinter.PrintReport(ElementType)
-            ReportPrinter.ApplyTabsToSelection(_rulers(5), ElementType)
+            Report.TitleRuler = _rulers(1)
+            ReportPrinter.PrintReport(Report)
+            ReportPrinter.ApplyTabsToSelection(_rulers(5), Report)
 
-            ReportPrinter.SetPosition(ElementType, 1, 1)
+            ReportPrinter.SetPosition(Report, 1, 1)
 
-            ReportPrinter.WriteLabel(StringTable2.GetText(769708), StringTable2.GetText(769708), 0, ElementType)
+            ReportPrinter.WriteLabel(StringTable2.GetText(769708), StringTable2.GetText(769708), 0, Report)
             ' Ratio is a fraction, so 0.95 prints as 95 followed by the suffix text.
             PercentLabel = Strings.Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
 
-            ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(476727) & YLabel, 0, StringTable2.GetText(476798) & YLabel, 0, StringTable2.GetText(84038), 0, StringTable2.GetText(856447), 0, "", 0, ElementType)
+            ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(476727) & YLabel, 0, StringTable2.GetText(476798) & YLabel, 0, StringTable2.GetText(84038), 0, StringTable2.GetText(856447), 0, "", 0, Report)
 
-            ReportPrinter.WriteCell("", 0, StringTable2.GetText(856468), 0, StringTable2.GetText(752663), 0, StringTable2.GetText(752663), 0, StringTable2.GetText(856468), 0, StringTable2.GetText(856491) & PercentLabel, 0, "", 0, ElementType)
+            ReportPrinter.WriteCell("", 0, StringTable2.GetText(856468), 0, StringTable2.GetText(752663), 0, StringTable2.GetText(752663), 0, StringTable2.GetText(856468), 0, StringTable2.GetText(856491) & PercentLabel, 0, "", 0, Report)
 
-            ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(856506), 0, "", 0, ElementType)
+            ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(856506), 0, "", 0, Report)
 
-            ReportPrinter.SetPosition(ElementType, 0, 0)
+            ReportPrinter.SetPosition(Report, 0, 0)
 
             ' This is the midpoint of the two group means, for example (48 + 52) / 2 = 50. It is
             ' the base for the percentage margins below.
@@ -55,7 +55,7 @@ Namespace Charting
                 FirstRow = 0
             End If
 
-            ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, ElementType)
+            ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, Report)
 
             ' FormatArgs is overwritten slot by slot, so every slot written for the first row must
             ' be set again here.
@@ -74,9 +74,9 @@ Namespace Charting
                 ColumnCount = 0
             End If
 
-            ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, ElementType)
+            ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, Report)
 
-            ReportPrinter.WriteCell(StringTable2.GetText(857860) & Strings.Format(Ratio2, Caption) & StringTable2.GetText(857905) & Strings.Format(Tolerance, Caption) & StringTable2.GetText(172067), 0, ElementType)
+            ReportPrinter.WriteCell(StringTable2.GetText(857860) & Strings.Format(Ratio2, Caption) & StringTable2.GetText(857905) & Strings.Format(Tolerance, Caption) & StringTable2.GetText(172067), 0, Report)
 
             ' Notes are written only when the notes option is on and both groups have summary
             ' data. Otherwise the section ends after the tolerance line.
@@ -106,8 +106,8 @@ Namespace Charting
 
                 ' The first note is written with a heading. Commit flushes it before _footnotes(1)
                 ' is rebuilt for the second note.
-                RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
-                ReportPrinter.Commit(ElementType)
+                RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
+                ReportPrinter.Commit(Report)
 
                 ' The second note starts over from the same opening text rather than appending to
                 ' the first one. It is built from the symmetric Slack interval.
@@ -132,8 +132,8 @@ Namespace Charting
                 _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber(UpperEquivalenceLimit, FactorName), "")
 
                 ' An empty heading places the second note under the same title as the first.
-                RulerReport2.WriteTitleSection(0, "", 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
-                ReportPrinter.Commit(ElementType)
+                RulerReport2.WriteTitleSection(0, "", 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
+                ReportPrinter.Commit(Report)
             End If
         End Sub
     End Class

@@ -2,21 +2,21 @@ Namespace Charting
 Partial Friend NotInheritable Class ReportBuilder8
 
     Private Sub WriteGroupTable()
-        ElementType.FirstSectionTitle = 1
+        Report.FirstSectionTitle = 1
         ' The title font is 27 when footnotes are enabled and 18 otherwise.
         ReportSettings.LayoutSettings.TitleFontSize = If(_footnoteFlag = 0, 18, 27)
-        ElementType.TitleRuler = _rulers(1)
-        ReportPrinter.PrintReport(ElementType)
-        ReportPrinter.ApplyTabsToSelection(_rulers(2), ElementType)
-        Call ReportPrinter.SetPosition(ElementType, 1, 1)
-        ReportPrinter.WriteTitle(StringTable2.GetText(769833), 0, ElementType)
-        Call ReportPrinter.SetPosition(ElementType, 1, 0)
+        Report.TitleRuler = _rulers(1)
+        ReportPrinter.PrintReport(Report)
+        ReportPrinter.ApplyTabsToSelection(_rulers(2), Report)
+        Call ReportPrinter.SetPosition(Report, 1, 1)
+        ReportPrinter.WriteTitle(StringTable2.GetText(769833), 0, Report)
+        Call ReportPrinter.SetPosition(Report, 1, 0)
         ' The header takes two lines. The first line fills only the last three columns, and the
         ' second line labels all seven.
-        ReportPrinter.WriteCell("", 0, "", 0, "", 0, "", 0, StringTable2.GetText(860881), 0, StringTable2.GetText(127550), 0, StringTable2.GetText(127550), 0, ElementType)
-        Call ReportPrinter.SetPosition(ElementType, 1, 1)
-        ReportPrinter.WriteCell(StringTable2.GetText(860908), 0, StringTable2.GetText(738891), 0, StringTable2.GetText(627054), 0, StringTable2.GetText(527147), 0, StringTable2.GetText(339307), 0, StringTable2.GetText(527431), 0, StringTable2.GetText(267634), 0, ElementType)
-        Call ReportPrinter.SetPosition(ElementType, 0, 0)
+        ReportPrinter.WriteCell("", 0, "", 0, "", 0, "", 0, StringTable2.GetText(860881), 0, StringTable2.GetText(127550), 0, StringTable2.GetText(127550), 0, Report)
+        Call ReportPrinter.SetPosition(Report, 1, 1)
+        ReportPrinter.WriteCell(StringTable2.GetText(860908), 0, StringTable2.GetText(738891), 0, StringTable2.GetText(627054), 0, StringTable2.GetText(527147), 0, StringTable2.GetText(339307), 0, StringTable2.GetText(527431), 0, StringTable2.GetText(267634), 0, Report)
+        Call ReportPrinter.SetPosition(Report, 0, 0)
 
         ' SeriesCount selects the group in Cells(SeriesCount) and is also printed as the first
         ' column.
@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         FormatArgs(6) = FormatHelpers.FormatNumber(Cells(SeriesCount).Periods(1).StdDev, Footnote)
         FormatArgs(7) = FormatHelpers.FormatNumber(Cells(SeriesCount).Periods(1).StdError, Footnote)
         ' Only the count and the three numeric columns get Padding. The three label columns use 0.
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
         SeriesCount = 2
         ReDim FormatArgs(7)
@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         FormatArgs(5) = FormatHelpers.FormatNumber(Cells(SeriesCount).Periods(2).Mean, FactorName)
         FormatArgs(6) = FormatHelpers.FormatNumber(Cells(SeriesCount).Periods(2).StdDev, Footnote)
         FormatArgs(7) = FormatHelpers.FormatNumber(Cells(SeriesCount).Periods(2).StdError, Footnote)
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
         SeriesCount = 1
         ReDim FormatArgs(7)
@@ -56,7 +56,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         FormatArgs(5) = FormatHelpers.FormatNumber(Cells(SeriesCount).Periods(2).Mean, FactorName)
         FormatArgs(6) = FormatHelpers.FormatNumber(Cells(SeriesCount).Periods(2).StdDev, Footnote)
         FormatArgs(7) = FormatHelpers.FormatNumber(Cells(SeriesCount).Periods(2).StdError, Footnote)
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
         SeriesCount = 2
         ReDim FormatArgs(7)
@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         FormatArgs(5) = FormatHelpers.FormatNumber(Cells(SeriesCount).Periods(1).Mean, FactorName)
         FormatArgs(6) = FormatHelpers.FormatNumber(Cells(SeriesCount).Periods(1).StdDev, Footnote)
         FormatArgs(7) = FormatHelpers.FormatNumber(Cells(SeriesCount).Periods(1).StdError, Footnote)
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
         SeriesCount = 1
         ReDim FormatArgs(7)
@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         FormatArgs(5) = FormatHelpers.FormatNumber(Cells(SeriesCount).Total.Mean, FactorName)
         FormatArgs(6) = FormatHelpers.FormatNumber(Cells(SeriesCount).Total.StdDev, Footnote)
         FormatArgs(7) = FormatHelpers.FormatNumber(Cells(SeriesCount).Total.StdError, Footnote)
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
         SeriesCount = 2
         ReDim FormatArgs(7)
@@ -90,7 +90,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         FormatArgs(5) = FormatHelpers.FormatNumber(Cells(SeriesCount).Total.Mean, FactorName)
         FormatArgs(6) = FormatHelpers.FormatNumber(Cells(SeriesCount).Total.StdDev, Footnote)
         FormatArgs(7) = FormatHelpers.FormatNumber(Cells(SeriesCount).Total.StdError, Footnote)
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
         SeriesCount = 1
         ReDim FormatArgs(7)
@@ -101,7 +101,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         FormatArgs(5) = FormatHelpers.FormatNumber(Cells(SeriesCount).Difference.Mean, FactorName)
         FormatArgs(6) = FormatHelpers.FormatNumber(Cells(SeriesCount).Difference.StdDev, Footnote)
         FormatArgs(7) = FormatHelpers.FormatNumber(Cells(SeriesCount).Difference.StdError, Footnote)
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
         SeriesCount = 2
         ReDim FormatArgs(7)
@@ -112,7 +112,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         FormatArgs(5) = FormatHelpers.FormatNumber(Cells(SeriesCount).Difference.Mean, FactorName)
         FormatArgs(6) = FormatHelpers.FormatNumber(Cells(SeriesCount).Difference.StdDev, Footnote)
         FormatArgs(7) = FormatHelpers.FormatNumber(Cells(SeriesCount).Difference.StdError, Footnote)
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
         ' From here on the rows are pooled averages, not per-group rows, so the first three
         ' columns hold text from StringTable2 instead of numbers.
@@ -140,7 +140,7 @@ Partial Friend NotInheritable Class ReportBuilder8
             ' placeholder.
             Alpha = -1.7E+308
         End If
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
         ReDim FormatArgs(7)
         FormatArgs(1) = StringTable2.GetText(172067)
@@ -158,7 +158,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         Else
             Beta = -1.7E+308
         End If
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
         ReDim FormatArgs(7)
         FormatArgs(1) = StringTable2.GetText(28068)
@@ -172,7 +172,7 @@ Partial Friend NotInheritable Class ReportBuilder8
             FormatArgs(6) = FormatHelpers.FormatNumber(-1.7E+308, Footnote)
             FormatArgs(7) = FormatHelpers.FormatNumber(-1.7E+308, Footnote)
         End If
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
         ReDim FormatArgs(7)
         FormatArgs(1) = StringTable2.GetText(20294)
@@ -184,7 +184,7 @@ Partial Friend NotInheritable Class ReportBuilder8
             FormatArgs(6) = FormatHelpers.FormatNumber(-1.7E+308, Footnote)
             FormatArgs(7) = FormatHelpers.FormatNumber(-1.7E+308, Footnote)
         End If
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
         ReDim FormatArgs(7)
         FormatArgs(1) = StringTable2.GetText(172067)
@@ -199,7 +199,7 @@ Partial Friend NotInheritable Class ReportBuilder8
             FormatArgs(6) = FormatHelpers.FormatNumber(-1.7E+308, Footnote)
             FormatArgs(7) = FormatHelpers.FormatNumber(PooledStdError, Footnote)
         End If
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
         ReDim FormatArgs(7)
         FormatArgs(1) = StringTable2.GetText(172067)
@@ -212,7 +212,7 @@ Partial Friend NotInheritable Class ReportBuilder8
             FormatArgs(6) = FormatHelpers.FormatNumber(-1.7E+308, Footnote)
             FormatArgs(7) = FormatHelpers.FormatNumber(PooledStdError, Footnote)
         End If
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
         ' The footnote is added only when both groups have at least one observation and footnotes
         ' are turned on.
@@ -231,11 +231,11 @@ Partial Friend NotInheritable Class ReportBuilder8
             ' either row had a missing mean, the marker value is what gets formatted here.
             _footnotes(1) = FormatHelpers.ReplaceToken(_footnotes(1), StringTable2.GetText(862239), FormatHelpers.FormatNumber(Alpha, FactorName), "")
             _footnotes(1) = FormatHelpers.ReplaceToken(_footnotes(1), StringTable2.GetText(862248), FormatHelpers.FormatNumber(Beta, FactorName), "")
-            RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
+            RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
         End If
         ' Commit runs after every row and the optional footnote have been written. Output written
         ' after this line is outside this section.
-        ReportPrinter.Commit(ElementType)
+        ReportPrinter.Commit(Report)
     End Sub
 
 End Class

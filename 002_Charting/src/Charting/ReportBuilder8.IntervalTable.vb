@@ -2,21 +2,21 @@ Namespace Charting
     Partial Friend NotInheritable Class ReportBuilder8
         Private Sub WriteIntervalTable()
 
-            ElementType.FirstSectionTitle = 1
+            Report.FirstSectionTitle = 1
             ' Rows are spaced wider when footnotes are on, 20 rather than 8.
             ReportSettings.LayoutSettings.LineSpacing = If(_footnoteFlag <> 0, 20, 8)
-            ElementType.TitleRuler = _rulers(1)
-            ReportPrinter.PrintReport(ElementType)
-            ReportPrinter.ApplyTabsToSelection(_rulers(4), ElementType)
-            ReportPrinter.SetPosition(ElementType, 1, 1)
-            ReportPrinter.WriteLabel(StringTable2.GetText(769902), StringTable2.GetText(769902), 0, ElementType)
-            ReportPrinter.SetPosition(ElementType, 1, 0)
+            Report.TitleRuler = _rulers(1)
+            ReportPrinter.PrintReport(Report)
+            ReportPrinter.ApplyTabsToSelection(_rulers(4), Report)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            ReportPrinter.WriteLabel(StringTable2.GetText(769902), StringTable2.GetText(769902), 0, Report)
+            ReportPrinter.SetPosition(Report, 1, 0)
             ' The last two columns share the heading text in the rows below. This row tells them
             ' apart by prefixing Title with different text.
-            ReportPrinter.WriteCell("", 0, "", 0, "", 0, "", 0, "", 0, StringTable2.GetText(476727) & Title, 0, StringTable2.GetText(476798) & Title, 0, ElementType)
-            ReportPrinter.WriteCell("", 0, StringTable2.GetText(756746), 0, StringTable2.GetText(127550), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(529533), 0, StringTable2.GetText(752663), 0, StringTable2.GetText(752663), 0, ElementType)
-            ReportPrinter.WriteCell(StringTable2.GetText(710065), 0, StringTable2.GetText(713192), 0, StringTable2.GetText(267634), 0, StringTable2.GetText(870502) & StartRange.Increment & StringTable2.GetText(36886), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, ElementType)
-            ReportPrinter.SetPosition(ElementType, 0, 0)
+            ReportPrinter.WriteCell("", 0, "", 0, "", 0, "", 0, "", 0, StringTable2.GetText(476727) & Title, 0, StringTable2.GetText(476798) & Title, 0, Report)
+            ReportPrinter.WriteCell("", 0, StringTable2.GetText(756746), 0, StringTable2.GetText(127550), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(529533), 0, StringTable2.GetText(752663), 0, StringTable2.GetText(752663), 0, Report)
+            ReportPrinter.WriteCell(StringTable2.GetText(710065), 0, StringTable2.GetText(713192), 0, StringTable2.GetText(267634), 0, StringTable2.GetText(870502) & StartRange.Increment & StringTable2.GetText(36886), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, Report)
+            ReportPrinter.SetPosition(Report, 0, 0)
             ReportPrinter.AddSection(126, 14, Direction, _sectionLists)
 
             ' The array is sized 0 to 7 and slot 0 is never filled. Cells 1 to 7 map to the seven
@@ -30,7 +30,7 @@ Namespace Charting
             FormatArgs(6) = FormatHelpers.FormatNumber(StartRange.LowerBound, FactorName)
             FormatArgs(7) = FormatHelpers.FormatNumber(StartRange.UpperBound, FactorName)
             ' The label cell gets no padding, and every figure column gets Padding.
-            ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), Padding, FormatArgs(3), Padding, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+            ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), Padding, FormatArgs(3), Padding, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
             FormatArgs = New Object(7) {}
             FormatArgs(1) = StringTable2.GetText(738891)
@@ -40,7 +40,7 @@ Namespace Charting
             FormatArgs(5) = FormatHelpers.FormatNumber(Bounds.RangeDelta, GroupName)
             FormatArgs(6) = FormatHelpers.FormatNumber(Bounds.LowerBound, FactorName)
             FormatArgs(7) = FormatHelpers.FormatNumber(Bounds.UpperBound, FactorName)
-            ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), Padding, FormatArgs(3), Padding, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+            ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), Padding, FormatArgs(3), Padding, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
             FormatArgs = New Object(7) {}
             FormatArgs(1) = StringTable2.GetText(870511)
@@ -50,7 +50,7 @@ Namespace Charting
             FormatArgs(5) = FormatHelpers.FormatNumber(DataRange.RangeDelta, GroupName)
             FormatArgs(6) = FormatHelpers.FormatNumber(DataRange.LowerBound, FactorName)
             FormatArgs(7) = FormatHelpers.FormatNumber(DataRange.UpperBound, FactorName)
-            ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), Padding, FormatArgs(3), Padding, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, ElementType)
+            ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), Padding, FormatArgs(3), Padding, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, FormatArgs(7), Padding, Report)
 
             ' Footnotes need at least one summary entry in each group and a nonzero footnote flag.
             ' Otherwise only the table is written before the final commit.
@@ -86,10 +86,10 @@ Namespace Charting
                 ' This is the opposite crossing from the one above, so the two averages differ
                 ' unless the groups match.
                 _footnotes(1) = FormatHelpers.ReplaceToken(_footnotes(1), StringTable2.GetText(862248), FormatHelpers.FormatNumber((Cells(1).Values(2).Mean + Cells(2).Values(1).Mean) / 2, FactorName), "")
-                RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
+                RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
                 ' The first footnote is committed before the array is rebuilt, because the next
                 ' block replaces _footnotes.
-                ReportPrinter.Commit(ElementType)
+                ReportPrinter.Commit(Report)
 
                 _footnotes = New String(1) {}
                 _footnotes(1) = StringTable2.GetText(871263)
@@ -115,10 +115,10 @@ Namespace Charting
                 _footnotes(1) = FormatHelpers.ReplaceToken(_footnotes(1), StringTable2.GetText(533850), FormatHelpers.FormatNumber(Scale, GroupName), "")
                 ' The empty title makes this footnote continue under the heading written for the
                 ' first one.
-                RulerReport2.WriteTitleSection(0, "", 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
+                RulerReport2.WriteTitleSection(0, "", 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
             End If
             ' This commit runs on every path and finishes the table when no footnotes are written.
-            ReportPrinter.Commit(ElementType)
+            ReportPrinter.Commit(Report)
         End Sub
     End Class
 End Namespace

@@ -2,19 +2,19 @@ Namespace Charting
     Partial Friend NotInheritable Class ReportBuilder8
 
         Private Sub WriteOneSidedTestProbabilities()
-            ElementType.FirstSectionTitle = 1
+            Report.FirstSectionTitle = 1
             ' The footnote flag also widens the layout from 7 to 13 columns.
             ReportSettings.LayoutSettings.ColumnCount = If(_footnoteFlag <> 0, 13, 7)
-            ElementType.TitleRuler = _rulers(1)
-            ReportPrinter.PrintReport(ElementType)
-            ReportPrinter.ApplyTabsToSelection(_rulers(7), ElementType)
-            ReportPrinter.SetPosition(ElementType, 1, 1)
-            ReportPrinter.WriteLabel(StringTable2.GetText(769973), StringTable2.GetText(769973), 0, ElementType)
+            Report.TitleRuler = _rulers(1)
+            ReportPrinter.PrintReport(Report)
+            ReportPrinter.ApplyTabsToSelection(_rulers(7), Report)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            ReportPrinter.WriteLabel(StringTable2.GetText(769973), StringTable2.GetText(769973), 0, Report)
             PercentLabel = Strings.Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
-            ReportPrinter.WriteCell("", 0, "", 0, "", 0, "", 0, StringTable2.GetText(856447), 0, ElementType)
-            ReportPrinter.WriteCell("", 0, "", 0, "", 0, StringTable2.GetText(529533), 0, StringTable2.GetText(856491) & PercentLabel, 0, ElementType)
-            ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(858266), 0, StringTable2.GetText(858281), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(856506), 0, ElementType)
-            ReportPrinter.SetPosition(ElementType, 0, 0)
+            ReportPrinter.WriteCell("", 0, "", 0, "", 0, "", 0, StringTable2.GetText(856447), 0, Report)
+            ReportPrinter.WriteCell("", 0, "", 0, "", 0, StringTable2.GetText(529533), 0, StringTable2.GetText(856491) & PercentLabel, 0, Report)
+            ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(858266), 0, StringTable2.GetText(858281), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(856506), 0, Report)
+            ReportPrinter.SetPosition(Report, 0, 0)
 
             ' The means are crossed: Stats(1) of the first cell pairs with Stats(2) of the second,
             ' and the reverse for AverageHigh.
@@ -56,7 +56,7 @@ Namespace Charting
                 FormatArgs(5) = StringTable2.GetText(275732)
                 FirstRow = 0
             End If
-            ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), 0, ElementType)
+            ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), 0, Report)
 
             ' The footnote is written only when both groups have observations and the footnote
             ' flag is set.
@@ -75,9 +75,9 @@ Namespace Charting
                 _footnotes(1) = FormatHelpers.InsertValue(_footnotes(1), StringTable2.GetText(857441), CStr(Cells(2).Summary.Count), StringTable2.GetText(5584))
                 _footnotes(1) = FormatHelpers.InsertValue(_footnotes(1), StringTable2.GetText(533850), FormatHelpers.FormatNumber(Ratio, GroupName), "")
                 _footnotes(1) = FormatHelpers.InsertValue(_footnotes(1), StringTable2.GetText(795410), FormatHelpers.FormatNumber(RangeDelta, GroupName), "")
-                RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
+                RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
             End If
-            ReportPrinter.Commit(ElementType)
+            ReportPrinter.Commit(Report)
         End Sub
     End Class
 End Namespace

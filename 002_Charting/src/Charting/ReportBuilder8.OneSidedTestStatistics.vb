@@ -3,22 +3,22 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private FormatArgs As Object()
 
     Private Sub WriteOneSidedTestStatistics()
-        ElementType.FirstSectionTitle = 1
+        Report.FirstSectionTitle = 1
         With ReportSettings.LayoutSettings
             .TitleFormat = If(_footnoteFlag <> 0, 17, 7)
         End With
-        ElementType.TitleRuler = _rulers(1)
-        ReportPrinter.PrintReport(ElementType)
-        ReportPrinter.ApplyTabsToSelection(_rulers(6), ElementType)
-        ReportPrinter.SetPosition(ElementType, 1, 1)
-        ReportPrinter.WriteLabel(StringTable2.GetText(769463), StringTable2.GetText(769463), 0, ElementType)
+        Report.TitleRuler = _rulers(1)
+        ReportPrinter.PrintReport(Report)
+        ReportPrinter.ApplyTabsToSelection(_rulers(6), Report)
+        ReportPrinter.SetPosition(Report, 1, 1)
+        ReportPrinter.WriteLabel(StringTable2.GetText(769463), StringTable2.GetText(769463), 0, Report)
 
         ' PercentLabel is built once because both header rows show it.
         PercentLabel = Strings.Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
-        ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(84038), 0, PercentLabel, 0, "", 0, StringTable2.GetText(856447), 0, "", 0, ElementType)
-        ReportPrinter.WriteCell("", 0, StringTable2.GetText(256984), 0, StringTable2.GetText(256984), 0, StringTable2.GetText(858830), 0, "", 0, StringTable2.GetText(856491) & PercentLabel, 0, "", 0, ElementType)
-        ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(527415), 0, StringTable2.GetText(856506), 0, "", 0, ElementType)
-        ReportPrinter.SetPosition(ElementType, 0, 0)
+        ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(84038), 0, PercentLabel, 0, "", 0, StringTable2.GetText(856447), 0, "", 0, Report)
+        ReportPrinter.WriteCell("", 0, StringTable2.GetText(256984), 0, StringTable2.GetText(256984), 0, StringTable2.GetText(858830), 0, "", 0, StringTable2.GetText(856491) & PercentLabel, 0, "", 0, Report)
+        ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(527415), 0, StringTable2.GetText(856506), 0, "", 0, Report)
+        ReportPrinter.SetPosition(Report, 0, 0)
 
         ' Means are paired across groups: level 1 of the first with level 2 of the second, and the
         ' reverse for AverageHigh. For example, means 10 and 14 give AverageLow 12.
@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class ReportBuilder8
             FirstRow = 0
         End If
 
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, Report)
 
         ' The footnote is written only when both groups have data and footnotes are enabled by the
         ' flag.
@@ -93,11 +93,11 @@ Partial Friend NotInheritable Class ReportBuilder8
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795410), FormatHelpers.FormatNumber(LowerTestP, GroupName), "")
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(860097), FormatHelpers.FormatNumber(UpperTestP, GroupName), "")
 
-            RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
+            RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
         End If
 
         ' Commit comes last so the table and any footnote go out together.
-        ReportPrinter.Commit(ElementType)
+        ReportPrinter.Commit(Report)
     End Sub
 
 End Class

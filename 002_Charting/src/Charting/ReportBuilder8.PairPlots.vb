@@ -79,8 +79,8 @@ Namespace Charting
             End If
 
             If [Step] > 0 Then
-                ElementType.FirstSectionTitle = 1
-                ReportPrinter.WriteSections([Step], StringTable2.GetText(590644), 24, 24, 9, Legends, Direction, Notes, _rulers, _sectionLists, ElementType)
+                Report.FirstSectionTitle = 1
+                ReportPrinter.WriteSections([Step], StringTable2.GetText(590644), 24, 24, 9, Legends, Direction, Notes, _rulers, _sectionLists, Report)
             End If
 
 
@@ -94,8 +94,8 @@ Namespace Charting
                 _footnotes(1) = _footnotes(1) & StringTable2.GetText(865319)
                 _footnotes(1) = _footnotes(1) & StringTable2.GetText(865465)
                 _footnotes(1) = _footnotes(1) & StringTable2.GetText(865635)
-                RulerReport2.WriteTitleSection(0, StringTable2.GetText(865746), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
-                ReportPrinter.Commit(ElementType)
+                RulerReport2.WriteTitleSection(0, StringTable2.GetText(865746), 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
+                ReportPrinter.Commit(Report)
             End If
 
         End Sub
@@ -168,8 +168,8 @@ Namespace Charting
             End If
 
             If [Step] > 0 Then
-                ElementType.FirstSectionTitle = 1
-                ReportPrinter.WriteSections([Step], StringTable2.GetText(770278), 21, 21, 9, Legends, Direction, Notes, _rulers, _sectionLists, ElementType)
+                Report.FirstSectionTitle = 1
+                ReportPrinter.WriteSections([Step], StringTable2.GetText(770278), 21, 21, 9, Legends, Direction, Notes, _rulers, _sectionLists, Report)
             End If
 
 
@@ -190,8 +190,8 @@ Namespace Charting
                 _footnotes(1) = _footnotes(1) & StringTable2.GetText(867749)
                 _footnotes(1) = _footnotes(1) & StringTable2.GetText(867915)
                 _footnotes(1) = _footnotes(1) & StringTable2.GetText(868109)
-                RulerReport2.WriteTitleSection(0, StringTable2.GetText(868305), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
-                ReportPrinter.Commit(ElementType)
+                RulerReport2.WriteTitleSection(0, StringTable2.GetText(868305), 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
+                ReportPrinter.Commit(Report)
             End If
 
         End Sub

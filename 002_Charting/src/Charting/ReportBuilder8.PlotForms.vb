@@ -96,8 +96,8 @@ Namespace Charting
             Next Group
 
             If ([Step] > 0) Then
-                ElementType.FirstSectionTitle = 1
-                ReportPrinter.WriteSections([Step], StringTable2.GetText(770335), 22, 22, 9, Legends, Direction, Notes, _rulers, _sectionLists, ElementType)
+                Report.FirstSectionTitle = 1
+                ReportPrinter.WriteSections([Step], StringTable2.GetText(770335), 22, 22, 9, Legends, Direction, Notes, _rulers, _sectionLists, Report)
             End If
             ' And evaluates all three tests, so Cells(1) and Cells(2) must both exist even when
             ' footnotes are off.
@@ -115,8 +115,8 @@ Namespace Charting
                 _footnotes(1) = _footnotes(1) + StringTable2.GetText(870004)
                 _footnotes(1) = _footnotes(1) + StringTable2.GetText(870200)
                 _footnotes(1) = _footnotes(1) + StringTable2.GetText(870350)
-                RulerReport2.WriteTitleSection(0, StringTable2.GetText(870433), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
-                ReportPrinter.Commit(ElementType)
+                RulerReport2.WriteTitleSection(0, StringTable2.GetText(870433), 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
+                ReportPrinter.Commit(Report)
             End If
         End Sub
     End Class

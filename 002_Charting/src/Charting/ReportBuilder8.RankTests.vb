@@ -4,29 +4,29 @@ NotInheritable Partial Friend Class ReportBuilder8
 
     'Print the Right-Hand Column Main Results
     Private Sub WriteRankTests()
-        ElementType.FirstSectionTitle = 1
+        Report.FirstSectionTitle = 1
         With ReportSettings.LayoutSettings
             ' Width is 16 when a footnote is expected, else 6.
             .ColumnWidth = If(_footnoteFlag <> 0, 6 + 10 * 1, 6)
         End With
 
-        ElementType.TitleRuler = _rulers(1)
-        ReportPrinter.PrintReport(ElementType)
-        ReportPrinter.ApplyTabsToSelection(_rulers(8), ElementType)
+        Report.TitleRuler = _rulers(1)
+        ReportPrinter.PrintReport(Report)
+        ReportPrinter.ApplyTabsToSelection(_rulers(8), Report)
 
-        ReportPrinter.SetPosition(ElementType, 1, 1)
-        ReportPrinter.WriteLabel(StringTable2.GetText(770088), StringTable2.GetText(770088), 0, ElementType)
+        ReportPrinter.SetPosition(Report, 1, 1)
+        ReportPrinter.WriteLabel(StringTable2.GetText(770088), StringTable2.GetText(770088), 0, Report)
 
         ' Ratio is shown as a percentage, e.g. 0.05 gives 5 plus the suffix text.
         PercentLabel = Strings.Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
 
-        ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(83975), 0, StringTable2.GetText(84038), 0, StringTable2.GetText(84038), 0, StringTable2.GetText(856447), 0, "", 0, ElementType)
+        ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(83975), 0, StringTable2.GetText(84038), 0, StringTable2.GetText(84038), 0, StringTable2.GetText(856447), 0, "", 0, Report)
 
-        ReportPrinter.WriteCell("", 0, StringTable2.GetText(616501), 0, StringTable2.GetText(529533), 0, StringTable2.GetText(616501), 0, StringTable2.GetText(529533), 0, StringTable2.GetText(856491) & PercentLabel, 0, "", 0, ElementType)
+        ReportPrinter.WriteCell("", 0, StringTable2.GetText(616501), 0, StringTable2.GetText(529533), 0, StringTable2.GetText(616501), 0, StringTable2.GetText(529533), 0, StringTable2.GetText(856491) & PercentLabel, 0, "", 0, Report)
 
-        ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(714406), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(714406), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(856506), 0, "", 0, ElementType)
+        ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(714406), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(714406), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(856506), 0, "", 0, Report)
 
-        ReportPrinter.SetPosition(ElementType, 0, 0)
+        ReportPrinter.SetPosition(Report, 0, 0)
 
         SecondRankSum = SecondTest.SumRanks(1)
         FirstRankSum = FirstTest.SumRanks(1)
@@ -66,7 +66,7 @@ NotInheritable Partial Friend Class ReportBuilder8
             FirstRow = 0
         End If
 
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, Report)
 
         ' And does not short-circuit, so Cells(1) and Cells(2) are read even when _footnoteFlag is
         ' 0. The note appears only when both groups have at least one value.
@@ -95,12 +95,12 @@ NotInheritable Partial Friend Class ReportBuilder8
             _footnotes(1) = FormatHelpers.ReplaceText(_footnotes(1), StringTable2.GetText(795410), FormatHelpers.FormatNumber(LowerLimit, GroupName), "")
             _footnotes(1) = FormatHelpers.ReplaceText(_footnotes(1), StringTable2.GetText(860097), FormatHelpers.FormatNumber(UpperLimit, GroupName), "")
 
-            RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
+            RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
 
         End If
 
 
-        ReportPrinter.Commit(ElementType)
+        ReportPrinter.Commit(Report)
 
     End Sub
 

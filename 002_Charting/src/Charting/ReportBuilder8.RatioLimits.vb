@@ -5,18 +5,18 @@ Namespace Charting
 Partial Friend NotInheritable Class ReportBuilder8
 
     Private Sub WriteRatioLimits()
-        ElementType.FirstSectionTitle = 1
+        Report.FirstSectionTitle = 1
         ReportSettings.LayoutSettings.Indent = If(_footnoteFlag <> 0, 25, 8)
-        ElementType.TitleRuler = _rulers(1)
-        ReportPrinter.PrintReport(ElementType)
-        ReportPrinter.ApplyTabsToSelection(_rulers(5), ElementType)
-        ReportPrinter.SetPosition(ElementType, 1, 1)
-        ReportPrinter.WriteLabel(StringTable2.GetText(769593), StringTable2.GetText(769593), 0, ElementType)
+        Report.TitleRuler = _rulers(1)
+        ReportPrinter.PrintReport(Report)
+        ReportPrinter.ApplyTabsToSelection(_rulers(5), Report)
+        ReportPrinter.SetPosition(Report, 1, 1)
+        ReportPrinter.WriteLabel(StringTable2.GetText(769593), StringTable2.GetText(769593), 0, Report)
         PercentLabel = Strings.Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
-        ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(476727) & YLabel, 0, StringTable2.GetText(476798) & YLabel, 0, StringTable2.GetText(84038), 0, StringTable2.GetText(856447), 0, "", 0, ElementType)
-        ReportPrinter.WriteCell("", 0, StringTable2.GetText(856468), 0, StringTable2.GetText(752663), 0, StringTable2.GetText(752663), 0, StringTable2.GetText(856468), 0, StringTable2.GetText(856491) & PercentLabel, 0, "", 0, ElementType)
-        ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(856506), 0, "", 0, ElementType)
-        ReportPrinter.SetPosition(ElementType, 0, 0)
+        ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(476727) & YLabel, 0, StringTable2.GetText(476798) & YLabel, 0, StringTable2.GetText(84038), 0, StringTable2.GetText(856447), 0, "", 0, Report)
+        ReportPrinter.WriteCell("", 0, StringTable2.GetText(856468), 0, StringTable2.GetText(752663), 0, StringTable2.GetText(752663), 0, StringTable2.GetText(856468), 0, StringTable2.GetText(856491) & PercentLabel, 0, "", 0, Report)
+        ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(856506), 0, "", 0, Report)
+        ReportPrinter.SetPosition(Report, 0, 0)
         ' Every bound in the table is shown as a percentage of this average, as (x / AverageLow +
         ' 1) * 100. For example, -20 with an average of 100 prints as 80.
         AverageLow = (Cells(1).Stats(1).Mean + Cells(2).Stats(2).Mean) / 2
@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         Else : FormatArgs(6) = StringTable2.GetText(275732)
             FirstRow = 0
         End If
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, Report)
         FormatArgs(1) = StringTable2.GetText(856558)
         FormatArgs(2) = FormatHelpers.FormatNumber((LowerEquivalenceLimit / AverageLow + 1) * 100, FactorName)
         FormatArgs(3) = FormatHelpers.FormatNumber((-Slack / AverageLow + 1) * 100, FactorName)
@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         Else : FormatArgs(6) = StringTable2.GetText(275732)
             LastRow = 0
         End If
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, Report)
         ' For example, 10 and 15 valid rows give (0.1 + 0.0667) / 4 = 0.0417.
         MeanVarianceFactor = (1 / Cells(1).Stats(1).validRowsCount + 1 / Cells(2).Stats(1).validRowsCount) / 4
         ' This is the same expression as AverageLow.
@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class ReportBuilder8
                 End If
             End If
         End If
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, Report)
         ' Footnotes need both groups to have rows and footnotes to be enabled. This is the same
         ' flag that widened the indent at the start.
         If Cells(1).Total.validRowsCount > 0 And Cells(2).Total.validRowsCount > 0 And _footnoteFlag <> 0 Then
@@ -134,8 +134,8 @@ Partial Friend NotInheritable Class ReportBuilder8
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber((UpperEquivalenceLimit / AverageLow + 1) * 100, FactorName), "")
             ' Only the first footnote section carries a heading; the later ones pass an empty
             ' title.
-            RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
-            ReportPrinter.Commit(ElementType)
+            RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
+            ReportPrinter.Commit(Report)
             _footnotes(1) = StringTable2.GetText(856614)
             _footnotes(1) = _footnotes(1) & StringTable2.GetText(857546)
             _footnotes(1) = _footnotes(1) & StringTable2.GetText(856897)
@@ -154,8 +154,8 @@ Partial Friend NotInheritable Class ReportBuilder8
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857459), FormatHelpers.FormatNumber((Slack / AverageLow + 1) * 100, FactorName), "")
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber((LowerEquivalenceLimit / AverageLow + 1) * 100, FactorName), "")
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber((UpperEquivalenceLimit / AverageLow + 1) * 100, FactorName), "")
-            RulerReport2.WriteTitleSection(0, "", 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
-            ReportPrinter.Commit(ElementType)
+            RulerReport2.WriteTitleSection(0, "", 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
+            ReportPrinter.Commit(Report)
             _footnotes(1) = StringTable2.GetText(856614)
             _footnotes(1) = _footnotes(1) & StringTable2.GetText(857704)
             _footnotes(1) = _footnotes(1) & StringTable2.GetText(856897)
@@ -176,10 +176,10 @@ Partial Friend NotInheritable Class ReportBuilder8
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857459), FormatHelpers.FormatNumber(RatioUpper * 100, FactorName), "")
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber((LowerEquivalenceLimit / AverageLow + 1) * 100, FactorName), "")
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber((UpperEquivalenceLimit / AverageLow + 1) * 100, FactorName), "")
-            RulerReport2.WriteTitleSection(0, "", 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
+            RulerReport2.WriteTitleSection(0, "", 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
         End If
         ' This runs whether or not footnotes were written, so the table is always committed.
-        ReportPrinter.Commit(ElementType)
+        ReportPrinter.Commit(Report)
     End Sub
 
 End Class

@@ -91,8 +91,8 @@ Partial Friend NotInheritable Class ReportBuilder8
         Call ChartHelpers.ShowScatterPlot(PlotParms, PlotArray, [Step], Legends, Tags(34).Settings(0), Panel)
 
         If ([Step] > 0) Then
-            ElementType.FirstSectionTitle = 1
-            Call ReportPrinter.WriteSections([Step], StringTable2.GetText(770213), 20, 20, 9, Legends, Direction, Notes, _rulers, _sectionLists, ElementType)
+            Report.FirstSectionTitle = 1
+            Call ReportPrinter.WriteSections([Step], StringTable2.GetText(770213), 20, 20, 9, Legends, Direction, Notes, _rulers, _sectionLists, Report)
         End If
 
         ' The footnote is added only when both groups have missing values and footnotes are
@@ -108,9 +108,9 @@ Partial Friend NotInheritable Class ReportBuilder8
             _footnotes(1) += StringTable2.GetText(862963)
             _footnotes(1) += StringTable2.GetText(863143)
             _footnotes(1) += StringTable2.GetText(863321)
-            Call RulerReport2.WriteTitleSection(0, StringTable2.GetText(863386), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
+            Call RulerReport2.WriteTitleSection(0, StringTable2.GetText(863386), 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
 
-            Call ReportPrinter.Commit(ElementType)
+            Call ReportPrinter.Commit(Report)
         End If
 
     End Sub
@@ -212,9 +212,9 @@ Partial Friend NotInheritable Class ReportBuilder8
         End If
 
         If [Step] > 0 Then
-            ElementType.FirstSectionTitle = 1
+            Report.FirstSectionTitle = 1
             Call ReportPrinter.WriteSections([Step], StringTable2.GetText(557538), 23, 23, _
-                           9, Legends, Direction, Notes, _rulers, _sectionLists, ElementType)
+                           9, Legends, Direction, Notes, _rulers, _sectionLists, Report)
         End If
 
         If Cells(1).Miss.NumMiss > 0.0 And _
@@ -231,9 +231,9 @@ Partial Friend NotInheritable Class ReportBuilder8
             _footnotes(1) += StringTable2.GetText(864710)
             _footnotes(1) += StringTable2.GetText(864892)
             _footnotes(1) += StringTable2.GetText(865086)
-            Call RulerReport2.WriteTitleSection(0, StringTable2.GetText(865207), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
+            Call RulerReport2.WriteTitleSection(0, StringTable2.GetText(865207), 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
 
-            Call ReportPrinter.Commit(ElementType)
+            Call ReportPrinter.Commit(Report)
         End If
 
     End Sub

@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private FirstRow As Integer
     Private LastRow As Integer
     Private Precision As Integer
-    Private ElementType As PlotData.HeType
+    Private Report As PlotData.HeType
     Private SeriesCount As Integer
     Private InputSeries As PlotData.ScatPlotInType()
     Private Rotation As Integer
