@@ -14,7 +14,7 @@ Partial Friend NotInheritable Class ReportBuilder15
         ReportPrinter.AddSection(WorksheetCode, R, _end, _sectionLists)
         ReportSettings.LayoutSettings.ReportStyle = 4 + _dataCount
         MatrixPrinter.InitPrinter(_matPrint)
-        _matPrint.Page = _elementKind.PageTitle
+        _matPrint.Page = _report.PageTitle
         _matPrint.SectionTitle = _labels2(63)
         _matPrint.Dbl = _alignment
         ' Six column formats, to match the MaxColumns value set below.
@@ -52,8 +52,8 @@ Partial Friend NotInheritable Class ReportBuilder15
         Next _rowIndex
         Dim NumStyle As Integer
         NumStyle = 0
-        MatrixPrinter.PrintMatrixTable(NumStyle, _matPrint, _covariance, _codes, _variableNames, _rowLabels, _elementKind)
-        ReportPrinter.Commit(_elementKind)
+        MatrixPrinter.PrintMatrixTable(NumStyle, _matPrint, _covariance, _codes, _variableNames, _rowLabels, _report)
+        ReportPrinter.Commit(_report)
         ' Zeroes the values after the table is committed. The array keeps its size until the next
         ' ReDim.
         Array.Clear(_covariance, 0, _covariance.Length)
@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class ReportBuilder15
         ReportPrinter.AddSection(WorksheetCode, R, _end, _sectionLists)
         ReportSettings.LayoutSettings.ReportStyle = 4 + _dataCount
         MatrixPrinter.InitPrinter(_matPrint)
-        _matPrint.Page = _elementKind.PageTitle
+        _matPrint.Page = _report.PageTitle
         _matPrint.SectionTitle = _labels2(29)
         _matPrint.Dbl = _alignment
         _matPrint.ColFormat(1) = _formats(3)
@@ -133,8 +133,8 @@ Partial Friend NotInheritable Class ReportBuilder15
         Next _rowIndex
         Dim NumStyle As Integer
         NumStyle = 0
-        MatrixPrinter.PrintMatrixTable(NumStyle, _matPrint, _covariance, _codes, _variableNames, _rowLabels, _elementKind)
-        ReportPrinter.Commit(_elementKind)
+        MatrixPrinter.PrintMatrixTable(NumStyle, _matPrint, _covariance, _codes, _variableNames, _rowLabels, _report)
+        ReportPrinter.Commit(_report)
         Array.Clear(_covariance, 0, _covariance.Length)
     End Sub
 
@@ -152,7 +152,7 @@ Partial Friend NotInheritable Class ReportBuilder15
         ReportPrinter.AddSection(MaxCols, Title, _end, _sectionLists)
         ReportSettings.LayoutSettings.ReportStyle = 4 + _column
         MatrixPrinter.InitPrinter(_matPrint)
-        _matPrint.Page = _elementKind.PageTitle
+        _matPrint.Page = _report.PageTitle
         _matPrint.SectionTitle = _labels2(12)
         _matPrint.Dbl = _alignment
         For _loopIndex = 1 To 6
@@ -170,8 +170,8 @@ Partial Friend NotInheritable Class ReportBuilder15
         _matPrint.DataRuler = _rulers(2)
         Dim NumStyle As Integer
         NumStyle = 0
-        MatrixPrinter.PrintMatrixTable(NumStyle, _matPrint, _dataMatrix, _rowLabels, _rowLabels, _rowLabels, _elementKind)
-        ReportPrinter.Commit(_elementKind)
+        MatrixPrinter.PrintMatrixTable(NumStyle, _matPrint, _dataMatrix, _rowLabels, _rowLabels, _rowLabels, _report)
+        ReportPrinter.Commit(_report)
     End Sub
 
     ''' <summary>
@@ -188,7 +188,7 @@ Partial Friend NotInheritable Class ReportBuilder15
         i = 158
         Title = 79
         ReportPrinter.AddSection(i, Title, _end, _sectionLists)
-        _matPrint.Page = _elementKind.PageTitle
+        _matPrint.Page = _report.PageTitle
         _matPrint.Dbl = _alignment
         ' This must be set before the fill loop, which shifts every data column right by this
         ' amount.
@@ -235,10 +235,10 @@ Partial Friend NotInheritable Class ReportBuilder15
         Next _rowCounter
         Dim NumStyle As Integer
         NumStyle = 0
-        MatrixPrinter.PrintMatrixTable(NumStyle, _matPrint, _correlation, _rowHeaders, _columnFooters, _columnFooters, _elementKind)
+        MatrixPrinter.PrintMatrixTable(NumStyle, _matPrint, _correlation, _rowHeaders, _columnFooters, _columnFooters, _report)
         Array.Clear(_columnFooters, 0, _columnFooters.Length)
         Array.Clear(_rowHeaders, 0, _rowHeaders.Length)
-        ReportPrinter.Commit(_elementKind)
+        ReportPrinter.Commit(_report)
     End Sub
 End Class
 End Namespace

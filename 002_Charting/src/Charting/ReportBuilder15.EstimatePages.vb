@@ -11,22 +11,22 @@ Partial Friend NotInheritable Class ReportBuilder15
         ReportSettings.LayoutSettings.ReportStyle = 9 + Me._column
         Me._itemCount = 0
         ReportPrinter.AddSection(145, 13, Me._end, Me._sectionLists)
-        Me._elementKind.FirstSectionTitle = 1
+        Me._report.FirstSectionTitle = 1
         For Me._loopIndex = 0 To Me._dataCount
             If Me._itemCount = 0 Then
-                Me._elementKind.TitleRuler = Me._rulers(7)
+                Me._report.TitleRuler = Me._rulers(7)
                 AppHelpers.Tick()
-                ReportPrinter.PrintReport(Me._elementKind)
-                ReportPrinter.ApplyTabsToSelection(Me._rulers(1), Me._elementKind)
-                ReportPrinter.SetPosition(Me._elementKind, 1, 1)
-                ReportPrinter.WriteTitle(Me._labels2(13) & Me._message, 0, Me._elementKind)
-                ReportPrinter.ApplyTabsToSelection(Me._rulers(7), Me._elementKind)
-                ReportPrinter.SetPosition(Me._elementKind, 1, 0)
-                ReportPrinter.WriteCell("", 0, Me._labels2(35), 0, Me._labels2(35), 0, Me._labels2(36), 0, Me._labels2(36), 0, Me._labels2(41), 0, StringTable2.GetText(1075399), 0, Me._elementKind)
-                ReportPrinter.WriteCell(Me._labels2(11), 0, Me._labels2(41), 0, StringTable2.GetText(1075399), 0, Me._labels2(41), 0, StringTable2.GetText(1075399), 0, Me._labels2(45), 0, Me._labels2(45), 0, Me._elementKind)
-                ReportPrinter.SetPosition(Me._elementKind, 1, 1)
-                ReportPrinter.WriteCell(Me._labels2(7), 0, Me._labels2(44), 0, Me._labels2(44), 0, Me._labels2(44), 0, Me._labels2(44), 0, Me._labels2(46), 0, Me._labels2(46), 0, Me._elementKind)
-                ReportPrinter.SetPosition(Me._elementKind, 0, 0)
+                ReportPrinter.PrintReport(Me._report)
+                ReportPrinter.ApplyTabsToSelection(Me._rulers(1), Me._report)
+                ReportPrinter.SetPosition(Me._report, 1, 1)
+                ReportPrinter.WriteTitle(Me._labels2(13) & Me._message, 0, Me._report)
+                ReportPrinter.ApplyTabsToSelection(Me._rulers(7), Me._report)
+                ReportPrinter.SetPosition(Me._report, 1, 0)
+                ReportPrinter.WriteCell("", 0, Me._labels2(35), 0, Me._labels2(35), 0, Me._labels2(36), 0, Me._labels2(36), 0, Me._labels2(41), 0, StringTable2.GetText(1075399), 0, Me._report)
+                ReportPrinter.WriteCell(Me._labels2(11), 0, Me._labels2(41), 0, StringTable2.GetText(1075399), 0, Me._labels2(41), 0, StringTable2.GetText(1075399), 0, Me._labels2(45), 0, Me._labels2(45), 0, Me._report)
+                ReportPrinter.SetPosition(Me._report, 1, 1)
+                ReportPrinter.WriteCell(Me._labels2(7), 0, Me._labels2(44), 0, Me._labels2(44), 0, Me._labels2(44), 0, Me._labels2(44), 0, Me._labels2(46), 0, Me._labels2(46), 0, Me._report)
+                ReportPrinter.SetPosition(Me._report, 0, 0)
             End If
             Me._itemCount = Me._itemCount + 1
             ' A fresh array per row keeps the previous row's values out, so row 0 leaves columns 3
@@ -41,15 +41,15 @@ Partial Friend NotInheritable Class ReportBuilder15
                 Me._rowValues(5) = Me._clusters(Me._current).StdErrors(Me._loopIndex)
                 Me._rowValues(6) = Me._clusters(Me._dataCount).StdErrors(Me._loopIndex)
             End If
-            ReportPrinter.WriteCell(Me._rowLabels(Me._loopIndex), 0, Me._rowValues(1), Me._alignment, Me._rowValues(2), Me._alignment, Me._rowValues(3), Me._alignment, Me._rowValues(4), Me._alignment, Me._rowValues(5), Me._alignment, Me._rowValues(6), Me._alignment, Me._elementKind)
+            ReportPrinter.WriteCell(Me._rowLabels(Me._loopIndex), 0, Me._rowValues(1), Me._alignment, Me._rowValues(2), Me._alignment, Me._rowValues(3), Me._alignment, Me._rowValues(4), Me._alignment, Me._rowValues(5), Me._alignment, Me._rowValues(6), Me._alignment, Me._report)
             ' A page ends after MaxCount rows or at the last row. The fit-statistic rows are
             ' repeated under every page, and resetting _itemCount makes the next row start with a
             ' new header.
             If Me._itemCount = ReportSettings.LayoutSettings.MaxCount Or Me._loopIndex = Me._dataCount Then
-                ReportPrinter.Commit(Me._elementKind)
-                ReportPrinter.WriteCell(Me._labels2(30), 0, FormatHelpers.FormatNumber(Me._clusters(Me._current).RSquared, Me._formats(3)), Me._alignment, FormatHelpers.FormatNumber(Me._clusters(0).RSquared, Me._formats(3)), Me._alignment, Me._elementKind)
-                ReportPrinter.WriteCell(StringTable2.GetText(755524), 0, FormatHelpers.FormatNumber(Me._clusters(Me._current).RootMse, Me._formats(4)), Me._alignment, FormatHelpers.FormatNumber(Me._clusters(0).RootMse, Me._formats(4)), Me._alignment, Me._elementKind)
-                ReportPrinter.Commit(Me._elementKind)
+                ReportPrinter.Commit(Me._report)
+                ReportPrinter.WriteCell(Me._labels2(30), 0, FormatHelpers.FormatNumber(Me._clusters(Me._current).RSquared, Me._formats(3)), Me._alignment, FormatHelpers.FormatNumber(Me._clusters(0).RSquared, Me._formats(3)), Me._alignment, Me._report)
+                ReportPrinter.WriteCell(StringTable2.GetText(755524), 0, FormatHelpers.FormatNumber(Me._clusters(Me._current).RootMse, Me._formats(4)), Me._alignment, FormatHelpers.FormatNumber(Me._clusters(0).RootMse, Me._formats(4)), Me._alignment, Me._report)
+                ReportPrinter.Commit(Me._report)
                 Me._itemCount = 0
                 WriteNotes()
             End If
@@ -75,22 +75,22 @@ Partial Friend NotInheritable Class ReportBuilder15
         ' Cleared so equation text from an earlier call cannot carry into this one.
         Me._noteText = ""
 
-        Me._elementKind.FirstSectionTitle = 1
+        Me._report.FirstSectionTitle = 1
         For Me._loopIndex = 0 To Me._dataCount
             If Me._itemCount = 0 Then
-                Me._elementKind.TitleRuler = Me._rulers(7)
-                ReportPrinter.PrintReport(Me._elementKind)
+                Me._report.TitleRuler = Me._rulers(7)
+                ReportPrinter.PrintReport(Me._report)
                 AppHelpers.Tick()
-                ReportPrinter.ApplyTabsToSelection(Me._rulers(1), Me._elementKind)
-                ReportPrinter.SetPosition(Me._elementKind, 1, 1)
-                ReportPrinter.WriteTitle(Me._labels2(3) & Me._message, 0, Me._elementKind)
-                ReportPrinter.ApplyTabsToSelection(Me._rulers(7), Me._elementKind)
-                ReportPrinter.SetPosition(Me._elementKind, 1, 0)
-                ReportPrinter.WriteCell("", 0, "", 0, "", 0, Me._labels2(36), 0, Me._elementKind)
-                ReportPrinter.WriteCell(Me._labels2(11), 0, Me._labels2(42), 0, Me._labels2(45), 0, Me._labels2(42), 0, Me._elementKind)
-                ReportPrinter.SetPosition(Me._elementKind, 1, 1)
-                ReportPrinter.WriteCell(Me._labels2(7), 0, Me._labels2(43), 0, Me._labels2(46), 0, Me._labels2(43), 0, StringTable2.GetText(1075408), 0, Me._elementKind)
-                ReportPrinter.SetPosition(Me._elementKind, 0, 0)
+                ReportPrinter.ApplyTabsToSelection(Me._rulers(1), Me._report)
+                ReportPrinter.SetPosition(Me._report, 1, 1)
+                ReportPrinter.WriteTitle(Me._labels2(3) & Me._message, 0, Me._report)
+                ReportPrinter.ApplyTabsToSelection(Me._rulers(7), Me._report)
+                ReportPrinter.SetPosition(Me._report, 1, 0)
+                ReportPrinter.WriteCell("", 0, "", 0, "", 0, Me._labels2(36), 0, Me._report)
+                ReportPrinter.WriteCell(Me._labels2(11), 0, Me._labels2(42), 0, Me._labels2(45), 0, Me._labels2(42), 0, Me._report)
+                ReportPrinter.SetPosition(Me._report, 1, 1)
+                ReportPrinter.WriteCell(Me._labels2(7), 0, Me._labels2(43), 0, Me._labels2(46), 0, Me._labels2(43), 0, StringTable2.GetText(1075408), 0, Me._report)
+                ReportPrinter.SetPosition(Me._report, 0, 0)
             End If
             Me._itemCount = Me._itemCount + 1
             Me._rowValues = New Object(6) {}
@@ -133,12 +133,12 @@ Partial Friend NotInheritable Class ReportBuilder15
                 End If
             End If
 
-            ReportPrinter.WriteCell(Me._rowLabels(Me._loopIndex), 0, Me._rowValues(1), Me._alignment, Me._rowValues(2), Me._alignment, Me._rowValues(3), Me._alignment, Me._rowValues(4), Me._alignment, Me._elementKind)
+            ReportPrinter.WriteCell(Me._rowLabels(Me._loopIndex), 0, Me._rowValues(1), Me._alignment, Me._rowValues(2), Me._alignment, Me._rowValues(3), Me._alignment, Me._rowValues(4), Me._alignment, Me._report)
 
             ' _itemCount is reset here so that the next row prints a fresh header on the new page.
             If Me._itemCount = ReportSettings.LayoutSettings.MaxCount Or Me._loopIndex = Me._dataCount Then
                 Me._itemCount = 0
-                ReportPrinter.Commit(Me._elementKind)
+                ReportPrinter.Commit(Me._report)
                 WriteNotes()
             End If
 
@@ -146,9 +146,9 @@ Partial Friend NotInheritable Class ReportBuilder15
         ' Written after the loop, so the equation follows the last page's table and is not
         ' repeated on each page.
         If Me._includeNotes <> 0 Then
-            ReportPrinter.WriteCell(StringTable2.GetText(527420), 0, Me._elementKind)
-            ReportPrinter.WriteCell(Me._noteText, 0, Me._elementKind)
-            ReportPrinter.Commit(Me._elementKind)
+            ReportPrinter.WriteCell(StringTable2.GetText(527420), 0, Me._report)
+            ReportPrinter.WriteCell(Me._noteText, 0, Me._report)
+            ReportPrinter.Commit(Me._report)
             Me._noteText = ""
         End If
     End Sub

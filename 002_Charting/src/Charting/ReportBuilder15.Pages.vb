@@ -5,21 +5,21 @@ Partial Friend NotInheritable Class ReportBuilder15
         ReportSettings.LayoutSettings.ReportStyle = 7 + _column
         _itemCount = 0
         ReportPrinter.AddSection(50, 50, _end, _sectionLists)
-        _elementKind.FirstSectionTitle = 1
+        _report.FirstSectionTitle = 1
         For _loopIndex = 1 To _dataCount
             If _itemCount = 0 Then
-                _elementKind.TitleRuler = _rulers(2)
-                ReportPrinter.PrintReport(_elementKind)
+                _report.TitleRuler = _rulers(2)
+                ReportPrinter.PrintReport(_report)
                 AppHelpers.Tick()
-                ReportPrinter.ApplyTabsToSelection(_rulers(1), _elementKind)
-                ReportPrinter.SetPosition(_elementKind, 1, 1)
-                ReportPrinter.WriteTitle(_labels2(50), 0, _elementKind)
-                ReportPrinter.ApplyTabsToSelection(_rulers(2), _elementKind)
-                ReportPrinter.SetPosition(_elementKind, 1, 0)
-                ReportPrinter.WriteCell(_labels2(60), 0, StringTable2.GetText(532665), 0, _labels2(62), 0, _elementKind)
-                ReportPrinter.SetPosition(_elementKind, 1, 1)
-                ReportPrinter.WriteCell(_labels2(41), 0, _labels2(43), 0, _labels2(30), 0, _labels2(77), 0, _elementKind)
-                ReportPrinter.SetPosition(_elementKind, 0, 0)
+                ReportPrinter.ApplyTabsToSelection(_rulers(1), _report)
+                ReportPrinter.SetPosition(_report, 1, 1)
+                ReportPrinter.WriteTitle(_labels2(50), 0, _report)
+                ReportPrinter.ApplyTabsToSelection(_rulers(2), _report)
+                ReportPrinter.SetPosition(_report, 1, 0)
+                ReportPrinter.WriteCell(_labels2(60), 0, StringTable2.GetText(532665), 0, _labels2(62), 0, _report)
+                ReportPrinter.SetPosition(_report, 1, 1)
+                ReportPrinter.WriteCell(_labels2(41), 0, _labels2(43), 0, _labels2(30), 0, _labels2(77), 0, _report)
+                ReportPrinter.SetPosition(_report, 0, 0)
             End If
             _itemCount = _itemCount + 1
             _rowValues = New Object(3) {}
@@ -40,12 +40,12 @@ Partial Friend NotInheritable Class ReportBuilder15
 
             _rowValues(3) = FormatHelpers.FormatNumber(_norms(_loopIndex), _formats(6))
 
-            ReportPrinter.WriteCell(StringTable2.GetText(532665) & _loopIndex, 0, _rowValues(1), _alignment, _rowValues(2), _alignment, _rowValues(3), _alignment, _elementKind)
+            ReportPrinter.WriteCell(StringTable2.GetText(532665) & _loopIndex, 0, _rowValues(1), _alignment, _rowValues(2), _alignment, _rowValues(3), _alignment, _report)
             ' A page closes after MaxCount rows or at the last item. Resetting the count makes the
             ' next row reprint the page headers.
             If _itemCount = ReportSettings.LayoutSettings.MaxCount Or _loopIndex = _dataCount Then
                 _itemCount = 0
-                ReportPrinter.Commit(_elementKind)
+                ReportPrinter.Commit(_report)
                 WriteNotes()
             End If
         Next _loopIndex
@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class ReportBuilder15
     Private Sub BuildSummaryTable()
         ReportSettings.LayoutSettings.ReportStyle = 4 + _column
         MatrixPrinter.InitPrinter(_matPrint)
-        _matPrint.Page = _elementKind.PageTitle
+        _matPrint.Page = _report.PageTitle
         _columns = _dataCount
         _matPrint.SectionTitle = _labels2(73)
         ReportPrinter.AddSection(86, 73, _end, _sectionLists)
@@ -134,8 +134,8 @@ Partial Friend NotInheritable Class ReportBuilder15
         Else
             _matPrint.Footer1 = _labels2(81)
         End If
-        MatrixPrinter.PrintMatrixTable(0, _matPrint, _correlation, _rowHeaders, _columnHeaders, _columnFooters, _elementKind)
-        ReportPrinter.Commit(_elementKind)
+        MatrixPrinter.PrintMatrixTable(0, _matPrint, _correlation, _rowHeaders, _columnHeaders, _columnFooters, _report)
+        ReportPrinter.Commit(_report)
     End Sub
 
     Private Sub BuildPercentPage()
@@ -143,24 +143,24 @@ Partial Friend NotInheritable Class ReportBuilder15
         ReportSettings.LayoutSettings.ReportStyle = 4 + _column
         _itemCount = 0
         _dimension = 0
-        _elementKind.FirstSectionTitle = 1
+        _report.FirstSectionTitle = 1
 
         For _loopIndex = 1 To _dataCount
             ' The row buffer is recreated each time, so the rates from an earlier row do not carry
             ' over when the factor is not positive.
             ReDim _extras(4)
             If _itemCount = 0 Then
-                _elementKind.TitleRuler = _rulers(6)
-                ReportPrinter.PrintReport(_elementKind)
+                _report.TitleRuler = _rulers(6)
+                ReportPrinter.PrintReport(_report)
                 AppHelpers.Tick()
-                ReportPrinter.ApplyTabsToSelection(_rulers(2), _elementKind)
-                ReportPrinter.SetPosition(_elementKind, 1, 1)
-                ReportPrinter.WriteTitle(_labels2(52), 0, _elementKind)
-                ReportPrinter.SetPosition(_elementKind, 1, 0)
-                ReportPrinter.WriteCell(_labels2(11), 0, _labels2(55), 0, _labels2(30), 0, "", 0, _elementKind)
-                ReportPrinter.SetPosition(_elementKind, 1, 1)
-                ReportPrinter.WriteCell(_labels2(7), 0, _labels2(56), 0, _labels2(58), 0, _labels2(59), 0, _elementKind)
-                ReportPrinter.SetPosition(_elementKind, 0, 0)
+                ReportPrinter.ApplyTabsToSelection(_rulers(2), _report)
+                ReportPrinter.SetPosition(_report, 1, 1)
+                ReportPrinter.WriteTitle(_labels2(52), 0, _report)
+                ReportPrinter.SetPosition(_report, 1, 0)
+                ReportPrinter.WriteCell(_labels2(11), 0, _labels2(55), 0, _labels2(30), 0, "", 0, _report)
+                ReportPrinter.SetPosition(_report, 1, 1)
+                ReportPrinter.WriteCell(_labels2(7), 0, _labels2(56), 0, _labels2(58), 0, _labels2(59), 0, _report)
+                ReportPrinter.SetPosition(_report, 0, 0)
             End If
             _itemCount = _itemCount + 1
 
@@ -177,7 +177,7 @@ Partial Friend NotInheritable Class ReportBuilder15
                 _extras(3) = 1 - _extras(2)
             End If
 
-            ReportPrinter.WriteCell(_rowLabels(_loopIndex), 0, FormatHelpers.FormatNumber(_extras(1), _formats(5)), _alignment, FormatHelpers.FormatNumber(_extras(2), _formats(3)), _alignment, FormatHelpers.FormatNumber(_extras(3), _formats(3)), _alignment, _elementKind)
+            ReportPrinter.WriteCell(_rowLabels(_loopIndex), 0, FormatHelpers.FormatNumber(_extras(1), _formats(5)), _alignment, FormatHelpers.FormatNumber(_extras(2), _formats(3)), _alignment, FormatHelpers.FormatNumber(_extras(3), _formats(3)), _alignment, _report)
 
             If _itemCount = ReportSettings.LayoutSettings.MaxCount Or _loopIndex = _dataCount Then
                 _itemCount = 0
@@ -185,28 +185,28 @@ Partial Friend NotInheritable Class ReportBuilder15
             End If
         Next _loopIndex
         If _dimension = 0 Then
-            ReportPrinter.WriteCell(_labels2(47), 0, _elementKind)
+            ReportPrinter.WriteCell(_labels2(47), 0, _report)
         Else
-            ReportPrinter.WriteCell(_labels2(48), 0, _elementKind)
+            ReportPrinter.WriteCell(_labels2(48), 0, _report)
         End If
 
-        ReportPrinter.Commit(_elementKind)
+        ReportPrinter.Commit(_report)
     End Sub
 
     Private Sub WriteNotes()
         If _headerNote <> "" Then
-            ReportPrinter.WriteCell(_headerNote, 0, _elementKind)
+            ReportPrinter.WriteCell(_headerNote, 0, _report)
         End If
         If _description <> "" Then
-            ReportPrinter.WriteCell(_description, 0, _elementKind)
+            ReportPrinter.WriteCell(_description, 0, _report)
         End If
 
         ' Commit only when at least one note was written.
         If _headerNote > "" Or _description > "" Then
-            ReportPrinter.Commit(_elementKind)
+            ReportPrinter.Commit(_report)
         End If
         ' The table is ended on every call, so each page block closes its own table.
-        ReportPrinter.EndTable(_elementKind)
+        ReportPrinter.EndTable(_report)
     End Sub
 
 End Class

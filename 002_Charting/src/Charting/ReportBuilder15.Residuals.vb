@@ -157,7 +157,7 @@ Partial Friend NotInheritable Class ReportBuilder15
         End With
         _itemCount = 0
         ReportPrinter.AddSection(64, 64, _end, _sectionLists)
-        _elementKind.FirstSectionTitle = 1
+        _report.FirstSectionTitle = 1
         For _clusterId = 1 To _code
             If _clusterId Mod 1000 = 0 Then
 
@@ -167,15 +167,15 @@ Partial Friend NotInheritable Class ReportBuilder15
 
             ' The column header is reprinted at the start of each block of MaxCount rows.
             If _itemCount = 0 Then
-                _elementKind.TitleRuler = _rulers(9)
+                _report.TitleRuler = _rulers(9)
 
                 AppHelpers.Tick()
-                ReportPrinter.PrintReport(_elementKind)
-                ReportPrinter.ApplyTabsToSelection(_rulers(9), _elementKind)
-                ReportPrinter.SetPosition(_elementKind, 1, 1)
-                ReportPrinter.WriteTitle(_labels2(64) & _message, 0, _elementKind)
-                ReportPrinter.WriteCell(_labels2(101), 0, _labels2(97), 0, _labels2(98), 0, _labels2(105), 0, _elementKind)
-                ReportPrinter.SetPosition(_elementKind, 0, 0)
+                ReportPrinter.PrintReport(_report)
+                ReportPrinter.ApplyTabsToSelection(_rulers(9), _report)
+                ReportPrinter.SetPosition(_report, 1, 1)
+                ReportPrinter.WriteTitle(_labels2(64) & _message, 0, _report)
+                ReportPrinter.WriteCell(_labels2(101), 0, _labels2(97), 0, _labels2(98), 0, _labels2(105), 0, _report)
+                ReportPrinter.SetPosition(_report, 0, 0)
             End If
             _itemCount = _itemCount + 1
             ReDim _rowValues(4)
@@ -185,11 +185,11 @@ Partial Friend NotInheritable Class ReportBuilder15
             _rowValues(2) = _comments(_clusterId)
             _rowValues(4) = _centers(_clusterId)
 
-            ReportPrinter.WriteCell(_rowValues(1), _alignment, _rowValues(2), _alignment, _rowValues(3), _alignment, _rowValues(4), _alignment, _elementKind)
+            ReportPrinter.WriteCell(_rowValues(1), _alignment, _rowValues(2), _alignment, _rowValues(3), _alignment, _rowValues(4), _alignment, _report)
             If _itemCount = ReportSettings.LayoutSettings.MaxCount Or _clusterId = _code Then _itemCount = 0
         Next _clusterId
 
-        ReportPrinter.Commit(_elementKind)
+        ReportPrinter.Commit(_report)
     End Sub
 
 End Class

@@ -8,23 +8,23 @@ Partial Friend NotInheritable Class ReportBuilder15
     Private Sub WriteTitleSection()
         ReportSettings.LayoutSettings.ReportStyle = 12
         'initialize
-        _elementKind.TitleRuler = _rulers(6)
-        ReportPrinter.PrintReport(_elementKind)
-        ReportPrinter.ApplyTabsToSelection(_rulers(1), _elementKind)
-        ReportPrinter.SetPosition(_elementKind, 1, 1)
-        _elementKind.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle(_labels2(2) + _message, 0, _elementKind)
+        _report.TitleRuler = _rulers(6)
+        ReportPrinter.PrintReport(_report)
+        ReportPrinter.ApplyTabsToSelection(_rulers(1), _report)
+        ReportPrinter.SetPosition(_report, 1, 1)
+        _report.FirstSectionTitle = 1
+        ReportPrinter.WriteTitle(_labels2(2) + _message, 0, _report)
         ReportPrinter.AddSection(152, 2, _end, _sectionLists)
-        ReportPrinter.ApplyTabsToSelection(_rulers(4), _elementKind)
-        ReportPrinter.SetPosition(_elementKind, 1, 0)
-        ReportPrinter.WriteCell("", 0, "", 0, _labels2(163), 0, _labels2(18), 0, "", 0, _labels2(161), 0, _elementKind)
-        ReportPrinter.SetPosition(_elementKind, 1, 1)
+        ReportPrinter.ApplyTabsToSelection(_rulers(4), _report)
+        ReportPrinter.SetPosition(_report, 1, 0)
+        ReportPrinter.WriteCell("", 0, "", 0, _labels2(163), 0, _labels2(18), 0, "", 0, _labels2(161), 0, _report)
+        ReportPrinter.SetPosition(_report, 1, 1)
         ReportPrinter.WriteCell(_labels2(10), 0, _labels2(17), 0, _labels2(164), 0, _labels2(165), 0, _labels2(33), _
-        0, _labels2(28), 0, _elementKind)
-        ReportPrinter.SetPosition(_elementKind, 0, 0)
+        0, _labels2(28), 0, _report)
+        ReportPrinter.SetPosition(_report, 0, 0)
         'calculate
         _total = _means(_column) * _means(_column) * _totalWeight
-        ReportPrinter.WriteCell(_labels2(32), 0, 1, _alignment, _total, _alignment, _total, _alignment, _elementKind)
+        ReportPrinter.WriteCell(_labels2(32), 0, 1, _alignment, _total, _alignment, _total, _alignment, _report)
         ' The explained sum of squares is the total sum times R-squared, and the residual is what
         ' remains. With a total of 200 and R-squared 0.75, that gives 150 explained and 50
         ' residual.
@@ -67,42 +67,42 @@ Partial Friend NotInheritable Class ReportBuilder15
         'write
         ReportPrinter.WriteCell(_labels2(19), 0, _dataCount, _alignment, _explainedSum, _alignment, _explainedMeanSquare, _alignment, _
         FormatHelpers.FormatNumber(_fRatio, StringTable2.GetText(804723)), _alignment, _
-        FormatHelpers.FormatNumber(_pValue, StringTable2.GetText(802534)), _alignment, _elementKind)
-        ReportPrinter.WriteCell(_labels2(24), 0, _degreesOfFreedom, _alignment, _residual, _alignment, _variance, _alignment, _elementKind)
+        FormatHelpers.FormatNumber(_pValue, StringTable2.GetText(802534)), _alignment, _report)
+        ReportPrinter.WriteCell(_labels2(24), 0, _degreesOfFreedom, _alignment, _residual, _alignment, _variance, _alignment, _report)
         ' The total row uses n - 1 degrees of freedom, so a single observation divides by zero
         ' here.
         ReportPrinter.WriteCell(_labels2(37), 0, _observationCount - 1, _alignment, _values(_column), _alignment, _values(_column) / _
-        (_observationCount - 1), _alignment, _elementKind)
-        ReportPrinter.Commit(_elementKind)
-        ReportPrinter.ApplyTabsToSelection(_rulers(5), _elementKind)
-        ReportPrinter.WriteCell(_labels2(39), 0, _means(_column), _alignment, _elementKind)
-        ReportPrinter.WriteCell(_labels2(38), 0, _sigma, _alignment, _elementKind)
-        ReportPrinter.WriteCell(_labels2(30), 0, FormatHelpers.FormatNumber(_clusters(_current).RSquared, _formats(3)), _alignment, _elementKind)
-        ReportPrinter.WriteCell(_labels2(40), 0, _slope, _alignment, _elementKind)
+        (_observationCount - 1), _alignment, _report)
+        ReportPrinter.Commit(_report)
+        ReportPrinter.ApplyTabsToSelection(_rulers(5), _report)
+        ReportPrinter.WriteCell(_labels2(39), 0, _means(_column), _alignment, _report)
+        ReportPrinter.WriteCell(_labels2(38), 0, _sigma, _alignment, _report)
+        ReportPrinter.WriteCell(_labels2(30), 0, FormatHelpers.FormatNumber(_clusters(_current).RSquared, _formats(3)), _alignment, _report)
+        ReportPrinter.WriteCell(_labels2(40), 0, _slope, _alignment, _report)
         If _headerNote <> "" Then
-            ReportPrinter.WriteCell(_headerNote, 0, _elementKind)
+            ReportPrinter.WriteCell(_headerNote, 0, _report)
         End If
         If _description <> "" Then
-            ReportPrinter.WriteCell(_description, 0, _elementKind)
+            ReportPrinter.WriteCell(_description, 0, _report)
         End If
-        ReportPrinter.Commit(_elementKind)
+        ReportPrinter.Commit(_report)
     End Sub
 
     Private Sub WriteSummarySection()
         ReportSettings.LayoutSettings.ReportStyle = 4 + _column
-        _elementKind.TitleRuler = _rulers(6)
-        ReportPrinter.PrintReport(_elementKind)
-        ReportPrinter.ApplyTabsToSelection(_rulers(1), _elementKind)
-        ReportPrinter.SetPosition(_elementKind, 1, 1)
-        _elementKind.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle(_labels2(6), 0, _elementKind)
+        _report.TitleRuler = _rulers(6)
+        ReportPrinter.PrintReport(_report)
+        ReportPrinter.ApplyTabsToSelection(_rulers(1), _report)
+        ReportPrinter.SetPosition(_report, 1, 1)
+        _report.FirstSectionTitle = 1
+        ReportPrinter.WriteTitle(_labels2(6), 0, _report)
         ReportPrinter.AddSection(144, 6, _end, _sectionLists)
-        ReportPrinter.ApplyTabsToSelection(_rulers(8), _elementKind)
-        ReportPrinter.SetPosition(_elementKind, 1, 0)
-        ReportPrinter.WriteCell("", 0, "", 0, "", 0, _labels2(23), 0, _elementKind)
-        ReportPrinter.SetPosition(_elementKind, 1, 1)
-        ReportPrinter.WriteCell(_labels2(7), 0, _labels2(9), 0, _labels2(18), 0, _labels2(20), 0, _labels2(168), 0, _labels2(169), 0, _elementKind)
-        ReportPrinter.SetPosition(_elementKind, 0, 0)
+        ReportPrinter.ApplyTabsToSelection(_rulers(8), _report)
+        ReportPrinter.SetPosition(_report, 1, 0)
+        ReportPrinter.WriteCell("", 0, "", 0, "", 0, _labels2(23), 0, _report)
+        ReportPrinter.SetPosition(_report, 1, 1)
+        ReportPrinter.WriteCell(_labels2(7), 0, _labels2(9), 0, _labels2(18), 0, _labels2(20), 0, _labels2(168), 0, _labels2(169), 0, _report)
+        ReportPrinter.SetPosition(_report, 0, 0)
         For _loopIndex = 1 To _column
             ' Maps diagonal element (i, i) to its storage indices in _covarianceMatrix.
             MatrixPrinter.ComputeBlockPosition(_loopIndex, _loopIndex, _rowCursor, _columnIndex)
@@ -113,16 +113,16 @@ Partial Friend NotInheritable Class ReportBuilder15
                 _mean = Math.Sqrt(_covarianceMatrix(_rowCursor, _columnIndex) / (_observationCount - 1))
             End If
             ReportPrinter.WriteCell(_rowLabels(_loopIndex), 0, _observationCount, _alignment, _means(_loopIndex), _alignment, _
-            _mean, _alignment, _minValues(_loopIndex), _alignment, _maxValues(_loopIndex), _alignment, _elementKind)
+            _mean, _alignment, _minValues(_loopIndex), _alignment, _maxValues(_loopIndex), _alignment, _report)
         Next _loopIndex
-        ReportPrinter.Commit(_elementKind)
+        ReportPrinter.Commit(_report)
     End Sub
 
     Private Sub WriteMatrixTable()
         ReportPrinter.AddSection(115, 115, _end, _sectionLists)
         ReportSettings.LayoutSettings.ReportStyle = 4 + _dataCount
         MatrixPrinter.InitPrinter(_matPrint)
-        _matPrint.Page = _elementKind.PageTitle
+        _matPrint.Page = _report.PageTitle
         _matPrint.SectionTitle = _labels2(115)
         _matPrint.Dbl = _alignment
         For _loopIndex = 1 To 6
@@ -157,7 +157,7 @@ Partial Friend NotInheritable Class ReportBuilder15
                 _covariance(_rowIndex, _loopIndex) = _clusters(_rowIndex).StandardizedBetas(_loopIndex)
             Next _loopIndex
         Next _rowIndex
-        MatrixPrinter.PrintMatrixTable(0, _matPrint, _covariance, _codes, _variableNames, _rowLabels, _elementKind)
+        MatrixPrinter.PrintMatrixTable(0, _matPrint, _covariance, _codes, _variableNames, _rowLabels, _report)
         ' Zeros the matrix after printing, but the array stays allocated.
         Array.Clear(_covariance, 0, _covariance.Length)
     End Sub

@@ -142,7 +142,7 @@ Namespace Charting
         Private _dataCount As Integer
         Private _maxIndex As Integer
         Private _seed As Integer
-        Private _elementKind As PlotData.HeType
+        Private _report As PlotData.HeType
         Private _input As PlotData.ScatPlotInType
         Private _plots() As ChartStructures.ScatterPlotType
         Private _secondInput As PlotData.ScatPlotInType
