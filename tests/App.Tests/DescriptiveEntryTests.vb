@@ -118,7 +118,7 @@ Public Class DescriptiveEntryTests
         SetField(tb, "LayoutIndex", 3)
         SetField(tb, "LabelIndex", 79)
         SetField(tb, "ReplicateCount", 1)
-        SetField(tb, "Chart", Report("Factorial"))
+        SetField(tb, "Report", Report("Factorial"))
         SetField(tb, "ColumnFactors", New StatisticalTypes.FactorType(2) {})
         SetField(tb, "Factors", New StatisticalTypes.FactorType(1) {})
         ' The row buffer spans the sheet's columns (SortColumnIndex).

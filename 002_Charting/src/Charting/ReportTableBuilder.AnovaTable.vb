@@ -11,27 +11,27 @@ Partial Friend NotInheritable Class ReportTableBuilder
         HighlightIndex = 0
         PooledEffectSS = 0
         Tolerances.PageLayout.ColumnCount = ItemCount + 8
-        ReportPrinter.PrintReport(Chart)
-        With Chart
-            ReportPrinter.SetPosition(Chart, 1, 1)
+        ReportPrinter.PrintReport(Report)
+        With Report
+            ReportPrinter.SetPosition(Report, 1, 1)
         End With
-        Chart.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle(_labels(6) + ReportSettings.ColumnLabels(LabelIndex), 0, Chart)
+        Report.FirstSectionTitle = 1
+        ReportPrinter.WriteTitle(_labels(6) + ReportSettings.ColumnLabels(LabelIndex), 0, Report)
 
         ReportPrinter.AddSection(1, 6, _sectionIndex, Sections)
-        ReportPrinter.Commit(Chart)
+        ReportPrinter.Commit(Report)
 
-        ReportPrinter.ApplyTabsToSelection(_rulers(2), Chart)
+        ReportPrinter.ApplyTabsToSelection(_rulers(2), Report)
         If Horizon > 0 Then
-            ReportPrinter.WriteCell(ResourceStrings.GetString(910293) & ReportSettings.ColumnLabels(Horizon), 0, Chart)
-            ReportPrinter.Commit(Chart)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(910293) & ReportSettings.ColumnLabels(Horizon), 0, Report)
+            ReportPrinter.Commit(Report)
         End If
-        ReportPrinter.ApplyTabsToSelection(_rulers(3), Chart)
-        ReportPrinter.WriteCell(ResourceStrings.GetString(529864), 0, ResourceStrings.GetString(529864), 0, "", 0, ResourceStrings.GetString(339307), 0, "", 0, ResourceStrings.GetString(529533), 0, ResourceStrings.GetString(910310), 0, Chart)
-        ReportPrinter.WriteCell(ResourceStrings.GetString(528569), 0, ResourceStrings.GetString(64941), 0, ResourceStrings.GetString(527415), 0, ResourceStrings.GetString(529570), 0, ResourceStrings.GetString(527570), 0, ResourceStrings.GetString(527484), 0, ResourceStrings.GetString(910337), 0, Chart)
+        ReportPrinter.ApplyTabsToSelection(_rulers(3), Report)
+        ReportPrinter.WriteCell(ResourceStrings.GetString(529864), 0, ResourceStrings.GetString(529864), 0, "", 0, ResourceStrings.GetString(339307), 0, "", 0, ResourceStrings.GetString(529533), 0, ResourceStrings.GetString(910310), 0, Report)
+        ReportPrinter.WriteCell(ResourceStrings.GetString(528569), 0, ResourceStrings.GetString(64941), 0, ResourceStrings.GetString(527415), 0, ResourceStrings.GetString(529570), 0, ResourceStrings.GetString(527570), 0, ResourceStrings.GetString(527484), 0, ResourceStrings.GetString(910337), 0, Report)
 
-        With Chart
-            ReportPrinter.SetPosition(Chart, 0, 0)
+        With Report
+            ReportPrinter.SetPosition(Report, 0, 0)
         End With
         For FirstRank = 1 To ItemCount
             ActiveFlag = 1
@@ -81,25 +81,25 @@ Partial Friend NotInheritable Class ReportTableBuilder
                     GroupLabel = ResourceStrings.GetString(275732)
                 End If
             End If
-            ReportPrinter.WriteCell(CStr(FirstRank), 0, Caption2, 0, ResourceStrings.GetString(28068), 0, FormatHelpers.FormatNumber(EffectMeanSquare, LeftLabel), Alignment, FormatHelpers.FormatNumber(FRatio, ResourceStrings.GetString(804256)), Alignment, FormatHelpers.FormatNumber(PValue, ResourceStrings.GetString(802534)), Alignment, GroupLabel, 0, Chart)
+            ReportPrinter.WriteCell(CStr(FirstRank), 0, Caption2, 0, ResourceStrings.GetString(28068), 0, FormatHelpers.FormatNumber(EffectMeanSquare, LeftLabel), Alignment, FormatHelpers.FormatNumber(FRatio, ResourceStrings.GetString(804256)), Alignment, FormatHelpers.FormatNumber(PValue, ResourceStrings.GetString(802534)), Alignment, GroupLabel, 0, Report)
         Next FirstRank
         ' This guard skips the pooled row when Level is 1, which also avoids dividing by zero. For
         ' example, 6/(4-1) = 2.
         If Level > 1 Then
             EffectSS = PooledEffectSS / (Level - 1)
-            ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(714283), 0, CStr(Level - 1), 0, FormatHelpers.FormatNumber(EffectSS, LeftLabel), Alignment, Chart)
+            ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(714283), 0, CStr(Level - 1), 0, FormatHelpers.FormatNumber(EffectSS, LeftLabel), Alignment, Report)
         End If
-        ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(267634), 0, CStr(ErrorDf), 0, FormatHelpers.FormatNumber(ErrorMeanSquare, LeftLabel), Alignment, Chart)
-        ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(505461), 0, CStr(_sampleCount - 1), 0, FormatHelpers.FormatNumber(TotalSS, LeftLabel), Alignment, Chart)
+        ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(267634), 0, CStr(ErrorDf), 0, FormatHelpers.FormatNumber(ErrorMeanSquare, LeftLabel), Alignment, Report)
+        ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(505461), 0, CStr(_sampleCount - 1), 0, FormatHelpers.FormatNumber(TotalSS, LeftLabel), Alignment, Report)
 
-        ReportPrinter.Commit(Chart)
+        ReportPrinter.Commit(Report)
         ' At most one note is written, and EnteredErrorVariance takes precedence over DroppedCount.
         If EnteredErrorVariance > 0 Then
-            ReportPrinter.WriteCell(ResourceStrings.GetString(910360), 0, Chart)
-            ReportPrinter.Commit(Chart)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(910360), 0, Report)
+            ReportPrinter.Commit(Report)
         ElseIf DroppedCount > 0 Then
-            ReportPrinter.WriteCell(ResourceStrings.GetString(910487), 0, Chart)
-            ReportPrinter.Commit(Chart)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(910487), 0, Report)
+            ReportPrinter.Commit(Report)
         End If
     End Sub
 #End Region

@@ -8,14 +8,14 @@ Partial Friend NotInheritable Class ReportTableBuilder
         ' local statistics
         ReportSettings.LayoutSettings.ReportStyle = 12 + DefiningWordCount
         ' output variables
-        ReportPrinter.PrintReport(Chart)
-        ReportPrinter.SetPosition(Chart, 1, 1)
-        ReportPrinter.ApplyTabsToSelection(_rulers(2), Chart)
-        Chart.FirstSectionTitle = 1
+        ReportPrinter.PrintReport(Report)
+        ReportPrinter.SetPosition(Report, 1, 1)
+        ReportPrinter.ApplyTabsToSelection(_rulers(2), Report)
+        Report.FirstSectionTitle = 1
         ' set sections
-        ReportPrinter.WriteTitle(_labels(7), 0, Chart)
+        ReportPrinter.WriteTitle(_labels(7), 0, Report)
         ReportPrinter.AddSection(1, 7, _sectionIndex, Sections)
-        ReportPrinter.SetPosition(Chart, 0, 0)
+        ReportPrinter.SetPosition(Report, 0, 0)
         ' numbers
         Caption2 = Trim(CStr(ReplicateCount)) + StringTable2.GetText(175667) + CStr(2 ^ GeneratorCount) + StringTable2.GetText(910619) + CStr(FactorCount) + StringTable2.GetText(910652)
         ' A single level skips the per-level figures, so the division below runs only when Level
@@ -28,15 +28,15 @@ Partial Friend NotInheritable Class ReportTableBuilder
             ' must be nonzero for a finite figure.
             Caption2 = Caption2 + StringTable2.GetText(510189) + CStr(Level) + StringTable2.GetText(910669) + CStr(_sampleCount / Level / ReplicateCount) + StringTable2.GetText(910692)
         End If
-        ReportPrinter.WriteCell(Caption2, 0, Chart)
+        ReportPrinter.WriteCell(Caption2, 0, Report)
         Caption2 = ""
-        ReportPrinter.Commit(Chart)
+        ReportPrinter.Commit(Report)
         ' main effects
         If GeneratorCount > 0 Then
-            ReportPrinter.SetPosition(Chart, 1, 1)
-            ReportPrinter.WriteCell(_labels(8), 0, Chart)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            ReportPrinter.WriteCell(_labels(8), 0, Report)
             ReportPrinter.AddSection(1, 8, _sectionIndex, Sections)
-            ReportPrinter.SetPosition(Chart, 0, 0)
+            ReportPrinter.SetPosition(Report, 0, 0)
             ' header line
             Caption2 = StringTable2.GetText(910705)
 
@@ -49,20 +49,20 @@ Partial Friend NotInheritable Class ReportTableBuilder
                 ' Each factor name is added before the length test, so a flushed line can run past
                 ' 70 characters and keeps its trailing separator.
                 If Len(Caption2) > 70 Then
-                    ReportPrinter.WriteCell(Caption2, 0, Chart)
+                    ReportPrinter.WriteCell(Caption2, 0, Report)
                     Caption2 = ""
                 End If
             Next CurrentRank
             ' This writes whatever follows the last flush. It may be empty if the last name
             ' triggered a flush.
-            ReportPrinter.WriteCell(Caption2, 0, Chart)
+            ReportPrinter.WriteCell(Caption2, 0, Report)
             Caption2 = ""
-            ReportPrinter.Commit(Chart)
+            ReportPrinter.Commit(Report)
             ' covariates
-            ReportPrinter.SetPosition(Chart, 1, 1)
-            ReportPrinter.WriteCell(_labels(9), 0, Chart)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            ReportPrinter.WriteCell(_labels(9), 0, Report)
             ReportPrinter.AddSection(1, 9, _sectionIndex, Sections)
-            ReportPrinter.SetPosition(Chart, 0, 0)
+            ReportPrinter.SetPosition(Report, 0, 0)
             ' Values line
             Caption2 = StringTable2.GetText(910714)
 
@@ -71,9 +71,9 @@ Partial Friend NotInheritable Class ReportTableBuilder
                 Caption2 = Caption2 + Chr(CurrentRank + 64) + StringTable2.GetText(50052)
             Next CurrentRank
             Caption2 = Caption2 + StringTable2.GetText(910771)
-            ReportPrinter.WriteCell(Caption2, 0, Chart)
-            ReportPrinter.WriteCell(StringTable2.GetText(910776), 0, Chart)
-            ReportPrinter.WriteCell(StringTable2.GetText(910881), 0, Chart)
+            ReportPrinter.WriteCell(Caption2, 0, Report)
+            ReportPrinter.WriteCell(StringTable2.GetText(910776), 0, Report)
+            ReportPrinter.WriteCell(StringTable2.GetText(910881), 0, Report)
             Caption2 = ""
             For FirstRank = 1 To GeneratorCount
                 ' Extra terms continue the lettering after the factors: with BaseFactorCount 3, the first
@@ -81,14 +81,14 @@ Partial Friend NotInheritable Class ReportTableBuilder
                 ' one character.
                 Caption2 = Caption2 + Chr(BaseFactorCount + 64 + FirstRank) + StringTable2.GetText(180058) + Left(GeneratorWords(FirstRank), Len(GeneratorWords(FirstRank)) - 1) + StringTable2.GetText(50052)
             Next FirstRank
-            ReportPrinter.WriteCell(Caption2, 0, Chart)
-            ReportPrinter.Commit(Chart)
+            ReportPrinter.WriteCell(Caption2, 0, Report)
+            ReportPrinter.Commit(Report)
         End If
         ' residuals
         If Horizon > 0 Then
-            ReportPrinter.SetPosition(Chart, 1, 1)
-            ReportPrinter.WriteCell(StringTable2.GetText(910948), 0, Chart)
-            ReportPrinter.SetPosition(Chart, 0, 0)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            ReportPrinter.WriteCell(StringTable2.GetText(910948), 0, Report)
+            ReportPrinter.SetPosition(Report, 0, 0)
             ' values
             If FirstIndex > 0 Then
                 ReDim AxisLabels(FirstIndex)
@@ -109,10 +109,10 @@ Partial Friend NotInheritable Class ReportTableBuilder
                     Next FirstVisible
                 Next FirstRank
                 AxisLabels = Nothing
-                ReportPrinter.WriteCell(Caption2, 0, Chart)
+                ReportPrinter.WriteCell(Caption2, 0, Report)
                 Caption2 = ""
             End If
-            ReportPrinter.Commit(Chart)
+            ReportPrinter.Commit(Report)
         End If
     End Sub
 End Class

@@ -7,16 +7,16 @@ Partial Friend NotInheritable Class ReportTableBuilder
 	
 	Private Sub BuildWrappedSection()
 		ReportSettings.LayoutSettings.ReportStyle = 5 + ItemCount
-		ReportPrinter.PrintReport(Chart)
-		ReportPrinter.SetPosition(Chart, 1, 1)
-		Chart.FirstSectionTitle = 1
-		ReportPrinter.WriteTitle(_labels(3), 0, Chart)
+		ReportPrinter.PrintReport(Report)
+		ReportPrinter.SetPosition(Report, 1, 1)
+		Report.FirstSectionTitle = 1
+		ReportPrinter.WriteTitle(_labels(3), 0, Report)
 		ReportPrinter.AddSection(1, 3, _sectionIndex, Sections)
-		ReportPrinter.Commit(Chart)
-		ReportPrinter.ApplyTabsToSelection(_rulers(5), Chart)
-		ReportPrinter.WriteCell(StringTable2.GetText(529864), 0, StringTable2.GetText(847084), 0, Chart)
-		ReportPrinter.WriteCell(StringTable2.GetText(528569), 0, StringTable2.GetText(910094), 0, Chart)
-		ReportPrinter.SetPosition(Chart, 0, 0)
+		ReportPrinter.Commit(Report)
+		ReportPrinter.ApplyTabsToSelection(_rulers(5), Report)
+		ReportPrinter.WriteCell(StringTable2.GetText(529864), 0, StringTable2.GetText(847084), 0, Report)
+		ReportPrinter.WriteCell(StringTable2.GetText(528569), 0, StringTable2.GetText(910094), 0, Report)
+		ReportPrinter.SetPosition(Report, 0, 0)
 		If MaxLength = 100 Then
 			MaxLength = FactorCount
 		End If
@@ -68,33 +68,33 @@ Partial Friend NotInheritable Class ReportTableBuilder
 					Descriptions2(FirstRank) = Descriptions2(FirstRank) & StringTable2.GetText(910115)
 				End If
 			End If
-			ReportPrinter.WriteCell(CStr(FirstRank), 0, Descriptions2(FirstRank), 0, Chart)
+			ReportPrinter.WriteCell(CStr(FirstRank), 0, Descriptions2(FirstRank), 0, Report)
 		Next
-		ReportPrinter.Commit(Chart)
+		ReportPrinter.Commit(Report)
 	End Sub
 
 	Private Sub BuildStatisticsReport()
 		ReportSettings.LayoutSettings.ReportStyle = 4 + ItemCount
-		ReportPrinter.PrintReport(Chart)
-		ReportPrinter.SetPosition(Chart, 1, 1)
-		Chart.FirstSectionTitle = 1
-		ReportPrinter.WriteTitle(_labels(4) & StringTable2.GetText(50052) & Factors(1).VarName, 0, Chart)
+		ReportPrinter.PrintReport(Report)
+		ReportPrinter.SetPosition(Report, 1, 1)
+		Report.FirstSectionTitle = 1
+		ReportPrinter.WriteTitle(_labels(4) & StringTable2.GetText(50052) & Factors(1).VarName, 0, Report)
 		ReportPrinter.AddSection(1, 4, _sectionIndex, Sections)
-		ReportPrinter.Commit(Chart)
-		ReportPrinter.ApplyTabsToSelection(_rulers(2), Chart)
-		ReportPrinter.SetPosition(Chart, 0, 0)
-		ReportPrinter.SetPosition(Chart, 1, 1)
-		ReportPrinter.ApplyTabsToSelection(_rulers(4), Chart)
-		ReportPrinter.WriteCell(StringTable2.GetText(529864), 0, StringTable2.GetText(529864), 0, "", 0, "", 0, StringTable2.GetText(756746), 0, StringTable2.GetText(127550), 0, Chart)
-		ReportPrinter.WriteCell(StringTable2.GetText(528569), 0, StringTable2.GetText(64941), 0, StringTable2.GetText(910130), 0, StringTable2.GetText(910143), 0, StringTable2.GetText(713192), 0, StringTable2.GetText(267634), 0, Chart)
-		ReportPrinter.SetPosition(Chart, 0, 0)
+		ReportPrinter.Commit(Report)
+		ReportPrinter.ApplyTabsToSelection(_rulers(2), Report)
+		ReportPrinter.SetPosition(Report, 0, 0)
+		ReportPrinter.SetPosition(Report, 1, 1)
+		ReportPrinter.ApplyTabsToSelection(_rulers(4), Report)
+		ReportPrinter.WriteCell(StringTable2.GetText(529864), 0, StringTable2.GetText(529864), 0, "", 0, "", 0, StringTable2.GetText(756746), 0, StringTable2.GetText(127550), 0, Report)
+		ReportPrinter.WriteCell(StringTable2.GetText(528569), 0, StringTable2.GetText(64941), 0, StringTable2.GetText(910130), 0, StringTable2.GetText(910143), 0, StringTable2.GetText(713192), 0, StringTable2.GetText(267634), 0, Report)
+		ReportPrinter.SetPosition(Report, 0, 0)
 		' With no samples the first scale is printed as 0 instead of dividing by zero.
 		If _sampleCount > 0 Then
 			Scale = Math.Sqrt(ErrorMeanSquare / _sampleCount)
 		Else
 			Scale = 0
 		End If
-		ReportPrinter.WriteCell(StringTable2.GetText(5584), 0, StringTable2.GetText(910156), 0, "", 0, "", 0, FormatHelpers.FormatNumber(GrandMean, NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Chart)
+		ReportPrinter.WriteCell(StringTable2.GetText(5584), 0, StringTable2.GetText(910156), 0, "", 0, "", 0, FormatHelpers.FormatNumber(GrandMean, NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Report)
 		If ErrorMeanSquare > 0 Then
 			' This is twice the scale printed above, from the same ErrorMeanSquare and _sampleCount. For
 			' example, ErrorMeanSquare 50 and 8 samples give 2.5 above and 5 here. Every ranked row
@@ -116,11 +116,11 @@ Partial Friend NotInheritable Class ReportTableBuilder
 			FirstRank = Breaks(ItemCount - ListIndex + 1)
 			NormalizeItem()
 			' Caption2 is printed right after NormalizeItem runs for this FirstRank.
-			ReportPrinter.WriteCell(CStr(FirstRank), 0, Caption2, 0, FormatHelpers.FormatNumber(MinusMeans(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(PlusMeans(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(EffectEstimates(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Chart)
+			ReportPrinter.WriteCell(CStr(FirstRank), 0, Caption2, 0, FormatHelpers.FormatNumber(MinusMeans(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(PlusMeans(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(EffectEstimates(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Report)
 		Next
 		Array.Clear(AbsoluteValues, 0, AbsoluteValues.Length)
 		Erase Breaks
-		ReportPrinter.Commit(Chart)
+		ReportPrinter.Commit(Report)
 	End Sub
 End Class
 End Namespace

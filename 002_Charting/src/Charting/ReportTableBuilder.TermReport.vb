@@ -10,24 +10,24 @@ Partial Friend NotInheritable Class ReportTableBuilder
         'Set counters:
         ReportSettings.LayoutSettings.ReportStyle = 12
 
-        ReportPrinter.SetPosition(Chart, 1, 1)
+        ReportPrinter.SetPosition(Report, 1, 1)
 
         'Set other values:
-        Chart.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle(_labels(5) & Factors(1).VarName, 0, Chart)
+        Report.FirstSectionTitle = 1
+        ReportPrinter.WriteTitle(_labels(5) & Factors(1).VarName, 0, Report)
         'Write row heading to sheet label
         ReportPrinter.AddSection(1, 5, _sectionIndex, Sections)
         'Write the previously defined line to the sheet
-        ReportPrinter.Commit(Chart)
+        ReportPrinter.Commit(Report)
 
-        ReportPrinter.ApplyTabsToSelection(_rulers(2), Chart)
-        ReportPrinter.SetPosition(Chart, 0, 0)
-        ReportPrinter.SetPosition(Chart, 1, 1)
-        ReportPrinter.ApplyTabsToSelection(_rulers(4), Chart)
+        ReportPrinter.ApplyTabsToSelection(_rulers(2), Report)
+        ReportPrinter.SetPosition(Report, 0, 0)
+        ReportPrinter.SetPosition(Report, 1, 1)
+        ReportPrinter.ApplyTabsToSelection(_rulers(4), Report)
 
-        ReportPrinter.WriteCell(StringTable2.GetText(529864), 0, StringTable2.GetText(529864), 0, "", 0, "", 0, StringTable2.GetText(756746), 0, StringTable2.GetText(127550), 0, Chart)
-        ReportPrinter.WriteCell(StringTable2.GetText(528569), 0, StringTable2.GetText(64941), 0, StringTable2.GetText(910130), 0, StringTable2.GetText(910143), 0, StringTable2.GetText(713192), 0, StringTable2.GetText(267634), 0, Chart)
-        ReportPrinter.SetPosition(Chart, 0, 0)
+        ReportPrinter.WriteCell(StringTable2.GetText(529864), 0, StringTable2.GetText(529864), 0, "", 0, "", 0, StringTable2.GetText(756746), 0, StringTable2.GetText(127550), 0, Report)
+        ReportPrinter.WriteCell(StringTable2.GetText(528569), 0, StringTable2.GetText(64941), 0, StringTable2.GetText(910130), 0, StringTable2.GetText(910143), 0, StringTable2.GetText(713192), 0, StringTable2.GetText(267634), 0, Report)
+        ReportPrinter.SetPosition(Report, 0, 0)
 
         ' The guard keeps a zero sample count from dividing by zero. For example, ErrorMeanSquare 8 and 2
         ' samples give a Scale of 2.
@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
         Else
             Scale = 0#
         End If
-        ReportPrinter.WriteCell(StringTable2.GetText(5584), 0, StringTable2.GetText(910156), 0, "", 0, "", 0, FormatHelpers.FormatNumber(GrandMean, NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Chart)
+        ReportPrinter.WriteCell(StringTable2.GetText(5584), 0, StringTable2.GetText(910156), 0, "", 0, "", 0, FormatHelpers.FormatNumber(GrandMean, NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Report)
 
         If (ErrorMeanSquare > 0) Then
             ' Every term row shares this one deviation. For example, ErrorMeanSquare 8 and 8 samples give
@@ -49,10 +49,10 @@ Partial Friend NotInheritable Class ReportTableBuilder
         For FirstRank = 1 To ItemCount
             NormalizeItem()
 
-            ReportPrinter.WriteCell(CStr(FirstRank), 0, Caption2, 0, FormatHelpers.FormatNumber(MinusMeans(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(PlusMeans(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(EffectEstimates(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Chart)
+            ReportPrinter.WriteCell(CStr(FirstRank), 0, Caption2, 0, FormatHelpers.FormatNumber(MinusMeans(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(PlusMeans(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(EffectEstimates(FirstRank), NumberFormat), Alignment, FormatHelpers.FormatNumber(Scale, NumberFormat), Alignment, Report)
         Next
         'Generate the line below the bottom of the table:
-        ReportPrinter.Commit(Chart)
+        ReportPrinter.Commit(Report)
 
     End Sub
 

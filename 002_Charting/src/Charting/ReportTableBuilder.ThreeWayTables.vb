@@ -82,39 +82,39 @@ Partial Friend NotInheritable Class ReportTableBuilder
                     RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean111)
                     If ItemHeight = 0 Then
                         ReportSettings.LayoutSettings.ReportStyle = 11
-                        ReportPrinter.PrintReport(Chart)
-                        ReportPrinter.SetPosition(Chart, 1, 1)
-                        Chart.FirstSectionTitle = 1
+                        ReportPrinter.PrintReport(Report)
+                        ReportPrinter.SetPosition(Report, 1, 1)
+                        Report.FirstSectionTitle = 1
                         ReportPrinter.WriteTitle(_labels(11) & ColumnFactors(SecondFactor).VarName & StringTable2.GetText(512488) & ColumnFactors(FirstFactor).VarName & _
                                              StringTable2.GetText(512488) & ColumnFactors(ThirdFactor).VarName & StringTable2.GetText(819999) & _
-                                             Factors(1).VarName, 0, Chart)
+                                             Factors(1).VarName, 0, Report)
                         ReportPrinter.AddSection(1, 11, _sectionIndex, Sections)
-                        ReportPrinter.Commit(Chart)
-                        ReportPrinter.ApplyTabsToSelection(_rulers(6), Chart)
+                        ReportPrinter.Commit(Report)
+                        ReportPrinter.ApplyTabsToSelection(_rulers(6), Report)
                         ' The factor name is repeated across all four columns so the header spans
                         ' the level columns.
-                        ReportPrinter.WriteCell("", 0, Formats(1), 0, Formats(1), 0, Formats(1), 0, Formats(1), 0, Chart)
+                        ReportPrinter.WriteCell("", 0, Formats(1), 0, Formats(1), 0, Formats(1), 0, Formats(1), 0, Report)
                         ' The first factor's levels head the columns in pairs: 1, 1, 2, 2.
-                        ReportPrinter.WriteCell("", 0, SecondaryGrid(FirstFactor, 1), 0, SecondaryGrid(FirstFactor, 1), 0, SecondaryGrid(FirstFactor, 2), 0, SecondaryGrid(FirstFactor, 2), 0, Chart)
-                        ReportPrinter.WriteCell("", 0, Formats(3), 0, Formats(3), 0, Formats(3), 0, Formats(3), 0, Chart)
+                        ReportPrinter.WriteCell("", 0, SecondaryGrid(FirstFactor, 1), 0, SecondaryGrid(FirstFactor, 1), 0, SecondaryGrid(FirstFactor, 2), 0, SecondaryGrid(FirstFactor, 2), 0, Report)
+                        ReportPrinter.WriteCell("", 0, Formats(3), 0, Formats(3), 0, Formats(3), 0, Formats(3), 0, Report)
                         ' The third factor's levels alternate under them: 1, 2, 1, 2. Each column
                         ' is therefore one pair of levels of the first and third factors.
-                        ReportPrinter.WriteCell(Formats(2), 0, SecondaryGrid(ThirdFactor, 1), 0, SecondaryGrid(ThirdFactor, 2), 0, SecondaryGrid(ThirdFactor, 1), 0, SecondaryGrid(ThirdFactor, 2), 0, Chart)
-                        ReportPrinter.SetPosition(Chart, 0, 0)
+                        ReportPrinter.WriteCell(Formats(2), 0, SecondaryGrid(ThirdFactor, 1), 0, SecondaryGrid(ThirdFactor, 2), 0, SecondaryGrid(ThirdFactor, 1), 0, SecondaryGrid(ThirdFactor, 2), 0, Report)
+                        ReportPrinter.SetPosition(Report, 0, 0)
                         ' This row holds the outputs of the steps whose middle digit is 0, in the
                         ' order 0,0,0; 0,0,1; 1,0,0; 1,0,1. It matches the column order set by the
                         ' two header rows.
                         ReportPrinter.WriteCell(SecondaryGrid(SecondFactor, 1), 0, FormatHelpers.FormatNumber(Mean000, NumberFormat), Alignment, _
                                                 FormatHelpers.FormatNumber(Mean001, NumberFormat), Alignment, _
                                                 FormatHelpers.FormatNumber(Mean100, NumberFormat), Alignment, _
-                                                FormatHelpers.FormatNumber(Mean101, NumberFormat), Alignment, Chart)
+                                                FormatHelpers.FormatNumber(Mean101, NumberFormat), Alignment, Report)
                         ' This row holds the steps whose middle digit is 1, in the same column
                         ' order.
                         ReportPrinter.WriteCell(SecondaryGrid(SecondFactor, 2), 0, FormatHelpers.FormatNumber(Mean010, NumberFormat), Alignment, _
                                                 FormatHelpers.FormatNumber(Mean011, NumberFormat), Alignment, _
                                                 FormatHelpers.FormatNumber(Mean110, NumberFormat), Alignment, _
-                                                FormatHelpers.FormatNumber(Mean111, NumberFormat), Alignment, Chart)
-                        ReportPrinter.Commit(Chart)
+                                                FormatHelpers.FormatNumber(Mean111, NumberFormat), Alignment, Report)
+                        ReportPrinter.Commit(Report)
                     End If
                 Next ThirdFactor
             Next SecondFactor
@@ -123,21 +123,21 @@ Partial Friend NotInheritable Class ReportTableBuilder
     Private Sub WriteSummaryReport()
         ' The style grows with the number of factors. For example, 4 factors give style 16.
         ReportSettings.LayoutSettings.ReportStyle = 12 + FactorCount
-        ReportPrinter.PrintReport(Chart)
-        ReportPrinter.SetPosition(Chart, 1, 1)
-        Chart.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle(_labels(12), 0, Chart)
+        ReportPrinter.PrintReport(Report)
+        ReportPrinter.SetPosition(Report, 1, 1)
+        Report.FirstSectionTitle = 1
+        ReportPrinter.WriteTitle(_labels(12), 0, Report)
         ReportPrinter.AddSection(1, 12, _sectionIndex, Sections)
-        ReportPrinter.Commit(Chart)
-        Chart.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle(StringTable2.GetText(911005), 0, Chart)
-        ReportPrinter.SetPosition(Chart, 0, 0)
-        ReportPrinter.ApplyTabsToSelection(_rulers(5), Chart)
-        ReportPrinter.WriteCell(StringTable2.GetText(558814), 0, Factors(1).VarName, 0, Chart)
-        ReportPrinter.WriteCell(StringTable2.GetText(121035), 0, CStr(_sampleCount), 0, Chart)
-        ReportPrinter.WriteCell(StringTable2.GetText(911026), 0, CStr(ReplicateCount), 0, Chart)
+        ReportPrinter.Commit(Report)
+        Report.FirstSectionTitle = 1
+        ReportPrinter.WriteTitle(StringTable2.GetText(911005), 0, Report)
+        ReportPrinter.SetPosition(Report, 0, 0)
+        ReportPrinter.ApplyTabsToSelection(_rulers(5), Report)
+        ReportPrinter.WriteCell(StringTable2.GetText(558814), 0, Factors(1).VarName, 0, Report)
+        ReportPrinter.WriteCell(StringTable2.GetText(121035), 0, CStr(_sampleCount), 0, Report)
+        ReportPrinter.WriteCell(StringTable2.GetText(911026), 0, CStr(ReplicateCount), 0, Report)
         If Horizon > 0 Then
-            ReportPrinter.WriteCell(StringTable2.GetText(911037), 0, LayerFactors(1).VarName, 0, Chart)
+            ReportPrinter.WriteCell(StringTable2.GetText(911037), 0, LayerFactors(1).VarName, 0, Report)
             Caption2 = ""
             ' Rows 1 to Level are joined with the separator between them and none after the last.
             ' If Level is below 1, the caption stays empty.
@@ -145,21 +145,21 @@ Partial Friend NotInheritable Class ReportTableBuilder
                 Caption2 = Caption2 & Rows(FirstVisible)
                 If FirstVisible < Level Then Caption2 = Caption2 + StringTable2.GetText(280137)
             Next FirstVisible
-            ReportPrinter.WriteCell(StringTable2.GetText(911052), 0, Caption2, 0, Chart)
+            ReportPrinter.WriteCell(StringTable2.GetText(911052), 0, Caption2, 0, Report)
         Else
-            ReportPrinter.WriteCell(StringTable2.GetText(911037), 0, StringTable2.GetText(152145), 0, Chart)
+            ReportPrinter.WriteCell(StringTable2.GetText(911037), 0, StringTable2.GetText(152145), 0, Report)
         End If
-        ReportPrinter.Commit(Chart)
-        ReportPrinter.SetPosition(Chart, 1, 1)
-        ReportPrinter.WriteCell(StringTable2.GetText(730510), 0, StringTable2.GetText(730510), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(527484), 0, Chart)
-        ReportPrinter.WriteCell(StringTable2.GetText(64941), 0, StringTable2.GetText(185100), 0, StringTable2.GetText(911079), 0, StringTable2.GetText(911086), 0, Chart)
-        ReportPrinter.SetPosition(Chart, 0, 0)
+        ReportPrinter.Commit(Report)
+        ReportPrinter.SetPosition(Report, 1, 1)
+        ReportPrinter.WriteCell(StringTable2.GetText(730510), 0, StringTable2.GetText(730510), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(527484), 0, Report)
+        ReportPrinter.WriteCell(StringTable2.GetText(64941), 0, StringTable2.GetText(185100), 0, StringTable2.GetText(911079), 0, StringTable2.GetText(911086), 0, Report)
+        ReportPrinter.SetPosition(Report, 0, 0)
         For _charIndex = 1 To FactorCount
             ' The group letter comes from the index: 1 gives "A", 2 gives "B", and so on.
             GroupLabel = Chr(_charIndex + 64) & StringTable2.GetText(37187) & _charIndex & StringTable2.GetText(36886)
-            ReportPrinter.WriteCell(GroupLabel, 0, ColumnFactors(_charIndex).VarName, 0, SecondaryGrid(_charIndex, 1), 0, SecondaryGrid(_charIndex, 2), 0, Chart)
+            ReportPrinter.WriteCell(GroupLabel, 0, ColumnFactors(_charIndex).VarName, 0, SecondaryGrid(_charIndex, 1), 0, SecondaryGrid(_charIndex, 2), 0, Report)
         Next _charIndex
-        ReportPrinter.Commit(Chart)
+        ReportPrinter.Commit(Report)
     End Sub
 
 End Class

@@ -144,7 +144,7 @@ Namespace Charting
         Private FactorCount As Integer
         Private Status As Integer
         Private Alignment As Integer
-        Private Chart As PlotData.HeType
+        Private Report As PlotData.HeType
         Private Host As Object
         Private Cells() As Object
         Private Headers() As Object
