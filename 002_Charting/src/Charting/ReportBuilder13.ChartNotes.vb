@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(820131))
                 ' Both title flags are set before each WriteSections call rather than relying on
                 ' what the previous call left behind.
-                TitleBlock.PictureSizeFlag = 1
+                Report.PictureSizeFlag = 1
                 If _chartParams.InputType = 1 Then
                     If _chartParams.CalcRows.RowKeepMethod = 0 Then
                         _chartLabel = StringTable2.GetText(819999) + _errorText + StringTable2.GetText(50052) + CStr(_chartParams.ChartRows.First) + StringTable2.GetText(819697) + CStr(_chartParams.ChartRows.Last)
@@ -102,8 +102,8 @@ Partial Friend NotInheritable Class ReportBuilder13
                 Else
                     _chartLabel = _baseLabel
                 End If
-                TitleBlock.FirstSectionTitle = 1
-                ReportPrinter.WriteSections(_colorIndices(1), StringTable2.GetText(754891) + _chartLabel, 129, 130, 7, _rowLabelTable, _sectionIndex, _columnLabels, _rulers, _sections, TitleBlock)
+                Report.FirstSectionTitle = 1
+                ReportPrinter.WriteSections(_colorIndices(1), StringTable2.GetText(754891) + _chartLabel, 129, 130, 7, _rowLabelTable, _sectionIndex, _columnLabels, _rulers, _sections, Report)
             End If
         End If
 
@@ -150,14 +150,14 @@ Partial Friend NotInheritable Class ReportBuilder13
 
                 If _colorIndices(2) > 0 Then
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(820131))
-                    TitleBlock.PictureSizeFlag = 1
+                    Report.PictureSizeFlag = 1
                     ReDim a_r1(1)
                     ' Only segments numbered up to _colorIndices(2) get a section, and _keyNames
                     ' is indexed by segment number. a_r1 uses index 1 only, holding one row label.
                     If _colorIndices(2) >= _segmentNumber Then
                         a_r1(1) = _keyNames(_segmentNumber)
-                        TitleBlock.FirstSectionTitle = 1
-                        ReportPrinter.WriteSections(1, StringTable2.GetText(757146) + _segmentLabel, 131, 132, 7, a_r1, _sectionIndex, _columnLabels, _rulers, _sections, TitleBlock)
+                        Report.FirstSectionTitle = 1
+                        ReportPrinter.WriteSections(1, StringTable2.GetText(757146) + _segmentLabel, 131, 132, 7, a_r1, _sectionIndex, _columnLabels, _rulers, _sections, Report)
                     End If
                 End If
             End If

@@ -91,17 +91,17 @@ Partial Friend NotInheritable Class ReportBuilder13
     End Sub
 
     Private Sub SetReportTitles()
-        TitleBlock.PageTitle.Title = _columnLabels(1)
-        TitleBlock.PageTitle.Line1a = _columnLabels(19)
-        TitleBlock.PageTitle.Line1b = _sourceName
+        Report.PageTitle.Title = _columnLabels(1)
+        Report.PageTitle.Line1a = _columnLabels(19)
+        Report.PageTitle.Line1b = _sourceName
         ' The comparison with "" skips both an empty subtitle and Nothing. In that case Line2
         ' keeps its earlier values, while Line3 is always cleared.
         If _chartParams.ReportSubTitle > "" Then
-            TitleBlock.PageTitle.Line2a = _columnLabels(122)
-            TitleBlock.PageTitle.Line2b = _chartParams.ReportSubTitle
+            Report.PageTitle.Line2a = _columnLabels(122)
+            Report.PageTitle.Line2b = _chartParams.ReportSubTitle
         End If
-        TitleBlock.PageTitle.Line3a = ""
-        TitleBlock.PageTitle.Line3b = ""
+        Report.PageTitle.Line3a = ""
+        Report.PageTitle.Line3b = ""
     End Sub
 
     Private Sub ComputeControlLimits()

@@ -13,53 +13,53 @@ Namespace Charting
             Dim inPercent, expectedInPercent, specRange As Double
 
             RichTextHelper.AppendNote(_panel.RichTextBox_Notes, ResourceStrings.GetString(662724))
-            TitleBlock.TitleRuler = _rulers(6)
-            ReportPrinter.ApplyTabsToSelection(_rulers(1), TitleBlock)
+            Report.TitleRuler = _rulers(6)
+            ReportPrinter.ApplyTabsToSelection(_rulers(1), Report)
             ' Each section sets its own column count right before PrintReport (32 here, then 12
             ' and 8), so the value must be changed before that call.
             Tolerances.PageLayout.ColumnCount = 32
-            ReportPrinter.PrintReport(TitleBlock)
+            ReportPrinter.PrintReport(Report)
             AppHelpers.Tick()
 
             ' Heading lines follow SetPosition(…, 1, 1) and data lines follow SetPosition(…, 0,
             ' 0). Keep this pairing when adding rows.
-            ReportPrinter.SetPosition(TitleBlock, 1, 1)
-            TitleBlock.FirstSectionTitle = 1
-            ReportPrinter.WriteLabel(ResourceStrings.GetString(662724), ResourceStrings.GetString(662724), 0, TitleBlock)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            Report.FirstSectionTitle = 1
+            ReportPrinter.WriteLabel(ResourceStrings.GetString(662724), ResourceStrings.GetString(662724), 0, Report)
             ReportPrinter.AddSection(126, 139, _sectionIndex, _sections)
-            ReportPrinter.ApplyTabsToSelection(_rulers(13), TitleBlock)
-            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.ApplyTabsToSelection(_rulers(13), Report)
+            ReportPrinter.Commit(Report)
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(599381), 0, TitleBlock)
-            ReportPrinter.SetPosition(TitleBlock, 0, 0)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(404765), 0, _chartParams.capcount(_segmentNumber), 0, TitleBlock)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(599381), 0, Report)
+            ReportPrinter.SetPosition(Report, 0, 0)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(404765), 0, _chartParams.capcount(_segmentNumber), 0, Report)
 
             ' Display modes 2 and 3 only change the label. The same Sigma value is printed either
             ' way.
             If _displayMode = 2 Or _displayMode = 3 Then
-                ReportPrinter.WriteCell(ResourceStrings.GetString(820688), 0, _chartParams.Sigma(_segmentNumber), _decimalPlaces2, TitleBlock)
+                ReportPrinter.WriteCell(ResourceStrings.GetString(820688), 0, _chartParams.Sigma(_segmentNumber), _decimalPlaces2, Report)
             Else
-                ReportPrinter.WriteCell(ResourceStrings.GetString(820733), 0, _chartParams.Sigma(_segmentNumber), _decimalPlaces2, TitleBlock)
+                ReportPrinter.WriteCell(ResourceStrings.GetString(820733), 0, _chartParams.Sigma(_segmentNumber), _decimalPlaces2, Report)
             End If
 
             ' Only the label depends on whether the mean is fixed. The value is always the segment
             ' mean.
             If _chartParams.FixedMeanInt = 1 Then
-                ReportPrinter.WriteCell(ResourceStrings.GetString(820768), 0, _chartParams.Mean(_segmentNumber), _decimalPlaces2, TitleBlock)
+                ReportPrinter.WriteCell(ResourceStrings.GetString(820768), 0, _chartParams.Mean(_segmentNumber), _decimalPlaces2, Report)
             Else
-                ReportPrinter.WriteCell(ResourceStrings.GetString(820811), 0, _chartParams.Mean(_segmentNumber), _decimalPlaces2, TitleBlock)
+                ReportPrinter.WriteCell(ResourceStrings.GetString(820811), 0, _chartParams.Mean(_segmentNumber), _decimalPlaces2, Report)
             End If
 
-            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.Commit(Report)
 
             'Specification limit information
-            ReportPrinter.SetPosition(TitleBlock, 1, 1)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(820844), 0, TitleBlock)
-            ReportPrinter.ApplyTabsToSelection(_rulers(14), TitleBlock)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(820844), 0, Report)
+            ReportPrinter.ApplyTabsToSelection(_rulers(14), Report)
 
-            ReportPrinter.WriteCell("", 0, "", 0, ResourceStrings.GetString(820887), 0, TitleBlock)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(820914), 0, ResourceStrings.GetString(318728), 0, ResourceStrings.GetString(710797), 0, TitleBlock)
-            ReportPrinter.SetPosition(TitleBlock, 0, 0)
+            ReportPrinter.WriteCell("", 0, "", 0, ResourceStrings.GetString(820887), 0, Report)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(820914), 0, ResourceStrings.GetString(318728), 0, ResourceStrings.GetString(710797), 0, Report)
+            ReportPrinter.SetPosition(Report, 0, 0)
 
             ' Slot 0 is unused. Slots 1–3 hold the limit and target values or text, and slots 4–6
             ' hold their z-values. Slots 1 and 2 are reused as the limit column of the below and
@@ -103,27 +103,27 @@ Namespace Charting
                 _cells(6) = ResourceStrings.GetString(820968)
             End If
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(8853), 0, _cells(1), _decimalPlaces2, _cells(4), _decimalPlaces2, TitleBlock)             'Lower spec.
+            ReportPrinter.WriteCell(ResourceStrings.GetString(8853), 0, _cells(1), _decimalPlaces2, _cells(4), _decimalPlaces2, Report)             'Lower spec.
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(8746), 0, _cells(2), _decimalPlaces2, _cells(5), _decimalPlaces2, TitleBlock)        'Upper spec
+            ReportPrinter.WriteCell(ResourceStrings.GetString(8746), 0, _cells(2), _decimalPlaces2, _cells(5), _decimalPlaces2, Report)        'Upper spec
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(820975), 0, _cells(3), _decimalPlaces2, _cells(6), _decimalPlaces2, TitleBlock)      'Target value
+            ReportPrinter.WriteCell(ResourceStrings.GetString(820975), 0, _cells(3), _decimalPlaces2, _cells(6), _decimalPlaces2, Report)      'Target value
 
-            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.Commit(Report)
 
             ' Once the spec table is committed, an unset limit switches from the "not set" text to
             ' the placeholder that every other unavailable cell in the below/above tables uses.
             If _chartParams.LowerSpecFlag <> -1 Then _cells(1) = ResourceStrings.GetString(820968)
             If _chartParams.UpperSpecFlag <> -1 Then _cells(2) = ResourceStrings.GetString(820968)
 
-            ReportPrinter.SetPosition(TitleBlock, 1, 1)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(821000), 0, TitleBlock)
-            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(821000), 0, Report)
+            ReportPrinter.Commit(Report)
 
-            ReportPrinter.ApplyTabsToSelection(_rulers(15), TitleBlock)
-            ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(821039), 0, ResourceStrings.GetString(821044), 0, ResourceStrings.GetString(821117), 0, "", 0, TitleBlock)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(820914), 0, ResourceStrings.GetString(318728), 0, ResourceStrings.GetString(821188), 0, ResourceStrings.GetString(821201), 0, ResourceStrings.GetString(821214), 0, ResourceStrings.GetString(821201), 0, ResourceStrings.GetString(821214), 0, TitleBlock)
-            ReportPrinter.SetPosition(TitleBlock, 0, 0)
+            ReportPrinter.ApplyTabsToSelection(_rulers(15), Report)
+            ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(821039), 0, ResourceStrings.GetString(821044), 0, ResourceStrings.GetString(821117), 0, "", 0, Report)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(820914), 0, ResourceStrings.GetString(318728), 0, ResourceStrings.GetString(821188), 0, ResourceStrings.GetString(821201), 0, ResourceStrings.GetString(821214), 0, ResourceStrings.GetString(821201), 0, ResourceStrings.GetString(821214), 0, Report)
+            ReportPrinter.SetPosition(Report, 0, 0)
 
             ' The array is recreated for every table so no value from the previous row is carried
             ' into it.
@@ -151,13 +151,13 @@ Namespace Charting
                 _rawParams(5) = ResourceStrings.GetString(820968)
             End If
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(821231), 0, _cells(1), _decimalPlaces2, _rawParams(1), _decimalPlaces2, _rawParams(2), _decimalPlaces2, _rawParams(3), _decimalPlaces2, _rawParams(4), _decimalPlaces2, _rawParams(5), _decimalPlaces2, TitleBlock)
-            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(821231), 0, _cells(1), _decimalPlaces2, _rawParams(1), _decimalPlaces2, _rawParams(2), _decimalPlaces2, _rawParams(3), _decimalPlaces2, _rawParams(4), _decimalPlaces2, _rawParams(5), _decimalPlaces2, Report)
+            ReportPrinter.Commit(Report)
 
-            ReportPrinter.SetPosition(TitleBlock, 1, 1)
-            ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(821264), 0, ResourceStrings.GetString(821044), 0, ResourceStrings.GetString(821117), 0, "", 0, TitleBlock)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(820914), 0, ResourceStrings.GetString(318728), 0, ResourceStrings.GetString(821269), 0, ResourceStrings.GetString(821282), 0, ResourceStrings.GetString(821295), 0, ResourceStrings.GetString(821282), 0, ResourceStrings.GetString(821295), 0, TitleBlock)
-            ReportPrinter.SetPosition(TitleBlock, 0, 0)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(821264), 0, ResourceStrings.GetString(821044), 0, ResourceStrings.GetString(821117), 0, "", 0, Report)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(820914), 0, ResourceStrings.GetString(318728), 0, ResourceStrings.GetString(821269), 0, ResourceStrings.GetString(821282), 0, ResourceStrings.GetString(821295), 0, ResourceStrings.GetString(821282), 0, ResourceStrings.GetString(821295), 0, Report)
+            ReportPrinter.SetPosition(Report, 0, 0)
 
             ReDim _rawParams(6)
 
@@ -177,14 +177,14 @@ Namespace Charting
                 _rawParams(5) = ResourceStrings.GetString(820968)
             End If
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(821312), 0, _cells(2), _decimalPlaces2, _rawParams(1), _decimalPlaces2, _rawParams(2), _decimalPlaces2, _rawParams(3), _decimalPlaces2, _rawParams(4), _decimalPlaces2, _rawParams(5), _decimalPlaces2, TitleBlock)
-            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(821312), 0, _cells(2), _decimalPlaces2, _rawParams(1), _decimalPlaces2, _rawParams(2), _decimalPlaces2, _rawParams(3), _decimalPlaces2, _rawParams(4), _decimalPlaces2, _rawParams(5), _decimalPlaces2, Report)
+            ReportPrinter.Commit(Report)
 
-            ReportPrinter.ApplyTabsToSelection(_rulers(17), TitleBlock)
-            ReportPrinter.SetPosition(TitleBlock, 1, 1)
-            ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(821345), 0, ResourceStrings.GetString(821117), 0, "", 0, TitleBlock)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(820914), 0, ResourceStrings.GetString(821434), 0, ResourceStrings.GetString(821453), 0, ResourceStrings.GetString(821472), 0, ResourceStrings.GetString(821453), 0, ResourceStrings.GetString(821472), 0, TitleBlock)
-            ReportPrinter.SetPosition(TitleBlock, 0, 0)
+            ReportPrinter.ApplyTabsToSelection(_rulers(17), Report)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(821345), 0, ResourceStrings.GetString(821117), 0, "", 0, Report)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(820914), 0, ResourceStrings.GetString(821434), 0, ResourceStrings.GetString(821453), 0, ResourceStrings.GetString(821472), 0, ResourceStrings.GetString(821453), 0, ResourceStrings.GetString(821472), 0, Report)
+            ReportPrinter.SetPosition(Report, 0, 0)
 
             ReDim _rawParams(6)
 
@@ -212,14 +212,14 @@ Namespace Charting
                 _rawParams(5) = ResourceStrings.GetString(820968)
             End If
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(821495), 0, _rawParams(1), _decimalPlaces2, _rawParams(2), _decimalPlaces2, _rawParams(3), _decimalPlaces2, _rawParams(4), _decimalPlaces2, _rawParams(5), _decimalPlaces2, TitleBlock)
-            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(821495), 0, _rawParams(1), _decimalPlaces2, _rawParams(2), _decimalPlaces2, _rawParams(3), _decimalPlaces2, _rawParams(4), _decimalPlaces2, _rawParams(5), _decimalPlaces2, Report)
+            ReportPrinter.Commit(Report)
 
-            ReportPrinter.ApplyTabsToSelection(_rulers(16), TitleBlock)
-            ReportPrinter.SetPosition(TitleBlock, 1, 1)
-            ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(179036), 0, ResourceStrings.GetString(821534), 0, ResourceStrings.GetString(821117), 0, "", 0, TitleBlock)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(820914), 0, ResourceStrings.GetString(821627), 0, ResourceStrings.GetString(821646), 0, ResourceStrings.GetString(821669), 0, ResourceStrings.GetString(821692), 0, ResourceStrings.GetString(821669), 0, ResourceStrings.GetString(821692), 0, TitleBlock)
-            ReportPrinter.SetPosition(TitleBlock, 0, 0)
+            ReportPrinter.ApplyTabsToSelection(_rulers(16), Report)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            ReportPrinter.WriteCell("", 0, ResourceStrings.GetString(179036), 0, ResourceStrings.GetString(821534), 0, ResourceStrings.GetString(821117), 0, "", 0, Report)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(820914), 0, ResourceStrings.GetString(821627), 0, ResourceStrings.GetString(821646), 0, ResourceStrings.GetString(821669), 0, ResourceStrings.GetString(821692), 0, ResourceStrings.GetString(821669), 0, ResourceStrings.GetString(821692), 0, Report)
+            ReportPrinter.SetPosition(Report, 0, 0)
 
             ReDim _rawParams(6)
 
@@ -252,25 +252,25 @@ Namespace Charting
                 _rawParams(5) = ResourceStrings.GetString(820968)
             End If
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(821719), 0, _rawParams(0), _decimalPlaces2, _rawParams(1), _decimalPlaces2, _rawParams(2), _decimalPlaces2, _rawParams(3), _decimalPlaces2, _rawParams(4), _decimalPlaces2, _rawParams(5), _decimalPlaces2, TitleBlock)
-            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(821719), 0, _rawParams(0), _decimalPlaces2, _rawParams(1), _decimalPlaces2, _rawParams(2), _decimalPlaces2, _rawParams(3), _decimalPlaces2, _rawParams(4), _decimalPlaces2, _rawParams(5), _decimalPlaces2, Report)
+            ReportPrinter.Commit(Report)
 
             Tolerances.PageLayout.ColumnCount = 12
-            ReportPrinter.PrintReport(TitleBlock)
+            ReportPrinter.PrintReport(Report)
 
-            ReportPrinter.SetPosition(TitleBlock, 1, 1)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(821748), 0, TitleBlock)
-            ReportPrinter.SetPosition(TitleBlock, 0, 0)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(821748), 0, Report)
+            ReportPrinter.SetPosition(Report, 0, 0)
             ' The range value is printed as its complement in percent. For example, 0.05 prints as
             ' 95.
-            ReportPrinter.WriteCell(ResourceStrings.GetString(821799) & FormatHelpers.FormatNumber(100 * (1 - _alpha), ResourceStrings.GetString(804256)) & ResourceStrings.GetString(29083), 0, TitleBlock)
-            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(821799) & FormatHelpers.FormatNumber(100 * (1 - _alpha), ResourceStrings.GetString(804256)) & ResourceStrings.GetString(29083), 0, Report)
+            ReportPrinter.Commit(Report)
 
-            ReportPrinter.ApplyTabsToSelection(_rulers(18), TitleBlock)
-            ReportPrinter.SetPosition(TitleBlock, 1, 1)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(790265), 0, "", 0, ResourceStrings.GetString(821836), 0, TitleBlock)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(737164), 0, ResourceStrings.GetString(318728), 0, ResourceStrings.GetString(8853), 0, ResourceStrings.GetString(8746), 0, TitleBlock)
-            ReportPrinter.SetPosition(TitleBlock, 0, 0)
+            ReportPrinter.ApplyTabsToSelection(_rulers(18), Report)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(790265), 0, "", 0, ResourceStrings.GetString(821836), 0, Report)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(737164), 0, ResourceStrings.GetString(318728), 0, ResourceStrings.GetString(8853), 0, ResourceStrings.GetString(8746), 0, Report)
+            ReportPrinter.SetPosition(Report, 0, 0)
 
             ' Slots 1–3 form the Cp row, slots 4–6 the Cpk row, 7 and 8 the single-sided rows, and
             ' 9 and 10 the scale rows. Slot 0 is unused.
@@ -328,32 +328,32 @@ Namespace Charting
                 _rawParams(8) = ResourceStrings.GetString(820968)
             End If
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(821958), 0, _rawParams(1), _decimalPlaces2, _rawParams(2), _decimalPlaces2, _rawParams(3), _decimalPlaces2, TitleBlock)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(821958), 0, _rawParams(1), _decimalPlaces2, _rawParams(2), _decimalPlaces2, _rawParams(3), _decimalPlaces2, Report)
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(821987), 0, _rawParams(4), _decimalPlaces2, _rawParams(5), _decimalPlaces2, _rawParams(6), _decimalPlaces2, TitleBlock)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(821987), 0, _rawParams(4), _decimalPlaces2, _rawParams(5), _decimalPlaces2, _rawParams(6), _decimalPlaces2, Report)
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(822018), 0, _rawParams(7), _decimalPlaces2, TitleBlock)                'cpk(l)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(822018), 0, _rawParams(7), _decimalPlaces2, Report)                'cpk(l)
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(822025), 0, _rawParams(8), _decimalPlaces2, TitleBlock)          'cpk(U)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(822025), 0, _rawParams(8), _decimalPlaces2, Report)          'cpk(U)
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(822032), 0, _rawParams(9), _decimalPlaces2, TitleBlock)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(822032), 0, _rawParams(9), _decimalPlaces2, Report)
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(822039), 0, _rawParams(10), _decimalPlaces2, TitleBlock)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(822039), 0, _rawParams(10), _decimalPlaces2, Report)
 
-            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.Commit(Report)
 
             Tolerances.PageLayout.ColumnCount = 8
-            ReportPrinter.PrintReport(TitleBlock)
+            ReportPrinter.PrintReport(Report)
 
-            ReportPrinter.SetPosition(TitleBlock, 1, 1)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(822048), 0, TitleBlock)
-            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(822048), 0, Report)
+            ReportPrinter.Commit(Report)
 
-            ReportPrinter.ApplyTabsToSelection(_rulers(19), TitleBlock)
-            ReportPrinter.SetPosition(TitleBlock, 1, 1)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(735577), 0, "", 0, "", 0, "", 0, TitleBlock)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(290665), 0, ResourceStrings.GetString(339307), 0, ResourceStrings.GetString(8853), 0, ResourceStrings.GetString(8746), 0, TitleBlock)
-            ReportPrinter.SetPosition(TitleBlock, 0, 0)
+            ReportPrinter.ApplyTabsToSelection(_rulers(19), Report)
+            ReportPrinter.SetPosition(Report, 1, 1)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(735577), 0, "", 0, "", 0, "", 0, Report)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(290665), 0, ResourceStrings.GetString(339307), 0, ResourceStrings.GetString(8853), 0, ResourceStrings.GetString(8746), 0, Report)
+            ReportPrinter.SetPosition(Report, 0, 0)
 
             ' Slot 1 holds the mean. Each control-limit row repeats it as the centre value, with
             ' that row's lower and upper values beside it.
@@ -369,13 +369,13 @@ Namespace Charting
             _rawParams(8) = _shearValue
             _rawParams(9) = _warpValue
 
-            ReportPrinter.WriteCell(ResourceStrings.GetString(434693), 0, _rawParams(1), _decimalPlaces2, _rawParams(2), _decimalPlaces2, _rawParams(3), _decimalPlaces2, TitleBlock)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(789634), 0, _rawParams(1), _decimalPlaces2, _rawParams(4), _decimalPlaces2, _rawParams(5), _decimalPlaces2, TitleBlock)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(822089), 0, _rawParams(1), _decimalPlaces2, _rawParams(6), _decimalPlaces2, _rawParams(7), _decimalPlaces2, TitleBlock)
-            ReportPrinter.WriteCell(ResourceStrings.GetString(822118), 0, _rawParams(1), _decimalPlaces2, _rawParams(8), _decimalPlaces2, _rawParams(9), _decimalPlaces2, TitleBlock)
-            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(434693), 0, _rawParams(1), _decimalPlaces2, _rawParams(2), _decimalPlaces2, _rawParams(3), _decimalPlaces2, Report)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(789634), 0, _rawParams(1), _decimalPlaces2, _rawParams(4), _decimalPlaces2, _rawParams(5), _decimalPlaces2, Report)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(822089), 0, _rawParams(1), _decimalPlaces2, _rawParams(6), _decimalPlaces2, _rawParams(7), _decimalPlaces2, Report)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(822118), 0, _rawParams(1), _decimalPlaces2, _rawParams(8), _decimalPlaces2, _rawParams(9), _decimalPlaces2, Report)
+            ReportPrinter.Commit(Report)
 
-            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.Commit(Report)
         End Sub
 
     End Class

@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                 If _bars(i).Row < _columnOrder(_segmentNumber) Then _columnOrder(_segmentNumber) = _bars(i).Row
             End If
         Next
-        ControlChartHelpers.WriteRunExceptions(_segmentNumber, _chartParams, _bars, _columnOrder, _rowOrder, _commandNames, _columnLabels, _rulers, _sectionIndex, _sections, _decimalPlaces2, TitleBlock, _panel)
+        ControlChartHelpers.WriteRunExceptions(_segmentNumber, _chartParams, _bars, _columnOrder, _rowOrder, _commandNames, _columnLabels, _rulers, _sectionIndex, _sections, _decimalPlaces2, Report, _panel)
     End Sub
 End Class
 End Namespace

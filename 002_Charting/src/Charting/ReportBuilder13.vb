@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     ''' then throws NullReferenceException.
     ''' </summary>
     Private _panel As BRAVATRO.PanelFrm
-    Private TitleBlock As PlotData.HeType
+    Private Report As PlotData.HeType
     Private _itemIndex As Integer
     Private _lineWidth As Integer
     Private _markerSize As Integer
