@@ -15,11 +15,11 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				_cursorX = _cursorY
 				_totalCount = MathHelper2.LookupSigmaFactor(_chartParams.mincount(_segmentIndex), _sigmaFactors)
 				_tickOffset = MathHelper2.LookupValueFactor(_chartParams.mincount(_segmentIndex), _valuesArray)
-				_labelOffset = MathHelper.ScaleValue(_cursorX, _tickOffset)
+				_labelOffset = MathHelper.Larger(_cursorX, _tickOffset)
 				_chartCenter = _centerFactorTable(_segmentIndex, _chartType)
 				_spreadSigma = _d3Constant * _segmentSigmas(_segmentIndex, _chartType)
 				_dotRadius = _totalCount * _segmentSigmas(_segmentIndex, _chartType)
-				_combinedSpread = MathHelper.ScaleValue(_spreadSigma, _dotRadius)
+				_combinedSpread = MathHelper.Larger(_spreadSigma, _dotRadius)
 				' These copy the current plot extents before this segment's limits can widen them.
 				_spreadAxisMin = _rangePlotMin
 				_spreadAxisMax = _rangePlotMax
@@ -28,12 +28,12 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				_barWidth = _chartParams.FirstMeanConstant
 				_plotRight = MathHelper2.ComputeF1Factor(_chartParams.mincount(_segmentIndex))
 				_barHeight = MathHelper2.LookupScaledFactor(_chartParams.mincount(_segmentIndex), _plotRight)
-				_countCorrection = MathHelper.ScaleValue(_yAxisMax, _plotRight)
-				_f1Factor = MathHelper.ScaleValue(_barWidth, _barHeight)
+				_countCorrection = MathHelper.Larger(_yAxisMax, _plotRight)
+				_f1Factor = MathHelper.Larger(_barWidth, _barHeight)
 				_chartCenter = _covarianceMatrix(_segmentIndex, _chartType)
 				_spreadSigma = _barWidth * _segmentSigmas(_segmentIndex, _chartType)
 				_dotRadius = _barHeight * _segmentSigmas(_segmentIndex, _chartType)
-				_combinedSpread = MathHelper.ScaleValue(_spreadSigma, _dotRadius)
+				_combinedSpread = MathHelper.Larger(_spreadSigma, _dotRadius)
 				_spreadAxisMin = _sdPlotMin
 				_spreadAxisMax = _sdPlotMax
 			End If

@@ -56,8 +56,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 							' xbar 10.6, center 10 and sigma 0.2 give 3.
 							_zValue = (_observations(_obsIndex).xbar - _chartParams.XCenter(_segmentIndex)) / _chartParams.XSigma(_segmentIndex)
 
-							_upperCusum = MathHelper.ScaleValue(0, (_zValue - _chartParams.CuSumK + _upperCusum))
-							_lowerCusum = MathHelper.ScaleValue(0, (-_zValue - _chartParams.CuSumK + _lowerCusum))
+							_upperCusum = MathHelper.Larger(0, (_zValue - _chartParams.CuSumK + _upperCusum))
+							_lowerCusum = MathHelper.Larger(0, (-_zValue - _chartParams.CuSumK + _lowerCusum))
 
 
 							_observations(_obsIndex).Cusum.Upper = _upperCusum

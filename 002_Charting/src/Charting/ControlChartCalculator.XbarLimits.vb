@@ -12,12 +12,12 @@ Namespace Charting
                     NominalCenter = InitialCenter
                     Beta = CDbl(MathHelper2.BetaFactor(_chartParams.mincount(SegmentIndex), Residuals))
                     Intercept = CDbl(MathHelper2.InterceptFactor(_chartParams.mincount(SegmentIndex), SubgroupWeights))
-                    CombinedError = MathHelper.ScaleValue(NominalCenter, Intercept)
+                    CombinedError = MathHelper.Larger(NominalCenter, Intercept)
 
                     CenterLine = CoefficientTable(SegmentIndex, ColumnIndex)
                     Kurtosis = Alpha * SegmentSigmas(SegmentIndex, ColumnIndex)
                     Coefficient = Beta * SegmentSigmas(SegmentIndex, ColumnIndex)
-                    SigmaCenter = MathHelper.ScaleValue(Kurtosis, Coefficient)
+                    SigmaCenter = MathHelper.Larger(Kurtosis, Coefficient)
                     ' Holds the outer bounds as they stood before this row updates them.
                     SpreadAxisMin = RangePlotMin
                     SpreadAxisMax = RangePlotMax
@@ -26,13 +26,13 @@ Namespace Charting
                     MeanSquare = _chartParams.FirstMeanConstant
                     SigmaEstimate = MathHelper2.SigmaFactor(_chartParams.mincount(SegmentIndex))
                     SecondarySigma = CDbl(MathHelper2.SecondarySigmaFactor(_chartParams.mincount(SegmentIndex), SigmaEstimate))
-                    CombinedSpread = MathHelper.ScaleValue(MaxY, SigmaEstimate)
-                    SecondaryCombinedSpread = MathHelper.ScaleValue(MeanSquare, SecondarySigma)
+                    CombinedSpread = MathHelper.Larger(MaxY, SigmaEstimate)
+                    SecondaryCombinedSpread = MathHelper.Larger(MeanSquare, SecondarySigma)
 
                     CenterLine = SecondaryCoefficients(SegmentIndex, ColumnIndex)
                     Kurtosis = MeanSquare * SegmentSigmas(SegmentIndex, ColumnIndex)
                     Coefficient = SecondarySigma * SegmentSigmas(SegmentIndex, ColumnIndex)
-                    SigmaCenter = MathHelper.ScaleValue(Kurtosis, Coefficient)
+                    SigmaCenter = MathHelper.Larger(Kurtosis, Coefficient)
                     SpreadAxisMin = SdPlotMin
                     SpreadAxisMax = SdPlotMax
                 End If

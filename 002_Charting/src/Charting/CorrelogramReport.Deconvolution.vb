@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         ExpandedMaOrder = MaOrder + SeasonalMaOrder * SeasonalPeriod + DiffOrder + SeasonalDiffOrder * SeasonalPeriod
         ExpandedAr = New Double(ExpandedArOrder) {}
         ExpandedMa = New Double(ExpandedMaOrder) {}
-        Dim lagCount As Integer = MathHelper.ScaleValue(ExtraCount, 1)
+        Dim lagCount As Integer = MathHelper.Larger(ExtraCount, 1)
         Row = lagCount
         PsiWeights = New Double(Row) {}
 

@@ -13,7 +13,7 @@ Namespace Charting
 #Region "Minimum and maximum"
 
         ''' <summary>The larger of two values.</summary>
-        Public Function ScaleValue(ByVal a As Double, ByVal b As Double) As Double
+        Public Function Larger(ByVal a As Double, ByVal b As Double) As Double
             If a > b Then Return a Else Return b
         End Function
 
@@ -244,17 +244,17 @@ Namespace Charting
 
         ''' <summary>The larger of two values.</summary>
         Public Function Max(ByVal a As Double, ByVal b As Double) As Double
-            Return ScaleValue(a, b)
+            Return Larger(a, b)
         End Function
 
         ''' <summary>The larger of two values.</summary>
         Public Function MaxValue(ByVal a As Double, ByVal b As Double) As Double
-            Return ScaleValue(a, b)
+            Return Larger(a, b)
         End Function
 
         ''' <summary>The larger of two values.</summary>
         Public Function ScaleValueUp(ByVal a As Double, ByVal b As Double) As Double
-            Return ScaleValue(a, b)
+            Return Larger(a, b)
         End Function
 
         ''' <summary>The larger of two integers.</summary>
@@ -547,7 +547,7 @@ Namespace Charting
         ''' Reads a number from a cell or argument: number gets its value and status 0, or 0 and
         ''' status 1 when the value is not a number.
         ''' </summary>
-        Public Sub SplitNumericDate(ByVal value As Object, ByRef number As Double, ByRef status As Integer)
+        Public Sub ReadNumberAndStatus(ByVal value As Object, ByRef number As Double, ByRef status As Integer)
             If value IsNot Nothing AndAlso Not IsDBNull(value) AndAlso IsNumeric(value) Then
                 number = CDbl(value)
                 status = 0

@@ -8,8 +8,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _messageTexts(20))
 
-        ReDim SeriesArray09(IntOption66)
-        ReDim SeriesArray08(IntOption66)
+        ReDim SeriesArray09(_rowCount)
+        ReDim SeriesArray08(_rowCount)
 
         If IntOption107 > 0 Or IntOption84 > 0 Or IntOption108 > 0 Then
             IntOption111 = 1
@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class ReportBuilder12
             IntOption111 = 0
         End If
 
-        For IntOption75 = 1 To IntOption66
+        For IntOption75 = 1 To _rowCount
 
             ' A progress note is added every 1000 rows.
             If IntOption75 Mod 1000 = 0 Then
@@ -28,10 +28,10 @@ Partial Friend NotInheritable Class ReportBuilder12
 
             End If
 
-            ' IntArray06 maps the loop position to the data row that is read and written.
-            IntOption34 = IntArray06(IntOption75)
+            ' _rowNumbers maps the loop position to the data row that is read and written.
+            IntOption34 = _rowNumbers(IntOption75)
 
-            ExportHelpers.ApplyRowValues(IntOption34, IntOption86, ValueArray, ObjectArray02, IntOption33)
+            ExportHelpers.ApplyRowValues(IntOption34, _slotCount, ValueArray, ObjectArray02, IntOption33)
 
             CopyVariableValues()
             ParseTermCodes()
@@ -52,8 +52,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 
             ' -1.7E+308 marks a missing observed value. A residual is computed only when the value
             ' is present; otherwise the residual keeps the same marker and is not written back.
-            If SeriesArray07(IntOption75) <> -1.7E+308 Then
-                SeriesArray09(IntOption75) = SeriesArray07(IntOption75) - RealOption10
+            If _dependentValues(IntOption75) <> -1.7E+308 Then
+                SeriesArray09(IntOption75) = _dependentValues(IntOption75) - RealOption10
                 If IntOption108 > 0 Then ExportHelpers.SetCellValue(SeriesArray09(IntOption75), IntOption34, IntOption108)
             Else
                 SeriesArray09(IntOption75) = -1.7E+308
@@ -124,9 +124,9 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         IntOption15 = 0
 
-        ' The first IntOption85 terms are left out here; they are copied as they are, not built
+        ' The first _listedCount terms are left out here; they are copied as they are, not built
         ' from codes.
-        For IntOption104 = 1 + IntOption85 To IntOption72
+        For IntOption104 = 1 + _listedCount To IntOption72
 
             If Assignments(IntOption104) > -1 Then
 
@@ -148,9 +148,9 @@ Partial Friend NotInheritable Class ReportBuilder12
 
     Private Sub CopyVariableValues()
 
-        If IntOption85 > 0 Then
-            For IntOption104 = 1 To IntOption85
-                SeriesArray26(IntArray07(IntOption104)) = ObjectArray02(IntArray07(IntOption104))
+        If _listedCount > 0 Then
+            For IntOption104 = 1 To _listedCount
+                SeriesArray26(_listedVars(IntOption104)) = ObjectArray02(_listedVars(IntOption104))
             Next
         End If
 
@@ -164,10 +164,10 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         IntOption47 = 0
 
-        If IntOption85 > 0 Then
-            For IntOption104 = 1 To IntOption85
+        If _listedCount > 0 Then
+            For IntOption104 = 1 To _listedCount
                 IntOption47 += 1
-                SeriesArray25(IntOption47) = SeriesArray26(IntArray07(IntOption104))
+                SeriesArray25(IntOption47) = SeriesArray26(_listedVars(IntOption104))
             Next
         End If
 

@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 		ScatterPlotArray(2).NumItems = 400
 		TextOption23 = TextArray07(IntOption78)
 		TextOption22 = TextArray07(IntOption79)
-		TextOption21 = TextArray07(IntOption86)
+		TextOption21 = TextArray07(_slotCount)
 		ScatterPlotArray(2).SunFlower.NumXBins = IntOption90
 		ScatterPlotArray(2).SunFlower.NumYBins = IntOption89
 		ScatterPlotArray(2).SunFlower.NumZBins = IntOption88
@@ -33,10 +33,10 @@ Partial Friend NotInheritable Class ReportBuilder12
 		ScatterInputB.vdecimals = GraphItemArray(IntOption79 * 4 + 10).Options(0)
 		ScatterInputB.hdecimals = GraphItemArray(IntOption78 * 4 + 10).Options(0)
 
-		ScatterPlotArray(2).PlotData.XMin = SeriesArray14(IntOption78)
-		ScatterPlotArray(2).PlotData.XMax = SeriesArray15(IntOption78)
-		ScatterPlotArray(2).PlotData.YMin = SeriesArray14(IntOption79)
-		ScatterPlotArray(2).PlotData.YMax = SeriesArray15(IntOption79)
+		ScatterPlotArray(2).PlotData.XMin = _slotMinimums(IntOption78)
+		ScatterPlotArray(2).PlotData.XMax = _slotMaximums(IntOption78)
+		ScatterPlotArray(2).PlotData.YMin = _slotMinimums(IntOption79)
+		ScatterPlotArray(2).PlotData.YMax = _slotMaximums(IntOption79)
 		PlotCalculations.ComputeAxisScale(ScatterPlotArray(2).PlotData.XMin, ScatterPlotArray(2).PlotData.XMax, ScatterPlotArray(2).PlotData.XMin, ScatterPlotArray(2).PlotData.XMax, 0)
 		PlotCalculations.ComputeAxisScale(ScatterPlotArray(2).PlotData.YMin, ScatterPlotArray(2).PlotData.YMax, ScatterPlotArray(2).PlotData.YMin, ScatterPlotArray(2).PlotData.YMax, 0)
 		ScatterPlotArray(2).PlotData.XAxisSet = 0
@@ -150,13 +150,13 @@ Partial Friend NotInheritable Class ReportBuilder12
 			IntOption116 = 84
 			IntOption117 = 85
 			RunRecursion()
-			ReDim IntArray02(IntOption66)
+			ReDim _sortOrder(_rowCount)
 
-			RankUtilities.SortIndices2(IntOption66, SeriesArray09, IntArray02)
+			RankUtilities.SortIndices2(_rowCount, SeriesArray09, _sortOrder)
 
-			ReDim SeriesArray22(IntOption66 - IntOption65)
+			ReDim SeriesArray22(_rowCount - _missingRowCount)
 			IntOption64 = 0
-			For IntOption75 = 1 To IntOption66
+			For IntOption75 = 1 To _rowCount
 				' Progress is reported every 1000 rows, which keeps long sorts responsive.
 				If IntOption75 Mod 1000 = 0 Then
 					AppHelpers.Tick()
@@ -168,15 +168,15 @@ Partial Friend NotInheritable Class ReportBuilder12
 
 				' Missing results are skipped, so SeriesArray22 holds only real values, in sorted
 				' order.
-				If SeriesArray09(IntArray02(IntOption75)) <> -1.7E+308 Then
+				If SeriesArray09(_sortOrder(IntOption75)) <> -1.7E+308 Then
 					IntOption64 = IntOption64 + 1
-					SeriesArray22(IntOption64) = SeriesArray09(IntArray02(IntOption75))
+					SeriesArray22(IntOption64) = SeriesArray09(_sortOrder(IntOption75))
 				End If
 			Next IntOption75
 
 			' The probability plot is drawn only when at least two values remain.
 			If IntOption64 > 1 Then
-				PlotDialogs.ShowProbabilityPlot(GraphItemArray(IntOption116), GraphItemArray(IntOption117), IntOption105, IntOption112, TextArray09, IntOption64, SeriesArray22, TextArray07(IntOption86), _panelForm, 1, 0)
+				PlotDialogs.ShowProbabilityPlot(GraphItemArray(IntOption116), GraphItemArray(IntOption117), IntOption105, IntOption112, TextArray09, IntOption64, SeriesArray22, TextArray07(_slotCount), _panelForm, 1, 0)
 			End If
 		End If
 		AppHelpers.Tick()
@@ -203,7 +203,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 			RealOption67 = -1
 		End If
 		ProcessCodes()
-		RealOption65 = 1 - Matrix03(IntOption60, IntOption59) / RealOption66
+		_rSquared = 1 - Matrix03(IntOption60, IntOption59) / _totalSS
 		InitializeMatrices()
 		ClampSmallDifferences()
 		Solve()
@@ -215,10 +215,10 @@ Partial Friend NotInheritable Class ReportBuilder12
 				' The read sits between two InvertBasis calls. Keep them paired so each pass
 				' starts from the same state.
 				InvertBasis()
-				Demands(IntOption58) = Math.Abs(Matrix03(IntOption60, IntOption59) - Matrix02(IntOption60, IntOption59))
+				_termSS(IntOption58) = Math.Abs(Matrix03(IntOption60, IntOption59) - Matrix02(IntOption60, IntOption59))
 				' Differences below the tolerance count as exactly zero.
-				If Demands(IntOption58) < ReportSettings.Tolerance Then
-					Demands(IntOption58) = 0
+				If _termSS(IntOption58) < ReportSettings.Tolerance Then
+					_termSS(IntOption58) = 0
 				End If
 				InvertBasis()
 			End If

@@ -68,10 +68,10 @@ Partial Friend NotInheritable Class ReportBuilder12
         ReportPrinter.SetPosition(HeatTypeValue, 0, 0)
         ReportPrinter.ApplyTabsToSelection(_rulers(3), HeatTypeValue)
 
-        ReportPrinter.WriteCell(_messageTexts(32), 0, CStr(Me.IntOption72 - BaseCapacity), IntOption91, HeatTypeValue)
-        ReportPrinter.WriteCell(_messageTexts(33), 0, CStr(BaseCapacity), IntOption91, HeatTypeValue)
+        ReportPrinter.WriteCell(_messageTexts(32), 0, CStr(Me.IntOption72 - _keptTermCount), IntOption91, HeatTypeValue)
+        ReportPrinter.WriteCell(_messageTexts(33), 0, CStr(_keptTermCount), IntOption91, HeatTypeValue)
         ReportPrinter.WriteCell(_messageTexts(34), 0, FormatHelpers.FormatNumber(Me.RealOption74, StringTable2.GetText(802534)), IntOption91, HeatTypeValue)
-        ReportPrinter.WriteCell(_messageTexts(35), 0, FormatHelpers.FormatNumber(Me.RealOption65, StringTable2.GetText(802534)), IntOption91, HeatTypeValue)
+        ReportPrinter.WriteCell(_messageTexts(35), 0, FormatHelpers.FormatNumber(Me._rSquared, StringTable2.GetText(802534)), IntOption91, HeatTypeValue)
         ReportPrinter.Commit(HeatTypeValue)
         ReportPrinter.ApplyTabsToSelection(_rulers(4), HeatTypeValue)
         ReportPrinter.SetPosition(HeatTypeValue, 1, 1)
@@ -153,7 +153,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
 
     ''' <summary>
-    ''' Writes one line for each row from 1 to IntOption86 and repeats the column headers whenever
+    ''' Writes one line for each row from 1 to _slotCount and repeats the column headers whenever
     ''' the rows on a page reach MaxCount.
     ''' </summary>
     Private Sub WriteDataRows()
@@ -166,15 +166,15 @@ Partial Friend NotInheritable Class ReportBuilder12
         ReportPrinter.AddSection(PI, PD, IntOption110, SectionListArray)
         Me.IntOption18 = 0
         HeatTypeValue.FirstSectionTitle = 1
-        For IntOption103 = 1 To IntOption86
+        For IntOption103 = 1 To _slotCount
             ' IntOption18 starts at zero, so the first row always gets headers.
             If Me.IntOption18 = 0 Then Call WriteColumnHeaders()
             Me.IntOption18 = Me.IntOption18 + 1
-            ReportPrinter.WriteCell(TextArray07(IntOption103), 0, RealOption27, IntOption91, SeriesArray11(IntOption103), IntOption91, SeriesArray14(IntOption103), IntOption91, SeriesArray15(IntOption103), IntOption91, HeatTypeValue)
+            ReportPrinter.WriteCell(TextArray07(IntOption103), 0, RealOption27, IntOption91, _slotMeans(IntOption103), IntOption91, _slotMinimums(IntOption103), IntOption91, _slotMaximums(IntOption103), IntOption91, HeatTypeValue)
             ' Resetting the counter makes the next pass write fresh column headers. With MaxCount
             ' 40 and 100 rows, headers come before rows 1, 41 and 81. The last row never resets
             ' it, so no header block follows the final row.
-            If IntOption103 < IntOption86 And IntOption18 >= ReportSettings.LayoutSettings.MaxCount Then IntOption18 = 0
+            If IntOption103 < _slotCount And IntOption18 >= ReportSettings.LayoutSettings.MaxCount Then IntOption18 = 0
         Next
         ReportPrinter.Commit(HeatTypeValue)
 
@@ -183,11 +183,11 @@ Partial Friend NotInheritable Class ReportBuilder12
 
     ''' <summary>
     ''' Starts a new report page with its title and column headings. The style depends on
-    ''' IntOption86.
+    ''' _slotCount.
     ''' </summary>
     Private Sub WriteColumnHeaders()
 
-        ReportSettings.LayoutSettings.ReportStyle = 4 + IntOption86
+        ReportSettings.LayoutSettings.ReportStyle = 4 + _slotCount
         AppHelpers.Tick()
 
         HeatTypeValue.TitleRuler = _rulers(6)

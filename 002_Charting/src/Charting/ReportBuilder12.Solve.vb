@@ -16,9 +16,9 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         'Calcuting the loadings and p values
 
-        ReDim Deltas(_size)
+        ReDim _variableSS(_size)
         ' Both arrays are filled from index 1 to _size; index 0 stays unused.
-        ReDim Potentials(_size)
+        ReDim _variableDf(_size)
 
         'Make sure factor1, factor2 ... are set to 0 (ok to initialize all global variables).  
         AppHelpers.Tick()
@@ -62,59 +62,59 @@ Partial Friend NotInheritable Class ReportBuilder12
                         ' A pair naming the same factor in both places still counts only once.
                         If IntOption50 = IntOption55 Or IntOption49 = IntOption55 Then
                             InvertBasis()
-                            Potentials(IntOption55) = Potentials(IntOption55) + 1
+                            _variableDf(IntOption55) = _variableDf(IntOption55) + 1
                         End If
                     End If
                 End If
             Next
 
             'Store the loads that were rotated in array c_old
-            Deltas(IntOption55) = Math.Abs(Matrix03(
+            _variableSS(IntOption55) = Math.Abs(Matrix03(
                                                                 IntOption60,
                                                                 IntOption59) -
                                                                 Matrix02(
                                                                 IntOption60,
                                                                 IntOption59))
             ' Changes below the tolerance are stored as exactly zero.
-            If Deltas(IntOption55) < ReportSettings.Tolerance Then
-                Deltas(IntOption55) = 0
+            If _variableSS(IntOption55) < ReportSettings.Tolerance Then
+                _variableSS(IntOption55) = 0
             End If
         Next IntOption55
 
         'Calculating the p values
 
-        RealOption66 = Matrix04(IntOption60, IntOption59)
+        _totalSS = Matrix04(IntOption60, IntOption59)
 
-        ' Demands must reach index IntOption72 + 1.
-        RealOption64 = Demands(IntOption72 + 1)
+        ' _termSS must reach index IntOption72 + 1.
+        _residualSS = _termSS(IntOption72 + 1)
 
         ' For example, 50 and 3 give (50 - 1) - 3 = 46.
-        RealOption63 = (IntOption66 - 1) - IntOption65
+        _totalDf = (_rowCount - 1) - _missingRowCount
         'plus 1 is for contant
-        MinimumCapacity = BaseCapacity
-        AvailableCapacity = RealOption63 - MinimumCapacity
+        _modelDf = _keptTermCount
+        _errorDf = _totalDf - _modelDf
 
-        If AvailableCapacity > 0 Then
+        If _errorDf > 0 Then
             ' Adding 0.01 before truncating keeps a value like 2.9999 from dropping to 2.
-            RealOption60 = RealOption64 / Int(AvailableCapacity + 0.01)
+            _errorMS = _residualSS / Int(_errorDf + 0.01)
         Else
-            RealOption60 = 0
+            _errorMS = 0
         End If
 
-        If RealOption63 > 0 Then
-            AverageCost = RealOption66 / RealOption63
+        If _totalDf > 0 Then
+            _totalMS = _totalSS / _totalDf
         Else
-            AverageCost = 0
+            _totalMS = 0
         End If
 
-        Difference = RealOption66 - RealOption64
-        RealOption56 = RealOption64 - PreviousValue
-        RealOption54 = AvailableCapacity - RealOption55
+        _modelSS = _totalSS - _residualSS
+        _lackOfFitSS = _residualSS - _pureErrorSS
+        _lackOfFitDf = _errorDf - _pureErrorDf
 
-        If RealOption55 > 0 Then
-            LastRatio = PreviousValue / RealOption55
+        If _pureErrorDf > 0 Then
+            _pureErrorMS = _pureErrorSS / _pureErrorDf
         Else
-            LastRatio = 0
+            _pureErrorMS = 0
         End If
 
     End Sub

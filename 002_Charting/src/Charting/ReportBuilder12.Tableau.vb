@@ -11,21 +11,21 @@ Partial Friend NotInheritable Class ReportBuilder12
 		ReDim IntArray13(ColumnCount)
 		ReDim Matrix03(IntOption36, IntOption35)
 		ReDim Matrix02(IntOption36, IntOption35)
-		ReDim SeriesArray26(IntOption83)
+		ReDim SeriesArray26(_maxVarNumber)
 		RealOption27 = 0
-		For IntOption34 = 1 To IntOption66
+		For IntOption34 = 1 To _rowCount
 			If IntOption34 Mod 1000 = 0 Then
 				AppHelpers.Tick()
 				RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(1174657) & CStr(IntOption34))
 			End If
-			IntOption75 = IntArray06(IntOption34)
+			IntOption75 = _rowNumbers(IntOption34)
 			' Rows holding -1.7E+308 are skipped and not counted in n.
-			If SeriesArray07(IntOption34) <> -1.7E+308 Then
-				ExportHelpers.ApplyRowValues(IntOption75, IntOption86, ValueArray, ObjectArray02, IntOption33)
+			If _dependentValues(IntOption34) <> -1.7E+308 Then
+				ExportHelpers.ApplyRowValues(IntOption75, _slotCount, ValueArray, ObjectArray02, IntOption33)
 				' The row's dependent value goes in the last column, so its running mean ends up
 				' in SeriesArray21(ColumnCount) for the intercept.
-				SeriesArray25(ColumnCount) = SeriesArray07(IntOption34)
-				If SeriesArray07(IntOption34) <> -1.7E+308 Then
+				SeriesArray25(ColumnCount) = _dependentValues(IntOption34)
+				If _dependentValues(IntOption34) <> -1.7E+308 Then
 					CopyVariableValues()
 					ParseTermCodes()
 					RealOption27 += 1

@@ -172,7 +172,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         ReportPrinter.SetTabStops(_rulers(13), 4, 0.5, 2, 3.4, 4.8, 6, 0, 0, 1, 1, 1, 1, 1, 1, 1)
         ReportPrinter.ApplyTabsToSelection(_rulers(13), HeatTypeValue)
 
-        ReportPrinter.WriteCell(_messageTexts(83), 0, TextArray10(IntOption109), 0, _messageTexts(84), 0, _messageTexts(85), 0, HeatTypeValue)
+        ReportPrinter.WriteCell(_messageTexts(83), 0, TextArray10(_dependentVar), 0, _messageTexts(84), 0, _messageTexts(85), 0, HeatTypeValue)
 
         ' The position is reset after the headings so data rows are not written at the heading's
         ' position.
@@ -183,16 +183,16 @@ Partial Friend NotInheritable Class ReportBuilder12
     Private Sub WriteReport()
 
         ' If there are more rows than a page allows, nothing is written at all.
-        If IntOption66 > ReportSettings.PageLineMax Then Exit Sub
+        If _rowCount > ReportSettings.PageLineMax Then Exit Sub
 
-        ReportSettings.LayoutSettings.ReportStyle = 4 + IntOption66
+        ReportSettings.LayoutSettings.ReportStyle = 4 + _rowCount
         IntOption18 = 0
 
         ReportPrinter.AddSection(89, 82, IntOption110, SectionListArray)
 
 
         ' The data arrays are 1-based, so row n of the report comes from index n of each series.
-        For IntOption75 = 1 To IntOption66
+        For IntOption75 = 1 To _rowCount
 
             ' A progress note is added every 1000 rows so long reports show activity.
             If IntOption75 Mod 1000 = 0 Then
@@ -215,9 +215,9 @@ Partial Friend NotInheritable Class ReportBuilder12
             ' below is therefore written as an empty cell and does not carry over from the
             ' previous row.
             ReDim ObjectArray03(4)
-            ObjectArray03(1) = Format(IntArray06(IntOption75), "")
+            ObjectArray03(1) = Format(_rowNumbers(IntOption75), "")
             ' -1.7E+308 marks a missing value, which is left blank instead of formatted.
-            If SeriesArray07(IntOption75) <> -1.7E+308 Then ObjectArray03(2) = FormatHelpers.FormatNumber(SeriesArray07(IntOption75), TextOption27)
+            If _dependentValues(IntOption75) <> -1.7E+308 Then ObjectArray03(2) = FormatHelpers.FormatNumber(_dependentValues(IntOption75), TextOption27)
             If SeriesArray08(IntOption75) <> -1.7E+308 Then ObjectArray03(3) = FormatHelpers.FormatNumber(SeriesArray08(IntOption75), TextOption27)
             If SeriesArray09(IntOption75) <> -1.7E+308 Then ObjectArray03(4) = FormatHelpers.FormatNumber(SeriesArray09(IntOption75), TextOption27)
 

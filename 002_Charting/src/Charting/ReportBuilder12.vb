@@ -25,11 +25,11 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim TextOption03 As String
     Dim TextOption04 As String
     Dim TextOption05 As String
-    Dim IntOption06 As Integer
+    Dim _tieGroup As Integer
     Dim RealOption04 As Double
-    Dim IntOption07 As Integer
-    Dim RealOption05 As Double
-    Dim IntOption08 As Integer
+    Dim _tieState As Integer
+    Dim _previousScore As Double
+    Dim _tieGroupCount As Integer
     Dim IntOption09 As Integer
     Dim IntOption10 As Integer
     Dim RealOption06 As Double
@@ -132,23 +132,23 @@ Partial Friend NotInheritable Class ReportBuilder12
     ''' Double fields start at 0.0. Dividing by one before it is set gives Infinity or NaN instead
     ''' of an exception, so a divisor has to be checked explicitly.
     ''' </summary>
-    Dim LastRatio As Double
-    Dim RealOption54 As Double
-    Dim RealOption55 As Double
-    Dim RealOption56 As Double
-    Dim PreviousValue As Double
-    Dim Difference As Double
-    Dim AverageCost As Double
-    Dim RealOption60 As Double
-    Dim AvailableCapacity As Double
-    Dim MinimumCapacity As Double
+    Dim _pureErrorMS As Double
+    Dim _lackOfFitDf As Double
+    Dim _pureErrorDf As Double
+    Dim _lackOfFitSS As Double
+    Dim _pureErrorSS As Double
+    Dim _modelSS As Double
+    Dim _totalMS As Double
+    Dim _errorMS As Double
+    Dim _errorDf As Double
+    Dim _modelDf As Double
     ''' <summary>
     ''' Storing a Double result in this Integer field needs a narrowing conversion. In Visual Basic
     ''' that rounds half to even, so 2.5 becomes 2 and 3.5 becomes 4.
     ''' </summary>
-    Dim BaseCapacity As Integer
-    Dim RealOption63 As Double
-    Dim RealOption64 As Double
+    Dim _keptTermCount As Integer
+    Dim _totalDf As Double
+    Dim _residualSS As Double
     Dim IntOption49 As Integer
     Dim IntOption50 As Integer
     Dim IntOption51 As Integer
@@ -159,8 +159,8 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim IntOption56 As Integer
     Dim IntOption57 As Integer
     Dim IntOption58 As Integer
-    Dim RealOption65 As Double
-    Dim RealOption66 As Double
+    Dim _rSquared As Double
+    Dim _totalSS As Double
     Dim IntOption59 As Integer
     Dim IntOption60 As Integer
     Dim RealOption67 As Double
@@ -169,8 +169,8 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim IntOption63 As Integer
     Dim TextOption18 As String
     Dim IntOption64 As Integer
-    Dim IntOption65 As Integer
-    Dim IntOption66 As Integer
+    Dim _missingRowCount As Integer
+    Dim _rowCount As Integer
     Dim TextOption19 As String
     Dim IntOption67 As Integer
     Dim RealOption68 As Double
@@ -201,13 +201,13 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim TextOption23 As String
     Dim IntOption78 As Integer
     Dim IntOption79 As Integer
-    Dim IntOption80 As Integer
-    Dim IntOption81 As Integer
-    Dim IntOption82 As Integer
-    Dim IntOption83 As Integer
+    Dim _lastRow As Integer
+    Dim _firstRow As Integer
+    Dim _lastDataRow As Integer
+    Dim _maxVarNumber As Integer
     Dim IntOption84 As Integer
-    Dim IntOption85 As Integer
-    Dim IntOption86 As Integer
+    Dim _listedCount As Integer
+    Dim _slotCount As Integer
     Dim _errorMessage As String
     Dim _size As Integer
     Dim IntOption88 As Integer
@@ -234,7 +234,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim IntOption106 As Integer
     Dim IntOption107 As Integer
     Dim IntOption108 As Integer
-    Dim IntOption109 As Integer
+    Dim _dependentVar As Integer
     Dim IntOption110 As Integer
     Dim IntOption111 As Integer
     Dim IntOption112 As Integer
@@ -264,40 +264,40 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim SeriesArray03 As Double()
     Dim SeriesArray04 As Double()
     Dim IntArray01 As Integer()
-    Dim SeriesArray05 As Double()
-    Dim IntArray02 As Integer()
+    Dim _tieSums As Double()
+    Dim _sortOrder As Integer()
     Dim IntArray03 As Integer()
-    Dim SeriesArray06 As Double()
+    Dim _tieSumSquares As Double()
     Dim IntArray04 As Integer()
-    Dim IntArray05 As Integer()
+    Dim _tieSizes As Integer()
     ''' <summary>
     ''' Matrix01 is rectangular, so every row has the same length. GetUpperBound(0) gives the last
     ''' row index and GetUpperBound(1) the last column index.
     ''' </summary>
     Dim Matrix01 As Double(,)
-    Dim IntArray06 As Integer()
-    Dim SeriesArray07 As Double()
+    Dim _rowNumbers As Integer()
+    Dim _dependentValues As Double()
     Dim SeriesArray08 As Double()
     Dim SeriesArray09 As Double()
-    Dim IntArray07 As Integer()
-    Dim IntArray08 As Integer()
+    Dim _listedVars As Integer()
+    Dim _slotVarNumbers As Integer()
     Dim Assignments As Integer()
     Dim IntArray10 As Integer()
     Dim IntArray11 As Integer()
     Dim Matrix02 As Double(,)
-    Dim Demands As Double()
+    Dim _termSS As Double()
     Dim Labels As String()
     ''' <summary>
     ''' Cube01 has three dimensions, so ReDim Cube01(2, 3, 4) holds 3 × 4 × 5 = 60 integers. ReDim
     ''' Preserve may change only its last dimension.
     ''' </summary>
     Dim Cube01 As Integer(,,)
-    Dim SeriesArray11 As Double()
+    Dim _slotMeans As Double()
     Dim SeriesArray12 As Double()
     Dim IntArray12 As Integer()
-    Dim SeriesArray13 As Double()
-    Dim SeriesArray14 As Double()
-    Dim SeriesArray15 As Double()
+    Dim _rowScores As Double()
+    Dim _slotMinimums As Double()
+    Dim _slotMaximums As Double()
     Dim SeriesArray16 As Double()
     Dim TextArray04 As String()
     Dim TextArray05 As String()
@@ -327,8 +327,8 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim TextArray11 As String()
     Dim ObjectValue04 As Object
     Dim SeriesArray22 As Double()
-    Dim Deltas As Double()
-    Dim Potentials As Double()
+    Dim _variableSS As Double()
+    Dim _variableDf As Double()
     Dim SeriesArray25 As Double()
     Dim SeriesArray26 As Double()
     Dim IntArray17 As Integer()

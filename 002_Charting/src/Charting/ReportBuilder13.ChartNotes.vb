@@ -39,9 +39,9 @@ Partial Friend NotInheritable Class ReportBuilder13
                         For _observationIndex = 1 To _chartParams.obscount
                             ' Bars with Segment 0 or below are left out of the single histogram.
                             If _bars(_observationIndex).Segment > 0 Then
-                                For _fontSize = 1 To _bars(_observationIndex).NumRawData
+                                For _itemIndex = 1 To _bars(_observationIndex).NumRawData
                                     ii = ii + 1
-                                    dta(ii) = _bars(_observationIndex).RawData(_fontSize)
+                                    dta(ii) = _bars(_observationIndex).RawData(_itemIndex)
                                 Next
                             End If
                         Next
@@ -73,9 +73,9 @@ Partial Friend NotInheritable Class ReportBuilder13
                             NumVar = 0
                             For _observationIndex = 1 To _chartParams.obscount
                                 If _bars(_observationIndex).Segment = _segmentNumber Then
-                                    For _fontSize = 1 To _bars(_observationIndex).NumRawData
+                                    For _itemIndex = 1 To _bars(_observationIndex).NumRawData
                                         NumVar = NumVar + 1
-                                        dta(NumVar) = _bars(_observationIndex).RawData(_fontSize)
+                                        dta(NumVar) = _bars(_observationIndex).RawData(_itemIndex)
                                     Next
                                 End If
                             Next
@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(820131))
                 ' Both title flags are set before each WriteSections call rather than relying on
                 ' what the previous call left behind.
-                TitleBlock.PictureSizeFlag = 1
+                Report.PictureSizeFlag = 1
                 If _chartParams.InputType = 1 Then
                     If _chartParams.CalcRows.RowKeepMethod = 0 Then
                         _chartLabel = StringTable2.GetText(819999) + _errorText + StringTable2.GetText(50052) + CStr(_chartParams.ChartRows.First) + StringTable2.GetText(819697) + CStr(_chartParams.ChartRows.Last)
@@ -102,14 +102,14 @@ Partial Friend NotInheritable Class ReportBuilder13
                 Else
                     _chartLabel = _baseLabel
                 End If
-                TitleBlock.FirstSectionTitle = 1
-                ReportPrinter.WriteSections(_colorIndices(1), StringTable2.GetText(754891) + _chartLabel, 129, 130, 7, _rowLabelTable, _sectionIndex, _columnLabels, _rulers, _sections, TitleBlock)
+                Report.FirstSectionTitle = 1
+                ReportPrinter.WriteSections(_colorIndices(1), StringTable2.GetText(754891) + _chartLabel, 129, 130, 7, _rowLabelTable, _sectionIndex, _columnLabels, _rulers, _sections, Report)
             End If
         End If
 
 
-        ' _segmentNumber is a field, not a local, so after this loop it holds _minorTickCount + 1.
-        For _segmentNumber = 1 To _minorTickCount
+        ' _segmentNumber is a field, not a local, so after this loop it holds _segmentCount + 1.
+        For _segmentNumber = 1 To _segmentCount
             ' In pass 1 each segment's label is set before the section, capability and report
             ' steps run.
             If _passMode = 1 Then
@@ -150,14 +150,14 @@ Partial Friend NotInheritable Class ReportBuilder13
 
                 If _colorIndices(2) > 0 Then
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(820131))
-                    TitleBlock.PictureSizeFlag = 1
+                    Report.PictureSizeFlag = 1
                     ReDim a_r1(1)
                     ' Only segments numbered up to _colorIndices(2) get a section, and _keyNames
                     ' is indexed by segment number. a_r1 uses index 1 only, holding one row label.
                     If _colorIndices(2) >= _segmentNumber Then
                         a_r1(1) = _keyNames(_segmentNumber)
-                        TitleBlock.FirstSectionTitle = 1
-                        ReportPrinter.WriteSections(1, StringTable2.GetText(757146) + _segmentLabel, 131, 132, 7, a_r1, _sectionIndex, _columnLabels, _rulers, _sections, TitleBlock)
+                        Report.FirstSectionTitle = 1
+                        ReportPrinter.WriteSections(1, StringTable2.GetText(757146) + _segmentLabel, 131, 132, 7, a_r1, _sectionIndex, _columnLabels, _rulers, _sections, Report)
                     End If
                 End If
             End If

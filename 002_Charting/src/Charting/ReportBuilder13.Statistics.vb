@@ -26,9 +26,9 @@ Partial Friend NotInheritable Class ReportBuilder13
                         ' Only positive segments are included; subgroups in segment 0 or a
                         ' negative segment are left out.
                         If _bars(_observationIndex).Segment > 0 Then
-                            For _fontSize = 1 To _bars(_observationIndex).NumRawData
+                            For _itemIndex = 1 To _bars(_observationIndex).NumRawData
                                 allCount = allCount + 1
-                                allValues(allCount) = _bars(_observationIndex).RawData(_fontSize)
+                                allValues(allCount) = _bars(_observationIndex).RawData(_itemIndex)
                             Next
                         End If
                     Next
@@ -53,9 +53,9 @@ Partial Friend NotInheritable Class ReportBuilder13
                         segmentCount = 0
                         For _observationIndex = 1 To _chartParams.obscount
                             If _bars(_observationIndex).Segment = _segmentNumber Then
-                                For _fontSize = 1 To _bars(_observationIndex).NumRawData
+                                For _itemIndex = 1 To _bars(_observationIndex).NumRawData
                                     segmentCount = segmentCount + 1
-                                    segmentValues(segmentCount) = _bars(_observationIndex).RawData(_fontSize)
+                                    segmentValues(segmentCount) = _bars(_observationIndex).RawData(_itemIndex)
                                 Next
                             End If
                         Next
@@ -91,17 +91,17 @@ Partial Friend NotInheritable Class ReportBuilder13
     End Sub
 
     Private Sub SetReportTitles()
-        TitleBlock.PageTitle.Title = _columnLabels(1)
-        TitleBlock.PageTitle.Line1a = _columnLabels(19)
-        TitleBlock.PageTitle.Line1b = _sourceName
+        Report.PageTitle.Title = _columnLabels(1)
+        Report.PageTitle.Line1a = _columnLabels(19)
+        Report.PageTitle.Line1b = _sourceName
         ' The comparison with "" skips both an empty subtitle and Nothing. In that case Line2
         ' keeps its earlier values, while Line3 is always cleared.
         If _chartParams.ReportSubTitle > "" Then
-            TitleBlock.PageTitle.Line2a = _columnLabels(122)
-            TitleBlock.PageTitle.Line2b = _chartParams.ReportSubTitle
+            Report.PageTitle.Line2a = _columnLabels(122)
+            Report.PageTitle.Line2b = _chartParams.ReportSubTitle
         End If
-        TitleBlock.PageTitle.Line3a = ""
-        TitleBlock.PageTitle.Line3b = ""
+        Report.PageTitle.Line3a = ""
+        Report.PageTitle.Line3b = ""
     End Sub
 
     Private Sub ComputeControlLimits()
@@ -130,13 +130,13 @@ Partial Friend NotInheritable Class ReportBuilder13
             If _bars(_observationIndex).Count > 0 And _segmentNumber > 0 Then
                 ' This is the X-bar sigma for the subgroup size. For example, a table value of 2
                 ' with Count 4 gives 1, and a multiplier of 3 then puts the limits at Mean ± 3.
-                _aspectRatio = _rangeValues(_segmentNumber, _limitMode) / Math.Sqrt(_bars(_observationIndex).Count)
+                _aspectRatio = _sigmaTable(_segmentNumber, _sigmaColumn) / Math.Sqrt(_bars(_observationIndex).Count)
                 ' FixedMeanInt = 0 takes column 1 of the mean table as the centre line; any other
                 ' value takes column 0.
                 If _chartParams.FixedMeanInt = 0 Then
-                    _chartParams.Mean(_segmentNumber) = _meanTable(_segmentNumber, 1)
+                    _chartParams.Mean(_segmentNumber) = _centerTable(_segmentNumber, 1)
                 Else
-                    _chartParams.Mean(_segmentNumber) = _meanTable(_segmentNumber, 0)
+                    _chartParams.Mean(_segmentNumber) = _centerTable(_segmentNumber, 0)
                 End If
                 If _chartParams.PrimaryFlag = 1 Then
                     _limitWidth = _chartParams.PrimaryMult * _aspectRatio
@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                 ' must therefore be computed before this point; the X centre is restored on the
                 ' next pass.
                 If _chartParams.RangeChart = 0 Then
-                    _chartParams.Mean(_segmentNumber) = _controlFactorMatrix(_segmentNumber, _limitMode)
+                    _chartParams.Mean(_segmentNumber) = _rangeTable(_segmentNumber, _sigmaColumn)
                     ' A subgroup of MaxCount uses the precomputed constant instead of looking up a
                     ' factor by count.
                     If _bars(_observationIndex).Count = _chartParams.MaxCount Then
@@ -165,7 +165,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                         _d3Factor = MathHelper2.LookupFactor(_bars(_observationIndex).Count, ControlFactorTable)
                     End If
                     ' _aspectRatio is reused as the R/S limit width base.
-                    _aspectRatio = _d3Factor * _rangeValues(_segmentNumber, _limitMode)
+                    _aspectRatio = _d3Factor * _sigmaTable(_segmentNumber, _sigmaColumn)
                 Else
                     If _bars(_observationIndex).Count = _chartParams.MaxCount Then
                         CurrentFactor = _chartParams.FirstMeanConstant
@@ -173,8 +173,8 @@ Partial Friend NotInheritable Class ReportBuilder13
                         AdjustedSigma = MathHelper2.AdjustCount(_bars(_observationIndex).Count)
                         CurrentFactor = MathHelper2.SigmaFactor(_bars(_observationIndex).Count, AdjustedSigma)
                     End If
-                    _chartParams.Mean(_segmentNumber) = _covariance(_segmentNumber, _limitMode)
-                    _aspectRatio = CurrentFactor * _rangeValues(_segmentNumber, _limitMode)
+                    _chartParams.Mean(_segmentNumber) = _sdTable(_segmentNumber, _sigmaColumn)
+                    _aspectRatio = CurrentFactor * _sigmaTable(_segmentNumber, _sigmaColumn)
                 End If
                 If _chartParams.PrimaryFlag = 1 Then
                     _limitWidth = _chartParams.PrimaryMult * _aspectRatio

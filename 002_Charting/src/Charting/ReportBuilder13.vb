@@ -17,19 +17,19 @@ Partial Friend NotInheritable Class ReportBuilder13
     ''' collapses to the offset. An integer division ("\") by an unset scale throws
     ''' DivideByZeroException instead of returning Infinity.
     ''' </summary>
-    Private _yScale As Double
+    Private _c4Individuals As Double
     Private _xScale As Double
-    Private _yOffset As Double
+    Private _c4 As Double
     Private _xOffset As Double
     Private AdjustedSigma As Double
     Private _sampleCount As Integer
     Private _gridSpacing As Double
     Private _labelCount As Integer
-    Private _lowerLimit As Double
-    Private _upperLimit As Double
+    Private _chiSquareLow As Double
+    Private _chiSquareHigh As Double
     Private _meanValue As Double
     Private _balance As Double
-    Private _rangeValue As Double
+    Private _alpha As Double
     ''' <summary>
     ''' Array fields are Nothing until a ReDim, so UBound on one before it is dimensioned throws.
     ''' Code that may run before the data is loaded has to test for Nothing first.
@@ -39,15 +39,15 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _columnCount As Integer
 
     Private _leftMargin As Double
-    Private _rightMargin As Double
-    Private _topMargin As Double
-    Private _bottomMargin As Double
+    Private _cpkMargin As Double
+    Private _normalQuantile As Double
+    Private _cpDf As Double
     ''' <summary>
     ''' String fields start as Nothing rather than as an empty string. String.IsNullOrEmpty treats
     ''' both the same, but a plain = "" test on Nothing is true in Visual Basic while .Length
     ''' throws.
     ''' </summary>
-    Private _outputPath As String
+    Private _rowMark As String
     Private _remainder As Double
     Private _thresholdValue As Double
     Private _baselineValue As Double
@@ -56,16 +56,16 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _offsetValue As Double
     Private _coefficients() As Double
     Private _ratio As Double
-    Private _scaleFactor As Double
+    Private _d2 As Double
     Private _minimumStep As Double
-    Private _maximumStep As Double
+    Private _d2Factor As Double
     Private ControlFactorTable() As Double
 
     Private _deltaX As Double
     Private _deltaY As Double
     Private _d3Factor As Double
-    Private _variance As Double
-    Private _residual As Double
+    Private _dataHigh As Double
+    Private _dataLow As Double
     Private _decimalPlaces2 As Integer
     Private _endIndex As Integer
     Private _groupIndices() As Integer
@@ -88,8 +88,8 @@ Partial Friend NotInheritable Class ReportBuilder13
     ''' then throws NullReferenceException.
     ''' </summary>
     Private _panel As BRAVATRO.PanelFrm
-    Private TitleBlock As PlotData.HeType
-    Private _fontSize As Integer
+    Private Report As PlotData.HeType
+    Private _itemIndex As Integer
     Private _lineWidth As Integer
     Private _markerSize As Integer
     Private _decimalPlaces As Integer
@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _processedCount As Integer
     Private _skippedCount As Integer
     Private _lowerBound As Double
-    Private _upperBound As Double
+    Private _previousMean As Double
 
     ''' <summary>
     ''' Each factor list is a separate array of the same type. Resizing or clearing one leaves the
@@ -149,7 +149,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _tableIndex As Integer
     Private _recordCount As Integer
 
-    Private _powerValue As Double
+    Private _averageMovingRange As Double
     ''' <summary>
     ''' The Integer mode fields start at 0, so 0 is the mode any check sees before one is chosen.
     ''' </summary>
@@ -180,7 +180,7 @@ Partial Friend NotInheritable Class ReportBuilder13
 
     Private _scaleTable() As Double
     Private _bufferIndex As Integer
-    Private _minorTickCount As Integer
+    Private _segmentCount As Integer
     Private _labelStep As Integer
     Private _labelOffset As Integer
     Private _columnWidth As Integer
@@ -224,7 +224,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _optionNames() As String
     Private _cells() As Object
     Private _rawParams() As Object
-    Private _cellCodes() As Integer
+    Private _segmentValueCounts() As Integer
     Private _alphaLevel As Double
     Private _betaLevel As Double
     Private _gammaLevel As Double
@@ -240,19 +240,19 @@ Partial Friend NotInheritable Class ReportBuilder13
 
     Private _isDirty As Boolean
     Private _flags() As Boolean
-    Private _mode As Integer
+    Private _movingRangeCount As Integer
     Private _sigmaX As Double
-    Private _sigmaY As Double
-    Private _weight As Double
+    Private _maxRange As Double
+    Private _minRange As Double
     Private _countLimit As Integer
-    Private _vectorValues() As Double
+    Private _rangeSum() As Double
     ''' <summary>
     ''' ReDim Preserve on a two-dimensional array can only resize the last dimension. Changing the
     ''' row count of this or any other (,) field needs a fresh ReDim, which loses the contents, or a
     ''' manual copy.
     ''' </summary>
-    Private _controlFactorMatrix(,) As Double
-    Private _matrixB(,) As Double
+    Private _rangeTable(,) As Double
+    Private _rangeWork(,) As Double
     Private _constant As Double
     Private _matrixC(,) As Double
     Private _rUpperExtreme As Double
@@ -261,21 +261,21 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _correlation As Double
     Private _degreesOfFreedom As Integer
     Private _chiSquare As Double
-    Private _binCount As Integer
+    Private _dataRow As Integer
     Private _segmentLabel As String
     Private _chartLabel As String
-    Private _zScore As Double
+    Private _movingRangeSum As Double
     Private _columnLabels() As String
     Private _rulers() As PlotData.RulerType
     Private _minRows As Integer
     Private _maxRows As Integer
-    Private _lambda As Double
-    Private _weights() As Double
-    Private _covariance(,) As Double
+    Private _squaredDeviation As Double
+    Private _sdSum() As Double
+    Private _sdTable(,) As Double
 
     Private _kappa As Double
     Private _theta As Double
-    Private _transitionMatrix(,) As Double
+    Private _sdWork(,) As Double
     Private _phi As Double
     Private _designMatrix(,) As Double
     Private _psi As Double
@@ -288,8 +288,8 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _segmentNumber As Integer
     Private _lastSection As Integer
 
-    Private _rangeValues(,) As Double
-    Private _smoothedGrid(,) As Double
+    Private _sigmaTable(,) As Double
+    Private _sigmaWork(,) As Double
     Private _residualGrid(,) As Double
     Private _aspectRatio As Double
     Private _scatterPlots() As ChartStructures.ScatterPlotType
@@ -297,15 +297,15 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _plotTitle As String
     Private _scatterMaker As PlotData.ScatPlotMakeType
     Private _jitter As Double
-    Private _xCoords() As Double
-    Private _yCoords() As Double
-    Private _zCoords() As Double
-    Private _pointSizes() As Double
+    Private _pooledSumSquares() As Double
+    Private _pooledDf() As Double
+    Private _sumVariances() As Double
+    Private _sumSubgroupDf() As Double
 
     Private _pointGroups() As Integer
     Private _markerAlpha As Double
     Private _markerBeta As Double
-    Private _limitMode As Integer
+    Private _sigmaColumn As Integer
     Private _seriesOffset As Double
     Private _cellMatrix(,) As Integer
 
@@ -314,7 +314,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _logBase As Double
     Private _curvature As Double
     Private _torsion As Double
-    Private _knotVector() As Double
+    Private _pooledVariance() As Double
 
     Private _splineTension As Double
     Private _dampingFactor As Double
@@ -327,7 +327,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _tempValue As Double
 
     Private _displayMode As Integer
-    Private _densityValue As Double
+    Private _currentMean As Double
     Private _lagCount As Integer
 
     Private _factorBuffer() As StatisticalTypes.FactorType
@@ -336,15 +336,15 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _valueCache() As ValueModule.ValueType
     Private _rowLabelTable() As String
     Private _keyNames() As String
-    Private _factorA As Double
+    Private _rawValue As Double
 
     Private _factorB As Double
     Private _factorC As Double
-    Private _factorD As Double
+    Private _subgroupMean As Double
     Private _factorE As Double
     Private _factorF As Double
-    Private _pairMatrix(,) As Double
-    Private _meanTable(,) As Double
+    Private _centerWork(,) As Double
+    Private _centerTable(,) As Double
     Private _quadMatrix(,) As Double
     Private _stepIndex As Integer
     Private _cumulative() As Double
@@ -353,15 +353,15 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _cursorIndex As Integer
     Private _errorBound As Double
     Private _confidence As Double
-    Private _biasValue As Double
-    Private _skewValue As Double
+    Private _subgroupHigh As Double
+    Private _subgroupLow As Double
     Private _pendingValues() As Object
     Private _histogram() As Double
-    Private _kernelWeights() As Double
+    Private _subgroupValues() As Double
     Private _formulaNames() As String
     Private _unitNames() As String
     Private _sourceName As String
-    Private _kurtosisValue As Double
+    Private _observedValue As Double
     Private _argumentValues() As Object
     Private _minValue As Double
     Private _maxValue As Double
@@ -383,8 +383,8 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _errorText As String
     Private _sortKeys() As Integer
     Private _sortOrders() As Integer
-    Private _horizontalScale As Double
-    Private _verticalScale As Double
+    Private _cpm As Double
+    Private _cpkm As Double
     Private _scaleX2 As Double
     Private _scaleY2 As Double
     Private _shearValue As Double
@@ -410,7 +410,7 @@ Partial Friend NotInheritable Class ReportBuilder13
         ReDim _colorIndices(2)
         SetReportTitles()
         ' Level 1 estimates the limits and reports the segments; level 2 reuses its tables
-        ' (_smoothedGrid, _pairMatrix) to draw the histograms (its notes hold them) and write the
+        ' (_sigmaWork, _centerWork) to draw the histograms (its notes hold them) and write the
         ' sections.
         For _passMode = 1 To 2
             CalculateXbarChart()

@@ -3,22 +3,22 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private FormatArgs As Object()
 
     Private Sub WriteOneSidedTestStatistics()
-        ElementType.FirstSectionTitle = 1
+        Report.FirstSectionTitle = 1
         With ReportSettings.LayoutSettings
             .TitleFormat = If(_footnoteFlag <> 0, 17, 7)
         End With
-        ElementType.TitleRuler = _rulers(1)
-        ReportPrinter.PrintReport(ElementType)
-        ReportPrinter.ApplyTabsToSelection(_rulers(6), ElementType)
-        ReportPrinter.SetPosition(ElementType, 1, 1)
-        ReportPrinter.WriteLabel(StringTable2.GetText(769463), StringTable2.GetText(769463), 0, ElementType)
+        Report.TitleRuler = _rulers(1)
+        ReportPrinter.PrintReport(Report)
+        ReportPrinter.ApplyTabsToSelection(_rulers(6), Report)
+        ReportPrinter.SetPosition(Report, 1, 1)
+        ReportPrinter.WriteLabel(StringTable2.GetText(769463), StringTable2.GetText(769463), 0, Report)
 
         ' PercentLabel is built once because both header rows show it.
         PercentLabel = Strings.Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
-        ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(84038), 0, PercentLabel, 0, "", 0, StringTable2.GetText(856447), 0, "", 0, ElementType)
-        ReportPrinter.WriteCell("", 0, StringTable2.GetText(256984), 0, StringTable2.GetText(256984), 0, StringTable2.GetText(858830), 0, "", 0, StringTable2.GetText(856491) & PercentLabel, 0, "", 0, ElementType)
-        ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(527415), 0, StringTable2.GetText(856506), 0, "", 0, ElementType)
-        ReportPrinter.SetPosition(ElementType, 0, 0)
+        ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(84038), 0, PercentLabel, 0, "", 0, StringTable2.GetText(856447), 0, "", 0, Report)
+        ReportPrinter.WriteCell("", 0, StringTable2.GetText(256984), 0, StringTable2.GetText(256984), 0, StringTable2.GetText(858830), 0, "", 0, StringTable2.GetText(856491) & PercentLabel, 0, "", 0, Report)
+        ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(527415), 0, StringTable2.GetText(856506), 0, "", 0, Report)
+        ReportPrinter.SetPosition(Report, 0, 0)
 
         ' Means are paired across groups: level 1 of the first with level 2 of the second, and the
         ' reverse for AverageHigh. For example, means 10 and 14 give AverageLow 12.
@@ -28,34 +28,34 @@ Partial Friend NotInheritable Class ReportBuilder8
         ' A nonzero Index treats both margins as percentages of AverageLow, so 20 percent of 12
         ' gives 2.4. Otherwise they are used as absolute values.
         If Index <> 0 Then
-            LowerMarginValue = AverageLow * (LowerMarginPercent / 100)
-            Baseline = AverageLow * (BottomPercent / 100)
+            UpperEquivalenceLimit = AverageLow * (UpperLimitInput / 100)
+            LowerEquivalenceLimit = AverageLow * (LowerLimitInput / 100)
         Else
-            LowerMarginValue = LowerMarginPercent
-            Baseline = BottomPercent
+            UpperEquivalenceLimit = UpperLimitInput
+            LowerEquivalenceLimit = LowerLimitInput
         End If
 
         ' Both steps are divided by EndRange.Ceiling. A zero ceiling yields Infinity or NaN in
         ' Double arithmetic rather than an exception.
-        LowerStep = (AverageHigh - AverageLow - Baseline) / EndRange.Ceiling
-        BottomStep = (AverageHigh - AverageLow - LowerMarginValue) / EndRange.Ceiling
+        LowerTestT = (AverageHigh - AverageLow - LowerEquivalenceLimit) / EndRange.Ceiling
+        UpperTestT = (AverageHigh - AverageLow - UpperEquivalenceLimit) / EndRange.Ceiling
 
-        LowerBound = MathHelper2.ScaleValue(-LowerStep, EndRange.Increment)
-        EndPosition = MathHelper2.ScaleValue(BottomStep, EndRange.Increment)
-        RangeDelta = Math.Abs(LowerBound - EndPosition)
-        Threshold = Math.Abs(MathHelper2.ScaleRatio(Ratio, EndRange.Increment))
+        LowerTestP = MathHelper2.TailProbability(-LowerTestT, EndRange.Increment)
+        UpperTestP = MathHelper2.TailProbability(UpperTestT, EndRange.Increment)
+        RangeDelta = Math.Abs(LowerTestP - UpperTestP)
+        CriticalT = Math.Abs(MathHelper2.CriticalValue(Ratio, EndRange.Increment))
 
         ' The array is used from index 1, so slots 0 and 7 stay empty.
         FormatArgs = New Object(7) {}
         FormatArgs(1) = StringTable2.GetText(858843)
-        FormatArgs(2) = FormatHelpers.FormatNumber(LowerStep, Caption)
-        FormatArgs(3) = FormatHelpers.FormatNumber(BottomStep, Caption)
-        FormatArgs(4) = FormatHelpers.FormatNumber(Threshold, Caption)
+        FormatArgs(2) = FormatHelpers.FormatNumber(LowerTestT, Caption)
+        FormatArgs(3) = FormatHelpers.FormatNumber(UpperTestT, Caption)
+        FormatArgs(4) = FormatHelpers.FormatNumber(CriticalT, Caption)
         FormatArgs(5) = FormatHelpers.FormatNumber(EndRange.Increment, StringTable2.GetText(5584))
 
         ' The result is within limits only when the steps fall on opposite sides of the threshold
         ' band. FirstRow keeps this outcome so the footnote wording matches the table.
-        If LowerStep > Threshold And BottomStep < -Threshold Then
+        If LowerTestT > CriticalT And UpperTestT < -CriticalT Then
             FormatArgs(6) = StringTable2.GetText(275725)
             FirstRow = 1
         Else
@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class ReportBuilder8
             FirstRow = 0
         End If
 
-        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, ElementType)
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, Report)
 
         ' The footnote is written only when both groups have data and footnotes are enabled by the
         ' flag.
@@ -90,14 +90,14 @@ Partial Friend NotInheritable Class ReportBuilder8
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857432), CStr(Cells(1).Summary.Total), StringTable2.GetText(5584))
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857441), CStr(Cells(2).Summary.Total), StringTable2.GetText(5584))
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(533850), FormatHelpers.FormatNumber(Ratio, GroupName), "")
-            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795410), FormatHelpers.FormatNumber(LowerBound, GroupName), "")
-            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(860097), FormatHelpers.FormatNumber(EndPosition, GroupName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795410), FormatHelpers.FormatNumber(LowerTestP, GroupName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(860097), FormatHelpers.FormatNumber(UpperTestP, GroupName), "")
 
-            RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
+            RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", Report)
         End If
 
         ' Commit comes last so the table and any footnote go out together.
-        ReportPrinter.Commit(ElementType)
+        ReportPrinter.Commit(Report)
     End Sub
 
 End Class

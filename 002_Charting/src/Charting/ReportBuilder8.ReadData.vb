@@ -46,18 +46,18 @@ Namespace Charting
                         If IsNumeric(Buffer(Readings(3).VarNo)) Then
                             If IsNumeric(Buffer(Readings(1).VarNo)) Then
                                 If IsNumeric(Buffer(Readings(2).VarNo)) Then
-                                    Padding2 = CDbl(Buffer(Readings(3).VarNo))
+                                    GroupCode = CDbl(Buffer(Readings(3).VarNo))
                                     ' Only group codes 1 and 2 are kept; any other numeric code
                                     ' drops the row without a message.
-                                    If Padding2 = 1 Or Padding2 = 2 Then
+                                    If GroupCode = 1 Or GroupCode = 2 Then
                                         Order = Order + 1
                                         With _dataPoints(Order)
-                                            .Cells = CInt(Padding2)
+                                            .Cells = CInt(GroupCode)
                                             .modelHeader = CDbl(Buffer(Readings(1).VarNo))
                                             .modelFooter = CDbl(Buffer(Readings(2).VarNo))
                                             .obsIndex = Stride
 
-                                            If Padding2 = 1 Then
+                                            If GroupCode = 1 Then
                                                 ' This stores half the period difference, so periods
                                                 ' 10 and 14 give 2. The plot data doubles it back to
                                                 ' 4.
@@ -201,11 +201,11 @@ Namespace Charting
             ' When Index is nonzero, the margins are percentages of AverageLow, so 20 percent of
             ' 200 gives 40. Otherwise they are used as absolute values.
             If Index <> 0 Then
-                LowerMarginValue = AverageLow * (LowerMarginPercent / 100)
-                Baseline = AverageLow * (BottomPercent / 100)
+                UpperEquivalenceLimit = AverageLow * (UpperLimitInput / 100)
+                LowerEquivalenceLimit = AverageLow * (LowerLimitInput / 100)
             Else
-                LowerMarginValue = LowerMarginPercent
-                Baseline = BottomPercent
+                UpperEquivalenceLimit = UpperLimitInput
+                LowerEquivalenceLimit = LowerLimitInput
             End If
 
             ' Fill the plot data
@@ -225,8 +225,8 @@ Namespace Charting
                         Samples = Samples + 1
                         ' Only group 1 values are shifted by the margins before doubling. Group 2
                         ' values are doubled with no shift.
-                        Matrix(1, Samples) = (_dataPoints(Stride).Difference - LowerMarginValue) * 2
-                        Matrix(3, Samples) = (_dataPoints(Stride).Difference - Baseline) * 2
+                        Matrix(1, Samples) = (_dataPoints(Stride).Difference - UpperEquivalenceLimit) * 2
+                        Matrix(3, Samples) = (_dataPoints(Stride).Difference - LowerEquivalenceLimit) * 2
                     End With
                 Else
                     With Cells(2)

@@ -7,10 +7,10 @@ Partial Friend NotInheritable Class ReportBuilder8
     ''' These are instance fields, not Shared, so each report object keeps its own limits and
     ''' settings. Numeric fields start at zero until another part of the class assigns them.
     ''' </summary>
-    Private MinX As Double
-    Private MaxX As Double
+    Private QuadA As Double
+    Private QuadHalfB As Double
     Private MinY As Double
-    Private MaxY As Double
+    Private QuadC As Double
     ''' <summary>
     ''' String fields start as Nothing; concatenation treats that as empty, but calling a member
     ''' such as Length on it throws.
@@ -25,13 +25,13 @@ Partial Friend NotInheritable Class ReportBuilder8
 
     Private DataRange As CurveFit.RulerOptions
     Private Padding As Integer
-    Private Increment As Double
+    Private PooledDf As Double
     Private Values As Double()
     Private PercentLabel As String
     Private YLabel As String
-    Private BottomPercent As Double
+    Private LowerLimitInput As Double
     Private Ratio As Double
-    Private LowerMarginPercent As Double
+    Private UpperLimitInput As Double
     Private Factors As StatisticalTypes.FactorType()
     Private FactorName As String
     Private GroupName As String
@@ -39,8 +39,8 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private Caption As String
     Private Subtitle As String
     Private Panel As BRAVATRO.PanelFrm
-    Private LowerBound As Double
-    Private EndPosition As Double
+    Private LowerTestP As Double
+    Private UpperTestP As Double
     Private FileName As String
     Private Indices() As Integer
     Private ColumnNames() As String
@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private FirstRow As Integer
     Private LastRow As Integer
     Private Precision As Integer
-    Private ElementType As PlotData.HeType
+    Private Report As PlotData.HeType
     Private SeriesCount As Integer
     Private InputSeries As PlotData.ScatPlotInType()
     Private Rotation As Integer
@@ -57,9 +57,9 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private Stride As Integer
     Private Tolerance As Double
     Private Ratio2 As Double
-    Private Spacing As Double
+    Private RatioLower As Double
     Private Index As Integer
-    Private Baseline As Double
+    Private LowerEquivalenceLimit As Double
     Private Gap As Integer
     Private Shift As Integer
     Private Repeat As Integer
@@ -104,10 +104,10 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private Headers() As String
     Private Notes() As String
     Private _rulers() As PlotData.RulerType
-    Private Padding2 As Double
+    Private GroupCode As Double
     Private Anchor As Integer
-    Private Scaling As Double
-    Private Ceiling As Double
+    Private PooledStdDev As Double
+    Private PooledStdError As Double
     Private Direction As Integer
     Private _sectionLists() As PlotData.SectionListType
     Private Cells() As CurveFit.SectionInfo
@@ -123,30 +123,30 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private PlotTypes() As ChartStructures.ScatterPlotType
     Private Format As String
     Private PlotMakers() As PlotData.ScatPlotMakeType
-    Private Sigma As Double
-    Private Lambda As Double
-    Private Gamma As Double
-    Private Epsilon As Double
+    Private SecondRankSum As Double
+    Private FirstRankSum As Double
+    Private PooledVarLow As Double
+    Private PooledCov As Double
     Private _footnotes() As String
-    Private Delta As Double
+    Private PooledVarHigh As Double
     Private Iterations As Integer
-    Private Threshold As Double
-    Private Zeta As Double
-    Private LowerStep As Double
+    Private CriticalT As Double
+    Private CriticalTRatio As Double
+    Private LowerTestT As Double
     Private StartRange As CurveFit.RulerOptions
     Private EndRange As CurveFit.RulerOptions
     Private AverageHigh As Double
-    Private BottomStep As Double
-    Private Rho As Double
-    Private LowerMarginValue As Double
+    Private UpperTestT As Double
+    Private RatioUpper As Double
+    Private UpperEquivalenceLimit As Double
     Private Bins As Integer
     Private _variableLabels As Integer
     Private Readings() As ValueModule.ValueType
-    Private Bias As Double
+    Private MeanVarianceFactor As Double
     Private Slack As Double
     Private Legends() As String
     Private _footnoteFlag As Integer
-    Private Quota As Double
+    Private TSquaredFactor As Double
     Private _dataPoints() As CurveFit.DataPoint
     ''' <summary>
     ''' Declared As Object, so any value can be stored here and reading it back needs a cast, which
@@ -163,11 +163,11 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private Matrix(,) As Double
     Private Extras() As Object
     Private Comment As String
-    Private Spread As Double
-    Private Curvature As Double
+    Private MeanLow As Double
+    Private MeanHigh As Double
     Private _factors() As StatisticalTypes.FactorType
-    Private Smoothing As Double
-    Private Exponent As Double
+    Private TLow As Double
+    Private THigh As Double
 #End Region
 
 

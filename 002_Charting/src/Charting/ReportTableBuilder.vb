@@ -27,46 +27,46 @@ Namespace Charting
         Private ClassCount As Integer
         Private BinCount As Integer
         Private Dimension As Integer
-        Private MinValue As Double
-        Private MaxValue As Double
-        Private MeanValue As Double
-        Private MedianValue As Double
-        Private StdDeviation As Double
-        Private Variance As Double
-        Private Skewness As Double
-        Private Kurtosis As Double
-        Private TiesMethod As Integer
+        Private Mean111 As Double
+        Private Mean011 As Double
+        Private Mean101 As Double
+        Private Mean001 As Double
+        Private Mean110 As Double
+        Private Mean010 As Double
+        Private Mean100 As Double
+        Private Mean000 As Double
+        Private ThirdLevel As Integer
         Private CubeCounts(,,) As Integer
-        Private clsNotCorrected(,,) As Double
-        Private ZoomLevel As Integer
+        Private CubeSums(,,) As Double
+        Private ThirdFactor As Integer
         Private OriginX As Double
         Private OriginY As Double
         Private CellWidth As Double
         Private CellHeight As Double
-        Private LeftMargin As Integer
-        Private RightMargin As Integer
-        Private TopMargin As Integer
-        Private BottomMargin As Integer
+        Private SecondLevel As Integer
+        Private FirstLevel As Integer
+        Private SecondFactor As Integer
+        Private FirstFactor As Integer
         Private LegendColumns As Integer
         Private LegendRows As Integer
-        Private AxisMinX As Double
-        Private AxisMaxX As Double
-        Private AxisMinY As Double
-        Private AxisMaxY As Double
-        Private FlowArea As Double
-        Private Discharge As Double
-        Private Opacity As Double
+        Private PValue As Double
+        Private FRatio As Double
+        Private DenominatorDf As Double
+        Private NumeratorDf As Double
+        Private FDenominator As Double
+        Private EffectMeanSquare As Double
+        Private EffectSS As Double
         Private ActiveFlag As Integer
-        Private AccumulatedArea As Double
+        Private PooledEffectSS As Double
         Private HighlightIndex As Integer
-        Private EnergyValue As Object
-        Private LowerFence As Double
-        Private TotalArea As Double
-        Private OutlierCount As Integer
-        Private Q1 As Double
-        Private Q3 As Double
+        Private SavedCorrectedTotal As Object
+        Private CorrectedTotalSS As Double
+        Private TotalSS As Double
+        Private ErrorDf As Integer
+        Private DroppedTermsSS As Double
+        Private TermNumber As Double
         Private ColorIndex As Integer
-        Private OverflowCount As Integer
+        Private DroppedCount As Integer
         Private Alignment2 As Integer
         Private Padding As Integer
         Private Caption2 As String
@@ -78,18 +78,18 @@ Namespace Charting
         Private GridColumns As Integer
         Private ColumnWidth As Integer
         Private ItemHeight As Integer
-        Private LabelRotation As Integer
-        Private TickCount As Integer
-        Private HistogramBins As Integer
-        Private Anchor As Integer
-        Private ItemLimit As Integer
-        Private Gap As Integer
+        Private SearchIndex As Integer
+        Private DuplicateFound As Integer
+        Private ListIndex As Integer
+        Private EarlierWordCount As Integer
+        Private DefiningWordCount As Integer
+        Private MaxDefiningWords As Integer
         Private Weight As Double
         Private Caption As String
-        Private Page As Integer
-        Private Index As Integer
-        Private Total As Integer
-        Private SubtotalCount As Integer
+        Private GeneratorIndex As Integer
+        Private GeneratorCount As Integer
+        Private BaseFactorCount As Integer
+        Private SolvedBaseFactorCount As Integer
         Private FirstVisible As Integer
         Private LastVisible As Integer
         Private Level As Integer
@@ -99,10 +99,10 @@ Namespace Charting
         Private Width As Integer
         Private Height As Integer
         Private Depth As Integer
-        Private Bias As Double
-        Private InitialArea As Double
-        Private BaseArea As Double
-        Private Correlation As Double
+        Private ResidualValue As Double
+        Private ResidualSS As Double
+        Private ErrorMeanSquare As Double
+        Private LargestHalfMean As Double
         Private GroupLabel As String
         Private _charIndex As Integer
         Private CandidateWord As String
@@ -110,10 +110,10 @@ Namespace Charting
         Private MaxRank As Integer
         Private FirstRank As Integer
         Private LastRank As Integer
-        Private MeanRank As Double
-        Private Depth2 As Double
+        Private ResponseSumSquares As Double
+        Private GrandMean As Double
         Private _sampleCount As Integer
-        Private ValueCount As Integer
+        Private ReplicateCount As Integer
         Private RowIndex As Integer
         Private ColumnIndex As Integer
         Private SeriesIndex As Integer
@@ -133,18 +133,18 @@ Namespace Charting
         Private DisplayPrecision As Integer
         Private MaxIterations As Integer
         Private Mode As Integer
-        Private LowerBound As Double
-        Private OverflowArea As Double
+        Private Alpha As Double
+        Private EnteredErrorVariance As Double
         Private ExportName As String
         Private CurrentRank As Integer
         Private DataSetName As String
         Private LabelIndex As Integer
         Private Horizon As Integer
         Private Cursor As Integer
-        Private DefaultMaxLength As Integer
+        Private FactorCount As Integer
         Private Status As Integer
         Private Alignment As Integer
-        Private Chart As PlotData.HeType
+        Private Report As PlotData.HeType
         Private Host As Object
         Private Cells() As Object
         Private Headers() As Object
@@ -167,17 +167,17 @@ Namespace Charting
         Private DataValues() As ValueModule.ValueType
         Private Buffer() As Object
         Private Scratch() As Object
-        Private Keys() As String
+        Private GeneratorWords() As String
         Private Names() As String
         Private OrderIndices() As Integer
         Private Samples() As Double
         Private Breaks() As Integer
-        Private Categories() As String
+        Private DefiningWords() As String
         Private RawValues() As Double
         Private Ranks() As Integer
         Private RankedValues() As Double
-        Private InputValues() As Double
-        Private Residuals() As Double
+        Private EffectEstimates() As Double
+        Private Responses() As Double
         Private Descriptions2() As String
         Private _signMatrix(,) As Integer
         Private ColumnNames() As String
@@ -194,17 +194,17 @@ Namespace Charting
         Private Permutation() As Integer
         Private PlotCells() As PlotData.VariableInfo
         Private Panel As BRAVATRO.PanelFrm
-        Private LowerBounds() As Double
-        Private StdDevs() As Double
+        Private MinusMeans() As Double
+        Private PlusMeans() As Double
         Private Starts() As Integer
         Private Ends() As Integer
-        Private Xs() As Double
-        Private Ys() As Double
-        Private Zs() As Double
-        Private Widths() As Double
-        Private Covariance(,) As Double
-        Private CorrelationMatrix(,) As Double
-        Private Lows() As Double
+        Private RunWeights() As Double
+        Private RunTermWeightedSums() As Double
+        Private EffectWeightedSums() As Double
+        Private FactorWeightedSums() As Double
+        Private EffectSigns(,) As Double
+        Private RunTermProjection(,) As Double
+        Private RunTermSumSquares() As Double
         Private AbsoluteValues() As Double
         Private Formats() As String
         Private _cellCounts(,) As Integer
@@ -234,16 +234,16 @@ Namespace Charting
             ' ReDim without Preserve gives fresh zeroed arrays of ItemCount + 1 slots. Only slots
             ' 1 to ItemCount get filled, so slot 0 stays at zero when RankedValues is passed on.
             ReDim RankedValues(ItemCount)
-            ' InputValues is read through Ranks, so Ranks must come back holding 1-based indices
-            ' into InputValues.
-            Call RankUtilities.SortIndices2(ItemCount, InputValues, Ranks)
+            ' EffectEstimates is read through Ranks, so Ranks must come back holding 1-based indices
+            ' into EffectEstimates.
+            Call RankUtilities.SortIndices2(ItemCount, EffectEstimates, Ranks)
             ' CurrentRank is a class field, not a local. Both ranking routines share it, and when
             ' the loop ends normally it is left at ItemCount + 1. With ItemCount of zero the loop
             ' does not run and the plot gets a zero count.
             For CurrentRank = 1 To ItemCount
-                ' This copies the values into rank order. For example, if InputValues(1 to 3) is
+                ' This copies the values into rank order. For example, if EffectEstimates(1 to 3) is
                 ' 5, 2, 9 and Ranks comes back as 2, 1, 3, then RankedValues(1 to 3) is 2, 5, 9.
-                RankedValues(CurrentRank) = InputValues(Ranks(CurrentRank))
+                RankedValues(CurrentRank) = EffectEstimates(Ranks(CurrentRank))
             Next CurrentRank
 
             Call PlotDialogs.ShowProbabilityPlot(PlotCells(StartCellIndex), PlotCells(EndCellIndex), PlotStyle, _
@@ -266,9 +266,9 @@ Namespace Charting
 
             ' With fewer than two values the second sample is skipped. No arrays are built and no
             ' plot is shown.
-            If ValueCount < 2 Then Exit Sub
+            If ReplicateCount < 2 Then Exit Sub
 
-            ' The arrays are sized by _sampleCount, not ValueCount, so _sampleCount sets both the
+            ' The arrays are sized by _sampleCount, not ReplicateCount, so _sampleCount sets both the
             ' array bounds and the number of ranks filled. Slot 0 again stays unused.
             ReDim Ranks(_sampleCount)
             ReDim RankedValues(_sampleCount)
