@@ -474,8 +474,6 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                             if ((storage.Offset < source.storage.Offset + storage.Stride * destinationOffset) && (storage.Offset + storage.Stride * (Length - 1) >= source.storage.Offset + storage.Stride * destinationOffset))
                                 useTemp = true;
                         }
-                        else
-                            useTemp = false;
                     }
                 }
                 else
