@@ -375,7 +375,7 @@ namespace Extreme
                 nincx = n * incx;
                 // The comparison direction follows the sign of the stride, so the loop also ends
                 // for a negative step.
-                for (i = 0; incx > 0 ? i <= nincx - 1 : i >= nincx - 1; i += incx)
+                for (i = 0; incx > 0 ? i <= nincx - 1 : i > nincx; i += incx)
                 {
                     stemp = Operations<A>.Add(stemp, Complex<A>.Abs(_cx[i]));
                 }
