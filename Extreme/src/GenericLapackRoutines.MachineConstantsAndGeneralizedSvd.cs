@@ -243,7 +243,7 @@ namespace Extreme
           return BigRational.One / bigRational;
         case 'S':
         case 's':
-          return (BigRational.One + bigRational) / bigRational;
+          return (BigRational.One + bigRational) * bigRational;
         default:
           // Unlike the other tables, an unknown letter gives zero, because BigRational has no NaN.
           return BigRational.Zero;
