@@ -32,7 +32,7 @@ namespace Extreme
             // A workspace length of -1 means a size query. Only work[0] is filled in, and the
             // routine returns before touching C.
             lquery = (lwork == -(1));
-            if (!left)
+            if (left)
             {
                 nq = rowCount;
                 nw = columnCount;
