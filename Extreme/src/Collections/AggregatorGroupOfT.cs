@@ -88,7 +88,13 @@ namespace Extreme.Collections
                     ref this.cachedAggregators, new Dictionary<Type, IAggregator<T>>(), null);
             }
 
-            if (!this.cachedAggregators.TryGetValue(typeof(U), out aggregator))
+            bool found;
+            lock (this.cachedAggregators)
+            {
+                found = this.cachedAggregators.TryGetValue(typeof(U), out aggregator);
+            }
+
+            if (!found)
             {
                 if (!this.TrySpecialize(typeof(U), out aggregator))
                 {
@@ -97,7 +103,10 @@ namespace Extreme.Collections
                 }
                 else
                 {
-                    this.cachedAggregators[typeof(U)] = aggregator;
+                    lock (this.cachedAggregators)
+                    {
+                        this.cachedAggregators[typeof(U)] = aggregator;
+                    }
                 }
             }
 
