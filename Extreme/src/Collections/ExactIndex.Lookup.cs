@@ -158,7 +158,10 @@ namespace Extreme.Collections
                 {
                     // Not found. Add it, unless it is a missing value to be left out.
                     if (!ignoreMissing || !compare.Equals(value, missingValue))
+                    {
                         indexDictionary[value] = key = indexDictionary.Count;
+                        keyArray = null;
+                    }
                     else
                         key = -1;
                 }
@@ -225,6 +228,7 @@ namespace Extreme.Collections
                 T[] newKeyArray = keyArray;
                 Array.Resize(ref newKeyArray, newKeyArray.Length + missingKeys.Count);
                 missingKeys.CopyTo(newKeyArray, keyArray.Length);
+                missingKeys.Clear();
                 keyArray = newKeyArray;
                 return true;
             }
@@ -278,7 +282,10 @@ namespace Extreme.Collections
 
             // A new key gets position Count, which keeps positions dense and in insertion order.
             if (!ignoreMissing || !equalityComparer.Equals(key, ElementType<T>.MissingValue))
+            {
+                keyArray = null;
                 return indexDictionary[key] = indexDictionary.Count;
+            }
             else
                 return -1;
         }
