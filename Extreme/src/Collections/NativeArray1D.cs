@@ -39,7 +39,7 @@ namespace Extreme.Collections
         }
 
         /// <summary>
-        /// Copies length elements beginning at the pointer itself. Offset is not applied here.
+        /// Copies length elements beginning at element Offset from the pointer.
         /// </summary>
         public T[] ToArray(int length)
         {
@@ -50,31 +50,31 @@ namespace Extreme.Collections
             switch (Type.GetTypeCode(typeof(T)))
             {
                 case TypeCode.Double:
-                    Marshal.Copy(this.Values, (double[])(object)array, 0, length);
+                    Marshal.Copy(IntPtr.Add(this.Values, this.Offset * sizeof(double)), (double[])(object)array, 0, length);
                     break;
                 case TypeCode.Single:
-                    Marshal.Copy(this.Values, (float[])(object)array, 0, length);
+                    Marshal.Copy(IntPtr.Add(this.Values, this.Offset * sizeof(float)), (float[])(object)array, 0, length);
                     break;
                 case TypeCode.Int32:
                 // Unsigned types are copied through their signed counterparts of the same size;
                 // the bits are kept unchanged.
                 case TypeCode.UInt32:
-                    Marshal.Copy(this.Values, (int[])(object)array, 0, length);
+                    Marshal.Copy(IntPtr.Add(this.Values, this.Offset * sizeof(int)), (int[])(object)array, 0, length);
                     break;
                 case TypeCode.Int16:
                 case TypeCode.UInt16:
-                    Marshal.Copy(this.Values, (short[])(object)array, 0, length);
+                    Marshal.Copy(IntPtr.Add(this.Values, this.Offset * sizeof(short)), (short[])(object)array, 0, length);
                     break;
                 case TypeCode.Int64:
                 case TypeCode.UInt64:
-                    Marshal.Copy(this.Values, (long[])(object)array, 0, length);
+                    Marshal.Copy(IntPtr.Add(this.Values, this.Offset * sizeof(long)), (long[])(object)array, 0, length);
                     break;
                 case TypeCode.Char:
-                    Marshal.Copy(this.Values, (char[])(object)array, 0, length);
+                    Marshal.Copy(IntPtr.Add(this.Values, this.Offset * sizeof(char)), (char[])(object)array, 0, length);
                     break;
                 case TypeCode.SByte:
                 case TypeCode.Byte:
-                    Marshal.Copy(this.Values, (byte[])(object)array, 0, length);
+                    Marshal.Copy(IntPtr.Add(this.Values, this.Offset * sizeof(byte)), (byte[])(object)array, 0, length);
                     break;
                 // Types with any other type code, such as decimal, bool or structs, are not
                 // supported.
