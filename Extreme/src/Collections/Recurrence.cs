@@ -173,10 +173,9 @@ namespace Extreme.Collections
             this.recurrenceNumber = number;
             this.recurrenceTimeUnit = recurrenceTimeUnit;
             this.timeSpanNumber = timeSpanNumber;
-            // A zero offset clears the offset unit, so Close leaves the start date as given and no
-            // tick or month offset applies.
-            this.timeSpanTimeUnit = timeSpanNumber == 0 ? DateTimeUnit.None
-                : timeSpanTimeUnit;
+            // A zero offset keeps its unit, so Close still snaps the start date to the period
+            // start and the zero tick or month offset adds nothing.
+            this.timeSpanTimeUnit = timeSpanTimeUnit;
             // Week offsets record the current culture's first weekday at construction; later
             // culture changes do not affect this instance.
             if (timeSpanTimeUnit == DateTimeUnit.Week)
@@ -324,12 +323,12 @@ namespace Extreme.Collections
                 case DateTimeUnit.Day:
                     return date.StartOfDay();
                 case DateTimeUnit.Week:
-                    // Gives days since the culture's first weekday, moved into the range -6..0 so
-                    // the result is never later than the input.
-                    int daysDiff = (int)date.DayOfWeek - (int)CultureInfo.CurrentCulture.DateTimeFormat.FirstDayOfWeek;
-                    // A positive difference is a step back within the week; 7 is taken off to make
-                    // it negative. A negative difference already means the earlier week and is
-                    // used as it stands.
+                    // Gives days from the input back to the culture's first weekday, moved into the
+                    // range -6..0 so the result is never later than the input.
+                    int daysDiff = (int)CultureInfo.CurrentCulture.DateTimeFormat.FirstDayOfWeek - (int)date.DayOfWeek;
+                    // A positive difference means the first weekday falls later in the numbering;
+                    // 7 is taken off to make it a step back. A negative difference already is the
+                    // step back within the week and is used as it stands.
                     if (daysDiff > 0) daysDiff -= 7;
                     return date.AddDays(daysDiff);
                 case DateTimeUnit.Month:
