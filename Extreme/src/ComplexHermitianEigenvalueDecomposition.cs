@@ -81,7 +81,7 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 		Decompose();
 		var eigenvalues = Eigenvalues;
 		// Magnitude of the ratio of the largest to the smallest eigenvalue.
-		return (Complex<T>)(eigenvalues.Max() / eigenvalues.Min()).Magnitude;
+		return (Complex<T>)(eigenvalues.AbsoluteMax() / eigenvalues.AbsoluteMin()).Magnitude;
 	}
 
 	public override int Rank(Complex<T> tolerance)
@@ -152,9 +152,9 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 				factors = new ReadOnlyCollection<Matrix<Complex<T>>>(
 					new Matrix<Complex<T>>[]
 				{
-					Eigenvectors.Transpose(),
+					Eigenvectors,
 					Matrix<Complex<T>>.CreateDiagonal(Eigenvalues),
-					Eigenvectors
+					Eigenvectors.ConjugateTranspose()
 				});
 			return factors;
 		}
