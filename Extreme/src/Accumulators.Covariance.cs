@@ -68,9 +68,9 @@ namespace Extreme
             }
 
             /// <summary>
-            /// This reports a value from one pair on, although CurrentValue divides by n - 1.
+            /// This reports a value from two pairs on, since CurrentValue divides by n - 1.
             /// </summary>
-            public bool HasValue => n > 0;
+            public bool HasValue => n > 1;
         }
 
         #endregion
