@@ -60,7 +60,8 @@ namespace Extreme
             int info;
             CI.Decompositions.SymmetricDecompose(factoredMatrix.triangleMode, factoredMatrix.rowCount, factoredMatrix.Storage, pivots, out info);
 
-            if (CI.LinearAlgebra.AbsoluteMaxIndex(factoredMatrix.rowCount, factoredMatrix.Storage.Diagonal(0)) <= 
+            int maxIndex = CI.LinearAlgebra.AbsoluteMaxIndex(factoredMatrix.rowCount, factoredMatrix.Storage.Diagonal(0));
+            if (Math.Abs(factoredMatrix[maxIndex, maxIndex]) <= 
                 2.220446049250313e-14 * raf) SetSingular();
 
             // Both factors come from the same factored storage. The one that was not stored is the
@@ -146,6 +147,8 @@ namespace Extreme
 
         public override double GetDeterminant()
         {
+            Decompose();
+
             var result = 1.0;
 
             int n = factoredMatrix.RowCount;
