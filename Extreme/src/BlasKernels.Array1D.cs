@@ -322,11 +322,11 @@ namespace Extreme
             int qi = x.Offset;
             int qs = x.Stride;
 
-            // qm is the index of the last element. For example, with n = 4, offset 2 and stride 3,
-            // qm = 11.
-            int qm = qi + (n - 1) * qs;
+            // qm is the index one stride past the last element. For example, with n = 4, offset 2
+            // and stride 3, qm = 14.
+            int qm = qi + n * qs;
 
-            while (qi <= qm)
+            while (qi != qm)
             {
                 qk[qi] = Operations<T>.Add(Operations<T>.Multiply(alpha, qk[qi]), Operations<T>.Multiply(beta, pk[pi]));
                 pi += ps;
@@ -382,10 +382,11 @@ namespace Extreme
             int bi = b.Offset;
             int bs = b.Stride;
 
-            // bm is the index of the last element of b. The loop runs while bi has not passed it.
-            int bm = bi + (n - 1) * bs;
+            // bm is the index one stride past the last element of b. The loop stops on reaching it
+            // exactly.
+            int bm = bi + n * bs;
 
-            while (bi <= bm)
+            while (bi != bm)
             {
                 // Both old values are saved first, because the b update needs a's value from
                 // before this step.
