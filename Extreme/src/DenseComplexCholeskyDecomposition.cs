@@ -79,10 +79,13 @@ namespace Extreme
             }
 
             var d = hh.Data.Diagonal(0);
-            // Flags singular when the largest diagonal magnitude is at most 100 machine epsilons
+            // Flags singular when the smallest diagonal magnitude is at most 100 machine epsilons
             // times the norm, e.g. norm 100 gives a threshold of 2.22e-12. The factors are still
             // stored and true is returned.
-            if (d[Mathematics.CoreImplementations.LinearAlgebra.AbsoluteMaxIndex(hh.RowCount, d)].Magnitude <= 2.220446049250313e-14 * norm)
+            double minPivot = double.MaxValue;
+            for (int i = 0; i < hh.RowCount; i++)
+                minPivot = Math.Min(minPivot, d[i].Magnitude);
+            if (minPivot <= 2.220446049250313e-14 * norm)
                 SetSingular();
 
             // Only one triangle is computed; the other factor is its conjugate transpose, so A =
