@@ -157,10 +157,12 @@ namespace Extreme.Mathematics.Algorithms
             set
             {
                 norm = value;
-                // The evaluator is rebuilt only when an error vector exists, so the norm can be
-                // set before the vector.
+                // Each evaluator is rebuilt only when its vector exists, so the norm can be
+                // set before the vectors.
                 if (errorVector != null)
                     this.ErrorEvaluator = CreateEvaluator(errorVector, norm);
+                if (valueVector != null)
+                    this.ValueEvaluator = CreateEvaluator(valueVector, norm);
             }
         }
 
