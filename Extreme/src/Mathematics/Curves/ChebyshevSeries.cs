@@ -258,7 +258,7 @@ namespace Extreme.Mathematics.Curves {
 			// Handle exceptional cases.
 			int n = Degree;
 			if (n == 0)
-				return Parameters[0]*(upperBound - lowerBound);
+				return 0.5*Parameters[0]*(upperBound - lowerBound);
 			
 			// Fourier cosine coefficients of the antiderivative.
 			double scale = 0.25 * (upper - lower);
