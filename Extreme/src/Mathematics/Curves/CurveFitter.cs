@@ -50,7 +50,7 @@ namespace Extreme.Mathematics.Curves
         Func<double, double, double> weightFunction;
         /// <summary>
         /// Remembers which delegate produced the current contents of w, so weights are recomputed
-        /// only when the delegate changes.
+        /// only when the delegate or the data changes.
         /// </summary>
         Func<double, double, double> lastUsedWeightFunction;
 
@@ -116,6 +116,9 @@ namespace Extreme.Mathematics.Curves
             set
             {
                 xValuesVector = value;
+                if (weightFunction != null)
+                    w = null;
+                lastUsedWeightFunction = null;
             }
         }
 
@@ -131,6 +134,9 @@ namespace Extreme.Mathematics.Curves
             set
             {
                 y = value;
+                if (weightFunction != null)
+                    w = null;
+                lastUsedWeightFunction = null;
             }
         }
 
@@ -181,8 +187,8 @@ namespace Extreme.Mathematics.Curves
                         w = Vector.Create(xValuesVector.Length);
 
                     // Reference comparison of delegates: the same delegate leaves cached weights
-                    // alone even if XValues or YValues changed since, so stale weights can survive
-                    // new data.
+                    // alone; setting XValues or YValues clears the cache so weights follow new
+                    // data.
                     if (weightFunction != lastUsedWeightFunction)
                     {
                         for (int index = 0; index < xValuesVector.Length; index++)
