@@ -52,7 +52,7 @@ namespace Extreme.Mathematics.Curves
         /// <param name="y2">The y coordinate of the second point.</param>
         /// <remarks>This constructor creates a line that passes through two given points.</remarks>
         public Line(double x1, double y1, double x2, double y2)
-            : base(2)
+            : base(new double[2])
         {
             // Equal x coordinates would make the slope a division by zero (a vertical line).
             if (x1 == x2)
@@ -61,7 +61,7 @@ namespace Extreme.Mathematics.Curves
             // The slope is set first because the intercept is derived from it: a = y1 - b·x1.
             Parameters[1] = (y2 - y1) / (x2 - x1);
             Parameters[0] = y1 - Parameters[1] * x1;
-            // Reduce may drop a zero slope, leaving fewer parameters; Slope and ValueAt still read
+            // Reduce only lowers the degree for a zero slope; Slope and ValueAt still read
             // Parameters[1].
             Reduce();
         }
@@ -73,7 +73,7 @@ namespace Extreme.Mathematics.Curves
         /// <param name="point2">The second point.</param>
         /// <remarks>This constructor creates a line that passes through two given points.</remarks>
         public Line(Point point1, Point point2)
-            : base(2)
+            : base(new double[2])
         {
             if (point1.X == point2.X)
                 throw new ArgumentException(StringResources.GetString("lineSamePoints"));
