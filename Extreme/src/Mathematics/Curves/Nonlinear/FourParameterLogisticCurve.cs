@@ -64,8 +64,10 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 			// the sign of (b - a)*n.
 			if (x == 0)
 			{
-				if (System.Math.Abs(n) >= 1)
+				if (System.Math.Abs(n) > 1)
 					return 0.0;
+				if (System.Math.Abs(n) == 1)
+					return (b - a)*n/c;
 				if ((a - b)*n > 0.0)
 					return double.NegativeInfinity;
 				return double.PositiveInfinity;
