@@ -130,10 +130,10 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 			double yy = 1/((4*y + c*c)*MathConstants.PiOverTwo);
 
 			derivatives[0] = 1.0;
-			derivatives[1] = 8*x*yy;
+			derivatives[1] = 8*A*c*x*yy/(4*y + c*c);
 			// This derivative changes sign where 4(x-b)^2 = c^2, at half the width from the
 			// center.
-			derivatives[2] = A*yy*yy*(4*y - c*c);
+			derivatives[2] = A*yy*(4*y - c*c)/(4*y + c*c);
 			derivatives[3] = c*yy;
 		}
 
