@@ -59,10 +59,10 @@ namespace Extreme.Mathematics.Curves
             {
                 double oldParameter = Parameters[i];
                 // The step is about 1.49e-8, which is 2^-26, the square root of double precision
-                // epsilon. It is scaled by the parameter but never drops below the absolute value
+                // epsilon. It is scaled by the parameter's magnitude but never drops below the absolute value
                 // 1e0 times that, so zero and negative parameters still move. For example, p = 100
-                // gives a step of about 1.49e-6, and p = -5 gives about 1.49e-8.
-                Parameters[i] += 1.4901161193847656e-08 * Math.Max(Parameters[i], 1);
+                // gives a step of about 1.49e-6, and p = -5 gives about 7.45e-8.
+                Parameters[i] += 1.4901161193847656e-08 * Math.Max(Math.Abs(Parameters[i]), 1);
                 // This divides by the step actually stored after rounding rather than by the
                 // nominal step, so representation error in p + h does not bias the forward
                 // difference.
