@@ -286,6 +286,8 @@ namespace Extreme.Mathematics.Curves
             // with the points they did not change.
             CheckArguments("newValues", experiment, experiment.Length);
             Array.Copy(experiment, Parameters.parameters, this.NumberOfIntervals + 1);
+            if (indexes.Length > 0)
+                this.Parameters[0] = this.Parameters.parameters[0]; // Trigger a publish parameters event
         }
 
         public double GetYValue(int index)
@@ -324,6 +326,8 @@ namespace Extreme.Mathematics.Curves
                 // These writes go to the raw array directly.
                 this.Parameters.parameters[indexes[i] + parameterCount] = newValues[i];
             }
+            if (indexes.Length > 0)
+                this.Parameters[0] = this.Parameters.parameters[0]; // Trigger a publish parameters event
             // No need to do any checking here, because we are changing the y-values, not the x-values.
         }
 
