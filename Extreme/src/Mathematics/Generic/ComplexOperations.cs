@@ -674,8 +674,8 @@ namespace Extreme.Mathematics.Generic
                     t5 = Operations<T>.ScaleByPowerOfTwo(
                         realAdd(t4, realAdd(s, realSub(x, realOne))), -1);
 
-                w = Operations<T>.Log(realAdd(realOne,
-                    realAdd(t5, Operations<T>.Sqrt(realMul(t5, realAdd(a, realOne))))));
+                w = Operations<T>.Log1PlusX(
+                    realAdd(t5, Operations<T>.Sqrt(realMul(t5, realAdd(a, realOne)))));
             }
 
             // asin is odd in each part, so the result takes the signs of z.real and z.imaginary.
