@@ -475,25 +475,24 @@ namespace Extreme.Mathematics.Generic
         }
 
         /// <summary>
-        /// The result is created as groups by RowCount, and row c of the source is aggregated into
+        /// The result is created as RowCount by groups, and row c of the source is aggregated into
         /// row c of the result.
         /// </summary>
         public Matrix<U> AggregateRowsBy<U>(IGrouping grouping, AggregatorGroup<U> aggregator)
         {
             var specializedAggregator = aggregator.Specialize(typeof(T));
-            // The shape is grouping.Count by RowCount, so each source row is aggregated into a
-            // result row with one entry per group. Row c of the result can therefore hold that
-            // data only when grouping.Count equals RowCount.
-            var result = Matrix<U>.Create(grouping.Count, RowCount);
+            // The shape is RowCount by grouping.Count, so each source row is aggregated into a
+            // result row with one entry per group.
+            var result = Matrix<U>.Create(RowCount, grouping.Count);
 
             for (int c = 0; c < RowCount; c++)
             {
                 specializedAggregator.AggregateInto(Rows[c], grouping, result.Rows[c]);
             }
 
-            // The group keys become the row index, and this matrix's row index is used for the
-            // columns.
-            result.YF(grouping.Index, RowIndex);
+            // This matrix's row index is carried over, and the group keys become the column
+            // index.
+            result.YF(RowIndex, grouping.Index);
 
             return result;
         }
