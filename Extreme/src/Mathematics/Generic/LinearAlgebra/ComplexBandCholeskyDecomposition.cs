@@ -243,9 +243,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         Decompose();
         if (factors == null)
         {
-          // Transpose is used here, not ConjugateTranspose; for complex data this differs from the
+          // The lower factor is the conjugate transpose of the upper factor, as with the
           // LowerTriangularFactor set in TryDecompose.
-          var factorArray = new[] { UpperTriangularFactor.Transpose(), UpperTriangularFactor };
+          var factorArray = new[] { UpperTriangularFactor.ConjugateTranspose(), UpperTriangularFactor };
           this.factors = new ReadOnlyCollection<Matrix<Complex<T>>>(factorArray);
         }
         return factors;
