@@ -133,7 +133,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         Math.Min(bandMatrix.RowCount, bandMatrix.ColumnCount),
         lowerBandwidth,
         MatrixDiagonal.UnitDiagonal,
-        storage.From(lowerBandwidth + upperBandwidth + 1, 0));
+        storage.From(lowerBandwidth + upperBandwidth, 0));
 
       Done = true;
     }
