@@ -416,14 +416,15 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 throw new Extreme.Mathematics.LinearAlgebra.ComponentReadOnlyException();
             // Zero the vector up to the band.
             int beforeBandIndex = Math.Max(0, startIndex + index - vector.StartIndex);
+            int zeroStart = Math.Max(0, index - vector.startIndex);
             // For example, target band starting at 2, this band at 5, index 0: the first 3 target
             // slots are cleared before the copy.
-            if (beforeBandIndex > 0)
-                CoreImplementations<T>.LinearAlgebra.MultiplyInPlace(beforeBandIndex, Operations<T>.Zero, vector.storage);
+            if (beforeBandIndex > zeroStart)
+                CoreImplementations<T>.LinearAlgebra.MultiplyInPlace(beforeBandIndex - zeroStart, Operations<T>.Zero, vector.storage.From(zeroStart));
             // Copy the band.
             CoreImplementations<T>.LinearAlgebra.Copy(endIndex - startIndex, storage, vector.storage.From(beforeBandIndex));
             // Zero till the end of the vector.
-            int afterBandIndex = Math.Max(0, vector.endIndex - (index + endIndex));
+            int afterBandIndex = Math.Max(0, Math.Min(vector.endIndex, index + Length) - (index + endIndex));
             if (afterBandIndex > 0)
                 CoreImplementations<T>.LinearAlgebra.MultiplyInPlace(afterBandIndex, Operations<T>.Zero,
                     vector.storage.From(beforeBandIndex + endIndex - startIndex));
@@ -792,7 +793,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (startIndex < this.startIndex)
                 {
                     // The requested range ends before the band, so the result is all zeros.
-                    if (startIndex + length < this.startIndex)
+                    if (startIndex + length <= this.startIndex)
                         result = new ConstantVector<T>(length, Operations<T>.Zero);
                     else
                         result = new BandVector<T>(length, this.startIndex - startIndex,
