@@ -85,7 +85,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 for (int i = 0; i < column; i++)
                     sum.AddScaledInPlace(Operations<T>.Negate(tempMatrix[column, i]), tempMatrix.GetColumn(i, column, n - 1));
 
-                T squareSum = sum[column];
+                T squareSum = sum[0];
                 // A negative pivot means the matrix is not positive definite. Returning here
                 // leaves Done false and the factor fields unset.
                 if (Operations<T>.Sign(squareSum) < 0)
