@@ -325,14 +325,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             get
             {
-                // When fewer factors were requested, asking before decomposition throws. Asking
-                // afterwards resets the request to All.
+                // When fewer factors were requested, asking before decomposition requests them all.
+                // Asking afterwards throws, since the missing factors were never computed.
                 if (requestedFactors != SingularValueDecompositionFactors.All)
                 {
                     if (!Done)
-                        throw new InvalidOperationException();
-                    else
                         this.requestedFactors = SingularValueDecompositionFactors.All;
+                    else
+                        throw new InvalidOperationException();
                 }
                 Decompose();
 
@@ -342,7 +342,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     {
               LeftSingularVectors,
               SingularValueMatrix,
-              RightSingularVectors .Transpose(),
+              RightSingularVectors .ConjugateTranspose(),
             };
                     factors = new ReadOnlyCollection<Matrix<Complex<T>>>(factorArray);
                 }
