@@ -328,8 +328,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             base.GetObjectData(info, context);
 
             // These keys are read back by the serialization constructor.
-            info.AddValue("realPart", re, typeof(Matrix));
-            info.AddValue("imaginaryPart", im, typeof(Matrix));
+            info.AddValue("realPart", re, typeof(Matrix<T>));
+            info.AddValue("imaginaryPart", im, typeof(Matrix<T>));
         }
         #endregion
 
