@@ -668,12 +668,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </remarks>
         public override Vector<Complex<T>> Clone(CloningMethod method)
         {
-            // method is not passed on; each part is cloned with its own default Clone.
+            // method is passed on, so each part is cloned in the requested way.
             if (Object.ReferenceEquals(im, null))
-                return new ComposedComplexVector<T>(re.Clone(), null);
+                return new ComposedComplexVector<T>(re.Clone(method), null);
 
             // Cloning both parts means the copy shares no part vectors with this vector.
-            return new ComposedComplexVector<T>(re.Clone(), im.Clone());
+            return new ComposedComplexVector<T>(re.Clone(method), im.Clone(method));
         }
 
         #endregion
