@@ -111,7 +111,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         }
 
         /// <summary>
-        /// The vector product is computed as a scalar times right, not as a row sum.
+        /// Every element of the vector product is the value times the sum of right.
         /// </summary>
         protected override Vector<T> MultiplyAsLeftCore(
             TransposeOperation transpose, Vector<T> right, Vector<T> result)
@@ -120,9 +120,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // same value.
             T conjugatedValue = OperateConditionally(transpose);
 
-            // Each output element is value × (sum of right), but this call scales right element by
-            // element. That agrees only when the dimensions are 1×1.
-            return Vector<T>.MultiplyInto(conjugatedValue, right, result);
+            // Each output element is value × (sum of right).
+            T product = Operations<T>.Multiply(conjugatedValue, right.Sum());
+            if (result == null)
+                return Vector<T>.Create((transpose & TransposeOperation.Transpose) == 0 ? RowCount : ColumnCount, i => product);
+            for (int i = 0; i < result.Length; i++)
+                result[i] = product;
+            return result;
         }
 
         #endregion
@@ -409,7 +413,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (rowStride == 1)
                 length = 1 + Math.Abs(endRow - startRow);
             else
-                length = 1 + Math.Abs(endRow - startRow) / rowStride;
+                length = 1 + Math.Abs(endRow - startRow) / Math.Abs(rowStride);
 
             // Construct and return the new vector
             return new ConstantVector<T>(length, value);
@@ -439,7 +443,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (columnStride == 1)
                 length = 1 + Math.Abs(endColumn - startColumn);
             else
-                length = 1 + Math.Abs(endColumn - startColumn) / columnStride;
+                length = 1 + Math.Abs(endColumn - startColumn) / Math.Abs(columnStride);
 
             // Construct and return the new vector
             return new ConstantVector<T>(length, value);
