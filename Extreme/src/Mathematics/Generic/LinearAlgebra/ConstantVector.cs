@@ -126,17 +126,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         #region TryEnsureWritable
 
         /// <summary>
-        /// Returns true only for index 0 of a vector of length 1 that is not read-only. Every other
-        /// call returns false.
+        /// Returns false for every call, since every element is read-only, to match SetValue.
         /// </summary>
         public override Boolean TryEnsureWritable(int index)
         {
-            // Every other case returns false.
-            if (Attributes.IsReadOnly || Length != 1 || index != 0)
-                return false;
-
-            // This is the length-1, index-0 case, the only one that returns true.
-            return true;
+            // Every element is read-only, because SetValue always throws.
+            return false;
         }
         #endregion
 
