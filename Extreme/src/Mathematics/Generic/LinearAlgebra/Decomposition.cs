@@ -118,12 +118,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <returns>A vector holding the product of the operator multiplied into the right factor.</returns>
         protected override Vector<T> MultiplyAsLeftCore(TransposeOperation transpose, Vector<T> right, Vector<T> result)
         {
-            // This branch chains factor products on result and never reads right.
+            // A transposed product reverses the factor order, so the first factor is applied first.
             if ((transpose & TransposeOperation.Transpose) != 0)
             {
-                foreach (Matrix<T> factor in Factors)
+                ReadOnlyCollection<Matrix<T>> transposedFactors = Factors;
+                for (int i = 0; i < transposedFactors.Count; i++)
                 {
-                    result = MultiplyInto(factor, result, result);
+                    result = MultiplyInto(transposedFactors[i], transpose, right, result);
+                    right = result;
                 }
             }
             else
@@ -134,6 +136,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 for (int i = factors.Count - 1; i >= 0; i--)
                 {
                     result = MultiplyInto(factors[i], transpose, right, result);
+                    right = result;
                 }
             }
             return result;
@@ -161,9 +164,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         protected internal override Vector<T> MultiplyAndAddAsLeftFactorCore(T leftFactor, Vector<T> left, T productFactor,
             TransposeOperation transpose, Vector<T> rightFactor, Vector<T> result)
         {
-            // With a zero leftFactor, left is ignored and productFactor is not applied.
+            // With a zero leftFactor, left is ignored and only the scaled product is returned.
             if (Operations<T>.IsZero(leftFactor))
-                return MultiplyAsLeftCore(transpose, rightFactor, result);
+            {
+                Vector<T> product = MultiplyAsLeftCore(transpose, rightFactor, result);
+                return Vector<T>.MultiplyInto(productFactor, product, product);
+            }
             else
             {
                 // The left term is formed first in result. The product then goes into a new
