@@ -216,9 +216,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </returns>
         protected override Vector<T> MultiplyAsLeftCore(TransposeOperation transpose, Vector<T> right, Vector<T> result)
         {
-            // A diagonal matrix is always symmetric, and therefore the transpose operation
-            // is ignored in the multiplication of a diagonal matrix.
-            return Vector<T>.ElementwiseMultiplyInto(diagonal, right, result);
+            // A diagonal matrix is always symmetric, and therefore only the conjugate part
+            // of the transpose operation affects the multiplication of a diagonal matrix.
+            Vector<T> d = ((transpose & TransposeOperation.Conjugate) == 0) ? diagonal : this.diagonal.Conjugate();
+            return Vector<T>.ElementwiseMultiplyInto(d, right, result);
         }
 
         /// <summary>
@@ -279,21 +280,22 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <preliminary/>
         protected internal override Vector<T> MultiplyAndAddAsLeftFactorCore(T leftFactor, Vector<T> left, T productFactor, TransposeOperation transpose, Vector<T> rightFactor, Vector<T> result)
         {
-            // A zero leftFactor makes the left term vanish, leaving only the plain product.
+            // A zero leftFactor makes the left term vanish, leaving only the scaled product.
             if (Operations<T>.IsZero(leftFactor))
             {
                 // If the left factor is zero, this call is equivalent to MultiplyAsLeftCore
-                return MultiplyAsLeftCore(transpose, rightFactor, result);
+                // followed by scaling with productFactor
+                return MultiplyAsLeftCore(transpose, rightFactor, result).MultiplyInPlace(productFactor);
             }
 
             if (index == 0)
             {
-                // For the main diagonal, result = leftFactor * left + d .* rightFactor, computed
+                // For the main diagonal, result = leftFactor * left + productFactor * d .* rightFactor, computed
                 // elementwise. result is overwritten first, so it should not alias rightFactor.
                 Vector<T>.MultiplyInto(leftFactor, left, result);
                 for (int i = 0; i < RowCount; i++)
                 {
-                    result.SetValue(Operations<T>.Add(result.GetValue(i), Operations<T>.Multiply(diagonal.GetValue(i), rightFactor.GetValue(i))), i);
+                    result.SetValue(Operations<T>.Add(result.GetValue(i), Operations<T>.Multiply(productFactor, Operations<T>.Multiply(diagonal.GetValue(i), rightFactor.GetValue(i)))), i);
                 }
                 return result;
             }
@@ -846,21 +848,21 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // Every slot that is not written keeps the default value of T.
             T[] result = new T[RowCount * ColumnCount];
 
-            // Storage is column-major: element (r, c) is at RowCount * c + r. With index >= 0,
-            // diagonal entry i is at (i, i + index). Example: 3x4 with index 1 puts entry 0 at
-            // position 3.
+            // In column-major order element (r, c) is at RowCount * c + r, and in row-major order
+            // at ColumnCount * r + c. With index >= 0, diagonal entry i is at (i, i + index).
+            // Example: 3x4 with index 1 puts entry 0 at column-major position 3.
             if (index >= 0)
             {
                 // first index columns are zero:
                 for (int i = 0; i < Math.Min(RowCount, ColumnCount - index); i++)
-                    result[RowCount * (i + index) + i] = diagonal.GetValue(i);
+                    result[elementOrder == MatrixElementOrder.RowMajor ? ColumnCount * i + i + index : RowCount * (i + index) + i] = diagonal.GetValue(i);
             }
             else
             {
                 // For a negative index, entry i is at (i - index, i), which is offset -index
                 // within column i.
                 for (int i = 0; i < Math.Min(RowCount, ColumnCount - i); i++)
-                    result[(-index) + RowCount * i + i] = diagonal.GetValue(i);
+                    result[elementOrder == MatrixElementOrder.RowMajor ? ColumnCount * (i - index) + i : (-index) + RowCount * i + i] = diagonal.GetValue(i);
             }
 
             return result;
@@ -941,7 +943,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 // scaled; the remaining ones multiply against implicit zeros.
                 if (d.Length < result.ColumnCount)
                 {
-                    result.GetSubmatrix(Range.All, new Range(0, d.Length - 1)).ScaleColumns(d);
+                    result.GetSubmatrix(Range.All, new Range(0, d.Length - 1)).ScaleColumnsInPlace(d);
                     // A caller-supplied result may hold old data, so the columns past the diagonal
                     // are cleared explicitly. A newly created result is relied on to start out
                     // zero.
@@ -999,10 +1001,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     diagonal.AbsoluteMax());
             int rank = 0;
             // Each diagonal entry whose magnitude reaches the tolerance adds one to the rank;
-            // entries below it count as zero. A tolerance of exactly zero counts every element,
-            // including zeros.
+            // entries below it count as zero. Zero entries never count, even with a tolerance of
+            // exactly zero.
             for (int i = 0; i < diagonal.Length; i++)
-                if (Operations<T>.GreaterThanOrEqual(Operations<T>.Abs(diagonal[i]), tolerance))
+                if (!Operations<T>.IsZero(diagonal[i]) && Operations<T>.GreaterThanOrEqual(Operations<T>.Abs(diagonal[i]), tolerance))
                     rank++;
             return rank;
         }
