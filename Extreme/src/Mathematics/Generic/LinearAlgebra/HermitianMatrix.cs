@@ -244,11 +244,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // unless every diagonal element equals its own conjugate.
             if (reuseComponentArray)
             {
-                // This loop reads matrix[i, i] from the top-left of matrix and ignores startRow
-                // and startColumn, so for an offset block it tests different elements than the
-                // ones the result will use.
+                // This loop reads the diagonal of the block at startRow and startColumn, which
+                // holds the elements the result will use.
                 for (int i = 0; i < dimension; ++i)
-                    if (!Operations<T>.EqualTo(matrix[i, i], Operations<T>.Conjugate(matrix[i, i])))
+                    if (!Operations<T>.EqualTo(matrix[startRow + i, startColumn + i], Operations<T>.Conjugate(matrix[startRow + i, startColumn + i])))
                         throw new InvalidOperationException("All diagonal elements must be real.");
             }
 
@@ -387,9 +386,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     {
                         // The diagonal entry is the squared norm, which is real.
                         result[row, row] = col.NormSquared();
-                        // Bounded by k while result is n-by-n. The bound equals n only when matrix
-                        // is square.
-                        for (int colIndex = row + 1; colIndex < k; colIndex++)
+                        // Bounded by n, the dimension of result.
+                        for (int colIndex = row + 1; colIndex < n; colIndex++)
                             result[row, colIndex] = col.ConjugateDotProduct(matrix.GetColumn(colIndex));
                         ++row;
                     }
@@ -400,7 +398,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     foreach (var r_o_w in matrix.Rows)
                     {
                         result[row, row] = r_o_w.NormSquared();
-                        for (int col = row + 1; col < k; col++)
+                        for (int col = row + 1; col < n; col++)
                             result[row, col] = matrix.GetRow(col).ConjugateDotProduct(r_o_w);
                         ++row;
                     }
@@ -612,12 +610,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// respectively.</exception>
         public override void SetValue(T value, int row, int column)
         {
-            // A write outside the stored triangle goes to the mirror position without conjugating,
-            // so a later read of (row, column) returns the conjugate of the written value. The
+            // A write outside the stored triangle goes to the mirror position as its conjugate,
+            // so a later read of (row, column) returns the written value. The
             // diagonal value is stored as given, without forcing it real.
             if (triangleMode == MatrixTriangle.Upper)
-                if (row >= column)
-                    storage[column, row] = value;
+                if (row > column)
+                    storage[column, row] = Operations<T>.Conjugate(value);
                 else
                     storage[row, column] = value;
             else
@@ -625,7 +623,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (row >= column)
                     storage[row, column] = value;
                 else
-                    storage[column, row] = value;
+                    storage[column, row] = Operations<T>.Conjugate(value);
         }
 
         /// <summary>
@@ -678,7 +676,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 // Lower mode uses the mirrored segments: rows before index1, then the middle band,
                 // then the columns below index2.
                 CoreImplementations<T>.LinearAlgebra.Swap(index1, storage.Row(index1), storage.Row(index2));
-                CoreImplementations<T>.LinearAlgebra.Swap(index2 - index1, storage.ColumnFrom(index1 + 1, index1), storage.RowFrom(index2, index2 + 1));
+                CoreImplementations<T>.LinearAlgebra.Swap(index2 - index1 - 1, storage.ColumnFrom(index1 + 1, index1), storage.RowFrom(index2, index1 + 1));
                 CoreImplementations<T>.LinearAlgebra.Swap(this.ColumnCount - 1 - index2, storage.ColumnFrom(index2 + 1, index1), storage.ColumnFrom(index2 + 1, index2));
             }
         }
@@ -767,8 +765,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 throw new ArgumentOutOfRangeException("index");
 
 
-            // The sign of the requested index is discarded, so the stored values are returned
-            // without conjugation whichever side was asked for.
+            // The stored diagonal is read, and it is conjugated when the requested side is not
+            // the stored one.
+            bool conjugate = triangleMode == MatrixTriangle.Upper ? index < 0 : index > 0;
             index = Math.Abs(index);
             
             // In Lower mode the stored copy of that diagonal lies below the main diagonal.
@@ -788,8 +787,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             // Without a copy the returned vector shares the matrix storage, so writes to it change
             // the matrix.
-            if (intent == Intent.Copy)
+            if (intent == Intent.Copy || conjugate)
                 result = (DenseVector<T>)result.Clone();
+            if (conjugate)
+                for (int i = 0; i < result.Length; i++)
+                    result[i] = Operations<T>.Conjugate(result[i]);
 
             return result;
         }
@@ -912,7 +914,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
 
             // The fallback updates one stored column segment at a time while shrinking both
-            // vectors. It multiplies by the plain vector[i] rather than its conjugate.
+            // vectors. Each update takes the conjugate of one of the two vector elements.
             denseVector = vector.ToDenseVector();
             DenseVector<T> vec;
 
@@ -920,6 +922,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             {
                 // Upper triangle
                 vec = Vector<T>.Create(this.RowCount, this.storage.Values, this.storage.Offset, this.storage.LeadingDimension);
+                for (int j = 0; j < denseVector.Length; ++j)
+                    denseVector[j] = Operations<T>.Conjugate(denseVector[j]);
                 for (int i = 0; i < vector.Length; ++i)
                 {
                     vec.AddScaledInPlace(Operations<T>.Multiply(factor, vector[i]), denseVector);
@@ -937,10 +941,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 vec = Vector<T>.Create(this.RowCount, this.storage.Values, this.storage.Offset, 1);
                 for (int i = 0; i < vector.Length; ++i)
                 {
-                    // The Lower branch starts vec with stride 1, but each later step adds 1 +
-                    // stride.
-                    vec.AddScaledInPlace(Operations<T>.Multiply(factor, vector[i]), denseVector);
-                    vec.Storage = new ArraySlice<T>(vec.Storage.Values, vec.Storage.Offset + 1 + vec.Storage.Stride, vec.Storage.Stride);
+                    // The Lower branch walks columns with stride 1 and steps to the next diagonal
+                    // element by 1 + leading dimension.
+                    vec.AddScaledInPlace(Operations<T>.Multiply(factor, Operations<T>.Conjugate(vector[i])), denseVector);
+                    vec.Storage = new ArraySlice<T>(vec.Storage.Values, vec.Storage.Offset + 1 + this.storage.LeadingDimension, vec.Storage.Stride);
                     vec.Length -= 1;
                     denseVector.Storage = denseVector.Storage.Increment();
                     denseVector.Length -= 1;
@@ -1133,10 +1137,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
             else
             {
-                // Upper: row i is scaled up to the diagonal, then row i from the diagonal onward,
-                // so every entry in row i is scaled and the diagonal is scaled twice.
+                // Upper: column i is scaled from the top down to the diagonal, then row i from the
+                // diagonal onward, so the diagonal is scaled twice.
                 for (int i = 0; i < ColumnCount; i++)
-                    CoreImplementations<T>.LinearAlgebra.MultiplyInPlace(i + 1, factors[i], storage.Row(i));
+                    CoreImplementations<T>.LinearAlgebra.MultiplyInPlace(i + 1, factors[i], storage.Column(i));
                 for (int i = 0; i < RowCount; i++)
                     CoreImplementations<T>.LinearAlgebra.MultiplyInPlace(RowCount - i, factors[i], storage.RowFrom(i, i));
             }
@@ -1214,8 +1218,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (ColumnCount != matrix.ColumnCount)
                 throw new DimensionMismatchException(DimensionType.Column, "matrix");
 
-            // Each product is written back through SetValue, which does not conjugate, so a
-            // non-hermitian argument gives a result that is read back as hermitian.
+            // Each product is written back through SetValue, which stores the conjugate at the
+            // mirror position, so a non-hermitian argument gives a result that is read back as hermitian.
             for (int i = 0; i < RowCount; ++i)
                 for (int j = 0; j <= i; ++j)
                     // Setting (i, j) also sets (j, i), so we don't
@@ -1295,12 +1299,18 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 }
             }
 
-            // The kernel needs column-major dense data. A transposed non-dense matrix is
+            // The kernel needs column-major dense data. A transposed matrix is
             // transposed explicitly here, and rightOperation is then reset to None.
             var dense = matrix as DenseMatrix<T>;
             if (dense != null)
             {
-                if (dense.ElementOrder == MatrixElementOrder.RowMajor)
+                if ((rightOperation & TransposeOperation.Transpose) != 0)
+                {
+                    dense = matrix.Transpose().ToDenseMatrix();
+                    rightOperation = TransposeOperation.None;
+                    resultOrder = MatrixElementOrder.ColumnMajor;
+                }
+                else if (dense.ElementOrder == MatrixElementOrder.RowMajor)
                     dense = dense.ToDenseMatrix();
             }
             else
@@ -1358,12 +1368,20 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             var denseResult = result as DenseVector<T>;
             if (denseResult == null)
                 denseResult = Vector<T>.Create(RowCount);
-            // Conjugate is sent to the general multiply kernel with one right-hand column, which
-            // performs no conjugation. Other operations use the matrix-vector kernel.
+            // Conjugate is sent to the general multiply kernel with one right-hand column, applied
+            // to the conjugated vector, and the product is conjugated back. Other operations use
+            // the matrix-vector kernel.
             if (transpose == TransposeOperation.Conjugate || transpose == TransposeOperation.Transpose)
+            {
+                var conjugateRight = Vector<T>.Create(denseRight.Length);
+                for (int i = 0; i < denseRight.Length; i++)
+                    conjugateRight[i] = Operations<T>.Conjugate(denseRight[i]);
                 CoreImplementations<T>.LinearAlgebra.HermitianMultiplyAndAddInPlace(
-                    MatrixOperationSide.Right, this.triangleMode, RowCount, 1, Operations<T>.One, this.storage, denseRight.Storage.AsArray2D(denseRight.Length),
+                    MatrixOperationSide.Left, this.triangleMode, RowCount, 1, Operations<T>.One, this.storage, conjugateRight.Storage.AsArray2D(conjugateRight.Length),
                     Operations<T>.Zero, denseResult.Storage.AsArray2D(denseResult.Length));
+                for (int i = 0; i < denseResult.Length; i++)
+                    denseResult[i] = Operations<T>.Conjugate(denseResult[i]);
+            }
             else
                 CoreImplementations<T>.LinearAlgebra.HermitianMultiplyAndAddInPlace(this.triangleMode, RowCount, Operations<T>.One, this.storage, denseRight.Storage,
                     Operations<T>.Zero, denseResult.Storage);
@@ -1400,10 +1418,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             ThrowHelper.CheckProductDimensions(this, rightFactor, transpose, result);
             var denseV = rightFactor.AsDenseVector();
             var denseW = result as DenseVector<T>;
-            // With no dense result, the kernel writes into the dense form of left, which may be
-            // left's own storage.
+            // With no dense result, the kernel writes into a copy of the dense form of left.
             if (object.ReferenceEquals(denseW, null))
-                denseW = left.AsDenseVector();
+                denseW = (DenseVector<T>)left.AsDenseVector().Clone();
             else
                 left.CopyTo(denseW);
 
