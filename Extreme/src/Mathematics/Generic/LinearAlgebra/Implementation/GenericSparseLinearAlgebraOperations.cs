@@ -278,7 +278,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             // aPointerE[i] - aPointerB[i] entries, and looks for row i. On
                             // success, iptr is used as the index into a for that entry.
                             if (ArrayHelpers.BinarySearch(aRows, aPointerB[i], aPointerE[i] - aPointerB[i], i, out iptr))
-                                implementation.MultiplyAndAddInPlace(n, Operations<T>.Multiply(alpha, a[iptr]), b.Column(i), c.Column(i));
+                                implementation.MultiplyAndAddInPlace(n, Operations<T>.Multiply(alpha, a[iptr]), b.Row(i), c.Row(i));
                         }
                     }
                     // Control must not fall through into the symmetric case, which would add
@@ -1997,7 +1997,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             int iptr;
                             // The search covers the entries of column i only.
                             if (ArrayHelpers.BinarySearch(aRows, aPointerB[i], aPointerE[i] - aPointerB[i], i, out iptr))
-                                implementation.MultiplyAndAddInPlace(n, alpha* a[iptr], b.Column(i), c.Column(i));
+                                implementation.MultiplyAndAddInPlace(n, alpha* a[iptr], b.Row(i), c.Row(i));
                         }
                     }
                     break;
