@@ -127,7 +127,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     Matrix<T>[] factorArray = new Matrix<T>[]
                     {
                         LowerTriangularFactor,
-                        LowerTriangularFactor.Transpose()
+                        UpperTriangularFactor
                     };
 
                     factors = new ReadOnlyCollection<Matrix<T>>(factorArray);
