@@ -597,17 +597,17 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     /// </exception>
     /// <token>safethread</token>
     /// <remarks>
-    /// The estimate is based on the one-norm of the lower triangular factor
-    /// of the decomposition.
+    /// The estimate is the one-norm of the base matrix multiplied by the
+    /// one-norm of its inverse.
     /// </remarks>
     public override T EstimateConditionNumber()
     {
       // A one-norm of zero is reported as an infinite condition number.
-      T inverseNorm = LowerTriangularFactor.OneNorm();
+      T inverseNorm = GetInverse(false).OneNorm();
       if (Operations<T>.IsZero(inverseNorm))
         return Operations<T>.PositiveInfinity;
       else
-        return inverseNorm;
+        return Operations<T>.Multiply(BaseMatrix.OneNorm(), inverseNorm);
     }
     #endregion
 
