@@ -56,10 +56,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 this.RowCount = matrix.RowCount;
                 this.ColumnCount = matrix.ColumnCount;
             }
-            // Row and column index objects are crossed over whatever the transpose operation,
-            // including None.
-            this.RowIndex = matrix.ColumnIndex;
-            this.ColumnIndex = matrix.RowIndex;
+            // Row and column index objects are crossed over only when the Transpose bit is set.
+            bool crossIndexes = (transpose & TransposeOperation.Transpose) != 0;
+            this.RowIndex = crossIndexes ? matrix.ColumnIndex : matrix.RowIndex;
+            this.ColumnIndex = crossIndexes ? matrix.RowIndex : matrix.ColumnIndex;
         }
 
         #region Serialization
@@ -231,7 +231,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             {
                 // With the Transpose bit, the view row index moves along base columns.
                 return matrix.IsElementWritable(
-                    startColumn + columnStride * column, startRow + rowStride * row);
+                    startRow + rowStride * column, startColumn + columnStride * row);
             }
         }
 
@@ -259,7 +259,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                         startRow + rowStride * row, startColumn + columnStride * column);
                 case TransposeOperation.Transpose:
                     return matrix.GetValue(
-                        startColumn + columnStride * column, startRow + rowStride * row);
+                        startRow + rowStride * column, startColumn + columnStride * row);
                 case TransposeOperation.Conjugate:
                     // Reads return the conjugate of the stored value.
                     return Operations<T>.Conjugate(
@@ -268,7 +268,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 case TransposeOperation.ConjugateTranspose:
                     return Operations<T>.Conjugate(
                         matrix.GetValue(
-                            startColumn + columnStride * column, startRow + rowStride * row));
+                            startRow + rowStride * column, startColumn + columnStride * row));
                 default:
                     throw new InvalidOperationException();
             }
@@ -299,7 +299,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 case TransposeOperation.Transpose:
                     matrix.SetValue(
                         value,
-                        startColumn + columnStride * column, startRow + rowStride * row);
+                        startRow + rowStride * column, startColumn + columnStride * row);
                     break;
                 case TransposeOperation.Conjugate:
                     // The value is conjugated on write, so that reading it back through the same
@@ -311,7 +311,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 case TransposeOperation.ConjugateTranspose:
                     matrix.SetValue(
                         Operations<T>.Conjugate(value),
-                        startColumn + columnStride * column, startRow + rowStride * row);
+                        startRow + rowStride * column, startColumn + columnStride * row);
                     break;
                 default:
                     throw new InvalidOperationException();
@@ -424,8 +424,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 // None, and toggles the Transpose bit within the conjugate pair.
                 return new MatrixView<T>(
                     matrix,
-                    startRow, startRow + RowCount - 1, rowStride,
-                    startColumn, startColumn + ColumnCount - 1, columnStride,
+                    startRow, startRow + rowStride * (RowCount - 1), rowStride,
+                    startColumn, startColumn + columnStride * (ColumnCount - 1), columnStride,
                     transpose ^ TransposeOperation.Transpose,
                     true
                     );
@@ -453,8 +453,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             {
                 return new MatrixView<T>(
                     matrix,
-                    startRow, startRow + RowCount - 1, rowStride,
-                    startColumn, startColumn + ColumnCount - 1, columnStride,
+                    startRow, startRow + rowStride * (RowCount - 1), rowStride,
+                    startColumn, startColumn + columnStride * (ColumnCount - 1), columnStride,
                     transpose ^ TransposeOperation.ConjugateTranspose,
                     true
                     );
@@ -483,8 +483,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             {
                 return new MatrixView<T>(
                     matrix,
-                    startRow, startRow + RowCount - 1, rowStride,
-                    startColumn, startColumn + ColumnCount - 1, columnStride,
+                    startRow, startRow + rowStride * (RowCount - 1), rowStride,
+                    startColumn, startColumn + columnStride * (ColumnCount - 1), columnStride,
                     transpose ^ TransposeOperation.Conjugate,
                     false
                     );
