@@ -31,10 +31,15 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 'N', 'V', order, workMatrix.Storage, re.Storage.AsArray1D(),
                 im.Storage.AsArray1D(), matrixV.Storage, matrixV.Storage, out info);
 
-            // Flags singular when both the smallest |re| and the smallest |im| are zero, which may
-            // come from different eigenvalues.
-            if (Operations<T>.IsZero(re.AbsoluteMin()) && Operations<T>.IsZero(im.AbsoluteMin()))
-                SetSingular();
+            // Flags singular when some eigenvalue has both a zero real and a zero imaginary part.
+            for (int i = 0; i < order; i++)
+            {
+                if (Operations<T>.IsZero(re.GetValue(i)) && Operations<T>.IsZero(im.GetValue(i)))
+                {
+                    SetSingular();
+                    break;
+                }
+            }
 
             RawEigenvectors = matrixV;
             ComplexEigenvalues = new ComposedComplexVector<T>(re, im);
