@@ -233,7 +233,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 				result = LinearOperator<T>.MultiplyInto(right,
 					operation ^ TransposeOperation.ConjugateTranspose, rightHandSide, result);
 				result.ElementwiseDivideInPlace(singularValues);
-				return LinearOperator<T>.MultiplyInto(left, TransposeOperation.None, result, result);
+				return LinearOperator<T>.MultiplyInto(left, operation, result, result);
 			}
 		}
 
@@ -266,9 +266,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			{
 				// A partial request can only be widened to All before decomposing; once done
 				// without all factors they cannot be produced.
-				if (requestedFactors != SingularValueDecompositionFactors.All)
+				if ((requestedFactors & SingularValueDecompositionFactors.All) != SingularValueDecompositionFactors.All)
 				{
-					if (!Done)
+					if (Done)
 						throw new System.InvalidOperationException();
 					requestedFactors = SingularValueDecompositionFactors.All;
 				}
