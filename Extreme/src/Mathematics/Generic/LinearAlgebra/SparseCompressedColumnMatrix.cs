@@ -1430,12 +1430,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                                 // InsertEntry may shift the column. After the insert the position
                                 // and the end are rebuilt.
                                 int last = position - pointerB[column];
+                                int remaining = end - position;
                                 // Stores default(T) at this row. A zero value makes InsertEntry
                                 // return without storing anything.
                                 InsertEntry(default(T), rightColumnK, column);
                                 position = pointerB[column] + last;
                                 end = pointerE[column];
-                                position++;
+                                if (end - position > remaining)
+                                    position++;
                             }
                         }
                         rightColumnK++;
@@ -1470,9 +1472,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                             if (rightColumnK < nextRightRightIndex)
                             {
                                 int last = position - pointerB[column];
+                                int remaining = end - position;
                                 InsertEntry(default(T), rightColumnK, column);
-                                position = pointerB[column] + last + 1;
+                                position = pointerB[column] + last;
                                 end = pointerE[column];
+                                if (end - position > remaining)
+                                    position++;
                             }
                             else
                             {
@@ -1922,7 +1927,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 pointerE[column] -= offset;
                 nonzeroCount -= offset;
             }
-            pointerB[ColumnCount] = nonzeroCount;
+            pointerB[ColumnCount] = values.Length;
         }
 
         public void DropEntries(Func<T, bool> condition)
@@ -1955,7 +1960,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 pointerE[column] -= offset;
                 nonzeroCount -= offset;
             }
-            pointerB[ColumnCount] = nonzeroCount;
+            pointerB[ColumnCount] = values.Length;
         }
         #endregion
 
@@ -2275,6 +2280,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 {
                     pointerB[i] = pointerE[i] = newSize;
                 }
+                pointerB[ColumnCount] = newSize;
             }
 
             if (Structure == MatrixStructure.Symmetric)
@@ -2574,8 +2580,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (column2 < 0 || column2 >= ColumnCount)
                 throw new ArgumentOutOfRangeException("column2");
 
-            // Columns are swapped by exchanging their ranges in the pointer arrays. No entries
-            // move, so the storage order is no longer the same as the column order.
+            // Columns are swapped by exchanging their ranges in the pointer arrays. The storage
+            // is then repacked so that its order matches the column order again.
             var tmp = pointerB[column1];
             var tmp2 = pointerE[column1];
 
@@ -2583,6 +2589,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             pointerE[column1] = pointerE[column2];
             pointerB[column2] = tmp;
             pointerE[column2] = tmp2;
+            Compact(true);
 
             return this;
         }
@@ -3307,7 +3314,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             if (index < 0 || index > RowCount)
                 throw new ArgumentOutOfRangeException("index");
-            if (count < 0 || index + count >= RowCount)
+            if (count < 0 || index + count > RowCount)
                 throw new ArgumentOutOfRangeException("count");
 
             if (values is null)
@@ -3333,7 +3340,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             if (index < 0 || index > ColumnCount)
                 throw new ArgumentOutOfRangeException("index");
-            if (count < 0 || index + count >= ColumnCount)
+            if (count < 0 || index + count > ColumnCount)
                 throw new ArgumentOutOfRangeException("count");
 
             if (values is null)
@@ -3501,6 +3508,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     // Setting the whole column to zero just empties its range, and the slots
                     // become slack.
                     cachedNonzeroCount -= matrix.pointerE[column] - matrix.pointerB[column];
+                    matrix.nonzeroCount -= matrix.pointerE[column] - matrix.pointerB[column];
                     matrix.pointerE[column] = matrix.pointerB[column];
                 }
                 else
