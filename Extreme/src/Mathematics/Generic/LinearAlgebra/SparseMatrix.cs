@@ -208,10 +208,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 case MatrixStructure.Hermitian:
                     // Only one triangle of a symmetric or Hermitian matrix is stored, and the
                     // diagonal counts as part of it. With upper storage, (2,5) is read directly
-                    // while (5,2) is read from (2,5). The mirrored read returns the stored value
-                    // unchanged, with no conjugate.
+                    // while (5,2) is read from (2,5). For a Hermitian matrix the mirrored read
+                    // returns the conjugate of the stored value.
                     if ((Attributes.StorageTriangle == MatrixTriangle.Upper) ^ (row >= column))
                         return SparseGetValue(row, column);
+                    else if (Structure == MatrixStructure.Hermitian)
+                        return Operations<T>.Conjugate(SparseGetValue(column, row));
                     else return SparseGetValue(column, row);
 
                 case MatrixStructure.SkewSymmetric:
@@ -283,7 +285,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 case MatrixStructure.Hermitian:
                     // Writes below the stored triangle of a Hermitian matrix are conjugated and
                     // mirrored, so setting (5,2) to a+bi stores a-bi at (2,5), and reading (5,2)
-                    // then returns a-bi.
+                    // then returns a+bi.
                     if ((Attributes.StorageTriangle == MatrixTriangle.Upper) ^ (row >= column))
                         SparseSetValue(value, row, column);
                     else
@@ -567,14 +569,16 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 // Each nonzero of other is added through AddAt, which goes through SetValue. A
                 // target that is structurally read-only at that position will throw.
                 foreach (var triplet in otherSparseMatrix.NonzeroComponents)
-                    sparseMatrix.AddAt(triplet.Row, triplet.Column, triplet.Value);
+                    sparseMatrix.AddAt(triplet.Row, triplet.Column,
+                        Operations<T>.Multiply(factor, triplet.Value));
             }
             else
             {
                 // A transposed right operand is handled by swapping row and column for each
                 // nonzero instead of building its transpose.
                 foreach (var triplet in otherSparseMatrix.NonzeroComponents)
-                    sparseMatrix.AddAt(triplet.Column, triplet.Row, triplet.Value);
+                    sparseMatrix.AddAt(triplet.Column, triplet.Row,
+                        Operations<T>.Multiply(factor, triplet.Value));
             }
             return sparseMatrix;
         }
