@@ -440,7 +440,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 					    this.InsertAt(value, index, position);
 					return;
 				}
-				position = 1;
+				position = 0;
 			}
 			else if (position < storedCount)
 			{
@@ -736,12 +736,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 				storedIndexes = new int[Length];
 			}
 
-			for (int i = 0; i < storedValues.Length; i++)
+			for (int i = 0; i < Length; i++)
 			{
 				storedValues[i] = value;
 				storedIndexes[i] = i;
 			}
-			storedCount = storedValues.Length;
+			storedCount = Length;
 
 			return this;
 		}
@@ -962,7 +962,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			// If the other vector is a dense vector, call out to optimized kernels
 			var dvector = vector as DenseVector<T>;
 			if (dvector != null)
-			    return CoreImplementations<T>.SparseBlas.DotProduct(Length,
+			    return CoreImplementations<T>.SparseBlas.DotProduct(storedCount,
 			        storedValues, storedIndexes, dvector.Storage);
 
 			var values = storedValues;
@@ -1024,8 +1024,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			if (storedCount == 0)
 			    return 0;
 
-			int r = -1;
-			T m = (storedCount < Length) ? Operations<T>.Zero : default(T);
+			int r = (storedCount < Length) ? -1 : storedIndexes[0];
+			T m = (storedCount < Length) ? Operations<T>.Zero : storedValues[0];
 			int p = 0;
 			while (p < storedCount)
 			{
@@ -1080,9 +1080,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			if (storedCount == 0)
 			    return 0;
 
-			var r = -1;
+			var r = (storedCount < Length) ? -1 : storedIndexes[0];
 			// Same approach as MaxIndex, looking for values strictly below zero when gaps exist.
-			T m = (storedCount < Length) ? Operations<T>.Zero : default(T);
+			T m = (storedCount < Length) ? Operations<T>.Zero : storedValues[0];
 			var p = 0;
 			while (p < storedCount)
 			{
