@@ -93,13 +93,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             this.Decompose();
             if (this.IsSingular()) throw new MatrixSingularException();
 
-            // Builds the inverse as the sum over k of (1 / lambda_k) v v^T, where v is row k of
+            // Builds the inverse as the sum over k of (1 / lambda_k) v v^T, where v is column k of
             // the eigenvectors. For eigenvalues 2 and 4 the weights are 0.5 and 0.25.
             var eigenvalues = this.Eigenvalues;
             var eigenvectors = this.Eigenvectors;
             var result = Matrix<A>.CreateSymmetric(eigenvalues.Length);
             for (int k = 0; k < eigenvalues.Length; k++)
-                result.AddOuterProduct(Operations<A>.Reciprocal(eigenvalues[k]), eigenvectors.GetRow(k));
+                result.AddOuterProduct(Operations<A>.Reciprocal(eigenvalues[k]), eigenvectors.GetColumn(k));
 
             return result;
         }
@@ -122,9 +122,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             this.Decompose();
             var eigenvalues = this.Eigenvalues;
-            // Ratio of the largest to the smallest signed eigenvalue; for eigenvalues -5 and 2
-            // this gives |2 / -5| = 0.4, not 2.5.
-            return Operations<A>.Abs(Operations<A>.Divide(eigenvalues.Max(), eigenvalues.Min()));
+            // Ratio of the largest to the smallest eigenvalue in absolute value; for eigenvalues
+            // -5 and 2 this gives 5 / 2 = 2.5.
+            return Operations<A>.Abs(Operations<A>.Divide(eigenvalues.AbsoluteMax(), eigenvalues.AbsoluteMin()));
         }
 
         /// <summary>
