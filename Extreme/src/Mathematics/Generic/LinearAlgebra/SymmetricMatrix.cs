@@ -216,9 +216,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
           foreach (Vector<T> columnVector in matrix.Columns) {
             s[index, index] = columnVector.NormSquared();
 
-            // The bound is count, the length of each vector, while the result has dimension
-            // entries per row; the loop relies on these two agreeing.
-            for (int i = index + 1; i < count; i++)
+            // The bound is dimension, the number of entries per row of the result.
+            for (int i = index + 1; i < dimension; i++)
               s[index, i] = columnVector.DotProduct(matrix.GetColumn(i));
             index++;
           }
@@ -226,7 +225,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
           foreach (Vector<T> rowVector in matrix.Rows) {
             s[index, index] = rowVector.NormSquared();
 
-            for (int i = index + 1; i < count; i++)
+            for (int i = index + 1; i < dimension; i++)
               s[index, i] = rowVector.DotProduct(matrix.GetRow(i));
             index++;
           }
@@ -250,7 +249,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
       SymmetricMatrix<T> s = CreateSymmetric(dimension);
       DenseMatrix<T> denseMatrix = matrix as DenseMatrix<T>;
 
-      if (!ReferenceEquals(denseMatrix, null)) {
+      if (!ReferenceEquals(denseMatrix, null) && ReferenceEquals(middleMatrix, null)) {
         // Same side swap as the two-argument overload, since row-major storage reads as the
         // transpose.
         if (denseMatrix.ElementOrder == MatrixElementOrder.RowMajor)
@@ -265,35 +264,27 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
             s.StorageTriangle, TransposeOperation.None, dimension,
             count, Operations<T>.One, denseMatrix.Storage, Operations<T>.Zero, s.Storage);
       } else {
-        // Non-dense path: tmp holds middleMatrix times a column, tmp2 holds the projection back
-        // through the transpose of the matrix.
+        // General path: tmp holds middleMatrix times a column or row, tmp2 holds the projection
+        // back through the matrix or its transpose.
         int index = 0;
         Vector<T> tmp = Vector<T>.Create(count);
-        Vector<T> tmp2 = Vector<T>.Create(count);
+        Vector<T> tmp2 = Vector<T>.Create(dimension);
 
         if (side == MatrixOperationSide.Left) {
           foreach (Vector<T> columnVector in matrix.Columns) {
             LinearOperator<T>.MultiplyInto(middleMatrix, columnVector, tmp);
-            // The inner loop advances index rather than i, so its exit depends on index reaching
-            // count.
-            for (int i = index; i < count; ) {
-              LinearOperator<T>.MultiplyInto(matrix, TransposeOperation.Transpose, tmp, tmp2);
-              for (int j = index; j < count; j++) {
-                s[index, j] = tmp2[j];
-              }
-              index++;
+            LinearOperator<T>.MultiplyInto(matrix, TransposeOperation.Transpose, tmp, tmp2);
+            for (int j = index; j < dimension; j++) {
+              s[index, j] = tmp2[j];
             }
             index++;
           }
         } else {
-          foreach (Vector<T> columnVector in matrix.Columns) {
-            LinearOperator<T>.MultiplyInto(middleMatrix, columnVector, tmp);
-            for (int i = index; i < count; ) {
-              LinearOperator<T>.MultiplyInto(matrix, TransposeOperation.Transpose, tmp, tmp2);
-              for (int j = index; j < count; j++) {
-                s[index, j] = tmp2[j];
-              }
-              index++;
+          foreach (Vector<T> rowVector in matrix.Rows) {
+            LinearOperator<T>.MultiplyInto(middleMatrix, rowVector, tmp);
+            LinearOperator<T>.MultiplyInto(matrix, tmp, tmp2);
+            for (int j = index; j < dimension; j++) {
+              s[index, j] = tmp2[j];
             }
             index++;
           }
@@ -420,8 +411,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
       } else {
         CoreImplementations<T>.LinearAlgebra.Swap(index1, storage.Row(index1),
           storage.Row(index2));
-        CoreImplementations<T>.LinearAlgebra.Swap(index2 - index1,
-          storage.ColumnFrom(index1 + 1, index1), storage.RowFrom(index2, index2 + 1));
+        CoreImplementations<T>.LinearAlgebra.Swap(index2 - index1 - 1,
+          storage.ColumnFrom(index1 + 1, index1), storage.RowFrom(index2, index1 + 1));
         CoreImplementations<T>.LinearAlgebra.Swap(ColumnCount - (index2 + 1), storage.ColumnFrom(index2 + 1, index1),
           storage.ColumnFrom(index2 + 1, index2));
       }
@@ -702,7 +693,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
             for (int i = 0; i < vector.Length; i++) {
               loweringVector.AddScaledInPlace(Operations<T>.Multiply(factor, vector[i]), denseVector);
               loweringVector.Storage = new ArraySlice<T>(loweringVector.Storage.Values,
-                loweringVector.Storage.Offset + 1 + loweringVector.Storage.Stride,
+                loweringVector.Storage.Offset + 1 + storage.LeadingDimension,
                 loweringVector.Storage.Stride);
               loweringVector.Length--;
               denseVector.Storage = denseVector.Storage.Increment();
@@ -1121,9 +1112,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
       
       var denseResult = result as DenseVector<T>;
       if (ReferenceEquals(denseResult, null))
-        denseResult = left.AsDenseVector();
-      else
-        left.CopyTo(denseResult);
+        denseResult = Vector<T>.Create(RowCount);
+      left.CopyTo(denseResult);
 
       // Computes result = leftFactor*left + productFactor*A*right.
       CoreImplementations<T>.LinearAlgebra.SymmetricMultiplyAndAddInPlace(StorageTriangle, RowCount,
@@ -1184,9 +1174,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
     }
 
     public override Matrix<T> GetInverse(bool overwrite) {
-      // With overwrite, a failed Cholesky attempt may already have altered the matrix before the
-      // indefinite decomposition reads it.
-      CholeskyDecomposition<T> cholesky = GetCholeskyDecomposition(overwrite);
+      // The Cholesky attempt works on a copy, so a failed attempt leaves the matrix intact for the
+      // indefinite decomposition.
+      CholeskyDecomposition<T> cholesky = GetCholeskyDecomposition(false);
       if (cholesky.TryDecompose())
         return cholesky.GetInverse(true);
       else {
