@@ -479,9 +479,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             if (!ReferenceEquals(rdv, null))
             {
-                // The length is compared with ColumnCount even when a transposed operation is
-                // requested.
-                if (ColumnCount != right.Length) throw new DimensionMismatchException(DimensionType.Length, "vector", DimensionType.Column);
+                // The length is compared with the column count of the matrix after the requested
+                // operation is applied.
+                if ((transpose.IsTransposed() ? RowCount : ColumnCount) != right.Length) throw new DimensionMismatchException(DimensionType.Length, "vector", DimensionType.Column);
                 DenseVector<T> rMatrixVector = result as DenseVector<T>;
                 // When the caller gives no dense result, a new dense vector sized to the product's
                 // rows is used as the work area.
@@ -1120,7 +1120,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
             else
             {
-                matrix.GetSubmatrix(0, m - 1, 1, 0, outCols - 1, 1, TransposeOperation.Transpose)
+                matrix.GetSubmatrix(0, outCols - 1, 1, 0, Math.Min(m, n) - 1, 1, TransposeOperation.Transpose)
                     .CopyTo(rmat);
                 if (IsUpperTriangular && n > m)
                 {
@@ -1280,9 +1280,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 else
                 {
                     U = new DiagonalMatrix<T>(m, n, diag);
-                    // With fewer rows than columns, L is the leading n by n block of this matrix.
+                    // With fewer rows than columns, L is the leading m by m block of this matrix.
                     // The diagonal matrix U keeps the full m by n shape.
-                    matrix = (TriangularMatrix<T>)GetSubmatrix(0, n - 1, 0, n - 1);
+                    matrix = (TriangularMatrix<T>)matrix.GetSubmatrix(0, m - 1, 0, m - 1);
                 }
                 int k;
                 // Each column below the diagonal is divided by its pivot so that L gets a unit
@@ -1335,6 +1335,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             // This walks the stored diagonal from offset with step LeadingDimension + 1, for
             // RowCount entries. Example: LeadingDimension 3 reads offsets 0, 4 and 8.
+            if (Attributes.IsUnitDiagonal) return false;
             var s = storage.Offset;
             var k = 0;
             while (k < this.RowCount)
@@ -1404,7 +1405,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // storage keeps its default values.
             if (ElementOrder == elementOrder)
             {
-                CoreImplementations<T>.LinearAlgebra.Copy(TriangleMode, RowCount, RowCount, storage, newStorage);
+                CoreImplementations<T>.LinearAlgebra.Copy(TriangleMode, Attributes.IsTransposed ? ColumnCount : RowCount,
+                    Attributes.IsTransposed ? RowCount : ColumnCount, storage, newStorage);
             }
             else if (!Attributes.IsTransposed)
             {
@@ -1440,9 +1442,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 }
             }
             storage = newStorage;
-            // The transposed flag is set only when row-major storage is chosen. An existing flag
-            // is not cleared for column-major.
+            // The transposed flag is set when row-major storage is chosen and cleared for
+            // column-major.
             if (elementOrder == MatrixElementOrder.RowMajor) Attributes |= ArrayAttributes.Transposed;
+            else Attributes &= ~ArrayAttributes.Transposed;
         }
 
         [SecurityPermission(SecurityAction.LinkDemand, SerializationFormatter = true)]
