@@ -254,7 +254,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     Matrix<Complex<A>>[] factorArray = new Matrix<Complex<A>>[]
                 {
                     LowerTriangularFactor,
-                    LowerTriangularFactor.Transpose()
+                    LowerTriangularFactor.ConjugateTranspose()
                 };
 
                     factors = new ReadOnlyCollection<Matrix<Complex<A>>>(factorArray);
