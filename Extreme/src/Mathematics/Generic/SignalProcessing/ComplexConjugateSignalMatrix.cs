@@ -127,14 +127,14 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
                 length = 1 + (endRow - startRow) / rowStride;
             }
 
-            if (column <= HalfColumns)
+            if (column <= HalfColumns && rowStride == 1)
             {
-                // Stored columns are returned straight from storage, starting at startRow;
-                // mirrored columns go through the elementwise overload.
+                // Stored columns at unit stride are returned straight from storage, starting at
+                // startRow; other requests go through the elementwise overload.
                 return new DenseVector<Complex<T>>(length, storage.ColumnFrom(startRow, column));
             }
 
-            return this.GetColumn(column, startRow, endRow, rowStride);
+            return base.GetColumn(column, startRow, endRow, rowStride, intent);
         }
 
         public override Matrix<Complex<T>> ElementwiseMultiplyInPlace(Matrix<Complex<T>> matrix)
@@ -173,8 +173,8 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
             {
                 if ((RowCount > 0) && (ColumnCount > 0))
                 {
-                    // Scaling covers columns 0 through HalfColumns - 1 of the storage.
-                    for (int i = 0; i < HalfColumns; i++)
+                    // Scaling covers columns 0 through HalfColumns of the storage.
+                    for (int i = 0; i <= HalfColumns; i++)
                     {
                         CoreImplementations<Complex<T>>.LinearAlgebra.MultiplyInPlace(
                             RowCount, value, storage.Column(i));
