@@ -145,9 +145,9 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
                 throw new ArgumentNullException("function");
             }
 
-            // The function runs over the whole backing array, so the mirrored elements change only
+            // The function runs over the halfLength + 1 stored values, so the mirrored elements change only
             // through their stored partners.
-            for (int i = 0; i < values.Values.Length; i++)
+            for (int i = 0; i <= halfLength; i++)
             {
                 values[i] = function(values[i]);
             }
@@ -168,9 +168,9 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
             }
 
 
-            // Uses the other vector's dense storage, passing this.Length as the count.
+            // Uses the other vector's dense storage, passing halfLength + 1 as the count.
             CoreImplementations<TComplex>.VectorFunctions.Multiply(
-                this.Length, values, vector.AsDenseVector().Storage, values);
+                this.halfLength + 1, values, vector.AsDenseVector().Storage, values);
 
             return this;
         }
