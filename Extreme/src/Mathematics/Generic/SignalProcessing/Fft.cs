@@ -389,10 +389,13 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
                     {
                         // Output is one-sided, but it is not a dense vector. Do it in a general way.
                         int dc = o.Length;
-                        // Copies bins 0..n/2 only, matching the one-sided length checked above. No
-                        // doubling is done on this path.
+                        // Copies bins 0..n/2 only, matching the one-sided length checked above.
+                        // OneSided doubles bins 1 .. (n-1)/2 as on the dense path.
                         for (int i = 0; i <= dc / 2; i++)
                             output.SetValue(o.GetValue(i), i);
+                        if (outputFormat == RealFftFormat.OneSided)
+                            output.GetSubvector(1, (dc - 1) / 2).MultiplyInPlace(
+                                Operations<Complex<T>>.FromInt32(2));
                     }
                 }
             }
