@@ -316,6 +316,9 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
                         {
                             outputMatrix.GetRow(i).CopyTo(output.GetRow(i));
                         }
+                        if (outputFormat == RealFftFormat.OneSided)
+                            output.GetSubmatrix(1, (rowCount-1)/2, 0, output.ColumnCount - 1).MultiplyInPlace(
+                                Operations<Complex<T>>.FromInt32(2));
                     }
                 }
             }
