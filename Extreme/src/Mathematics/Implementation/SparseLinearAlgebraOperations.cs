@@ -217,7 +217,7 @@ namespace Extreme.Mathematics.Implementation
 				// k is the position in the backing storage: with offset 2, stride 3 and index 4, k
 				// is 14.
 				var k = yo + j * ys;
-				y[k] = Operations<TReal>.Add(y[k],
+				y.Values[k] = Operations<TReal>.Add(y.Values[k],
 					Operations<TReal>.Multiply(alpha, x[i]));
 			}
 		}
@@ -319,8 +319,8 @@ namespace Extreme.Mathematics.Implementation
 
 			for (int i = 0; i < n; i++)
 			{
-				// 1-based!
-				y[indx[i] - 1] = x[i];
+				// 0-based, as in Gather.
+				y[indx[i]] = x[i];
 			}
 		}
 
@@ -431,8 +431,8 @@ namespace Extreme.Mathematics.Implementation
 
 			for (int i = 0; i < n; i++)
 			{
-				// 1-based!
-				y[indx[i] - 1] = x[i];
+				// 0-based, as in Gather.
+				y[indx[i]] = x[i];
 			}
 		}
 	}
