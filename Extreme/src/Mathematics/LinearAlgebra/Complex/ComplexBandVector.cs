@@ -831,11 +831,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         if (startIndex < this.startIndex)
         {
           // The range ends before the band starts, so the result is an all-zero constant vector.
-          if (startIndex + length < this.startIndex)
+          if (startIndex + length <= this.startIndex)
             return new ComplexConstantVector(length, DoubleComplex.Zero);
           else
             return new ComplexBandVector(length, this.startIndex - startIndex,
-              Math.Min(this.startIndex - startIndex + length, this.endIndex - startIndex) - 1,
+              Math.Min(length, this.endIndex - startIndex) - 1,
               storage.Values, storage.Offset, storage.Stride, true);
         }
         else if (startIndex < this.endIndex)
