@@ -225,14 +225,14 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex {
     return resultVector;
    // Only the main diagonal reduces to an elementwise product, y[i] += alpha*d[i]*x[i]; any offset
    // shifts indices between x and y, so the general base routine handles that case.
-   if (index == 0) {
-    for (int i = 0; i < this.RowCount; i++)
+   if (index == 0 && (trans & TransposeOperation.Conjugate) == 0) {
+    for (int i = 0; i < diagonal.Length; i++)
      resultVector.SetValue(resultVector[i] + alpha * diagonal[i] * vector[i], i);
     return resultVector;
    } else {
 
     // Vector arithmetics not sufficient here:
-    return base.AddProductToVector(alpha, vector, trans, beta, resultVector);
+    return base.AddProductToVector(alpha, vector, trans, DoubleComplex.One, resultVector);
    }
   }
 
@@ -605,6 +605,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex {
 
    // Take clone over, since we may modify it:
    matrix = matrix.Clone();
+   matrix.CloneData();
 
    if (side == MatrixOperationSide.Left)
     return matrix.ScaleColumns(diagonal);
