@@ -482,15 +482,19 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 
             // The sign is normalised toward the stored triangle: positive for upper, negative for
             // lower.
+            var requestedIndex = index;
             index = Math.Abs(index);
             if (_triangleMode == MatrixTriangle.Lower) index = -index;
             
-            // The returned vector shares _data, with stride leadingDimension + 1. For n = 4 and
+            // The stored diagonal shares _data, with stride leadingDimension + 1. For n = 4 and
             // index 1, it has 3 elements, starting at (0,1).
+            ComplexVector diagonal;
             if (index > 0)
-                return new ComplexDenseVector(Math.Min(RowCount, ColumnCount - index), _data.Values, _data.GetIndex(0, index), _data.LeadingDimension + 1);
+                diagonal = new ComplexDenseVector(Math.Min(RowCount, ColumnCount - index), _data.Values, _data.GetIndex(0, index), _data.LeadingDimension + 1);
             else
-                return new ComplexDenseVector(Math.Min(RowCount + index, ColumnCount), _data.Values, _data.GetIndex(-index, 0), _data.LeadingDimension + 1);
+                diagonal = new ComplexDenseVector(Math.Min(RowCount + index, ColumnCount), _data.Values, _data.GetIndex(-index, 0), _data.LeadingDimension + 1);
+            // The diagonal on the other side of the stored triangle holds the conjugates.
+            return requestedIndex == index ? diagonal : diagonal.Conjugate();
         }
 
         /// <inheritdoc/>
@@ -897,6 +901,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
                     // transpose up front, so the flag is reset to None.
                     dmatrix = matrix.ConjugateTranspose().ToDenseMatrix();
                     transposeB = TransposeOperation.None;
+                    elementOrder = MatrixElementOrder.ColumnMajor;
                 }
             }
             else if (dmatrix.ElementOrder == MatrixElementOrder.RowMajor) dmatrix = dmatrix.ToDenseMatrix();
@@ -946,7 +951,13 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
                     dvector = vector.ToDenseVector();
             }
             else if (trans == TransposeOperation.Transpose)
-                dvector.ToConjugate();
+                dvector = dvector.Conjugate().ToDenseVector();
+            if (trans == TransposeOperation.Transpose)
+            {
+                resultVector.ToConjugate();
+                alpha = alpha.Conjugate();
+                beta = beta.Conjugate();
+            }
 
             CoreImplementations.LinearAlgebra.HermitianMultiplyAndAddInPlace(
                 _triangleMode,
@@ -1030,9 +1041,9 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         /// <inheritdoc/>
         public override ComplexMatrix GetInverse(bool overwrite)
         {
-            // The overwrite flag goes to both attempts. If Cholesky fails after overwriting, LU is
-            // handed whatever the failed attempt left behind.
-            var chol = GetCholeskyDecomposition(overwrite);
+            // The Cholesky attempt leaves this matrix intact, so if it fails LU still sees the
+            // original values.
+            var chol = GetCholeskyDecomposition(false);
             if (chol.TryDecompose())
             {
                 return chol.GetInverse(true);
