@@ -589,6 +589,10 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         this.Storage, target.From(this.startIndex));
       CoreImplementations.LinearAlgebra.MultiplyInPlace(this.Dimension - this.endIndex,
         0, target.From(this.endIndex));
+      if (this.unit == UnitPosition.Start && this.startIndex > 0)
+        target[this.startIndex - 1] = 1;
+      else if (this.unit == UnitPosition.End && this.endIndex < this.Dimension)
+        target[this.endIndex] = 1;
       return a;
     }
     /// <summary>
@@ -745,7 +749,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         var right = Math.Min(endIndex, v.endIndex);
         var sum = left < right
           ? CoreImplementations.LinearAlgebra.ConjugateDotProduct(right - left,
-          v.Storage.From(left - v.startIndex), this.storage.From(left - startIndex))
+          this.storage.From(left - startIndex), v.Storage.From(left - v.startIndex))
           : (DoubleComplex)0;
         // The unit is one, and its conjugate is one, so the unit term is just the other vector's
         // element at the unit position, when that position lies in the other band.
@@ -755,7 +759,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
             && v.endIndex >= this.startIndex)
             sum += v.Storage[this.startIndex - v.startIndex - 1];
         }
-        else
+        else if (this.unit == UnitPosition.End)
         {
           if (v.endIndex > this.endIndex 
             && v.startIndex <= this.endIndex)
@@ -805,7 +809,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         }
         else
         {
-          if (uv.endIndex > this.endIndex
+          if (this.unit == UnitPosition.End && uv.endIndex > this.endIndex
             && uv.startIndex <= this.endIndex)
             sum += uv.storage[this.endIndex - uv.startIndex];
           if (uv.unit == UnitPosition.Start)
@@ -814,13 +818,13 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
               && this.endIndex >= uv.startIndex)
               sum +=
                 this.storage[uv.startIndex - this.startIndex - 1].Conjugate();
-            else if (uv.startIndex - 1 == this.endIndex)
+            else if (this.unit == UnitPosition.End && uv.startIndex - 1 == this.endIndex)
               sum += 1.0;
           }
           else if (uv.unit == UnitPosition.End)
           {
             // Equal endIndex values put both end units on the same index, so their product is 1.
-            if (uv.endIndex == this.endIndex)
+            if (this.unit == UnitPosition.End && uv.endIndex == this.endIndex)
               sum += 1.0;
             else if (this.endIndex > uv.endIndex &&
               this.startIndex <= uv.endIndex)
@@ -1067,7 +1071,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
                 this.storage.Offset, this.storage.Stride, true);
             else
               vec = new ComplexUnitBandVector(length, this.startIndex - startIndex,
-                (Math.Min(length, this.endIndex - startIndex)) - 1,
+                (Math.Min(length, this.endIndex - startIndex)) - (this.unit == UnitPosition.End ? 0 : 1),
                 this.unit, this.storage.Values, 
                 this.storage.Offset, this.storage.Stride, true);
           }
@@ -1084,10 +1088,14 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
               offset2, this.storage.Stride);
           else
             vec = new ComplexUnitBandVector(length, 0,
-              this.endIndex - startIndex - 1,
-              this.unit, this.storage.Values, 
+              this.endIndex - startIndex - (this.unit == UnitPosition.End ? 0 : 1),
+              this.unit == UnitPosition.Start ? UnitPosition.None : this.unit, this.storage.Values, 
               offset2, this.storage.Stride, true);
         }
+        else if (this.unit == UnitPosition.End && startIndex == this.endIndex)
+          vec = new ComplexUnitBandVector(length, 0, 0,
+            this.unit, this.storage.Values,
+            this.storage.Offset, this.storage.Stride, true);
         else
           vec = new ComplexConstantVector(length, (DoubleComplex)0);
       }
