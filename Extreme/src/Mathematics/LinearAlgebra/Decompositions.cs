@@ -80,16 +80,16 @@ namespace Extreme.Mathematics.LinearAlgebra {
    // The inverse is built as a sum of rank-one terms: each eigenvector's outer product weighted by
    // 1/lambda.
    for (int i = 0; i < values.Length; i++)
-    inv.AddOuterProduct(1 / values[i], vectors.GetRow(i));
+    inv.AddOuterProduct(1 / values[i], vectors.GetColumn(i));
    return inv;
 
   }
   public override double EstimateConditionNumber() {
    Decompose();
    Vector realValues = Eigenvalues.GetRealPart();
-   // For magnitudes this is the ratio of extreme eigenvalues. When the eigenvalues differ in sign,
-   // the max and min used are signed, not the largest and smallest absolute values.
-   return Math.Abs(realValues.Max() / realValues.Min());
+   // For magnitudes this is the ratio of extreme eigenvalues. The largest and smallest absolute
+   // values are used, so the signs of the eigenvalues do not matter.
+   return realValues.AbsoluteMax() / realValues.AbsoluteMin();
   }
   /// <summary>
   /// This method does not call Decompose itself, so Eigenvalues must already be computed before it
@@ -135,11 +135,11 @@ namespace Extreme.Mathematics.LinearAlgebra {
    ComplexVector values = Eigenvalues;
    ComplexMatrix vectors = Eigenvectors;
    // The solve applies the eigenvector transform, divides by the eigenvalues, then applies the
-   // reverse transform, so x = V * diag(1/lambda) * V^T * b. The order of the three steps matters.
-   rightHandSide.PreMultiply(vectors);
+   // reverse transform, so x = V * diag(1/lambda) * V^H * b. The order of the three steps matters.
+   rightHandSide.PreMultiply(vectors.ConjugateTranspose());
    // Scale rows:
    rightHandSide.UnscaleRows(values);
-   rightHandSide.PreMultiply(vectors.Transpose());
+   rightHandSide.PreMultiply(vectors);
    return rightHandSide;
   }
   public override Complex.ComplexDenseVector Solve(Complex.ComplexDenseVector rightHandSide, bool overwrite) {
@@ -160,17 +160,37 @@ namespace Extreme.Mathematics.LinearAlgebra {
     rightHandSide = rightHandSide.ToDenseVector();
    ComplexVector values = Eigenvalues;
    ComplexMatrix vectors = Eigenvectors;
-   (vectors * rightHandSide).CopyTo(rightHandSide);
+   (vectors.ConjugateTranspose() * rightHandSide).CopyTo(rightHandSide);
    rightHandSide.ElementwiseDivideInPlace(values);
-   (rightHandSide * vectors).CopyTo(rightHandSide);
+   (vectors * rightHandSide).CopyTo(rightHandSide);
    return rightHandSide;
   }
   public override Complex.ComplexDenseMatrix SolveTranspose(Complex.ComplexDenseMatrix rightHandSide, bool overwrite) {
-   return Solve(rightHandSide, overwrite);
+   if (Object.ReferenceEquals(rightHandSide, null))
+    throw new ArgumentNullException("rightHandSide");
+   Decompose();
+   if (IsSingular())
+    throw new MatrixSingularException();
+   if (!overwrite)
+    rightHandSide = rightHandSide.ToDenseMatrix();
+   rightHandSide.PreMultiply(Eigenvectors.Transpose());
+   rightHandSide.UnscaleRows(Eigenvalues);
+   rightHandSide.PreMultiply(Eigenvectors.ConjugateTranspose().Transpose());
+   return rightHandSide;
   }
 
   public override Complex.ComplexDenseVector SolveTranspose(Complex.ComplexDenseVector rightHandSide, bool overwrite) {
-   return Solve(rightHandSide, overwrite);
+   if (Object.ReferenceEquals(rightHandSide, null))
+    throw new ArgumentNullException("rightHandSide");
+   Decompose();
+   if (IsSingular())
+    throw new MatrixSingularException();
+   if (!overwrite)
+    rightHandSide = rightHandSide.ToDenseVector();
+   (Eigenvectors.Transpose() * rightHandSide).CopyTo(rightHandSide);
+   rightHandSide.ElementwiseDivideInPlace(Eigenvalues);
+   (Eigenvectors.ConjugateTranspose().Transpose() * rightHandSide).CopyTo(rightHandSide);
+   return rightHandSide;
   }
 
   /// <summary>
@@ -182,9 +202,9 @@ namespace Extreme.Mathematics.LinearAlgebra {
     Decompose();
     if (Object.ReferenceEquals(readOnlyCollection, null)) {
      Complex.ComplexMatrix[] factorArray = new Complex.ComplexMatrix[] {
-      Eigenvectors.Transpose(),
+      Eigenvectors,
       ComplexMatrix.CreateDiagonal(Eigenvalues),
-      Eigenvectors
+      Eigenvectors.ConjugateTranspose()
      };
      readOnlyCollection = new ReadOnlyCollection<ComplexMatrix>(factorArray);
     }
