@@ -201,7 +201,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             // offsets use the general routine.
             if (index == 0)
             {
-                for (int i = 0; i < RowCount; i++)
+                for (int i = 0; i < Math.Min(RowCount, ColumnCount); i++)
                 {
                     resultVector.SetValue(resultVector.GetValue(i) + alpha * diagonal.GetValue(i) * vector.GetValue(i), i);
                 }
@@ -603,8 +603,8 @@ namespace Extreme.Mathematics.LinearAlgebra
             Matrix result = m.Clone();
 
             if (side == MatrixOperationSide.Left)
-                return result.ScaleColumns(diagonal);
-            else return result.ScaleRows(diagonal);
+                return result.ScaleRows(diagonal);
+            else return result.ScaleColumns(diagonal);
         }
 
         public override int Rank(double tolerance)
