@@ -710,17 +710,17 @@ namespace Extreme.Mathematics.LinearAlgebra
         }
 
         /// <summary>
-        /// Adds the current matrix, optionally transposed, multiplied by a factor to a matrix, optionally
+        /// Adds a matrix, optionally transposed, multiplied by a factor to the current matrix, optionally
         /// transposed, and returns the result.
         /// </summary>
         /// <param name="transposeA">Transpose operation on the current matrix.</param>
         /// <param name="transposeB">Transpose operation on the other matrix.</param>
-        /// <param name="factor">Factor by which to multiply the current matrix.</param>
-        /// <param name="matrix">Matrix to add the multiplied current matrix to.</param>
+        /// <param name="factor">Factor by which to multiply the other matrix.</param>
+        /// <param name="matrix">Matrix to multiply and add to the current matrix.</param>
         /// <returns>
         /// Returns a new matrix containing the sum of the current matrix, optionally transposed,
-        /// multiplied by the <paramref name="factor" />, and the <paramref name="matrix" /> parameter, optionally
-        /// transposed.
+        /// and the <paramref name="matrix" /> parameter, optionally transposed, multiplied by the
+        /// <paramref name="factor" />.
         /// </returns>
         /// <exception cref="System.ArgumentNullException">
         /// The matrix <paramref name="matrix" /> is <see langword="null" />.
@@ -762,14 +762,14 @@ namespace Extreme.Mathematics.LinearAlgebra
                 transposeB == TransposeOperation.Conjugate)
             {
                 foreach(RowColumnValueTriplet nzc in mat.NonzeroComponents)
-                    result.AddAt(nzc.Row, nzc.Column, nzc.Value);
+                    result.AddAt(nzc.Row, nzc.Column, factor * nzc.Value);
             }
             else
             {
                 // Swapping Row and Column applies the transpose of the other matrix without
                 // building it.
                 foreach(RowColumnValueTriplet nzc in mat.NonzeroComponents)
-                    result.AddAt(nzc.Column, nzc.Row, nzc.Value);
+                    result.AddAt(nzc.Column, nzc.Row, factor * nzc.Value);
             }
 
             return result;
