@@ -444,8 +444,9 @@ namespace Extreme.Mathematics.LinearAlgebra
 
                     return;
                 }
-                // The index is at or after the first stored one, so the search can skip slot 0.
-                searchStartPosition = 1;
+                // When the index is after the first stored one, the search can skip slot 0.
+                if (index > indexes[0])
+                    searchStartPosition = 1;
             }
             else
             {
@@ -747,19 +748,19 @@ namespace Extreme.Mathematics.LinearAlgebra
             else
             {
                 // Storing a nonzero value fills every position, so the arrays must hold length
-                // entries. Larger existing arrays are filled along their full length.
+                // entries. Larger existing arrays are filled only up to length.
                 if (data.Length < length)
                 {
                     data = new double[length];
                     indexes = new int[length];
                 }
-                for (int i = 0; i < data.Length; i++)
+                for (int i = 0; i < length; i++)
                 {
                     data[i] = value;
                     indexes[i] = i;
                 }
 
-                nonZeroCount = data.Length;
+                nonZeroCount = length;
             }
             return this;
         }
