@@ -396,34 +396,26 @@ namespace Extreme.Mathematics.LinearAlgebra
         // computes the plain outer product.
         int column = 0;
         var vector1 = Vector.Create(k);
-        var vector2 = Vector.Create(k);
+        var vector2 = Vector.Create(n);
         if (side == MatrixOperationSide.Left)
         {
           foreach (var vector in matrix.Columns)
           {
             middleMatrix.AddProductToVector(1, vector, TransposeOperation.None, 0, vector1);
-            for (int k2 = column; k2 < k; k2++)
-            {
-              matrix.AddProductToVector(1, vector, TransposeOperation.Transpose, 0, vector2);
-              for (int j = column; j < k; j++)
-                result[column, j] = vector2[j];
-              column++;
-            }
+            matrix.AddProductToVector(1, vector1, TransposeOperation.Transpose, 0, vector2);
+            for (int j = column; j < n; j++)
+              result[column, j] = vector2[j];
             column++;
           }
         }
         else
         {
-          foreach (var vector in matrix.Columns)
+          foreach (var vector in matrix.Rows)
           {
             middleMatrix.AddProductToVector(1, vector, TransposeOperation.None, 0, vector1);
-            for (int k2 = column; k2 < k; k2++)
-            {
-              matrix.AddProductToVector(1, vector, TransposeOperation.Transpose, 0, vector2);
-              for (int j = column; j < k; j++)
-                result[column, j] = vector2[j];
-              column++;
-            }
+            matrix.AddProductToVector(1, vector1, TransposeOperation.None, 0, vector2);
+            for (int j = column; j < n; j++)
+              result[column, j] = vector2[j];
             column++;
           }
         }
@@ -613,8 +605,8 @@ namespace Extreme.Mathematics.LinearAlgebra
         CoreLinearAlgebra.Swap(index1, storage.Row(index1), storage.Row(index2));
 
         // Components between diagonal1 and diagonal2.
-        CoreLinearAlgebra.Swap(index2 - index1,
-          storage.ColumnFrom(index1 + 1, index1), storage.RowFrom(index2, index2 + 1));
+        CoreLinearAlgebra.Swap(index2 - index1 - 1,
+          storage.ColumnFrom(index1 + 1, index1), storage.RowFrom(index2, index1 + 1));
 
         // Components after diagonal2.
         CoreLinearAlgebra.Swap(this.ColumnCount - (index2 + 1),
