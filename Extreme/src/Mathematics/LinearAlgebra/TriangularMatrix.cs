@@ -620,9 +620,10 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 		if (denseVector is null)
 			return base.AddProductToVector(alpha, vector, trans, beta, resultVector);
 
-		// Checked against ColumnCount even for transposed operations, so transposed products only
-		// pass here for square matrices.
-		if (this.ColumnCount != vector.Length)
+		// Checked against the column count of the operation, so transposed products expect
+		// RowCount elements.
+		if ((trans == TransposeOperation.None || trans == TransposeOperation.Conjugate
+			? this.ColumnCount : this.RowCount) != vector.Length)
 			throw new DimensionMismatchException(DimensionType.Length, nameof(vector), DimensionType.Column);
 
 		// Setting to zero rather than multiplying by 0 keeps any NaN or infinity in the old result
@@ -803,7 +804,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 				norm = MatrixNorm.OneNorm;
 		}
 
-		return CoreImplementations.LinearAlgebra.TriangularMatrixNorm(norm, triangleMode,
+		return CoreImplementations.LinearAlgebra.TriangularMatrixNorm(norm, ((DAB)this).QF,
 			unitDiagonal, rowCount, columnCount, storage);
 	}
 
@@ -1133,9 +1134,10 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 
 		if ((elementOrder == MatrixElementOrder.ColumnMajor) ^ (triangleMode == MatrixTriangle.Upper))
 		{
-			for (int j = 0; j < ColumnCount; j++)
+			for (int j = 0; j < Math.Min(RowCount, ColumnCount); j++)
 			{
-				CoreImplementations.LinearAlgebra.MultiplyInPlace(ColumnCount - j,
+				CoreImplementations.LinearAlgebra.MultiplyInPlace(
+					(elementOrder == MatrixElementOrder.ColumnMajor ? RowCount : ColumnCount) - j,
 					factor, storage.ColumnFrom(j, j));
 			}
 		}
@@ -1151,7 +1153,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 
 			// Take care of the remaining full-height part of the matrix.
 
-			for (i = d; i < ColumnCount; i++)
+			for (i = d; i < (elementOrder == MatrixElementOrder.ColumnMajor ? ColumnCount : RowCount); i++)
 				CoreImplementations.LinearAlgebra.MultiplyInPlace(d, factor, storage.Column(i));
 		}
 
@@ -1428,9 +1430,8 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 			if (rowCount <= columnCount)
 			{
 				L = Matrix.CreateDiagonal(diagonal);
-				// The clone and the view are returned opposite to what the flag suggests; the
-				// shown code is left as it is.
-				U = overwriteMatrix ? Clone() : this;
+				// Without permission to overwrite, U is a copy of this matrix.
+				U = overwriteMatrix ? this : Clone();
 			}
 			else
 			{
@@ -1447,7 +1448,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 
 			if (rowCount >= columnCount)
 			{
-				L = overwriteMatrix ? Clone() : this;
+				L = overwriteMatrix ? this : Clone();
 				U = Matrix.CreateDiagonal(diagonal);
 			}
 			else
@@ -1560,8 +1561,10 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 
 		int index = storage.Offset;
 
-		// Reads stored diagonal values directly, even when the diagonal is unit and those values
-		// are ignored elsewhere.
+		// A unit diagonal is never zero, so the stored diagonal values are only read otherwise.
+		if (unitDiagonal == MatrixDiagonal.UnitDiagonal)
+			return false;
+
 		for (int i = 0; i < RowCount; i++)
 		{
 			if (storage.Values[index] == 0)
@@ -1640,8 +1643,8 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 
 		int info;
 		double result;
-		// The triangle passed here is not adjusted for row-major storage.
-		CoreImplementations.Decompositions.TriangularEstimateCondition(MatrixNorm.OneNorm, triangleMode,
+		// The triangle passed here is adjusted for row-major storage.
+		CoreImplementations.Decompositions.TriangularEstimateCondition(MatrixNorm.OneNorm, ((DAB)this).QF,
 			unitDiagonal, RowCount, storage, out result, out info);
 
 		// The kernel yields the reciprocal condition estimate, so this inverts it; a result of 0
@@ -1673,8 +1676,10 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 		{
 			// Same order: copy just the triangle; the elements outside it stay zero in the new
 			// array.
-			CoreImplementations.LinearAlgebra.Copy(triangleMode, RowCount,
-				RowCount, storage, newStorage);
+			CoreImplementations.LinearAlgebra.Copy(((DAB)this).QF,
+				elementOrder == MatrixElementOrder.ColumnMajor ? RowCount : ColumnCount,
+				elementOrder == MatrixElementOrder.ColumnMajor ? ColumnCount : RowCount,
+				storage, newStorage);
 		}
 		else
 		{
