@@ -222,10 +222,10 @@ namespace Extreme.Mathematics.Optimization
             lastCorrection = Vector.Create(n);
 
             // Missing bounds become infinite, so clamping leaves every coordinate unchanged.
-            if (minimum == null)
-                minimum = new ConstantVector(n, Double.NegativeInfinity);
-            if (maximum == null)
-                maximum = new ConstantVector(n, Double.PositiveInfinity);
+            if (minimum == null || minimum.Length != n)
+                minimum = new ConstantVector(n, Double.NegativeInfinity).ToDenseVector();
+            if (maximum == null || maximum.Length != n)
+                maximum = new ConstantVector(n, Double.PositiveInfinity).ToDenseVector();
             // Seeds the first correction above the solution tolerance so the step-size test cannot
             // report convergence before any step is taken. Only the first entry is set; the rest
             // stay zero. For example, with n = 3, tolerance 1e-8 and a largest starting magnitude
@@ -250,7 +250,7 @@ namespace Extreme.Mathematics.Optimization
 
             try
             {
-                valueAtExtremum = Evaluate(initialGuess);
+                valueAtExtremum = Evaluate(extremum);
             }
             catch (DimensionMismatchException ex)
             {
