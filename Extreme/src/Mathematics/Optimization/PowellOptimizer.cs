@@ -83,14 +83,14 @@ namespace Extreme.Mathematics.Optimization
       Vector startPointReflection = (2 * Extremum - startPoint);
       double startPointReflectionValue = Evaluate(startPointReflection);
 
-      if (startPointReflectionValue <= lastValue)
+      if (startPointReflectionValue >= firstValue)
         return;
-      double currentStartValue = ValueAtExtremum;
-      double t4 = lastValue - currentStartValue - maximalDecrease;
-      double t5 = (lastValue - startPointReflectionValue);
+      double currentStartValue = firstValue;
+      double t4 = currentStartValue - lastValue - maximalDecrease;
+      double t5 = (currentStartValue - startPointReflectionValue);
       // If this inequality holds, the direction set is kept. Otherwise the largest-decrease
       // direction is swapped out.
-      if (2 * (lastValue - 2 * currentStartValue + startPointReflectionValue) * t4 * t4
+      if (2 * (currentStartValue - 2 * lastValue + startPointReflectionValue) * t4 * t4
         >= t5 * t5 * maximalDecrease)
         return;
 
