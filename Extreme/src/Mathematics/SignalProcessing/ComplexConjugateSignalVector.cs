@@ -81,7 +81,7 @@ namespace Extreme.Mathematics.SignalProcessing
       if (function == null)
         throw new ArgumentNullException("function");
 
-      for (int i = 0; i < storage.Values.Length; i++)
+      for (int i = 0; i <= lengthPlusOne; i++)
         storage[i] = function(storage[i]);
 
       return this;
@@ -94,7 +94,7 @@ namespace Extreme.Mathematics.SignalProcessing
       if (this.Length != vector.Length)
         ThrowHelper.ThrowDimensionMismatch("vector");
 
-      for (int i = 0; i < storage.Values.Length; i++)
+      for (int i = 0; i <= lengthPlusOne; i++)
         storage[i] *= vector.GetValue(i);
 
       return this;
