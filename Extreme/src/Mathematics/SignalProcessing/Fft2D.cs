@@ -547,9 +547,11 @@ namespace Extreme.Mathematics.SignalProcessing
                     else
                     {
                         // For the one-sided formats only rows 0 through count/2 are copied,
-                        // matching the row count checked above; no doubling is applied on this
-                        // path.
+                        // matching the row count checked above; the one-sided format doubles
+                        // the interior rows first, as on the dense path.
                         int count = result.RowCount;
+                        if (outputFormat == RealFftFormat.OneSided)
+                            result.GetSubmatrix(1, (input.RowCount - 1) / 2, 0, input.ColumnCount - 1).Multiply(2);
                         for (int i = 0; i <= count / 2; i++)
                             result.GetRow(i).CopyTo(output.GetRow(i));
                     }
@@ -767,7 +769,7 @@ namespace Extreme.Mathematics.SignalProcessing
                 if (!object.ReferenceEquals(complexMatrix, null))
                     inMatrix = new ComplexConjugateSignalMatrix(output.RowCount, output.ColumnCount, complexMatrix);
                 else
-                    inMatrix = new ComplexConjugateSignalMatrix(output.RowCount, output.ColumnCount);
+                    inMatrix = new ComplexConjugateSignalMatrix(output.RowCount, output.ColumnCount, input.AsDenseMatrix());
             }
 
             // The interior rows are halved before the inverse to undo the doubling applied by the
@@ -780,9 +782,10 @@ namespace Extreme.Mathematics.SignalProcessing
 
             BackwardTransform(inMatrix, matrix);
 
-            // For a dense input the wrapper shares its storage, so the interior rows are doubled
-            // again afterwards and the caller's spectrum is left as it was.
-            if (outputFormat == RealFftFormat.OneSided && input is ComplexDenseMatrix)
+            // For a dense or conjugate-signal input the caller's storage is used, so the interior
+            // rows are doubled again afterwards and the caller's spectrum is left as it was.
+            if (outputFormat == RealFftFormat.OneSided
+                && (input is ComplexDenseMatrix || input is ComplexConjugateSignalMatrix))
             {
                 ComplexMatrix preMatrix = inMatrix.GetSubmatrix(1,
                     (output.RowCount - 1) / 2, 0, output.ColumnCount - 1).Multiply(2);
