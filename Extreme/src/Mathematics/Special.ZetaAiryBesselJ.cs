@@ -438,7 +438,7 @@ namespace Extreme.Mathematics
                 }
                 if (x < 1.0)
                 {
-                    if (avv == null)
+                    if (avv == null || avw == null)
                         AiryBi1LessThanOne();
                     double z = x * x * x;
                     double f = avv.ValueAt(z);
@@ -447,7 +447,7 @@ namespace Extreme.Mathematics
                 }
                 if (x <= 2.0)
                 {
-                    if (avx == null)
+                    if (avx == null || avy == null)
                         AiryBi2MoreThanOne();
                     // Maps x in [1, 2] onto [-1, 1]: x = 1 gives (2 - 9)/7 = -1, and x = 2 gives
                     // (16 - 9)/7 = 1.
