@@ -88,15 +88,15 @@ namespace Extreme.Mathematics {
 						t3 = 1;
 						k = 1;
 						t = 0;
-						// Finite sum over k < m; for m = 1 it is empty and t stays 0. The factor
-						// (k-1) makes the first term zero.
+						// Finite sum over k < m; for m = 1 it is empty and t stays 0. Each term is
+						// (k-1)! (1-a+k)_(m-1-k) / ((m-1-k)! x^k), divided by Gamma(a) below.
 						while (k < m) {
-							t3 = t3 * (double)(k - 1) * (double)(m - k) / (x * (k - a));
+							t3 = Factorial(k - 1) * Pochhammer(1 - a + k, m - 1 - k) / (Factorial(m - 1 - k) * Elementary.Pow(x, k));
 							t += t3;
 							k++;
 						}
 
-						result = t1 * (t2 + u - t);
+						result = t1 * (t2 + u) + t / Gamma(a);
 					}
 
 					return true;
@@ -297,7 +297,7 @@ namespace Extreme.Mathematics {
 			if (x == 0) return 1;
 			// For b a nonpositive integer a denominator b+k-1 becomes zero, so NaN is returned; b
 			// = 0 is caught because 0 == (int)0.
-			if (b == (int)b && b < 0) return double.NaN;
+			if (b == (int)b && b <= 0) return double.NaN;
 
 			double n = 1, sum = n, h;
 			bool loopCompleted = true;
@@ -410,7 +410,7 @@ namespace Extreme.Mathematics {
 			double a1 = a + b;
 
 			if (b == 1)
-				result = Math.Pow(-x, -a) * RegularizedGammaP(a, -x);
+				result = Gamma(a + 1) * Math.Pow(-x, -a) * RegularizedGammaP(a, -x);
 			else if (b == -1)
 				result = Math.Exp(x) * (1 + x / a1);
 			else if (b < 0) {
@@ -486,8 +486,8 @@ namespace Extreme.Mathematics {
 
 			if (!(a > 0 && b > 0)) return false;
 
-			// n = floor(a-b) decides the direction of the recurrence in b. For |n| <= 1 nothing is
-			// computed, yet the method still returns true with NaN.
+			// n = floor(a-b) decides the direction of the recurrence in b. For |n| <= 1 the
+			// rational approximation is used instead.
 			int n = (int)Math.Floor(a - b);
 			if (n > 1) {
 				double c = b + n;
@@ -507,7 +507,7 @@ namespace Extreme.Mathematics {
 					current = next;
 				}
 				result = current;
-			}
+			} else result = Kummer_Rational_approx(a, b, x);
 
 			return true;
 		}
@@ -592,9 +592,9 @@ namespace Extreme.Mathematics {
 				a0 *= b1;
 				result += a0;
 
-				// Stops when adding a term no longer changes the sum; no iteration limit is
-				// imposed.
-				if (result == oldValue) break;
+				// Stops when adding a term no longer changes the sum or the sum becomes NaN; no
+				// iteration limit is imposed.
+				if (result == oldValue || Double.IsNaN(result)) break;
 			}
 
 			return true;
