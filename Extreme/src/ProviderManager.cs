@@ -29,6 +29,14 @@ namespace Extreme
         /// implementations of that type are requested.
         /// </summary>
         private static List<Type> genericProviderTypes;
+        /// <summary>
+        /// Set once the initial scan has completed.
+        /// </summary>
+        private static volatile bool providersLoaded;
+        /// <summary>
+        /// Set to 1 once the AssemblyLoad handler has been attached.
+        /// </summary>
+        private static int assemblyLoadAttached;
 
         /// <summary>
         /// Loads custom math providers from the specified assembly.
@@ -112,7 +120,7 @@ namespace Extreme
             //       Another thread may have executed this code while current thread
             //       was waiting for lock to become available.
 
-            if (providers.Count == 0)
+            if (!providersLoaded)
             {
                 // The count is checked again inside the lock so that only one thread runs the
                 // scan.
@@ -142,14 +150,16 @@ namespace Extreme
                             LoadProviders(CoreImplementations.NativeProviderBaseName);
                         }
                     }
+                    providersLoaded = true;
                 }
             }
 
             try
             {
-                // After this, assemblies loaded later are scanned as they arrive. This line runs
-                // on every call, so the handler is attached again each time.
-                AppDomain.CurrentDomain.AssemblyLoad += AssemblyLoaded;
+                // After this, assemblies loaded later are scanned as they arrive. The handler is
+                // attached only on the first call.
+                if (Interlocked.Exchange(ref assemblyLoadAttached, 1) == 0)
+                    AppDomain.CurrentDomain.AssemblyLoad += AssemblyLoaded;
             }
             catch (SecurityException)
             {
@@ -160,7 +170,10 @@ namespace Extreme
 
         private static void AssemblyLoaded(object sender, AssemblyLoadEventArgs args)
         {
-            LoadProviders(args.LoadedAssembly);
+            lock (providers)
+            {
+                LoadProviders(args.LoadedAssembly);
+            }
         }
 
         /// <summary>
@@ -302,11 +315,14 @@ namespace Extreme
         public static void RegisterProvider(ImplementationProvider provider)
         {
             EnsureProvidersLoaded();
-            if (providers.Any((prov) => prov.GetType() == provider.GetType()))
+            lock (providers)
             {
-                return;
+                if (providers.Any((prov) => prov.GetType() == provider.GetType()))
+                {
+                    return;
+                }
+                providers.Add(provider);
             }
-            providers.Add(provider);
         }
 
         /// <summary>
@@ -326,38 +342,41 @@ namespace Extreme
 
             // First, instantiate all generic type providers with the type argument of T.
 
-            foreach (Type providerType in genericProviderTypes)
+            lock (providers)
             {
-                // Only the first generic argument of T is used. A non-generic T skips all generic
-                // providers.
-                Type[] typeArguments = typeof(T).GetGenericArguments();
-                if (typeArguments.Length == 0)
+                foreach (Type providerType in genericProviderTypes)
                 {
-                    continue;
-                }
-                Type typeArgument = typeArguments[0];
-                Type constructedType = providerType.MakeGenericType(typeof(T).GetGenericArguments()[0]);
-                // Newly closed providers are added to the shared list, so they are created only on
-                // the first request for this T.
-                if (!providers.Any((provider) => provider.GetType() == constructedType)) providers.Add((ImplementationProvider)Activator.CreateInstance(constructedType));
-                // When the argument is Complex<X>, the provider is also closed over X. This makes
-                // both complex and real providers available.
-                if (!(typeArgument.IsGenericType && typeArgument.GetGenericTypeDefinition() == typeof(Complex<>)))
-                {
-                    continue;
+                    // Only the first generic argument of T is used. A non-generic T skips all generic
+                    // providers.
+                    Type[] typeArguments = typeof(T).GetGenericArguments();
+                    if (typeArguments.Length == 0)
+                    {
+                        continue;
+                    }
+                    Type typeArgument = typeArguments[0];
+                    Type constructedType = providerType.MakeGenericType(typeof(T).GetGenericArguments()[0]);
+                    // Newly closed providers are added to the shared list, so they are created only on
+                    // the first request for this T.
+                    if (!providers.Any((provider) => provider.GetType() == constructedType)) providers.Add((ImplementationProvider)Activator.CreateInstance(constructedType));
+                    // When the argument is Complex<X>, the provider is also closed over X. This makes
+                    // both complex and real providers available.
+                    if (!(typeArgument.IsGenericType && typeArgument.GetGenericTypeDefinition() == typeof(Complex<>)))
+                    {
+                        continue;
+                    }
+
+                    constructedType = providerType.MakeGenericType(typeArgument.GetGenericArguments()[0]);
+                    if (!providers.Any((provider) => provider.GetType() == constructedType)) providers.Add((ImplementationProvider)Activator.CreateInstance(constructedType));
                 }
 
-                constructedType = providerType.MakeGenericType(typeArgument.GetGenericArguments()[0]);
-                if (!providers.Any((provider) => provider.GetType() == constructedType)) providers.Add((ImplementationProvider)Activator.CreateInstance(constructedType));
-            }
-
-            foreach (ImplementationProvider provider in providers)
-            {
-                // A provider may return null when it has nothing for T; that is treated the same
-                // as an empty sequence.
-                IEnumerable<T> providerImplementations = provider.GetAllImplementations<T>();
-                if (providerImplementations != null)
-                    implementations.AddRange(providerImplementations);
+                foreach (ImplementationProvider provider in providers)
+                {
+                    // A provider may return null when it has nothing for T; that is treated the same
+                    // as an empty sequence.
+                    IEnumerable<T> providerImplementations = provider.GetAllImplementations<T>();
+                    if (providerImplementations != null)
+                        implementations.AddRange(providerImplementations);
+                }
             }
             return implementations;
         }
