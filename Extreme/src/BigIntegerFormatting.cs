@@ -79,6 +79,11 @@ namespace Extreme
                     }
                     if (specifier == 'n' || specifier == 'N')
                         useGrouping = true;
+                    if (useGrouping)
+                    {
+                        padWithZeros = false;
+                        appendDecimals = true;
+                    }
                     break;
 
                 // F adds no padding or grouping, only a decimal separator followed by precision
@@ -136,11 +141,11 @@ namespace Extreme
 
             if (appendDecimals && precision > 0)
             {
-                sb.Append(nfi.NumberDecimalSeparator);
+                sb.Append(formatAsCurrency ? nfi.CurrencyDecimalSeparator : nfi.NumberDecimalSeparator);
                 sb.Append('0', precision);
             }
 
-            // For D, G, N, C and X, precision is a minimum total width, counted after separators
+            // For D, G and X, precision is a minimum total width, counted after separators
             // are inserted, and is filled with leading zeros.
             if (padWithZeros)
                 sb.Insert(0, new string('0', Math.Max(0, precision - sb.Length)));
@@ -207,7 +212,7 @@ namespace Extreme
                 index = nfi.CurrencyNegativePattern;
                 if (index < 0 || (index >= negativeCurrencyPatterns.Length))
                     index = 0;
-                return String.Format(negativeCurrencyPatterns[nfi.CurrencyNegativePattern], str, nfi.NegativeSign,
+                return String.Format(negativeCurrencyPatterns[index], str, nfi.NegativeSign,
                                                                     nfi.CurrencySymbol);
             }
         }
