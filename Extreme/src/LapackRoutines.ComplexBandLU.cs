@@ -181,11 +181,11 @@ namespace Extreme
                                 //
                                 if (jp + jj < j + kl + 1)
                                 {
-                                    LinearAlgebra.Swap(jb, colJ.From(kv + jj - j + 1), colJ.From(kv + jp + jj - j));
+                                    LinearAlgebra.Swap(jb, ab.VectorFrom(kv + jj - j + 1, j, ldab - 1), ab.VectorFrom(kv + jp + jj - j, j, ldab - 1));
                                 }
                                 else
                                 {
-                                    LinearAlgebra.Swap(jj - j, colJ.From(kv + jj - j + 1), work31.Row(jp + jj - j - kl - 1));
+                                    LinearAlgebra.Swap(jj - j, ab.VectorFrom(kv + jj - j + 1, j, ldab - 1), work31.Row(jp + jj - j - kl - 1));
                                     LinearAlgebra.Swap(j + jb - jj, ab.VectorFrom(kv + 1, jj, ldab - 1), ab.VectorFrom(kv + jp, jj, ldab - 1));
                                 }
                             }
@@ -334,11 +334,11 @@ namespace Extreme
                         {
                             if (jp + jj < j + kl + 1)
                             {
-                                LinearAlgebra.Swap(jj - j, colJ.From(kv + jj - j + 1), colJ.From(kv + jp + jj - j));
+                                LinearAlgebra.Swap(jj - j, ab.VectorFrom(kv + jj - j + 1, j, ldab - 1), ab.VectorFrom(kv + jp + jj - j, j, ldab - 1));
                             }
                             else
                             {
-                                LinearAlgebra.Swap(jj - j, colJ.From(kv + jj - j + 1), work31.Row(jp + jj - j - kl - 1));
+                                LinearAlgebra.Swap(jj - j, ab.VectorFrom(kv + jj - j + 1, j, ldab - 1), work31.Row(jp + jj - j - kl - 1));
                             }
                         }
                         //
