@@ -74,6 +74,13 @@ namespace Extreme.Statistics.Distributions {
 			double part2 = x/location;
 			// Erf form of Φ(√(λ/x)(x/μ-1)) + e^(2λ/μ)·Φ(-√(λ/x)(x/μ+1)). This uses
 			// 0.5(1+erf(z/√2)) = Φ(z), with part1 = √(λ/(2x)).
+			if (Double.IsInfinity(Math.Exp(2*scale/location))) {
+				// Here z = part1*(part2+1) exceeds 26, so the asymptotic series of erfc is used and
+				// e^(2λ/μ-z²) is written as e^(-λ(x/μ-1)²/(2x)).
+				double z = part1*(part2+1);
+				double z2 = z*z;
+				return 0.5*(1+Special.Erf(part1*(part2-1)))+0.5*Math.Exp(-part1*part1*(part2-1)*(part2-1))/(z*Math.Sqrt(Math.PI))*(1-1/(2*z2)+3/(4*z2*z2)-15/(8*z2*z2*z2));
+			}
 			return 0.5*(1+Special.Erf(part1*(part2-1)))+0.5*Math.Exp(2*scale/location)*(1-Special.Erf(part1*(part2+1)));
 		}
 
