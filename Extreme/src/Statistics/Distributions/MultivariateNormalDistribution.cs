@@ -214,7 +214,7 @@ namespace Extreme.Statistics.Distributions {
 		static double StandardBivariateNormalDistribution (double arg) {
 			var absarg = Math.Abs(arg);
 			if (absarg > 37)
-				return 0;
+				return arg > 0 ? 1 : 0;
 
 			double expntl;
 			if (absarg < 7.07106781186547) {
@@ -255,9 +255,9 @@ namespace Extreme.Statistics.Distributions {
 			if (Math.Abs(h) >= 100 && Math.Abs(k) >= 100) {
 				// Handle extremely large values for h, k
 				if (h >= 100 && k >= 100)
-					return 1;
-				if (h <= -100 && k <= -100)
 					return 0;
+				if (h <= -100 && k <= -100)
+					return 1;
 				if (h >= 100)
 					return StandardBivariateNormalDistribution(k);
 				if (k >= 100)
@@ -366,14 +366,14 @@ namespace Extreme.Statistics.Distributions {
 		}
 
 		/// <summary>
-		/// Returns the deviation x - mean and L. Rows 1 and up of both are divided by L's diagonal
-		/// entry; row 0 is left as is. For example, lii = 2 halves row i and y[i].
+		/// Returns the deviation x - mean and L. Each row of both is divided by L's diagonal
+		/// entry. For example, lii = 2 halves row i and y[i].
 		/// </summary>
 		double[] cholesky (Vector x, out Matrix l) {
 			var n = covarianceMatrix.RowCount;
 			var y = (DenseVector)(x - mean);
 			l = covarianceMatrix.GetCholeskyDecomposition().LowerTriangularFactor;
-			for (int i = 1; i < n; i++) {
+			for (int i = 0; i < n; i++) {
 				var lii = l[i, i];
 				for (int j = 0; j < i; j++)
 					l[i, j] /= lii;
@@ -440,7 +440,7 @@ namespace Extreme.Statistics.Distributions {
 
 			var fv = 0.0;
 			var error = 1.0;
-			var d = pDist(x[0]);
+			var d = pDist(ci[0]);
 			var e = d;
 
 			// Square roots of successive primes
