@@ -181,7 +181,7 @@ namespace Extreme.Statistics {
             // example, to indices 3,4,6 of a data set may have sortIndices of
             // 4,3,6. Then the map will be [.,.,.,1,0,.,2].
             int[] sortMap = new int[sortFilter.Length];
-            for (int i = 0; i < sortFilter.length; i++)
+            for (int i = 0; i < sortFilter.FilteredLength; i++)
                 sortMap[sortFilter[i]] = i;
 
             int[] newIndexes = new int[FilteredLength];
@@ -218,7 +218,7 @@ namespace Extreme.Statistics {
             // Sizing the result as length minus FilteredLength assumes the indexes are distinct
             // and lie in [0, length). For example, length 7 with indexes {6,3,4} gives 4 slots.
             int[] newIndexes = new int[filter.length - filter.FilteredLength];
-            int[] oldIndexes = filter.indexes;
+            int[] oldIndexes = filter.HasSimpleBounds ? filter.ToArray() : filter.indexes;
             // Sorting a clone keeps the caller's order intact, and sorting lets one forward pass
             // over 0..length-1 skip each included index. For example, sorted {3,4,6} over length 7
             // yields {0,1,2,5}.
