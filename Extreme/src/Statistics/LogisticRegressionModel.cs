@@ -168,6 +168,8 @@ namespace Extreme.Statistics {
             // PrepareData must run first. It builds the observation matrix and the dependent
             // vector that both solvers read.
             PrepareData();
+            this.logLikelihood = 1.0;
+            this.baseLogLikelihood = 1.0;
             switch (method) {
                 case LogisticRegressionMethod.Binary:
                     ComputeBinaryModel();
@@ -664,6 +666,7 @@ namespace Extreme.Statistics {
 
             solver.Solve();
             parameters = solver.CurrentPoint;
+            this.ComputeNominalFunctionValue_Dogleg(this.parameters, null);
             this.estimationStatus = solver.Status;
 
             // The information matrix is the Hessian of the log-likelihood.
@@ -903,13 +906,13 @@ namespace Extreme.Statistics {
             if (indexes == null) throw new ArgumentNullException("indexes");
 
             DenseVector subparameters = Vector.Create(this.parameters.Length);
-            Array.Sort(indexes, 0, this.parameters.Length);
+            Array.Sort(indexes, 0, indexes.Length);
             for (int i = 0; i < indexes.Length; i++) {
                 subparameters[indexes[i]] = this.parameters[indexes[i]];
             }
 
-            Vector information = (Matrix)GetInformationMatrix() * this.parameters;
-            return new SimpleHypothesisTest(information.DotProduct(this.parameters),
+            Vector information = (Matrix)GetInformationMatrix() * subparameters;
+            return new SimpleHypothesisTest(information.DotProduct(subparameters),
                 new ChiSquareDistribution(indexes.Length));
         }
 
@@ -918,7 +921,7 @@ namespace Extreme.Statistics {
         /// </summary>
         public double GetMcFaddenPseudoRSquared() {
             if (!Computed) throw CreateNotComputedException();
-            return 1.0 - Math.Exp(GetLogLikelihood() - GetBaseLogLikelihood());
+            return 1.0 - GetLogLikelihood() / GetBaseLogLikelihood();
         }
 
         /// <summary>
