@@ -666,8 +666,8 @@ namespace Extreme.Statistics.Multivariate
             {
                 Vector variances = correlationMatrix.GetDiagonal();
                 Vector sdevs = Vector.Sqrt(variances);
-                Vector relativeCommunalities = communalities.ElementwiseDivideInPlace(variances);
-                Matrix load = loadingsMatrix.UnscaleRows(sdevs);
+                Vector relativeCommunalities = communalities.Clone().ElementwiseDivideInPlace(variances);
+                Matrix load = loadingsMatrix.Clone().UnscaleRows(sdevs);
             }
 
             initialCommonalities = communalities;
@@ -690,6 +690,9 @@ namespace Extreme.Statistics.Multivariate
             initialCommonalities = 1 - Vector.Reciprocal(correlationMatrix.GetInverse().GetDiagonal());
             initialCommonalities.CopyTo(communalities);
 
+            // Determine the number of factors.
+            DetermineNumberOfFactors(correlationMatrix.GetEigenvalues());
+
             for (int k = 0; k < factorExtractionMaxIterations; k++)
             {
                 // Replace diagonal elements with communalities.
@@ -706,8 +709,7 @@ namespace Extreme.Statistics.Multivariate
                     break;
             }
 
-            // Determine the number of factors and compute the loadings.
-            DetermineNumberOfFactors(eigenDecomposition.RealEigenvalues);
+            // Compute the loadings.
             ComputeLoadings(eigenDecomposition);
         }
 
@@ -956,7 +958,7 @@ namespace Extreme.Statistics.Multivariate
             imageMatrix = SymmetricMatrix.FromOuterProduct(imageMatrix);
             // Starting uniquenesses are the shrunk image variances, (1 - K/(2P)) / diag(R^-1).
             Vector imageMatrixInverseDiag = (1 - (double)K / (2 * P)) * Vector.Reciprocal(imageMatrix.GetDiagonal());
-            initialCommonalities = 1 - Vector.Sqrt(imageMatrixInverseDiag.ToDenseVector());
+            initialCommonalities = 1 - imageMatrixInverseDiag.ToDenseVector();
             Vector imageMatrixInverseDiagSqrt = Vector.Sqrt(imageMatrixInverseDiag);
 
             Vector zerosVector = Vector.Create(P);
@@ -1106,6 +1108,8 @@ namespace Extreme.Statistics.Multivariate
 
             Vector sdevs = Vector.CreateConstant(P, 1.0);
             Matrix sdevsDiag = new DiagonalMatrix(sdevs);
+
+            DetermineNumberOfFactors(correlationMatrix.GetEigenvalues());
 
             EigenvalueDecomposition eigenDecomposition = null;
 
@@ -1568,7 +1572,7 @@ namespace Extreme.Statistics.Multivariate
                     {
                         if (rotationMethod == FactorRotationMethod.None)
                         {
-                            Vector values = correlationMatrix.GetEigenvalues();
+                            Vector values = correlationMatrix.GetEigenvalues().GetSubvector(P - 1, P - K, -1);
                             // Without a rotation, principal component weights are the loadings
                             // divided by the eigenvalues.
                             factorScoreCoefficientMatrix = patternMatrix.Clone().UnscaleColumns(values);
