@@ -289,8 +289,16 @@ namespace Extreme.Statistics
             // The interval is built on the untransformed scale and then its bounds are mapped
             // through t1. Because exp and log are increasing, the lower and upper bounds keep
             // their order.
-            var ci = base.GetConfidenceInterval(confidenceLevel);
-            return new Interval(t1(ci.LowerBound), t1(ci.UpperBound));
+            if (!object.ReferenceEquals(ConfidenceCallback, null))
+            {
+                var ci = ConfidenceCallback(confidenceLevel);
+                return new Interval(t1(ci.LowerBound), t1(ci.UpperBound));
+            }
+            double x100 = Distribution.InverseDistributionFunction(0.5 * (1 + confidenceLevel));
+            double x0 = Distribution.IsSymmetrical
+                      ? -x100
+                      : Distribution.InverseDistributionFunction(0.5 * (1 - confidenceLevel));
+            return new Interval(t1(originalValue + originalError * x0), t1(originalValue + originalError * x100));
         }
 
         /// <summary>
