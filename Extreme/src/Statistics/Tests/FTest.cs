@@ -42,7 +42,7 @@ namespace Extreme.Statistics.Tests
         /// <param name="denominatorVariance">The denominator variance.</param>
         public FTest(double numeratorDegreesOfFreedom, double numeratorVariance,
             double denominatorDegreesOfFreedom, double denominatorVariance)
-            : this(numeratorDegreesOfFreedom, numeratorVariance, denominatorDegreesOfFreedom, denominatorVariance, HypothesisType.TwoTailed)
+            : this(numeratorDegreesOfFreedom, numeratorVariance, denominatorDegreesOfFreedom, denominatorVariance, HypothesisType.OneTailedUpper)
         { }
 
         /// <summary>
