@@ -107,7 +107,7 @@ namespace Extreme.Statistics.Tests
             f = new int[count + 1];
 
             // Seeds the count for the first group before the other factors are folded in.
-            for (int i = 0; i <= n2; i++) f[i] = 1;
+            for (int i = 0; i <= Math.Min(n2, count); i++) f[i] = 1;
 
             for (int i = 2; i <= n1; i++)
             {
@@ -391,8 +391,8 @@ namespace Extreme.Statistics.Tests
                 if (x0 < 0) return 0;
 
                 if (method == Exactness.Approximate)
-                    return approxDistribution.ProbabilityDensityFunction(x0 + 0.5) -
-                        approxDistribution.ProbabilityDensityFunction(x0 - 0.5);
+                    return approxDistribution.DistributionFunction(x0 + 0.5) -
+                        approxDistribution.DistributionFunction(x0 - 0.5);
 
                 if (!object.ReferenceEquals(iTable, null)) return iTable[x0] / totalCount;
                 else if (!object.ReferenceEquals(lTable, null)) return lTable[x0] / totalCount;
