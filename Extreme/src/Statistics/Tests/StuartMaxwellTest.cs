@@ -61,7 +61,7 @@ namespace Extreme.Statistics.Tests
 
             int k = k1;
             bool[] differentZero = new bool[k];
-            for (int i = 0; i < k - 1; i++)
+            for (int i = 0; i < k1 - 1; i++)
             {
                 // A level whose diagonal cell holds every observation of both its row and its
                 // column has no off-diagonal counts. It is dropped, because its row and column in
@@ -96,7 +96,7 @@ namespace Extreme.Statistics.Tests
                 // example, 10 + 8 - 2*5 = 8.
                 W[j, j] = array[sample1.Scale[i], Cell.All].Count + array[Cell.All, sample2.Scale[i]].Count - 2 * array[sample1.Scale[i], sample2.Scale[i]].Count;
                 int n2 = j + 1;
-                for (int m = i + 1; m < k; m++)
+                for (int m = i + 1; m < k1 - 1; m++)
                 {
                     if (differentZero[m])
                     {
