@@ -65,12 +65,21 @@ namespace Extreme.Statistics.Tests
                     if (d1 > currentMax)
                         currentMax = d1;
                 }
-                // A tie advances both CDFs together, so only one matching s2 element is consumed
-                // per s1 element.
+                // A tie advances both CDFs together, so every s1 and s2 element equal to x is
+                // consumed before the gap is measured.
                 if (j < s2.Length && s2[j] == x)
                 {
-                    j++;
-                    d1 = d1 + sampleStep2 - sampleStep1;
+                    while (j < s2.Length && s2[j] == x)
+                    {
+                        j++;
+                        d1 = d1 + sampleStep2;
+                    }
+                    d1 = d1 - sampleStep1;
+                    while (i + 1 < s1.Length && s1[i + 1] == x)
+                    {
+                        i++;
+                        d1 = d1 - sampleStep1;
+                    }
                     if (d1 > currentMax)
                         currentMax = d1;
                     else if (-d1 > currentMax)
