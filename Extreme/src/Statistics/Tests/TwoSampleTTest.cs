@@ -151,7 +151,12 @@ namespace Extreme.Statistics.Tests
         public double Difference
         {
             get { return parameter; }
-            set { parameter = value; }
+            set
+            {
+                if (parameter != value)
+                    Reset();
+                parameter = value;
+            }
         }
 
         /// <summary>
@@ -165,6 +170,8 @@ namespace Extreme.Statistics.Tests
             {
                 if (!(value == SamplePairing.Paired || value == SamplePairing.Unpaired))
                     throw new ArgumentOutOfRangeException("value");
+                if (pairing != value)
+                    Reset();
                 pairing = value;
             }
         }
@@ -417,7 +424,7 @@ namespace Extreme.Statistics.Tests
             s += $"Samples means: {Mean1}, {Mean2}";
             s += $"Degrees of freedom: {DegreesOfFreedom}";
             s += $"Expected difference: {Difference}";
-            s += $"Actual difference: {Mean2 - Mean1}";
+            s += $"Actual difference: {Mean1 - Mean2}";
             s += GetSummaryBase("t", "difference", Difference, options);
             return s;
         }
