@@ -31,7 +31,7 @@ namespace Extreme.Statistics.Tests
             // Each count must be at least 2, matching the setters below.
             if(count1 < 2) { throw new ArgumentOutOfRangeException("count1"); }
             if(count2 < 2) { throw new ArgumentOutOfRangeException("count2"); }
-            if(proportion1 <= 0 || proportion1 > 1) { throw new ArgumentOutOfRangeException("proportion1"); }
+            if(proportion1 < 0 || proportion1 > 1) { throw new ArgumentOutOfRangeException("proportion1"); }
             if(proportion2 < 0 || proportion2 > 1) { throw new ArgumentOutOfRangeException("proportion2"); }
 
             this.count1 = count1;
