@@ -423,7 +423,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
             derivatives = new Array2D<double>(length, dimension);
             for (int i = 0; i < maxPQ; i++)
             {
-                sigmaSquared[i] = startResidual;
+                sigmaSquared[i] = startValue;
                 // Presample derivative rows are zero except for the intercept entry. This seeds
                 // the recursive derivative of the variance with respect to the constant.
                 derivatives[i, 0] = 1.0;
@@ -437,6 +437,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
                     program = new NonlinearProgram(dimension);
                     program.ObjectiveFunction = NormalObjective;
                     program.ObjectiveGradient = NormalGradient;
+                    computeStudentTDegreesOfFreedom = false;
                     break;
                 case GarchInnovationDistribution.StudentT:
                     program = new NonlinearProgram(dimension + 1);
@@ -623,7 +624,8 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
                 // The unconditional standard deviation is sqrt(omega / (1 - sum of lag
                 // coefficients)). For example, omega = 0.1 with a coefficient sum of 0.9 gives
                 // sqrt(1) = 1.
-                double c = Math.Sqrt(parameterVector[0] / (1 - (parameterVector.Sum() - parameterVector[0])));
+                double c = Math.Sqrt(parameterVector[0] / (1 - (parameterVector.Sum() - parameterVector[0]
+                    - (computeStudentTDegreesOfFreedom ? parameterVector[dimension] : 0))));
                 for (int j = 1; j <= q; j++)
                     residuals[max - j] = c;
             }
@@ -641,7 +643,8 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
                 {
                     // Without presample data, every presample variance is set to the unconditional
                     // variance omega / (1 - sum of coefficients).
-                    double var = parameterVector[0] / (1 - (parameterVector.Sum() - parameterVector[0]));
+                    double var = parameterVector[0] / (1 - (parameterVector.Sum() - parameterVector[0]
+                        - (computeStudentTDegreesOfFreedom ? parameterVector[dimension] : 0)));
                     for (int i = 0; i < max; i++)
                         forecast[i] = var;
                 }
@@ -683,9 +686,9 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
                         "variances is less than p.", p, variances.Length);
 
                 // Leading slots that are not filled from variances get 1.0.
-                for (int i = 0; i < max - q; i++)
+                for (int i = 0; i < max - p; i++)
                     forecast[i] = 1.0;
-                for (int j = 1; j <= q; j++)
+                for (int j = 1; j <= p; j++)
                     forecast[max - j] = variances[variances.Length - j];
             }
 
