@@ -274,11 +274,15 @@ namespace Extreme.Statistics.TimeSeriesAnalysis {
                 // empty or negative interval.
                 if (bounds[i - 1] >= bounds[i]) throw Exceptions.InvalidDateTimeRange();
             }
-            // ArraySegment.Array returns the whole underlying array rather than the segment, so
-            // this variable gets all bounds.Length values.
-            DateTimeVariable dtmVariable = new DateTimeVariable(new ArraySegment<DateTime>(bounds, 0, vecLen).Array);
+            // Each output row starts at one bound and ends at the next, so both variables get
+            // vecLen values.
+            DateTime[] startValues = new DateTime[vecLen];
+            Array.Copy(bounds, 0, startValues, 0, vecLen);
+            DateTimeVariable dtmVariable = new DateTimeVariable(startValues);
             dtmVariable.Name = startOfPeriodVariable.Name;
-            DateTimeVariable endOfPeriodVariable = new DateTimeVariable(new ArraySegment<DateTime>(bounds, 0, vecLen).Array);
+            DateTime[] endValues = new DateTime[vecLen];
+            Array.Copy(bounds, 1, endValues, 0, vecLen);
+            DateTimeVariable endOfPeriodVariable = new DateTimeVariable(endValues);
             endOfPeriodVariable.Name = this.endOfPeriodVariable.Name;
             TimeSeriesCollection tsc = new TimeSeriesCollection(dtmVariable, endOfPeriodVariable);
             // One row index per bound; Aggregate reads consecutive pairs of these indices as the
@@ -393,10 +397,10 @@ namespace Extreme.Statistics.TimeSeriesAnalysis {
             int rowFrom = GetRowIndex(dateFrom);
             if (rowFrom < 0 && dateFrom < startOfPeriodVariable[0]) rowFrom = 0;
             int rowTo = GetRowIndex(dateTo);
-            if (rowTo < 0 && dateTo > endOfPeriodVariable[endOfPeriodVariable.Length - 1]) rowTo = endOfPeriodVariable.Length - 1;
+            if (rowTo >= endOfPeriodVariable.Length && dateTo > endOfPeriodVariable[endOfPeriodVariable.Length - 1]) rowTo = endOfPeriodVariable.Length - 1;
             // The result is null when neither clamp applied, for example when dateFrom lies after
             // the sample or dateTo lies before it.
-            if (rowFrom < 0 || rowTo < 0) {
+            if (rowFrom < 0 || rowFrom >= startOfPeriodVariable.Length || rowTo < 0) {
                 return null;
             }
             else {
