@@ -224,7 +224,7 @@ namespace Extreme.Statistics {
              *             [Sum( (y(i)(.) - y(.)(.))^2 ) * Sum( y(.)(j) - y(.)(.) )^2]
              */
             #endregion
-            double P2 = 0.0, Q1 = 0.0, Q2 = 0.0;
+            double P2 = 0.0, Q1 = 0.0, Q2 = 0.0, ssInteraction = 0.0;
             object[]
                 I = GetFactor(0).Levels,
                 J = GetFactor(1).Levels;
@@ -241,16 +241,19 @@ namespace Extreme.Statistics {
                     // Uses each cell's total rather than its mean, so with n observations per cell
                     // P2 is n times the per-mean form.
                     P2 += (Cells[i, j].Sum * (yDotDotI - yDotDot) * (yDotDotJ - yDotDot));
-                    // Added inside the nested loop, so Q2 ends up as I.Length times the sum of
-                    // squared column-mean deviations.
-                    Q2 += Elementary.Pow(yDotDotJ - yDotDot, 2);
+                    // Interaction sum of squares, used as the residual for the test.
+                    ssInteraction += Cells[i, j].Count * Elementary.Pow(Cells[i, j].Mean - yDotDotI - yDotDotJ + yDotDot, 2);
                 }
             }
+            // Q2 is the sum of squared column-mean deviations.
+            foreach (object j in J)
+                Q2 += Elementary.Pow(Cells[Cell.All, j].Mean - yDotDot, 2);
             // (I-1)(J-1) - 1 expanded. For example, I = 3 and J = 4 give 12 - 3 - 4 = 5.
             int df = I.Length * J.Length - I.Length - J.Length;
             // When every row mean or every column mean equals the grand mean, Q1 or Q2 is zero and
             // the statistic becomes NaN or infinity.
-            return new SPT(P2 * P2 / (Q1 * Q2), new FDistribution(1, df));
+            double ssNonAdditivity = P2 * P2 / (Cells.ObservationsPerCell * Q1 * Q2);
+            return new SPT(ssNonAdditivity * df / (ssInteraction - ssNonAdditivity), new FDistribution(1, df));
         }
 
         #endregion
