@@ -19,7 +19,7 @@ namespace Extreme
     /// </summary>
     internal StridedVectorView(Extreme.Mathematics.Generic.Vector<A> vector, int offset, int end, int stride,
       Intent intent)
-      : base(1 + Math.Abs(end - offset) / stride)
+      : base(1 + Math.Abs((end - offset) / stride))
     {
       this.vector = vector;
       this.offset = offset;
@@ -53,7 +53,8 @@ namespace Extreme
       if (attributes.IsReadOnly)
         return false;
 
-      if (!vector.TryEnsureWritable(startIndex, endIndex))
+      int first = offset + startIndex * stride, last = offset + (endIndex - 1) * stride;
+      if (!vector.TryEnsureWritable(Math.Min(first, last), Math.Max(first, last) + 1))
         vector = vector.Clone(Mathematics.LinearAlgebra.CloningMethod.AllElementsWritable);
       return true;
     }
@@ -64,7 +65,7 @@ namespace Extreme
       if (attributes.IsReadOnly)
         return false;
 
-      if (!vector.TryEnsureWritable(index))
+      if (!vector.TryEnsureWritable(offset + index * stride))
         vector = vector.Clone(Mathematics.LinearAlgebra.CloningMethod.AllElementsWritable);
       return true;
     }
