@@ -278,10 +278,9 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                         delta = (dualVectorArray[index] - tolerance) / coefficient;
                     }
 
-                    // The bound is lowered only when a new ratio falls below it by more than the
-                    // relative slack tau. For example, with tau 0.1 and a bound of 1.0, a ratio of
-                    // 1.05 still lowers it.
-                    if (delta < maximumRatio * (1 + tau))
+                    // The bound is lowered whenever a new ratio falls below it, so it ends at the
+                    // smallest relaxed ratio.
+                    if (delta < maximumRatio)
                         maximumRatio = delta;
 
                     // The storage slot is kept rather than the column index, so values[j] can be
@@ -337,7 +336,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                         delta = (dualVectorArray[index] - tolerance) / coefficient;
                     }
 
-                    if (delta < maximumRatio * (1 + tau))
+                    if (delta < maximumRatio)
                         maximumRatio = delta;
 
                     candidates.Add(j);
