@@ -355,6 +355,7 @@ namespace Extreme {
 				// leaves the status as NoResult.
 				if (TDIST != 0.0 && TDIST > 1e-08*la.FullMatrixNorm(MatrixNorm.Maximum, N, N, R.From(1, 1))) {
 					IFAIL = 9;
+					la.Copy(N, WD.From(1), R.Diagonal(0).From(1));
 					return;
 				}
 			} else
@@ -1036,11 +1037,13 @@ namespace Extreme {
 			QP_QL0002();
 			if (INFO == 1 || INFO == 2)
 				IFAIL = INFO;
+			else if (INFO < 0 && IFAIL == 0)
+				IFAIL = 10 - INFO;
 			else {
 				for (int i = 1; i <= NMULT; i++)
 					MULT[i] = 0.0;
 				for (int j = 1; j <= NACTIV; j++)
-					MULT[IACTIV[j]] = D[offset + j];
+					MULT[IACTIV[j]] = S[j];
 			}
 
 			var r = (OptimizationSolutionReport)SolutionReport;
