@@ -38,9 +38,15 @@ namespace Extreme
                 }
                 // One entry always stays on the stack, so a copy is made from it instead of
                 // emptying the pool. When the initial one has been handed out and nothing has been
-                // returned yet, Pop throws.
+                // returned yet, a copy of the initial one is made.
                 if (available.Count > 1)
                     return available.Pop();
+                if (available.Count == 0)
+                {
+                    var initialCopy = initialFactorization.O();
+                    allFactorizations.Add(initialCopy);
+                    return initialCopy;
+                }
                 var top = available.Pop();
                 var copy = top.O();
                 // Every copy is recorded in allFactorizations, so that list holds all the
