@@ -292,7 +292,8 @@ namespace Extreme
 		internal void Clean()
 		{
 			qpInternal.V();
-			Vector mult = InitialGuess.SetToZero();
+			if (multipliers != null)
+				multipliers.SetToZero();
 			if (activeInverseCost != null)
 				activeInverseCost.Clean();
 		}
@@ -493,7 +494,7 @@ namespace Extreme
 			if (Uq.ColumnCount == 0)
 			{
 				Vector linearTerms = F0.CopyTo(r);
-				cholesky.Solve(r, true);
+				QF.Solve(r, true);
 				r.MultiplyInPlace(-1);
 			}
 			else
