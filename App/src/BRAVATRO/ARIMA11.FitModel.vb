@@ -81,11 +81,12 @@ Partial Public NotInheritable Class ARIMA11
 		ReDim LowerLimits(LastPlotIndex)
 		ReDim PlotSizes(LastPlotIndex)
 		ReDim ErrorVector(leadCount)
-		ErrorVector(0) = ForecastValue
-		For ColumnIndex = 1 To leadCount
+		ErrorVector(0) = 0
+		ErrorVector(1) = ForecastValue
+		For ColumnIndex = 2 To leadCount
 			' The running sum gives the error variance at each lead. For example, ForecastValue 4
-			' and ReserveVector(1) 0.5 give 4 + 1 = 5, then a square root of about 2.236.
-			ErrorVector(ColumnIndex) = ErrorVector(ColumnIndex - 1) + ForecastValue * ReserveVector(ColumnIndex) * ReserveVector(ColumnIndex)
+			' and ReserveVector(1) 0.5 give 4 at lead 1 and 4 + 1 = 5 at lead 2, then a square root of about 2.236.
+			ErrorVector(ColumnIndex) = ErrorVector(ColumnIndex - 1) + ForecastValue * ReserveVector(ColumnIndex - 1) * ReserveVector(ColumnIndex - 1)
 		Next
 		Charting.AppHelpers.Tick()
 		For ColumnIndex = 1 To leadCount
