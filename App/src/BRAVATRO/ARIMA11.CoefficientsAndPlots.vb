@@ -141,6 +141,8 @@ Partial Public NotInheritable Class ARIMA11
             For ColumnIndex2 = 1 To DataLength
                 If LogScaleFlag = 0 Then
                     PlotY = LogValues(ColumnIndex2)
+                ElseIf LogValues(ColumnIndex2) = -1.7E+308 Then
+                    PlotY = -1.7E+308
                 Else
                     PlotY = 10 ^ LogValues(ColumnIndex2)
                 End If
