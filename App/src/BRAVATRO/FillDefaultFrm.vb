@@ -51,7 +51,12 @@ Public NotInheritable Class FillDefaultFrm
         Dim Corner As Integer = 0
         Dim PicBox As PictureBox
         PicBox = PicBox_Current
-        Call ChartHelpers.RenderGradientBar(BoxIndex, Col, Corner, PicBox, _fillFormat.Fill, _fillFormat.Transparency)
+        If _isChangeAll Then
+            RefreshPreview()
+            PicBox = PicBox_Current
+        Else
+            Call ChartHelpers.RenderGradientBar(BoxIndex, Col, Corner, PicBox, _fillFormat.Fill, _fillFormat.Transparency)
+        End If
 
         PicBox_Current = PicBox
         NewPicBox.Image = PicBox_Current.Image
