@@ -77,6 +77,9 @@ Partial Public NotInheritable Class GeoRegCode
 				SubsetSums(1).NumXs = 1
 				SubsetSums(1).LogLike = reg.LogLike0
 			End If
+			_bestModel = Mdl.Clone
+			_bestModel.NumActiveXs = reg.Mdl.Intercept
+			_bestModel.LLBest = reg.LogLike0
 
 			' LogLikeBest is not reset for each model size. A larger model is kept only if its
 			' likelihood beats every smaller model already found.
@@ -229,6 +232,7 @@ Partial Public NotInheritable Class GeoRegCode
 					End If
 
 					_currentModel.LLBest = LogLikeBest
+					_bestModel.LLBest = LogLikeBest
 				End If
 			Next Numx
 
