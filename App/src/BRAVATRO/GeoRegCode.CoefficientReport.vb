@@ -154,7 +154,7 @@ Partial Public NotInheritable Class GeoRegCode
                 ChiSq = -1.7E+308
                 ' The sentinel -1.7E+308 marks an unavailable log-likelihood, and the statistic
                 ' stays at that marker unless its inputs are present.
-                If LcbcAll.LogLikeMax <> -1.7E+308 And LcbcAll.LogLike <> -1.7E+308 Then ChiSq = 2 * (LcbcAll.LogLikeMax - LcbcAll.LogLike0)
+                If LcbcAll.LogLikeMax <> -1.7E+308 And LcbcAll.LogLike0 <> -1.7E+308 Then ChiSq = 2 * (LcbcAll.LogLikeMax - LcbcAll.LogLike0)
                 _rowValues(3) = FormatHelpers.FormatNumber(ChiSq, _formatStrings(10))
             ElseIf i = LcbcAll.Mdl.NumTerms + 1 Then
                 _rowValues(1) = StringTable2.GetText(961624)
@@ -175,11 +175,15 @@ Partial Public NotInheritable Class GeoRegCode
                 If LcbcAll.LogLikeMax <> -1.7E+308 And LcbcAll.Mdl.Terms(i).LogLike <> -1.7E+308 Then TempChiSq = 2 * (LcbcAll.LogLikeMax - LcbcAll.Mdl.Terms(i).LogLike)
                 _rowValues(3) = FormatHelpers.FormatNumber(TempChiSq, _formatStrings(10))
                 ' Abs makes the statistic the same whichever log-likelihood is larger.
-                ChiSq = 2 * System.Math.Abs(LcbcAll.Mdl.Terms(i).LogLike - LcbcAll.LogLike)
+                ChiSq = -1.7E+308
+                PVal = -1.7E+308
+                If LcbcAll.Mdl.Terms(i).LogLike <> -1.7E+308 And LcbcAll.LogLike <> -1.7E+308 Then
+                    ChiSq = 2 * System.Math.Abs(LcbcAll.Mdl.Terms(i).LogLike - LcbcAll.LogLike)
 
-                ' The p-value is one minus MathHelper2.Evaluate of this statistic at the term's
-                ' degrees of freedom.
-                PVal = 1 - MathHelper2.Evaluate(ChiSq, _currentDf)
+                    ' The p-value is one minus MathHelper2.Evaluate of this statistic at the term's
+                    ' degrees of freedom.
+                    PVal = 1 - MathHelper2.Evaluate(ChiSq, _currentDf)
+                End If
 
                 _rowValues(4) = FormatHelpers.FormatNumber(ChiSq, _formatStrings(3))
                 _rowValues(5) = FormatHelpers.FormatNumber(PVal, _formatStrings(5))
@@ -190,7 +194,7 @@ Partial Public NotInheritable Class GeoRegCode
             Else
                 ReportPrinter.WriteCell(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _header)
             End If
-            If _rowsOnPage = ReportSettings.LayoutSettings.MaxCount And i < LcbcAll.Mdl.NumTerms Then
+            If _rowsOnPage = ReportSettings.LayoutSettings.MaxCount And i <= LcbcAll.Mdl.NumTerms Then
                 _rowsOnPage = 0
             End If
         Next i
