@@ -210,7 +210,7 @@ Partial Public NotInheritable Class GeoRegCode
                                         v = log_Mu_plus_X - u
                                         WW = v * MinDisp
                                         If Mu > 0.0# And LogMean > 0.0# Then MySubModel.Grad(0) = MySubModel.Grad(0) + .F * (WW + (.D - .Predicted) / (Mu * LogMean))
-                                        u = WW * WW + .Predicted * MinDisp / LogMean
+                                        u = WW * WW
                                         If LogMean > 0.0# Then u = u + .Predicted * MinDisp / LogMean
                                         MySubModel.Hess(0, 0) = MySubModel.Hess(0, 0) + .F * u
                                     Case Else
