@@ -291,7 +291,7 @@ Namespace BRAVATRO
         End Sub
 
         Public Sub OpenDataFile(ByVal InBackground As Boolean)
-            ' A background import never shows the dialog, so DR is not set by it.
+            ' A background import never shows the dialog, so DR is set to OK after it.
             FileMenuBuilt = True
             ErrorOccurred = False
             _openCancelled = False
@@ -313,6 +313,7 @@ Namespace BRAVATRO
                             DR = LClass.ShowDialog()
                         Else
                             LClass.RunImport(True)
+                            DR = DialogResult.OK
                         End If
                         If DR <> DialogResult.OK Then
                             _openCancelled = True
