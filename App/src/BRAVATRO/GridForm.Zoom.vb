@@ -342,7 +342,7 @@ Namespace BRAVATRO
                 EditText = EditText.Trim
             End If
             If IsNumeric(EditText) Then
-                FinalNumber = CInt(EditText)
+                FinalNumber = CInt(Math.Min(Math.Max(CDbl(EditText), 40), 400))
             Else
                 ' Text that is not numeric falls back to 100%.
                 FinalNumber = 100
