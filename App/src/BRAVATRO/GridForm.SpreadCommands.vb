@@ -191,7 +191,7 @@ Namespace BRAVATRO
                         PasteCells(SpreadTemp)
                         SetVarInfoSpread(SpreadTemp)
                      Else
-                        GetSpread().UndoManager.PerformUndoAction(PasteAction)
+                        GetVarInfoSpread().UndoManager.PerformUndoAction(PasteAction)
                      End If
 
                   End If
@@ -287,6 +287,8 @@ Namespace BRAVATRO
                         GetSpread().UndoManager.PerformUndoAction(ChosenDeleteRowAction)
                      End If
                   End If
+
+                  DeleteChoiceFrm.Dispose()
 
                Case 5
 
