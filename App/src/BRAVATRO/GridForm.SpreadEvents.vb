@@ -132,7 +132,7 @@ Namespace BRAVATRO
             Else
                 mnu_EditRedo_Data.Enabled = False
             End If
-            Toolbar_Undo.Enabled = mnu_EditRedo_Data.Enabled
+            Toolbar_Undo.Enabled = mnu_EditUndo_Data.Enabled
 
             ' Puts back the Undo text that edit start replaced with the formula context-menu text.
             Menu_Edit_Undo.Text = _originalUndoText
@@ -335,7 +335,7 @@ Namespace BRAVATRO
             Else
                 mnu_EditRedo_Data.Enabled = False
             End If
-            Toolbar_Undo.Enabled = mnu_EditRedo_Data.Enabled
+            Toolbar_Undo.Enabled = mnu_EditUndo_Data.Enabled
 
             Menu_Edit_Undo.Text = _originalUndoText
             ' The editor is closed: the edit commands act on the sheet's cells again.
