@@ -223,7 +223,7 @@ Partial Public NotInheritable Class GridForm
          ' Fall back to an estimate from the message length
          FindRowLabelWidth = 25 + 7 * Len(TextDataMessage)
       End Try
-      g.Dispose()
+      If g IsNot Nothing Then g.Dispose()
 
    End Function
 
