@@ -66,8 +66,8 @@ Partial Public Class PanelFrm
                     inTextEditing.Paste()
                 Case cMnuPanelUndo.Name
                     inTextEditing.Undo()
-                    ' Opening the menu in edit mode does not re-enable this item. Only an opening
-                    ' outside edit mode resets it from CanUndo.
+                    ' Opening the menu in edit mode re-enables this item. An opening outside edit
+                    ' mode resets it from CanUndo.
                     cMnuPanelUndo.Enabled = False
             End Select
         Else
@@ -105,6 +105,7 @@ Partial Public Class PanelFrm
         If Spreadsheet(_sheetIndex).EditMode Then
             cMnuPanelRedo.Visible = False
             cMnuPanelUndo.Text = Charting.StringTable2.GetText(122749)
+            cMnuPanelUndo.Enabled = True
             cMnuPanelAutoSum.Visible = False
             cMnuSp2.Visible = False
         Else
