@@ -148,7 +148,7 @@ Namespace BRAVATRO
                                 Label1(138).Text = prop1Text & StringTable2.GetText(49368) & events1Text & StringTable2.GetText(175667) & total1Text & StringTable2.GetText(36886)
                             End If
                         Else
-                            Label1(138).Text = StringTable2.GetText(402427)
+                            Label1(138).Text = events1Text & StringTable2.GetText(175667) & total1Text & StringTable2.GetText(402527)
                             Label1(121).Text = StringTable2.GetText(5584)
                             Hold = Hold + 1
                         End If
