@@ -203,10 +203,6 @@ Partial Public NotInheritable Class PanelFrm
                     Else
                         pvLabelName = StringTable2.GetText(403028)
                     End If
-                    ' pvDataRow is the same array already given to any area set to Data, so this
-                    ' overwrite also changes that area's first data entry: the numbered first
-                    ' entry becomes the unnumbered row text.
-                    pvDataRow(0) = StringTable2.GetText(403028)
                     pv3TR = pvDataRow
                     pv388SC = pv64
                     If pv378.TitleContents = Enums._TableContents.NotSet Then
@@ -271,7 +267,9 @@ Partial Public NotInheritable Class PanelFrm
 
                 ' 153 and 154 share the Font object built for 152, so all three are bold and
                 ' underlined.
-                Label1(152).Font = New System.Drawing.Font(Label1(152).Font, System.Drawing.FontStyle.Underline Or System.Drawing.FontStyle.Bold)
+                If (Label1(152).Font.Style And (System.Drawing.FontStyle.Underline Or System.Drawing.FontStyle.Bold)) <> (System.Drawing.FontStyle.Underline Or System.Drawing.FontStyle.Bold) Then
+                    Label1(152).Font = New System.Drawing.Font(Label1(152).Font, System.Drawing.FontStyle.Underline Or System.Drawing.FontStyle.Bold)
+                End If
                 Label1(153).Font = Label1(152).Font
                 Label1(154).Font = Label1(152).Font
 
