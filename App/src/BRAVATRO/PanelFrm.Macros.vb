@@ -84,7 +84,7 @@ Partial Public Class PanelFrm
             Case UCase("RadioBtn_GuideMe_Forward")
                 ' Tested before NavigatePanel moves the step, so onStep is still the step being
                 ' left.
-                If StateHolder.onStep > 2 Then
+                If StateHolder.onStep >= 0 Then
                     'enable back button
                     RadioBtn_GuideMe_Backward.Enabled = True
                     Menu_Help_GuideMe_Backward.Enabled = True
