@@ -226,6 +226,9 @@ Partial Public NotInheritable Class PanelFrm
                                         PositionRowControls(CType(.ButtonType, Enums._ButtonType), AddButtons(j), aarow, .Notes)
                                     End If
                                     If j < NumSolveForButtons Then
+                                        ' With no later row shown, nextRow 0 reads key 0, so
+                                        ' Highlight is set.
+                                        nextRow = 0
                                         For aaa As Integer = j + 1 To NumSolveForButtons
                                             If Records(AddButtons(aaa)).fieldRow <> -1 Then
                                                 nextRow = AddButtons(aaa)
