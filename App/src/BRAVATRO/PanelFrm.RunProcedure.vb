@@ -907,9 +907,12 @@ Partial Public NotInheritable Class PanelFrm
                 ReportSettings.DownloadFlag = False
             Else
                 ' Reached when RunProcedure is entered while StopFlag is already set, for example
-                ' from a click dispatched by DoEvents during setup. Nothing is started. If a run
-                ' is in progress, that call writes 0 here when it finishes, replacing this 2.
-                ReportSettings.RunningProcFlag = 2
+                ' from a click dispatched by DoEvents during setup. Nothing is started. The 2 is
+                ' written only while a run is in progress, and that call writes 0 here when it
+                ' finishes, replacing this 2.
+                If ReportSettings.RunningProcFlag <> 0 Then
+                    ReportSettings.RunningProcFlag = 2
+                End If
             End If
             ' Lowered on both branches, so the next click can start a run again.
             StopFlag = False
