@@ -231,10 +231,10 @@ Partial Public NotInheritable Class PanelFrm
 
         PanelOptionsPinButton.Checked = PanelExpand
 
-        ' EventsEnabled, not the theme argument, picks the Light or Dark pin image here.
+        ' The header color set by ApplyPanelTheme picks the Light or Dark pin image here.
         ' ApplyPanelTheme later replaces it with the themed image.
         If PanelExpand = True Then
-            If EventsEnabled Then
+            If Panel32.BackColor = Drawing.Color.DarkGray Then
                 PanelPin.Image = DpiScaler.ResizeImage(ImageResources.Panel_Collapse_Light, 1.0, True)
             Else
                 PanelPin.Image = DpiScaler.ResizeImage(ImageResources.Panel_Collapse_Dark, 1.0, True)
@@ -245,7 +245,7 @@ Partial Public NotInheritable Class PanelFrm
 
             Panel37.Height = Panel32.Height - DpiScaler.ScaleHeight(6)
         Else
-            If EventsEnabled Then
+            If Panel32.BackColor = Drawing.Color.DarkGray Then
                 PanelPin.Image = DpiScaler.ResizeImage(ImageResources.Panel_Expand_Light, 1.0, True)
             Else
                 PanelPin.Image = DpiScaler.ResizeImage(ImageResources.Panel_Expand_Dark, 1.0, True)
