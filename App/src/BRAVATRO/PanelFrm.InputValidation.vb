@@ -18,7 +18,7 @@ Partial Public NotInheritable Class PanelFrm
             ' ActiveTabIndex of 0 means no page is active yet and there is nothing to restyle.
             If ActiveTabIndex > 0 Then
                 TabButton1(ActiveTabIndex).TabStop = False
-                TabButton1(ActiveTabIndex).Font = New Drawing.Font(GetMainForm().Font, FontStyle.Regular)
+                TabButton1(ActiveTabIndex).Font = TabFont(FontStyle.Regular)
                 TabButtonPanel1(ActiveTabIndex).BackColor = Color.Transparent
                 TabButtonPanel1(ActiveTabIndex).BackColor2 = Color.Transparent
                 TabButtonPanel1(ActiveTabIndex).BorderStyle = BorderStyle.None
@@ -33,7 +33,7 @@ Partial Public NotInheritable Class PanelFrm
             End If
 
             TabButton1(button).TabStop = True
-            TabButton1(button).Font = New Drawing.Font(GetMainForm().Font, FontStyle.Bold)
+            TabButton1(button).Font = TabFont(FontStyle.Bold)
             TabButtonPanel1(button).BackColor = Color.White
             TabButtonPanel1(button).BackColor2 = Color.White
             TabButtonPanel1(button).BorderStyle = BorderStyle.FixedSingle
@@ -66,6 +66,15 @@ Partial Public NotInheritable Class PanelFrm
         Application.DoEvents()
 
     End Sub
+
+    ' The regular and bold tab fonts, made once and shared by every switch.
+    Private ReadOnly TabFonts(1) As Drawing.Font
+
+    Private Function TabFont(ByVal style As FontStyle) As Drawing.Font
+        Dim i As Integer = If(style = FontStyle.Bold, 1, 0)
+        If TabFonts(i) Is Nothing Then TabFonts(i) = New Drawing.Font(GetMainForm().Font, style)
+        Return TabFonts(i)
+    End Function
 
     Private Sub OnTextBoxValidating(ByVal sender As Object, ByVal e As System.EventArgs)
 
