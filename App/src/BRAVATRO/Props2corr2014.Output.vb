@@ -167,12 +167,12 @@ Partial Public NotInheritable Class Props2corr2014
          Param5(2) = FormatHelpers.FormatNumber(Totals.Col2Total, Totals.NumberFormat)
          Param3 = FormatHelpers.FormatNumber(Totals.GrandTotal, Totals.NumberFormat)
       Else
-         ' Here the 2x2 grid gets raw sums rather than cells: row 1 totals at (1,1) and (1,2),
-         ' column totals at (2,1) and (2,2). Cells 10, 20, 30, 40 give 30, 70, 40, 60.
-         Param2(1, 1) = Totals.Cell11 + Totals.Cell12
-         Param2(1, 2) = Totals.Cell21 + Totals.Cell22
-         Param2(2, 1) = Totals.Cell11 + Totals.Cell21
-         Param2(2, 2) = Totals.Cell12 + Totals.Cell22
+         ' Here the 2x2 grid gets the raw cell counts, unformatted.
+         ' Cells 10, 20, 30, 40 give 10, 20, 30, 40.
+         Param2(1, 1) = Totals.Cell11
+         Param2(1, 2) = Totals.Cell12
+         Param2(2, 1) = Totals.Cell21
+         Param2(2, 2) = Totals.Cell22
          Param4(1) = Totals.Row1Total
          Param4(2) = Totals.Row2Total
          Param5(1) = Totals.Col1Total
