@@ -24,7 +24,7 @@ Partial Public Class Props2corr2014
                     _report.FirstSectionTitle = 1
                     Charting.ReportPrinter.WriteTitle(Charting.StringTable2.GetText(1087187), 0, _report)
                     Charting.ReportPrinter.SetPosition(_report, 0, 0)
-                    Charting.ReportPrinter.WriteCell(Charting.StringTable2.GetText(1087280) & CStr(ColumnOptions.ThirdRate.Level) & Charting.StringTable2.GetText(1087305) & CStr(ColumnOptions.ThirdRate.Level), 0, _report)
+                    Charting.ReportPrinter.WriteCell(Charting.StringTable2.GetText(1087280) & CStr(ColumnOptions.FirstRate.Level) & Charting.StringTable2.GetText(1087305) & CStr(ColumnOptions.FirstRate.Level), 0, _report)
                     Charting.ReportPrinter.Commit(_report)
                     Charting.ReportPrinter.SetPosition(_report, 1, 1)
                     ' The heading spans three rows of seven cells each, and each text is paired
