@@ -214,14 +214,10 @@ Public NotInheritable Class ShortestRouteCode
 
                     'Check whether element already exists
                     Exist = False
-                    ' A pair already stored in either direction is skipped. Only the first row for
-                    ' each pair is kept, with that row's distance.
+                    ' A pair already stored in the same direction is skipped. Only the first row for
+                    ' each direction of a pair is kept, with that row's distance.
                     For K = 1 To counter
                         If FromNode = BigMatrix(K).StartNode And ToNode = BigMatrix(K).EndNode Then
-                            Exist = True
-                            Exit For
-                        End If
-                        If ToNode = BigMatrix(K).StartNode And FromNode = BigMatrix(K).EndNode Then
                             Exist = True
                             Exit For
                         End If
@@ -370,9 +366,9 @@ Public NotInheritable Class ShortestRouteCode
         Dim Two As Integer = 0
         Dim KinK As Integer = 0
         For I = 1 To counter
-            ' Only legs whose solution value is exactly 1 count as chosen. Total adds their
+            ' Only legs whose solution value rounds to 1 count as chosen. Total adds their
             ' distances, so legs of 4 and 7.5 print 11.5.
-            If Sol(I) = 1 Then
+            If Math.Round(Sol(I)) = 1 Then
                 KinK = KinK + 1
                 If Two = 0 Then
                     Two = 1
@@ -511,8 +507,8 @@ Public NotInheritable Class ShortestRouteCode
                 Notes(4) = Notes(4) & Charting.StringTable2.GetText(1199236)
             End If
             ' Chosen arcs are marked the same way the route report selects them, by a solution
-            ' value of exactly 1.
-            If Sol(I) = 1 Then
+            ' value that rounds to 1.
+            If Math.Round(Sol(I)) = 1 Then
                 Notes(2) = Notes(2) & Charting.StringTable2.GetText(181313)
             End If
             Call Charting.ReportPrinter.WriteCell(Notes(1), 0, Notes(2), 0, Notes(3), 0, Notes(4), 0, Section2)
