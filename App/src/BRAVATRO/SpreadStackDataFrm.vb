@@ -77,9 +77,9 @@ Public NotInheritable Class SpreadStackDataFrm
             Me.Panel_ExColByCol.Visible = False
             Select Case CType(sender, RadioButton).Name
                 Case RB_StackRow.Name
-                    Me.Panel_ExColByCol.Visible = True
-                Case RB_StackCol.Name
                     Me.Panel_ExRowByRow.Visible = True
+                Case RB_StackCol.Name
+                    Me.Panel_ExColByCol.Visible = True
                 Case Else
             End Select
         End If
