@@ -14,6 +14,9 @@ Public NotInheritable Class Symbol3DFrm
     ''' </summary>
     Private isLoaded As Boolean = False
 
+    ' True once the radios have been moved up for the no-groups layout.
+    Private radiosMoved As Boolean = False
+
     'Renlevo Parameters
     Friend _symbolSettings As SymbolStructure
     Friend _fillGroups As FillGroupsStructure
@@ -426,8 +429,11 @@ Public NotInheritable Class Symbol3DFrm
                 ' Defaults must take SingleCustom's old Top before SingleCustom is moved into the
                 ' Groups slot.
                 Radio_Groups.Visible = False
-                Radio_Defaults.Top = Radio_SingleCustom.Top
-                Radio_SingleCustom.Top = Radio_Groups.Top
+                If Not radiosMoved Then
+                    Radio_Defaults.Top = Radio_SingleCustom.Top
+                    Radio_SingleCustom.Top = Radio_Groups.Top
+                    radiosMoved = True
+                End If
 
                 'Reset the dropdown location
                 Btn_SymFill0.Location = New Point(Panel_FillChangeAll.Left + Radio_SingleCustom.Right + DpiScaler.ScaleByDpi(5), Panel_FillChangeAll.Top + Radio_SingleCustom.Top - DpiScaler.ScaleHeight(6))
