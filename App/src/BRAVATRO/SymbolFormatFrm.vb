@@ -42,8 +42,10 @@ Partial Public NotInheritable Class SymbolFormatFrm
             Me.UseGroupPropsRadio.Visible = False
             ' Multiple must take SingleBase's old Top before SingleBase moves up, or both radios
             ' end at the same position.
-            Me.MutipleRadio.Top = Me.SingleBaseRadio.Top
-            Me.SingleBaseRadio.Top = Me.UseGroupPropsRadio.Top
+            If Me.SingleBaseRadio.Top <> Me.UseGroupPropsRadio.Top Then
+                Me.MutipleRadio.Top = Me.SingleBaseRadio.Top
+                Me.SingleBaseRadio.Top = Me.UseGroupPropsRadio.Top
+            End If
         End If
         Select Case Me.SymbolGroups.FormatSource
             Case Enums._ObjectFormatSource.Group
