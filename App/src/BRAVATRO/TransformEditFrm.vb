@@ -621,7 +621,7 @@ Partial Public Class TransformEditFrm
                         En = AdjLen - 1
                     End If
 
-                    If SepPos > 0 AndAlso SepPos < Last_f2 Then
+                    If SepPos > 0 AndAlso SepPos < Last_f2 AndAlso SepPos <= En Then
                         En = SepPos - 1
                     End If
 
