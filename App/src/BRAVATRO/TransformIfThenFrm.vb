@@ -168,6 +168,7 @@ Public NotInheritable Class TransformIfThenFrm
                                                          owner)
             ' Cancelling the picker returns here, so the dialog is never shown.
             If temp_result <> DialogResult.OK Then
+                Me.Dispose()
                 Exit Sub
             End If
             Temp_ResultVarName = ReportSettings.VarNames(ResultVariableIndex)
@@ -178,6 +179,7 @@ Public NotInheritable Class TransformIfThenFrm
                 MsgRes = MsgBox("Recode variable is the same as the result variable, " & vbCrLf & _
                 "   double click the result variable text box to give a different name.", MsgBoxStyle.OkOnly, "Warning Message")
             Else
+                Btn_OK.Enabled = True
                 Need_Variable_Name = False
             End If
         Loop
@@ -282,6 +284,7 @@ Public NotInheritable Class TransformIfThenFrm
             End If
 
         End While
+        TB_ResultVar_LostFocus(TB_ResultVar, System.EventArgs.Empty)
     End Sub
 
     Private Sub Btn_EditTransInfo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Btn_EditTransInfo.Click
@@ -699,7 +702,11 @@ Public NotInheritable Class TransformIfThenFrm
         NewVarInfo.Transform = New_Transformation_Formula
         'Check if the text has changed from the original
         'only check actual data and transformation check box
-        If Trim(NewVarInfo.Transform) <> CurrentVar.Transform Then
+        Dim Stored_Transform As String = CurrentVar.Transform
+        If Microsoft.VisualBasic.Left(Stored_Transform, 1) = Tag_New_Transform Then
+            Stored_Transform = Stored_Transform.Remove(0, 1)
+        End If
+        If Trim(NewVarInfo.Transform) <> Stored_Transform Then
             Trans_Changed_Entry = True
         End If
 
