@@ -13,7 +13,7 @@ Partial Public NotInheritable Class ValueLabelFrm
     Private Sub MoveTabPageControls()
         Dim p As TabPage
         For Each p In SourceTabControl.TabPages
-            For Each ctl As Control In p.Controls
+            For Each ctl As Control In New System.Collections.ArrayList(p.Controls)
                 ' Moved controls start hidden in ControlsBackPanel.
                 ctl.Visible = False
                 ControlsBackPanel.Controls.Add(ctl)
