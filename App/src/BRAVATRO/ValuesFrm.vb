@@ -14,7 +14,7 @@ Partial Public NotInheritable Class ValuesFrm
 
     ''' <summary>
     ''' Runs on every showing. Steps guarded by _isDirty = False happen only on the first run, and
-    ''' _isDirty stays False until the end so value-change events raised during setup are ignored.
+    ''' _isDirty is False from the spin box loop until the end so value-change events raised there are ignored.
     ''' </summary>
     Private Sub SetupForm(ByVal EventSender As System.Object, ByVal EventArgs As System.EventArgs)
 
@@ -64,6 +64,8 @@ Partial Public NotInheritable Class ValuesFrm
         Call ApplyLabelTexts()
         Call CreateSpinBoxes()
         Call RefreshControls()
+
+        _isDirty = False
 
         For j = 0 To 100
 
@@ -187,7 +189,7 @@ Partial Public NotInheritable Class ValuesFrm
 
             If IsNumeric(S) = True Then
 
-                I2 = CInt(S)
+                I2 = CInt(S) - 1
 
                 With ValueGroups.Group(I2)
                     .Value = _spinBoxes(I2).Value
