@@ -82,7 +82,7 @@ Partial Public NotInheritable Class VarSelFrm
             i = i + 1
         Next Obj
         VarsListBox.Items.Clear()
-        ApplyFilters(Sorted, HideEmpty, ShowHidden, HideSelected)
+        ApplyFilters(Sorted, HideEmpty, HideData, HideSelected)
         VarsListBox.BeginUpdate()
         Charting.AppHelpers.AddDataToDataVarListBoxReal(VarsListBox, _filteredVariables, 1, _filteredCount)
         If (NumSels > 0) Then
@@ -161,7 +161,9 @@ Partial Public NotInheritable Class VarSelFrm
         _displayedCount = _variableCount
         ' The width of string 50052 followed by the variable count is used as both the first
         ' offset and the last text width.
-        _firstTextOffset = CreateGraphics.MeasureString(Charting.StringTable2.GetText(50052) + CStr(_previewWidth), VarsListBox.Font).Width
+        Using G As System.Drawing.Graphics = CreateGraphics()
+            _firstTextOffset = G.MeasureString(Charting.StringTable2.GetText(50052) + CStr(_previewWidth), VarsListBox.Font).Width
+        End Using
         _lastTextWidth = _firstTextOffset
     End Sub
 
@@ -245,7 +247,7 @@ Partial Public NotInheritable Class VarSelFrm
             Dim ItemHeight As Integer = DVListBox.ItemHeight
             ' Division by ItemHeight gives whole rows per column, and rows that are only partly
             ' visible are not counted.
-            DataPerColumn = Math.Floor(ListBoxHeight / ItemHeight)
+            DataPerColumn = Math.Max(1, Math.Floor(ListBoxHeight / ItemHeight))
             ' Example: a 160-pixel list with 16-pixel items holds 10 items per column, so 35 items
             ' need 4 columns, and the column count is the smaller of _currentPage and 4.
             VisibleRows = Math.Ceiling(TotalSize / DataPerColumn)
