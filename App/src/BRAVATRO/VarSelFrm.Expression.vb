@@ -151,7 +151,7 @@ Partial Public NotInheritable Class VarSelFrm
                 Else
                     Dim lb1 As ListBoxNC
                     lb1 = Me.VarsListBox
-                    If LB > 0 Then
+                    If LB > 0 And LB <= _variableCount Then
                         _searchText = ColumnNames(LB)
                         lb1.SelectedItems.Add(_searchText)
                     Else
