@@ -34,8 +34,8 @@ Partial Public NotInheritable Class VarSelFrm
                     ReturnOK = False
                 End If
             End If
-            VSFrm.Dispose()
         End If
+        VSFrm.Dispose()
 
         If ReturnOK = True Then
             Return DialogResult.OK
@@ -64,8 +64,8 @@ Partial Public NotInheritable Class VarSelFrm
                     ReturnOK = False
                 End If
             End If
-            VSFrm.Dispose()
         End If
+        VSFrm.Dispose()
 
         If ReturnOK = True Then
             Return DialogResult.OK
