@@ -126,9 +126,9 @@ Public NotInheritable Class MyExtendSelectionLeft : Inherits FarPoint.Win.Spread
 
             If column < newAdjustRow Or column > newAdjustColumn Then
                 If Not .ActiveColumnIndex = .ColumnCount - 1 Then
-                    spread.ShowColumn(spread.GetActiveColumnViewportIndex(), column, HorizontalPosition.Right)
+                    spread.ShowColumn(spread.GetActiveColumnViewportIndex(), column, HorizontalPosition.Left)
                 Else
-                    If Not (column = 0) Then spread.ShowColumn(spread.GetActiveColumnViewportIndex(), column, HorizontalPosition.Right)
+                    If Not (column = 0) Then spread.ShowColumn(spread.GetActiveColumnViewportIndex(), column, HorizontalPosition.Left)
                 End If
             End If
 
