@@ -77,9 +77,9 @@ namespace Extreme
             }
 
             /// <summary>
-            /// One pair is enough to report here, while DecimalCorrelation and Correlation&lt;A&gt; require two.
+            /// This reports a value from two pairs on, as DecimalCorrelation and Correlation&lt;A&gt; do.
             /// </summary>
-            public bool HasValue => n > 0;
+            public bool HasValue => n > 1;
         }
 
         #endregion
