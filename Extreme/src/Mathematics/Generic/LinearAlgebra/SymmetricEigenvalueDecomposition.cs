@@ -206,9 +206,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <value>
         /// Returns a three-element array containing
         /// <list type="table">
-        /// <item><term>Item[0]</term><description>The transpose of the matrix of eigenvectors.</description></item>
+        /// <item><term>Item[0]</term><description>The matrix of eigenvectors.</description></item>
         /// <item><term>Item[1]</term><description>The diagonal matrix containing the eigenvalues.</description></item>
-        /// <item><term>Item[2]</term><description>The matrix of eigenvectors.</description></item>
+        /// <item><term>Item[2]</term><description>The transpose of the matrix of eigenvectors.</description></item>
         /// </list>
         /// </value>
         public override ReadOnlyCollection<Matrix<A>> Factors
@@ -218,14 +218,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 this.Decompose();
 
                 // The factor list is built once and cached; it holds the eigenvector matrix itself
-                // as its last item, so both share the same instance.
+                // as its first item, so both share the same instance.
                 if (ReferenceEquals(this.factors, null))
                 {
                     var f = new Matrix<A>[]
                         {
-                            this.Eigenvectors.Transpose(),
+                            this.Eigenvectors,
                             Matrix<A>.CreateDiagonal(this.Eigenvalues),
-                            this.Eigenvectors
+                            this.Eigenvectors.Transpose()
                         };
                     this.factors = new ReadOnlyCollection<Matrix<A>>(f);
                 }
