@@ -66,11 +66,11 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 		var eigenvalues = Eigenvalues;
 		var vectors = Eigenvectors;
 		var inv = Matrix<Complex<T>>.CreateHermitian(eigenvalues.Length);
-		// Sums (1/λi) times the outer product of row i of the eigenvectors; the real part is used
-		// because the eigenvalues are real.
+		// Sums (1/λi) times the outer product of column i of the eigenvectors; the real part is
+		// used because the eigenvalues are real.
 		for (int i = 0; i < eigenvalues.Length; ++i)
 		{
-			inv.AddOuterProduct((Complex<T>)Operations<T>.Reciprocal(eigenvalues[i].Re), vectors.GetRow(i));
+			inv.AddOuterProduct((Complex<T>)Operations<T>.Reciprocal(eigenvalues[i].Re), vectors.GetColumn(i));
 		}
 
 		return inv;
