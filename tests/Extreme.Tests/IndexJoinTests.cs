@@ -45,5 +45,36 @@ namespace Extreme.Tests
             Assert.Equal(2, index.LookupNearest(new DateTime(2020, 1, 21), Direction.Backward));
             Assert.Equal(-1, index.LookupNearest(new DateTime(2020, 2, 1), Direction.Forward));
         }
+
+        [Fact]
+        public void RecurrenceOffsetsStartFromThePeriodStart()
+        {
+            var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+            System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.InvariantCulture;
+            try
+            {
+                // Monthly from 15 March falls on the first of each month.
+                var months = Index.CreateDateRange(new DateTime(2020, 3, 15), 2, Recurrence.StartOfMonth);
+                Assert.Equal(new[] { new DateTime(2020, 3, 1), new DateTime(2020, 4, 1) }, months);
+                // Weeks start on Sunday here; the second day of the week of Wednesday 8 January
+                // 2020 is Monday 6 January.
+                var weeks = Index.CreateDateRange(new DateTime(2020, 1, 8), 2, Recurrence.Weekly.Day(2));
+                Assert.Equal(new[] { new DateTime(2020, 1, 6), new DateTime(2020, 1, 13) }, weeks);
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+            }
+        }
+
+        [Fact]
+        public void ExactIndexKeepsKeysAddedAfterTheyWereRead()
+        {
+            var index = ExactIndex<string>.Create(new[] { "a", "b" });
+            Assert.Equal("b", index.GetValue(1));
+            Assert.Equal(2, index.Lookup("c", false));
+            Assert.Equal("c", index.GetValue(2));
+            Assert.Equal(new[] { "a", "b", "c" }, index.Keys);
+        }
     }
 }
