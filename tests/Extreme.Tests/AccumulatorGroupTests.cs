@@ -35,5 +35,23 @@ namespace Extreme.Tests
             Assert.Equal(0.0, acc.CurrentValue.M3, 9);
             Assert.Equal(2.0, acc.CurrentValue.M4, 9);
         }
+
+        [Fact]
+        public void CovarianceAndCorrelationNeedTwoPairs()
+        {
+            // One pair gives 0 / 0; (1, 10) and (3, 30) give covariance 20 and correlation 1.
+            var covariance = new Accumulators.Covariance();
+            var correlation = new Accumulators.Correlation();
+            covariance.Add(1, 10);
+            correlation.Add(1, 10);
+            Assert.False(covariance.HasValue);
+            Assert.False(correlation.HasValue);
+            covariance.Add(3, 30);
+            correlation.Add(3, 30);
+            Assert.True(covariance.HasValue);
+            Assert.True(correlation.HasValue);
+            Assert.Equal(20.0, covariance.CurrentValue, 12);
+            Assert.Equal(1.0, correlation.CurrentValue, 12);
+        }
     }
 }

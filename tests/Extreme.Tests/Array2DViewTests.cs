@@ -39,5 +39,20 @@ namespace Extreme.Tests
             Assert.Equal(80.0, a.Column(2)[1]);
             Assert.Equal(new double[] { 2, 5, 80 }, a.Row(1).ToArray(3));
         }
+
+        [Fact]
+        public void NativeArrayCopiesFromItsOffset()
+        {
+            var memory = System.Runtime.InteropServices.Marshal.AllocHGlobal(5 * sizeof(double));
+            try
+            {
+                System.Runtime.InteropServices.Marshal.Copy(new double[] { 1, 2, 3, 4, 5 }, 0, memory, 5);
+                Assert.Equal(new double[] { 3, 4 }, new NativeArray1D<double>(memory, 2).ToArray(2));
+            }
+            finally
+            {
+                System.Runtime.InteropServices.Marshal.FreeHGlobal(memory);
+            }
+        }
     }
 }

@@ -496,5 +496,17 @@ namespace Extreme.Tests
                 }
             }
         }
+
+        [Fact]
+        public void SymmetricIndefiniteDeterminantAndSolveWithTheLargerPivotFirst()
+        {
+            // S = [-5 1; 1 2] has pivots -5 and 2.2, the larger first: determinant -11, asked
+            // before any other call, and S [1 1] = [-4 3].
+            var s = Extreme.Mathematics.Matrix.CreateSymmetric(2, new double[] { -5, 1, 1, 2 }, MatrixTriangle.Lower);
+            Assert.Equal(-11.0, s.GetSymmetricIndefiniteDecomposition(false).GetDeterminant(), 12);
+            var x = s.GetSymmetricIndefiniteDecomposition(false).Solve(Extreme.Mathematics.Vector.Create(-4.0, 3), false);
+            Assert.Equal(1.0, x[0], 12);
+            Assert.Equal(1.0, x[1], 12);
+        }
     }
 }
