@@ -83,7 +83,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             LowerTriangularFactor = new BandMatrix<Complex<A>>(
                 MatrixTriangle.Lower, bandMatrix.RowCount,
                 Math.Min(bandMatrix.RowCount, bandMatrix.ColumnCount),
-                lowerBandwidth, MatrixDiagonal.UnitDiagonal, factorStorage.From(lowerBandwidth + upperBandwidth + 1, 0));
+                lowerBandwidth, MatrixDiagonal.UnitDiagonal, factorStorage.From(lowerBandwidth + upperBandwidth, 0));
 
             Done = true;
         }
