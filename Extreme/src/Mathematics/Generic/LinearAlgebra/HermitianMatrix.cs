@@ -1321,6 +1321,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 {
                     dense = matrix.Transpose().ToDenseMatrix();
                     rightOperation = TransposeOperation.None;
+                    resultOrder = MatrixElementOrder.ColumnMajor;
                 }
             }
 
