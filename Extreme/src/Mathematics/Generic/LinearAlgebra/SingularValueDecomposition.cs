@@ -279,7 +279,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 					{
 						LeftSingularVectors,
 						SingularValueMatrix,
-						RightSingularVectors.Transpose()
+						RightSingularVectors.ConjugateTranspose()
 					});
 				return factors;
 			}
