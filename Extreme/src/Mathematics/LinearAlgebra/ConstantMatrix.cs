@@ -350,7 +350,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 			if (rowStride == 1)
 				elementCount = 1 + Math.Abs(endRow - startRow);
 			else
-				elementCount = 1 + (Math.Abs(endRow - startRow) / rowStride);
+				elementCount = 1 + (Math.Abs(endRow - startRow) / Math.Abs(rowStride));
 
 			return new ConstantVector(elementCount, this.value);
 		}
@@ -387,7 +387,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 			if (columnStride == 1)
 				elementCount = 1 + Math.Abs(endColumn - startColumn);
 			else
-				elementCount = 1 + (Math.Abs(endColumn - startColumn) / columnStride);
+				elementCount = 1 + (Math.Abs(endColumn - startColumn) / Math.Abs(columnStride));
 
 			return new ConstantVector(elementCount, this.value);
 		}
