@@ -560,20 +560,20 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// <inheritdoc/>
         public override double[] ToArray(MatrixElementOrder elementOrder)
         {
-            // Elements are laid out column by column, with element (r, c) at r + RowCount * c.
+            // Element (r, c) is at r + RowCount * c column by column, and at c + ColumnCount * r row by row.
             var array = new double[RowCount * ColumnCount];
             if (index >= 0)
             {
                 for (int i = 0; i < Math.Min(RowCount, ColumnCount - index); i++)
                 {
-                    array[RowCount * (i + index) + i] = diagonal.GetValue(i);
+                    array[elementOrder == MatrixElementOrder.RowMajor ? ColumnCount * i + i + index : RowCount * (i + index) + i] = diagonal.GetValue(i);
                 }
             }
             else
             {
                 for (int i = 0; i < Math.Min(RowCount, ColumnCount - i); i++)
                 {
-                    array[-index + RowCount * i + i] = diagonal.GetValue(i);
+                    array[elementOrder == MatrixElementOrder.RowMajor ? ColumnCount * (i - index) + i : -index + RowCount * i + i] = diagonal.GetValue(i);
                 }
             }
             return array;
