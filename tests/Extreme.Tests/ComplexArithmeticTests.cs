@@ -58,5 +58,14 @@ namespace Extreme.Tests
             Assert.Equal(5.0, Operations<double>.Hypot(3.0, -4.0), 12);
             Assert.Equal(-1.0, Operations<double>.MinusOne);
         }
+
+        [Fact]
+        public void GenericComplexAsinKeepsATinyImaginaryPart()
+        {
+            // asin(0.5 + iy) = pi/6 + iy/sqrt(1 - 0.25) to first order in y.
+            Complex<double> r = default(ComplexOperations<double>).Asin(new Complex<double>(0.5, 1e-20));
+            Assert.Equal(System.Math.PI / 6, r.Re, 14);
+            Assert.Equal(1 / System.Math.Sqrt(0.75), r.Im * 1e20, 12);
+        }
     }
 }

@@ -1,6 +1,7 @@
 using System;
 using Extreme.Mathematics;
 using Extreme.Mathematics.Curves;
+using Extreme.Mathematics.Curves.Nonlinear;
 using Xunit;
 
 public class CurveFitTests
@@ -65,5 +66,28 @@ public class CurveFitTests
         fresh.Fit();
         Assert.Equal(fresh.BestFitParameters[0], fitter.BestFitParameters[0], 10);
         Assert.Equal(fresh.BestFitParameters[1], fitter.BestFitParameters[1], 10);
+    }
+
+    [Fact]
+    public void NonlinearCurveSlopesAndParameterDerivatives()
+    {
+        // 4PL with a = 0, b = 2, c = 4, n = 1 is 2x/(4 + x): its slope at 0 is (b - a)/c = 0.5.
+        var logistic = new FourParameterLogisticCurve();
+        logistic.Parameters[0] = 0; logistic.Parameters[1] = 2; logistic.Parameters[2] = 4; logistic.Parameters[3] = 1;
+        Assert.Equal(0.5, logistic.SlopeAt(0), 12);
+
+        // Lorentz with offset 0.5, center 1, width 2, area 3 at x = 2.5: D = 4 * 1.5^2 + 4 = 13, so
+        // d/dcenter = (2A/pi) 8 c (x - b)/D^2 and d/dwidth = (2A/pi)(4 (x - b)^2 - c^2)/D^2.
+        var lorentz = new LorentzCurve();
+        lorentz.Parameters[0] = 0.5; lorentz.Parameters[1] = 1; lorentz.Parameters[2] = 2; lorentz.Parameters[3] = 3;
+        var derivatives = new Extreme.Mathematics.LinearAlgebra.DenseVector(4);
+        lorentz.FillPartialDerivatives(2.5, derivatives);
+        Assert.Equal(6 / Math.PI * 24 / 169, derivatives[1], 12);
+        Assert.Equal(6 / Math.PI * 5 / 169, derivatives[2], 12);
+
+        // The forward-difference step must move a large negative parameter: d/doffset is 1.
+        lorentz.Parameters[0] = -1e9;
+        lorentz.FillNumericalPartialDerivatives(2.5, derivatives);
+        Assert.Equal(1.0, derivatives[0], 6);
     }
 }

@@ -72,5 +72,119 @@ namespace Extreme.Tests
             whole.GetSubvector(0, 6, 2).CopyTo(whole.GetSubvector(4, 12, 2), 1);
             Assert.Equal(new double[] { 4, 0, 2, 4, 6 }, new[] { complex[4].Re, complex[6].Re, complex[8].Re, complex[10].Re, complex[12].Re });
         }
+
+        [Fact]
+        public void BandLUFactorsHoldTheMultipliers()
+        {
+            // A = [1 2 0; 3 4 5; 0 6 7]: column 0 pivots on 3 (multiplier 1/3), column 1 on 6
+            // (multiplier (2/3)/6 = 1/9); L holds them below its unit diagonal.
+            var a = Matrix<double>.CreateBanded(3, 3, 1, 1);
+            var c = Matrix<Complex<double>>.CreateBanded(3, 3, 1, 1);
+            double[,] values = { { 1, 2, 0 }, { 3, 4, 5 }, { 0, 6, 7 } };
+            for (int i = 0; i < 3; i++)
+                for (int j = System.Math.Max(0, i - 1); j <= System.Math.Min(2, i + 1); j++)
+                {
+                    a[i, j] = values[i, j];
+                    c[i, j] = new Complex<double>(values[i, j], 0);
+                }
+            var l = a.GetLUDecomposition(false).LowerTriangularFactor;
+            var cl = c.GetLUDecomposition(false).LowerTriangularFactor;
+            Assert.Equal(1.0 / 3, l[1, 0], 14);
+            Assert.Equal(1.0 / 9, l[2, 1], 14);
+            Assert.Equal(0.0, l[2, 0]);
+            Assert.Equal(1.0 / 3, cl[1, 0].Re, 14);
+            Assert.Equal(1.0 / 9, cl[2, 1].Re, 14);
+            Assert.Equal(0.0, cl[2, 0].Re);
+        }
+
+        [Fact]
+        public void DecompositionConstantAndDiagonalMatricesMultiplyAVector()
+        {
+            // [3 5; 1 2] needs no row interchange, so L U is the matrix itself: A x = [13 5] and
+            // A' x = [5 9] for x = [1 2].
+            var lu = Matrix<double>.Create(new double[,] { { 3, 5 }, { 1, 2 } }).GetLUDecomposition(false);
+            var x = Vector<double>.Create(1.0, 2.0);
+            Assert.Equal(new double[] { 13, 5 }, LinearOperator<double>.MultiplyInto(lu, TransposeOperation.None, x, null).ToArray());
+            Assert.Equal(new double[] { 5, 9 }, LinearOperator<double>.MultiplyInto(lu, TransposeOperation.Transpose, x, null).ToArray());
+
+            // Every element of a constant 2 by 3 matrix of 2 times [1 2 3] is 2 * 6.
+            var constant = Matrix<double>.CreateConstant(2, 3, 2.0);
+            Assert.Equal(new double[] { 12, 12 }, LinearOperator<double>.MultiplyInto(constant, Vector<double>.Create(1.0, 2.0, 3.0), null).ToArray());
+
+            // diag(i, 2)^H [1 1] = [-i 2].
+            var diagonal = Matrix<Complex<double>>.CreateDiagonal(Vector<Complex<double>>.Create(new Complex<double>(0, 1), new Complex<double>(2, 0)));
+            var product = LinearOperator<Complex<double>>.MultiplyInto(diagonal, TransposeOperation.ConjugateTranspose,
+                Vector<Complex<double>>.Create(new Complex<double>(1, 0), new Complex<double>(1, 0)), null);
+            Assert.Equal(new Complex<double>(0, -1), product[0]);
+            Assert.Equal(new Complex<double>(2, 0), product[1]);
+        }
+
+        [Fact]
+        public void DiagonalMatrixRowMajorArrayAndRank()
+        {
+            // diag(1, 2, 3) as 3 by 4, row by row.
+            var d = Matrix<double>.CreateDiagonal(3, 4, Vector<double>.Create(1.0, 2.0, 3.0));
+            Assert.Equal(new double[] { 1, 0, 0, 0, 0, 2, 0, 0, 0, 0, 3, 0 }, d.ToArray(MatrixElementOrder.RowMajor));
+            Assert.Equal(0, Matrix<double>.CreateDiagonal(Vector<double>.Create(0.0, 0.0)).Rank());
+        }
+
+        [Fact]
+        public void HermitianMatrixConjugatesTheMirroredHalf()
+        {
+            // H = [1 4-5i; 4+5i 2], written below the stored upper triangle.
+            var h = Matrix<Complex<double>>.CreateHermitian(2);
+            h[0, 0] = new Complex<double>(1, 0);
+            h[1, 1] = new Complex<double>(2, 0);
+            h[1, 0] = new Complex<double>(4, 5);
+            Assert.Equal(new Complex<double>(4, 5), h[1, 0]);
+            Assert.Equal(new Complex<double>(4, -5), h[0, 1]);
+            Assert.Equal(new Complex<double>(4, 5), h.GetDiagonal(-1)[0]);
+
+            // conj(H) [i 1] = [1 4+5i; 4-5i 2] [i 1] = [4+6i, 2+4i+5].
+            var product = LinearOperator<Complex<double>>.MultiplyInto(h, TransposeOperation.Conjugate,
+                Vector<Complex<double>>.Create(new Complex<double>(0, 1), new Complex<double>(1, 0)), null);
+            Assert.Equal(new Complex<double>(4, 6), product[0]);
+            Assert.Equal(new Complex<double>(7, 4), product[1]);
+
+            // i [1 1 1] [1 1 1]^H i^H has every element 1, added through the lower triangle.
+            var lower = Matrix<Complex<double>>.CreateHermitian(3, new Complex<double>[9], MatrixTriangle.Lower);
+            lower.AddOuterProduct(new Complex<double>(1, 0), Vector<Complex<double>>.CreateConstant(3, new Complex<double>(0, 1)));
+            for (int i = 0; i < 3; i++)
+                for (int j = 0; j < 3; j++)
+                    Assert.Equal(new Complex<double>(1, 0), lower[i, j]);
+        }
+
+        [Fact]
+        public void HermitianMatrixSwapsAndScalesRowsAndColumns()
+        {
+            // Element (i, j) of the lower-stored A is 10 i + j below the diagonal; swapping 0 and 2
+            // gives P A P.
+            var a = Matrix<double>.CreateHermitian(4, new double[16], MatrixTriangle.Lower);
+            for (int i = 0; i < 4; i++)
+                for (int j = 0; j <= i; j++)
+                    a[i, j] = i == j ? i + 1 : 10 * i + j;
+            var before = a.ToDenseMatrix();
+            a.SwapRowsAndColumns(0, 2);
+            int[] p = { 2, 1, 0, 3 };
+            for (int i = 0; i < 4; i++)
+                for (int j = 0; j < 4; j++)
+                    Assert.Equal(before[p[i], p[j]], a[i, j]);
+
+            // diag(1, 2, 3) B diag(1, 2, 3) on the stored upper triangle of B = [1 1 2; 1 2 12; 2 12 3].
+            var b = Matrix<double>.CreateHermitian(3, new double[9], MatrixTriangle.Upper);
+            b[0, 0] = 1; b[0, 1] = 1; b[0, 2] = 2; b[1, 1] = 2; b[1, 2] = 12; b[2, 2] = 3;
+            b.ScaleRowsAndColumns(Vector<double>.Create(1.0, 2.0, 3.0));
+            Assert.Equal(new double[] { 1, 2, 6, 2, 8, 72, 6, 72, 27 }, b.ToArray(MatrixElementOrder.RowMajor));
+        }
+
+        [Fact]
+        public void AggregateRowsByGroupsTheColumnsOfEachRow()
+        {
+            // Columns 0 and 2 form group 0 and columns 1 and 3 group 1: one row of group sums per row.
+            var m = Matrix<double>.Create(new double[,] { { 1, 2, 3, 4 }, { 5, 6, 7, 8 }, { 9, 10, 11, 12 } });
+            var result = m.AggregateRowsBy<double>((IGrouping)Grouping.Group(new[] { 0, 1, 0, 1 }), Aggregators.Sum);
+            Assert.Equal(3, result.RowCount);
+            Assert.Equal(new double[] { 4, 6, 12, 14, 20, 22 }, result.ToArray(MatrixElementOrder.RowMajor));
+        }
     }
 }
