@@ -175,6 +175,23 @@ namespace Extreme.Tests
             b[0, 0] = 1; b[0, 1] = 1; b[0, 2] = 2; b[1, 1] = 2; b[1, 2] = 12; b[2, 2] = 3;
             b.ScaleRowsAndColumns(Vector<double>.Create(1.0, 2.0, 3.0));
             Assert.Equal(new double[] { 1, 2, 6, 2, 8, 72, 6, 72, 27 }, b.ToArray(MatrixElementOrder.RowMajor));
+
+            // For a 3 by 2 matrix of ones, the Left outer product is 2 by 2 with every element 3.
+            var outer = HermitianMatrix<double>.FromOuterProduct(Matrix<double>.CreateConstant(3, 2, 1.0));
+            Assert.Equal(new double[] { 3, 3, 3, 3 }, outer.ToArray());
+        }
+
+        [Fact]
+        public void BandVectorCopyAndSubvectorLeaveTheRestAlone()
+        {
+            // [0 5 0] copied to positions 2 to 4 of a band over all of 1..8 changes only those.
+            var target = new BandVector<double>(8, 0, 7, new double[] { 1, 2, 3, 4, 5, 6, 7, 8 });
+            new BandVector<double>(3, 1, 1, new double[] { 5 }).CopyTo(target, 2);
+            Assert.Equal(new double[] { 1, 2, 0, 5, 0, 6, 7, 8 }, target.ToArray());
+
+            // Elements 0 to 2 lie before a band that starts at 3.
+            var v = new BandVector<double>(6, 3, 4, new double[] { 1, 2 });
+            Assert.Equal(new double[] { 0, 0, 0 }, v.GetSubvector(0, 2).ToArray());
         }
 
         [Fact]
