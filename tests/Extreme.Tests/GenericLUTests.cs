@@ -219,5 +219,13 @@ namespace Extreme.Tests
                 Assert.Equal(0.0, c[i, 0].Im, 12);
             }
         }
+
+        [Fact]
+        public void LUConditionNumberIsTheNormTimesTheInverseNorm()
+        {
+            // diag(1, 4) has one-norm 4 and inverse one-norm 1.
+            var d = Matrix<double>.CreateDiagonal(Vector<double>.Create(new double[] { 1, 4 }));
+            Assert.Equal(4.0, d.GetLUDecomposition().EstimateConditionNumber(), 10);
+        }
     }
 }

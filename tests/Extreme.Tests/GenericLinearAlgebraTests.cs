@@ -203,5 +203,78 @@ namespace Extreme.Tests
             Assert.Equal(3, result.RowCount);
             Assert.Equal(new double[] { 4, 6, 12, 14, 20, 22 }, result.ToArray(MatrixElementOrder.RowMajor));
         }
+
+        [Fact]
+        public void TransposedAndStridedMatrixViewsReadTheViewedElements()
+        {
+            // A = [1 2 3; 4 5 6]. Row 1, columns 0 and 2, transposed, is the column [4; 6].
+            var a = Matrix<double>.Create(2, 3, new double[] { 1, 4, 2, 5, 3, 6 }, MatrixElementOrder.ColumnMajor);
+            var v = a.GetSubmatrix(1, 1, 1, 0, 2, 2, TransposeOperation.Transpose);
+            Assert.Equal(new[] { 2, 1 }, new[] { v.RowCount, v.ColumnCount });
+            Assert.Equal(new[] { 4.0, 6.0 }, new[] { v[0, 0], v[1, 0] });
+
+            // Columns 0 and 2 give [1 3; 4 6]; its transpose and conjugate transpose are [1 4; 3 6].
+            var s = a.GetSubmatrix(0, 1, 1, 0, 2, 2, TransposeOperation.None);
+            foreach (var t in new[] { s.Transpose(), s.ConjugateTranspose() })
+            {
+                Assert.Equal(new[] { 2, 2 }, new[] { t.RowCount, t.ColumnCount });
+                Assert.Equal(new[] { 1.0, 4.0, 3.0, 6.0 }, new[] { t[0, 0], t[0, 1], t[1, 0], t[1, 1] });
+            }
+        }
+
+        [Fact]
+        public void WideUpperTriangularTimesTransposedSymmetricMatchesTheDenseProduct()
+        {
+            var u = TriangularMatrix<double>.ExtractUpperTriangle(
+                Matrix<double>.Create(2, 3, new double[] { 1, 0, 2, 3, 4, 5 }, MatrixElementOrder.ColumnMajor));
+            var s = SymmetricMatrix<double>.FromOuterProduct(
+                Matrix<double>.Create(3, 3, new double[] { 1, 2, 0, 0, 1, 1, 1, 0, 2 }, MatrixElementOrder.ColumnMajor));
+            var product = Matrix<double>.MultiplyInto(u, TransposeOperation.None, s, TransposeOperation.Transpose, null);
+            var expected = Matrix<double>.MultiplyInto(u.ToDenseMatrix(), TransposeOperation.None,
+                s.ToDenseMatrix(), TransposeOperation.None, null);
+            for (int i = 0; i < 2; i++)
+                for (int j = 0; j < 3; j++)
+                    Assert.Equal(expected[i, j], product[i, j], 10);
+        }
+
+        [Fact]
+        public void SymmetricOuterProductWithAMiddleMatrixGivesATransposeBA()
+        {
+            // A = [1 2 3; 4 5 6], B = diag(2, 1): A'BA has (0,0) = 2 + 16 and (1,2) = 12 + 30.
+            var a = Matrix<double>.Create(2, 3, new double[] { 1, 4, 2, 5, 3, 6 }, MatrixElementOrder.ColumnMajor);
+            var b = Matrix<double>.Create(2, 2, new double[] { 2, 0, 0, 1 }, MatrixElementOrder.ColumnMajor);
+            var s = SymmetricMatrix<double>.FromOuterProduct(a, b, MatrixOperationSide.Left);
+            Assert.Equal(new[] { 18.0, 42.0 }, new[] { s[0, 0], s[1, 2] });
+        }
+
+        [Fact]
+        public void ThinSvdGivesItsFactorsBeforeAndAfterDecomposing()
+        {
+            var a = Matrix<double>.Create(3, 2, new double[] { 1, 2, 3, 4, 5, 7 }, MatrixElementOrder.ColumnMajor);
+            var thin = Extreme.Mathematics.LinearAlgebra.SingularValueDecompositionFactors.Thin;
+            Assert.Equal(3, a.GetSingularValueDecomposition(thin).Factors.Count);
+            var svd = a.GetSingularValueDecomposition(thin);
+            svd.Decompose();
+            Assert.Equal(3, svd.Factors.Count);
+        }
+
+        [Fact]
+        public void SignalMatrixStridedColumnSkipsRows()
+        {
+            var m = new Extreme.Mathematics.Generic.SignalProcessing.ComplexConjugateSignalMatrix<double>(4, 4);
+            for (int r = 0; r < 4; r++)
+                m[r, 0] = new Complex<double>(r + 1, 0);
+            var column = m.GetColumn(0, 0, 3, 2);
+            Assert.Equal(2, column.Length);
+            Assert.Equal(new[] { 1.0, 3.0 }, new[] { column[0].Re, column[1].Re });
+        }
+
+        [Fact]
+        public void SparseVectorMaxAndMinIndexWithAllEntriesNegative()
+        {
+            var v = Vector<double>.CreateSparse(3, new[] { 0, 1, 2 }, new double[] { -3, -1, -2 });
+            Assert.Equal(1, v.MaxIndex());
+            Assert.Equal(0, v.MinIndex());
+        }
     }
 }
