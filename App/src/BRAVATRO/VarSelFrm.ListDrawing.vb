@@ -177,7 +177,7 @@ Namespace BRAVATRO
                     ' Measured before srcName is replaced by the bracketed label, so the label
                     ' starts right after the name. xstart already includes _firstTextOffset when
                     ' column names are shown.
-                    TextSize = Me.CreateGraphics.MeasureString(srcName, VarsListBox.Font).Width
+                    TextSize = e.Graphics.MeasureString(srcName, VarsListBox.Font).Width
                     If itemSelected Then
                         If textBrush.Color = Drawing.Color.Black Then
                             textBrush.Color = Drawing.Color.White
@@ -320,7 +320,7 @@ Namespace BRAVATRO
 
             If _isClosing Then
                 If Me._itemLabels(vnum + 1) <> "" Then
-                    TextSize = Me.CreateGraphics.MeasureString(srcName, VarsListBox.Font).Width
+                    TextSize = e.Graphics.MeasureString(srcName, VarsListBox.Font).Width
                     If itemSelected Then
                         If textBrush.Color = Drawing.Color.Black Then
                             textBrush.Color = Drawing.Color.White
