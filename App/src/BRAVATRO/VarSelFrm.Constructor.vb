@@ -240,7 +240,9 @@ Partial Public NotInheritable Class VarSelFrm
         ' The width is measured with the list font on the prefix text plus the variable count, so
         ' it grows with digits: 1200 is wider than 12. This needs _variableCount, so it must come
         ' after the lists are loaded.
-        _firstTextOffset = Me.CreateGraphics.MeasureString(StringTable2.GetText(50052) & _variableCount, VarsListBox.Font).Width
+        Using G As System.Drawing.Graphics = CreateGraphics()
+            _firstTextOffset = G.MeasureString(StringTable2.GetText(50052) & _variableCount, VarsListBox.Font).Width
+        End Using
 
         ' BuildSheet runs last, once every list and flag above is set.
         BuildSheet()
