@@ -97,7 +97,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
             Dim TPage As System.Windows.Forms.TabPage
             Dim TControl As Control
             For Each TPage In TabControlNC1.Controls
-                For Each TControl In TPage.Controls
+                For Each TControl In New System.Collections.ArrayList(TPage.Controls)
                     Panel_ConditionEditor.Controls.Add(TControl)
                 Next
             Next
