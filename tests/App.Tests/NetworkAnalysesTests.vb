@@ -24,7 +24,8 @@ Public Class NetworkAnalysesTests
         Return f
     End Function
 
-    Private Shared Sub RunOnArcs(run As Action, sizes() As Double)
+    Private Shared Sub RunOnArcs(run As Action, sizes() As Double, Optional arcList As Network.Arc() = Nothing)
+        If arcList Is Nothing Then arcList = Arcs
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim columns As Integer = ReportSettings.SortColumnIndex
         ReportSettings.SortColumnIndex = 100
@@ -35,8 +36,8 @@ Public Class NetworkAnalysesTests
         ReportSettings.EditorHost = frm
         Try
             For r As Integer = 1 To 5
-                ExportHelpers.SetCellValueSafe(sheet, r, 60, Node(Arcs(r).ToNode))
-                ExportHelpers.SetCellValueSafe(sheet, r, 61, Node(Arcs(r).FromNode))
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, Node(arcList(r).ToNode))
+                ExportHelpers.SetCellValueSafe(sheet, r, 61, Node(arcList(r).FromNode))
                 ExportHelpers.SetCellValueSafe(sheet, r, 62, sizes(r))
             Next
             run()
@@ -90,6 +91,26 @@ Public Class NetworkAnalysesTests
                       End Using
                   End Sub, New Double() {0, 3, 2, 1, 2, 3})
         Assert.Equal(5.0, CDbl(GetField(route, "OptimalValue")), 6)
+    End Sub
+
+    <Fact>
+    Public Sub ShortestRouteTakesAnArcAgainstAnEarlierOne()
+        ' Arcs are one-way: 3-2 (1) is kept beside the earlier 2-3 (5), so the route 1-3-2-4 is 3
+        ' long; without 3-2 only the direct 1-4 (10) is left.
+        Dim route As New BRAVATRO.ShortestRouteCode()
+        SetField(route, "TopFac", New StatisticalTypes.FactorType() {Nothing, NodeColumn(61), NodeColumn(60)})
+        SetField(route, "AllFactors", New StatisticalTypes.FactorType() {Nothing, NodeColumn(62)})
+        SetField(route, "IFac", 2)
+        SetField(route, "EndRes", 5)
+        SetField(route, "StartNode", 1)
+        SetField(route, "EndNode", 4)
+        SetField(route, "Section2", Report("Shortest route"))
+        RunOnArcs(Sub()
+                      Using panel As New BRAVATRO.PanelFrm()
+                          route.Run(367, New PlotData.VariableInfo(10) {}, panel)
+                      End Using
+                  End Sub, New Double() {0, 1, 5, 1, 1, 10}, {Nothing, Arc(1, 3, 1), Arc(2, 3, 5), Arc(3, 2, 1), Arc(2, 4, 1), Arc(1, 4, 10)})
+        Assert.Equal(3.0, CDbl(GetField(route, "OptimalValue")), 6)
     End Sub
 
     <Fact>

@@ -17,6 +17,7 @@ Public Class PairedProportionsTests
     End Function
 
     Private LastCrossTab As CrossTabModule.CrossTab22Type
+    Private LastAnalysis As BRAVATRO.Props2corr2014
 
     Private Function RunAnalysis(procId As Integer, records As PlotData.VariableInfo()) As Context.ColumnOptionsType
         Dim analysis As New BRAVATRO.Props2corr2014()
@@ -33,6 +34,7 @@ Public Class PairedProportionsTests
             ReportSettings.EditorHost = Nothing
             frm.Dispose()
         End Try
+        LastAnalysis = analysis
         LastCrossTab = CType(GetType(BRAVATRO.Props2corr2014).GetField("_crossTab", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(analysis), CrossTabModule.CrossTab22Type)
         Return CType(GetType(BRAVATRO.Props2corr2014).GetField("ColumnOptions", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(analysis), Context.ColumnOptionsType)
     End Function
@@ -77,6 +79,16 @@ Public Class PairedProportionsTests
         Assert.Equal(1, co.SamplingMethodCode)
         Assert.Equal(z, co.SecondSample.Statistic, 9)
         Assert.Equal(MathHelper2.NormalCdf(-z), co.SecondSample.PValue, 12)
+    End Sub
+
+    <Fact>
+    Public Sub TheChartTableHoldsTheFourCellCounts()
+        ' The correlation chart plots the unformatted table (CopyResultsToGrid with False): its
+        ' 2 x 2 grid holds the cells 20, 10, 4, 16, not the row and column totals.
+        RunAnalysis(339, PairedTable(95, 0.05))
+        Dim cells(2, 2) As Object, rowTotals(2) As Object, columnTotals(2) As Object
+        GetType(BRAVATRO.Props2corr2014).GetMethod("CopyResultsToGrid", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(LastAnalysis, New Object() {cells, Nothing, rowTotals, columnTotals, False})
+        Assert.Equal({20.0, 10.0, 4.0, 16.0}, {CDbl(cells(1, 1)), CDbl(cells(1, 2)), CDbl(cells(2, 1)), CDbl(cells(2, 2))})
     End Sub
 
     <Fact>
