@@ -174,6 +174,25 @@ Public Class DataDialogJobsTests
     End Sub
 
     <Fact>
+    Public Sub APickerOpenedAtANumberPastTheVariablesSelectsNone()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetWorkbook()
+        grid.GrdFrmLoadedFlag = True
+        Try
+            grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Height")
+            ' The single-selection picker parses the index it was opened at when it is shown.
+            Using picker As New BRAVATRO.VarSelFrm("0", False, True, "", "", grid, True, ImportSettings.VariableField.Header2)
+                picker.EnteredValue = CStr(CInt(GetField(picker, "_variableCount")) + 1)
+                RunStep(picker, "ParseExpression")
+                Assert.Equal("", CStr(GetField(picker, "_searchText")))
+            End Using
+        Finally
+            grid.GrdFrmLoadedFlag = False
+            ReportSettings.DataEntryMode = 0
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ANameDialogRenameMadeUniqueShowsInTheVariableSheet()
         Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
         grid.ResetWorkbook()
