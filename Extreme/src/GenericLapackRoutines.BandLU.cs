@@ -303,13 +303,13 @@ namespace Extreme
 								if (jp + jj < j + kl + 1) 
                                 {
                                     la.Swap(jb,
-                                        columnj.From(kv + jj - j + 1),
-                                        columnj.From(kv + jp + jj - j));
+                                        a.VectorFrom(kv + jj - j + 1, j, ldab - 1),
+                                        a.VectorFrom(kv + jp + jj - j, j, ldab - 1));
                                 } 
                                 else 
 								{
                                     la.Swap(jj - j,
-                                        columnj.From(kv + jj - j + 1),
+                                        a.VectorFrom(kv + jj - j + 1, j, ldab - 1),
                                         work31.Row(jp + jj - j - kl - 1));
                                     la.Swap(j + jb - jj,
                                         a.VectorFrom(kv + 1, jj, ldab - 1),
@@ -460,11 +460,11 @@ namespace Extreme
 						{
 							if (jp + jj < j + kl + 1)
 							{
-                                la.Swap(jj - j, columnj.From(kv + jj - j + 1), columnj.From(kv + jp + jj - j));
+                                la.Swap(jj - j, a.VectorFrom(kv + jj - j + 1, j, ldab - 1), a.VectorFrom(kv + jp + jj - j, j, ldab - 1));
 							}
 							else
                             {
-                                la.Swap(jj - j, columnj.From(kv + jj - j + 1), work31.Row(jp + jj - j - kl - 1));
+                                la.Swap(jj - j, a.VectorFrom(kv + jj - j + 1, j, ldab - 1), work31.Row(jp + jj - j - kl - 1));
 							}
 						}
 
