@@ -608,9 +608,9 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex {
    matrix.CloneData();
 
    if (side == MatrixOperationSide.Left)
-    return matrix.ScaleColumns(diagonal);
-   else
     return matrix.ScaleRows(diagonal);
+   else
+    return matrix.ScaleColumns(diagonal);
   }
   public override int Rank(double tolerance) {
    int rank = 0;
