@@ -469,14 +469,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
           result = CoreImplementations<T>.LinearAlgebra.
             DotProduct(end - start,
             bv.Storage.From(start - bv.startIndex), storage.From(start - startIndex));
-        // Adds the other vector's stored value at this unit's position. This uses the else branch
-        // even when unit is None.
+        // Adds the other vector's stored value at this unit's position.
         if (unit == UnitPosition.Start)
         {
           if (bv.startIndex < startIndex && bv.endIndex >= startIndex)
             result = Operations<T>.Add(result, bv.Storage[startIndex - bv.startIndex - 1]);
         }
-        else
+        else if (unit == UnitPosition.End)
         {
           if (bv.endIndex > endIndex && bv.startIndex <= endIndex)
             result = Operations<T>.Add(result, bv.Storage[endIndex - bv.startIndex]);
@@ -516,18 +515,18 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         }
         else
         {
-          if (ubv.endIndex > endIndex && ubv.startIndex <= endIndex)
+          if (unit == UnitPosition.End && ubv.endIndex > endIndex && ubv.startIndex <= endIndex)
             result = Operations<T>.Add(result, ubv.storage[endIndex - ubv.startIndex]);
           if (ubv.unit == UnitPosition.Start)
           {
             if (startIndex < ubv.startIndex && endIndex >= ubv.startIndex)
               result = Operations<T>.Add(result, storage[ubv.startIndex - startIndex - 1]);
-            else if (ubv.startIndex - 1 == endIndex)
+            else if (unit == UnitPosition.End && ubv.startIndex - 1 == endIndex)
               result = Operations<T>.Add(result, Operations<T>.One);
           }
           else if (ubv.unit == UnitPosition.End)
           {
-            if (ubv.endIndex == endIndex)
+            if (unit == UnitPosition.End && ubv.endIndex == endIndex)
               result = Operations<T>.Add(result, Operations<T>.One);
             else if (endIndex > ubv.endIndex && startIndex <= ubv.endIndex)
               result = Operations<T>.Add(result, storage[ubv.endIndex - startIndex]);
@@ -882,7 +881,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 storage.Values, storage.Offset, storage.Stride, true);
             else
               result = new UnitBandVector<T>(length, this.startIndex - startIndex,
-                Math.Min(length, this.endIndex - startIndex) - 1, unit,
+                Math.Min(length, this.endIndex - startIndex) - (unit == UnitPosition.End ? 0 : 1), unit,
                 storage.Values, storage.Offset, storage.Stride, true);
           }
         }
@@ -895,9 +894,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
           if (startIndex + length < this.endIndex)
             result = Vector<T>.Create(length, storage.Values, offset, storage.Stride);
           else
-            result = new UnitBandVector<T>(length, 0, this.endIndex - startIndex - 1, unit, 
-              storage.Values, offset, storage.Stride, true);
+            result = new UnitBandVector<T>(length, 0, this.endIndex - startIndex - (unit == UnitPosition.End ? 0 : 1),
+              unit == UnitPosition.Start ? UnitPosition.None : unit, storage.Values, offset, storage.Stride, true);
         }
+        else if (unit == UnitPosition.End && startIndex == this.endIndex)
+          result = new UnitBandVector<T>(length, 0, 0, unit, storage.Values, storage.Offset, storage.Stride, true);
         else
           result = new ConstantVector<T>(length, Operations<T>.Zero);
       }
