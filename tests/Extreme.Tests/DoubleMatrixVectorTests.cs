@@ -70,5 +70,49 @@ namespace Extreme.Tests
             Assert.Equal(1.5, inv[1, 0], 12);
             Assert.Equal(-0.5, inv[1, 1], 12);
         }
+
+        [Fact]
+        public void DiagonalAndTriangularProductsKeepTheirShape()
+        {
+            // diag(2, 3) from the left scales the rows: [2 4 6; 12 15 18].
+            Matrix d = new DiagonalMatrix(Vector.Create(2.0, 3.0));
+            var dm = d.Multiply(Sample());
+            Assert.Equal(new[] { 2.0, 6.0, 12.0, 18.0 }, new[] { dm[0, 0], dm[0, 2], dm[1, 0], dm[1, 2] });
+            // A 3 by 2 diagonal matrix times [1, 1] is [2, 3, 0].
+            var y = new DiagonalMatrix(3, 2, Vector.Create(2.0, 3.0)).AddProductToVector(1, Vector.Create(1.0, 1.0),
+                TransposeOperation.None, 0, Vector.Create(3));
+            Assert.Equal(new[] { 2.0, 3.0, 0.0 }, new[] { y[0], y[1], y[2] });
+            // Scaling a 3 by 2 lower triangle reaches the row below the square part.
+            var t = new TriangularMatrix(MatrixTriangle.Lower, 3, 2);
+            t[0, 0] = 1; t[1, 0] = 2; t[1, 1] = 3; t[2, 0] = 5; t[2, 1] = 6;
+            t.Multiply(2);
+            Assert.Equal(new[] { 2.0, 6.0, 10.0, 12.0 }, new[] { t[0, 0], t[1, 1], t[2, 0], t[2, 1] });
+            // The same lower triangle as the row-major transpose of an upper one.
+            var u = new TriangularMatrix(MatrixTriangle.Upper, 2, 3);
+            u[0, 0] = 1; u[0, 1] = 2; u[1, 1] = 3; u[0, 2] = 5; u[1, 2] = 6;
+            var ut = u.Transpose();
+            ut.Multiply(2);
+            Assert.Equal(new[] { 2.0, 6.0, 10.0, 12.0 }, new[] { ut[0, 0], ut[1, 1], ut[2, 0], ut[2, 1] });
+            // A unit diagonal is never zero, whatever the storage holds there.
+            Assert.False(new TriangularMatrix(MatrixTriangle.Lower, 2, 2, MatrixDiagonal.UnitDiagonal).IsSingular());
+        }
+
+        [Fact]
+        public void SymmetricSwapOfRowsAndColumnsKeepsTheOtherCells()
+        {
+#pragma warning disable 618
+            var s = new SymmetricMatrix(4, new double[16], MatrixTriangle.Lower);
+#pragma warning restore 618
+            for (int i = 0; i < 4; i++)
+                for (int j = 0; j <= i; j++)
+                    s[i, j] = 10 * i + j;
+            // Swapping 1 and 3 permutes both indexes: s'[i, j] = s[p(i), p(j)].
+            var before = s.ToDenseMatrix();
+            s.SwapRowsAndColumns(1, 3);
+            int[] p = { 0, 3, 2, 1 };
+            for (int i = 0; i < 4; i++)
+                for (int j = 0; j < 4; j++)
+                    Assert.Equal(before[p[i], p[j]], s[i, j]);
+        }
     }
 }

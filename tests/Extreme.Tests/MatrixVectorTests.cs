@@ -77,5 +77,29 @@ namespace Extreme.Tests
             Assert.Equal(new double[] { 10, 20, 30 }, values);
             Assert.False(new PivotVector(2, new[] { 2, 2 }).ToPermutation().IsEven);
         }
+
+        [Fact]
+        public void ComplexUnitBandVectorAndHermitianSolve()
+        {
+            // Dimension 5, band 7 and 8 at indexes 1 and 2, the unit at index 3.
+            var v = new Extreme.Mathematics.LinearAlgebra.Complex.ComplexUnitBandVector(5, 1, 3, UnitPosition.End,
+                new DoubleComplex[] { 7, 8 }, 0, 1, false);
+            var sub = v.GetSubvector(0, 4, 1);
+            Assert.Equal(new DoubleComplex[] { 0, 7, 8, 1, 0 }, new[] { sub[0], sub[1], sub[2], sub[3], sub[4] });
+            var dense = Extreme.Mathematics.LinearAlgebra.Complex.ComplexVector.Create(5);
+            v.CopyTo(dense, 0);
+            Assert.Equal(new DoubleComplex[] { 0, 7, 8, 1, 0 }, new[] { dense[0], dense[1], dense[2], dense[3], dense[4] });
+            // Ones at indexes 0 and 1 and no unit: the product with v is 7.
+            var ones = new Extreme.Mathematics.LinearAlgebra.Complex.ComplexUnitBandVector(5, 0, 1, new DoubleComplex[] { 1, 1 });
+            Assert.Equal((DoubleComplex)7, ones.DotProduct(v));
+
+            // [2 i; -i 3] x = [1, 1] has x = [(3 - i)/5, (2 + i)/5].
+            var h = Extreme.Mathematics.LinearAlgebra.Complex.ComplexMatrix.CreateHermitian(2);
+            h[0, 0] = 2; h[0, 1] = new DoubleComplex(0, 1); h[1, 1] = 3;
+            var x = new HermitianEigenvalueDecomposition(h, true).Solve(
+                Extreme.Mathematics.LinearAlgebra.Complex.ComplexVector.Create(new DoubleComplex[] { 1, 1 }), false);
+            Assert.True(DoubleComplex.Abs(x[0] - new DoubleComplex(0.6, -0.2)) < 1e-12);
+            Assert.True(DoubleComplex.Abs(x[1] - new DoubleComplex(0.4, 0.2)) < 1e-12);
+        }
     }
 }

@@ -49,5 +49,16 @@ namespace Extreme.Tests
             Assert.Equal(2.0, x[1], 12);
             Assert.Equal(3.0, x[2], 12);
         }
+
+        [Fact]
+        public void SparseAddScalesTheOtherMatrix()
+        {
+            // A + 2 Aᵀ: element (0, 2) is 1 + 2 * 4, and a zero factor leaves A.
+            var a = Sample();
+            var sum = a.Add(TransposeOperation.None, TransposeOperation.None, 2.0, Sample().Transpose());
+            Assert.Equal(9.0, sum[0, 2]);
+            Assert.Equal(6.0, sum[0, 0]);
+            Assert.Equal(1.0, a.Add(TransposeOperation.None, TransposeOperation.None, 0.0, Sample().Transpose())[0, 2]);
+        }
     }
 }

@@ -55,4 +55,14 @@ public class StatisticalDistributionTests
         var lower = new TwoSampleZTest(100, 0.3, 50, 0.6, HypothesisType.OneTailedLower);
         Assert.Equal(0.000406952017444959 / 2, lower.PValue, 12);
     }
+
+    [Fact]
+    public void FarTailsAndIntegerParameters()
+    {
+        // e^(2λ/μ) overflows for λ = 1000, μ = 1, yet F(1) is finite.
+        Assert.Equal(0.5063062555284667, new InverseGaussianDistribution(1, 1000).DistributionFunction(1.0), 9);
+        // U(a, b, x) for integers by the logarithmic series, whose finite sum holds the powers of 1/x.
+        Assert.Equal(0.346361709395337, Special.HypergeometricU(3, 2, 0.5), 10);
+        Assert.Equal(0.371697868948843, Special.HypergeometricU(4, 3, 0.5), 10);
+    }
 }
