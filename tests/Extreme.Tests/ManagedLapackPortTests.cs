@@ -539,5 +539,38 @@ namespace Extreme.Tests
                     }
                 }
         }
+
+        [Fact]
+        public void BlockedBandLUSolvesAWideBand()
+        {
+            // ku > 64 and kl >= 32 select the blocked factorization; A(i, j) sits in row
+            // kl + ku + i - j of the band storage, and A [1 ... 1] is the row sums.
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            int n = 100, kl = 33, ku = 65, ldab = 2 * kl + ku + 1;
+            var ab = new Array2D<double>(ldab, n);
+            var zab = new Array2D<DoubleComplex>(ldab, n);
+            var b = new Array2D<double>(n, 1);
+            var zb = new Array2D<DoubleComplex>(n, 1);
+            for (int j = 0; j < n; j++)
+                for (int i = System.Math.Max(0, j - ku); i <= System.Math.Min(n - 1, j + kl); i++)
+                {
+                    double v = System.Math.Sin(3 * i + 7 * j + 1);
+                    ab[kl + ku + i - j, j] = v;
+                    b[i, 0] += v;
+                    zab[kl + ku + i - j, j] = new DoubleComplex(v, System.Math.Cos(i - 2 * j));
+                    zb[i, 0] += zab[kl + ku + i - j, j];
+                }
+            var ipiv = new Array1D<int>(n);
+            LapackRoutines.Dgbtrf(n, n, kl, ku, ab, ipiv, out int info);
+            Assert.Equal(0, info);
+            LapackRoutines.Dgbtrs(TransposeOperation.None, n, kl, ku, 1, ab, ipiv, b, out info);
+            for (int i = 0; i < n; i++)
+                Assert.Equal(1.0, b[i, 0], 8);
+            LapackRoutines.ZGBTRF(n, n, kl, ku, zab, ipiv, out info);
+            Assert.Equal(0, info);
+            LapackRoutines.ZGBTRS(TransposeOperation.None, n, kl, ku, 1, zab, ipiv, zb, out info);
+            for (int i = 0; i < n; i++)
+                Assert.True(DoubleComplex.Abs(zb[i, 0] - 1) < 1e-8);
+        }
     }
 }
