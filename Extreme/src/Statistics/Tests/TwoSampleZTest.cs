@@ -43,7 +43,12 @@ namespace Extreme.Statistics.Tests
         public double Difference
         {
             get { return proportionDifference; }
-            set { proportionDifference = value; }
+            set
+            {
+                if (proportionDifference != value)
+                    Reset();
+                proportionDifference = value;
+            }
         }
 
 
