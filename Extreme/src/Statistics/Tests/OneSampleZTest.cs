@@ -156,9 +156,11 @@ namespace Extreme.Statistics.Tests
         public double PopulationMean
         {
             get { return populationMean; }
-            // Unlike the Mean setter in the t-test, this setter does not clear previously computed
-            // results.
-            set { populationMean = value; }
+            set
+            {
+                Reset();
+                populationMean = value;
+            }
         }
 
         /// <summary>
