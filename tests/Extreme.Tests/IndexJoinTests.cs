@@ -76,5 +76,15 @@ namespace Extreme.Tests
             Assert.Equal("c", index.GetValue(2));
             Assert.Equal(new[] { "a", "b", "c" }, index.Keys);
         }
+
+        [Fact]
+        public void FilterSortsByAPartialSortFilterAndComplementsARange()
+        {
+            // Rows 3, 4, 6 of 7 sorted as 4, 3, 6 by a filter that holds only those three rows.
+            var sorted = new Extreme.Statistics.Filter(7, new[] { 3, 4, 6 }).ApplySort(new Extreme.Statistics.Filter(7, new[] { 4, 3, 6 }));
+            Assert.Equal(new[] { 4, 3, 6 }, sorted);
+            // The complement of the range [2, 5) of 7 rows.
+            Assert.Equal(new[] { 0, 1, 5, 6 }, ~new Extreme.Statistics.Filter(7, 2, 5));
+        }
     }
 }
