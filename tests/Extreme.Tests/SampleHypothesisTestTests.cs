@@ -66,4 +66,35 @@ public class SampleHypothesisTestTests
         Assert.Equal(new double[] { 3, 1.5, 4, 1.5, 5 }, ranks);
         Assert.Equal(6.0, tieCorrection);
     }
+
+    [Fact]
+    public void ChangingTheHypothesizedValueRecomputesTheStatistic()
+    {
+        var t = new TwoSampleTTest(5, 5, 9, 5, 8, 4);
+        Assert.Equal(-3 / Math.Sqrt(2.6), t.Statistic, 12);
+        t.Difference = 1;
+        Assert.Equal(-4 / Math.Sqrt(2.6), t.Statistic, 12);
+        // Pooled p = 0.4 as in TwoSampleZTestOnProportions: z = (-0.3 - 0.1) / sqrt(0.0072).
+        var z = new TwoSampleZTest(100, 0.3, 50, 0.6);
+        Assert.Equal(-0.3 / Math.Sqrt(0.0072), z.Statistic, 12);
+        z.Difference = 0.1;
+        Assert.Equal(-0.4 / Math.Sqrt(0.0072), z.Statistic, 12);
+    }
+
+    [Fact]
+    public void ExponentiatedDifferenceHasTheExponentiatedInterval()
+    {
+        // The interval of exp(d) is exp of the interval of d, whatever the transformed error.
+        var estimate = new TwoSampleTTest(5, 5, 9, 5, 8, 4).GetDifferenceEstimate();
+        var interval = estimate.GetConfidenceInterval(0.95);
+        var transformed = Parameter.Exp(estimate).GetConfidenceInterval(0.95);
+        Assert.Equal(Math.Exp(interval.LowerBound), transformed.LowerBound, 12);
+        Assert.Equal(Math.Exp(interval.UpperBound), transformed.UpperBound, 12);
+    }
+
+    [Fact]
+    public void FTestFromVariancesIsUpperTailed()
+    {
+        Assert.Equal(FTest.GetUpperTailProbability(2, 4, 9), new FTest(4, 2, 9, 1).PValue, 12);
+    }
 }

@@ -65,4 +65,12 @@ public class StatisticalDistributionTests
         Assert.Equal(0.346361709395337, Special.HypergeometricU(3, 2, 0.5), 10);
         Assert.Equal(0.371697868948843, Special.HypergeometricU(4, 3, 0.5), 10);
     }
+
+    [Fact]
+    public void TwoSampleZTestTakesAZeroFirstProportion()
+    {
+        // Pooled p = (0 + 10) / 150, variance p(1 - p)(1/100 + 1/50) = (1/15)(14/15)(0.03).
+        var test = new TwoSampleZTest(100, 0.0, 50, 0.2);
+        Assert.Equal(-0.2 / Math.Sqrt(14.0 / 225 * 0.03), test.Statistic, 12);
+    }
 }
