@@ -76,6 +76,30 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void DualActiveSetQuadraticProgramReportsMultipliersAndInfeasibleRows()
+        {
+            // At (1.5, 0.5) the gradient of (x - 2)^2 + (y - 1)^2 is (-1, -1): the row x + y <= 2
+            // carries a multiplier of 1.
+            var qp = new QuadraticProgram(Matrix.Create(new double[,] { { 2, 0 }, { 0, 2 } }));
+            qp.AddVariable("x", -4);
+            qp.AddVariable("y", -2);
+            qp.AddLinearConstraint("c", Vector.Create(1.0, 1.0), ConstraintType.LessThanOrEqual, 2);
+            var solver = new DualActiveSetQuadraticProgramSolver(qp);
+            solver.BB();
+            Assert.Equal(1.0, solver.O[0], 9);
+
+            // x + y <= 1 and x + y >= 3 cannot both hold.
+            var infeasible = new QuadraticProgram(Matrix.Create(new double[,] { { 2, 0 }, { 0, 2 } }));
+            infeasible.AddVariable("x", -4);
+            infeasible.AddVariable("y", -2);
+            infeasible.AddLinearConstraint("c", Vector.Create(1.0, 1.0), ConstraintType.LessThanOrEqual, 1);
+            infeasible.AddLinearConstraint("d", Vector.Create(1.0, 1.0), ConstraintType.GreaterThanOrEqual, 3);
+            solver = new DualActiveSetQuadraticProgramSolver(infeasible);
+            solver.BB();
+            Assert.Equal(OptimizationModelStatus.Infeasible, ((OptimizationSolutionReport)solver.SolutionReport).ModelStatus);
+        }
+
+        [Fact]
         public void PowerOfTwoScalingOfTheModelIsUndoneWithTheSolution()
         {
             // A = [4 1; 2 16]: every row spreads less than the tightest column (ratio 2), so the
