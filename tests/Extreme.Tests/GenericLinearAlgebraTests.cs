@@ -276,5 +276,14 @@ namespace Extreme.Tests
             Assert.Equal(1, v.MaxIndex());
             Assert.Equal(0, v.MinIndex());
         }
+
+        [Fact]
+        public void StridedViewRunsBackwardWithANegativeStride()
+        {
+            // Elements 6, 4, 2, 0 of a vector that has no subvector type of its own.
+            var view = Vector<double>.CreateConstant(7, 1.0).GetSubvector(6, 0, -2);
+            Assert.Equal(4, view.Length);
+            Assert.Equal(4.0, view.Sum());
+        }
     }
 }
