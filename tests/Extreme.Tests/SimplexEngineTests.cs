@@ -94,5 +94,16 @@ namespace Extreme.Tests
             Assert.Equal(2, active.Vector[0]);
             Assert.Equal(1, active.ColumnSpaceBasis[1, 0]);
         }
+
+        [Fact]
+        public void FactorizationPoolHandsOutACopyWhileTheFirstIsInUse()
+        {
+            // Two branch-and-bound nodes solved at once: the second gets a copy.
+            var initial = new RevisedSimplex();
+            var pool = new FactorizationPool(initial);
+            Assert.Same(initial, pool.O());
+            var second = pool.O();
+            Assert.NotSame(initial, second);
+        }
     }
 }
