@@ -98,12 +98,12 @@ Partial Friend NotInheritable Class CorrelogramReport
         Spans2 = New Double(Position2) {}
         Cumulative = New Double(Position2) {}
         Differences = New Double(lagCount) {}
-        Differences(0) = ResidualVariance
+        Differences(1) = ResidualVariance
 
-        For Me.Bucket = 1 To lagCount
+        For Me.Bucket = 2 To lagCount
             ' This is a running sum of ResidualVariance times squared weights, square-rooted below. With
-            ' ResidualVariance 2 and PsiWeights(1) 0.5, entry 1 is 2.5, which becomes about 1.58.
-            Differences(Me.Bucket) = Differences(Me.Bucket - 1) + ResidualVariance * PsiWeights(Me.Bucket) * PsiWeights(Me.Bucket)
+            ' ResidualVariance 2 and PsiWeights(1) 0.5, entry 1 is 2 and entry 2 is 2.5, which becomes about 1.58.
+            Differences(Me.Bucket) = Differences(Me.Bucket - 1) + ResidualVariance * PsiWeights(Me.Bucket - 1) * PsiWeights(Me.Bucket - 1)
         Next
 
         Call AppHelpers.Tick()
