@@ -110,9 +110,9 @@ Namespace BRAVATRO
                     ReportPrinter.WriteCell(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _header)
                 End If
 
-                ' The counter is reset only while i < NumTerms, so the last term and the two
-                ' closing rows stay on the current page even past MaxCount.
-                If ((_rowsOnPage = ReportSettings.LayoutSettings.MaxCount) And (i < Ru.Mdl.NumTerms)) Then
+                ' The counter is reset only while rows remain, so a full page ending the table
+                ' is not followed by headers alone.
+                If ((_rowsOnPage = ReportSettings.LayoutSettings.MaxCount) And (i < Ru.Mdl.NumTerms + 2)) Then
                     _rowsOnPage = 0
                 End If
 
