@@ -135,6 +135,44 @@ Public Class BravatroAnalysisTests
     End Sub
 
     <Fact>
+    Public Sub ArimaForecastErrorOfARandomWalkGrowsWithTheLead()
+        ' One difference and no AR or MA term: the psi weights are all 1, so the forecast error
+        ' variance is s2 at lead 1 and 2 * s2 at lead 2 (s2 the residual variance).
+        Dim arima As New BRAVATRO.ARIMA11()
+        Dim column(1) As ValueModule.ValueType
+        column(1).VarNo = 60 : column(1).InternalType = BRAVATRO.Enums._InternalType.Numeric
+        SetField(arima, "ValueList", column) : SetField(arima, "ValueColumnIndex", 60)
+        SetField(arima, "DataLength", 6) : SetField(arima, "Differences", 1)
+        SetField(arima, "GridSize", 20) : SetField(arima, "ResidualScale", 0.0001)
+        SetField(arima, "WeightSum", 0.05) : SetField(arima, "PaddingLength", 2)
+        SetField(arima, "Document", Report("ARIMA"))
+        Dim walk() As Double = {0, 1, 3, 2, 5, 4, 7}
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.SortColumnIndex = 100
+        Try
+            For r As Integer = 1 To 6
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, walk(r))
+            Next
+            ChartMetafileTests.LoadChartDefaults()
+            Try
+                ReportText(Sub(panel) arima.Run(39, Cells(60), panel))
+            Catch ex As OutOfMemoryException
+            End Try
+        Finally
+            ReportSettings.SortColumnIndex = columns
+            For r As Integer = 1 To 6
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
+            Next
+        End Try
+        Dim s2 = CDbl(GetField(arima, "ForecastValue"))
+        Dim errors = CType(GetField(arima, "ErrorVector"), Double())
+        Assert.True(s2 > 0)
+        Assert.Equal(Math.Sqrt(s2), errors(1), 12)
+        Assert.Equal(Math.Sqrt(2 * s2), errors(2), 12)
+    End Sub
+
+    <Fact>
     Public Sub DescriptiveTableHoldsTheMeanOfEachVariable()
         ' Variables 60 and 61 over rows 1 to 4 (one variable group), the mean (statistic 4) as the
         ' one row: (1 + 3 + 5 + 7) / 4 = 4 and (2 + 2 + 4 + 12) / 4 = 5. The panel cells put the

@@ -131,6 +131,34 @@ Public Class FitCorrEntryTests
     End Sub
 
     <Fact>
+    Public Sub CorrelogramForecastErrorOfARandomWalkGrowsWithTheLead()
+        ' One difference and no AR or MA term: the psi weights are all 1, so the forecast error
+        ' variance is s2 at lead 1 and 2 * s2 at lead 2 (s2 the residual variance).
+        ChartMetafileTests.LoadChartDefaults()
+        Dim arima As New CorrelogramReport()
+        Dim vars(1) As ValueModule.ValueType
+        vars(1).VarNo = 60
+        SetField(arima, "Values", vars) : SetField(arima, "ValueIndex", 60)
+        SetField(arima, "Order", 6) : SetField(arima, "ExtraCount", 2) : SetField(arima, "DiffOrder", 1)
+        SetField(arima, "SeasonalPeriod", 1) : SetField(arima, "Axis", 10)
+        SetField(arima, "Alpha", 0.0001) : SetField(arima, "Beta", 0.05)
+        SetField(arima, "Document", Report("Correlogram"))
+        Dim records = Cells(30, 0)
+        records(24).Values(0) = "" : records(28).Values(0) = ""
+        WithSheet({New Object() {1, 3, 2, 5, 4, 7}}, Sub(panel)
+                                                             Try
+                                                                 arima.Run(34, records, panel)
+                                                             Catch ex As OutOfMemoryException
+                                                             End Try
+                                                         End Sub)
+        Dim s2 = CDbl(GetField(arima, "ResidualVariance"))
+        Dim errors = CType(GetField(arima, "Differences"), Double())
+        Assert.True(s2 > 0)
+        Assert.Equal(Math.Sqrt(s2), errors(1), 12)
+        Assert.Equal(Math.Sqrt(2 * s2), errors(2), 12)
+    End Sub
+
+    <Fact>
     Public Sub ScalingOfThreePointsOnALine_Layout52NotInFiles()
         ' The data window holds the dissimilarities of three points at 0, 1 and 2 (rows and
         ' columns 1 to 3): d12 = d23 = 1, d13 = 2. Double centring -D²/2 gives B = x xT with
