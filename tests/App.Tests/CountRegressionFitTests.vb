@@ -41,4 +41,45 @@ Public Class CountRegressionFitTests
         ' The coefficient table is written (its title).
         Assert.Contains(StringTable2.GetText(547827), text)
     End Sub
+    <Fact>
+    Public Sub SubsetSearchGivesTheChosenModelAndItsR2()
+        ' The same fit through the subset search (SSType 1). Up to two terms, it enters X after
+        ' the intercept, and the model's R2 is (LogLike - LogLike0) / (LogLikeMax - LogLike0).
+        Dim t = GetType(BRAVATRO.GeoRegCode)
+        Dim geo = RunSubsetSearch(2)
+        Dim model = CType(t.GetField("_subModel", Hidden).GetValue(geo), BRAVATRO.GeoRegCode.GeoSubModelType)
+        Dim fit = CType(t.GetField("_summary", Hidden).GetValue(geo), BRAVATRO.GeoRegCode.GeoRegSumType)
+        Assert.Equal(2, model.NumActiveXs)
+        Assert.Equal(Math.Log(3), model.Beta(2), 6)
+        Assert.Equal((model.LogLike - fit.LogLike0) / (fit.LogLikeMax - fit.LogLike0), model.R2, 9)
+        ' Up to one term the intercept alone is kept: its coefficient is the log of the mean count 4.
+        model = CType(t.GetField("_subModel", Hidden).GetValue(RunSubsetSearch(1)), BRAVATRO.GeoRegCode.GeoSubModelType)
+        Assert.Equal(1, model.NumActiveXs)
+        Assert.Equal(Math.Log(4), model.Beta(1), 6)
+    End Sub
+
+    Private Shared Function RunSubsetSearch(ByVal maxTerms As Integer) As BRAVATRO.GeoRegCode
+        Dim geo As New BRAVATRO.GeoRegCode()
+        Dim t = GetType(BRAVATRO.GeoRegCode)
+        Dim summary As New BRAVATRO.GeoRegCode.GeoRegSumType
+        With summary
+            .Mdl.InModel = "X" : .Mdl.Intercept = 1 : .Mdl.NumXVars = 1
+            ReDim .Mdl.Vars(2)
+            .Mdl.Vars(1).VarName = "X" : .Mdl.Vars(1).Var.VarNo = 62
+            .Mdl.Vars(2).VarName = "Y" : .Mdl.Vars(2).Var.VarNo = 63
+            .Mdl.VLab = New String() {"", "X", "Y"}
+            .NumVars = 2 : .NumNXVars = 1 : .YVarNo = 63 : .YPos = 2
+            .MaxIterations = 200 : .MinBetaChange = 0.000000000001
+            .SSType = 1 : .SSMaxVars = maxTerms
+        End With
+        t.GetField("_summary", Hidden).SetValue(geo, summary)
+        Dim columns(2) As ValueModule.ValueType
+        columns(1).VarNo = 62 : columns(2).VarNo = 63
+        t.GetField("_valueTypes", Hidden).SetValue(geo, columns)
+        t.GetField("_rowCount", Hidden).SetValue(geo, 4)
+        t.GetField("_iterationLimit", Hidden).SetValue(geo, 63)
+        Dim records = Cells(900)
+        WithColumn(62, New Double() {0, 0, 1, 1}, Sub() WithColumn(63, New Double() {0, 4, 1, 11}, Sub() ReportText(Sub(panel) geo.Run(384, records, panel))))
+        Return geo
+    End Function
 End Class
