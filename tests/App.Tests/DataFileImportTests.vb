@@ -80,4 +80,29 @@ Public Class DataFileImportTests
             Directory.Delete(folder, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub BackgroundOpenIsSetUpAsTheCurrentFile()
+        ' A background open shows no dialog: it is not taken as cancelled, and the opened file
+        ' becomes the report's file.
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(folder)
+        Try
+            Dim fileName As String = Path.Combine(folder, "data.csv")
+            File.WriteAllText(fileName, "x" & vbLf & "1" & vbLf)
+            Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+            Dim info As New ImportSettings.FileInfoType
+            info.Name = New String() {fileName, "", "", "", "", "", "", ""}
+            info.Type = ValueModule._FileList.ASCII_CSV
+            info.Delimiter = ","
+            info.VarNamesRow = 1
+            info.LinesPerObs = 1
+            grid.CurrentFile = info
+            grid.LoadFileInfo(True)
+            Assert.False(grid._openCancelled)
+            Assert.Equal(fileName, ReportSettings.ReportLayout.Name(0))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
 End Class
