@@ -11,4 +11,23 @@ Public Class PanelFrmTests
             Assert.True(found)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ClickDuringRunSetUpLeavesNoRunMarkedAsGoing()
+        ' A second call while a run is being set up (StopFlag raised, no procedure running yet)
+        ' starts nothing and leaves the running flag at 0, so the run being set up still starts.
+        Dim registered As Boolean = Charting.ReportSettings.LicenseInfo.IsRegistered
+        Charting.ReportSettings.LicenseInfo.IsRegistered = True
+        Try
+            Using panel As New BRAVATRO.PanelFrm()
+                Charting.ReportSettings.RunningProcFlag = 0
+                panel.StopFlag = True
+                GetType(BRAVATRO.PanelFrm).GetMethod("RunProcedure", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(panel, Nothing)
+                Assert.Equal(0, Charting.ReportSettings.RunningProcFlag)
+            End Using
+        Finally
+            Charting.ReportSettings.LicenseInfo.IsRegistered = registered
+            Charting.ReportSettings.RunningProcFlag = 0
+        End Try
+    End Sub
 End Class
