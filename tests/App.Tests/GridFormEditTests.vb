@@ -20,6 +20,20 @@ Public Class GridFormEditTests
     End Sub
 
     <Fact>
+    Public Sub ZoomTypedPastTheIntegerRangeIsHeldAt40Percent()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        Dim apply = GetType(BRAVATRO.GridForm).GetMethod("ApplyZoomFromText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Try
+            grid.ZoomComboBox.Text = "-99999999999"
+            apply.Invoke(grid, Nothing)
+            Assert.Equal(0.4F, grid.FpSpread1.ZoomFactor)
+        Finally
+            grid.ZoomComboBox.Text = "100"
+            apply.Invoke(grid, Nothing)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ViewSplitterCollapsesThePanelBesideTheSheetsAndRestoresIt()
         Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
         ' The panel opened by dragging the splitter.
