@@ -208,6 +208,8 @@ Partial Friend NotInheritable Class CorrelogramReport
             For LastIndex = 1 To SeriesLength
                 If UseLog = 0 Then
                     Spacing = Samples(LastIndex)
+                ElseIf Samples(LastIndex) = -1.7E+308 Then
+                    Spacing = -1.7E+308
                 Else
                     ' A non-zero UseLog treats each sample as a base-10 exponent, so a sample of 2
                     ' plots as 100.
