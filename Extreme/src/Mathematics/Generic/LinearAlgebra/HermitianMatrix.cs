@@ -790,8 +790,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (intent == Intent.Copy || conjugate)
                 result = (DenseVector<T>)result.Clone();
             if (conjugate)
-                for (int i = 0; i < result.Length; i++)
-                    result[i] = Operations<T>.Conjugate(result[i]);
+                result.ConjugateInPlace();
 
             return result;
         }
@@ -922,8 +921,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             {
                 // Upper triangle
                 vec = Vector<T>.Create(this.RowCount, this.storage.Values, this.storage.Offset, this.storage.LeadingDimension);
-                for (int j = 0; j < denseVector.Length; ++j)
-                    denseVector[j] = Operations<T>.Conjugate(denseVector[j]);
+                denseVector.ConjugateInPlace();
                 for (int i = 0; i < vector.Length; ++i)
                 {
                     vec.AddScaledInPlace(Operations<T>.Multiply(factor, vector[i]), denseVector);
@@ -1374,14 +1372,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // the matrix-vector kernel.
             if (transpose == TransposeOperation.Conjugate || transpose == TransposeOperation.Transpose)
             {
-                var conjugateRight = Vector<T>.Create(denseRight.Length);
-                for (int i = 0; i < denseRight.Length; i++)
-                    conjugateRight[i] = Operations<T>.Conjugate(denseRight[i]);
+                var conjugateRight = (DenseVector<T>)denseRight.Conjugate();
                 CoreImplementations<T>.LinearAlgebra.HermitianMultiplyAndAddInPlace(
                     MatrixOperationSide.Left, this.triangleMode, RowCount, 1, Operations<T>.One, this.storage, conjugateRight.Storage.AsArray2D(conjugateRight.Length),
                     Operations<T>.Zero, denseResult.Storage.AsArray2D(denseResult.Length));
-                for (int i = 0; i < denseResult.Length; i++)
-                    denseResult[i] = Operations<T>.Conjugate(denseResult[i]);
+                denseResult.ConjugateInPlace();
             }
             else
                 CoreImplementations<T>.LinearAlgebra.HermitianMultiplyAndAddInPlace(this.triangleMode, RowCount, Operations<T>.One, this.storage, denseRight.Storage,
