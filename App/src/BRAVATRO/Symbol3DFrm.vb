@@ -14,9 +14,6 @@ Public NotInheritable Class Symbol3DFrm
     ''' </summary>
     Private isLoaded As Boolean = False
 
-    ' True once the radios have been moved up for the no-groups layout.
-    Private radiosMoved As Boolean = False
-
     'Renlevo Parameters
     Friend _symbolSettings As SymbolStructure
     Friend _fillGroups As FillGroupsStructure
@@ -429,10 +426,9 @@ Public NotInheritable Class Symbol3DFrm
                 ' Defaults must take SingleCustom's old Top before SingleCustom is moved into the
                 ' Groups slot.
                 Radio_Groups.Visible = False
-                If Not radiosMoved Then
+                If Radio_SingleCustom.Top <> Radio_Groups.Top Then
                     Radio_Defaults.Top = Radio_SingleCustom.Top
                     Radio_SingleCustom.Top = Radio_Groups.Top
-                    radiosMoved = True
                 End If
 
                 'Reset the dropdown location
