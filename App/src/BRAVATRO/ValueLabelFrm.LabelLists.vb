@@ -29,9 +29,9 @@ Partial Public NotInheritable Class ValueLabelFrm
                 LabelHelpers.FindExecutableA(FileName, StartDir, Buffer)
                 File.Delete(FileName)
                 If Buffer.Length > 0 Then
-                    System.Diagnostics.Process.Start(Buffer.ToString())
+                    System.Diagnostics.Process.Start(Buffer.ToString(), """" & _currentLabelName & """")
                 Else
-                    System.Diagnostics.Process.Start(StringTable2.GetText(321568))
+                    System.Diagnostics.Process.Start(StringTable2.GetText(321568), """" & _currentLabelName & """")
                 End If
             End If
         Catch e As Exception
@@ -254,7 +254,7 @@ Partial Public NotInheritable Class ValueLabelFrm
                 End If
 
                 _optSymbol_0.Visible = False
-                _optSymbol_0.Visible = False
+                _optSymbol_1.Visible = False
                 _chkVList_0.Visible = False
                 cmdPasteFrom.Visible = False
                 SetSpreadInputState(1)
