@@ -198,7 +198,7 @@ RebuildMatrix:
                     ElseIf Targets(CharCode) > 0.0 Then
                         XPosition = (Offsets(CharCode) - Weights(CharCode)) / Targets(CharCode) 'dist from LB
                     End If
-                    If YPosition >= XPosition Then 'We WANT >= to safely force elimination
+                    If Targets(CharCode) <> 0.0 AndAlso YPosition >= XPosition Then 'We WANT >= to safely force elimination
                         YPosition = XPosition
                     End If
                 Next
