@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         End If
         ' Abs keeps this defined when Offset is the -1 singular marker; in that case Top = 1.
         Top = System.Math.Sqrt(System.Math.Abs(Offset))
-        ShowInterval = FirstCode - GroupCount
+        ShowInterval = FirstCode - GroupCount + Mode
 
         ' With no degrees of freedom the margin is 0, so both limits equal the center value.
         If ShowInterval > 0 Then
