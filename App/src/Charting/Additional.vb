@@ -330,7 +330,7 @@ Module EquivalenceEvaluator
             test.PValue1 = 1 - MathHelper2.NormalCdf(lowerZ)
             test.PValue = test.PValue1
             If test.PValue < alpha Then
-                test.Decision = rejectText & CStr(test.UpBound)
+                test.Decision = rejectText & CStr(test.LowBound)
             Else
                 test.Decision = StringTable2.GetText(907683)
             End If
