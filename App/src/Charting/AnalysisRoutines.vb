@@ -664,7 +664,7 @@ Partial Module AnalysisRoutines
             '----------------------------------------------
             notesText = panel.RichTextBox_Notes.Text
             For i = 1 To state.NumSubjects
-                note = notesText & StringTable2.GetText(1038957) & i
+                note = StringTable2.GetText(1038957) & i
                 Call RichTextHelper.AppendNote(panel.RichTextBox_Notes, note)
                 Call state.WorkFile.ReadRecord(sData(0))
                 ni = state.Subjects(i).validRowsCount
@@ -727,7 +727,7 @@ Partial Module AnalysisRoutines
                                 Case 0
                                     .Hessian = -(.H1rs + .H3rs)
                                 Case 1
-                                    .Hessian = (-.H1rs + .H3rs) * 0.5
+                                    .Hessian = -(.H1rs + .H3rs) * 0.5
                                 Case Else
                                     .Hessian = (.H1rs + .H2rs + .H3rs) * 0.5
                             End Select
