@@ -343,8 +343,8 @@ Partial Module AxisBuilder
 
             StringDataCount = LineParser.ParseFields(StringData, ReportSettings.FieldDelimiter, StringDataArray)
 
-            ' With fewer than 9 fields the limits are reset and nothing from the string is kept.
-            If StringDataCount < 9 Then
+            ' With fewer than 14 fields the limits are reset and nothing from the string is kept.
+            If StringDataCount < 14 Then
                 InitValuesFromAnotherObject()
                 Exit Sub 'This string does not contain compatible data
             End If
