@@ -202,7 +202,7 @@ Partial Module AxisLayoutModule
                                                 If oOC Then
                                                     LineRenderer.DrawTickLabel(x, y, plot.DataLabel, plot.DataLabelPosition, plot.OutofControlSymbol.PcntSize, gr)
                                                 Else
-                                                    LineRenderer.DrawTickLabel(x, y, plot.DataLabel, plot.DataLabelPosition, plot.OutofControlSymbol.PcntSize, gr)
+                                                    LineRenderer.DrawTickLabel(x, y, plot.DataLabel, plot.DataLabelPosition, plot.InControlSymbol.PcntSize, gr)
                                                 End If
                                             End If
                                         End If
