@@ -524,7 +524,7 @@ ZZ:
             End If
 
             ' CENTER LABEL ON THE RIGHT AXIS
-            LayType = .Axis(0).Label.LayType
+            LayType = .Axis(1).Label.LayType
             If .Axis(1).Label.Rotation(LayType) = eRT.CCW270 Then
                 AxisGeometry.LabelRotExtent(.Axis(1).Label, RightCtrWidth, RightCtrHeight, gr)
 
