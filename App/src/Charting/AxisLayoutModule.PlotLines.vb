@@ -146,7 +146,7 @@ Partial Module AxisLayoutModule
                             ReDim YLower(BotLineDataIN.Groups(Group).NumDataPoints)
                             For i = 1 To .NumDataPoints
                                 If (.XYData(i).X <> -1.7E+308) Then
-                                    If (.XYData(i).Lower <> -1.7E+308) Then
+                                    If (.XYData(i).Upper <> -1.7E+308) Then
                                         nLowerPoints = nLowerPoints + 1
                                         XLower(nLowerPoints) = .XYData(i).X
                                         YLower(nLowerPoints) = .XYData(i).Upper
@@ -158,7 +158,7 @@ Partial Module AxisLayoutModule
                             ReDim YUpper(BotLineDataIN.Groups(Group).NumDataPoints)
                             For i = 1 To .NumDataPoints
                                 If (.XYData(i).X <> -1.7E+308) Then
-                                    If (.XYData(i).Upper <> -1.7E+308) Then
+                                    If (.XYData(i).Lower <> -1.7E+308) Then
                                         nUpperPoints = nUpperPoints + 1
                                         XUpper(nUpperPoints) = .XYData(i).X
                                         YUpper(nUpperPoints) = .XYData(i).Lower
