@@ -947,6 +947,7 @@ Namespace Charting
             End If
 
             Image.ImageExporter.SaveToFile(BoxPlot1.SPL.MetaFileName, New Nevron.GraphicsCore.NSize(TempWidth, TempHeight), New Nevron.GraphicsCore.NResolution(TempDPI_Vert, TempDPI_Horiz), New Nevron.GraphicsCore.NPngImageFormat)
+            Image.Dispose()
 
         End Sub
 
@@ -960,10 +961,10 @@ Namespace Charting
             Const MaxNumIter As Integer = 5
             Dim Cnt As Integer = 0
 
+            Image.SuspendLayout()
             Do
                 Try
                     Cnt = Cnt + 1
-                    Image.SuspendLayout()
                     Image.Clear()
                     AxisBuilder.PrepareChartControl(E.SPL.NumRows, Image)
 
@@ -1549,10 +1550,9 @@ Namespace Charting
 
             Dim I As Integer
             For I = 1 To ReportedRows
-                ' Only non-negative values are remapped and counted toward the new range. Negative
-                ' values, and rows already set to NaN, keep their value because the comparison is
-                ' false for them.
-                If XYData(I).Y >= 0 Then
+                ' Every value is remapped and counted toward the new range. Rows already set to
+                ' NaN keep their value and are skipped.
+                If Not Double.IsNaN(XYData(I).Y) Then
                     XYData(I).Y = (XYData(I).Y - amin) * YData + y_plotMin
                     If Stack <> 2 Then
                         If XYData(I).Y > boxMaxY Then
