@@ -237,7 +237,7 @@ Partial Module BootstrapLimits
         SumInvN = 0
         For I = 1 To NumSamples
             SumSubMeans = SumSubMeans + DevianceSum(I)
-            SumInvN = SumInvN + (DevianceSum(I) * DevianceSum(I)) / NumInSample(I)
+            If NumInSample(I) > 0 Then SumInvN = SumInvN + (DevianceSum(I) * DevianceSum(I)) / NumInSample(I)
         Next I
         Total = SumSubMeans / NW
         ' Variance of the scores over all NW observations, with divisor NW - 1.
