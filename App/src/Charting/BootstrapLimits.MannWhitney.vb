@@ -263,9 +263,13 @@ Partial Module BootstrapLimits
                     dfr = g2.N - 1
                 End If
             ElseIf g1.StdDev = 0 And g2.StdDev > 0 Then
-                ttest2.FRatio = 0
+                ttest2.FRatio = 99999
+                dfd = g2.N - 1
+                dfr = g1.N - 1
             Else
                 ttest2.FRatio = 99999
+                dfd = g1.N - 1
+                dfr = g2.N - 1
             End If
             ' The ratio is built from standard deviations, larger over smaller, and squared here
             ' into a variance ratio. The numerator df belongs to the larger group.
