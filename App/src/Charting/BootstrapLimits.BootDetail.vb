@@ -176,6 +176,8 @@ Partial Module BootstrapLimits
         If DataSet1.N > 1.0# And DataSet2.N > 1.0# Then
             ' The larger StdDev goes on top so the ratio is at least 1, and df1 follows the
             ' numerator set.
+            df1 = DataSet1.N - 1.0#
+            df2 = DataSet2.N - 1.0#
             If DataSet1.StdDev > 0.0# And DataSet2.StdDev > 0.0# Then
                 If DataSet1.StdDev < DataSet2.StdDev Then
                     OutputInfo.FRatio = DataSet2.StdDev / DataSet1.StdDev
@@ -186,10 +188,10 @@ Partial Module BootstrapLimits
                     df1 = DataSet1.N - 1.0#
                     df2 = DataSet2.N - 1.0#
                 End If
-            ElseIf DataSet1.StdDev = 0.0# And DataSet2.StdDev > 0.0# Then
-                ' A zero first StdDev against a positive second gives 0. Every other case without
-                ' two positive deviations falls through to 99999.
-                OutputInfo.FRatio = 0.0#
+            ElseIf DataSet1.StdDev = 0.0# And DataSet2.StdDev = 0.0# Then
+                ' Two zero deviations give 1. Every other case without two positive deviations
+                ' falls through to 99999.
+                OutputInfo.FRatio = 1.0#
             Else
                 OutputInfo.FRatio = 99999.0#
             End If

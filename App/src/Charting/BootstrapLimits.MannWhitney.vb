@@ -266,6 +266,10 @@ Partial Module BootstrapLimits
                 ttest2.FRatio = 99999
                 dfd = g2.N - 1
                 dfr = g1.N - 1
+            ElseIf g1.StdDev = 0 And g2.StdDev = 0 Then
+                ttest2.FRatio = 1
+                dfd = g1.N - 1
+                dfr = g2.N - 1
             Else
                 ttest2.FRatio = 99999
                 dfd = g1.N - 1
