@@ -58,10 +58,10 @@ Partial Module BootstrapLimits
         NN = 0
         OverallVariance = 0
 
-        ' Only groups with more than two observations count toward the F degrees of freedom.
+        ' Every group holding observations counts toward the F degrees of freedom.
         ' OverallVariance holds their total count and NN holds their number.
         For K = 1 To NumSamples
-            If NumInSample(K) > 2 Then
+            If NumInSample(K) > 0 Then
                 NN = NN + 1
                 OverallVariance += NumInSample(K)
             End If

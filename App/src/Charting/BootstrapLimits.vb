@@ -442,11 +442,11 @@ Partial Module BootstrapLimits
         MScontrol = 0
         N1 = 0
         DF = 0
-        ' Only groups with more than two values add to N1 and DF, yet every group still adds to
-        ' MScontrol and to the within sum below. Example: sizes 4, 5 and 6 give N1 = 3 and DF =
+        ' Every group holding values adds to N1 and DF, as it adds to MScontrol and to the
+        ' within sum below. Example: sizes 4, 5 and 6 give N1 = 3 and DF =
         ' 15, so the F test uses 2 and 12 degrees of freedom.
         For J = 1 To groupCount
-            If counts(J) > 2 Then
+            If counts(J) > 0 Then
                 N1 = N1 + 1
                 DF = DF + counts(J)
             End If
