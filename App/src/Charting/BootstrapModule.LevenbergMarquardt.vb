@@ -221,6 +221,7 @@ DoSearchGT:
                     ' as exp(log distance - log |T|) so a tiny T cannot overflow. Differences of
                     ' 400 or more are treated as unbounded.
                     For i = 1 To G.NumParms
+                        step_ = 1.7E+308
                         If G.T(i) < 0 Then
                             fDiv = Math.Abs(G.LBnd(i) - G.FBeta(i))
                             fZeta = Math.Abs(G.T(i))
@@ -540,7 +541,7 @@ FinishFit:
         'Entry: G.D(NL) case to be examined
         'Return: dx, the transformed residual, and YHat for the case
         Sub ComputeResidual(ByRef NL As Integer, ByRef FT As CurveFit.CFitType, ByRef G As CurveFit.CFGroupType, ByRef dx As Double, ByRef YHat As Double)
-            Dim temp As Double
+            Dim temp As Double, obsRaw As Double
 
             With G.D(NL)
                 If .XTran = -1.7E+308 Then
@@ -569,9 +570,9 @@ FinishFit:
                         ' ResidRaw is predicted minus observed on the raw scale, the opposite sign
                         ' of dx.
                         .ResidRaw = temp
-                        temp = CurveFitMath.InverseTransform(FT.FPT.YTransNo, .YTran)
-                        If temp <> -1.7E+308 Then
-                            .ResidRaw = .ResidRaw - temp
+                        obsRaw = CurveFitMath.InverseTransform(FT.FPT.YTransNo, .YTran)
+                        If obsRaw <> -1.7E+308 Then
+                            .ResidRaw = .ResidRaw - obsRaw
                         Else
                             .ResidRaw = -1.7E+308
                         End If
@@ -597,9 +598,6 @@ FinishFit:
                 p2.Yhat = yhat
 
                 tvar = CurveFitMath.InverseTransform(FT.FPT.XTransNo, G.D(NL).XTran)
-                If FT.Bias <> 0 Then
-                    p2.Yhat = CurveFitMath.ApplyBiasTransform(FT.FPT.YTransNo, p2.Yhat, G.Sgm2, G.LogSgm2) 'global sigma
-                End If
                 ' As above, the limits are formed on the transformed scale before mapping back, so
                 ' they can come out reversed.
                 If p2.Yhat <> -1.7E+308 Then
@@ -611,6 +609,7 @@ FinishFit:
                     p2.UCL = CurveFitMath.InverseTransform(FT.FPT.YTransNo, p2.UCL)
 
                     If FT.Bias <> 0 Then
+                        p2.Yhat = CurveFitMath.ApplyBiasTransform(FT.FPT.YTransNo, p2.Yhat, G.Sgm2, G.LogSgm2) 'global sigma
                         p2.LCL = CurveFitMath.ApplyBiasTransform(FT.FPT.YTransNo, p2.LCL, G.Sgm2, G.LogSgm2) 'global sigma
                         p2.UCL = CurveFitMath.ApplyBiasTransform(FT.FPT.YTransNo, p2.UCL, G.Sgm2, G.LogSgm2) 'global sigma
                     End If
