@@ -209,6 +209,9 @@ Partial Module BootstrapModule
             End If
         Next
         XMean = Max_ - XSigma
+        If XMean = 0 Then
+            XMean = 1
+        End If
         For I = 1 To Limits.NumPointsPerGroup
             ' X is rescaled so the smallest point lands on XMin_ and the largest on XMax_.
             XPoint(I) = (XPoint(I) - XSigma) / XMean
