@@ -64,7 +64,7 @@ Partial Module BootstrapModule
                      End If
                   Next
                   If Poly = 0 Then  'Pick 2nd best model if the denominator sign changed.
-                     If System.Math.Abs(Denom) > 0 Then  'Adding error in the X direction.
+                     If System.Math.Abs(FTemp) > 0 Then  'Adding error in the X direction.
                         AddErr = Temp / FTemp
                         ' The prediction is shifted in transformed units by errorMultiple times the modelled
                         ' spread. With transformed = 4, errorMultiple = 1.96 and spread 0.5, transformed becomes 4.98.
