@@ -110,6 +110,8 @@ GotBetter: 'go back to here for next iteration
                             ' resid)/h equals (model(beta + h) - model(beta))/h, the
                             ' forward-difference model derivative.
                             G.StdErr(i) = (G.D(NL).ResidTran - resid) / h
+                        Else
+                            G.StdErr(i) = 0
                         End If
                         ' Restoring the saved value, rather than subtracting h, returns Beta
                         ' exactly with no rounding drift.
@@ -290,6 +292,9 @@ DoSearchGT:
                     ' This check must come before that call so the index stays in range.
                     If G.iter > FT.MaxIters Then
                         G.iter = G.iter - 1
+                        For i = 1 To G.NumParms
+                            G.Beta(i) = G.FBeta(i)
+                        Next i
                         G.FMessage = StringTable2.GetText(725435) ' few iterations
                         GoTo FinishFit
                     End If

@@ -60,7 +60,7 @@ Partial Module BootstrapModule
         Select Case (modelType)
 
             Case 100
-                x = 4.0#
+                result = -1.7E+308
             Case 101
             Case 0
 
@@ -533,6 +533,8 @@ mlambda_phi:
                                     ' difference. Fixed parameters keep the zero left by the
                                     ' ReDim.
                                     fitGroup.StdErr(i) = (fitGroup.D(j).ResidTran - residual) / delta
+                                Else
+                                    fitGroup.StdErr(i) = 0.0#
                                 End If
                                 ' Restore before the next parameter, so each derivative is taken
                                 ' from the same base point.
@@ -684,7 +686,7 @@ mmult_d_sscp:
                             'Adjust for direction of correction
                             stepToBound = stepToBound * Math.Sign(fitGroup.UBnd(x) - fitGroup.FBeta(x))
                         End If
-                        If dMaxSize >= stepToBound Then
+                        If fitGroup.T(x) <> 0.0# AndAlso dMaxSize >= stepToBound Then
                             dMaxSize = stepToBound
                         End If
                     Next x
@@ -715,6 +717,10 @@ mmult_d_sscp:
                     ' The iteration limit is checked only when a step is about to be evaluated.
                     If fitGroup.iter > fit.MaxIters Then 'Exit from reaching max iterations.
                         fitGroup.iter = fitGroup.iter - 1
+                        For x = 1 To fitGroup.NumParms
+                            fitGroup.Beta(x) = fitGroup.FBeta(x)
+                        Next x
+                        Call ComputeSumSquares(fit, fitGroup)
                         Exit Do
                     End If
 
