@@ -247,7 +247,7 @@ Partial Module BootstrapRegression
                 End If
                 If Y(J) <> -1.7E+308 Then
                     XTmp = -Mean
-                    XPower = MathHelper.Power(Y(J), XTmp)
+                    XPower = Y(J) + XTmp
                     XTmp = XPower
                     ' YC(KB) sums XPower raised to the power KB, weighted by Yw in the weighted
                     ' branch.
@@ -265,7 +265,7 @@ Partial Module BootstrapRegression
                 End If
                 If Not (Y(J) = -1.7E+308) And Yw(J) > 0.0# Then
                     XTmp = -Mean
-                    XPower = MathHelper.Power(Y(J), XTmp)
+                    XPower = Y(J) + XTmp
                     XTmp = XPower
                     For KB = 2 To NBins
                         XTmp = XTmp * XPower : YC(KB) = YC(KB) + XTmp * Yw(J)
