@@ -172,7 +172,7 @@ Partial Friend Module BootstrapRegression
                         Lr.BXY(1) = 0
                     End If
 
-                    If Math.Abs(Lr.XX(1, 1)) > ReportSettings.Tolerance Then
+                    If Math.Abs(Lr.XX(1, 2)) > ReportSettings.Tolerance Then
                         ' Without an intercept, the raw moments over N stand in for centred
                         ' variances.
                         Dim A As Double = Lr.XX(2, 2) / Lr.N
