@@ -173,7 +173,7 @@ Partial Module BootstrapRegression
                     j = Rows(i)
                     wt = W(i)
                     xd = X(j) - MeanX
-                    qd = xd * xd - MeanX2
+                    qd = X(j) * X(j) - MeanX2
                     yd = Y(j) - MeanY
                     Sxx = Sxx + wt * xd * xd
                     Sxq = Sxq + wt * xd * qd
@@ -185,8 +185,8 @@ Partial Module BootstrapRegression
                 ' At or below TOL, the linear and quadratic terms are not separated, and the fit
                 ' falls back to a straight line with Quad = 0.
                 If (Denominator > TOL) Then
-                    Slope = (Sqq * Sxy + Sxq * Sqy) / Denominator
-                    Quad = (Sxq * Sxy + Sxx * Sqy) / Denominator
+                    Slope = (Sqq * Sxy - Sxq * Sqy) / Denominator
+                    Quad = (Sxx * Sqy - Sxq * Sxy) / Denominator
                     C = MeanY - Slope * MeanX - Quad * MeanX2
                 ElseIf (Sxx > TOL) Then
                     Quad = 0
@@ -383,7 +383,7 @@ Partial Module BootstrapRegression
             End If
         Next k
 
-        If (Math.Abs(ExactLower) > Math.Abs(ExactUpper)) Then
+        If (ExactLower > ExactUpper) Then
             Call MathHelper.Swap(ExactLower, ExactUpper)
         End If
     End Sub
@@ -803,7 +803,9 @@ Partial Module BootstrapRegression
             Tau = 0
         End If
         ' The continuity correction moves S one unit toward zero before scaling.
-        If (S < 0) Then
+        If (Variance <= 0) Then
+            zr = 0
+        ElseIf (S < 0) Then
             zr = (S + 1) / Math.Sqrt(Variance)
         Else
             zr = (S - 1) / Math.Sqrt(Variance)
