@@ -653,7 +653,7 @@ Step_160:
             ' interior point, then one more per pass.
             OldNumRejects = 0
 
-            ReDim BC(IY)
+            ReDim BC(IY + 2)
 
             With BC(OldNumRejects)
                 .SampleCount = CInt(BC1.GeoCnt)
@@ -690,14 +690,14 @@ Step_160:
 
             ' When the interior point is no lower than both ends, the search does not start.
             ' BC(0), the low end, is returned if it is strictly below the high end; otherwise
-            ' BC(2), the interior point, is returned.
+            ' BC(1), the high end, is returned.
             If ((Math.Max(SDFXLow, SDFxhigh) <= SDF1)) Then
 
                 If ((SDFXLow < SDFxhigh)) Then
                     Return BC(0)
                 End If
 
-                Return BC(2)
+                Return BC(1)
             End If
 
             ' The best candidate starts at the interior point. Each pass below replaces it only
@@ -785,7 +785,7 @@ Step_160:
             SSO = BC1.SumOfSquares * LU
             ' Size arrays
             bumm = -1
-            ReDim BC(IY)
+            ReDim BC(IY + 10)
             lambda_low = BC1.Lambda
             lambda_high = BC1.Lambda
 
