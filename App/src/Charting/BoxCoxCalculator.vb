@@ -341,7 +341,7 @@ Namespace Charting
             Dim Golden As Double = (3 - Math.Sqrt(5)) / 2
             Dim Converged As Integer = 1
             NumberBoxCox = 0
-            ReDim BC(MaxIter)
+            ReDim BC(MaxIter + 2)
             Dim X1, X2 As Double
             Dim Iter As Integer
             With BC(NumberBoxCox)
@@ -372,7 +372,7 @@ Namespace Charting
                 If (FLow < FHigh) Then
                     Return BC(0)
                 End If
-                Return BC(2)
+                Return BC(1)
             End If
             Best = NumberBoxCox
             For Iter = 1 To MaxIter
@@ -434,7 +434,7 @@ Namespace Charting
             Factor = Math.Exp(ChiValue)
             SSLimit = Best.SS * Factor
             K = -1
-            ReDim BC(MaxIter)
+            ReDim BC(MaxIter + 9)
             Lower = Best.Lambda
             Upper = Best.Lambda
             ' This brackets the limit by stepping one unit at a time away from Best.Lambda,
