@@ -23,9 +23,9 @@ Module BoxCoxTransformer
 		Else
 			StrNum = label
 		End If
-		' A zero value gives "[label)" with no number.
+		' A zero value gives "Log(label)" with no number.
 		If value = 0 Then
-			R = "[" & StrNum & ")"
+			R = "Log(" & StrNum & ")"
 		Else
 			R = StrNum & " " & FormatHelpers.FormatNumber(value, valueFormat)
 		End If
