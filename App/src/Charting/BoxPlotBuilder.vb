@@ -99,7 +99,7 @@ Namespace Charting
                         Dx.SPL.Grp1Name(X2) = GRP1LAB(X2)
                         For N = 1 To GNP2
                             ' The same second-factor names are rewritten on each outer pass.
-                            validRowsCount = validRowsCount + 1 : Dx.SPL.GroupName(N) = Lty1lab(N) : Dx.SPL.Grp2Name(N) = Lty1lab(N)
+                            validRowsCount = validRowsCount + 1 : Dx.SPL.GroupName(validRowsCount) = Lty1lab(N) : Dx.SPL.Grp2Name(N) = Lty1lab(N)
                             With Dx.XYData(validRowsCount)
                                 ' X is the first-factor level, so boxes are placed by that factor.
                                 .Grp1 = X2 : .Grp2 = N : .Group = validRowsCount : .Y = Z(N, X2) : .X = X2
@@ -122,7 +122,7 @@ Namespace Charting
                     For XL = 1 To Gnp1
                         Dx.SPL.Grp2Name(XL) = GRP1LAB(XL)
                         For P = 1 To GNP2
-                            validRowsCount = validRowsCount + 1 : Dx.SPL.GroupName(P) = Lty1lab(P) : Dx.SPL.Grp1Name(P) = Lty1lab(P)
+                            validRowsCount = validRowsCount + 1 : Dx.SPL.GroupName(validRowsCount) = Lty1lab(P) : Dx.SPL.Grp1Name(P) = Lty1lab(P)
                             With Dx.XYData(validRowsCount)
                                 .Grp1 = P : .Grp2 = XL : .Group = validRowsCount : .Y = Z(P, XL) : .X = P
                             End With
