@@ -43,6 +43,11 @@ Partial Module BoxPlotModule
             J = J + 1 : NumItems = CInt(ColorConversion.ToDouble2(b(J)))
             J = J + 1 : NumLines = CInt(ColorConversion.ToDouble2(b(J)))
             J = J + 1 : NumOrder = CInt(ColorConversion.ToDouble2(b(J)))
+            If b.GetUpperBound(0) < 40L + NumLines + NumOrder Then
+                ' Text is missing fields
+                Call SetDefaults()
+                Exit Sub
+            End If
             J = J + 1 : NumSyms = CInt(ColorConversion.ToDouble2(b(J)))
             J = J + 1 : NumSymRefs = CInt(ColorConversion.ToDouble2(b(J)))
             ' The axes are stored in the order 2, 3, 0, 1, matching Serialize. Changing one order
