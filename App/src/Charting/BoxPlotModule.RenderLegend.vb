@@ -11,10 +11,11 @@ Partial Module BoxPlotModule
         Dim j As Integer
 
         ' EntryId restarts at 0 on each call, so every pass numbers its entries from the same
-        ' start.
-        BP.Legend.EntryId = 0
+        ' start. The group call of a combined plot continues the numbering instead.
+        If Not ComboGroupPass Then BP.Legend.EntryId = 0
 
         For i = 0 To BP.Legend.NumEntryOrder
+            If ComboGroupPass AndAlso BP.Legend.EntryOrder(i) <> 0 Then Continue For
             Select Case BP.Legend.EntryOrder(i)
                 Case 0
                     Select Case BP.Formtype
@@ -88,7 +89,7 @@ Partial Module BoxPlotModule
                             ' dispatches one plot's entries under Case 0, and it is restored right
                             ' after. Skipping the restore would leave later entry orders and later
                             ' passes treating a combined plot as a single one.
-                            Call RenderLegend(apass, BP, g)
+                            Call RenderComboGroupEntries(apass, BP, g)
                             BP.Formtype = _FormType.ComboFrm1
                         Case _FormType.ComboFrm2
                             If BP.PTile.ShowPercentilePlot = 1 Then
@@ -106,7 +107,7 @@ Partial Module BoxPlotModule
                             Else
                                 BP.Formtype = _FormType.BoxPlotFrm2
                             End If
-                            Call RenderLegend(apass, BP, g)
+                            Call RenderComboGroupEntries(apass, BP, g)
                             BP.Formtype = _FormType.ComboFrm2
                     End Select
                 Case 1
@@ -117,6 +118,19 @@ Partial Module BoxPlotModule
                     Call DrawExtraSymbolEntries(apass, BP, g)
             End Select
         Next i
+    End Sub
+
+    Private ComboGroupPass As Boolean
+
+    Private Sub RenderComboGroupEntries(ByVal apass As Integer, _
+                                        ByRef BP As BoxPlotStructure, _
+                                        ByRef g As Graphics)
+        ComboGroupPass = True
+        Try
+            Call RenderLegend(apass, BP, g)
+        Finally
+            ComboGroupPass = False
+        End Try
     End Sub
 
     Sub LayoutLegendEntries(ByVal apass As Integer, _
