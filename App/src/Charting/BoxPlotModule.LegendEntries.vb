@@ -119,7 +119,7 @@ Partial Module BoxPlotModule
                                         Case 1 : symbol.BorderWidth = symbol.BorderWidth * (textLine.Font.Size / 12)
                                     End Select
                                 Case 1
-                                    symbol.BorderWidth = 0
+                                    symbol.Shape.Value = -4 : symbol.BorderWidth = 0
                             End Select
                         Case 3
                             textWidth = .TWidth
