@@ -423,10 +423,10 @@ Partial Module BoxPlotModule
                 If .Y <> -1.7E+308 Then
                     .Y = (.Y - NiceMin) * Factor + WrkD
                 End If
-                ' User deltas and bounds are moved only for summary input, with the same mapping
-                ' as Y.
+                ' User deltas and bounds are moved only for summary input. Bounds take the same
+                ' mapping as Y, and deltas, being widths, are only scaled by Factor.
                 If ProcDataInputType = _ProcDataInputType.Summary Then
-                    If .ErrY.UserDelta <> -1.7E+308 Then .ErrY.UserDelta = (.ErrY.UserDelta - NiceMin) * Factor + WrkD
+                    If .ErrY.UserDelta <> -1.7E+308 Then .ErrY.UserDelta = .ErrY.UserDelta * Factor
                     If .ErrY.UserLowerBound <> -1.7E+308 Then .ErrY.UserLowerBound = (.ErrY.UserLowerBound - NiceMin) * Factor + WrkD
                     If .ErrY.UserUpperBound <> -1.7E+308 Then .ErrY.UserUpperBound = (.ErrY.UserUpperBound - NiceMin) * Factor + WrkD
                 End If
