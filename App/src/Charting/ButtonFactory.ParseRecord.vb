@@ -616,15 +616,15 @@ Partial Module ButtonFactory
                                 Call FrameNavigator.LoadEntries(bWords(11), k, Words)
                             End If
 
-                        ' Rows differ by code: 35 gets row 10 only, 23 counts one row while also
-                        ' writing row 2, and 14 and 21 get rows 10, 11 and 3. All four keep four
+                        ' Rows differ by code: 35 gets row 10 only, 23 gets rows 10 and 11,
+                        ' and 14 and 21 get rows 10, 11 and 3. All four keep four
                         ' values (0..3).
                         Case 14, 21, 23, 35
                             If .CommandStock = 35 Then
                                 .CommandRowStock = 1
                                 .CommandRows(1) = 10
                             ElseIf .CommandStock = 23 Then
-                                .CommandRowStock = 1
+                                .CommandRowStock = 2
                                 .CommandRows(1) = 10
                                 .CommandRows(2) = 11
                             Else
