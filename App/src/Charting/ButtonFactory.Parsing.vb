@@ -62,6 +62,7 @@ Partial Module ButtonFactory
             For i = 1 To Num
                 MathHelper.ReadNumberAndStatus(X(i), PValues(i), NaNstat)
                 If NaNstat = 1 Then Exit Sub
+                If 0 >= PValues(i) Or PValues(i) >= 1 Then Exit Sub
             Next i
             sfrac = ""
             ' Output is both reversed and complemented: 0.1 and 0.4 come out as 0.6 then 0.9.
