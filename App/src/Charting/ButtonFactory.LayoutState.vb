@@ -78,7 +78,7 @@ Partial Module ButtonFactory
                         counter += 1
                         slots(counter) = bu
                     Next
-                    If slots.Contains(index) Then
+                    If index <> 0 AndAlso slots.Contains(index) Then
                         ' Reads the entry after index, so index + 1 must be in range. Otherwise
                         ' the exception is caught and the result is False.
                         If variables(index + 1).Values(0) = 1 Then
