@@ -216,6 +216,7 @@ Namespace Charting
 
             Catch ex As Exception
                 Cursor.Current = Cursors.Default
+                Throw
             Finally
                 ' Finally closes the file and resumes layout after every path, including a missing
                 ' file and a failed read, so SuspendLayout is never left unmatched.
@@ -343,8 +344,8 @@ Namespace Charting
                 ' This keeps the text strictly between the first and last separator. With
                 ' separators at positions 3 and 10, Left keeps 9 characters and Right keeps the
                 ' last 6, which are characters 4 to 9.
-                sOutput = Left(sPath, nSlash1 - 1)
-                sOutput = Right(sOutput, nSlash1 - nSlash2 - 1)
+                sOutput = Left(sPath, Math.Max(nSlash1 - 1, 0))
+                sOutput = Right(sOutput, Math.Max(nSlash1 - nSlash2 - 1, 0))
                 ' Names longer than 25 characters are cut to 25 and given a suffix.
                 If Len(sOutput) > 25 Then
                     sOutput = Left(sOutput, 25) & StringTable2.GetText(505886)
@@ -506,12 +507,15 @@ Namespace Charting
             _sheet.SetActiveCell(_activeCell.Row.Index, _activeCell.Column.Index)
             _sheet.Models.Selection.ClearSelection()
             For iCell As Integer = 0 To _lastIndex
-                With _savedRanges(iCell)
-                    _sheet.Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
-                End With
+                If Not _savedRanges(iCell) Is Nothing Then
+                    With _savedRanges(iCell)
+                        _sheet.Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
+                    End With
+                End If
             Next iCell
 
             For iFormat As Integer = 0 To _lastIndex
+                If _savedRanges(iFormat) Is Nothing Then Continue For
                 With _savedRanges(iFormat)
                     If .IsValidRange(_sheet, False) Then
                         ' In Visual Basic a Nothing string equals "", so ranges that got no file
@@ -520,6 +524,7 @@ Namespace Charting
                             SheetExportHelpers.ImportRangeFromCsv(_sheet, _savedRanges(iFormat), _savedFiles(iFormat), False)
                         End If
                     Else
+                        AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
                         Return False
                     End If
                 End With
@@ -527,6 +532,7 @@ Namespace Charting
 
             If _excludeLocked Then
                 For iRange As Integer = 0 To _lastIndex
+                    If _savedRanges(iRange) Is Nothing Then Continue For
                     With _savedRanges(iRange)
                         ' The bounds are turned back into 1-based first and last rows and columns.
                         ' For example, Row 4 and RowCount 3 give rows 5 to 7. The loop stops at

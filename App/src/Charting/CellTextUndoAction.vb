@@ -63,6 +63,7 @@ Friend NotInheritable Class CellTextUndoAction
                     SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet, ranges(index), savedTexts(index), True)
                 End If
             Else
+                AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
                 Return False
             End If
         Next

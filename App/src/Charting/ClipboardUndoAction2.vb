@@ -162,6 +162,7 @@ Friend NotInheritable Class ClipboardUndoAction2
             End If
 
         Else
+            AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
             Return False
         End If
 
@@ -182,6 +183,7 @@ Friend NotInheritable Class ClipboardUndoAction2
                     SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), namesRange, namesText, True)
                 End If
             Else
+                AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
                 Return False
             End If
 
@@ -193,6 +195,7 @@ Friend NotInheritable Class ClipboardUndoAction2
                     SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), formatsRange, formatsText, True)
                 End If
             Else
+                AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
                 Return False
             End If
 
@@ -351,6 +354,7 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
             End If
 
         Else
+            AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
             Return False
         End If
 
@@ -368,6 +372,7 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
                     SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), namesRange, namesText, True)
                 End If
             Else
+                AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
                 Return False
             End If
 
@@ -379,6 +384,7 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
                     SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), formatsRange, formatsText, True)
                 End If
             Else
+                AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
                 Return False
             End If
 

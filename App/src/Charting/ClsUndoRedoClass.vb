@@ -100,6 +100,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
                 SheetExportHelpers.ImportRangeFromCsv(sel_SheetView, PasteRange, mstrData, False)
             End If
         Else
+            My.Forms.GridForm.IsUndoing = False
             Return False
         End If
 

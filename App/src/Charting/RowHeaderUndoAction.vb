@@ -131,7 +131,7 @@ Friend NotInheritable Class RowHeaderUndoAction
         Dim clearRowCount As Integer = MathHelper.Max(newRange.RowCount, oldRange.RowCount)
         AppContext.ChartFormFactory.ActiveForm().DataSheet.ClearRange(0, snapshot.FirstResultColIndex - 1, clearRowCount, snapshot.ReplicateColumn, True)
 
-        If Not oldRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False) Then Return False
+        If Not oldRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False) Then AppContext.ChartFormFactory.ActiveForm().IsUndoing = False : Return False
         If dataText <> "" Then
             SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet, oldRange, dataText, True)
         End If
@@ -142,14 +142,14 @@ Friend NotInheritable Class RowHeaderUndoAction
             ConditionChecker.TryCommitRow(.Row + 1, .Row + clearRowCount, .Column + 1, .Column + .ColumnCount, False, True)
         End With
         If snapshot.RenameStackedColumns Then
-            If Not headerRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False) Then Return False
+            If Not headerRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False) Then AppContext.ChartFormFactory.ActiveForm().IsUndoing = False : Return False
             If headerText <> "" Then
                 SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, headerRange, headerText, True)
             End If
         End If
 
         If snapshot.WriteNotes Then
-            If Not labelRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False) Then Return False
+            If Not labelRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False) Then AppContext.ChartFormFactory.ActiveForm().IsUndoing = False : Return False
             If labelText <> "" Then
                 SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, labelRange, labelText, True)
             End If

@@ -137,6 +137,7 @@ Friend NotInheritable Class SingleRangeUndoAction
                 Call SheetExportHelpers.ImportRangeFromCsv(o_SpdData, _ranges(0), saOldT, False)
             End If
         Else
+            AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
             Return False
         End If
 
@@ -278,6 +279,7 @@ Friend NotInheritable Class MultiRangeUndoAction
                     Call SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet(), _ranges(i), saOldT(i), True)
                 End If
             Else
+                AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
                 Return False
             End If
         Next
@@ -441,6 +443,7 @@ Friend NotInheritable Class MultiRangeTransformUndoAction
                     Call SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet(), _ranges(i), saOldT(i), True)
                 End If
             Else
+                AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
                 Return False
             End If
         Next
