@@ -205,7 +205,7 @@ Namespace Charting
                     Next
 
                     AppHelpers.Tick()
-                    If _segmentSizes(_segmentIndex) > 0 Then
+                    If _segmentSizes(_segmentIndex) > 1 Then
                         _segmentMeans(_segmentIndex) = _segmentMeans(_segmentIndex) / _segmentSizes(_segmentIndex)
                         ' Sample variance from running sums, e.g. values 2, 4, 6: sum of squares
                         ' 56, mean 4, (56 - 16 * 3) / 2 = 4, so the standard deviation is 2.
