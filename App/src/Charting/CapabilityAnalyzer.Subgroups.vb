@@ -305,6 +305,13 @@ Namespace Charting
                     End If
                 Next _currentRow
 
+                ' Pad the last variable subgroup up to the largest subgroup size
+                If SubgroupLVIndex < _chartParams.SubgroupSize Then
+                    For SubgroupRVIndex = SubgroupLVIndex + 1 To _chartParams.SubgroupSize
+                        _cells(DataCount, SubgroupRVIndex) = -1.7E+308
+                    Next SubgroupRVIndex
+                End If
+
                 '*********************************************************
                 '* From the P chart                                      *
                 '*********************************************************
