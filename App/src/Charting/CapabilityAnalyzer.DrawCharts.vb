@@ -243,7 +243,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     AxisLayoutModule.AddLimitLine(_obsIndex, _
                                    _observations(_obsIndex).EwmaRbar, -1.7E+308, -1.7E+308, _
                                    True, _
-                                   QCDat(1).Groups(1), _observations(_obsIndex).Xruns, _
+                                   QCDat(1).Groups(1), _observations(_obsIndex).Rruns, _
                                    _headerNames(_obsIndex), _footerNames(_obsIndex))
                 Else
                     AxisLayoutModule.AddLimitLine(_obsIndex, _
