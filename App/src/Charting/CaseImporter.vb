@@ -85,6 +85,7 @@ Friend NotInheritable Class CaseImporter
         Dim aryRowOut() As Object
         Dim strTemp As String
         Dim strLabelName As String
+        Dim strOrigLabelName As String
         Dim blnValid As Boolean
         Dim intResult As Short
 
@@ -129,10 +130,11 @@ Friend NotInheritable Class CaseImporter
                     ' Keep appending the suffix until the name no longer exists in the workbook.
                     ' Output variables that refer to the old name are pointed at the new one
                     ' before the list itself is renamed.
+                    strOrigLabelName = spectr2.ValueLabels.LabelLists(intLabel).Name
                     Do While LabelHelpers.LabelNameExists(0, spectr2.ValueLabels.LabelLists(intLabel).Name)
                         strTemp = spectr2.ValueLabels.LabelLists(intLabel).Name & StringTable2.GetText(175841)
                         For col2 = 1 To spectr2.NonKeyCount
-                            If InStr(spectr2.Variables(col2).ValueLabel, spectr2.ValueLabels.LabelLists(intLabel).Name, CompareMethod.Binary) <> 0 Then
+                            If InStr(spectr2.Variables(col2).ValueLabel, strOrigLabelName, CompareMethod.Binary) <> 0 Then
                                 ' A variable references a label set through a text whose first
                                 ' five characters, compared case-insensitively, form a fixed
                                 ' prefix. An optional trailing character is stripped before
@@ -142,7 +144,7 @@ Friend NotInheritable Class CaseImporter
                                     If Right(strLabelName, 1) = StringTable2.GetText(36886) Then
                                         strLabelName = Left(strLabelName, strLabelName.Length - 1)
                                     End If
-                                    If UCase(strLabelName) = UCase(spectr2.ValueLabels.LabelLists(intLabel).Name) Then
+                                    If UCase(strLabelName) = UCase(strOrigLabelName) Then
                                         ' Output index VarCount of file 1 plus col2 is the
                                         ' position of this file-2 non-key variable in the combined
                                         ' layout.
@@ -157,9 +159,9 @@ Friend NotInheritable Class CaseImporter
                 AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelCount += spectr2.ValueLabels.LabelCount
                 ReDim Preserve AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelCount)
                 For intLabel2 = 1 To spectr2.ValueLabels.LabelCount
-                    ' File-2 label lists are placed after file-1's lists, starting at index
-                    ' spectr1.ValueLabels.LabelCount + 1.
-                    AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(spectr1.ValueLabels.LabelCount + intLabel2) = CType(spectr2.ValueLabels.LabelLists(intLabel2).Clone(), ImportSettings.ValueLabelListType)
+                    ' File-2 label lists are placed after the lists already in the workbook, in
+                    ' the slots just added.
+                    AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelCount - spectr2.ValueLabels.LabelCount + intLabel2) = CType(spectr2.ValueLabels.LabelLists(intLabel2).Clone(), ImportSettings.ValueLabelListType)
                 Next intLabel2
             End If
 
