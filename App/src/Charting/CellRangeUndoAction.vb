@@ -89,6 +89,9 @@ Namespace Charting
             '   Variable Declarations
             Dim r As CellRange
             '    Cycle through the ranges to undo the undo action.
+            If Me.cr(0) Is Nothing Then
+                Return True
+            End If
             Me.spreadsheet.SetActiveCell(Me.cr(0).Row, Me.cr(0).Column)
             ' All ranges are selected before any import, so the selection marks the restored
             ' block.
