@@ -222,7 +222,7 @@ Partial Friend NotInheritable Class ChartBuilder
 					End If
 
 					If _gridLineCount > _chartParams.MaxCount Then _chartParams.MaxCount = _gridLineCount
-					If _gridLineCount > _groupSizes(Index) Then
+					If Index > 0 AndAlso _gridLineCount > _groupSizes(Index) Then
 						_groupSizes(Index) = _gridLineCount
 					End If
 
@@ -259,8 +259,8 @@ Partial Friend NotInheritable Class ChartBuilder
 							' SD squared times (n-1) gives back the subgroup's sum of squares.
 							' This is pooled with _deviationSeries into one SD at the Sqrt below.
 							' Subgroups with zero spread add to neither sum.
-							_lowerSeries(Index) += RuleFlags(_pointIndex).StandardDeviation * RuleFlags(_pointIndex).StandardDeviation * (_gridLineCount - 1)
-							_deviationSeries(Index) += (_gridLineCount - 1)
+							If Index > 0 Then _lowerSeries(Index) += RuleFlags(_pointIndex).StandardDeviation * RuleFlags(_pointIndex).StandardDeviation * (_gridLineCount - 1)
+							If Index > 0 Then _deviationSeries(Index) += (_gridLineCount - 1)
 							MathHelper.MinMax(RuleFlags(_pointIndex).StandardDeviation, _confidenceHigh, _confidenceLow)
 							If Index > 0 Then
 								_baselineSeries(Index) += RuleFlags(_pointIndex).StandardDeviation
@@ -407,7 +407,7 @@ Partial Friend NotInheritable Class ChartBuilder
 							End If
 
 							If _gridLineCount > _chartParams.MaxCount Then _chartParams.MaxCount = _gridLineCount
-							If _gridLineCount > _groupSizes(Index) Then
+							If Index > 0 AndAlso _gridLineCount > _groupSizes(Index) Then
 								_groupSizes(Index) = _gridLineCount
 							End If
 
@@ -435,8 +435,8 @@ Partial Friend NotInheritable Class ChartBuilder
 
 								If RuleFlags(_pointIndex).StandardDeviation > 0 Then
 									RuleFlags(_pointIndex).StandardDeviation = Sqrt(RuleFlags(_pointIndex).StandardDeviation / (_gridLineCount - 1)) 'sample SD
-									_lowerSeries(Index) += RuleFlags(_pointIndex).StandardDeviation * RuleFlags(_pointIndex).StandardDeviation * (_gridLineCount - 1)
-									_deviationSeries(Index) += (_gridLineCount - 1)
+									If Index > 0 Then _lowerSeries(Index) += RuleFlags(_pointIndex).StandardDeviation * RuleFlags(_pointIndex).StandardDeviation * (_gridLineCount - 1)
+									If Index > 0 Then _deviationSeries(Index) += (_gridLineCount - 1)
 									MathHelper.MinMax(RuleFlags(_pointIndex).StandardDeviation, _confidenceHigh, _confidenceLow)
 									If Index > 0 Then
 										_baselineSeries(Index) += RuleFlags(_pointIndex).StandardDeviation
@@ -564,7 +564,7 @@ Partial Friend NotInheritable Class ChartBuilder
 					_matrixB(Index, 1) = _lineWidth
 					_transformMatrix(Index, 3) = 0
 					_transformMatrix(Index, 2) = 0
-					If _bufferX(Index) > 0 Then
+					If _bufferX(Index) > 1 Then
 						_bufferZ(Index) = _bufferZ(Index) / _bufferX(Index)
 						' Variance of single values is sum of squares minus n times mean squared,
 						' over n-1. For 2, 4, 6: 56 - 3*16 = 8, divided by 2 gives 4, so SD is 2.
@@ -607,7 +607,7 @@ Partial Friend NotInheritable Class ChartBuilder
 				ElseIf Index <= _frameHeight Then
 					_rightMatrix(Index, 0) = _weightsY(Index)
 				Else
-					_rightMatrix(Index, 0) = _weightsY(_frameWidth)
+					_rightMatrix(Index, 0) = _weightsY(_frameHeight)
 				End If
 			End If
 
@@ -642,7 +642,7 @@ Partial Friend NotInheritable Class ChartBuilder
 			' factors.
 			_rightMatrix(Index, 2) = _matrixB(Index, 2) / FixedMean
 			_rightMatrix(Index, 3) = _transformMatrix(Index, 3) / LastMean
-			_rightMatrix(Index, 1) = _transformMatrix(Index, 1)
+			If _chartParams.MaxCount > 1 Then _rightMatrix(Index, 1) = _transformMatrix(Index, 1)
 
 			For _runIndex = 1 To 3
 				Sigmas(Index, _runIndex) = _rightMatrix(Index, _runIndex)

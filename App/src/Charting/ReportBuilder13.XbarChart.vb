@@ -646,7 +646,7 @@ Namespace Charting
                         _rangeWork(_segmentNumber, 1) = _averageMovingRange
                         _sdWork(_segmentNumber, 3) = 0.0#
                         _sdWork(_segmentNumber, 2) = 0.0#
-                        If _xValues(_segmentNumber) > 0.0# Then
+                        If _xValues(_segmentNumber) > 1.0# Then
                             _zValues(_segmentNumber) = _zValues(_segmentNumber) / _xValues(_segmentNumber)
                             ' Sample variance of single values from running sums: (sum of x
                             ' squared - n * mean squared) / (n - 1). For 2, 4 and 6 this is (56 -
