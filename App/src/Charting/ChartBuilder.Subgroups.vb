@@ -259,6 +259,13 @@ Partial Friend NotInheritable Class ChartBuilder
 
          Next _currentRow
 
+         ' The last fixed subgroup is padded with the missing-value marker as well.
+         If DataCount > 0 And DataLength < _chartParams.SubgroupSize Then
+            For i As Integer = DataLength + 1 To _chartParams.SubgroupSize
+               _cellGrid(DataCount, i) = -1.7E+308
+            Next
+         End If
+
       Else
          'Rolling Sums
          DataCount = 1
