@@ -206,8 +206,8 @@ Friend NotInheritable Partial Class ChartBuilder
                         End If
                     Next _runIndex
 
-                    ' Only Xruns is counted, whichever chart type set the run.
-                    If RuleFlags(_pointIndex).Xruns <> 0 Then
+                    ' A point flagged on either chart counts once.
+                    If RuleFlags(_pointIndex).Xruns <> 0 Or RuleFlags(_pointIndex).Rruns <> 0 Then
                         _chartParams.NumExceptions = _chartParams.NumExceptions + 1
                     End If
                 End If

@@ -243,8 +243,9 @@ Partial Friend NotInheritable Class ChartData
                         End If
                     Next
 
-                    ' Only Xruns is counted, and it is not cleared in this method.
-                    If _subgroups(_pointIndex).Xruns <> 0 Then _parameters.NumExceptions = _parameters.NumExceptions + 1
+                    ' A subgroup flagged on either chart counts once. Neither flag is cleared in
+                    ' this method.
+                    If _subgroups(_pointIndex).Xruns <> 0 Or _subgroups(_pointIndex).Rruns <> 0 Then _parameters.NumExceptions = _parameters.NumExceptions + 1
                 End If
             Next
 

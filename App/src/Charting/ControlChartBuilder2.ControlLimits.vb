@@ -190,9 +190,8 @@ Namespace Charting
                                 Exit For
                             End If
                         Next
-                        ' Only Xruns adds to NumExceptions, so a rule recorded in Rruns marks the
-                        ' point without being counted here.
-                        If _points(_currentRow).Xruns <> 0 Then
+                        ' A point flagged on either chart counts once.
+                        If _points(_currentRow).Xruns <> 0 Or _points(_currentRow).Rruns <> 0 Then
                             _barParams.NumExceptions = _barParams.NumExceptions + 1
                         End If
                     End If
