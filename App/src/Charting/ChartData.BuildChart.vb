@@ -260,7 +260,7 @@ Partial Friend NotInheritable Class ChartData
                     If _lastIndex > _parameters.MaxCount Then
                         _parameters.MaxCount = _lastIndex
                     End If
-                    If _lastIndex > _stepIndices(_chartIndex2) Then
+                    If _chartIndex2 > 0 AndAlso _lastIndex > _stepIndices(_chartIndex2) Then
                         _stepIndices(_chartIndex2) = _lastIndex
                     End If
                     If _chartIndex2 > 0 Then
@@ -304,8 +304,10 @@ Partial Friend NotInheritable Class ChartData
                                 ' spread add to these sums, so constant subgroups add nothing
                                 ' here, unlike _lowerBounds and _upperBounds, which count their
                                 ' degrees of freedom.
-                                _startValues(_chartIndex2) += .StandardDeviation * .StandardDeviation * (_lastIndex - 1)
-                                _endValues(_chartIndex2) += _lastIndex - 1
+                                If _chartIndex2 > 0 Then
+                                    _startValues(_chartIndex2) += .StandardDeviation * .StandardDeviation * (_lastIndex - 1)
+                                    _endValues(_chartIndex2) += _lastIndex - 1
+                                End If
                                 MathHelper.UpdateMinMax(.StandardDeviation, _sdMin, _sdMax)
                                 If _chartIndex2 > 0 Then
                                     _stdDevs(_chartIndex2) += .StandardDeviation
@@ -448,7 +450,7 @@ Partial Friend NotInheritable Class ChartData
                             If _lastIndex > _parameters.MaxCount Then
                                 _parameters.MaxCount = _lastIndex
                             End If
-                            If _lastIndex > _stepIndices(_chartIndex2) Then
+                            If _chartIndex2 > 0 AndAlso _lastIndex > _stepIndices(_chartIndex2) Then
                                 _stepIndices(_chartIndex2) = _lastIndex
                             End If
                             If _chartIndex2 > 0 Then
@@ -481,8 +483,10 @@ Partial Friend NotInheritable Class ChartData
                                     Next
                                     If .StandardDeviation > 0.0R Then
                                         .StandardDeviation = System.Math.Sqrt(.StandardDeviation / (_lastIndex - 1))
-                                        _startValues(_chartIndex2) += .StandardDeviation * .StandardDeviation * (_lastIndex - 1)
-                                        _endValues(_chartIndex2) += _lastIndex - 1
+                                        If _chartIndex2 > 0 Then
+                                            _startValues(_chartIndex2) += .StandardDeviation * .StandardDeviation * (_lastIndex - 1)
+                                            _endValues(_chartIndex2) += _lastIndex - 1
+                                        End If
                                         MathHelper.UpdateMinMax(.StandardDeviation, _sdMin, _sdMax)
                                         If _chartIndex2 > 0 Then
                                             _stdDevs(_chartIndex2) += .StandardDeviation
@@ -632,7 +636,7 @@ Partial Friend NotInheritable Class ChartData
                     _matrixB(_chartIndex2, 1) = _weightFactor
                     _correlationMatrix(_chartIndex2, 3) = 0.0R
                     _correlationMatrix(_chartIndex2, 2) = 0.0R
-                    If _xValues(_chartIndex2) > 0.0R Then
+                    If _xValues(_chartIndex2) > 1.0R Then
                         _zValues(_chartIndex2) = _zValues(_chartIndex2) / _xValues(_chartIndex2)
                         ' Sample variance from running sums is (sum of squares - n * mean²) / (n -
                         ' 1). Rounding can push it slightly below zero, hence the clamp before the
@@ -679,7 +683,7 @@ Partial Friend NotInheritable Class ChartData
                         If _chartIndex2 <= _rightPadding Then
                             _residualTable(_chartIndex2, 0) = _histogramCounts(_chartIndex2)
                         Else
-                            _residualTable(_chartIndex2, 0) = _histogramCounts(_leftPadding)
+                            _residualTable(_chartIndex2, 0) = _histogramCounts(_rightPadding)
                         End If
                     End If
                 End If
@@ -717,7 +721,7 @@ Partial Friend NotInheritable Class ChartData
             ' an average range of 0.6 with a constant of 2 gives 0.3.
             _residualTable(_chartIndex2, 2) = _matrixB(_chartIndex2, 2) / _fixedMean
             _residualTable(_chartIndex2, 3) = _correlationMatrix(_chartIndex2, 3) / _lastCenter
-            _residualTable(_chartIndex2, 1) = _correlationMatrix(_chartIndex2, 1)
+            If _parameters.MaxCount > 1 Then _residualTable(_chartIndex2, 1) = _correlationMatrix(_chartIndex2, 1)
 
             For _columnCount = 1 To 3
                 _crossTabulation(_chartIndex2, _columnCount) = _residualTable(_chartIndex2, _columnCount)
