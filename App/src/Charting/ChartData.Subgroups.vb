@@ -205,6 +205,12 @@ Namespace Charting
                         RecordRowSegment(count)
                     End If
                 Next
+                ' The last grouping-column subgroup is padded when it holds fewer rows than SubgroupSize.
+                If slot < _parameters.SubgroupSize Then
+                    For j = slot + 1 To _parameters.SubgroupSize
+                        _cellValues(count, j) = -1.7E+308
+                    Next
+                End If
             Else
                 count = 1
                 slot = 0
