@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class ChartData
 
             For _pointIndex = 1 To _parameters.obscount
                 If _parameters.PrimaryFlag = 0 Then
-                    AxisLayoutModule.AddLimitLine(_pointIndex, _subgroups(_pointIndex).EwmaRbar, -1.7E+308, -1.7E+308, True, Plotlines(1).Groups(1), _subgroups(_pointIndex).Xruns, _pointCodes(_pointIndex), _axisNames(_pointIndex))
+                    AxisLayoutModule.AddLimitLine(_pointIndex, _subgroups(_pointIndex).EwmaRbar, -1.7E+308, -1.7E+308, True, Plotlines(1).Groups(1), _subgroups(_pointIndex).Rruns, _pointCodes(_pointIndex), _axisNames(_pointIndex))
                 Else
                     ' With primary limits, a point is flagged when the EWMA value falls outside
                     ' its own ErLimits band.
@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class ChartData
                 End If
                 ' The center line value comes from the subgroup's segment, so it can step between
                 ' segments.
-                AxisLayoutModule.AddDataPoint(_pointIndex, _parameters.rcenter(_subgroups(_pointIndex).Segment), Plotlines(2).Groups(1))
+                AxisLayoutModule.AddDataPoint(_pointIndex, _parameters.rcenter(Abs(_subgroups(_pointIndex).Segment)), Plotlines(2).Groups(1))
 
             Next
 
