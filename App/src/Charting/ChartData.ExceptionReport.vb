@@ -215,9 +215,9 @@ Namespace Charting
                                 ' Xruns = -2 selects _messages(12). _messages must therefore reach
                                 ' 10 plus the largest code.
                                 _extraValues(5) = StringTable2.GetText(875811) & _messages(10 + Math.Abs(_subgroups(_pointIndex).Xruns))
-
-                                ReportPrinter.WriteCell(_extraValues(1), 0, _extraValues(2), _subgroupSize, _extraValues(3), _subgroupSize, _extraValues(4), 0, _extraValues(5), 0, _heType)
                             End If
+
+                            ReportPrinter.WriteCell(_extraValues(1), 0, _extraValues(2), _subgroupSize, _extraValues(3), _subgroupSize, _extraValues(4), 0, _extraValues(5), 0, _heType)
                         End If
 
                         ' This test runs for every subgroup in the segment, not only for flagged

@@ -128,7 +128,7 @@ Namespace Charting
 
         ''' <summary>
         ''' The exceptions section of a control-chart report for segment seg: each subgroup flagged
-        ''' by a run rule (Xruns) with its row, mean, range or SD and label, the table heading again
+        ''' by a run rule (Xruns or Rruns) with its row, mean, range or SD and label, the table heading again
         ''' after every MaxCount lines; with no exceptions one page saying so. FirstRows/LastRows
         ''' are the segments' row spans, PointLabels the subgroup labels, Decimals the digits of the
         ''' values. (The procedures' own copies of this step are not in the files; ChartData's
@@ -190,8 +190,8 @@ Namespace Charting
                         cells(4) = PointLabels(n)
                         If Xbars(n).Xruns <> 0 Then
                             cells(5) = StringTable2.GetText(875811) & Messages(10 + Math.Abs(Xbars(n).Xruns))
-                            ReportPrinter.WriteCell(cells(1), 0, cells(2), Decimals, cells(3), Decimals, cells(4), 0, cells(5), 0, He)
                         End If
+                        ReportPrinter.WriteCell(cells(1), 0, cells(2), Decimals, cells(3), Decimals, cells(4), 0, cells(5), 0, He)
                     End If
                     If lines = ReportSettings.LayoutSettings.MaxCount Or n = p.obscount Then
                         lines = 0
