@@ -558,7 +558,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             ' assignments.
             _initialSigmas(_segmentIndex, 2) = _initialRangeLimits(_segmentIndex, 2) / _cursorY
             _initialSigmas(_segmentIndex, 3) = _correlationMatrix(_segmentIndex, 3) / _plotLeft
-            _initialSigmas(_segmentIndex, 1) = _correlationMatrix(_segmentIndex, 1)
+            If _chartParams.MaxCount > 1 Then _initialSigmas(_segmentIndex, 1) = _correlationMatrix(_segmentIndex, 1)
             For _colorIndex = 1 To 3
                 _segmentSigmas(_segmentIndex, _colorIndex) = _initialSigmas(_segmentIndex, _colorIndex)
                 _covarianceMatrix(_segmentIndex, _colorIndex) = _correlationMatrix(_segmentIndex, _colorIndex)

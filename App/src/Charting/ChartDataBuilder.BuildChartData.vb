@@ -803,7 +803,7 @@ Namespace Charting
 
                             ' Rounding in the subtraction above can leave a tiny negative
                             ' variance; clamping keeps Math.Sqrt from returning NaN.
-                            If _blendMatrix(Index, 1) < 0 Then _blendMatrix(Index, 1) = 0
+                            If _blendMatrix(Index, 1) < 0 OrElse _sectionMeans(Index) < 2 Then _blendMatrix(Index, 1) = 0
 
                             _blendMatrix(Index, 1) = Math.Sqrt(_blendMatrix(Index, 1))
 
@@ -838,7 +838,7 @@ Namespace Charting
                 If _reportMode = 1 Then
                     ' No data column gives sigma 0. Stage type 0 uses one fixed sigma for all
                     ' segments. Otherwise each segment up to _sampleEnd has its own value, and
-                    ' later segments reuse the entry at _sampleStart.
+                    ' later segments reuse the entry at _sampleEnd.
                     If _dataColumnCount = 0 Then
                         _gridOffsets(Index, 0) = 0.0#
                     ElseIf _parameters.StageType = 0 Then
@@ -846,7 +846,7 @@ Namespace Charting
                     ElseIf Index <= _sampleEnd Then
                         _gridOffsets(Index, 0) = _lowerBoundSeries(Index)
                     Else
-                        _gridOffsets(Index, 0) = _lowerBoundSeries(_sampleStart)
+                        _gridOffsets(Index, 0) = _lowerBoundSeries(_sampleEnd)
                     End If
                 End If
 
@@ -888,7 +888,7 @@ Namespace Charting
                 CenterTable(Index, 0) = _leftMatrix(Index, 0)
                 _gridOffsets(Index, 2) = _correlationMatrix(Index, 2) / BaseScale
                 _gridOffsets(Index, 3) = _blendMatrix(Index, 3) / CenterHistory
-                _gridOffsets(Index, 1) = _blendMatrix(Index, 1)
+                If _parameters.MaxCount > 1 Then _gridOffsets(Index, 1) = _blendMatrix(Index, 1)
 
                 For _lineCount = 1 To 3
                     SigmaTable(Index, _lineCount) = _gridOffsets(Index, _lineCount)

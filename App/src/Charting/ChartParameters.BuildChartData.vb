@@ -723,7 +723,7 @@ Partial Friend NotInheritable Class ChartParameters
 			' Column 0 was set above.
 			ScatterWeights(SegmentIndex, 2) = CorrelationMatrix(SegmentIndex, 2) / Correlation
 			ScatterWeights(SegmentIndex, 3) = SmoothingMatrix(SegmentIndex, 3) / AxisStep
-			ScatterWeights(SegmentIndex, 1) = SmoothingMatrix(SegmentIndex, 1)
+			If _chartParams.MaxCount > 1 Then ScatterWeights(SegmentIndex, 1) = SmoothingMatrix(SegmentIndex, 1)
 			For SortKey = 1 To 3
 				_sigmaTable(SegmentIndex, SortKey) = ScatterWeights(SegmentIndex, SortKey)
 				_altMeanTable(SegmentIndex, SortKey) = SmoothingMatrix(SegmentIndex, SortKey)

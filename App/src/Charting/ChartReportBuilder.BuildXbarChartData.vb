@@ -727,7 +727,7 @@ Namespace Charting
                 ' estimates by dividing by the factors chosen above.
                 _correlationMatrix(GroupIndex, 2) = _matrixB(GroupIndex, 2) / _baseCenter
                 _correlationMatrix(GroupIndex, 3) = _rotationMatrix(GroupIndex, 3) / _centerLine
-                _correlationMatrix(GroupIndex, 1) = _rotationMatrix(GroupIndex, 1)
+                If Parameters.MaxCount > 1 Then _correlationMatrix(GroupIndex, 1) = _rotationMatrix(GroupIndex, 1)
                 For RunIndex = 1 To 3
                     SigmaTable(GroupIndex, RunIndex) = _correlationMatrix(GroupIndex, RunIndex)
                     AltMeanTable(GroupIndex, RunIndex) = _rotationMatrix(GroupIndex, RunIndex)

@@ -837,7 +837,7 @@ Namespace Charting
                 ' the C4 factor. With R-bar 4.65 and n = 5, D2 about 2.326, this gives about 2.0.
                 ScaleMatrix(_currentIndex, 2) = CovarianceMatrix(_currentIndex, 2) / Weight
                 ScaleMatrix(_currentIndex, 3) = Distances(_currentIndex, 3) / OriginX
-                ScaleMatrix(_currentIndex, 1) = Distances(_currentIndex, 1)
+                If _chartParams.MaxCount > 1 Then ScaleMatrix(_currentIndex, 1) = Distances(_currentIndex, 1)
                 For ItemIndex = 1 To 3
 
                     OffsetMatrix(_currentIndex, ItemIndex) = ScaleMatrix(_currentIndex, ItemIndex)

@@ -699,7 +699,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
             ' constants. Example: Rbar 4.652 with a constant of 2.326 gives 2.
             BaseValues(Phase, 2) = CovarianceMatrix(Phase, 2) / Mean
             BaseValues(Phase, 3) = DistanceMatrix(Phase, 3) / MinY
-            BaseValues(Phase, 1) = DistanceMatrix(Phase, 1)
+            If _parameters.MaxCount > 1 Then BaseValues(Phase, 1) = DistanceMatrix(Phase, 1)
             For LineIndex = 1 To 3
                 CorrelationMatrix(Phase, LineIndex) = BaseValues(Phase, LineIndex)
                 Heatmap(Phase, LineIndex) = DistanceMatrix(Phase, LineIndex)

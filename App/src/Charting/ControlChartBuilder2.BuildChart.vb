@@ -795,7 +795,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
             ' Sigma from the average range, e.g. Rbar 2.5 with a constant of 2.5 gives 1.
             _tableB(_chartIndex, 2) = _matrixB(_chartIndex, 2) / _fallbackMean
             _tableB(_chartIndex, 3) = _normalMatrix(_chartIndex, 3) / _barWidth
-            _tableB(_chartIndex, 1) = _normalMatrix(_chartIndex, 1)
+            If _barParams.MaxCount > 1 Then _tableB(_chartIndex, 1) = _normalMatrix(_chartIndex, 1)
 			For _dataRows = 1 To 3
 				_sampleSizes(_chartIndex, _dataRows) = _tableB(_chartIndex, _dataRows)
                 _altCenterTable(_chartIndex, _dataRows) = _normalMatrix(_chartIndex, _dataRows)

@@ -619,7 +619,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                         If SegmentIndex <= Columns Then
                             Surface(SegmentIndex, 0) = Upper(SegmentIndex)
                         Else
-                            Surface(SegmentIndex, 0) = Upper(Rows)
+                            Surface(SegmentIndex, 0) = Upper(Columns)
                         End If
                     End If
                 End If
@@ -657,7 +657,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
             ' sigma 2.
             Surface(SegmentIndex, 2) = Covariance(SegmentIndex, 2) / InitialCenter
             Surface(SegmentIndex, 3) = Jacobian(SegmentIndex, 3) / PreviousCenter
-            Surface(SegmentIndex, 1) = Jacobian(SegmentIndex, 1)
+            If _chartParams.MaxCount > 1 Then Surface(SegmentIndex, 1) = Jacobian(SegmentIndex, 1)
             For PageNumber = 1 To 3
                 SegmentSigmas(SegmentIndex, PageNumber) = Surface(SegmentIndex, PageNumber)
                 SecondaryCoefficients(SegmentIndex, PageNumber) = Jacobian(SegmentIndex, PageNumber)

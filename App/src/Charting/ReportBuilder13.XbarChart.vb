@@ -688,7 +688,7 @@ Namespace Charting
 
                 ' Column 0 holds the fixed sigma. It is 0 when none is set, one value for
                 ' StageType 0, and otherwise one value per segment; segments past _groupCount
-                ' reuse the entry at _levelCount.
+                ' reuse the entry at _groupCount.
                 If _passMode = 1 Then
                     If _isCompact = 0 Then
                         _sigmaWork(_segmentNumber, 0) = 0.0#
@@ -697,7 +697,7 @@ Namespace Charting
                     ElseIf _segmentNumber <= _groupCount Then
                         _sigmaWork(_segmentNumber, 0) = _rightSeries(_segmentNumber)
                     Else
-                        _sigmaWork(_segmentNumber, 0) = _rightSeries(_levelCount)
+                        _sigmaWork(_segmentNumber, 0) = _rightSeries(_groupCount)
                     End If
                 End If
 
@@ -735,7 +735,7 @@ Namespace Charting
                 ' 2.326), an R-bar of 4.652 gives a sigma of 2.
                 _sigmaWork(_segmentNumber, 2) = _rangeWork(_segmentNumber, 2) / _d2
                 _sigmaWork(_segmentNumber, 3) = _sdWork(_segmentNumber, 3) / _c4
-                _sigmaWork(_segmentNumber, 1) = _sdWork(_segmentNumber, 1)
+                If _chartParams.MaxCount > 1 Then _sigmaWork(_segmentNumber, 1) = _sdWork(_segmentNumber, 1)
 
                 For _itemIndex = 1 To 3
                     _sigmaTable(_segmentNumber, _itemIndex) = _sigmaWork(_segmentNumber, _itemIndex)
