@@ -206,6 +206,12 @@ Partial Friend NotInheritable Class ChartDataBuilder
                     ExtendSegmentRows(groupRow)
                 End If
             Next
+            If groupRow > 0 And groupColumn < _parameters.SubgroupSize Then
+                ' Pads the last group of the grouping mode up to SubgroupSize columns.
+                For fillColumn = groupColumn + 1 To _parameters.SubgroupSize
+                    _cellGrid(groupRow, fillColumn) = -1.7E+308
+                Next
+            End If
         Else
             groupRow = 1 'This is the row of the next observation
             groupColumn = 0 ' This is the column of the next observation
