@@ -476,7 +476,9 @@ Namespace Charting
                 X.MaxY = MaxY
                 X.Method = Method
 
-                X.MedianLifes = MedianLifes
+                If Not MedianLifes Is Nothing Then
+                    X.MedianLifes = MedianLifes.Clone
+                End If
                 X.Min = Min
                 X.MinHazardRate = MinHazardRate
                 X.MinHazardRateCL = MinHazardRateCL
@@ -760,7 +762,7 @@ Namespace Charting
 #Region "     Public Function Clone      "
             ''' <summary>
             ''' Returns a boxed copy. The scalar and string filter fields are copied first, then the
-            ''' rFirst and RLast arrays when not Nothing.
+            ''' rFirst, RLast, rFirstHold and RLastHold arrays when not Nothing.
             ''' </summary>
             Friend Function Clone() As Object
                 Dim X = New RowRangeExtType
@@ -788,6 +790,12 @@ Namespace Charting
                 End If
                 If Not RLast Is Nothing Then
                     X.RLast = RLast.Clone
+                End If
+                If Not rFirstHold Is Nothing Then
+                    X.rFirstHold = rFirstHold.Clone
+                End If
+                If Not RLastHold Is Nothing Then
+                    X.RLastHold = RLastHold.Clone
                 End If
 
                 Return X
@@ -991,6 +999,7 @@ Namespace Charting
             ''' </summary>
             Friend Function Clone() As Object
                 Dim X As New QcParmsType
+                X.DataStructureType = DataStructureType
                 X.MName = MName
                 X.DFmt = DFmt
                 X.Program = Program
@@ -1581,6 +1590,7 @@ Namespace Charting
             ''' </summary>
             Friend Function Clone() As Object
                 Dim X As New QCXbarParmsType
+                X.DataStructureType = DataStructureType
                 X.MName = MName
                 X.DFmt = DFmt
                 X.Program = Program
