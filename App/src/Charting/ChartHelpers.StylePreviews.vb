@@ -103,6 +103,7 @@ Partial Module ChartHelpers
                         Font = New System.Drawing.Font("TAHOMA", FONTSIZE)
                         g.DrawString("Fill", Font, Brushes.Black, Y, Offset2)
                         g.DrawString("Line", Font, Brushes.Black, Y, Offset)
+                        Font.Dispose()
                     Case Else
                         g.FillRectangle(Brush, Shape.Bounds)
                 End Select
@@ -158,6 +159,7 @@ Partial Module ChartHelpers
                 Font = New System.Drawing.Font("TAHOMA", X)
                 g.DrawString("Fill", Font, Brushes.Black, Offset, Offset2)
                 g.DrawString("Line", Font, Brushes.Black, Offset, Offset3)
+                Font.Dispose()
             Else
                 L = Shape.CenterFlag
                 Shape.CenterFlag = 1
