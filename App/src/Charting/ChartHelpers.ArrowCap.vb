@@ -601,7 +601,9 @@ Partial Module ChartHelpers
                 End Using
             End Using
         End If
+        Dim OldImage As Image = PBox.Image
         PBox.Image = ImageArea
+        If OldImage IsNot Nothing Then OldImage.Dispose()
     End Sub
 
     ''' <summary>
