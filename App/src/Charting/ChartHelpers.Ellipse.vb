@@ -177,9 +177,9 @@ Partial Module ChartHelpers
         If state.PlotXMin > state.EllipseXMin Then _
          state.PlotXMin = state.EllipseXMin
         If state.PlotXMax < state.EllipseXMax Then state.PlotXMax = state.EllipseXMax
-        ' Assigning to an Integer rounds half to even, so NumPoints 101 gives 50. half must exceed
+        ' Integer division truncates, so NumPoints 101 gives 50. half must exceed
         ' 1 or stepSize divides by zero. An X range of 0 to 10 with half 51 gives a step of 0.2.
-        half = state.NumPoints / 2
+        half = state.NumPoints \ 2
         rest = state.NumPoints - half
         stepSize = (state.PlotXMax - state.PlotXMin) / _
          (half - 1)
