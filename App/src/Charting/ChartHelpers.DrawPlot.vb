@@ -110,10 +110,12 @@ Partial Module ChartHelpers
                         If (yPos = 0) Then
                             yPos = 1
                         End If
-                        Matrix(xPos, yPos) += 1
-                        ' sunMax tracks the densest bin, which decides how many points one petal
-                        ' stands for.
-                        If Matrix(xPos, yPos) > sunMax Then sunMax = Matrix(xPos, yPos)
+                        If (xPos >= 1) And (xPos <= plot.SunFlower.NumXBins) And (yPos >= 1) And (yPos <= plot.SunFlower.NumYBins) Then
+                            Matrix(xPos, yPos) += 1
+                            ' sunMax tracks the densest bin, which decides how many points one petal
+                            ' stands for.
+                            If Matrix(xPos, yPos) > sunMax Then sunMax = Matrix(xPos, yPos)
+                        End If
                     End If
                 End If
             Next
@@ -124,7 +126,7 @@ Partial Module ChartHelpers
             ' The test is strict, so with MaxPetals 10 both a sunMax of 25 and a sunMax of 20 give
             ' 3. CLng keeps the product from overflowing Integer.
             If sunMax > plot.SunFlower.MaxPetals Then 'adjust
-                For factor = 1 To sunMax
+                For factor = 1 To sunMax + 1
                     If (CLng(factor) * plot.SunFlower.MaxPetals > sunMax) Then
                         MaxCount = factor
                         Exit For
