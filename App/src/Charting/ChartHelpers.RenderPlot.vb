@@ -92,6 +92,7 @@ Partial Module ChartHelpers
                 If (xVal <> -1.7E+308 And yVal <> -1.7E+308) AndAlso (plot.Sun.Active <> 0 And plotType = 22) Then
                     binXPos = (xVal - xAxisMin) / binWidthX
                     binYPos = (yVal - yAxisMin) / binWidthY
+                    If binXPos >= 0 AndAlso binXPos <= plot.Sun.NumXBins AndAlso binYPos >= 0 AndAlso binYPos <= plot.Sun.NumYBins Then
                     cellX = CInt(Int(binXPos))
                     cellY = CInt(Int(binYPos))
                     ' Bin numbers are the ceiling of the offset in bin widths, so each cell is
@@ -104,11 +105,12 @@ Partial Module ChartHelpers
                     If cellY = 0 Then cellY = 1
                     bins(cellX, cellY) = bins(cellX, cellY) + 1
                     If bins(cellX, cellY) > maxCount Then maxCount = bins(cellX, cellY)
+                    End If
                 End If
             Next idx
             'Calculate Max Petals
             If maxCount > plot.Sun.MaxPetals Then
-                For k = 1 To maxCount
+                For k = 1 To maxCount + 1
                     ' Each petal stands for petalUnit points: the smallest k with k * MaxPetals >
                     ' maxCount. With maxCount 25 and MaxPetals 10, k is 3 and the fullest cell
                     ' gets 9 petals. The test is strict, so maxCount 20 gives k 3, not 2. CLng
