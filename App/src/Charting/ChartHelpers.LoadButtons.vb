@@ -150,7 +150,7 @@ Partial Module ChartHelpers
                             0, BW, BH, Color.LightGray, ColorConversion.ToFillStructure(Tolerances.GradientSet.Row2(i)), .B(i + Tolerances.GradientSet.Row1Count).Image)
                 Next
 
-                For i = 1 To Tolerances.GradientSet.Row2Count
+                For i = 1 To Tolerances.GradientSet.Row3Count
                     RenderFillPreview( _
                             0, BW, BH, Color.LightGray, ColorConversion.ToFillStructure(Tolerances.GradientSet.Row3(i)), .B(i + Tolerances.GradientSet.Row1Count + Tolerances.GradientSet.Row2Count).Image)
                 Next
@@ -194,7 +194,7 @@ Partial Module ChartHelpers
                             0, BW, BH, Color.LightGray, ColorConversion.ToFillStructure(Tolerances.GradientSet.Row2(i)), .B(i + Tolerances.GradientSet.Row1Count).Image)
                 Next
 
-                For i = 1 To Tolerances.GradientSet.Row2Count
+                For i = 1 To Tolerances.GradientSet.Row3Count
                     RenderFillPreview( _
                             0, BW, BH, Color.LightGray, ColorConversion.ToFillStructure(Tolerances.GradientSet.Row3(i)), .B(i + Tolerances.GradientSet.Row1Count + Tolerances.GradientSet.Row2Count).Image)
                 Next
