@@ -247,7 +247,7 @@ Partial Friend Module ChartHelpers
                         For i = 1 To N
                             VarR = Fit.Slope * X(i)
                             Cd = 0
-                            If Fit.SSX > 0 Then
+                            If Fit.SumX2 > 0 Then
                                 Cd = X(i)
                                 Cd = Cd * Cd / Fit.SumX2
                             End If
