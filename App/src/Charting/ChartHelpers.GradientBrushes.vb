@@ -156,6 +156,7 @@ Partial Module ChartHelpers
         ' here.
         fillBrush = CType(PG.Clone, Brush)
         PG.Dispose()
+        GP.Dispose()
 
     End Sub
 
@@ -236,6 +237,7 @@ Partial Module ChartHelpers
         ' The caller owns the returned clone and must dispose it.
         fillBrush = CType(PG.Clone, Brush)
         PG.Dispose()
+        GP.Dispose()
 
     End Sub
 
