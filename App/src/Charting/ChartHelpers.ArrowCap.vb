@@ -24,6 +24,7 @@ Partial Module ChartHelpers
         LPS.BY1 = 0
         LPS.BX2 = HFTheory
         LPS.BY2 = VFTheory
+        LinePen.Dispose()
         Call LayoutArrowBounds(0, LineGroups, LPS, LinePen)
 
         ' Width is assigned after LayoutArrowBounds, so any width set there is replaced by the

@@ -191,6 +191,8 @@ Partial Module ChartHelpers
 
         End Select
         gr.DrawLine(line_pen, x_start + begin_lne_cnt, y_pos, x_end, y_pos)
+        gr.Dispose()
+        line_pen.Dispose()
         previewImage = bmp
     End Sub
 
@@ -233,6 +235,8 @@ Partial Module ChartHelpers
         End Select
 
         gr.DrawLine(line_pen, begin_lne_cnt + offset, 11, 17 + offset, 11)
+        gr.Dispose()
+        line_pen.Dispose()
         iconImage = bmp
     End Sub
 
@@ -308,6 +312,7 @@ Partial Module ChartHelpers
         'copy width
         axis_pen.Width = axisLine.Group(axisLine.Grp).Style.Width
         tick_pen.Width = tick.Width
+        tick_pen.Dispose()
 
         Using gr As Graphics = System.Drawing.Graphics.FromImage(bmp)
             With gr

@@ -292,6 +292,7 @@ Partial Module ChartHelpers
                 LinePoints.BY1 = 0
                 LinePoints.BX2 = CInt(frmButton.Width)
                 LinePoints.BY2 = CInt(frmButton.Height)
+                P.Dispose()
                 LayoutArrowBounds(0, NewLineGroups, LinePoints, P)
                 ' Width, caps and dash come from the style in slot Grp and are set after
                 ' LayoutArrowBounds, so they override any of these it set on P.
@@ -347,6 +348,7 @@ Partial Module ChartHelpers
             LinePoints.BY1 = 0
             LinePoints.BX2 = CInt(frmButton.Width)
             LinePoints.BY2 = CInt(frmButton.Height)
+            P.Dispose()
             LayoutArrowBounds(0, NewLineGroups, LinePoints, P)
             With NewLineGroups.Group(NewLineGroups.Grp)
                 P.Width = .Style.Width
@@ -393,6 +395,7 @@ Partial Module ChartHelpers
             LinePoints.BY1 = 0
             LinePoints.BX2 = CInt(frmButton.Width)
             LinePoints.BY2 = CInt(frmButton.Height)
+            P.Dispose()
             LayoutArrowBounds(0, NewLineGroups, LinePoints, P)
             With NewLineGroups.Group(NewLineGroups.Grp)
                 P.Width = .Style.Width
