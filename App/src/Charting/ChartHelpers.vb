@@ -28,6 +28,8 @@ Partial Module ChartHelpers
                 lineEnd = 16
         End Select
         gr.DrawLine(linePen, 1, 11, lineEnd, 11)
+        gr.Dispose()
+        linePen.Dispose()
         icon = bmp
     End Sub
     Sub CreateSizedArrowIcon(ByVal arrowType As Integer, ByVal isSplit As Boolean, ByVal width As Integer, ByVal height As Integer, ByRef icon As Image)
@@ -72,6 +74,8 @@ Partial Module ChartHelpers
         End Select
         ' With width 36, not split, and the default trim of 4, the line runs from x=5 to x=26.
         gr.DrawLine(linePen, startX, lineY, endX - trim, lineY)
+        gr.Dispose()
+        linePen.Dispose()
         icon = bmp
     End Sub
     ''' <summary>
