@@ -217,6 +217,12 @@ Partial Friend NotInheritable Class ChartParameters
                     UpdateSegmentRanges(CurSubgrNo)
                 End If
             Next CurrentRow
+            If CurSubgrNo > 0 And k < _chartParams.SubgroupSize Then
+                'Add missing values to the last subgroup.
+                For j = k + 1 To _chartParams.SubgroupSize
+                    CellGrid(CurSubgrNo, j) = -1.7E+308
+                Next j
+            End If
         Else
             CurSubgrNo = 1
             SubgrRow = 0
