@@ -425,7 +425,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             If _lowerArray(_segmentIndex) > 1.0# Then
                 _angleArray(_segmentIndex) = _upperArray(_segmentIndex) / _lowerArray(_segmentIndex)
                 If _levelCount = 1 Then
-                    _initialSigmas(_segmentIndex, 1) = Math.Sqrt(_midArray(_segmentIndex) / _rawArray(_segmentIndex))    'sigma-hat
+                    _initialSigmas(_segmentIndex, 1) = If(_rawArray(_segmentIndex) > 0, Math.Sqrt(_midArray(_segmentIndex) / _rawArray(_segmentIndex)), 0.0#)    'sigma-hat
                 End If
             Else
                 _angleArray(_segmentIndex) = 0.0#
@@ -482,7 +482,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     _initialRangeLimits(_segmentIndex, 1) = _scaleRatio
                     _correlationMatrix(_segmentIndex, 3) = 0.0#
                     _correlationMatrix(_segmentIndex, 2) = 0.0#
-                    If _segmentSizes(_segmentIndex) > 0 Then
+                    If _segmentSizes(_segmentIndex) > 1 Then
                         _segmentMeans(_segmentIndex) = _segmentMeans(_segmentIndex) / _segmentSizes(_segmentIndex)
                         ' Sample variance is computed as (Σx² − n·mean²) / (n−1). Rounding can
                         ' push it slightly below zero, hence the clamp before Sqrt. Example: 2, 4

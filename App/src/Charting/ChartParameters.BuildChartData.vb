@@ -557,7 +557,7 @@ Partial Friend NotInheritable Class ChartParameters
 			If BottomValues(SegmentIndex) > 1 Then
 				Probabilities(SegmentIndex) = TopValues(SegmentIndex) / BottomValues(SegmentIndex)
 				If DegreesOfFreedom = 1 Then
-					ScatterWeights(SegmentIndex, 1) = Sqrt(LeftValues(SegmentIndex) / RightValues(SegmentIndex))
+					ScatterWeights(SegmentIndex, 1) = If(RightValues(SegmentIndex) > 0, Sqrt(LeftValues(SegmentIndex) / RightValues(SegmentIndex)), 0)
 				End If
 			Else
 				Probabilities(SegmentIndex) = 0
@@ -641,7 +641,7 @@ Partial Friend NotInheritable Class ChartParameters
 					SmoothingMatrix(SegmentIndex, 3) = 0
 					SmoothingMatrix(SegmentIndex, 2) = 0
 
-					If XValues(SegmentIndex) > 0 Then
+					If XValues(SegmentIndex) > 1 Then
 						ZValues(SegmentIndex) = ZValues(SegmentIndex) / XValues(SegmentIndex)
 						' Variance comes from the sum and the sum of squares with n - 1. It is
 						' clamped at zero because rounding can make it slightly negative, then

@@ -268,7 +268,7 @@ Namespace Charting
                             If _endIndex < Parameters.mincount(GroupIndex) Then Parameters.mincount(GroupIndex) = _endIndex
                         End If
                         If _endIndex > Parameters.MaxCount Then Parameters.MaxCount = _endIndex
-                        If _endIndex > _groupIds(GroupIndex) Then _groupIds(GroupIndex) = _endIndex
+                        If GroupIndex > 0 AndAlso _endIndex > _groupIds(GroupIndex) Then _groupIds(GroupIndex) = _endIndex
                         If GroupIndex > 0 Then _noiseIndexes(GroupIndex) += 1
                         ' A standard deviation needs at least two values, since it divides by n-1.
                         If _endIndex > 1 Then
@@ -300,8 +300,8 @@ Namespace Charting
                                 ' s*s*(n-1) turns the standard deviation back into its sum of
                                 ' squares, so segments pool the sums rather than average the
                                 ' deviations. Example: 4, 7, 5 give 4.667, s = 1.528.
-                                _zCoordinates(GroupIndex) += Bars(CurrentIndex).StandardDeviation * Bars(CurrentIndex).StandardDeviation * (_endIndex - 1)
-                                _wCoordinates(GroupIndex) += _endIndex - 1
+                                If GroupIndex > 0 Then _zCoordinates(GroupIndex) += Bars(CurrentIndex).StandardDeviation * Bars(CurrentIndex).StandardDeviation * (_endIndex - 1)
+                                If GroupIndex > 0 Then _wCoordinates(GroupIndex) += _endIndex - 1
 
                                 'Computation variables
                                 MathHelper.TrackMinMax(Bars(CurrentIndex).StandardDeviation, _sdMin, _sdMax)
@@ -446,7 +446,7 @@ Namespace Charting
                                     If _endIndex < Parameters.mincount(GroupIndex) Then Parameters.mincount(GroupIndex) = _endIndex
                                 End If
                                 If _endIndex > Parameters.MaxCount Then Parameters.MaxCount = _endIndex
-                                If _endIndex > _groupIds(GroupIndex) Then _groupIds(GroupIndex) = _endIndex
+                                If GroupIndex > 0 AndAlso _endIndex > _groupIds(GroupIndex) Then _groupIds(GroupIndex) = _endIndex
                                 If GroupIndex > 0 Then _noiseIndexes(GroupIndex) += 1
                                 If _endIndex > 1 Then
                                     If GroupIndex > 0 Then _signalIndexes(GroupIndex) += 1
@@ -469,8 +469,8 @@ Namespace Charting
                                         Bars(CurrentIndex).StandardDeviation = Math.Sqrt(Bars(CurrentIndex).StandardDeviation / (_endIndex - 1))
 
 
-                                        _zCoordinates(GroupIndex) += Bars(CurrentIndex).StandardDeviation * Bars(CurrentIndex).StandardDeviation * (_endIndex - 1) 'ss from subgroups
-                                        _wCoordinates(GroupIndex) += _endIndex - 1 'number of degrees of freedom from subgroups (n-1)
+                                        If GroupIndex > 0 Then _zCoordinates(GroupIndex) += Bars(CurrentIndex).StandardDeviation * Bars(CurrentIndex).StandardDeviation * (_endIndex - 1) 'ss from subgroups
+                                        If GroupIndex > 0 Then _wCoordinates(GroupIndex) += _endIndex - 1 'number of degrees of freedom from subgroups (n-1)
 
                                         'Computation variables
                                         MathHelper.TrackMinMax(Bars(CurrentIndex).StandardDeviation, _sdMin, _sdMax)
@@ -554,7 +554,7 @@ Namespace Charting
                 If _yCoordinates(GroupIndex) > 1 Then
                     _gridValues(GroupIndex) = _xCoordinates(GroupIndex) / _yCoordinates(GroupIndex)
                     If _batchNumber = 1 Then
-                        _correlationMatrix(GroupIndex, 1) = Math.Sqrt(_zCoordinates(GroupIndex) / _wCoordinates(GroupIndex))
+                        _correlationMatrix(GroupIndex, 1) = If(_wCoordinates(GroupIndex) > 0, Math.Sqrt(_zCoordinates(GroupIndex) / _wCoordinates(GroupIndex)), 0.0R)
                     End If
                 Else
                     _gridValues(GroupIndex) = 0.0R
@@ -636,6 +636,7 @@ Namespace Charting
                         _rotationMatrix(GroupIndex, 2) = 0.0R
                         If _pointsX(GroupIndex) > 0.0R Then
                             _pointsZ(GroupIndex) = _pointsZ(GroupIndex) / _pointsX(GroupIndex)
+                            If _pointsX(GroupIndex) > 1.0R Then
                             ' This is the sample variance from running sums, (sum of squares -
                             ' n*mean*mean)/(n-1). Example: 10, 12, 9 give (325 - 320.333)/2 =
                             ' 2.333, so s = 1.528. Rounding can push it just below zero, hence the
@@ -645,6 +646,7 @@ Namespace Charting
                             _rotationMatrix(GroupIndex, 1) = Math.Sqrt(_rotationMatrix(GroupIndex, 1))
                             _upperControlLimit = MathHelper2.GetBiasFactor(_pointsX(GroupIndex))
                             _correlationMatrix(GroupIndex, 1) = _rotationMatrix(GroupIndex, 1) / _upperControlLimit
+                            End If
                         End If
                     End If
                 End If
@@ -682,7 +684,7 @@ Namespace Charting
                                 If GroupIndex <= _rowOffset Then
                                     _correlationMatrix(GroupIndex, 0) = _deltaValues(GroupIndex)
                                 Else
-                                    _correlationMatrix(GroupIndex, 0) = _deltaValues(_columnOffset)
+                                    _correlationMatrix(GroupIndex, 0) = _deltaValues(_rowOffset)
                                 End If
                             End If
                     End Select

@@ -504,7 +504,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
             If Ordinate(SegmentIndex) > 1.0R Then
                 Samples(SegmentIndex) = Abscissa(SegmentIndex) / Ordinate(SegmentIndex)
                 If Level = 1 Then
-                    Surface(SegmentIndex, 1) = Sqrt(Weights(SegmentIndex) / Errors(SegmentIndex))
+                    Surface(SegmentIndex, 1) = If(Errors(SegmentIndex) > 0, Sqrt(Weights(SegmentIndex) / Errors(SegmentIndex)), 0.0R)
                 End If
             Else
                 Samples(SegmentIndex) = 0.0R
@@ -582,7 +582,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     ' 1), clipped at zero against rounding, then square-rooted and divided by
                     ' GetC4(n). Values 2, 4, 6 give (56 - 48) / 2 = 4 and a standard deviation of
                     ' 2 before the correction.
-                    If Xs(SegmentIndex) > 0.0R Then
+                    If Xs(SegmentIndex) > 1.0R Then
                         Zs(SegmentIndex) = Zs(SegmentIndex) / Xs(SegmentIndex)
                         Jacobian(SegmentIndex, 1) = (Ys(SegmentIndex) - Zs(SegmentIndex) * Zs(SegmentIndex) * Xs(SegmentIndex)) / (Xs(SegmentIndex) - 1.0R)
                         If Jacobian(SegmentIndex, 1) < 0.0R Then
