@@ -200,6 +200,12 @@ Namespace Charting
                         RecordSegmentRow(Cnt)
                     End If
                 Next
+                ' The last subgroup is padded here, since no later subgroup value triggers it.
+                If CntSave < Parameters.SubgroupSize Then
+                    For j = CntSave + 1 To Parameters.SubgroupSize
+                        OutputGrid(Cnt, j) = -1.7E+308
+                    Next
+                End If
             Else
                 Cnt = 1
                 CntSave = 0
