@@ -297,7 +297,7 @@ Namespace Charting
                             If SeriesIndex > _chartParams.MaxCount Then
                                 _chartParams.MaxCount = SeriesIndex
                             End If
-                            If SeriesIndex > Counts(_currentIndex) Then
+                            If _currentIndex > 0 AndAlso SeriesIndex > Counts(_currentIndex) Then
                                 Counts(_currentIndex) = SeriesIndex
                             End If
 
@@ -341,8 +341,10 @@ Namespace Charting
                                 ' deviations, and Envelope the matching n - 1.
                                 If .StandardDeviation > 0 Then
                                     .StandardDeviation = Math.Sqrt(.StandardDeviation / (SeriesIndex - 1))
-                                    Percentiles(_currentIndex) += .StandardDeviation * .StandardDeviation * (SeriesIndex - 1)
-                                    Envelope(_currentIndex) += (SeriesIndex - 1)
+                                    If _currentIndex > 0 Then
+                                        Percentiles(_currentIndex) += .StandardDeviation * .StandardDeviation * (SeriesIndex - 1)
+                                        Envelope(_currentIndex) += (SeriesIndex - 1)
+                                    End If
 
                                     'min/max of subgroup S.D.
                                     MathHelper.TrackMinMax(.StandardDeviation, SdMin, SdMax)
@@ -511,7 +513,7 @@ Namespace Charting
                                     If SeriesIndex > _chartParams.MaxCount Then
                                         _chartParams.MaxCount = SeriesIndex
                                     End If
-                                    If SeriesIndex > Counts(_currentIndex) Then
+                                    If _currentIndex > 0 AndAlso SeriesIndex > Counts(_currentIndex) Then
                                         Counts(_currentIndex) = SeriesIndex
                                     End If
 
@@ -551,8 +553,10 @@ Namespace Charting
                                         If .StandardDeviation > 0 Then
 
                                             .StandardDeviation = Math.Sqrt(.StandardDeviation / (SeriesIndex - 1))
-                                            Percentiles(_currentIndex) += .StandardDeviation * .StandardDeviation * (SeriesIndex - 1)
-                                            Envelope(_currentIndex) += (SeriesIndex - 1)
+                                            If _currentIndex > 0 Then
+                                                Percentiles(_currentIndex) += .StandardDeviation * .StandardDeviation * (SeriesIndex - 1)
+                                                Envelope(_currentIndex) += (SeriesIndex - 1)
+                                            End If
 
                                             'min/max of subgroup S.D.
                                             MathHelper.TrackMinMax(.StandardDeviation, SdMin, SdMax)
@@ -647,7 +651,7 @@ Namespace Charting
                 ' set to zero.
                 If Quartiles(_currentIndex) > 1 Then
                     Residual(_currentIndex) = Histogram(_currentIndex) / Quartiles(_currentIndex)
-                    If IterationCount = 1 Then
+                    If IterationCount = 1 AndAlso Envelope(_currentIndex) > 0 Then
                         ' Pooled S.D. is the root of total squared deviations over total degrees
                         ' of freedom: subgroups of 5 with s = 2 and s = 4 give (16 + 64) / 8 = 10,
                         ' about 3.16.
@@ -750,7 +754,7 @@ Namespace Charting
 
                         Distances(_currentIndex, 2) = 0.0
 
-                        If XData(_currentIndex) > 0.0 Then
+                        If XData(_currentIndex) > 1.0 Then
                             ' ErrorData changes here from the segment sum to the segment mean.
                             ErrorData(_currentIndex) = ErrorData(_currentIndex) / XData(_currentIndex)
                             ' Sample variance from running sums: (sum of squares - n * mean
