@@ -226,6 +226,13 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                     UpdateRowRanges(subgroupIndex)
                 End If
             Next
+
+            If position < _chartParams.SubgroupSize Then
+                'Fill in variables in the last row if it is not full
+                For fillIndex = position + 1 To _chartParams.SubgroupSize
+                    Grid(subgroupIndex, fillIndex) = -1.7E+308
+                Next
+            End If
         Else
             subgroupIndex = 1
             position = 0
