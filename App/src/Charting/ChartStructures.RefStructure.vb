@@ -437,10 +437,10 @@ Partial Module ChartStructures
                 NumRefs = CInt(ColorConversion.ToDouble2(Temp(j)))
                 ReDim RefValue(NumRefs), RefLab(NumRefs)
 
-                ' Reads NumRefs value/label pairs into indices 1 through NumRefs, so index 0 keeps
-                ' its ReDim defaults of 0.0 and Nothing. With NumRefs = 3 this reads 6 fields
-                ' after the 27 fixed ones, ending at Temp(33).
-                For i = 1 To NumRefs
+                ' Reads NumRefs + 1 value/label pairs into indices 0 through NumRefs, matching
+                ' ToSettingsString. With NumRefs = 3 this reads 8 fields
+                ' after the 27 fixed ones, ending at Temp(35).
+                For i = 0 To NumRefs
                     j = j + 1
                     ' Converts with CDbl directly, so an empty or non-numeric value field throws
                     ' InvalidCastException.
