@@ -62,8 +62,8 @@ Partial Module ChartStructures
          NVer += 1 : XIntsOnly = CInt(ColorConversion.ToDouble2(E(NVer)))
          NVer += 1 : YMin = CDbl(ColorConversion.ToDouble2(E(NVer)))
          NVer += 1 : YMax = CDbl(ColorConversion.ToDouble2(E(NVer)))
-         NVer += 1 : YIntsOnly = CInt(ColorConversion.ToDouble2(E(NVer)))
-         NVer += 1 : Custom = CInt(ColorConversion.ToDouble2(E(NVer)))
+         NVer += 1 : If NVer <= Ec Then YIntsOnly = CInt(ColorConversion.ToDouble2(E(NVer))) Else YIntsOnly = 0
+         NVer += 1 : If NVer <= Ec Then Custom = CInt(ColorConversion.ToDouble2(E(NVer))) Else Custom = 0
       End Sub
 
       Friend Function Serialize() As String
