@@ -74,7 +74,7 @@ Partial Module ChartStructures
             RVal = RVal & Delim & BorderDTraceHort.Serialize
             RVal = RVal & Delim & BorderDTraceVert.Serialize
             RVal = RVal & Delim & BorderHistoHort.Serialize
-            RVal = RVal & Delim & BorderHistoHort.Serialize
+            RVal = RVal & Delim & BorderHistoVert.Serialize
             ' Exactly four entries are written per direction, whatever the counts above.
             For i = 0 To 3
                 RVal = RVal & Delim & BorderOrderHort(i).ToString
