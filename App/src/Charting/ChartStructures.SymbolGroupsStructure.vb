@@ -553,7 +553,7 @@ Namespace Charting
                         Dim ActualHeight As Single
                         TextMeasurer.GetTextLineYInches(TL, ActualWidth, ActualHeight, G)
 
-                        MeasureTextHeight = ActualWidth
+                        MeasureTextHeight = ActualHeight
                     Else
                         ' An empty text takes no height.
                         Return 0
