@@ -66,6 +66,9 @@ Partial Module ChartStructures
                     FillTransparency = CInt(ColorConversion.ToDouble2(V(I)))
                     If N <= 12 Then
                         Shape.ShapeType = 0
+                        Shape.CharacterSet = 0
+                        Shape.CodePage = 0
+                        Shape.Alphabet = 0
                     Else
                         I = I + 1
                         Shape.ShapeType = CInt(ColorConversion.ToDouble2(V(I)))
