@@ -539,7 +539,7 @@ Partial Module ChartStructures
 			fieldCount = LineParser.ParseFields(source, ReportSettings.TitlesDelimiter, fields)
 			ReDim Title1(4)
 			ReDim Title2(4)
-			If fieldCount <= 10 Then
+			If fieldCount <= 12 Then
 				offset = 0
 				Version = 0
 				DataPoint.ParseFromString(StringTable2.GetText(50052))
