@@ -134,9 +134,9 @@ Partial Module ChartStructures
             Dim Values() As String = New String(0) {StringTable2.GetText(2624)}
             Dim NumberOfItems As Integer = LineParser.ParseFields(S_BorderDTrace, _
                                                          ReportSettings.FieldSeparator, Values)
-            ' A line of 20 fields or fewer falls back to vertical defaults, whatever VertHort held
+            ' A line of fewer than 27 fields falls back to vertical defaults, whatever VertHort held
             ' before. A full line carries 27 fields.
-            If NumberOfItems <= 20 Then
+            If NumberOfItems < 27 Then
                 'All is not here, set to default values.
                 SetDefaults(1)
             Else
