@@ -41,8 +41,8 @@ Partial Module ChartStructures
          Dim E() As String = {""}
 
          Dim Ec As Integer = LineParser.ParseFields(S, ReportSettings.GVDelimiter, E)
-         ' Text with fewer than 18 fields parses nothing and falls back to SetDefaults(1).
-         If Ec < 18 Then SetDefaults(1) : Exit Sub
+         ' Text with fewer than 20 fields parses nothing and falls back to SetDefaults(1).
+         If Ec < 20 Then SetDefaults(1) : Exit Sub
 
          Dim NVer As Integer = 0
 
