@@ -202,14 +202,14 @@ Partial Module ChartStructures
             Me.NumGroups = Num
             ReDim Me.Group(Num)
             For I = 0 To Num
-                Ndx = MathHelper.WrapIndex(I, Tolerances.GroupTypeCount)
+                Ndx = If(I = 0, 0, MathHelper.WrapIndex(I, Tolerances.GroupTypeCount))
                 Select Case Ndx
                     Case 0
-                        Group(Ndx).Initialize(Back, 0)
-                        If Not NoFillFormat Then Group(Ndx).Fill = Tolerances.FillLists.Fills(Ndx).Clone
+                        Group(I).Initialize(Back, 0)
+                        If Not NoFillFormat Then Group(I).Fill = Tolerances.FillLists.Fills(Ndx).Clone
                     Case Else
-                        Group(Ndx).Initialize(Tolerances.GroupSizeTable.Sizes(Ndx), 0)
-                        If Not NoFillFormat Then Group(Ndx).Fill = Tolerances.FillLists.Fills(Ndx).Clone
+                        Group(I).Initialize(Tolerances.GroupSizeTable.Sizes(Ndx), 0)
+                        If Not NoFillFormat Then Group(I).Fill = Tolerances.FillLists.Fills(Ndx).Clone
                 End Select
             Next
 
@@ -240,14 +240,14 @@ Partial Module ChartStructures
 
             ReDim Me.Group(Me.NumGroups)
             For I = 0 To Me.NumGroups
-                Ndx = MathHelper.WrapIndex(I, Tolerances.GroupTypeCount)
+                Ndx = If(I = 0, 0, MathHelper.WrapIndex(I, Tolerances.GroupTypeCount))
                 Select Case Ndx
                     Case 0
-                        Me.Group(Ndx).Initialize(Back, FillType)
-                        Me.Group(Ndx).Fill = Tolerances.FillLists.Fills(Ndx).Clone
+                        Me.Group(I).Initialize(Back, FillType)
+                        Me.Group(I).Fill = Tolerances.FillLists.Fills(Ndx).Clone
                     Case Else
-                        Me.Group(Ndx).Initialize(Tolerances.GroupSizeTable.Sizes(Ndx), FillType)
-                        Me.Group(Ndx).Fill = Tolerances.FillLists.Fills(Ndx).Clone
+                        Me.Group(I).Initialize(Tolerances.GroupSizeTable.Sizes(Ndx), FillType)
+                        Me.Group(I).Fill = Tolerances.FillLists.Fills(Ndx).Clone
                 End Select
             Next
 
