@@ -489,8 +489,8 @@ Partial Module ChartStructures
 
             RCount = LineParser.ParseFields(D, Tolerances.Bar0Delimiter, result)
 
-            ' A count of 8 or less resets every member, with nested members parsing "ZZZ".
-            If RCount <= 8 Then
+            ' A count of 9 or less resets every member, with nested members parsing "ZZZ".
+            If RCount <= 9 Then
                 Version = 0
                 Active = 0
                 BarWidth.ParseFields("ZZZ")
