@@ -45,9 +45,9 @@ Friend NotInheritable Class ClipboardUndoAction2
             End If
 
             If (dataRange Is Nothing) Then
-                ' Only PastedRowCount rows are saved as text, so undo can write back no more than
-                ' these rows.
-                dataRange = New CellRange(0, snapshot.FirstColumn - 1, snapshot.PastedRowCount, snapshot.ColumnCount)
+                ' The taller of the original area and the pasted rows is saved as text, so undo
+                ' can write back every row that it clears.
+                dataRange = New CellRange(0, snapshot.FirstColumn - 1, MathHelper.Max(snapshot.RowCount, snapshot.PastedRowCount), snapshot.ColumnCount)
             End If
             If (dataRange IsNot Nothing) Then
                 If (dataRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False)) Then
@@ -245,8 +245,9 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
             End If
 
             If (dataRange Is Nothing) Then
-                ' Only PastedRowCount rows are saved, and undo writes back only these rows.
-                dataRange = New CellRange(0, clipboardSnapshot.FirstColumn - 1, clipboardSnapshot.PastedRowCount, clipboardSnapshot.ColumnCount)
+                ' The taller of the original area and the pasted rows is saved, and undo writes
+                ' back all of these rows.
+                dataRange = New CellRange(0, clipboardSnapshot.FirstColumn - 1, MathHelper.Max(clipboardSnapshot.RowCount, clipboardSnapshot.PastedRowCount), clipboardSnapshot.ColumnCount)
             End If
             If (dataRange IsNot Nothing) Then
                 If (dataRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False)) Then
