@@ -38,8 +38,8 @@ Namespace Charting
             For ObjectCount = 1 To [Select] - 1
                 For VariableCount = ObjectCount + 1 To [Select]
                     'Get Labels
-                    Output = StringTable2.GetText(749865) & CStr(Version)
-                    Path = StringTable2.GetText(749865) & CStr(Iteration)
+                    Output = StringTable2.GetText(749865) & CStr(VariableCount)
+                    Path = StringTable2.GetText(749865) & CStr(ObjectCount)
                     ' ReDim discards the previous pair's values, so only the last pair remains
                     ' after the loops; index 0 stays unused.
                     ReDim VariableValues(ColumnCount)
@@ -252,7 +252,7 @@ Namespace Charting
             ' Arguments come in pairs of text and a 0 setting, ending with Header. An empty string
             ' leaves the second cell blank.
             ReportPrinter.WriteCell(Labels(16), 0, "", 0, Labels(5), 0, Labels(6), 0, Header)
-            ReportPrinter.WriteCell(Labels(54), 0, Labels(4), 0, Labels(7), 0, Labels(7), 0, Labels(9), 0, Header)
+            ReportPrinter.WriteCell(Labels(54), 0, Labels(4), 0, Labels(7), 0, Labels(8), 0, Labels(9), 0, Header)
             ReportPrinter.SetPosition(Header, 0, 0)
         End Sub
 #End Region
