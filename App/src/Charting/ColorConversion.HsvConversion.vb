@@ -33,6 +33,7 @@ Partial Module ColorConversion
             BValue = HSLV
         End If
         H = H / 60
+        If H >= 6 Then H = H - 6
         ' Int floors, so hues below 360° give sectors 0 to 5; Case Else takes sector 5.
         TempNumberL = Int(H)
         FValue = H - TempNumberL
