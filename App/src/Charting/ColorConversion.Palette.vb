@@ -306,7 +306,7 @@ Partial Module ColorConversion
         For index = 1 To 2
             swatches(index) = swatches(0)
         Next
-        Dim baseValue As Integer
+        Dim baseValue As Integer = state.RegionColors(state.iColorRegion).ExtraValue
         swatches(0).ExtraValue = baseValue
         ConvertColorSpace(-1, 1, swatches(0))
         For index = 1 To Tolerances.Cells.ActiveSwatchCount
