@@ -94,8 +94,9 @@ Partial Module ColorConversion
         
         Dim i As Integer
         For i = 1 To 10
-            s.RegionColors(i) = s.RegionColors(0)
+            InitializeColor(s.RegionColors(i))
             s.BitMapData(i) = s.BitMapData(0)
+            ReDim s.BitMapData(i).Values(2)
         Next i
     End Sub
     
