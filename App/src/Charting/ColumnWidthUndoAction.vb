@@ -49,9 +49,11 @@ Namespace Charting
         End Function
 
         Public Overrides Function Undo(ByVal sender As Object) As Boolean
-            ' This delete runs before the old widths are put back, so FirstColumn and LastColumn
-            ' apply to the sheet as it is after the delete.
-            Me.unInsertColumn()
+            ' With handleInsert set, this delete runs before the old widths are put back, so
+            ' FirstColumn and LastColumn apply to the sheet as it is after the delete.
+            If handleInsert = True Then
+                Me.unInsertColumn()
+            End If
             Dim ctr1, ctr2 As Integer
             For ctr1 = 1 To Me.colWidths.RangeCount
                 ctr2 = 0
