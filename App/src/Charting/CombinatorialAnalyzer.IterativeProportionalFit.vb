@@ -61,9 +61,13 @@ Namespace Charting
             _loadRatio = 0
             For Column = 1 To _lowIndex
                 ' Pearson chi-square term (observed - expected)^2 / expected, summed over every
-                ' cell.
-                _loadRatio += (_cellValues(Column) - _baseValues2(Column)) ^ 2 / _baseValues2(Column)
-                _thickness += _cellValues(Column) * Math.Log(_cellValues(Column) / _baseValues2(Column))
+                ' cell with a positive expected count.
+                If _baseValues2(Column) > 0 Then
+                    _loadRatio += (_cellValues(Column) - _baseValues2(Column)) ^ 2 / _baseValues2(Column)
+                    If _cellValues(Column) > 0 Then
+                        _thickness += _cellValues(Column) * Math.Log(_cellValues(Column) / _baseValues2(Column))
+                    End If
+                End If
             Next
             ' Doubling turns the summed n*ln(n/e) terms into the likelihood-ratio statistic G^2.
             _thickness *= 2
@@ -116,7 +120,7 @@ Namespace Charting
 
             ' With no margins given, fitting is skipped and only the rescaled expected counts
             ' remain.
-            If MaxWordLength <= 0 Or _matrixIndex(1, 1) = 0 Then Exit Sub
+            If MaxWordLength <= 0 OrElse _matrixIndex(1, 1) = 0 Then Exit Sub
 
             _dataOffset = 1
             For Column = 1 To MaxWordLength
