@@ -70,8 +70,9 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
                 End If
             End If
         Next
-        ' With no valid case the step stops here without setting _errorMessage.
+        ' With no valid case the step stops here and sets _errorMessage.
         If _sigmaCount < 1 Then
+            _errorMessage = _messages(17)
             Exit Sub
         End If
         _maxLevelCount = 0
