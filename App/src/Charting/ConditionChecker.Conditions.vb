@@ -182,7 +182,7 @@ Restart:
                     Else
                         prevChar = ResourceStrings.GetString(181242)
                     End If
-                    If position + Len(findText) < Len(work) Then
+                    If position + Len(findText) <= Len(work) Then
                         nextChar = Mid(work, position + Len(findText), 1)
                         offset = 0
                         Do While nextChar = ResourceStrings.GetString(50052)
@@ -225,6 +225,7 @@ Restart:
                 formula = work
             End If
         Catch ex As Exception
+            Return False
         End Try
         Return upperFormula <> UCase(work)
 Done:
