@@ -32,7 +32,7 @@ Partial Module ConditionChecker
 		cNumber = 0
 		For cDxCharsPS = 1 To cNumConditions
 			If cCharsPS(cDxCharsPS) <> "" Then
-				cTempString = NormalizeParentheses(cTempString)
+				cTempString = NormalizeParentheses(cCharsPS(cDxCharsPS))
 				cTempString = NormalizeFilterText(cTempString)
 
 				cTempString = Replace(cTempString, StringTable2.GetText(313064), StringTable2.GetText(37187), 1, -1)
@@ -226,6 +226,7 @@ Partial Module ConditionChecker
 							Else
 								cQuoteFound = True
 								cPosn2 = 1
+								cClosingTarget = False
 							End If
 							cTempString = cTempString & StringTable2.GetText(175864)
 							cLastCharSpace = False
