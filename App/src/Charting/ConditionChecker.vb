@@ -375,11 +375,12 @@ ErrLbL:
                         pos = pos + 1
                         ch = Mid(text, pos, 1)
 
+                        varDigits = ""
                         While InStr(StringTable2.GetText(518331), ch) > 0
                             varDigits = varDigits & ch
-                            ch = Mid(text, pos, 1)
                             pos = pos + 1
                             If pos > textLen Then Exit While
+                            ch = Mid(text, pos, 1)
                         End While
 
                         ' Place the variable's label in
