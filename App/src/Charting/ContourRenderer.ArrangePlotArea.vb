@@ -884,7 +884,7 @@ Partial Module ContourRenderer
 
     End If
 
-    j = ContourPlot.Axis(0).Label.LayType
+    j = ContourPlot.Axis(1).Label.LayType
 
     If ContourPlot.Axis(1).Label.Rotation(j) = 3 Then
 
