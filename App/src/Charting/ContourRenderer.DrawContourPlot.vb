@@ -148,7 +148,8 @@ Namespace Charting
                                 ' Example: minZ 0, maxZ 50 and a label value of 10 give a fraction
                                 ' of 0.2, placing the label a fifth of the way from gradBottom to
                                 ' gradTop.
-                                labelFraction = (plot.GradientLegend.GradientLabelValues(labelIndex) - minZ) / (maxZ - minZ)
+                                labelFraction = 0
+                                If maxZ <> minZ Then labelFraction = (plot.GradientLegend.GradientLabelValues(labelIndex) - minZ) / (maxZ - minZ)
                                 labelY = gradBottom + labelFraction * (gradTop - gradBottom)
                                 Call AxisRangeCalculator.DrawText(plot.GradientLegend.Label, plot.GradientLegend.LabelMaxLength, plot.GradientLegend.LabelMaxHeight, plot.GradientLegend.LabelLeft, labelY, 1, gr)
                             Next labelIndex
