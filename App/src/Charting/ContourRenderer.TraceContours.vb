@@ -540,7 +540,7 @@ Partial Module ContourRenderer
         Next pointIdx
 
         ' Check to see if there is a record which already exists, and this new line belongs to.
-        Call MergeSegmentIntoLines(startX, startY, endX, endY, groupIdx, levels(groupIdx), plot.ContourSettings)
+        Call MergeSegmentIntoLines(pointsX(1), pointsY(1), pointsX(2), pointsY(2), groupIdx, levels(groupIdx), plot.ContourSettings)
 
 
     End Sub
