@@ -359,6 +359,8 @@ Partial Module ContourRenderer
                     ' lower-level fill stays visible there. ResetClip at the start keeps
                     ' exclusions from a previous draw from carrying over.
                     GraphDevice.ExcludeClip(TR)
+                    TR.Dispose()
+                    WGP.Dispose()
 
                 End If
 
