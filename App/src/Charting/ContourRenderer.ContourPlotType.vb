@@ -123,8 +123,8 @@ Partial Module ContourRenderer
         ''' </summary>
         Friend Function Clone() As Object Implements ICloneable.Clone
 
-            Version = Version
             Dim copy As New ContourPlotType
+            copy.Version = Version
             With copy
 
                 Dim axisIndex, grid1Index, axisUpper, lineIndex As Integer
