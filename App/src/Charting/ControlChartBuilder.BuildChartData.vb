@@ -553,7 +553,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
             ' Pooling needs more than one degree of freedom; otherwise Timeline is set to 0.
             If Biases(Phase) > 1 Then
                 Timeline(Phase) = Gains(Phase) / Biases(Phase)
-                If Version = 1 Then BaseValues(Phase, 1) = Math.Sqrt(Thresholds(Phase) / Momentum(Phase))
+                If Version = 1 AndAlso Momentum(Phase) > 0 Then BaseValues(Phase, 1) = Math.Sqrt(Thresholds(Phase) / Momentum(Phase))
             Else
                 Timeline(Phase) = 0.0#
                 BaseValues(Phase, 1) = 0.0#

@@ -625,7 +625,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				' Pooled variance is the total squared deviation over total degrees of freedom. It
 				' is only formed when more than one degree of freedom exists, otherwise 0.
 				_rowWeights(_chartIndex) = _leftSeries(_chartIndex) / _rightSeries(_chartIndex)
-				If _modeIndex = 1 Then _tableB(_chartIndex, 1) = System.Math.Sqrt(_upperBounds(_chartIndex) / _lowerBounds(_chartIndex))
+				If _modeIndex = 1 AndAlso _lowerBounds(_chartIndex) > 0 Then _tableB(_chartIndex, 1) = System.Math.Sqrt(_upperBounds(_chartIndex) / _lowerBounds(_chartIndex))
 			Else
 				_rowWeights(_chartIndex) = 0
 				_tableB(_chartIndex, 1) = 0
