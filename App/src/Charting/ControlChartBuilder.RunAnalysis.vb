@@ -178,12 +178,12 @@ Partial Friend NotInheritable Class ControlChartBuilder
                               End If
                         Next
                         AppHelpers.Tick()
-                        If XValues(Phase) > 0 Then
+                        If XValues(Phase) > 1 Then
                               ZValues(Phase) = ZValues(Phase) / XValues(Phase)
                               ' This is the sample variance, found as (sum of squares minus n
                               ' times mean squared) over (n minus 1). For example, 2, 4 and 6 give
-                              ' (56 - 48) / 2 = 4, so sigma is 2. With only one value in limits
-                              ' the divisor is 0.
+                              ' (56 - 48) / 2 = 4, so sigma is 2. It needs more than one value in
+                              ' limits, otherwise the results are set to 0.
                               SampleSd = (YValues(Phase) - ZValues(Phase) * ZValues(Phase) * XValues(Phase)) / (XValues(Phase) - 1)
                               SampleSd = Math.Sqrt(SampleSd)
                               ' The sample deviation is divided by the unbiasing constant for the
