@@ -220,6 +220,12 @@ Private Sub FillSubgroupTable()
                 RecordRowSegment(HoldInputCtr)
             End If
         Next Repeats
+        'Clear last partial row
+        If VarCount < _parameters.SubgroupSize Then
+            For j = VarCount + 1 To _parameters.SubgroupSize
+                GridCells(HoldInputCtr, j) = -1.7E+308
+            Next j
+        End If
     Else
         ' Constant subgroup size
 

@@ -190,6 +190,12 @@ Partial Friend NotInheritable Class ReportBuilder13
                     TrackSegmentRow(i)
                 End If
             Next _dataRow
+            ' The last subgroup is padded too when it is short.
+            If i > 0 And j < _chartParams.SubgroupSize Then
+                For k = j + 1 To _chartParams.SubgroupSize
+                    _gridValues(i, k) = -1.7E+308
+                Next k
+            End If
         Else
             '  Fixed Subgroup Size
             i = 1
