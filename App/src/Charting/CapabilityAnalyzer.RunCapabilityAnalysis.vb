@@ -113,6 +113,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 								' Standardising is guarded so a zero sigma never divides.
 								If _chartParams.Sigma(_segmentIndex) > 0 Then
 									_observedValue = (_baselineValue - _chartParams.Mean(_segmentIndex)) / _chartParams.Sigma(_segmentIndex)
+								Else
+									_observedValue = 0
 								End If
 								
 								' Maps z to a bucket of width one centred on 5: z = 0.3 gives 580

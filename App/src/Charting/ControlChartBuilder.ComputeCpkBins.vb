@@ -96,6 +96,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     _parameters.capcount(Phase) = _parameters.capcount(Phase) + 1
                     If _parameters.Sigma(Phase) > 0 Then
                         Wavelength = (CurrentValue - _parameters.Mean(Phase)) / _parameters.Sigma(Phase)
+                    Else
+                        Wavelength = 0
                     End If
                     ' Maps z to a bucket that is one sigma wide and centred on whole numbers. For
                     ' example, z = 0.3 gives Int(580) \ 100 = 5, and z = -1.2 gives 430 \ 100 = 4.

@@ -94,6 +94,8 @@ Namespace Charting
                                     _chartParams.capcount(_segmentNumber) = _chartParams.capcount(_segmentNumber) + 1
                                     If _chartParams.Sigma(_segmentNumber) > 0 Then
                                         _medianValue = (_observedValue - _chartParams.Mean(_segmentNumber)) / _chartParams.Sigma(_segmentNumber)
+                                    Else
+                                        _medianValue = 0
                                     End If
                                     ' Bin index is Int(z*100 + 550) \ 100, about floor(z + 5.5),
                                     ' so each bin is one sigma wide with bin 5 centred on the
