@@ -172,9 +172,9 @@ Namespace Charting
                         Call AxisLayoutModule.AddPoint(_obsIndex, _observations(_obsIndex).ExLimits.Lower, _observations(_obsIndex).ExLimits.Upper, plotLines(4).Groups(1))
                     End If
 
-                    ' The center here is indexed by Segment as it stands, with no Math.Abs, so
-                    ' Segment must be a valid non-negative index.
-                    Call AxisLayoutModule.AddPoint(_obsIndex, _chartParams.XCenter(_observations(_obsIndex).Segment), plotLines(2).Groups(1))
+                    ' The center is indexed by the segment's absolute value, as in the
+                    ' subgroup-mean chart.
+                    Call AxisLayoutModule.AddPoint(_obsIndex, _chartParams.XCenter(Math.Abs(_observations(_obsIndex).Segment)), plotLines(2).Groups(1))
 
                 Next
 
@@ -249,8 +249,8 @@ Namespace Charting
                         Call AxisLayoutModule.AddPoint(_obsIndex, _observations(_obsIndex).MaLimits.Lower, _observations(_obsIndex).MaLimits.Upper, plotLines(4).Groups(1))
                     End If
 
-                    ' Segment is used directly as the XCenter index, so it must be non-negative.
-                    Call AxisLayoutModule.AddPoint(_obsIndex, _chartParams.XCenter(_observations(_obsIndex).Segment), plotLines(2).Groups(1))
+                    ' The segment's absolute value is the XCenter index, as in the subgroup-mean chart.
+                    Call AxisLayoutModule.AddPoint(_obsIndex, _chartParams.XCenter(Math.Abs(_observations(_obsIndex).Segment)), plotLines(2).Groups(1))
 
                 Next
 

@@ -161,21 +161,21 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                 For LoopCounter = 3 To 1 Step -1
                     Dim step0 As Double
                     If _chartParams.PrimaryMult > 0 Then
-                        step0 = (_observations(_obsIndex).Rprilimits.Upper - _chartParams.rcenter(_observations(_obsIndex).Segment)) / _chartParams.PrimaryMult
+                        step0 = (_observations(_obsIndex).Rprilimits.Upper - _chartParams.rcenter(Math.Abs(_observations(_obsIndex).Segment))) / _chartParams.PrimaryMult
                     Else
                         step0 = 0
                     End If
                     Dim ucl As Double
-                    ucl = MathHelper.Larger(_chartParams.rcenter(_observations(_obsIndex).Segment) + step0 * LoopCounter, 0)
+                    ucl = MathHelper.Larger(_chartParams.rcenter(Math.Abs(_observations(_obsIndex).Segment)) + step0 * LoopCounter, 0)
                     Dim lcl As Double
-                    lcl = MathHelper.Larger(_chartParams.rcenter(_observations(_obsIndex).Segment) + step0 * -LoopCounter, 0)
+                    lcl = MathHelper.Larger(_chartParams.rcenter(Math.Abs(_observations(_obsIndex).Segment)) + step0 * -LoopCounter, 0)
                     AxisLayoutModule.AddPoint(_obsIndex, lcl, ucl, QCDat(Var).Groups(1))
                     Var += 1
                 Next
 
                 ' The center is looked up per segment, so the center line can step where the
                 ' segment changes.
-                AxisLayoutModule.AddPoint(_obsIndex, _chartParams.rcenter(_observations(_obsIndex).Segment), QCDat(2).Groups(1))
+                AxisLayoutModule.AddPoint(_obsIndex, _chartParams.rcenter(Math.Abs(_observations(_obsIndex).Segment)), QCDat(2).Groups(1))
             Next
 
             ' Plot Linear Trend
@@ -261,7 +261,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
                 ' The EWMA chart draws its center line from the same rcenter table as the range
                 ' chart.
-                AxisLayoutModule.AddPoint(_obsIndex, _chartParams.rcenter(_observations(_obsIndex).Segment), QCDat(2).Groups(1))
+                AxisLayoutModule.AddPoint(_obsIndex, _chartParams.rcenter(Math.Abs(_observations(_obsIndex).Segment)), QCDat(2).Groups(1))
             Next
 
             Dim LabelSub As ChartStructures.LabelSubstitutesType

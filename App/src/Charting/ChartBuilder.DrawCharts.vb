@@ -171,16 +171,16 @@ Partial NotInheritable Friend Class ChartBuilder
                 ' passes through MathHelper.Larger with 0.0.
                 For j = 3 To 1 Step -1
                     If _chartParams.PrimaryMult > 0 Then
-                        ' Unlike the averages chart, the segment number indexes rcenter without
+                        ' As on the averages chart, the segment number indexes rcenter through
                         ' Abs.
-                        r = (RuleFlags(_pointIndex).Rprilimits.Upper - _chartParams.rcenter(RuleFlags(_pointIndex).Segment)) / _chartParams.PrimaryMult
+                        r = (RuleFlags(_pointIndex).Rprilimits.Upper - _chartParams.rcenter(System.Math.Abs(RuleFlags(_pointIndex).Segment))) / _chartParams.PrimaryMult
                     Else
                         r = 0
                     End If
-                    AxisLayoutModule.AddPoint(_pointIndex, MathHelper.Larger(_chartParams.rcenter(RuleFlags(_pointIndex).Segment) + r * -j, 0.0), MathHelper.Larger(_chartParams.rcenter(RuleFlags(_pointIndex).Segment) + r * j, 0.0), TwoPVs(lineKind).Groups(1))
+                    AxisLayoutModule.AddPoint(_pointIndex, MathHelper.Larger(_chartParams.rcenter(System.Math.Abs(RuleFlags(_pointIndex).Segment)) + r * -j, 0.0), MathHelper.Larger(_chartParams.rcenter(System.Math.Abs(RuleFlags(_pointIndex).Segment)) + r * j, 0.0), TwoPVs(lineKind).Groups(1))
                     lineKind += 1
                 Next
-                AxisLayoutModule.AddPoint(_pointIndex, _chartParams.rcenter(RuleFlags(_pointIndex).Segment), TwoPVs(2).Groups(1))
+                AxisLayoutModule.AddPoint(_pointIndex, _chartParams.rcenter(System.Math.Abs(RuleFlags(_pointIndex).Segment)), TwoPVs(2).Groups(1))
             Next
             'Plot fitted line boundaries (first and last observation only).
             Select Case _chartParams.CalcRows.Method

@@ -377,7 +377,7 @@ Namespace Charting
 
                     ' The centre value is looked up per subgroup segment, so the centre line can
                     ' step where segments change.
-                    AxisLayoutModule.AddDataPoint(CDbl(_pointIndex), _parameters.XCenter(_subgroups(_pointIndex).Segment), qcchartdata(2).Groups(1))
+                    AxisLayoutModule.AddDataPoint(CDbl(_pointIndex), _parameters.XCenter(Math.Abs(_subgroups(_pointIndex).Segment)), qcchartdata(2).Groups(1))
 
                 Next
 

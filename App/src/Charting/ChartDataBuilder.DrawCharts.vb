@@ -267,13 +267,13 @@ Partial Friend NotInheritable Class ChartDataBuilder
 
 					For A = 3 To 1 Step -1 ' addded loop so that sds below the mean are plotted
 						If _parameters.PrimaryMult > 0 Then
-							Step_ = (XbarTypes(_pointIndex).Rprilimits.Upper - _parameters.rcenter(XbarTypes(_pointIndex).Segment)) / _parameters.PrimaryMult
+							Step_ = (XbarTypes(_pointIndex).Rprilimits.Upper - _parameters.rcenter(Math.Abs(XbarTypes(_pointIndex).Segment))) / _parameters.PrimaryMult
 						Else
 							Step_ = 0
 						End If
 
-						rhi = MathHelper.Larger(_parameters.rcenter(XbarTypes(_pointIndex).Segment) + Step_ * A, 0)
-						rlow = MathHelper.Larger(_parameters.rcenter(XbarTypes(_pointIndex).Segment) + Step_ * -A, 0)
+						rhi = MathHelper.Larger(_parameters.rcenter(Math.Abs(XbarTypes(_pointIndex).Segment)) + Step_ * A, 0)
+						rlow = MathHelper.Larger(_parameters.rcenter(Math.Abs(XbarTypes(_pointIndex).Segment)) + Step_ * -A, 0)
 
 						AxisLayoutModule.AddPoint(_pointIndex, rlow, rhi, arg(i).Groups(1))
 
@@ -281,7 +281,7 @@ Partial Friend NotInheritable Class ChartDataBuilder
 
 					Next A
 
-					AxisLayoutModule.AddPoint(_pointIndex, _parameters.rcenter(XbarTypes(_pointIndex).Segment), arg(2).Groups(1))
+					AxisLayoutModule.AddPoint(_pointIndex, _parameters.rcenter(Math.Abs(XbarTypes(_pointIndex).Segment)), arg(2).Groups(1))
 				Next _pointIndex
 
 				Select Case _parameters.CalcRows.Method

@@ -216,18 +216,18 @@ Namespace Charting
             Dim Incr As Double
             Dim Tmp1, Tmp2 As Double
             If _chartParams.PrimaryMult > 0.0 Then
-              Incr = (XbarCharts(SubgroupIndex).Rprilimits.Upper - _chartParams.rcenter(XbarCharts(SubgroupIndex).Segment)) / _chartParams.PrimaryMult
+              Incr = (XbarCharts(SubgroupIndex).Rprilimits.Upper - _chartParams.rcenter(System.Math.Abs(XbarCharts(SubgroupIndex).Segment))) / _chartParams.PrimaryMult
             Else
               Incr = 0.0
             End If
             ' As on the average chart, the first LineKind slot gets the widest pair. When
             ' PrimaryMult is not positive, all three pairs collapse onto the centre.
-            Tmp2 = MathHelper.Larger(_chartParams.rcenter(XbarCharts(SubgroupIndex).Segment) + Incr * LineOrder, 0.0)
-            Tmp1 = MathHelper.Larger(_chartParams.rcenter(XbarCharts(SubgroupIndex).Segment) + Incr * -LineOrder, 0.0)
+            Tmp2 = MathHelper.Larger(_chartParams.rcenter(System.Math.Abs(XbarCharts(SubgroupIndex).Segment)) + Incr * LineOrder, 0.0)
+            Tmp1 = MathHelper.Larger(_chartParams.rcenter(System.Math.Abs(XbarCharts(SubgroupIndex).Segment)) + Incr * -LineOrder, 0.0)
             AxisLayoutModule.AddPoint(SubgroupIndex, Tmp1, Tmp2, AllLines(LineKind).Groups(1))
             LineKind += 1
           Next
-          AxisLayoutModule.AddPoint(SubgroupIndex, _chartParams.rcenter(XbarCharts(SubgroupIndex).Segment), AllLines(2).Groups(1))
+          AxisLayoutModule.AddPoint(SubgroupIndex, _chartParams.rcenter(System.Math.Abs(XbarCharts(SubgroupIndex).Segment)), AllLines(2).Groups(1))
 
         Next SubgroupIndex
 

@@ -237,20 +237,20 @@ Namespace Charting
                     For mult = 3 To 1 Step -1
                         If Parameters.PrimaryMult > 0 Then
                             ' Sigma is derived from the upper primary limit, as in the Xbar chart.
-                            ' Segment is used here without Math.Abs.
-                            sduppercap = (Bars(CurrentIndex).Rprilimits.Upper - Parameters.rcenter(Bars(CurrentIndex).Segment)) / Parameters.PrimaryMult
+                            ' Segment is used here with Math.Abs, as in the Xbar chart.
+                            sduppercap = (Bars(CurrentIndex).Rprilimits.Upper - Parameters.rcenter(Math.Abs(Bars(CurrentIndex).Segment))) / Parameters.PrimaryMult
                         Else
                             sduppercap = 0
                         End If
 
-                        barudval = MathHelper.Larger(Parameters.rcenter(Bars(CurrentIndex).Segment) + (sduppercap * mult), 0)
-                        barsval = MathHelper.Larger(Parameters.rcenter(Bars(CurrentIndex).Segment) + (sduppercap * (-mult)), 0)
+                        barudval = MathHelper.Larger(Parameters.rcenter(Math.Abs(Bars(CurrentIndex).Segment)) + (sduppercap * mult), 0)
+                        barsval = MathHelper.Larger(Parameters.rcenter(Math.Abs(Bars(CurrentIndex).Segment)) + (sduppercap * (-mult)), 0)
 
                         AxisLayoutModule.AddPoint(CurrentIndex, barsval, barudval, ochartgrpr(lineKind).Groups(1))
                         lineKind = CType(lineKind + 1, AxisLayoutModule.LineLabelKind)
                     Next mult
 
-                    AxisLayoutModule.AddPoint(CurrentIndex, Parameters.rcenter(Bars(CurrentIndex).Segment), ochartgrpr(2).Groups(1))
+                    AxisLayoutModule.AddPoint(CurrentIndex, Parameters.rcenter(Math.Abs(Bars(CurrentIndex).Segment)), ochartgrpr(2).Groups(1))
                 Next CurrentIndex
 
                 Select Case Parameters.CalcRows.Method

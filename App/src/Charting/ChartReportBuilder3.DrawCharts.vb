@@ -239,17 +239,17 @@ Namespace Charting
                         If _chartParams.PrimaryMult > 0 Then
                             ' This uses the same sigma-step rule as the averages chart, with
                             ' rcenter in place of XCenter.
-                            myr0 = (_xbarRecords(_pointIndex).Rprilimits.Upper - _chartParams.rcenter(_xbarRecords(_pointIndex).Segment)) / _chartParams.PrimaryMult
+                            myr0 = (_xbarRecords(_pointIndex).Rprilimits.Upper - _chartParams.rcenter(Abs(_xbarRecords(_pointIndex).Segment))) / _chartParams.PrimaryMult
                         Else
                             myr0 = 0
                         End If
-                        upperVal = MathHelper.Larger(_chartParams.rcenter(_xbarRecords(_pointIndex).Segment) + myr0 * K, 0)
-                        lowerVal = MathHelper.Larger(_chartParams.rcenter(_xbarRecords(_pointIndex).Segment) + myr0 * -K, 0)
+                        upperVal = MathHelper.Larger(_chartParams.rcenter(Abs(_xbarRecords(_pointIndex).Segment)) + myr0 * K, 0)
+                        lowerVal = MathHelper.Larger(_chartParams.rcenter(Abs(_xbarRecords(_pointIndex).Segment)) + myr0 * -K, 0)
                         AxisLayoutModule.AddPoint(_pointIndex, lowerVal, upperVal, myplot(lineKind).Groups(1))
                         lineKind += 1
                     Next
 
-                    AxisLayoutModule.AddPoint(_pointIndex, _chartParams.rcenter(_xbarRecords(_pointIndex).Segment), myplot(2).Groups(1))
+                    AxisLayoutModule.AddPoint(_pointIndex, _chartParams.rcenter(Abs(_xbarRecords(_pointIndex).Segment)), myplot(2).Groups(1))
 
                 Next
 

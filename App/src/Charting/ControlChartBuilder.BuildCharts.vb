@@ -126,22 +126,22 @@ Namespace Charting
                         ' A PrimaryMult of zero or less sets the slope to zero, so all three bands
                         ' fall on the centre line and no division by zero occurs.
                         If (_parameters.PrimaryMult > 0) Then
-                            tempslope = (_points(_pointIndex).Rprilimits.Upper - _parameters.rcenter(_points(_pointIndex).Segment)) / _parameters.PrimaryMult
+                            tempslope = (_points(_pointIndex).Rprilimits.Upper - _parameters.rcenter(Math.Abs(_points(_pointIndex).Segment))) / _parameters.PrimaryMult
                         Else
                             tempslope = 0
                         End If
                         ' Zone lines sit at whole steps of the slope either side of the segment
                         ' centre. Example: centre 10, primary upper 16, PrimaryMult 3 gives slope
                         ' 2, so the bands are 4 to 16, 6 to 14 and 8 to 12.
-                        tempoffset = MathHelper.Larger(_parameters.rcenter(_points(_pointIndex).Segment) + tempslope * PlineCounter, 0)
+                        tempoffset = MathHelper.Larger(_parameters.rcenter(Math.Abs(_points(_pointIndex).Segment)) + tempslope * PlineCounter, 0)
                         Dim tempbottom As Double
-                        tempbottom = MathHelper.Larger(_parameters.rcenter(_points(_pointIndex).Segment) + tempslope * -PlineCounter, 0)
+                        tempbottom = MathHelper.Larger(_parameters.rcenter(Math.Abs(_points(_pointIndex).Segment)) + tempslope * -PlineCounter, 0)
                         Call AxisLayoutModule.AddPoint(_pointIndex, tempbottom, tempoffset, PLines(lineKind).Groups(1))
                         lineKind = CType(lineKind + 1, AxisLayoutModule.LineLabelKind)
                     Next PlineCounter
                     ' The centre is looked up per point by segment, so the line steps wherever the
                     ' segment changes.
-                    Call AxisLayoutModule.AddPoint(_pointIndex, _parameters.rcenter(_points(_pointIndex).Segment), PLines(2).Groups(1))
+                    Call AxisLayoutModule.AddPoint(_pointIndex, _parameters.rcenter(Math.Abs(_points(_pointIndex).Segment)), PLines(2).Groups(1))
                 Next
 
                 'Now draw horizontal axis's 
@@ -229,7 +229,7 @@ Namespace Charting
                     If (_parameters.PrimaryFlag <> 0) Then
                         Call AxisLayoutModule.AddPoint(_pointIndex, _points(_pointIndex).ErLimits.Lower, _points(_pointIndex).ErLimits.Upper, PLines(4).Groups(1))
                     End If
-                    Call AxisLayoutModule.AddPoint(_pointIndex, _parameters.rcenter(_points(_pointIndex).Segment), PLines(2).Groups(1))
+                    Call AxisLayoutModule.AddPoint(_pointIndex, _parameters.rcenter(Math.Abs(_points(_pointIndex).Segment)), PLines(2).Groups(1))
                 Next
 
                 If _parameters.RangeChart = 0 Then

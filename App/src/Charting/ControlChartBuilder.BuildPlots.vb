@@ -196,8 +196,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     AxisLayoutModule.AddPoint(_pointIndex, _points(_pointIndex).ExLimits.Lower, _points(_pointIndex).ExLimits.Upper, data(4).Groups(1))
                 End If
 
-                ' Segment is used here without Abs, unlike the subgroup-mean chart.
-                AxisLayoutModule.AddPoint(_pointIndex, _parameters.XCenter(_points(_pointIndex).Segment), data(2).Groups(1)) '{This adds center line}
+                ' Segment is used here with Abs, as in the subgroup-mean chart.
+                AxisLayoutModule.AddPoint(_pointIndex, _parameters.XCenter(Abs(_points(_pointIndex).Segment)), data(2).Groups(1)) '{This adds center line}
 
             Next _pointIndex
 
@@ -278,7 +278,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     AxisLayoutModule.AddPoint(_pointIndex, _points(_pointIndex).MaLimits.Lower, _points(_pointIndex).MaLimits.Upper, data(4).Groups(1))
                 End If
 
-                AxisLayoutModule.AddPoint(_pointIndex, _parameters.XCenter(_points(_pointIndex).Segment), data(2).Groups(1)) '{This adds center line}
+                AxisLayoutModule.AddPoint(_pointIndex, _parameters.XCenter(Abs(_points(_pointIndex).Segment)), data(2).Groups(1)) '{This adds center line}
 
             Next _pointIndex
 

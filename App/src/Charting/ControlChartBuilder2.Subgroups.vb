@@ -406,7 +406,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				
 				' The centre line is looked up per point's segment, so it can step between
 				' segments.
-				Call AxisLayoutModule.AddPoint(_currentRow, _barParams.XCenter(_points(_currentRow).Segment), Plotvar(2).Groups(1))
+				Call AxisLayoutModule.AddPoint(_currentRow, _barParams.XCenter(Math.Abs(_points(_currentRow).Segment)), Plotvar(2).Groups(1))
 				
 			Next _currentRow
 			

@@ -268,20 +268,19 @@ Partial Friend NotInheritable Class ControlChartCalculator
                 u = AxisLayoutModule.LineLabelKind.First
                 For k = 3 To 1 Step -1
                     If _chartParams.PrimaryMult > 0 Then
-                        ' Segment indexes rcenter directly, so it must be a valid index into that
-                        ' array.
-                        d = (_subgroups(Me.SubgroupIndex).Rprilimits.Upper - _chartParams.rcenter(_subgroups(Me.SubgroupIndex).Segment)) / _chartParams.PrimaryMult
+                        ' Segment indexes rcenter through Abs, as on the averages chart.
+                        d = (_subgroups(Me.SubgroupIndex).Rprilimits.Upper - _chartParams.rcenter(System.Math.Abs(_subgroups(Me.SubgroupIndex).Segment))) / _chartParams.PrimaryMult
                     Else
                         d = 0
                     End If
                     ' Larger is applied to the zone lines only, not to the center line below.
-                    v = MathHelper.Larger(_chartParams.rcenter(_subgroups(Me.SubgroupIndex).Segment) + d * k, 0)
-                    t = MathHelper.Larger(_chartParams.rcenter(_subgroups(Me.SubgroupIndex).Segment) + d * - k, 0)
+                    v = MathHelper.Larger(_chartParams.rcenter(System.Math.Abs(_subgroups(Me.SubgroupIndex).Segment)) + d * k, 0)
+                    t = MathHelper.Larger(_chartParams.rcenter(System.Math.Abs(_subgroups(Me.SubgroupIndex).Segment)) + d * - k, 0)
                     AxisLayoutModule.AddPoint(Me.SubgroupIndex, t, v, s(u).Groups(1))
                     u = u + 1
                 Next
                 'center line
-                AxisLayoutModule.AddPoint(Me.SubgroupIndex, _chartParams.rcenter(_subgroups(Me.SubgroupIndex).Segment), s(2).Groups(1))
+                AxisLayoutModule.AddPoint(Me.SubgroupIndex, _chartParams.rcenter(System.Math.Abs(_subgroups(Me.SubgroupIndex).Segment)), s(2).Groups(1))
             Next
             'end of section for range points for plotting
             'empiric-- rbarlimits section
