@@ -220,7 +220,7 @@ Namespace Charting
 
                 For _pointIndex = 1 To _parameters.obscount
                     If (_parameters.PrimaryFlag = 0) Then
-                        Call AxisLayoutModule.AddLimitLine(_pointIndex, _points(_pointIndex).EwmaRbar, -1.7E+308, -1.7E+308, True, PLines(1).Groups(1), _points(_pointIndex).Xruns, AxisLabels(_pointIndex), SeriesNames(_pointIndex))
+                        Call AxisLayoutModule.AddLimitLine(_pointIndex, _points(_pointIndex).EwmaRbar, -1.7E+308, -1.7E+308, True, PLines(1).Groups(1), _points(_pointIndex).Rruns, AxisLabels(_pointIndex), SeriesNames(_pointIndex))
                     Else
                         ' The EWMA value is tested against its own ErLimits, not against the range
                         ' limits.
