@@ -225,6 +225,12 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				End If
 				
 			Next _decimalIndex
+			
+			If CGrpPtr < _barParams.SubgroupSize Then
+				For IGrp = CGrpPtr + 1 To _barParams.SubgroupSize
+					_cellGrid(GroupPtr, IGrp) = -1.7E+308
+				Next 
+			End If
 		Else
 			
 			GroupPtr = 1
