@@ -219,13 +219,14 @@ Namespace Charting
 
                             ReportPrinter.WriteCell(_extraValues(1), 0, _extraValues(2), _subgroupSize, _extraValues(3), _subgroupSize, _extraValues(4), 0, _extraValues(5), 0, _heType)
                         End If
+                    End If
 
-                        ' This test runs for every subgroup in the segment, not only for flagged
-                        ' ones. The equality holds because _linesOnPage rises by one from zero.
-                        If (_linesOnPage = ReportSettings.LayoutSettings.MaxCount Or _pointIndex = _parameters.obscount) Then
-                            _linesOnPage = 0
-                            ReportPrinter.EndTable(_heType)
-                        End If
+                    ' This test runs for every subgroup, not only for flagged ones, so the last
+                    ' one ends the table whatever its segment. The equality holds because
+                    ' _linesOnPage rises by one from zero.
+                    If (_linesOnPage = ReportSettings.LayoutSettings.MaxCount Or _pointIndex = _parameters.obscount) Then
+                        _linesOnPage = 0
+                        ReportPrinter.EndTable(_heType)
                     End If
                 Next _pointIndex
 

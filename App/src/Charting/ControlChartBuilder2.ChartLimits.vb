@@ -164,21 +164,22 @@ Namespace Charting
                                 _cellValues(3) = _points(_currentRow).StandardDeviation
                             End If
                             _cellValues(4) = _names(_currentRow)
+                            _cellValues(5) = ""
                             If _points(_currentRow).Xruns <> 0 Then
                                 ' The sign of Xruns is ignored when picking the message. For
                                 ' example, an Xruns of -3 uses _messages(13).
                                 _cellValues(5) = StringTable2.GetText(875811) & _messages(10 + Math.Abs(_points(_currentRow).Xruns))
-                                ' A row is written only when Xruns is nonzero.
-                                ReportPrinter.WriteCell(_cellValues(1), 0, _cellValues(2), _alignment, _cellValues(3), _alignment, _cellValues(4), 0, _cellValues(5), 0, _heParms)
                             End If
+                            ' Every counted row is written.
+                            ReportPrinter.WriteCell(_cellValues(1), 0, _cellValues(2), _alignment, _cellValues(3), _alignment, _cellValues(4), 0, _cellValues(5), 0, _heParms)
                         End If
-                        ' The table closes at the MaxCount row limit or at the last observation.
-                        ' Resetting the counter makes the next qualifying row start a new table
-                        ' with headers. This check runs only for rows in this chart's segment.
-                        If _colorIndex = ReportSettings.LayoutSettings.MaxCount Or _currentRow = _barParams.obscount Then
-                            _colorIndex = 0
-                            ReportPrinter.EndTable(_heParms)
-                        End If
+                    End If
+                    ' The table closes at the MaxCount row limit or at the last observation.
+                    ' Resetting the counter makes the next qualifying row start a new table
+                    ' with headers. This check runs for every row.
+                    If _colorIndex = ReportSettings.LayoutSettings.MaxCount Or _currentRow = _barParams.obscount Then
+                        _colorIndex = 0
+                        ReportPrinter.EndTable(_heParms)
                     End If
                 Next _currentRow
                 ReportPrinter.Commit(_heParms)

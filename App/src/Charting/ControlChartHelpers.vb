@@ -193,10 +193,10 @@ Namespace Charting
                         End If
                         ReportPrinter.WriteCell(cells(1), 0, cells(2), Decimals, cells(3), Decimals, cells(4), 0, cells(5), 0, He)
                     End If
-                    If lines = ReportSettings.LayoutSettings.MaxCount Or n = p.obscount Then
-                        lines = 0
-                        ReportPrinter.EndTable(He)
-                    End If
+                End If
+                If lines = ReportSettings.LayoutSettings.MaxCount Or n = p.obscount Then
+                    lines = 0
+                    ReportPrinter.EndTable(He)
                 End If
             Next
             ReportPrinter.Commit(He)
