@@ -210,6 +210,12 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     RecordRowSegment(CurrentGroup)
                 End If 'Test for within range over all
             Next 'Next row
+            ' if the last group isn't full, fill it with missing value indicators
+            If CurrentSize < _chartParams.SubgroupSize Then
+                For Lp = CurrentSize + 1 To _chartParams.SubgroupSize
+                    Grid(CurrentGroup, Lp) = -1.7E+308
+                Next Lp
+            End If
         Else
             'No subgroup variable
             CurrentGroup = 1
