@@ -276,7 +276,7 @@ Namespace Charting
                                 value = Xbars(x).StandardDeviation
                             End If
                     End Select
-                    If value <> -1.7E+308 Then
+                    If (Xbars(x).Count > 0 Or ChartType = 99) And Not (value = -1.7E+308) Then
                         dx = Xbars(x).Row - meanRow
                         value -= meanValue
                         sxx += dx * dx
