@@ -256,7 +256,7 @@ Partial Module CurveFitMath
 						stack(secondIndex) = second
 					ElseIf (top = -1.0#) Then
 						stack(secondIndex) = (1.0# / second)
-					ElseIf (Math.Abs(top) = 2.0#) Then
+					ElseIf (top = 2.0#) Then
 						If ((2.0# * Math.Log(Math.Abs(second))) <= 87.0#) Then
 							stack(secondIndex) = (second * second)
 						Else
@@ -269,7 +269,7 @@ Partial Module CurveFitMath
 						Else
 							stack(secondIndex) = -1.7E+308
 						End If
-					ElseIf (Math.Abs(top) = 3.0#) Then
+					ElseIf (top = 3.0#) Then
 						If ((3.0# * Math.Log(Math.Abs(second))) <= 87.0#) Then
 							stack(secondIndex) = (second * second * second)
 						Else
@@ -282,7 +282,11 @@ Partial Module CurveFitMath
 						Else
 							stack(secondIndex) = -1.7E+308
 						End If
+					Else
+						stack(secondIndex) = -1.7E+308
 					End If
+				Else
+					stack(secondIndex) = -1.7E+308
 				End If
 				stackSize = topIndex
 			Case 7
@@ -1628,7 +1632,7 @@ Partial Module CurveFitMath
 			sscp(row) = jacobian(row)
 		Next row
 		AppHelpers.Tick()
-		If (parms.NumObs <= (parms.NumParms - parms.NumParmsNotMasked)) Then
+		If (parms.NumNmObs <= (parms.NumParms - parms.NumParmsNotMasked)) Then
 			parms.Sigma2 = -1.0#
 			parms.Sgm2 = 0.0#
 			parms.LogSgm2 = 1.0#
