@@ -15,8 +15,7 @@ Module CurveModelSetup
         For J = 1 To FG.NumParms
             FG.FBnd(J) = 1
             FG.BName(J) = CStr(Chr(J + 64))
-            ' Ndx keeps the index of the last match after return, and model 39 reads FT.Bound(Ndx)
-            ' afterwards.
+            ' Ndx keeps the index of the last match after return.
             Ndx = 0
             For M = 1 To 10
                 If FG.BName(J) = FT.Bound(M).Parm Then
@@ -39,6 +38,24 @@ Module CurveModelSetup
     End Sub
 
     ''' <summary>
+    ''' Returns the mean of the Y values of the observations not marked -1.7E+308, or 0 if none.
+    ''' </summary>
+    Private Function MeanOfY(ByRef FG As CurveFit.CFGroupType) As Double
+        Dim J, N As Integer
+        Dim S As Double
+        For J = 1 To FG.NumObs
+            If (FG.D(J).XTran <> -1.7E+308) And (FG.D(J).YTran <> -1.7E+308) Then
+                S = S + FG.D(J).YTran
+                N = N + 1
+            End If
+        Next J
+        If (N > 0) Then
+            Return S / N
+        End If
+        Return 0
+    End Function
+
+    ''' <summary>
     ''' Returns the last, middle and first observations, skipping pairs marked -1.7E+308. Callers
     ''' bind Y2/X2 to the middle, Y1/X1 to the first and Y3/X3 to the last. NoObs ends as the index
     ''' of the first point used. D(1) and D(NumObs) are read before any test, so NumObs must be at
@@ -48,7 +65,7 @@ Module CurveModelSetup
         YLast = FG.D(FG.NumObs).YTran
         XLast = FG.D(FG.NumObs).XTran
         NoObs = FG.NumObs
-        While YLast = -1.7E+308 Or XLast = -1.7E+308 And NoObs >= 1
+        While (YLast = -1.7E+308 Or XLast = -1.7E+308) And NoObs > 1
             NoObs = NoObs - 1
             YLast = FG.D(NoObs).YTran
             XLast = FG.D(NoObs).XTran
@@ -59,7 +76,7 @@ Module CurveModelSetup
         NoObs = CInt(Int(FG.NumObs / 2 + 0.5))
         YMid = FG.D(NoObs).YTran
         XMid = FG.D(NoObs).XTran
-        While YMid = -1.7E+308 Or XMid = -1.7E+308 And NoObs <= FG.NumObs
+        While (YMid = -1.7E+308 Or XMid = -1.7E+308) And NoObs < FG.NumObs
             NoObs = NoObs + 1
             YMid = FG.D(NoObs).YTran
             XMid = FG.D(NoObs).XTran
@@ -68,7 +85,7 @@ Module CurveModelSetup
         YFirst = FG.D(1).YTran
         XFirst = FG.D(1).XTran
         NoObs = 1
-        While YFirst = -1.7E+308 Or XFirst = -1.7E+308 And NoObs <= Int(FG.NumObs / 2 + 0.5)
+        While (YFirst = -1.7E+308 Or XFirst = -1.7E+308) And NoObs < Int(FG.NumObs / 2 + 0.5)
             NoObs = NoObs + 1
             YFirst = FG.D(NoObs).YTran
             XFirst = FG.D(NoObs).XTran
@@ -507,6 +524,7 @@ Module CurveModelSetup
                 Exit Sub
             End If
             FindReferencePoints(Y2, X2, Y1, X1, Y3, X3, NoObs, FG)
+            Ymean = MeanOfY(FG)
             Beta(1) = Ymean
             If (Y2 <> 0) Then
                 Z = Abs((Beta(1) / Abs(Y2)) - 1)
@@ -541,6 +559,7 @@ Module CurveModelSetup
                 Exit Sub
             End If
             FindReferencePoints(Y2, X2, Y1, X1, Y3, X3, NoObs, FG)
+            Ymean = MeanOfY(FG)
             Beta(1) = Ymean
             If (Y2 <> 0) Then
                 Z = Abs((Beta(1) / Abs(Y2)) - 1)
@@ -814,11 +833,11 @@ Module CurveModelSetup
             FindReferencePoints(Y2, X2, Y1, X1, Y3, X3, NoObs, FG)
             Beta(3) = 1
             X2 = Abs(X2) * Log(Abs(X2))
-            X1 = Abs(X2) * Log(Abs(X1))
+            X1 = Abs(X1) * Log(Abs(X1))
             Y2 = Log(Abs(Y2))
             Y1 = Log(Abs(Y1))
             Beta(2) = (Y2 - Y1) / (X2 - X1)
-            Beta(1) = Exp(Y1 - Beta(2) * X2)
+            Beta(1) = Exp(Y2 - Beta(2) * X2)
             SetParameterVector(FG, Beta)
         Case 24
             FG.Model = StringTable2.GetText(831667)
@@ -838,7 +857,7 @@ Module CurveModelSetup
                 ' Beta(2) is the negated slope of ln Y against X, so a falling curve gets a
                 ' positive rate.
                 Beta(2) = -(Y2 - Y1) / (X2 - X1)
-                Beta(1) = Exp(Y1 + Beta(2) * X2)
+                Beta(1) = Exp(Y2 + Beta(2) * X2)
             Else
                 Beta(1) = 1
                 Beta(2) = 1
@@ -866,7 +885,7 @@ Module CurveModelSetup
                 Dim YtY1 As Double = Log(X1)
                 Dim YtY2 As Double = Log(X3)
                 X12 = Y2 - Y1
-                X13 = Y1 - Y3
+                X13 = Y2 - Y3
                 Y12 = YtMid - YtY1
                 Y13 = YtMid - YtY2
                 XMin = X2 - X1
@@ -877,7 +896,7 @@ Module CurveModelSetup
                     If (Beta(2) <> 0) Then
                         Beta(3) = Beta(3) / Beta(2)
                         Beta(2) = (X12 / Y12) - Beta(3) * XMin / Y12
-                        Beta(1) = Y1 - Beta(2) * YtMid - Beta(3) * X2
+                        Beta(1) = Y2 - Beta(2) * YtMid - Beta(3) * X2
                         ' Exp is applied only below 400. Larger values take a fixed 1000 instead.
                         If (Beta(1) < 400) Then
                             Beta(1) = Exp(Beta(1))
@@ -948,7 +967,7 @@ Module CurveModelSetup
             Else
                 Beta(3) = 1
             End If
-            Beta(2) = Y1 + Beta(3) * YtMid
+            Beta(2) = Y1 + Beta(3) * X1
             SetParameterVector(FG, Beta)
         Case 28
             FG.Model = StringTable2.GetText(832216)
@@ -1184,6 +1203,11 @@ Module CurveModelSetup
             Beta(6) = 3 / SPAN
             SetParameterVector(FG, Beta)
             For I = 1 To FG.NumParms
+                For Ndx = 1 To 10
+                    If FG.BName(I) = FT.Bound(Ndx).Parm Then
+                        Exit For
+                    End If
+                Next Ndx
                 With FT.Bound(Ndx)
                     ' Symmetric bounds get their lower limit raised to 0. The change is written
                     ' into FT.Bound itself, so later calls see it.
