@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class DataAnalyzer
         AppHelpers.Tick()
 
         ' Too few complete cases remain to start the groups.
-        If Level > (_recordCount - MinCases) Then
+        If Level = 0 OrElse Level > (_recordCount - MinCases) Then
             _errorMessage = _messages(44)
             Exit Sub
         End If
