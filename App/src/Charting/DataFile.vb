@@ -121,6 +121,7 @@ Friend NotInheritable Class DataFile
                 _isOpen = False
             Catch ex As Exception
                 _isOpen = False
+                Return False
             End Try
         End If
         Return Not _isOpen
