@@ -66,9 +66,12 @@ Partial Friend NotInheritable Class DeleteRowsUndoAction
         ' GrdFrmLoadedFlag is held False only while heights are reapplied, then set back to the
         ' value it had before.
         AppContext.ActiveForm.ActiveForm().GrdFrmLoadedFlag = False
-        For iIncrem As Integer = 1 To rngNewSelection.RowCount
-            AppContext.ActiveForm.ActiveForm().DataSheet.SetRowHeight(rngNewSelection.Row + iIncrem - 1, arrHeight(iIncrem))
-        Next
+        ' Heights are kept only for a valid range, so there may be none.
+        If arrHeight IsNot Nothing Then
+            For iIncrem As Integer = 1 To rngNewSelection.RowCount
+                AppContext.ActiveForm.ActiveForm().DataSheet.SetRowHeight(rngNewSelection.Row + iIncrem - 1, arrHeight(iIncrem))
+            Next
+        End If
         AppContext.ActiveForm.ActiveForm().GrdFrmLoadedFlag = bFlag
         ' Cell text is written back only after the rows exist again. An invalid range returns
         ' False.
@@ -78,6 +81,7 @@ Partial Friend NotInheritable Class DeleteRowsUndoAction
             End If
         Else
             'Record Locked so not allowed to remove rows
+            AppContext.ActiveForm.ActiveForm().SkipRangeRefresh = False
             Return False
         End If
         ' This is the same depth check used for inserted rows: only rows below iDepth are
