@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class DemingReportWriter
             g(c, j) = "Estimate of Variance of Y (S2ey)"
 			g(c, m) = FormatHelpers.FormatNumber(.S2ey, _numberFormat.SD)
             c += 1
-            g(c, j) = "Estimate of Variance of X (S2ey)"
+            g(c, j) = "Estimate of Variance of X (S2ex)"
 			g(c, m) = FormatHelpers.FormatNumber(.S2ex, _numberFormat.SD)
             c += 1
             g(c, j) = "Coefficient of Variation of Y (CVy)"
