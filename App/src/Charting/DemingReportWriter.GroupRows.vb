@@ -36,21 +36,21 @@ Namespace Charting
             ReportPrinter.WriteRecord(StringTable2.GetText(256984), 0, StringTable2.GetText(887232), 0, StringTable2.GetText(804306), 0, StringTable2.GetText(527415), 0, StringTable2.GetText(887251), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(813061) & CStr(_regression.Alpha_Test) & StringTable2.GetText(269294), 0, Document)
 
             Call ReportPrinter.SetPosition(Document, 0, 0)
-            ' The first block reads element 1 of Beta, BetaSE, TStat and PValue; the second block
-            ' reads element 2.
+            ' The first block reads element 0 of Beta, BetaSE, TStat and PValue; the second block
+            ' reads element 1.
             With _regression.Group(Group)
                 ReDim _rowValues(7)
 
                 _rowValues(1) = StringTable2.GetText(887274)
-                _rowValues(2) = FormatHelpers.FormatNumber(.Beta(1), _numberFormat.Beta)
-                _rowValues(3) = FormatHelpers.FormatNumber(.BetaSE(1), _numberFormat.SD)
+                _rowValues(2) = FormatHelpers.FormatNumber(.Beta(0), _numberFormat.Beta)
+                _rowValues(3) = FormatHelpers.FormatNumber(.BetaSE(0), _numberFormat.SD)
                 ' The degrees of freedom go in unformatted, unlike the other numeric cells.
                 _rowValues(4) = .DF
-                _rowValues(5) = FormatHelpers.FormatNumber(.TStat(1), _numberFormat.TS)
-                _rowValues(6) = FormatHelpers.FormatNumber(.PValue(1), _numberFormat.Prob)
+                _rowValues(5) = FormatHelpers.FormatNumber(.TStat(0), _numberFormat.TS)
+                _rowValues(6) = FormatHelpers.FormatNumber(.PValue(0), _numberFormat.Prob)
                 ' The comparison is strict, so a probability exactly equal to Alpha_Test gets the
                 ' second verdict text.
-                _rowValues(7) = If(.PValue(1) < _regression.Alpha_Test, StringTable2.GetText(275725), StringTable2.GetText(275732))
+                _rowValues(7) = If(.PValue(0) < _regression.Alpha_Test, StringTable2.GetText(275725), StringTable2.GetText(275732))
 
                 ReportPrinter.WriteRecord(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), ResidualFlag, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, Document)
                 ' Clearing the buffer leaves the row below with only its label, so its estimate,
@@ -63,12 +63,12 @@ Namespace Charting
                 Call ReportPrinter.Head_Section(Document)
 
                 _rowValues(1) = StringTable2.GetText(887336)
-                _rowValues(2) = FormatHelpers.FormatNumber(.Beta(2), _numberFormat.Beta)
-                _rowValues(3) = FormatHelpers.FormatNumber(.BetaSE(2), _numberFormat.SD)
+                _rowValues(2) = FormatHelpers.FormatNumber(.Beta(1), _numberFormat.Beta)
+                _rowValues(3) = FormatHelpers.FormatNumber(.BetaSE(1), _numberFormat.SD)
                 _rowValues(4) = .DF
-                _rowValues(5) = FormatHelpers.FormatNumber(.TStat(2), _numberFormat.TS)
-                _rowValues(6) = FormatHelpers.FormatNumber(.PValue(2), _numberFormat.Prob)
-                _rowValues(7) = If(.PValue(2) < _regression.Alpha_Test, StringTable2.GetText(275725), StringTable2.GetText(275732))
+                _rowValues(5) = FormatHelpers.FormatNumber(.TStat(1), _numberFormat.TS)
+                _rowValues(6) = FormatHelpers.FormatNumber(.PValue(1), _numberFormat.Prob)
+                _rowValues(7) = If(.PValue(1) < _regression.Alpha_Test, StringTable2.GetText(275725), StringTable2.GetText(275732))
 
                 ReportPrinter.WriteRecord(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), ResidualFlag, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, Document)
                 ' Cleared again so the closing row under the second coefficient also carries only
