@@ -85,9 +85,9 @@ Partial Friend NotInheritable Class DescriptiveStats
                     Case ProbabilityCalculator.Alignment.NoEvent
                         group2String = "Subjects Not Experiencing Event in Reference Group"
                     Case ProbabilityCalculator.Alignment.Success
-                        group2String = "Subjects Having a Successful Outcome in Active Group"
+                        group2String = "Subjects Having a Successful Outcome in Reference Group"
                     Case ProbabilityCalculator.Alignment.NoImprovement
-                        group2String = "Subjects Experiencing No Improvement in Active Group"
+                        group2String = "Subjects Experiencing No Improvement in Reference Group"
                 End Select
                 group2String = group2String & "  "
 
