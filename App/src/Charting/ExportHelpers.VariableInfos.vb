@@ -238,6 +238,7 @@ Partial Module ExportHelpers
                 ReadVariantToCell(file, row, column, AppContext.ChartFormFactory.ActiveForm.DataSheet)
             Next column
         Next row
+        AppContext.ChartFormFactory.ActiveForm.FpSpread1.ResumeLayout()
     End Sub
 
     Public Sub WriteCellValues(ByVal file As DataFile)
