@@ -3,7 +3,7 @@ Partial Module ExportHelpers
 
 
   Public Sub ShowFileDialog(ByRef fileName As String, ByRef cancelled As Boolean, ByVal section As ImportSettings.DataSection, ByVal defaultExtension As String)
-    Dim previousName As String
+    Dim previousName As String = fileName
     Dim fileInfo As ImportSettings.FileInfoType
     Dim extension As String
     Dim extensions() As String
