@@ -115,6 +115,7 @@ Partial Module ExportHelpers
     Public Sub NormalizeRange(ByRef sheet As FarPoint.Win.Spread.SheetView, ByRef range As FarPoint.Win.Spread.Model.CellRange)
         Dim extent As Integer
         'PURPOSE: DEAL WITH SPECIAL CELL RANGES; FULL SHEET, ALL ROWS OR COLUMNS, NTH BLOCK OF ROWS/COLS, A SINGLE CELL
+        If range Is Nothing Then range = New FarPoint.Win.Spread.Model.CellRange(sheet.ActiveRowIndex, sheet.ActiveColumnIndex, 1, 1) 'CURRENT CELL
         If range.Column = -1 Then 'FULL ROW(S)
             If range.Row = -1 Then
                 extent = sheet.NonEmptyColumnCount 'SELECT ALL, COUNT COLUMNS IN SHEET
