@@ -110,7 +110,7 @@ Partial Module ExportHelpers
                         ' Only numeric values above 0 are added. If every part is skipped, the
                         ' total stays 0 and the record is marked missing below.
                         If IsNumeric(values(appVars(index).VarNo)) _
-                                And values(appVars(index).VarNo) > 0 Then
+                                AndAlso values(appVars(index).VarNo) > 0 Then
                             appValue += values(appVars(index).VarNo)
                         End If
                     End If
@@ -124,7 +124,7 @@ Partial Module ExportHelpers
                     If saleVars(index).VarNo > 0 Then ' add variable to total
                         values(saleVars(index).VarNo) = GetRowValue(saleVars(index))
                         If IsNumeric(values(saleVars(index).VarNo)) _
-                                And values(saleVars(index).VarNo) > 0 Then
+                                AndAlso values(saleVars(index).VarNo) > 0 Then
                             saleValue += values(saleVars(index).VarNo)
                         End If
                     End If
