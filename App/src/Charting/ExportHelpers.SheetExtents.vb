@@ -168,7 +168,7 @@ Partial Friend Module ExportHelpers
                                  Optional ByVal Numeric As Boolean = False, _
                                  Optional ByVal IncludeHeader As Boolean = True, Optional ByVal MaxColWidth As Integer = 0) As Integer
 
-        Dim g As System.Drawing.Graphics
+        Dim g As System.Drawing.Graphics = Nothing
         Dim f As System.Drawing.Font
         Dim colWid As Single
         Dim v As Object
@@ -295,6 +295,7 @@ Partial Friend Module ExportHelpers
 
             g.Dispose()
         Catch excep As Exception
+            If g IsNot Nothing Then g.Dispose()
             colWid = CType(sh.Columns.Default, FarPoint.Win.Spread.Column).Width
         End Try
 
