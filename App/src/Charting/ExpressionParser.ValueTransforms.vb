@@ -67,6 +67,7 @@ Partial Friend NotInheritable Class ExpressionParser
     Private Sub ParseVariableSpec()
 
         PaddingLeft = 0
+        CommandIndex = 0
 
         For _searchIndex = 1 To ReportSettings.CommandCount
             If ReportSettings.Commands(_searchIndex).CommandType = 1 _
