@@ -80,7 +80,7 @@ Module FactorSelection
                     Hi = Hi + 1
                 Else
                     Done = 1
-                    Result = -1.7E+308
+                    Result = Ys(Hi)
                 End If
             Loop
         End If
