@@ -68,7 +68,10 @@ Partial Module FileHelpers
                         DirNamen = targetPath + System.IO.Path.GetFileName(SourceDirectory)
 
                         ' Recursively call this method to establish all of the files and subdirectories in the subdirectories.
-                        Dim dc As Boolean = CopyDirectory(DirName, DirNamen, True)
+                        Dim dc As Boolean = CopyDirectory(DirName, DirNamen, True, normalizeNames)
+                        If Not dc Then
+                            Return False
+                        End If
 
                     End If
 
@@ -353,7 +356,11 @@ Partial Module FileHelpers
 
             Case VariantType.Currency, VariantType.Date
 
-                dblValue = CDbl(value)
+                If typeCode = VariantType.Date Then
+                    dblValue = CDate(value).ToOADate
+                Else
+                    dblValue = CDbl(value)
+                End If
                 FilePut(fileNumber, dblValue)
 
             Case VariantType.Empty
