@@ -207,12 +207,14 @@ Partial Module FitReportModule
                 ' distances for the comparisons below.
                 Call AccumulateBetaDistances(DTA, GMC)
                 ' A tie with the observed distance counts as reaching it.
-                If (DTA.MCXX(0, 0) >= DT.MCXX(0, 0)) Then DT.MCXXC(0, 0) = DT.MCXXC(0, 0) + 1
-                For I1 = 1 To DT.NGrps - 1
-                    For J1 = I1 + 1 To DT.NGrps
-                        If (DTA.MCXX(I1, J1) >= DT.MCXX(I1, J1)) Then DT.MCXXC(I1, J1) = DT.MCXXC(I1, J1) + 1
-                    Next J1
-                Next I1
+                If (DT.MCNXVals > 0) Then
+                    If (DTA.MCXX(0, 0) >= DT.MCXX(0, 0)) Then DT.MCXXC(0, 0) = DT.MCXXC(0, 0) + 1
+                    For I1 = 1 To DT.NGrps - 1
+                        For J1 = I1 + 1 To DT.NGrps
+                            If (DTA.MCXX(I1, J1) >= DT.MCXX(I1, J1)) Then DT.MCXXC(I1, J1) = DT.MCXXC(I1, J1) + 1
+                        Next J1
+                    Next I1
+                End If
 
                 For K = 1 To G(1).NumParms
                     If (DTA.MCBB(0, 0, K) >= DT.MCBB(0, 0, K)) Then DT.MCBBC(0, 0, K) = DT.MCBBC(0, 0, K) + 1
