@@ -33,8 +33,8 @@ Namespace Charting
                 Select Case .FPT.ModelClass
                     Case 0  ' Custom
                     Case 1  ' NL
-                        .FPT.InnLimit = 8
-                        .FPT.InnNumerLimit = 8
+                        .FPT.InnLimit = 16
+                        .FPT.InnNumerLimit = 16
                         ReDim .FPT.Add(.FPT.InnLimit)
                         ReDim .FPT.Inn(.FPT.InnLimit)
                         ReDim .FPT.Mult(.FPT.InnLimit)
