@@ -180,7 +180,7 @@ Partial Friend NotInheritable Class FitReportWriter
 		If d.Dbl = 2 Then
 			temp = CStr(CSng(d.FPT.Beta(1)))
 		Else
-			temp = CStr(CSng(1))
+			temp = CStr(d.FPT.Beta(1))
 		End If
 		S = "+0"
 		Dim TT As Integer = 1
