@@ -247,6 +247,7 @@ Lab300:
                 CurStep = FitEq.StepSize
 
                 For Col = 1 To FitEq.FPT.NumParms
+                    Limit = CurStep
                     If FitEq.T0(Col) < 0 Then
                         Temp1 = Math.Abs(FitEq.LowerBound(Col) - FitEq.FBeta(Col))
                         Temp2 = Math.Abs(FitEq.T0(Col))
@@ -341,6 +342,10 @@ Lab300:
                     If FitEq.Iteration > FitEq.MaxIters Then
 
                         FitEq.Iteration = FitEq.Iteration - 1
+
+                        For Col = 1 To FitEq.FPT.NumParms
+                            FitEq.FPT.Beta(Col) = FitEq.FBeta(Col)
+                        Next Col
 
                         If FitEq.ShowIters = 1 Then
                             PlotIter(FitEq)

@@ -227,6 +227,7 @@ SecondSolve:
         ' distance 0.5 and T0 = -2 give 0.25. stepLen starts at 1 and only shrinks. A zero
         ' distance gives a zero step.
         For i = 1 To d.FPT.NumParms
+            ratio = stepLen
             If d.T0(i) < 0 Then
                 distance = Math.Abs(d.LowerBound(i) - d.FBeta(i))
                 absStep = Math.Abs(d.T0(i))
@@ -309,6 +310,9 @@ SecondSolve:
         If d.Iteration > d.MaxIters Then
             ' This undoes the increment made earlier for this pass.
             d.Iteration = d.Iteration - 1
+            For i = 1 To d.FPT.NumParms
+                d.FPT.Beta(i) = d.FBeta(i)
+            Next
             If d.ShowIters = 1 Then
                 AddIterationLine(d)
                 With d.Iter(d.NumIterLines)
