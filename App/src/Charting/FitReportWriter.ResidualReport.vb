@@ -104,6 +104,9 @@ Partial Friend NotInheritable Class FitReportWriter
         ' With no parameters the gradient term is empty, and the standard error is just SdErr.
         If d.FPT.NumParms > 0 Then
 
+            ComputeFittedValue(d)
+            d.Yhat0 = d.YYHat
+
             For p = 1 To d.FPT.NumParms
 
                 ' Parameters with FixedBound equal to zero keep a zero gradient and add nothing to
@@ -359,7 +362,9 @@ Partial Friend NotInheritable Class FitReportWriter
         _rowValues(3) = FormatHelpers.FormatNumber(sre, d.FmtPr)
 
         ' The conclusion text depends on whether the probability falls below the 0.05 level.
-        If sre < 0.05R Then
+        If sre = -1.7E+308 Then
+            _rowValues(4) = ""
+        ElseIf sre < 0.05R Then
             _rowValues(4) = StringTable2.GetText(275725)
         Else
             _rowValues(4) = StringTable2.GetText(275732)
