@@ -39,8 +39,8 @@ Namespace Charting
                     Case 0
 
                     Case 1
-                        .FPT.InnLimit = 8
-                        .FPT.InnNumerLimit = 8
+                        .FPT.InnLimit = 16
+                        .FPT.InnNumerLimit = 16
 
                         ReDim .FPT.Add(.FPT.InnLimit)
                         ReDim .FPT.Inn(.FPT.InnLimit)
