@@ -216,11 +216,11 @@ Partial Friend NotInheritable Class FitReportWriter2
         Dim NewVar As String
 
         ' Dbl = 2 writes coefficients in single precision, with the intercept as the constant
-        ' term. Otherwise the constant term is written as 1.
+        ' term. Otherwise the intercept is written in full precision.
         If FIT.Dbl = 2 Then
             ConstValue = CStr(CSng(FIT.FPT.Beta(1)))
         Else
-            ConstValue = CStr(CSng(1))
+            ConstValue = CStr(FIT.FPT.Beta(1))
         End If
 
         NewVar = StringTable2.GetText(28068)
