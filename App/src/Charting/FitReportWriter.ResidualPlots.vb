@@ -433,9 +433,9 @@ Partial Friend NotInheritable Class FitReportWriter
             fit.ResidRaw(fit.Row) = -1.7E+308
             If rawValue <> -1.7E+308 Then
                 fit.ResidRaw(fit.Row) = rawValue
-                rawValue = CurveFitMath.InverseTransform(fit.FPT.YTransNo, fit.YTran(fit.Row))
-                If rawValue <> -1.7E+308 Then
-                    fit.ResidRaw(fit.Row) = fit.ResidRaw(fit.Row) - rawValue
+                Dim backObserved As Double = CurveFitMath.InverseTransform(fit.FPT.YTransNo, fit.YTran(fit.Row))
+                If backObserved <> -1.7E+308 Then
+                    fit.ResidRaw(fit.Row) = fit.ResidRaw(fit.Row) - backObserved
                 Else
                     fit.ResidRaw(fit.Row) = -1.7E+308
                 End If

@@ -534,9 +534,9 @@ Partial Friend NotInheritable Class FitReportWriter2
                 fit.ResidRaw(fit.Row) = backValue
                 '  Back transform the tran Y, situation may occur in repeats where transformed
                 '  y is non-missing, but y itself out of range.
-                backValue = CurveFitMath.InverseTransform(fit.FPT.YTransNo, fit.YTran(fit.Row))
-                If backValue <> -1.7E+308 Then
-                    fit.ResidRaw(fit.Row) = fit.ResidRaw(fit.Row) - backValue
+                Dim backObserved As Double = CurveFitMath.InverseTransform(fit.FPT.YTransNo, fit.YTran(fit.Row))
+                If backObserved <> -1.7E+308 Then
+                    fit.ResidRaw(fit.Row) = fit.ResidRaw(fit.Row) - backObserved
                 Else
                     fit.ResidRaw(fit.Row) = -1.7E+308
                 End If
