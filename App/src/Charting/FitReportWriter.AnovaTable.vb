@@ -47,9 +47,9 @@ Namespace Charting
                     _rowValues(1) = StringTable2.GetText(339307)
                     _rowValues(2) = StringTable2.GetText(28068)
                     ' The mean row shows MeanSS in both the sum-of-squares and mean-square
-                    ' columns, formatted with FmtSb rather than FmtSS.
-                    _rowValues(3) = FormatHelpers.FormatNumber(d.MeanSS, d.FmtSb)
-                    _rowValues(4) = FormatHelpers.FormatNumber(d.MeanSS, d.FmtSb)
+                    ' columns, formatted with FmtSS like the other rows.
+                    _rowValues(3) = FormatHelpers.FormatNumber(d.MeanSS, d.FmtSS)
+                    _rowValues(4) = FormatHelpers.FormatNumber(d.MeanSS, d.FmtSS)
                     ReportPrinter.WriteCell(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _document)
 
                     _rowValues = New Object(7) {}
