@@ -379,7 +379,7 @@ CTextFormat:
         ' and a 5-character replacement that is 5 × 3 = 15, so the buffer gets 26 slots. A shorter
         ' replacement gives negative growth, and Math.Max keeps the buffer at least as large as
         ' the source.
-        growth = sourceLength \ findLength * (replacementLength - findLength)
+        growth = (sourceLength \ findLength) * (replacementLength - findLength)
         ReDim buffer(sourceLength + Math.Max(0, growth))
         found = upperSource.IndexOf(upperFind, lastEnd)
         Do While found <> -1
