@@ -737,7 +737,7 @@ Module FormulaParser
 							s = s & StringTable2.GetText(36886)
 						Else
 							s = s & ExpandTerm(items(f))
-							If f <> itemCount Then s = s & StringTable2.GetText(36886) & items(f + 1)
+							If f <> itemCount Then s = s & StringTable2.GetText(36886)
 						End If
 					Next f
 					If e <> partCount Then s = s & StringTable2.GetText(37187)
@@ -1000,8 +1000,15 @@ Module FormulaParser
 					op = StringTable2.GetText(180058)
 					Exit For
 				Case StringTable2.GetText(519041)
-					partCount = LineParser.GetColumnCount(term, StringTable2.GetText(519041), sides)
-					op = StringTable2.GetText(180519)
+					nextCh = Mid(term, p + 1, 1)
+					If nextCh = StringTable2.GetText(517396) Then
+						term = Replace(term, StringTable2.GetText(517396), "", 1, -1, CompareMethod.Binary)
+						partCount = LineParser.GetColumnCount(term, StringTable2.GetText(519041), sides)
+						op = StringTable2.GetText(185437)
+					Else
+						partCount = LineParser.GetColumnCount(term, StringTable2.GetText(519041), sides)
+						op = StringTable2.GetText(180519)
+					End If
 					Exit For
 				Case StringTable2.GetText(402304)
 					If p + 1 < termLen Then
@@ -1019,6 +1026,11 @@ Module FormulaParser
 					End If
 			End Select
 		Next p
+
+		If op = "" Then
+			ExpandTerm = term
+			Exit Function
+		End If
 
 		leftSide = sides(1)
 		rightSide = sides(2)
