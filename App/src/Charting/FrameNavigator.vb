@@ -17,7 +17,10 @@ Partial Module FrameNavigator
       Call HourglassOn()
 
       ShowProcedure = False
-      If ProcId <= 0 Then Exit Function
+      If ProcId <= 0 Then
+         Call HourglassOff()
+         Exit Function
+      End If
       ShowProcedure = True
 
       ' When CurrModId() is 6 or more, a procedure that has not been opened yet is refused with a
