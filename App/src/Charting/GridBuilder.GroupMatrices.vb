@@ -62,10 +62,10 @@ Partial Friend NotInheritable Class GridBuilder
                 Next InnerStep
             End If
         Next _rowIndex
-        ' The bound is captured once, so the loop keeps running to the original group count while
+        ' The bound is captured once, so the loop runs down from the original group count while
         ' MaxIndex shrinks.
         siDuCap = CShort(MaxIndex)
-        For PivotIndex = 1 To siDuCap
+        For PivotIndex = siDuCap To 1 Step -1
             If GroupCounts(PivotIndex) = 0 Then
                 For InnerStep = PivotIndex + 1 To MaxIndex
                     _previousIndex = InnerStep - 1
@@ -76,6 +76,9 @@ Partial Friend NotInheritable Class GridBuilder
                         LookupTable(_previousIndex, _outerColIndex) = LookupTable(InnerStep, _outerColIndex)
                     Next _outerColIndex
                 Next InnerStep
+                For _subjectIndex = 1 To _subjectCount
+                    If _subjects(_subjectIndex).GroupIndex > PivotIndex Then _subjects(_subjectIndex).GroupIndex = _subjects(_subjectIndex).GroupIndex - 1
+                Next _subjectIndex
                 MaxIndex = MaxIndex - 1
             End If
         Next PivotIndex
