@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class GridBuilder
             MatrixPrinter.ComputeBlockPosition(_rowIndex, PivotIndex, RowIndex, LastIndex)
             Values(RowIndex, LastIndex) = Values(RowIndex, LastIndex) / PivotEntry
             Weights2(RowIndex, LastIndex) = Weights2(RowIndex, LastIndex) / PivotWeight
-            If PivotFactorEntry > 0.0# Then Factors2(RowIndex, LastIndex) = Factors2(RowIndex, LastIndex) / PivotFactorEntry
+            If PivotFactorEntry <> 0.0# Then Factors2(RowIndex, LastIndex) = Factors2(RowIndex, LastIndex) / PivotFactorEntry
         Next _rowIndex
         For _rowIndex = 1 To _columnTotal
             If _rowIndex <> PivotIndex Then
@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class GridBuilder
         Next _rowIndex
         Values(PivotRow, PivotColumn) = 1.0 / PivotEntry
         Weights2(PivotRow, PivotColumn) = 1.0 / PivotWeight
-        Factors2(PivotRow, PivotColumn) = 1.0 / PivotFactorEntry
+        If PivotFactorEntry <> 0.0# Then Factors2(PivotRow, PivotColumn) = 1.0 / PivotFactorEntry
         ' VisitState alternates between 0 and 1, so sweeping the same index twice restores its
         ' original state.
         VisitState(PivotIndex) = VisitState(PivotIndex) + 1
