@@ -52,8 +52,9 @@ Module HeatMapScaling
                     Plot.X(Plot.NumSteps) = Plot.X100 + SD / 10000000
                     Plot.LMax = Plot.X(Plot.NumSteps)
                 Case 1
+                    Plot.X(0) = Plot.X0
                     For I = 1 To Plot.NumSteps
-                        Dim Pe As Double = CDbl(I) / CDbl(Plot.NumSteps - 1)
+                        Dim Pe As Double = CDbl(I) / CDbl(Plot.NumSteps)
                         Plot.X(I) = Percentiles2.ComputeRankedQuantile(1, Pe, J, R, Freq)
                     Next I
                     SD = (Plot.X100 - Plot.X0) / Plot.NumSteps
