@@ -67,7 +67,6 @@ CheckRange:
                 ' both blend and mutation until the value fits.
                 If Scale < d.MinValue Or Scale > d.MaxValue Then GoTo CheckRange
                 If Scale >= d.MinValue And Scale <= d.MaxValue Then
-                    d.Candidates(X1) = Scale
                     HypothesisTests.AccumulateTableProbability(Scale, e, Z, J)
                 End If
                 ' Z comes from the evaluation just above, so it always belongs to Scale.
@@ -327,7 +326,7 @@ CheckRange:
                             i(x1, f1) = i(x1, mate1) - D2 * (i(x1, mate1) - i(x1, mate2))
                         Next x1
                     Case 3
-                        w1 = Math.Abs(SortedPopF(mate2))
+                        w1 = Math.Abs(SortedPopF(mate1))
                         i1 = Math.Abs(SortedPopF(mate2))
                         D2 = w1 / (w1 + i1)
                         For x1 = 1 To d
