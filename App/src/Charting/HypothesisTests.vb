@@ -348,9 +348,9 @@ Namespace Charting
             Delta = System.Math.Abs(T.UpperBound - T.LowerBound) / T.GridCount
             T.MaxLikelihood = 0.0#
             T.MaxValue = 0.0#
-            ' saver captures the notes text once, before the scan. Every progress update is built
-            ' from that same prefix plus a marker and the grid index, not from the growing box.
-            saver = frmRoot.RichTextBox_Notes.Text & StringTable2.GetText(1077831)
+            ' saver holds only the scan prefix. Every progress update appends that same prefix
+            ' plus a marker and the grid index, not the existing notes text.
+            saver = StringTable2.GetText(1077831)
 
             For i = 1 To T.GridCount
                 If ((i Mod 5) = 0) Then
@@ -703,8 +703,8 @@ Namespace Charting
 
                     Z2 = Trial.DY
                     ' The one-sided comparisons here differ from those in
-                    ' AccumulateTableProbability. Case 1 uses >= against -Z2, and Case Else uses
-                    ' Z2 without negation. A change to one routine is not carried over to the
+                    ' AccumulateTableProbability. Case 1 uses >= and Case Else uses <=, both
+                    ' against -Z2. A change to one routine is not carried over to the
                     ' other.
                     Select Case Trial.T.Measure11
                         Case 0 ' Two-sided test
@@ -717,7 +717,7 @@ Namespace Charting
                                 DY = DY + MathHelper2.GR_PMF2(Trial.T.Measure21, Trial.T.Measure23, Trial.T.Measure15, Trial.T.Measure16, Z0, XVal)
                             End If
                         Case Else
-                            If (MathHelper.Min(Z, Z2) <= 0.0#) Then
+                            If (MathHelper.Min(Z, -Z2) <= 0.0#) Then
                                 DY = DY + MathHelper2.GR_PMF2(Trial.T.Measure21, Trial.T.Measure23, Trial.T.Measure15, Trial.T.Measure16, Z0, XVal)
                             End If
                     End Select

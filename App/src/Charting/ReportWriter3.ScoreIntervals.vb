@@ -660,8 +660,8 @@ ParabolicInterpolationSuccess:
         Dim StepSize As Double = Math.Abs(Grid.UpperLimit - Grid.LowerLimit) / (Grid.NumPoints - 1)
         Grid.MaxScore = 0
         Grid.MaxAt = 0
-        ' The notes text is captured once here, and every later note is built from this snapshot.
-        Prefix = PanelFrm.RichTextBox_Notes.Text & StringTable2.GetText(1077831)
+        ' Prefix holds only the scan prefix. Every later note appends it, not the existing notes text.
+        Prefix = StringTable2.GetText(1077831)
 
         Dim XLow As Double
         Dim XHigh As Double
