@@ -98,6 +98,7 @@ Partial Friend NotInheritable Class ImportForm
                             fieldCount = LineParser.GetBlankColumnCount(firstLines(lineIndex), fields)
                         End If
                         For itemIndex = 1 To maxFields(lineIndex)
+                            If varIndex >= _columnCount Then Exit For
                             varIndex = varIndex + 1
                             If itemIndex <= fieldCount Then
                                 FormatHelpers.StripCharacters(fields(itemIndex), StringTable2.GetText(175864))
