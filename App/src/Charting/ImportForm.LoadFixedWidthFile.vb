@@ -51,8 +51,7 @@ Partial Friend NotInheritable Class ImportForm
 
                 maxVars = 1
                 ' Each entry holds the number of variables on that line of an observation. Index 0
-                ' stays zero so that ImportData can read _columnWidths(lineNum - 1) for the first
-                ' line.
+                ' stays zero.
                 ReDim _columnWidths(ImportInfo.LinesPerObs)
 
             End If
@@ -192,9 +191,11 @@ Partial Friend NotInheritable Class ImportForm
 
             HasError = True
 
-        End Try
+        Finally
 
-        _dataReader.Close()
+            _dataReader.Close()
+
+        End Try
 
     End Sub
     Private Sub ImportData(ByVal preview As Boolean)
@@ -242,14 +243,14 @@ Partial Friend NotInheritable Class ImportForm
                     If obsCount Mod 20 = 0 Then ShowStatus(_statusPrefix & StringTable2.GetText(283912) & CStr(obsCount))
 
                     varIndex = 1
+                    varNum = 0
 
                     For lineNum = 1 To ImportInfo.LinesPerObs
 
                         _dataReader.ReadLine(lineText)
                         For fieldNum = 1 To _columnWidths(lineNum)
-                            ' _columnWidths(0) is never set, so for the first line fieldNum gets 0
-                            ' added.
-                            varNum = fieldNum + _columnWidths(lineNum - 1)
+                            ' varNum counts the variables across all lines of the observation.
+                            varNum = varNum + 1
                             If ImportInfo.ImportVar.Contains(varNum) Then
                                 ' The spreadsheet column is the variable's position in ImportVar,
                                 ' not its number in the file, so only the chosen variables take
