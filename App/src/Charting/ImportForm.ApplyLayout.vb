@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class ImportForm
 			HasError = False
 			_columnCount = 1
 			_dataRows = 1
-			ReDim _cellData(_dataRows, _columnCount)
+			ReDim _cellData(MaxPreviewRows, _columnCount)
 			ReDim _variables(1)
 			_variables(1).Name = StringTable2.GetText(276854)
 		End If
@@ -245,6 +245,8 @@ Partial Friend NotInheritable Class ImportForm
 				End If
 			End With
 		Catch ex As Exception
+			Cursor.Current = Cursors.Default
+			MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & StringTable2.GetText(50052) & ErrorToString(Err.Number), MsgBoxStyle.OkOnly)
 		End Try
 		FrameNavigator.UpdateDisplay()
 	End Sub
