@@ -83,7 +83,9 @@ Partial Friend NotInheritable Class ImportForm
 				' The transform is uppercased before its first six characters are compared, so the
 				' prefix matches in any case.
 				If Strings.Left(upperTransform, 6) = StringTable2.GetText(280124) Then
+					newTransform = ""
 					ParseTransform(varInfo.Transform, newTransform)
+					If newTransform = "" Then Continue For
 					ExportHelpers.ApplyCellChange(newTransform, ImportSettings.VariableField.Header2, columnIndex)
 					' Collects the numbers of columns whose transform was rewritten, joined by the
 					' separator. Columns 2 and 5 give 2, then the separator, then 5.
