@@ -245,7 +245,10 @@ Partial Friend NotInheritable Class ImportForm
                     ' Every column that has value labels gets a reference to the list name, either
                     ' reused or newly created.
                     varinfo.ValueLabel = StringTable2.GetText(175446) & LabelName & StringTable2.GetText(36886)
-                    ExportHelpers.WriteVariableField(ImportSettings.VariableField.Row2, X1, varinfo)
+                    ' The label goes to the column that holds this variable's data, as above.
+                    If ImportInfo.ImportVar.Contains(_columnCount - NumCols + X1) Then
+                        ExportHelpers.WriteVariableField(ImportSettings.VariableField.Row2, System.Array.IndexOf(ImportInfo.ImportVar, _columnCount - NumCols + X1), varinfo)
+                    End If
                 Next X1
 
                 If ImportInfo.NeedsEncoding Then
