@@ -288,13 +288,13 @@ Partial Friend NotInheritable Class ImportForm
 				If IsNumeric(ImportInfo.TablesImportedName(tableNum - 1)) Then
 					'Check if num value is a valid table
 					If CInt(ImportInfo.TablesImportedName(tableNum - 1)) <= _importColumnIndexes(_lookupCount) Then
-						ImportInfo.TablesImported(tableNum - 1) = CInt(ImportInfo.TablesImportedName(tableNum - 1))
+						ImportInfo.TablesImported(ImportInfo.NumTablesImported) = CInt(ImportInfo.TablesImportedName(tableNum - 1))
 						ImportInfo.NumTablesImported = ImportInfo.NumTablesImported + 1
 					End If
 				Else
 					For lookupNum = 1 To _lookupCount
 						If UCase(_tableNames(_importColumnIndexes(lookupNum) - 1)) = UCase(ImportInfo.TablesImportedName(tableNum - 1)) Then
-							ImportInfo.TablesImported(tableNum - 1) = lookupNum
+							ImportInfo.TablesImported(ImportInfo.NumTablesImported) = lookupNum
 							ImportInfo.NumTablesImported = ImportInfo.NumTablesImported + 1
 						End If
 					Next
