@@ -116,6 +116,14 @@ Partial Module KMPlotHelpers
                             .Groups(1).XYData(r).Upper = Lower
                             .Groups(1).XYData(r).Lower = Upper
                         Next r
+                        Lower = 1 - .Groups(1).YMinMax.Max
+                        Upper = 1 - .Groups(1).YMinMax.Min
+                        .Groups(1).YMinMax.Min = Lower
+                        .Groups(1).YMinMax.Max = Upper
+                        Lower = 1 - .Groups(1).CLMinMax.Max
+                        Upper = 1 - .Groups(1).CLMinMax.Min
+                        .Groups(1).CLMinMax.Min = Lower
+                        .Groups(1).CLMinMax.Max = Upper
                     End If
                     If KMPlotIn.MaxDataIndex > 1 Then
                         With KMPlotIn.LineData(2)
@@ -176,6 +184,14 @@ Partial Module KMPlotHelpers
                                     .Groups(1).XYData(r).Upper = Lower
                                     .Groups(1).XYData(r).Lower = Upper
                                 Next r
+                                Lower = 1 - .Groups(1).YMinMax.Max
+                                Upper = 1 - .Groups(1).YMinMax.Min
+                                .Groups(1).YMinMax.Min = Lower
+                                .Groups(1).YMinMax.Max = Upper
+                                Lower = 1 - .Groups(1).CLMinMax.Max
+                                Upper = 1 - .Groups(1).CLMinMax.Min
+                                .Groups(1).CLMinMax.Min = Lower
+                                .Groups(1).CLMinMax.Max = Upper
                             End If
                         End With
                     End If
@@ -1004,9 +1020,9 @@ Partial Module KMPlotHelpers
             X = (ExXMax - ExXMin) / (XMax - XMin)
             Y = (ExYMax - ExYMin) / (YMax - YMin)
 
-            ' The data is left untouched only when both spans match exactly. Any other ratio,
-            ' including NaN, runs the per-point mapping below.
-            If X <> 1 Or Y <> 1 Then
+            ' The data is left untouched only when both spans and both minimums match exactly. Any
+            ' other case, including NaN, runs the per-point mapping below.
+            If X <> 1 Or Y <> 1 Or ExXMin <> XMin Or ExYMin <> YMin Then
                 For DataIndex = 1 To KMPlotIn.MaxDataIndex
                     For Group = 1 To KMPlotIn.LineData(DataIndex).NumGroups
                         With KMPlotIn.LineData(DataIndex).Groups(Group)
