@@ -437,7 +437,7 @@ Partial Module KMPlotHelpers
         End If
 
         'RIGHT AXIS (index=1)
-        idr = d.Axis(0).Label.LayType
+        idr = d.Axis(1).Label.LayType
         If (d.Axis(1).Label.Rotation(idr) = 3) Then
             AxisGeometry.LabelRotExtent(d.Axis(1).Label, BkgWidth, BkgHeight, e)
             Select Case d.Axis(1).Label.HortAlign(idr)
