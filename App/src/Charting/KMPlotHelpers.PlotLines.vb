@@ -133,11 +133,11 @@ Partial Module KMPlotHelpers
             Dim yMax As Double
             Dim clMin As Double
             Dim clMax As Double
-            xMin = -1.7E+308
+            xMin = 1.7E+308
             xMax = -1.7E+308
-            yMin = -1.7E+308
+            yMin = 1.7E+308
             yMax = -1.7E+308
-            clMin = -1.7E+308
+            clMin = 1.7E+308
             clMax = -1.7E+308
             Dim groupIndex As Integer
             For groupIndex = 1 To lineData(lineIndex).NumGroups
