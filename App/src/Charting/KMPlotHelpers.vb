@@ -416,6 +416,9 @@ Partial Friend Module KMPlotHelpers
                 Next iGroup
 
                 ShowLegendGroups = False
+                If L.PlotLines(1).PlotLine.Active <> 0 Then
+                    If L.Legend.TLab(0).Show <> 0 Then ShowLegendGroups = True
+                End If
                 If (L.PlotLines(1).CLLine.Active <> 0) Then
                     If (L.Legend.TLab(1).Show <> 0) Then
                         ShowLegendGroups = True
