@@ -41,4 +41,18 @@ Public Class StatisticsModulesTests
         KaplanMeierAnalysis.AccumulateSeriesTerm(2, e, 2, 10)
         Assert.Equal(16.0 / 900.0, e, 12)
     End Sub
+
+    <Fact>
+    Public Sub ConstantSampleAgainstASpreadSampleFailsTheEqualVarianceTest()
+        ' Five equal values (SD 0) against five with sum of squares 16 (SD 2): the variances
+        ' plainly differ, so the F test rejects equal variances (Faccept 3).
+        Dim first As New TestResultTypes.MeanType
+        first.N = 5 : first.Mean = 3 : first.SumSquares = 0 : first.Alpha = 0.05
+        Dim second As New TestResultTypes.MeanType
+        second.N = 5 : second.Mean = 4 : second.SumSquares = 16 : second.Alpha = 0.05
+        Dim result As New TestResultTypes.Ttest2TwoMeansType
+        result.Equal.Alpha = 0.05
+        BootstrapLimits.ComputeTwoSampleTest(first, second, result, 0, 0.05, 0, 0)
+        Assert.Equal(3, result.Faccept)
+    End Sub
 End Class
