@@ -4,8 +4,9 @@ Imports Charting
 ' The Michaelis-Menten fit (procedure 306): the class reads its panel and the data window, then
 ' fits each group. Exact data from Vmax = 10 and Km = 2, y = 10 x / (2 + x).
 Public Class MichaelisMentenTests
-    ' Reads the panel and the sheet (x = 1, 2, 4, 8 with y = 10/3, 5, 20/3, 8) and fits.
-    Private Shared Function FittedExactRates() As BRAVATRO.MichaelisMenten
+    ' Reads the panel and the sheet (x = 1, 2, 4, 8 with y = 10/3, 5, 20/3, 8) and fits. A
+    ' nonzero offset moves the rates off the curve, in turn down and up by that amount.
+    Private Shared Function FittedExactRates(Optional offset As Double = 0) As BRAVATRO.MichaelisMenten
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim xs() As Double = {1, 2, 4, 8}
         Dim records = Cells(160, "")
@@ -22,7 +23,7 @@ Public Class MichaelisMentenTests
         Try
             For r As Integer = 1 To 4
                 ExportHelpers.SetCellValueSafe(sheet, r, 60, xs(r - 1))
-                ExportHelpers.SetCellValueSafe(sheet, r, 61, 10 * xs(r - 1) / (2 + xs(r - 1)))
+                ExportHelpers.SetCellValueSafe(sheet, r, 61, 10 * xs(r - 1) / (2 + xs(r - 1)) + offset * (-1) ^ r)
             Next
             RunStep(mm, "ReadInputs", "ReadData")
         Finally
@@ -56,6 +57,19 @@ Public Class MichaelisMentenTests
         Assert.Equal(4.0, cg(1).MMCnt)
         Assert.Equal(10.0, cg(1).Beta(1), 4)
         Assert.Equal(2.0, cg(1).Beta(2), 4)
+    End Sub
+
+    <Fact>
+    Public Sub StoredPredictionsAreTheFittedCurveNotTheRates()
+        ' With the rates 0.1 off the curve, each row stores the fitted Vmax x / (Km + x) as its
+        ' prediction, not its observed rate.
+        Dim mm = FittedExactRates(0.1)
+        Dim cg = CType(GetField(mm, "CG"), CurveFit.CFGroupType())
+        For r As Integer = 1 To 4
+            With cg(1).D(r)
+                Assert.Equal(cg(1).Beta(1) * .XTran / (cg(1).Beta(2) + .XTran), .PredVal, 4)
+            End With
+        Next
     End Sub
 
     <Fact>
