@@ -11,4 +11,9 @@ Public Class GridCellEditUndoTests
         grid.FpSpread1.UndoManager.Undo()
         Assert.Equal(3.0, CDbl(ExportHelpers.GetCellValue(sheet, 1, 4)))
     End Sub
+
+    <Fact>
+    Public Sub SheetNameFromATextWithoutSeparatorsDoesNotThrow()
+        Assert.Null(Record.Exception(Sub() SheetExportHelpers.ExtractSheetName("2024")))
+    End Sub
 End Class
