@@ -16,4 +16,20 @@ Public Class ChartSettingsTextTests
         Assert.Equal(5, read.Width)
         Assert.Equal(6, read.PenX)
     End Sub
+
+    <Fact>
+    Public Sub ReferenceLinesWrittenAsSettingsTextAndReadBackKeepTheirValues()
+        Dim ref As New ChartStructures.RefStructure
+        ref.ParseSettings("")
+        ref.NumRefs = 2
+        ReDim ref.RefValue(2), ref.RefLab(2)
+        ref.RefValue(0) = 5 : ref.RefLab(0) = "a"
+        ref.RefValue(1) = 6 : ref.RefLab(1) = "b"
+        ref.RefValue(2) = 7 : ref.RefLab(2) = "c"
+        Dim read As New ChartStructures.RefStructure
+        read.ParseSettings(ref.ToSettingsString())
+        Assert.Equal(2, read.NumRefs)
+        Assert.Equal({5.0, 6.0, 7.0}, read.RefValue)
+        Assert.Equal({"a", "b", "c"}, read.RefLab)
+    End Sub
 End Class
