@@ -130,6 +130,24 @@ Public Class Rep5EntryTests
     End Sub
 
     <Fact>
+    Public Sub XbarLimitsFromTheCalculationRowsWhileTheLaterRowIsCharted_InputsNoFileReads()
+        ' Limits from rows 1 and 2 only, (1, 2, 3) and (2, 4, 6): means 2 and 4, ranges 2 and 4, so
+        ' x-double-bar 3 and R-bar 3; A2 = 1.023 gives an upper limit of 3 + 3.069. Row 3 is
+        ' charted past the calculation rows.
+        Dim chart As New ChartReportBuilder()
+        Dim settings = XbarSettings(0)
+        settings.CalcRows.Method = 1 : settings.CalcRows.FirstRow = 1 : settings.CalcRows.LastRow = 2
+        RunOnSubgroups(Sub(columns)
+                           SetField(chart, "Parameters", settings)
+                           SetField(chart, "_valueTypesPrimary", columns)
+                           SetField(chart, "LabelVarIndex", 3) : SetField(chart, "_zoneIndex", 42)
+                       End Sub, Sub(panel) chart.Run(321, Cells(10), panel))
+        Dim p = CType(GetField(chart, "Parameters"), ChartDataModule.QCXbarParmsType)
+        Assert.Equal(3.0, p.XCenter(1), 9)
+        Assert.Equal(3 + 1.023 * 3, p.xbarUp(1), 2)
+    End Sub
+
+    <Fact>
     Public Sub XbarAndSLimitsFromTheMeanStandardDeviation_InputsNoFileReads()
         ' Standard deviations 1, 2 and Sqrt(3) (for 3, 3, 6: squares 1 + 1 + 4 over 2): s-bar =
         ' (3 + Sqrt(3)) / 3 = 1.5774. For n = 3, B4 = 2.568 and A3 = 1.954: s upper limit 4.051,
@@ -146,6 +164,22 @@ Public Class Rep5EntryTests
         Assert.Equal(2.568 * sBar, p.sbarUp(1), 2)
         Assert.Equal(10 / 3.0 + 1.954 * sBar, p.xbarUp(1), 2)
         Assert.Equal(sBar / 0.8862, CType(GetField(chart, "OffsetMatrix"), Double(,))(1, 0), 3)
+    End Sub
+    <Fact>
+    Public Sub SLimitsFromTheCalculationRowsWhileTheLaterRowIsCharted_InputsNoFileReads()
+        ' Limits from rows 1 and 2 only, (1, 2, 3) and (2, 4, 6): standard deviations 1 and 2, so
+        ' s-bar 1.5 and the s upper limit B4 * s-bar = 2.568 * 1.5. Row 3 is charted past the
+        ' calculation rows.
+        Dim chart As New ChartReportBuilder3()
+        Dim settings = XbarSettings(1)
+        settings.CalcRows.Method = 1 : settings.CalcRows.FirstRow = 1 : settings.CalcRows.LastRow = 2
+        RunOnSubgroups(Sub(columns)
+                           SetField(chart, "_chartParams", settings)
+                           SetField(chart, "ValueRecords", columns)
+                           SetField(chart, "MaxCount", 3) : SetField(chart, "PageNumber", 42)
+                       End Sub, Sub(panel) chart.Run(329, Cells(10), panel))
+        Dim p = CType(GetField(chart, "_chartParams"), ChartDataModule.QCXbarParmsType)
+        Assert.Equal(2.568 * 1.5, p.sbarUp(1), 2)
     End Sub
     <Fact>
     Public Sub ComparablesAdjustedToTheSubjectAverageInTheSummaryColumn()
