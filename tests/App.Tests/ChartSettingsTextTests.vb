@@ -32,4 +32,14 @@ Public Class ChartSettingsTextTests
         Assert.Equal({5.0, 6.0, 7.0}, read.RefValue)
         Assert.Equal({"a", "b", "c"}, read.RefLab)
     End Sub
+
+    <Fact>
+    Public Sub BarSettingsTextOfNineFieldsResetsTheBar()
+        ' The bar text has ten fields; one of nine (older or cut short) resets every member.
+        Dim bar As New ChartStructures.Bar0Type
+        bar.Version = 2 : bar.Position = 3
+        bar.ParseFromString(String.Join(Tolerances.Bar0Delimiter, {"2", "1", "ZZZ", "4", "5", "ZZZ", "ZZZ", "3", "ZZZ"}))
+        Assert.Equal(0, bar.Version)
+        Assert.Equal(0, bar.Position)
+    End Sub
 End Class
