@@ -91,4 +91,24 @@ Public Class GridFormEditTests
         Assert.Equal("Height", ExportHelpers.GetFieldValue(ImportSettings.VariableField.Column2, ExportHelpers.GetActiveIndex()))
         grid.SwitchSheet(ImportSettings.ViewMode2.Primary)
     End Sub
+
+    <Fact>
+    Public Sub UndoOfAColumnWidthChangeKeepsTheColumnAndItsData()
+        ' Column F (index 5) was widened from 55; undo gives it 55 back and deletes no column.
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        Dim state As New ValueModule.ColumnWidthState With {.NewWidth = 120, .RangeCount = 1}
+        ReDim state.Entries(1)
+        state.Entries(1).FirstColumn = 5 : state.Entries(1).LastColumn = 5
+        state.Entries(1).Widths = New Integer() {55}
+        grid.DataSheet.SetValue(0, 5, 7.5)
+        Try
+            grid.DataSheet.SetColumnWidth(5, 120)
+            Dim action As New ColumnWidthUndoAction(grid.DataSheet, state)
+            action.Undo(Nothing)
+            Assert.Equal(7.5, CDbl(grid.DataSheet.GetValue(0, 5)))
+            Assert.Equal(55, grid.DataSheet.GetColumnWidth(5))
+        Finally
+            grid.DataSheet.SetValue(0, 5, Nothing)
+        End Try
+    End Sub
 End Class
