@@ -222,6 +222,24 @@ Public Class FitCorrEntryTests
         Assert.Contains(vbTab & "1" & vbTab & "0.0000" & vbTab & "0.0000", text)
     End Sub
 
+    <Fact>
+    Public Sub CurveFitOfNineAddedFormsInModelClass1()
+        ' Model class 1 with nine of its sixteen forms ticked (boxes 20, 21, 22, 18, 19, 16, 17, 15
+        ' and 110: X, X², X³, Ln X, Sqrt X, 1/X, 1/Sqrt X, 1/X² and X Ln X), all added to A.
+        ' y = 1 + x Ln x at x = 1 to 12 lies on the model: the error row has 12 - 10 = 2 df and SS 0.
+        Dim records = LineFitRecords()
+        records(45).Values(0) = 1 : records(42).Values(0) = 0
+        For Each box As Integer In {20, 21, 22, 18, 19, 16, 17, 15, 110}
+            records(box).Values(0) = 1
+        Next
+        Dim xs(11), ys(11) As Object
+        For i As Integer = 0 To 11
+            xs(i) = i + 1 : ys(i) = 1 + (i + 1) * Math.Log(i + 1)
+        Next
+        Dim text = WithSheet({xs, ys}, Sub(panel) Call New FitReportWriter().Run(394, records, panel))
+        Assert.Contains(vbTab & "2" & vbTab & "0.0000" & vbTab & "0.0000", text)
+    End Sub
+
     ' The records of a fit of y (column 61) on x (column 60), raw (transform 6), with model class 2 and
     ' the one term X (box 42); Marquardt's lambda 0.01 (box 46), its steps 10 and 0.1, 20 iterations,
     ' 95 percent limits; the analysis of variance, residual, normality and correlation reports.
