@@ -45,6 +45,11 @@ Public Class ReportTemplateTests
         footnote = Charting.FormatHelpers.ReplaceToken(footnote, "<b>", "7", "")
         Assert.Equal("n1=12;, n2=7, again 12;", footnote)
     End Sub
+
+    <Fact>
+    Public Sub ReplaceIgnoreCaseWithAReplacementOfTheSameLength()
+        Assert.Equal("Middle time, Middle survival", Charting.FormatHelpers.ReplaceIgnoreCase("Median time, median survival", "MEDIAN", "Middle"))
+    End Sub
 End Class
 
 Public Class DeepCopyTests
