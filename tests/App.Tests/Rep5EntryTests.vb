@@ -165,6 +165,7 @@ Public Class Rep5EntryTests
         Assert.Equal(10 / 3.0 + 1.954 * sBar, p.xbarUp(1), 2)
         Assert.Equal(sBar / 0.8862, CType(GetField(chart, "OffsetMatrix"), Double(,))(1, 0), 3)
     End Sub
+
     <Fact>
     Public Sub SLimitsFromTheCalculationRowsWhileTheLaterRowIsCharted_InputsNoFileReads()
         ' Limits from rows 1 and 2 only, (1, 2, 3) and (2, 4, 6): standard deviations 1 and 2, so

@@ -259,8 +259,10 @@ Partial Friend NotInheritable Class ChartBuilder
 							' SD squared times (n-1) gives back the subgroup's sum of squares.
 							' This is pooled with _deviationSeries into one SD at the Sqrt below.
 							' Subgroups with zero spread add to neither sum.
-							If Index > 0 Then _lowerSeries(Index) += RuleFlags(_pointIndex).StandardDeviation * RuleFlags(_pointIndex).StandardDeviation * (_gridLineCount - 1)
-							If Index > 0 Then _deviationSeries(Index) += (_gridLineCount - 1)
+							If Index > 0 Then
+								_lowerSeries(Index) += RuleFlags(_pointIndex).StandardDeviation * RuleFlags(_pointIndex).StandardDeviation * (_gridLineCount - 1)
+								_deviationSeries(Index) += (_gridLineCount - 1)
+							End If
 							MathHelper.MinMax(RuleFlags(_pointIndex).StandardDeviation, _confidenceHigh, _confidenceLow)
 							If Index > 0 Then
 								_baselineSeries(Index) += RuleFlags(_pointIndex).StandardDeviation
@@ -435,8 +437,10 @@ Partial Friend NotInheritable Class ChartBuilder
 
 								If RuleFlags(_pointIndex).StandardDeviation > 0 Then
 									RuleFlags(_pointIndex).StandardDeviation = Sqrt(RuleFlags(_pointIndex).StandardDeviation / (_gridLineCount - 1)) 'sample SD
-									If Index > 0 Then _lowerSeries(Index) += RuleFlags(_pointIndex).StandardDeviation * RuleFlags(_pointIndex).StandardDeviation * (_gridLineCount - 1)
-									If Index > 0 Then _deviationSeries(Index) += (_gridLineCount - 1)
+									If Index > 0 Then
+										_lowerSeries(Index) += RuleFlags(_pointIndex).StandardDeviation * RuleFlags(_pointIndex).StandardDeviation * (_gridLineCount - 1)
+										_deviationSeries(Index) += (_gridLineCount - 1)
+									End If
 									MathHelper.MinMax(RuleFlags(_pointIndex).StandardDeviation, _confidenceHigh, _confidenceLow)
 									If Index > 0 Then
 										_baselineSeries(Index) += RuleFlags(_pointIndex).StandardDeviation

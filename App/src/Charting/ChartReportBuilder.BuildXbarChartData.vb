@@ -300,8 +300,10 @@ Namespace Charting
                                 ' s*s*(n-1) turns the standard deviation back into its sum of
                                 ' squares, so segments pool the sums rather than average the
                                 ' deviations. Example: 4, 7, 5 give 4.667, s = 1.528.
-                                If GroupIndex > 0 Then _zCoordinates(GroupIndex) += Bars(CurrentIndex).StandardDeviation * Bars(CurrentIndex).StandardDeviation * (_endIndex - 1)
-                                If GroupIndex > 0 Then _wCoordinates(GroupIndex) += _endIndex - 1
+                                If GroupIndex > 0 Then
+                                    _zCoordinates(GroupIndex) += Bars(CurrentIndex).StandardDeviation * Bars(CurrentIndex).StandardDeviation * (_endIndex - 1)
+                                    _wCoordinates(GroupIndex) += _endIndex - 1
+                                End If
 
                                 'Computation variables
                                 MathHelper.TrackMinMax(Bars(CurrentIndex).StandardDeviation, _sdMin, _sdMax)
@@ -469,8 +471,10 @@ Namespace Charting
                                         Bars(CurrentIndex).StandardDeviation = Math.Sqrt(Bars(CurrentIndex).StandardDeviation / (_endIndex - 1))
 
 
-                                        If GroupIndex > 0 Then _zCoordinates(GroupIndex) += Bars(CurrentIndex).StandardDeviation * Bars(CurrentIndex).StandardDeviation * (_endIndex - 1) 'ss from subgroups
-                                        If GroupIndex > 0 Then _wCoordinates(GroupIndex) += _endIndex - 1 'number of degrees of freedom from subgroups (n-1)
+                                        If GroupIndex > 0 Then
+                                            _zCoordinates(GroupIndex) += Bars(CurrentIndex).StandardDeviation * Bars(CurrentIndex).StandardDeviation * (_endIndex - 1) 'ss from subgroups
+                                            _wCoordinates(GroupIndex) += _endIndex - 1 'number of degrees of freedom from subgroups (n-1)
+                                        End If
 
                                         'Computation variables
                                         MathHelper.TrackMinMax(Bars(CurrentIndex).StandardDeviation, _sdMin, _sdMax)
