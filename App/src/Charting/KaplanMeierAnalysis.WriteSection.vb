@@ -516,7 +516,7 @@ Partial Module KaplanMeierAnalysis
 				Call ReportPrinter.SetTabStops(body(11), 7, 0.5, 1.8, 2.8, 3.8, 4.8, 5.8, 6.5, 0, 1, 1, 1, 1, 1, 1)
 				For rowNum = 1 To so.NumRelTimes
 					maxt = so.RelTimes(rowNum)
-					' v is cleared once per time and at each new heading, not once per group. The
+					' v is cleared once per time, at each new heading and again for each group. The
 					' group label is passed to WriteCell separately rather than through v.
 					v = New Object(8) {}
 					For strat = 1 To so.NumGroups
@@ -542,6 +542,7 @@ Partial Module KaplanMeierAnalysis
 						End If
 						gn = so.GOrder(strat)
 						so.GroupCount = gn
+						v = New Object(8) {}
 						tsum = 0
 						atRisk = 0
 						For gord = 1 To so.N
