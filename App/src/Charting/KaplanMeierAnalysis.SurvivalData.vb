@@ -37,7 +37,7 @@ Namespace Charting
             NumPossGroups = 10
             ReDim KM.Group(NumPossGroups)
             KM.OverAllMax = 0
-            N = 0
+            KM.N = 0
             KM.TMaxFail = 0
             For Row = 1 To NumRows
 
@@ -334,6 +334,9 @@ Namespace Charting
 
                             ' ProdS = d(n-d)/(n-1). For example, n=10 and d=2 gives 2*8/9 = 1.78.
                             ' With a single subject at risk it falls back to d.
+                            ReDim .ZValues(G1)
+
+                            ReDim .ZScores(G1, G1)
                             If NR(0) > 0 Then
                                 If NR(0) > 1 Then
                                     ProdS = (NR(0) - NF(0)) / (NR(0) - 1)
@@ -341,10 +344,6 @@ Namespace Charting
                                 Else
                                     ProdS = NF(0)
                                 End If
-
-                                ReDim .ZValues(G1)
-
-                                ReDim .ZScores(G1, G1)
 
                                 '0sum = Sum of weights times difference between observed and estimate UNDER Ha (hazard)
 
