@@ -126,11 +126,8 @@ Namespace Charting
                     md(114) = hf.FormatLineCommand(100, 0, 0, 0)
                     hf.BeginRow()
                     md(115) = hf.FormatLineCommand(100, col1, 0, 0)
-                    hf.BeginRow()
                     md(116) = hf.FormatLineCommand(100, col2, 0, 0)
-                    hf.BeginRow()
                     md(134) = hf.FormatLineCommand(100, col3, 0, 0)
-                    hf.BeginRow()
                     md(135) = hf.FormatLineCommand(104, col4, 0, 0)
                     hf.EndRow()
                     ' Set before the text-box rows; each of these rows holds two text boxes, at
@@ -414,7 +411,7 @@ Namespace Charting
                             rowPos1 = hf.Position
                             md(341) = hf.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(669226), StringTable2.GetText(100848), 1471, 1704, 0, rowPos1, 180, "", 0, 0, 0)
                             hf.BeginRow()
-                            md(369) = hf.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(669226), StringTable2.GetText(669285), 1472, 1702, 0, 0, 180, "", 0, 0, 0)
+                            md(369) = hf.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(669226), StringTable2.GetText(669285), 1472, 1702, 0, rowPos1, 180, "", 0, 0, 0)
                             hf.EndRow()
                             md(342) = hf.BuildSubHeading(StringTable2.GetText(668036), 290, 0, 0, 0)
                             hf.BeginRow()
