@@ -119,7 +119,7 @@ Module LayoutBuilder3
                 items(91) = state.BuildList(_ButtonType.List_1, "", 0, 1502, 152, _
                     boxWidth, labelX - 3, gap, StringTable2.GetText(611156), 0, 0, 0)
                 items(10) = state.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(101058), StringTable2.GetText(20303), 154, _
-                    844, 50, labelX - 2, 60, "", 0, 0, 0)
+                    844, 50, labelX - 3, 60, "", 0, 0, 0)
                 state.BeginRow()
                 items(122) = state.BuildTextBox(_ButtonType.TextBox_3, StringTable2.GetText(19281), "", 843, 0, 60, labelX + 118, _
                     35, "", 0, 0, 0, 0)
