@@ -333,9 +333,11 @@ Namespace Charting
                                             End If
 
                                         Case 1 ' Diamond symbol in legend
+                                            sym.Shape.Value = -4
                                             sym.BorderWidth = 0
 
                                         Case 2 ' Invisible symbol in legend
+                                            sym.Shape.Value = -1
                                             sym.BorderWidth = 0
                                     End Select
 

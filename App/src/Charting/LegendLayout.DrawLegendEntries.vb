@@ -203,8 +203,10 @@ Partial Module LegendLayout
                                     symbol.BorderWidth = symbol.BorderWidth * (textLine.Font.Size / 8)
                                 End If
                             Case 1 'line
+                                symbol.Shape.Value = -4
                                 symbol.BorderWidth = 0
                             Case 2 'none
+                                symbol.Shape.Value = -1
                                 symbol.BorderWidth = 0
                         End Select
 

@@ -198,8 +198,10 @@ Partial Module LegendLayout
                                 symbol.BorderWidth = symbol.BorderWidth * (textLine.Font.Size / 8)
                             End If
                         Case BRAVATRO.Enums._LegendDisplaySymbols.Squares
+                            symbol.Shape.Value = -4
                             symbol.BorderWidth = 0
                         Case BRAVATRO.Enums._LegendDisplaySymbols.LabelOnly
+                            symbol.Shape.Value = -1
                             symbol.BorderWidth = 0
                     End Select
 
