@@ -172,6 +172,13 @@ Namespace Charting
                                         SliceStruct.BorderWidth = 0
                                         SliceStruct.Radius = CalculatedSymbolRadius
                                         SliceStruct.PcntSize = 100
+                                    Case 3
+                                        CalculatedSymbolRadius = tHeight1 / 3.4 * SymbolSizeGroupPcnt * SymbolSizeRelativeGroupPcnt
+                                        'radius of pie's radius relative to the height
+                                        SliceStruct.Shape.Value = 3
+                                        SliceStruct.BorderWidth = 0
+                                        SliceStruct.Radius = CalculatedSymbolRadius
+                                        SliceStruct.PcntSize = 100
                                 End Select
                                 ' Passes 2 and 3 do not measure text, so they reuse the radius and
                                 ' sizes stored here.
