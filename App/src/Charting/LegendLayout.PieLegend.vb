@@ -281,6 +281,12 @@ Partial Module LegendLayout
                                     SSS.BorderWidth = 0
                                     SSS.Radius = SW
                                     SSS.PcntSize = 100
+                                Case 3
+                                    SW = FH / 3.4 * ThetaCI * ThetaCI1
+                                    SSS.Shape.Value = 3
+                                    SSS.BorderWidth = 0
+                                    SSS.Radius = SW
+                                    SSS.PcntSize = 100
                             End Select
                             ' The radius is stored so passes 2 and 3 reuse it without measuring
                             ' the text again.
