@@ -137,12 +137,10 @@ Partial Module LegendLayout
                 legend.Entry(k).MaxTitleHeight = rowTitleHeight
             Next k
 
-            ' Offsets come from the previous entry's VerticalSpace, so entry 1 reads Entry(0) and
-            ' the Entry array must have an index 0. A new row also starts from the previous
-            ' entry's VerticalSpace, not from zero.
-            rowWidth = rowWidth + legend.Entry(entry - 1).VerticalSpace
+            ' Each entry's VerticalSpace is already part of its entryWidth, so only the column
+            ' margin is added between entries in a row. A new row starts from zero.
             If colInRow > 1 Then
-                rowWidth = rowWidth + (legend.MarginInsideBetweenColumns + legend.Entry(entry - 1).VerticalSpace)
+                rowWidth = rowWidth + legend.MarginInsideBetweenColumns
             End If
             legend.Entry(entry).HortSymbol = rowWidth
             legend.Entry(entry).SymbolSpace = legend.Entry(entry).WidthSymbol
@@ -222,10 +220,9 @@ Partial Module LegendLayout
                 If layout.MaxTextWidth(col) < legend.Entry(entryIndex).WidthText Then
                     layout.MaxTextWidth(col) = legend.Entry(entryIndex).WidthText
                 End If
-                ' Each row adds the title height of the entry before it, which is Entry(0) for the
-                ' first entry of column 1. The column's own last title height is added after the
-                ' loop.
-                layout.MaxColHeight(col) += legend.Entry(entryIndex).Height + legend.Entry(prevIndex).TitleHeight
+                ' Each row after the first adds the title height of the entry before it. The
+                ' column's own last title height is added after the loop.
+                layout.MaxColHeight(col) += legend.Entry(entryIndex).Height + If(row = 1, 0, legend.Entry(prevIndex).TitleHeight)
             Next row
             layout.MaxColHeight(col) += legend.Entry(entryIndex).TitleHeight
         Next col
