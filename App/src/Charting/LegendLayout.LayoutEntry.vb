@@ -194,7 +194,7 @@ Partial Module LegendLayout
 
                         Case BRAVATRO.Enums._LegendDisplaySymbols.Symbols
                             'Symbols
-                            If legend.GLabUseActualSymSize = 1 Then
+                            If symbolSize = BRAVATRO.Enums._LegendSymbolSize.Font Then
                                 symbol.BorderWidth = symbol.BorderWidth * (textLine.Font.Size / 8)
                             End If
                         Case BRAVATRO.Enums._LegendDisplaySymbols.Squares
