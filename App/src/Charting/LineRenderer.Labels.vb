@@ -274,13 +274,6 @@ Partial Module LineRenderer
                 intH = intH + textLine.ShiftH(textLine.LayType)
                 intV = intV - textLine.ShiftV(textLine.LayType)
             End If
-            If horizontal = True Then
-                intH = intH - textLine.ShiftH(textLine.LayType)
-                intV = intV - textLine.ShiftV(textLine.LayType)
-            Else
-                intH = intH + textLine.ShiftH(textLine.LayType)
-                intV = intV + textLine.ShiftV(textLine.LayType)
-            End If
 
             ' The measured size is used only for the placement above; DrawText receives zero for
             ' both.
