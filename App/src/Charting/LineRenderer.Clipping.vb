@@ -68,6 +68,9 @@ Partial Module LineRenderer
                 If x2AboveMin And x2BelowMax And y2AboveMin And y2BelowMax Then
                     inside2 = True
                 End If
+            Else
+                x2 = x1
+                y2 = y1
             End If
             ' When both ends are inside, the first point has just been added and the second is
             ' added on the next pass, so no crossings are needed.
@@ -216,6 +219,9 @@ Partial Module LineRenderer
                 If x2AboveMin And x2BelowMax And y2AboveMin And y2BelowMax Then
                     inside2 = True
                 End If
+            Else
+                x2 = x1
+                y2 = y1
             End If
             If inside1 And inside2 Then
                 Continue For
