@@ -238,6 +238,7 @@ Partial Module LineRenderer
 			g.DrawLine(Pen1, right + offset, bottom, left, bottom)
 			LineData.Style.Width = linewidth
 		End If
+		Pen1.Dispose()
 	End Sub
 
 	''' <summary>
@@ -271,7 +272,7 @@ Partial Module LineRenderer
 	''' </summary>
 	Friend Sub DrawFilledEllipse(ByVal LineData As LineStructure, ByVal StartPoint As System.Drawing.Point, ByVal EndPoint As System.Drawing.Point, ByRef g As System.Drawing.Graphics)
 		Dim myfill As FillStructure
-		Dim interiorbrush As System.Drawing.Brush
+		Dim interiorbrush As System.Drawing.Brush = Nothing
 		Dim x1, x2, bottom, Top As Single
 		myfill = LineData.Fill.Clone
 		With myfill
@@ -287,7 +288,6 @@ Partial Module LineRenderer
 			.Bounds.X = x1
 			.Bounds.Y = bottom
 		End With
-		interiorbrush = New System.Drawing.SolidBrush(System.Drawing.Color.Wheat)
 		ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(LineData.Transparency), 0, myfill, interiorbrush)
 		g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
 		Dim bigRect As System.Drawing.RectangleF
@@ -298,6 +298,7 @@ Partial Module LineRenderer
 				g.DrawEllipse(pen, bigRect)
 			End Using
 		End If
+		interiorbrush.Dispose()
 	End Sub
 
 	''' <summary>
@@ -335,7 +336,7 @@ Partial Module LineRenderer
 			newangle = xyangle * Math.PI / 180
 			Q = Cos(newangle)
 			negx = Sin(newangle)
-			xnew = StartPoint.X + xdif + ((xdif * Q * cosangle) - ydif * negx * sinangle)
+			xnew = StartPoint.X + If(EndPoint.X >= StartPoint.X, xdif, -xdif) + ((xdif * Q * cosangle) - ydif * negx * sinangle)
 			ynew = StartPoint.Y + (sign * ydif) + (xdif * Q * sinangle + ydif * negx * cosangle)
 			With PointArray(iData - 1)
 				AxisGeometry.SetPoint(PointArray(iData - 1), False, CInt(xnew), CInt(ynew), MinMax)
