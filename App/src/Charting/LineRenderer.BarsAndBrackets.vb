@@ -26,7 +26,10 @@ Partial Module LineRenderer
         box.Y2 = box.BY2
         ' The box is filled before this check, but with a zero or negative width nothing is styled
         ' or drawn.
-        If line.Style.Width <= 0 Then Exit Sub
+        If line.Style.Width <= 0 Then
+            linePen.Dispose()
+            Exit Sub
+        End If
         'draw arrow
         Dim halfWidth As Single, savedWidth As Integer
         savedWidth = line.Style.Width
@@ -62,6 +65,7 @@ Partial Module LineRenderer
             pathB = corners
             DrawPolyline(3, pathB, linePen, canvas)
         End If
+        linePen.Dispose()
 
     End Sub
 
@@ -89,6 +93,7 @@ Partial Module LineRenderer
         box.Y1 = box.BY1
         box.Y2 = box.BY2
         If line.Style.Width <= 0 Then
+            linePen.Dispose()
             Exit Sub
         End If
         'draw arrow
@@ -151,6 +156,7 @@ Partial Module LineRenderer
                     DrawPolyline(3, pathD, linePen, canvas)
                 End If
         End Select
+        linePen.Dispose()
 
     End Sub
 
@@ -180,6 +186,7 @@ Partial Module LineRenderer
         box.Y1 = box.BY1
         box.Y2 = box.BY2
         If line.Style.Width <= 0 Then
+            linePen.Dispose()
             Exit Sub
         End If
         'draw arrow
@@ -238,6 +245,7 @@ Partial Module LineRenderer
                     DrawMetaPolyline(3, pathD, linePen, meta, canvas)
                 End If
         End Select
+        linePen.Dispose()
 
     End Sub
 
@@ -316,6 +324,7 @@ Partial Module LineRenderer
         ' y-axis range is pulled back to that limit, and x is solved from y = intercept + slope *
         ' x. Example: intercept 0, slope 2, axes 0..10 on both: endY = 20 becomes 10 and endX = 10
         ' / 2 = 5, so the line runs from (0,0) to (5,10).
+        If regression.Slope <> 0 AndAlso ((startY > yMax AndAlso endY > yMax) OrElse (startY < yMin AndAlso endY < yMin)) Then Exit Sub
         If endY > yMax Then
             endY = yMax
             ' The slope test guards the division. With slope 0 both ends share one y, so an
@@ -401,6 +410,7 @@ Partial Module LineRenderer
         endX = xMax
         ' Same clipping to the axis ranges as in DrawScatterRegressionLine. The order of the four
         ' checks matters only when both ends fall outside.
+        If slope <> 0 AndAlso ((startY > yMax AndAlso endY > yMax) OrElse (startY < yMin AndAlso endY < yMin)) Then Exit Sub
         If endY > yMax Then
             endY = yMax
             If slope <> 0 Then
@@ -481,6 +491,7 @@ Partial Module LineRenderer
         startY = CType(intercept + slope * xMin, Double)
         startX = xMin
         endX = xMax
+        If slope <> 0 AndAlso ((startY > yMax AndAlso endY > yMax) OrElse (startY < yMin AndAlso endY < yMin)) Then Exit Sub
         If endY > yMax Then
             endY = yMax
             If slope <> 0 Then
