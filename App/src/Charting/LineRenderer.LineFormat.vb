@@ -104,7 +104,7 @@ Partial Module LineRenderer
                 If halfWidth <= 0 Then halfWidth = 1
                 ' Box lines use the BX/BY corners rather than the X/Y end points.
                 lineFill.Bounds.X = CSng(MathHelper.MinValue(points.BX1, points.BX2) - (beginLength * capScale) - 0.5)
-                lineFill.Bounds.Width = CSng((Abs(points.BX2 - points.BX1)) + (endLength * capScale) + 1.0)
+                lineFill.Bounds.Width = CSng((Abs(points.BX2 - points.BX1)) + ((beginLength + endLength) * capScale) + 1.0)
                 lineFill.Bounds.Y = CSng(MathHelper.MinValue(points.BY1, points.BY2) - (halfWidth * capScale) - 0.5)
                 lineFill.Bounds.Height = CSng((Abs(points.BY2 - points.BY1)) + (halfWidth * 2.0 * capScale) + 1)
             ' Vertical lines turn the gradient by 90 degrees so it runs along the line. The Y axis
@@ -195,8 +195,9 @@ Partial Module LineRenderer
         '* set up fill information
         Call ChartHelpers.CreateFillBrush(alpha, 1, lineFill, fillBrush)
 
-        ' The pen takes its colour and gradient from the fill brush. The caller owns the pen
-        ' placed in linePen and must dispose it.
+        ' The pen takes its colour and gradient from the fill brush. The pen passed in is released
+        ' here; the caller owns the pen placed in linePen and must dispose it.
+        If linePen IsNot Nothing Then linePen.Dispose()
         linePen = New System.Drawing.Pen(fillBrush, CSng(styleInfo.Width))
         ' Set the corresponding arrow end cap on
         Call ChartHelpers.ApplyArrowCap(BeginEndCapStartEnd.Start, styleInfo.BeginArrow, linePen)
@@ -288,6 +289,8 @@ Partial Module LineRenderer
                 '* apply group formatting
                 result = lineGroups.Group(groupIndex)
         End Select
+        '* set text
+        result.Text = lineGroups.Group(groupIndex).Text
         '* return text array number to copy texts to object
         GetLineFormat = result
     End Function
@@ -537,7 +540,7 @@ Partial Module LineRenderer
         ' This function puts a line on the dropdown control
         '****************************************************
         Dim points As ChartStructures.LinePointsStructure
-        Dim linePen As New System.Drawing.Pen(System.Drawing.Color.Black)
+        Dim linePen As System.Drawing.Pen = Nothing
         Dim preview As Bitmap
 
         ' Set before the Try, so the alignment changes even if drawing fails.
