@@ -258,7 +258,7 @@ Partial Module LineRenderer
         If PolySet.ContourCount < 1 Then Exit Sub
         'have already selected points so do not check mask value
 
-        FillPolygon(DrawFromPt, DrawThruPt, Shade, b, NewPolygon, i, g)
+        FillPolygon(DrawFromPt, DrawThruPt, Shade, b - 1, NewPolygon, i, g)
 
     End Sub
 
@@ -286,7 +286,8 @@ Partial Module LineRenderer
             .Bounds.Width = XMax - XMin
             .Bounds.X = XMin : .Bounds.Y = YMin
             ' The Wheat brush is only the starting value handed to CreateFillBrush.
-            Brush = New SolidBrush(Color.Wheat)
+            Dim SeedBrush As System.Drawing.Brush = New SolidBrush(Color.Wheat)
+            Brush = SeedBrush
             ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(DrawThruPt), 0, _
                 ShadeCopy, Brush)
             ' This sets smoothing on g itself, so it stays in effect for later drawing on the same
@@ -294,6 +295,8 @@ Partial Module LineRenderer
             g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             Shp = New RectangleF(XMin, YMin, .Bounds.Width, .Bounds.Height)
             g.FillEllipse(Brush, Shp)
+            Brush.Dispose()
+            If Not Object.ReferenceEquals(SeedBrush, Brush) Then SeedBrush.Dispose()
         End With
 
     End Sub
