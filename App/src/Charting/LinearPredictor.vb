@@ -133,7 +133,7 @@ Partial Module LinearPredictor
             If scale <= 0# Then errorFlag = 1 : Exit Sub
             coefficients(currentOrder) = reflection
             If currentOrder <> 1 Then
-                halfOrder = CInt(Int(currentOrder / 2 + 0.5))
+                halfOrder = CInt(Int(currentOrder / 2))
                 For index = 1 To halfOrder : mirrorIndex = currentOrder - index
 
                     temp = coefficients(index)
@@ -188,7 +188,7 @@ Partial Module LinearPredictor
 
             coefficients(currentOrder) = reflection
             If currentOrder <> 1 Then
-                halfOrder = CInt(Int(currentOrder / 2 + 0.5))
+                halfOrder = CInt(Int(currentOrder / 2))
                 For lag = 1 To halfOrder : mirrorIndex = currentOrder - lag : sum = coefficients(lag)
 
                     coefficients(lag) = sum + reflection * coefficients(mirrorIndex)
