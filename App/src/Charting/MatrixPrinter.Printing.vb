@@ -73,8 +73,8 @@ Partial Module MatrixPrinter
 
 	''' <summary>
 	''' Maps (row, col) of a symmetric matrix to one packed lower-triangle index, so (r, c) and (c,
-	''' r) share a slot. For example, row 3, col 2 gives (9 - 3) \ 2 + 2 = 5. Blocks hold 32000
-	''' entries: index 31999 gives block 1, position 32000.
+	''' r) share a slot. For example, row 3, col 2 gives (9 - 3) \ 2 + 2 = 5. Every index goes to
+	''' block 1: index 31999 gives block 1, position 32000.
 	''' </summary>
 	Public Sub ComputeBlockPosition(ByRef row As Integer, ByRef col As Integer, ByRef block As Integer, ByRef position As Integer)
 		Try
@@ -86,12 +86,9 @@ Partial Module MatrixPrinter
 				index = (col * col - col) \ 2 + row
 			End If
 
-			block = CInt(Int(index / 32000))
-			position = index + 1 - block * 32000
-			block = block + 1
-			If block > 1 Then
-				position = 32000
-			End If
+			' One block holds every entry, so the size taken from (n, n) covers every cell.
+			block = 1
+			position = index + 1
 
 		Catch ex As Exception
 
@@ -389,6 +386,7 @@ Partial Module MatrixPrinter
 		For colMeasure = 0 To numCols
 			For rowMeasure = 0 To numRows
 				If holdData(rowMeasure, colMeasure) IsNot Nothing Then
+					width = 0
 					If (rowMeasure = 0 Or rowMeasure = 1) And colMeasure = 0 Then
 						If Not skipHeaders Then
 							If boldCorner Then
@@ -424,6 +422,8 @@ Partial Module MatrixPrinter
 			widths(colMeasure) = CSng(AppHelpers.RoundToSpaceWidth(AppHelpers.ToTwips(CInt(widths(colMeasure)))))
 		Next colMeasure
 		graphicsOut.Dispose()
+		boldFont.Dispose()
+		regularFont.Dispose()
 		ReDim holdData(0, 0)
 	End Sub
 
@@ -663,7 +663,7 @@ RestartLayout:
 		Dim wrapped As String = text
 		limit = maxLength
 
-		Do While wrapped.Length >= limit
+		Do While wrapped.Length > limit
 			For pos = limit To 1 Step -1
 				ch = CStr(wrapped.Chars(CInt(pos)))
 				If ch = ResourceStrings.GetString(50052) Then
@@ -673,6 +673,9 @@ RestartLayout:
 					Exit For
 				End If
 			Next pos
+			If pos < 1 Then
+				limit = limit + maxLength
+			End If
 		Loop
 		Return wrapped
 	End Function
