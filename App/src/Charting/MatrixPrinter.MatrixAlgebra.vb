@@ -589,6 +589,7 @@ Partial Module MatrixPrinter
 					inverse(diag, diag) = 1.0# / inverse(diag, diag)
 				Else
 					smallPivots = smallPivots + 1
+					inverse(diag, diag) = 0.0#
 				End If
 			Next diag
 		End If
@@ -880,7 +881,7 @@ Partial Module MatrixPrinter
 						Next k
 
 						f = matrix(row, l)
-						sgn = Sign(g)
+						sgn = Sign(f)
 						If sgn = 0.0# Then
 							sgn = 1.0#
 						End If
