@@ -150,6 +150,7 @@ Partial Module MatrixPrinter
 			copy.PrintedTitle = Me.PrintedTitle
 			copy.RowsPerCell = Me.RowsPerCell
 			copy.SectionTitle = Me.SectionTitle
+			copy.SectionTreeTitleAdd = Me.SectionTreeTitleAdd
 			copy.SkipBlankLineAfterTitle = Me.SkipBlankLineAfterTitle
 			copy.SkipTotal = Me.SkipTotal
 			copy.SkipRowTotal = Me.SkipRowTotal
