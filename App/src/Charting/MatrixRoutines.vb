@@ -458,7 +458,7 @@ Public Sub SolveLinearSystem(ByRef a As Double(,), ByRef inv As Double(,), ByRef
         Next col
     Next r
     det = 1.0
-    For k = 1 To n - 1
+    For k = 1 To If(n = 1, 1, n - 1)
         pc = k
         maxVal = Math.Abs(aug(k, pc))
         best = k
@@ -504,7 +504,7 @@ Public Sub SolveLinearSystem(ByRef a As Double(,), ByRef inv As Double(,), ByRef
             Next c
         End If
         ' last row
-        If (k = n - 1) Then
+        If (k >= n - 1) Then
             ' On the last pass k is set to n so the final pivot is handled. The loop then ends,
             ' because the next k exceeds n - 1.
             k = n
@@ -547,10 +547,10 @@ Public Sub SolveLinearSystem(ByRef a As Double(,), ByRef inv As Double(,), ByRef
     Next k
     ReDim inv(n, n2)
     For r = 1 To n
-        ' Row r of the right-hand block goes to row perm(r) of inv.
+        ' The row swaps were applied to the right-hand block too, so row r goes to row r of inv.
         row = perm(r)
         For col = 1 To n
-            inv(row, col) = aug(r, col + n)
+            inv(r, col) = aug(r, col + n)
         Next col
     Next r
     Call MatrixPrinter.MultiplyMatricesTransposed(0, n, n, n, a, inv, check)
@@ -1029,6 +1029,7 @@ Public Sub ComputeSingularValueDecomposition(ByRef a As Double(,), ByRef nRows A
                 s = 1.0
                 For i = l To k
                     f = s * rv1(i)
+                    rv1(i) = c * rv1(i)
                     If (Math.Abs(f) + anorm <> anorm) Then
                         g = w(i)
                         h = Math.Sqrt(f * f + g * g)
