@@ -29,6 +29,7 @@ Partial Module MatrixSolver
     Dim termCol As Integer
     ' Copy the upper triangle of the cross-product matrix into inverse first, because the
     ' elimination below overwrites sscp in place and the sweep needs the unreduced values.
+    varIndex(numVars + 1) = depVar
     For row = 1 To numVars + 1
       For col = row To numVars + 1
         MatrixPrinter.ComputeBlockPosition(varIndex(row), varIndex(col), cellRow, cellCol)
