@@ -268,7 +268,7 @@ Partial Module MetaPlotBuilder
                 .Counts.Total = .Counts.CellA + .Counts.CellB + .Counts.CellC + .Counts.CellD 'Total sample size
                 ' Example: A = 10, B = 8, total 40 gives Rate1 = 0.45.
                 If .Counts.Row1Total > 0 Then .Counts.Rate1 = .Counts.Row1Total / .Counts.Total Else .Counts.Rate1 = 0#
-                If .Counts.Row2Total > 0 Then .Counts.Rate2 = .Counts.Col1Total / .Counts.Total Else .Counts.Rate2 = 0#
+                If .Counts.Col1Total > 0 Then .Counts.Rate2 = .Counts.Col1Total / .Counts.Total Else .Counts.Rate2 = 0#
                 ComputeRiskDifferenceLimits(settings.CriticalZ, records(studyIndex))
             End With
         Next
