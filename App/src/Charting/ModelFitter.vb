@@ -1634,7 +1634,7 @@ SkipIt:
                             ProbLimit = 1.0# - Tol
                         End If
                     Else
-                        If UpdateHess = 0 Then
+                        If UpdateHess = 1 Then
                             NumInversions = NumInversions + 1
                             Call InvertPackedMatrix(Hess, SbMdl.NumBs, Hess, Work, Nullity, IFault)
                         End If
