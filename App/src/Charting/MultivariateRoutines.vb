@@ -125,7 +125,7 @@ Namespace Charting
                     limit = CA.icol_var
                 End If
                 For row = 1 To limit
-                    For col = 1 To CA.icol_var
+                    For col = 1 To CA.n_factors
                         value = loadings(row, col)
                         flag = 2
                         ExportHelpers.StoreResultValue(value, flag, col, row, counts, positions)
@@ -580,8 +580,8 @@ Namespace Charting
                     For k = 1 To CA.n_factors
                         sum += loadings(i, k) * loadings(j, k)
                     Next k
-                    residual(i, j) = sum
-                    residual(j, i) = sum
+                    reproduced(i, j) = sum
+                    reproduced(j, i) = sum
                 Next j
             Next i
 
