@@ -784,7 +784,7 @@ Module ParserHelpers
             runCount = 1
             For index = 2 To count - 1
                 If (marks(index) = 0) Then
-                    If (runs(runCount - 1) <> 0) Then
+                    If (runs(runCount) <> 0) Then
                         runCount = runCount + 1
                         runs(runCount) = marks(index)
                     End If
