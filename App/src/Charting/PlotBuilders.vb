@@ -128,7 +128,7 @@ Namespace Charting
                                 FormNo = 31
                                 KSeed = 32
                                 'Load the labels and the X and Y data
-                                ReDim Y(NumDF)
+                                ReDim Y(NLvl(1))
                                 ' Var is always 1 in this branch, so NLvl(1) is the level count
                                 ' just stored. Cat is 1-based and slot 0 stays empty.
                                 ReDim Cat(NLvl(1))
@@ -139,9 +139,9 @@ Namespace Charting
                                     Lvl = State.GLM.Terms(i2).df(DF)
                                     With State.GLM.df(Lvl)
                                         Lvl1 = .Lvl(Var)
-                                        ' Y is filled in the term's df order, while Cat follows
-                                        ' the variable's level order.
-                                        Y(DF) = .LSMean(ic2).Ls.Mean
+                                        ' Y is indexed by the df's level of the variable, so it
+                                        ' follows the same level order as Cat.
+                                        Y(Lvl1) = .LSMean(ic2).Ls.Mean
                                     End With
                                 Next DF
 
