@@ -395,7 +395,7 @@ Namespace Charting
 							dataIndex = sortIndex(pointIndex)
 							weight = weights(pointIndex)
 							xTerm = xValues(dataIndex) - meanX
-							quadTerm = xTerm * xTerm - meanXX
+							quadTerm = xValues(dataIndex) * xValues(dataIndex) - meanXX
 							yTerm = yValues(dataIndex) - meanY
 							sumXX = sumXX + weight * xTerm * xTerm
 							sumXQ = sumXQ + weight * xTerm * quadTerm
@@ -408,8 +408,8 @@ Namespace Charting
 						' If the quadratic is near singular, the fit falls back to a line, and
 						' then to the weighted mean of y.
 						If determinant > tolerance Then
-							slope = (sumQQ * sumXY + sumXQ * sumQY) / determinant
-							quadratic = (sumXQ * sumXY + sumXX * sumQY) / determinant
+							slope = (sumQQ * sumXY - sumXQ * sumQY) / determinant
+							quadratic = (sumXX * sumQY - sumXQ * sumXY) / determinant
 							intercept = meanY - slope * meanX - quadratic * meanXX
 						ElseIf sumXX > tolerance Then
 							quadratic = 0.0#
