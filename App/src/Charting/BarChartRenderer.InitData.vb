@@ -56,7 +56,7 @@ Partial Module BarChartRenderer
             plotIn.SPL.Grp1Name(Grp1) = grp1Names(Grp1)
             For Grp2 As Integer = 1 To numGrp2s
                 C = C + 1
-                plotIn.SPL.GroupName(Grp2) = grp2Names(Grp2)
+                plotIn.SPL.GroupName(C) = grp2Names(Grp2)
                 plotIn.SPL.Grp2Name(Grp2) = grp2Names(Grp2)
                 With plotIn.XYData(C)
                     .Grp1 = Grp1
@@ -98,7 +98,7 @@ Partial Module BarChartRenderer
             plotIn.SPL.Grp1Name(Grp1) = grp1Names(Grp1)
             For Grp2 As Integer = 1 To numGrp2s
                 C = C + 1
-                plotIn.SPL.GroupName(Grp2) = grp2Names(Grp2)
+                plotIn.SPL.GroupName(C) = grp2Names(Grp2)
                 plotIn.SPL.Grp2Name(Grp2) = grp2Names(Grp2)
                 With plotIn.XYData(C)
                     .Grp1 = Grp1

@@ -111,7 +111,7 @@ Friend NotInheritable Class PlotDataBuilder2
                         ' The row index is (J - 1) * NLV2 + I, so factor-2 levels vary fastest
                         ' within each factor-1 level.
                         validRowsCount += 1
-                        I4PLOT.SPL.GroupName(I) = LVL2T(I)
+                        I4PLOT.SPL.GroupName(validRowsCount) = LVL2T(I)
                         I4PLOT.SPL.Grp2Name(I) = LVL2T(I)
                         With I4PLOT.XYData(validRowsCount)
                             .Grp1 = J
@@ -142,7 +142,7 @@ Friend NotInheritable Class PlotDataBuilder2
                     I4PLOT.SPL.Grp2Name(J) = LVL1T(J)
                     For I = 1 To NLV2
                         validRowsCount += 1
-                        I4PLOT.SPL.GroupName(I) = LVL2T(I)
+                        I4PLOT.SPL.GroupName(validRowsCount) = LVL2T(I)
                         I4PLOT.SPL.Grp1Name(I) = LVL2T(I)
                         With I4PLOT.XYData(validRowsCount)
                             .Grp1 = I
