@@ -263,9 +263,9 @@ Partial Module ProbabilityCalculator
                If newRun Then
                   counts(previousCategory, previousLength) += 1
                End If
-               If position = valueCount Then
-                  counts(currentCategory, runLength) += 1
-               End If
+            End If
+            If position = valueCount Then
+               counts(currentCategory, runLength) += 1
             End If
          Next
          ReDim runLengths(longestRun)
