@@ -319,7 +319,7 @@ Friend NotInheritable Class ProfileReport
         ' The start value is 1.7E+308, so the first qualifying |t| is always smaller and gets
         ' recorded.
         minRemoveT = Math.Abs(-1.7E+308)
-        titleRowCount = 0           'counter for number of outputs per page
+        If printAllSteps = 1 Then titleRowCount = 0 'counter for number of outputs per page
         maxRSquaredChange = 0
 
         ' Search method 0 lets only the entering pass choose, so variables are only added. Method
@@ -402,6 +402,7 @@ Friend NotInheritable Class ProfileReport
                                          FormatHelpers.FormatNumber(rSquared, StringTable2.GetText(802553)), printMode, _
                                          rootMse, printMode, _
                                          FormatHelpers.FormatNumber(maxRSquaredChange, StringTable2.GetText(802553)), printMode, reportWriter)
+            titleRowCount = titleRowCount + 1
 
             ' After the page's row limit is reached, the table is closed and the headings are
             ' printed again before more rows.
@@ -983,7 +984,7 @@ Friend NotInheritable Class ProfileReport
                     For paramIndex = 1 To varCount
                         ' -1.7E+308 is the missing-value flag used across this class. The same
                         ' value is printed for an SD that cannot be computed.
-                        If rawValues(columnIds(paramIndex)) = -1.7E+308 Then            'Plottable variable contains nan flag
+                        If Not IsDBNull(rawValues(columnIds(paramIndex))) AndAlso rawValues(columnIds(paramIndex)) = -1.7E+308 Then            'Plottable variable contains nan flag
                             allMissing = -1
                         End If
                         If IsDBNull(rawValues(columnIds(paramIndex))) Then
