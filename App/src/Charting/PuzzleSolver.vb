@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class PuzzleSolver
 
         CanNr = Len(Qmatch(TileNo))
 
-        If Len(CanNr) > 8 Then
+        If CanNr > 8 Then
             GoTo NoLoop
         End If
 
@@ -55,15 +55,15 @@ Partial Friend NotInheritable Class PuzzleSolver
             Select Case TileChar
 
                 Case "A", "C", "G", "T"
-                    slot1 = Asc(TileChar) - 84
+                    slot1 = InStr("ACGT", TileChar)
                     If [any](slot1) > 0 Then
                         Select Case nextPos1
 
                             ' A tile letter that follows directly means the current letter counts
                             ' once.
-                            Case "G", "C", "T", "A"
+                            Case "G", "C", "T", "A", ""
                                 nrtotalTilesLeft = 1
-                            Case "", StringTable2.GetText(20294), StringTable2.GetText(20300), StringTable2.GetText(28071), StringTable2.GetText(20303)
+                            Case StringTable2.GetText(20294), StringTable2.GetText(20300), StringTable2.GetText(28071), StringTable2.GetText(20303)
                                 nrtotalTilesLeft = CInt(MathHelper.ParseIntegerPart(nextPos1))
                                 ' Skips the count character so the loop does not read it as a
                                 ' tile.
