@@ -285,7 +285,7 @@ Namespace Charting
                                 ' hazard 2q / (width*(1+p)).
                                 .MedianSS.Value = cumSurvival * .HazardRate / .Width
                                 .MedianHazard.Value = 2.0 * .HazardRate / .Width / (1.0 + .SurvivalProb)
-                                .MedianSS.SE = cumSurvival * .HazardRate / Math.Sqrt(.Width) * Math.Sqrt(Math.Abs(survivalVar + .SurvivalProb / .Power / .HazardRate))
+                                .MedianSS.SE = cumSurvival * .HazardRate / .Width * Math.Sqrt(Math.Abs(survivalVar + .SurvivalProb / .Power / .HazardRate))
                                 .MedianHazard.SE = Math.Sqrt(Math.Abs(.Power * .HazardRate))
                                 If .MedianHazard.SE > 0.0 Then
                                     .MedianHazard.SE = .MedianHazard.Value / .MedianHazard.SE * Math.Sqrt(Math.Abs(1 - (.MedianHazard.Value * .Width / 2.0) ^ 2.0))
