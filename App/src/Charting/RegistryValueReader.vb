@@ -39,6 +39,7 @@ Module RegistryValueReader
         Else
             ' The default applies only when the value is missing, and is trimmed too.
             ReturnedValue = Trim(CStr(key.GetValue(valueName, defaultValue)))
+            key.Close()
         End If
         Return ReturnedValue
     End Function
