@@ -28,13 +28,13 @@ Module RegressionCalculations
         pred.Stats.Yhat = mr.Mat.Beta(0)
         pred.Stats.Hat = 0.0#
 
-        'Check the previous row for missing values
+        'Check the previous and current rows for missing values
         Dim missing As Integer = 0
         For varPos = 1 To mr.NAX
             varIdx = mr.i(varPos)
-            ' Only the previous row is checked for the missing marker. If any of its X values is
-            ' missing, every output is set to the marker.
-            If prevObs.Xd(varIdx) = -1.7E+308 Then missing = 1
+            ' Both the previous and the current row are checked for the missing marker. If any of
+            ' their X values is missing, every output is set to the marker.
+            If prevObs.Xd(varIdx) = -1.7E+308 Or pred.Obs.Xd(varIdx) = -1.7E+308 Then missing = 1
         Next
         If missing = 0 Then
             For varPos = 1 To mr.NAX
@@ -59,13 +59,13 @@ Module RegressionCalculations
             'Adjust for CO
             If Math.Abs(rowNum) > mr.CO.LastRow Then pred.Stats.Yhat = _
             pred.Stats.Yhat + _
-           (Math.Abs(mr.CO.Rho) ^ (Math.Abs(rowNum) - mr.CO.LastRow)) * mr.CO.LastResid
+           (mr.CO.Rho ^ (Math.Abs(rowNum) - mr.CO.LastRow)) * mr.CO.LastResid
 
 
             'Store 'C-I' data
             pred.Stats.ConfLimit.Value = pred.Stats.Yhat
             ' Both limits are centred on Yhat after the CO term added above. For rows past
-            ' CO.LastRow that term is |Rho|^k * LastResid, with k rows beyond LastRow. For
+            ' CO.LastRow that term is Rho^k * LastResid, with k rows beyond LastRow. For
             ' example, Rho 0.5 two rows past gives 0.25 * LastResid.
             pred.Stats.PredLimit.Value = pred.Stats.Yhat
             If Math.Abs(rowNum) > 1 Then
@@ -1085,7 +1085,7 @@ Module RegressionCalculations
             ObservationLoader.LoadObservation(prevRow, mr, prevObs)
             ObservationLoader.LoadObservation(curRow, mr, obs)
             yValue = obs.Xd(mr.MCY) - mr.CO.Rho * prevObs.Xd(mr.MCY)
-            If yValue <> -1.7E+308 Then
+            If obs.Xd(mr.MCY) <> -1.7E+308 And prevObs.Xd(mr.MCY) <> -1.7E+308 Then
                 yhat = mr.CO.Beta(iteration, 0)
                 For varPos = 1 To mr.NAX
                     varIdx = mr.i(varPos)
