@@ -106,8 +106,9 @@ Partial Module RegressionEngine
                                     End If
                                     regression.Status(X) = 0
                                     sub_temp2.Mdl.Terms(X).Active = 0
-                                    ' A rejected candidate reverts to the best subset.
+                                    ' A rejected candidate reverts to the best subset, with term N still out.
                                     sub_temp2 = CType(best_sub.Clone, Statistics.MRSubMDLType)
+                                    sub_temp2.Mdl.Terms(N).Active = 0
                                 End If
                             Next X
                             'no switch was found, so put the removed term back
