@@ -189,7 +189,7 @@ Partial Module RegressionEngine
                         regression.Mat.Beta(XR) = regression.Mat.AMatrix(rowY, colY) / regression.Mat.AMatrix(rowD, colD)
                         If RR <> regression.NAX Then
                             ' --- CORRECT REMAINING PARTIAL DERIVATIVES FOR EFFECT OF NEW COEFFICIENT
-                            For C = XR + 1 To regression.NAX
+                            For C = RR + 1 To regression.NAX
                                 XC = regression.i(C)
                                 rowPos = regression.IR(XC, XR)
                                 colPos = regression.IC(XC, XR)
