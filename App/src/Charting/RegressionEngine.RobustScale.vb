@@ -62,9 +62,9 @@ Partial Module RegressionEngine
         Next j
         RankUtilities.SortValues2(C, ra)
         regression.Rob.MAD(regression.Rob.iter) = (ra(CInt(Int((0.5 * C) + 0.75))) + ra(CInt(Int((0.5 * C) + 1.0#)))) / 2.0#
-        ' A zero MAD falls back to the mean of the signed lower and upper quartiles.
+        ' A zero MAD falls back to half the spread between the signed lower and upper quartiles.
         If regression.Rob.MAD(regression.Rob.iter) = 0.0# Then
-            regression.Rob.MAD(regression.Rob.iter) = (regression.Rob.R25(regression.Rob.iter) + regression.Rob.R75(regression.Rob.iter)) / 2.0#
+            regression.Rob.MAD(regression.Rob.iter) = (regression.Rob.R75(regression.Rob.iter) - regression.Rob.R25(regression.Rob.iter)) / 2.0#
         End If
         regression.Rob.MAD(regression.Rob.iter) = regression.Rob.MAD(regression.Rob.iter) / regression.Rob.Cs
         regression.Rob.R25(regression.Rob.iter) = (rr(CInt(Int((0.25 * C) + 0.75))) + rr(CInt(Int((0.25 * C) + 1.0#)))) / 2.0#
