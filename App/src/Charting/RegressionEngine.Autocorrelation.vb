@@ -213,7 +213,7 @@ Partial Module RegressionEngine
                         regression.Mat.Beta(XR) = regression.Mat.AMatrix(rowY, colY) / regression.Mat.AMatrix(rowD, colD)
                         If RR <> regression.NAX Then
                             ' --- CORRECT REMAINING PARTIAL DERIVATIVES FOR EFFECT OF NEW COEFFICIENT
-                            For C = XR + 1 To regression.NAX
+                            For C = RR + 1 To regression.NAX
                                 XC = regression.i(C)
                                 rowPos = regression.IR(XC, XR)
                                 colPos = regression.IC(XC, XR)
@@ -307,8 +307,8 @@ Partial Module RegressionEngine
                 XK3 = XK3 + (XK2 * XK2)  'get sum of squares for res-1
                 XK7 = XK7 + (XK1 * XK2) ' get cross-products
             Next j
-            ' ρ is 0 when all current residuals are zero.
-            If Math.Abs(XK5) > 0.0# Then
+            ' ρ is 0 when all lagged residuals are zero.
+            If Math.Abs(XK3) > 0.0# Then
                 XY = XK7 / XK3
             Else
                 XY = 0.0#
