@@ -185,7 +185,6 @@ Partial Module RegressionModule
                         ASSCP(It, Ir) = SSCP(It, Ir)
                     Next Ir
                 Next It
-                ASSCP = New Double(AL.NumberOfRowsX, AL.NumberOfRowsX) {}
                 Avg = New Double(AL.NumberOfRowsX) {}
                 ' On return Avg holds standard deviations, and the means remain in Sum. With the
                 ' example above, sqrt(2 / 1) ≈ 1.414.
