@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         If RealOption37 > 0.0 Then ReportSettings.LayoutSettings.ReportStyle += 1
         If RealOption36 > 0.0 Then ReportSettings.LayoutSettings.ReportStyle += 1
         If RealOption35 > 0.0 Then ReportSettings.LayoutSettings.ReportStyle += 1
-        If RealOption03 > 0.0 Then ReportSettings.LayoutSettings.ReportStyle += 1
+        If RealOption34 > 0.0 Then ReportSettings.LayoutSettings.ReportStyle += 1
         If RealOption33 > 0.0 Then ReportSettings.LayoutSettings.ReportStyle += 1
         If RealOption30 > 0.0 Then ReportSettings.LayoutSettings.ReportStyle += 1
         If RealOption32 > 0.0 Then ReportSettings.LayoutSettings.ReportStyle += 1
