@@ -159,6 +159,7 @@ DO_OVER_4:
                     ' to 47 adds 3. This test has no Abs, so negative changes also clear the
                     ' SeriesArray02 entry, but the change is still added to the sum.
                     RealOption28 = RealOption49 - Matrix03(IntOption60, IntOption59)
+                    SeriesArray02(IntOption58) = RealOption28
                     If RealOption28 < ReportSettings.Tolerance Then
                         SeriesArray02(IntOption58) = 0.0#
                     End If
