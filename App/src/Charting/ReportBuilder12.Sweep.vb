@@ -31,9 +31,11 @@ Partial Friend NotInheritable Class ReportBuilder12
                         For IntOption104 = 1 To IntOption72
                             If Assignments(IntOption104) = 0 Then
                                 ' Only the first matching label with a zero assignment counts. Its
-                                ' second character's digit is stored.
+                                ' second character's digit is stored if above the level already held.
                                 If Mid(Labels(IntOption104), 1, 1) = TextOption16 And Mid(Labels(IntOption104), 3, 1) = StringTable2.GetText(5584) Then
-                                    IntArray10(IntOption55) = CInt(Val(Mid(Labels(IntOption104), 2, 1)))
+                                    If IntArray10(IntOption55) < CInt(Val(Mid(Labels(IntOption104), 2, 1))) Then
+                                        IntArray10(IntOption55) = CInt(Val(Mid(Labels(IntOption104), 2, 1)))
+                                    End If
                                     Exit For
                                 End If
                             End If
