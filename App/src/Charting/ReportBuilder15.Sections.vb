@@ -31,11 +31,11 @@ Partial Friend NotInheritable Class ReportBuilder15
         _explainedSum = _values(_column) * _clusters(_current).RSquared
         _residual = _values(_column) - _explainedSum
         _explainedDf = _dataCount
-        ' Residual degrees of freedom is observations minus the value of _column. Zero is not
-        ' caught here and reaches the Else branch, where Double division gives Infinity or NaN.
+        ' Residual degrees of freedom is observations minus the value of _column. Zero is
+        ' caught here along with negative values, so the Else branch never divides by zero.
         _degreesOfFreedom = _observationCount - _column
-        If _degreesOfFreedom < 0 Then
-            ' A negative residual degrees of freedom makes every derived statistic meaningless, so
+        If _degreesOfFreedom <= 0 Then
+            ' A zero or negative residual degrees of freedom makes every derived statistic meaningless, so
             ' each gets the -1.7E+308 sentinel instead of a computed value.
             _degreesOfFreedom = -1.7E+308
             _variance = -1.7E+308

@@ -139,17 +139,22 @@ Namespace Charting
             _modelDf = ColumnCount2
             ' Example: 20 samples with ColumnCount 3 gives 17.
             _errorDf = SampleCount - ColumnCount
-            _meanSquareError = ResidualSpread / _errorDf
             _meanSquareModel = Projection / _modelDf
-            _fRatio = _meanSquareModel / _meanSquareError
-            ' Reported as one minus FProbability of the F-ratio.
-            _probability = 1 - MathHelper2.FProbability(_fRatio, _modelDf, _errorDf)
-            ' A mean within Tolerance of zero gives a CV of 0 instead of dividing by it. Example:
-            ' MSE 4, mean 8 gives 0.25.
-            If Math.Abs(Means(ColumnCount)) > ReportSettings.Tolerance Then
-                _coefficientOfVariation = Math.Sqrt(_meanSquareError) / Means(ColumnCount)
+            If _errorDf > 0 Then
+                _meanSquareError = ResidualSpread / _errorDf
+                _fRatio = _meanSquareModel / _meanSquareError
+                ' Reported as one minus FProbability of the F-ratio.
+                _probability = 1 - MathHelper2.FProbability(_fRatio, _modelDf, _errorDf)
+                ' A mean within Tolerance of zero gives a CV of 0 instead of dividing by it. Example:
+                ' MSE 4, mean 8 gives 0.25.
+                If Math.Abs(Means(ColumnCount)) > ReportSettings.Tolerance Then
+                    _coefficientOfVariation = Math.Sqrt(_meanSquareError) / Means(ColumnCount)
+                Else
+                    _coefficientOfVariation = 0
+                End If
             Else
-                _coefficientOfVariation = 0
+                ' No error degrees of freedom: the error-based cells are left blank.
+                _meanSquareError = -1.7E+308 : _fRatio = -1.7E+308 : _probability = -1.7E+308 : _coefficientOfVariation = -1.7E+308
             End If
 
             ReportPrinter.WriteCell(Labels(19), 0, ColumnCount2, IsDouble, Projection, IsDouble, _meanSquareModel, IsDouble, FormatHelpers.FormatNumber(_fRatio, StringTable2.GetText(804723)), IsDouble, FormatHelpers.FormatNumber(_probability, StringTable2.GetText(802534)), IsDouble, Header)
@@ -160,7 +165,7 @@ Namespace Charting
 
             ReportPrinter.ApplyTabsToSelection(_rulers(5), Header)
             ReportPrinter.WriteCell(Labels(39), 0, Means(ColumnCount), IsDouble, Header)
-            ReportPrinter.WriteCell(Labels(38), 0, Math.Sqrt(_meanSquareError), IsDouble, Header)
+            ReportPrinter.WriteCell(Labels(38), 0, If(_errorDf > 0, Math.Sqrt(_meanSquareError), -1.7E+308), IsDouble, Header)
             ReportPrinter.WriteCell(Labels(30), 0, FormatHelpers.FormatNumber(Cells(GroupIndex).RSquared, ColumnFormats(3)), IsDouble, Header)
             ReportPrinter.WriteCell(Labels(40), 0, _coefficientOfVariation, IsDouble, Header)
             ' Notes are printed only when set.
