@@ -268,10 +268,12 @@ Namespace Charting
             ' no times and its VarianceFactors, and so its StdErrors, stay zero.
             For _loopIndex = 1 To _current
                 _inverseValue = _norms(_loopIndex)
-                ' A norm of zero or below is not inverted. A zero norm then adds nothing to the
-                ' variance factors.
-                If _inverseValue > 0 Then
+                ' A norm at or below the tolerance is not inverted. Such a norm then adds nothing
+                ' to the variance factors.
+                If _inverseValue > ReportSettings.Tolerance Then
                     _inverseValue = 1 / _inverseValue
+                Else
+                    _inverseValue = 0
                 End If
                 For _innerIndex = 1 To _dataCount
                     ' VarianceFactors(j) = Σ over kept components k of _loadings(j, k)² /
