@@ -162,6 +162,7 @@ Partial Friend NotInheritable Class ReportBuilder2
             Next RowIndex
         Next LoopIndex
 
+        Cells(GroupIndex).Projection = 0
         For LoopIndex = 1 To ColumnCount2
             Cells(GroupIndex).Projection = Cells(GroupIndex).Projection + Cells(GroupIndex).Deviations(LoopIndex) * DesignMatrix(LoopIndex, ColumnCount)
         Next LoopIndex
