@@ -70,8 +70,7 @@ Partial Friend NotInheritable Class ReportBuilder15
                 Else
                     _level = 0
                     For _loopIndex = 1 To _dataCount
-                        If _outcomes(_factors(_loopIndex).Var.VarNo) = -1.7E+308 Then _level = -1
-                        If IsDBNull(_outcomes(_factors(_loopIndex).Var.VarNo)) Then _level = -1
+                        If IsDBNull(_outcomes(_factors(_loopIndex).Var.VarNo)) OrElse _outcomes(_factors(_loopIndex).Var.VarNo) = -1.7E+308 Then _level = -1
                     Next _loopIndex
                     If _level = 0 Then
                         _kind = _kind + 1
@@ -119,8 +118,7 @@ Partial Friend NotInheritable Class ReportBuilder15
             ' value.
             _variable = _dataCount + 1
             For _loopIndex = 1 To _dataCount
-                If _outcomes(_factors(_ranks(_loopIndex)).Var.VarNo) = -1.7E+308 Then _level = -1
-                If IsDBNull(_outcomes(_factors(_ranks(_loopIndex)).Var.VarNo)) Then _level = -1
+                If IsDBNull(_outcomes(_factors(_ranks(_loopIndex)).Var.VarNo)) OrElse _outcomes(_factors(_ranks(_loopIndex)).Var.VarNo) = -1.7E+308 Then _level = -1
             Next _loopIndex
             _comments(_clusterId) = _outcomes(_factors(_variable).Var.VarNo)
             ' The residual keeps this sentinel when any predictor is missing.

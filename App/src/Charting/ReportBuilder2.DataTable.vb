@@ -33,10 +33,7 @@ Namespace Charting
                 For LoopIndex = 1 To ColumnCount2
                     ' A predictor holding the -1.7E+308 sentinel or DBNull marks the whole row as
                     ' missing (-1 is True).
-                    If _cellValues2(_factors(ColumnOrder(LoopIndex)).Var.VarNo) = -1.7E+308 Then
-                        _hasMissingValue = -1
-                    End If
-                    If IsDBNull(_cellValues2(_factors(ColumnOrder(LoopIndex)).Var.VarNo)) Then
+                    If IsDBNull(_cellValues2(_factors(ColumnOrder(LoopIndex)).Var.VarNo)) OrElse _cellValues2(_factors(ColumnOrder(LoopIndex)).Var.VarNo) = -1.7E+308 Then
                         _hasMissingValue = -1
                     End If
                 Next

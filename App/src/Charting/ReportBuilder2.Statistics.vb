@@ -202,8 +202,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 
                     For LoopIndex = 1 To ColumnCount2
 					    ' A factor value of -1.7E+308 or DBNull counts as missing.
-					    If _cellValues2(_factors(LoopIndex).Var.VarNo) = -1.7E+308 Then _hasMissingValue = -1
-					    If IsDBNull(_cellValues2(_factors(LoopIndex).Var.VarNo)) Then _hasMissingValue = -1
+					    If IsDBNull(_cellValues2(_factors(LoopIndex).Var.VarNo)) OrElse _cellValues2(_factors(LoopIndex).Var.VarNo) = -1.7E+308 Then _hasMissingValue = -1
 				    Next LoopIndex
 
                     If _hasMissingValue = 0 Then _missingRowCount = _missingRowCount + 1
