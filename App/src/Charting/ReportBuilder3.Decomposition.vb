@@ -179,15 +179,17 @@ Partial Friend NotInheritable Class ReportBuilder3
         MatrixPrinter.InvertGaussJordan(_coefficientGrid, OffsetRow, PivotValue, Epsilon)
 
         For ColumnCounter = 1 To OffsetRow
-            For ModelIndex = 1 To ColumnOffset
+            For ModelIndex = 1 To SecondBlockSize
                 _rotationMatrix(ColumnCounter, ModelIndex) = 0.0#
                 For _groupCount = 1 To OffsetRow
                     _rotationMatrix(ColumnCounter, ModelIndex) = _rotationMatrix(ColumnCounter, ModelIndex) + _coefficientGrid(ColumnCounter, _groupCount) * FirstMatrix(_groupCount, ModelIndex)
                 Next _groupCount
                 ' For first-block rows, columns 1 to ColumnOffset hold the loadings and the next
                 ' ColumnOffset columns hold the same values times the root.
-                SourceMatrix(ColumnCounter, ModelIndex + ColumnOffset) = _rotationMatrix(ColumnCounter, ModelIndex) * _dataValues(ModelIndex)
-                SourceMatrix(ColumnCounter, ModelIndex) = _rotationMatrix(ColumnCounter, ModelIndex)
+                If ModelIndex <= ColumnOffset Then
+                    SourceMatrix(ColumnCounter, ModelIndex + ColumnOffset) = _rotationMatrix(ColumnCounter, ModelIndex) * _dataValues(ModelIndex)
+                    SourceMatrix(ColumnCounter, ModelIndex) = _rotationMatrix(ColumnCounter, ModelIndex)
+                End If
             Next ModelIndex
         Next ColumnCounter
 
