@@ -71,7 +71,7 @@ Namespace Charting
                 LastRow = 1
             Else
                 FormatArgs(6) = StringTable2.GetText(275732)
-                ColumnCount = 0
+                LastRow = 0
             End If
 
             ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, Report)
