@@ -74,9 +74,9 @@ Partial Module ReportPrinter
         ''Add document target
         If sectionType.FirstSectionTitle = 1 Then
 
-            ' The current time is part of the target name, so two sections with the same title get
-            ' different target names unless they are added within the same second.
-            Dim targetField As New TXTextControl.DocumentTarget(ResourceStrings.GetString(93576) & tstr & currentTime)
+            ' The current time, to a fraction of a second, is part of the target name, so two
+            ' sections with the same title get different target names.
+            Dim targetField As New TXTextControl.DocumentTarget(ResourceStrings.GetString(93576) & tstr & currentTime.ToString("o"))
             ' The tree shows the trimmed title, and the node key is the unique target name.
             targetField.Name = tstr
             Dim ip As Integer = ReportSettings.EditorHost.textControl1.InputPosition.TextPosition

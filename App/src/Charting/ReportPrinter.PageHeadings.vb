@@ -241,7 +241,7 @@ Partial Module ReportPrinter
                 Dim pos As Integer
                 ' The creation time goes into the target name, so repeated titles still get
                 ' distinct target names. The visible Name stays the trimmed title.
-                Dim myTarget As New TXTextControl.DocumentTarget("Table of Contents D " & bookmark & createdAt)
+                Dim myTarget As New TXTextControl.DocumentTarget("Table of Contents D " & bookmark & createdAt.ToString("o"))
                 myTarget.Name = bookmark
                 pos = .textControl1.InputPosition.TextPosition
                 ' The cursor steps back one character so the target lands inside the text just
