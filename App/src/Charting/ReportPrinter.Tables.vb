@@ -197,7 +197,7 @@ Partial Module ReportPrinter
 			.Tables.GridLines = False
 			' Only the table with ID 10 adds the page header, date, title and page number field.
 			If NumTbls = 10 Then
-				Dim discard1 As Boolean = .HeadersAndFooters.Add(TXTextControl.HeaderFooterType.Header Or TXTextControl.HeaderFooterType.FirstPageHeader)
+				Dim discard1 As Boolean = .HeadersAndFooters.Add(TXTextControl.HeaderFooterType.Header)
 				Dim PageNumberField As New TXTextControl.PageNumberField
 				PageNumberField.NumberFormat = TXTextControl.NumberFormat.ArabicNumbers
 				PageNumberField.StartNumber = 1
@@ -205,8 +205,8 @@ Partial Module ReportPrinter
 				.HeadersAndFooters.GetItem(TXTextControl.HeaderFooterType.Header).Selection.ParagraphFormat.Alignment = TXTextControl.HorizontalAlignment.Right
 				.HeadersAndFooters.GetItem(TXTextControl.HeaderFooterType.Header).Selection.Text = ResourceStrings.GetString(509337)
 				.HeadersAndFooters.GetItem(TXTextControl.HeaderFooterType.Header).Selection.ParagraphFormat.Alignment = TXTextControl.HorizontalAlignment.Center
-				Dim discard2 As Boolean = .HeadersAndFooters.GetItem(TXTextControl.HeaderFooterType.FirstPageHeader).PageNumberFields.Add(PageNumberField)
-				.HeadersAndFooters.GetItem(TXTextControl.HeaderFooterType.FirstPageHeader).Paragraphs.GetItem(1).Format.Alignment = TXTextControl.HorizontalAlignment.Center
+				Dim discard2 As Boolean = .HeadersAndFooters.GetItem(TXTextControl.HeaderFooterType.Header).PageNumberFields.Add(PageNumberField)
+				.HeadersAndFooters.GetItem(TXTextControl.HeaderFooterType.Header).Paragraphs.GetItem(1).Format.Alignment = TXTextControl.HorizontalAlignment.Center
 			End If
 		End With
 		tbl = ReportSettings.EditorHost.textControl1.Tables.GetItem(NumTbls)
@@ -301,6 +301,7 @@ Partial Module ReportPrinter
 			Dim discard4 As Boolean = tbl.Split(TXTextControl.TableAddPosition.After)
 
 			.Selection.Bold = False
+			Tolerances.LastBold = 0
 			.Selection.ParagraphFormat.Alignment = TXTextControl.HorizontalAlignment.Left
 			.Selection.Length = 0
 		End With

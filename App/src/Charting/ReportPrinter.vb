@@ -211,6 +211,7 @@ Partial Module ReportPrinter
                 .textControl1.SelectAll()
                 .textControl1.Selection.Text = ""
                 .textControl1.Selection.Bold = False
+                Tolerances.LastBold = 0
                 .OutlineTree().Nodes.Clear()
                 .textControl1.SendToBack()
                 .DocumentPanel().Dock = DockStyle.Fill
@@ -221,6 +222,7 @@ Partial Module ReportPrinter
                     .textControl1.SelectAll()
                     .textControl1.Selection.Text = ""
                     .textControl1.Selection.Bold = False
+                    Tolerances.LastBold = 0
                     .OutlineTree().Nodes.Clear()
                     .textControl1.SendToBack()
                     .DocumentPanel().Dock = DockStyle.Fill
