@@ -114,6 +114,16 @@ Partial Module ReportPrinter
                Else
                   s = aux
                End If
+            Else
+               ' A pending line already longer than maxLength cannot take another word, so it goes
+               ' out as it is and the next word starts a continuation row.
+               cells(2) = s
+               WriteCell(cells(1), 0, cells(2), 0, info)
+               cells(1) = ""
+               s = StringTable2.GetText(271949) & words(index)
+               If index < breaks Then
+                  s = s & separator
+               End If
             End If
             ' The last word never causes a write on its own, so whatever is still pending goes out
             ' here once the loop reaches it.
