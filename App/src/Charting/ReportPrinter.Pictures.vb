@@ -16,7 +16,9 @@ Partial Module ReportPrinter
 		' The first file is scaled up front so that its height can size the rows before any
 		' picture is inserted.
 		mCurrentWmfStruct.WmfName = fileSpec(1)
-		ScalePictureToPage(mCurrentWmfStruct)
+		If FileHelpers.FileExists(mCurrentWmfStruct.WmfName) <> 0 Then
+			ScalePictureToPage(mCurrentWmfStruct)
+		End If
 		
 		' ColumnCount is the row height used for every page-break check and for every row advance
 		' in InsertPicture. It comes from the first picture only, so rows of taller later pictures
