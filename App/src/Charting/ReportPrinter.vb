@@ -142,6 +142,7 @@ Partial Module ReportPrinter
                         ElseIf e.Size >= 26 Then
                             LayoutSettings.TwipsPerPoint = LayoutSettings.TwipsPerPoint * ((e.Size - 4) / e.Size)
                         End If
+                        e.Dispose()
                         ' CInt rounds to nearest with halves to even, so h = 10.9 and
                         ' TwipsPerPoint = 5 give CInt(53.5) = 54, before LineOffset is added.
                         LayoutSettings.MaxCount = CInt(h * LayoutSettings.TwipsPerPoint - 1)
