@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
         'calculate error degrees of freedom (uses knowledge of number parameters in Reduced model)
         DroppedTermsSS = 0#
         If (DroppedCount > 0) Then
-            For FirstRank = 1 To ItemCount
+            For FirstRank = 1 To DroppedCount
                 ' Each term adds n/4 times its value squared. For example, 16 samples and a value
                 ' of 0.5 add 1.
                 DroppedTermsSS = DroppedTermsSS + _sampleCount / 4 * EffectEstimates(OrderIndices(FirstRank)) * EffectEstimates(OrderIndices(FirstRank))
