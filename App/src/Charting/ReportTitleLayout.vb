@@ -21,7 +21,7 @@ Public Sub BuildDefaultTitles(ByRef Titles As ChartStructures.TitlesStructure)
    Titles.Title2(0).ResetLayout(2)
 
    Titles.Title1(1).Set(0, "")
-   Titles.Title2(1).ResetLayout(15)   ' Normality Tests to be placed in this window
+   Titles.Title1(1).ResetLayout(15)   ' Normality Tests to be placed in this window
    Titles.Title2(1).Set(0, "")
    Titles.Title2(1).ResetLayout(15)
    Titles.NumComments = 1
@@ -67,7 +67,7 @@ Public Sub BuildNumberedTitles(ByRef Titles As ChartStructures.TitlesStructure)
    Titles.Title2(0).ResetLayout(2)
 
    Titles.Title1(1).Set(0, "")
-   Titles.Title2(1).ResetLayout(15)   ' Normality Tests to be placed in this window
+   Titles.Title1(1).ResetLayout(15)   ' Normality Tests to be placed in this window
    Titles.Title2(1).Set(0, "")
    Titles.Title2(1).ResetLayout(15)
    Titles.NumComments = 1
