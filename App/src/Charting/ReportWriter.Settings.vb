@@ -186,7 +186,6 @@ Partial Friend NotInheritable Class ReportWriter
                 ' _momentIndex grows only for variables that parse above zero. Entries are
                 ' therefore packed from index 1 with no gaps, and index 0 stays unused.
                 _componentListB(_momentIndex).VarNumber = AdjustmentPass
-                _sectionStep = _sectionStep + 1
                 _componentListB(_momentIndex).Caption = ExportHelpers.BuildLabel(_componentCount, 0, 0, AdjustmentPass)
                 _componentListB(_momentIndex).BoundsText = Trim(ApplicationContexts(ColumnIndex + ColumnIndex + 1).Values(0))
                 BoundsParser.ParseBoundsSplitFirst(_componentListB(_momentIndex).BoundsText, _componentListB(_momentIndex).validRowsCount, _componentListB(_momentIndex).BoundLabels, _componentListB(_momentIndex).BoundValues, _comment)
@@ -251,7 +250,7 @@ Partial Friend NotInheritable Class ReportWriter
             _hasFinishDate = 0
             FooterEnabled = 0
         End If
-        ReDim FeatureRules(17)
+        ReDim FeatureRules(18)
         DateColumnIndex = 0
         DistanceDivisor = 0.0#
         For ColumnIndex = 1 To 17
