@@ -52,6 +52,7 @@ Partial Friend NotInheritable Class ReportWriter
                 Call ReportPrinter.Commit(Sheet)
                 Call ReportPrinter.SetPosition(Sheet, 1, 1)
             End If
+            FirstPassDone = 1
         Else
             Call ReportPrinter.Commit(Sheet)
         End If
