@@ -178,8 +178,8 @@ Partial Module ReportWriter3
 		Conf1.Upper = Math.Exp(LogRelRisk + TAlpha * SE)
 		Conf1.Lower = Math.Exp(LogRelRisk - TAlpha * SE)
 
-		Conf2.Upper = Conf2.Upper
-		Conf2.Lower = Conf2.Lower
+		Conf2.Upper = Conf1.Upper
+		Conf2.Lower = Conf1.Lower
 
 		Conf1.Value = RelRisk
 		Conf2.Value = RelRisk
