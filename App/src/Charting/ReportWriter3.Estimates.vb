@@ -69,8 +69,8 @@ Partial Module ReportWriter3
         Data.Log_RLow = Data.MHat - T * Data.LogSE
         Data.RHi = Math.Exp(Data.Log_RHi)
         Data.RLow = Math.Exp(Data.Log_RLow)
-        Data.OddsRatioLower = Data.RHi
-        Data.OddsRatioUpper = Data.RLow
+        Data.OddsRatioLower = Data.RLow
+        Data.OddsRatioUpper = Data.RHi
 
         'Odds ratio limits (without continuity correction)
         Data.OddsRatio.Lower = -1.7E+308
@@ -241,6 +241,7 @@ Partial Module ReportWriter3
         'f---converged root is OR limit
         Data.RHi = State.F
         If State.F <> 1 Then
+            Call MathKernels.Get_A0_B0_C0_D0(State)
             If State.C0 > 0 And State.Row1Total > 0 Then Data.g22 = State.A0 * State.Row2Total / (State.C0 * State.Row1Total)
         Else
             Data.g22 = 1
