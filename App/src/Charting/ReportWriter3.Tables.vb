@@ -84,6 +84,7 @@ Partial Module ReportWriter3
 
         ReportPrinter.Commit(doc)
         ReportPrinter.ApplyTabsToSelection(input.Ruler, doc)
+        ReportPrinter.SetPosition(doc, 1, 1)
 
         ' Kind 0 writes three seven-cell rows built from the input's labels, with UnitLabel
         ' appended to two header texts. Kinds 1 and 2 write the same two rows as WriteRulerTable.
