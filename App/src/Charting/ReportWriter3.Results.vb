@@ -634,15 +634,16 @@ Namespace Charting
                     BuildStatusReport(2, 14, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096311), 83, 2, dat, He)
                 Case 128
+                    BuildStatusReport(2, 14, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096346), 84, 2, dat, He)
 
                 Case 129
-                    BuildStatusReport(2, 8, dat, B, He)
+                    BuildStatusReport(2, 14, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 93, 2, dat, He)
                     Call HEco4BioDep(dat, He)
 
                 Case 130
-                    BuildStatusReport(2, 8, dat, B, He)
+                    BuildStatusReport(2, 14, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 94, 2, dat, He)
                     Call HEco4BioDep(dat, He)
 
