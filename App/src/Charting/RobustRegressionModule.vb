@@ -138,7 +138,7 @@ Module RobustRegressionModule
         End If
 
         ' find correction factor from average weight
-        If d.Rob.A > 0.0# Then
+        If d.Rob.A > 0.0# And S_X > 0.0# Then
             MaxPasses = d.NAX
             If d.Mdl.NoInt = 0 Then MaxPasses = MaxPasses + 1
             ' For example, with 3 terms, S_X = 50 and A = 0.8, Lambda = 1 + 3/50 * 0.25 / 0.8 =
@@ -149,7 +149,11 @@ Module RobustRegressionModule
         End If
 
         ' Compute the adjusted observations and assemble cross-product matrix
-        lambda = d.Rob.Lambda * d.Rob.MAD(k) / d.Rob.A
+        If d.Rob.A > 0.0# Then
+            lambda = d.Rob.Lambda * d.Rob.MAD(k) / d.Rob.A
+        Else
+            lambda = d.Rob.Lambda * d.Rob.MAD(k)
+        End If
 
         For RowNumber = 1 To d.NumRows.Used
 
