@@ -166,7 +166,7 @@ Partial Module RobustStatistics
             Case 7
                 upperFactor = MathHelper2.InverseNoncentralT( _
                         1.0# - spec.Alpha, degreesOfFreedom, noncentrality) / rootN
-                spec.LowerLimit = spec.Mean + upperFactor * spec.StdDev
+                spec.UpperLimit = spec.Mean + upperFactor * spec.StdDev
             Case 8
                 FindRankBounds(spec)
                 If spec.RankIndex = 0 Then
@@ -741,11 +741,11 @@ Partial Module RobustStatistics
         quarterPos = Int((total + 1) / 2.0F + 1.0F) / 2.0F
         ' quarterPos is Int((n + 1) / 2 + 1) / 2. For n = 10 it is 3, so the lower hinge is
         ' values(3) and the upper hinge is values(8). For n = 11 it is 3.5, so the lower hinge
-        ' averages values(3) and values(4). CInt rounds 3.5 to 4, which differs from dataIndex 3,
+        ' averages values(3) and values(4). Rounding 3.5 up gives 4, which differs from dataIndex 3,
         ' so the upper hinge averages values(9) and values(8).
         dataIndex = CInt(Int(quarterPos))
         lowerHinge = (values(CInt(Int(quarterPos))) + values(CInt(Int(quarterPos + 0.5)))) / 2.0#
-        roundedQuarter = CInt(quarterPos)
+        roundedQuarter = CInt(Int(quarterPos + 0.5))
         upperHinge = values(total - dataIndex + 1)
         If dataIndex <> roundedQuarter Then
             upperHinge = (upperHinge + values(total - dataIndex)) / 2.0#
