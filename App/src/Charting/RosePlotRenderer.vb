@@ -1596,6 +1596,9 @@ Partial Module RosePlotRenderer
                 border.Fill.Bounds.X = boundsLeft
                 border.Fill.Bounds.Y = boundsTop
             End If
+            If fillBrush IsNot Nothing Then
+                fillBrush.Dispose()
+            End If
             ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(border.Transparency), 1, border.Fill, fillBrush)
             outlinePen = New Pen(fillBrush, border.Style.Width)
             ChartHelpers.ApplyDashPattern(border.Style.Pattern.PatternChoice, outlinePen)
@@ -1603,7 +1606,9 @@ Partial Module RosePlotRenderer
                 canvas.DrawPie(outlinePen, boundsLeft, boundsTop, diameter, diameter, startAngle, sweepAngle)
             End Using
         End If
-        fillBrush.Dispose()
+        If fillBrush IsNot Nothing Then
+            fillBrush.Dispose()
+        End If
     End Sub
     ''' <summary>
     ''' Draws one histogram bar as a polygon between the base circle and baseRadius + radius. The
@@ -1694,6 +1699,9 @@ Partial Module RosePlotRenderer
                 border.Fill.Bounds.X = boundsLeft
                 border.Fill.Bounds.Y = boundsTop
             End If
+            If fillBrush IsNot Nothing Then
+                fillBrush.Dispose()
+            End If
             ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(border.Transparency), 1, border.Fill, fillBrush)
             outlinePen = New Pen(fillBrush, border.Style.Width)
             ChartHelpers.ApplyDashPattern(border.Style.Pattern.PatternChoice, outlinePen)
@@ -1702,7 +1710,9 @@ Partial Module RosePlotRenderer
                 canvas.DrawPolygon(outlinePen, borderPoints)
             End Using
         End If
-        fillBrush.Dispose()
+        If fillBrush IsNot Nothing Then
+            fillBrush.Dispose()
+        End If
     End Sub
     ''' <summary>
     ''' Moves a point by distance along an angle. The branches net to (d·cos a, d·sin a), the same
@@ -1871,6 +1881,12 @@ Partial Module RosePlotRenderer
                 circleFill.Bounds.Width = diameter + penWidth
                 circleFill.Bounds.X = boundsLeft - penWidth / 2.0
                 circleFill.Bounds.Y = boundsTop - penWidth / 2.0
+                If circleBrush IsNot Nothing Then
+                    circleBrush.Dispose()
+                End If
+                If circlePen IsNot Nothing Then
+                    circlePen.Dispose()
+                End If
                 ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(plot.MagnitudeCircles.Group(0).Transparency), 1, circleFill, circleBrush)
                 canvas.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
                 circleRect = New RectangleF(boundsLeft, boundsTop, diameter, diameter)
@@ -1879,8 +1895,12 @@ Partial Module RosePlotRenderer
                 canvas.DrawEllipse(circlePen, circleRect)
             End If
         Next circleIndex
-        circleBrush.Dispose()
-        circlePen.Dispose()
+        If circleBrush IsNot Nothing Then
+            circleBrush.Dispose()
+        End If
+        If circlePen IsNot Nothing Then
+            circlePen.Dispose()
+        End If
     End Sub
     ''' <summary>
     ''' Draws NumRadialAxes lines from the centre (or from the base circle in histogram mode) out to
@@ -1924,6 +1944,12 @@ Partial Module RosePlotRenderer
                 angle = axisIndex / plot.NumRadialAxes * 360.0 + plot.ReferenceAngle - plot.BinOffset
             End If
             ComputeRadialOffset(plot, angle, radius, startX, startY, endX, endY)
+            If axisBrush IsNot Nothing Then
+                axisBrush.Dispose()
+            End If
+            If axisPen IsNot Nothing Then
+                axisPen.Dispose()
+            End If
             ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(plot.RadialAxesLine.Group(0).Transparency), 1, axisFill, axisBrush)
             canvas.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             axisRect = New RectangleF(boundsLeft, boundsTop, diameter, diameter)
@@ -1996,6 +2022,12 @@ Partial Module RosePlotRenderer
             End Select
             ComputeTickPoint(plot, angle, radius, centerX, centerY, startOffset, startX, startY)
             ComputeTickPoint(plot, angle, radius, centerX, centerY, endOffset, endX, endY)
+            If tickBrush IsNot Nothing Then
+                tickBrush.Dispose()
+            End If
+            If tickPen IsNot Nothing Then
+                tickPen.Dispose()
+            End If
             ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(plot.ReferenceCircleMajorTickmarkFormat.Transparency), 1, tickFill, tickBrush)
             canvas.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             tickRect = New RectangleF(boundsLeft, boundsTop, diameter, diameter)
@@ -2063,6 +2095,12 @@ Partial Module RosePlotRenderer
                 End Select
                 ComputeTickPoint(plot, angle, radius, centerX, centerY, startOffset, startX, startY)
                 ComputeTickPoint(plot, angle, radius, centerX, centerY, endOffset, endX, endY)
+                If tickBrush IsNot Nothing Then
+                    tickBrush.Dispose()
+                End If
+                If tickPen IsNot Nothing Then
+                    tickPen.Dispose()
+                End If
                 ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(plot.ReferenceCircleMinorTickmarkFormat.Transparency), 1, tickFill, tickBrush)
                 canvas.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
                 tickRect = New RectangleF(boundsLeft, boundsTop, diameter, diameter)
@@ -2070,8 +2108,12 @@ Partial Module RosePlotRenderer
                 canvas.DrawLine(tickPen, startX, startY, endX, endY)
             Next minorIndex
         Next majorIndex
-        tickBrush.Dispose()
-        tickPen.Dispose()
+        If tickBrush IsNot Nothing Then
+            tickBrush.Dispose()
+        End If
+        If tickPen IsNot Nothing Then
+            tickPen.Dispose()
+        End If
     End Sub
     ''' <summary>
     ''' Places a point on a ray from the centre at distance radius + offset. A negative offset moves
@@ -2262,11 +2304,15 @@ Partial Module RosePlotRenderer
             Select Case plot.InteriorObjects
                 Case 2
                     ' Same radius rule as DrawMagnitudeCircles, so each label sits on its circle.
-                    ' A non-positive radius ends labelling for all remaining circles.
+                    ' A base circle of zero radius is skipped. Any other non-positive radius ends
+                    ' labelling for all remaining circles.
                     radius = plotScale * Math.Abs(plot.HistogramBasePercent / 100.0 * plot.InteriorObjectsRadius + magnitudeIndex / plot.NumMagnitudeCircles * (1.0 - plot.HistogramBasePercent / 100.0) * plot.InteriorObjectsRadius)
                 Case Else
                     radius = plotScale * Math.Abs(magnitudeIndex / plot.NumMagnitudeCircles * plot.InteriorObjectsRadius)
             End Select
+            If radius <= 0 AndAlso magnitudeIndex = 0 Then
+                Continue For
+            End If
             If radius <= 0 Then
                 Exit Sub
             End If
@@ -2590,7 +2636,7 @@ Partial Module RosePlotRenderer
         End If
         diameter = radius + radius
         boundsLeft = startX - radius
-        boundsTop = endX - radius
+        boundsTop = startY - radius
         lineFill.Bounds.Height = diameter + penWidth
         lineFill.Bounds.Width = diameter + penWidth
         lineFill.Bounds.X = boundsLeft - penWidth / 2.0
