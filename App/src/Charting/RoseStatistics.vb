@@ -509,6 +509,7 @@ Partial Module RoseStatistics
         Dim pairIndex, testIndex As Integer
         Dim sizes() As Integer
         Dim groupList() As Integer
+        Dim usedList() As Integer
         Dim sorted(,) As Double
         Dim CD() As Double
 
@@ -617,8 +618,8 @@ Partial Module RoseStatistics
                     ' The second interval uses one formula up to Rbar = 2/3 and another above it.
                     ' Both feed an arccos, so the same |limit| <= 1 rule applies.
                     If .Rbar <= 0.666667 Then
-                        limit = 2 * .R * .R - .validRowsCount * zValue
-                        limit = limit / .R / .R / (4 * .validRowsCount - zValue) * 2 * .validRowsCount
+                        limit = 2 * .R * .R - .validRowsCount * chiValue
+                        limit = Math.Sqrt(2 * .validRowsCount * limit / (4 * .validRowsCount - chiValue)) / .R
                     Else
                         limit = .validRowsCount * .validRowsCount - (.validRowsCount * .validRowsCount - .R * .R) * Math.Exp(chiValue / .validRowsCount)
                         limit = Math.Sqrt(Math.Abs(limit)) / .R
@@ -644,8 +645,8 @@ Partial Module RoseStatistics
                         alpha = 1 - RoseInfo.CAlpha
                         lowerChi = .validRowsCount * (1 - .Rbar) / MathHelper2.InverseChiSquare(alpha / 2, .validRowsCount - 1)
                         upperChi = .validRowsCount * (1 - .Rbar) / MathHelper2.InverseChiSquare(1 - alpha / 2, .validRowsCount - 1)
-                        .KappaCI.Lower = 1 + Math.Sqrt(1 + 3 * lowerChi) / (4 * lowerChi)
-                        .KappaCI.Upper = 1 + Math.Sqrt(1 + 3 * upperChi) / (4 * upperChi)
+                        .KappaCI.Lower = (1 + Math.Sqrt(1 + 3 * lowerChi)) / (4 * lowerChi)
+                        .KappaCI.Upper = (1 + Math.Sqrt(1 + 3 * upperChi)) / (4 * upperChi)
                     Else
                         .KappaCI.Lower = -1.7E+308
                         .KappaCI.Upper = -1.7E+308
@@ -774,10 +775,10 @@ Partial Module RoseStatistics
         ReDim RoseInfo.FTest(RoseInfo.NumPairs)
         ReDim RoseInfo.FTestProb(RoseInfo.NumPairs)
 
-        ' sizes and sorted are sized by numUsed but indexed by group number. Groups with data must
-        ' therefore be numbered 1..numUsed with no empty group among them.
-        ReDim sizes(numUsed)
-        ReDim sorted(numUsed, maxSize)
+        ' sizes and sorted are sized by the group count and indexed by group number. groupList
+        ' holds only the groups with data.
+        ReDim sizes(RoseInfo.NumGroups)
+        ReDim sorted(RoseInfo.NumGroups, maxSize)
 
         For j = 1 To RoseInfo.N
             i = Data(j).Group
@@ -787,11 +788,17 @@ Partial Module RoseStatistics
             sorted(i, sizes(i)) = Data(j).Radian
         Next
 
-        MatrixPrinter.SortRowsAscending(numUsed, sizes, sorted)
+        MatrixPrinter.SortRowsAscending(RoseInfo.NumGroups, sizes, sorted)
 
         ReDim groupList(numUsed)
-        For i = 1 To numUsed
-            groupList(i) = i
+        ReDim usedList(numUsed)
+        k = 0
+        For i = 1 To RoseInfo.NumGroups
+            If GroupStats(i).validRowsCount > 0 Then
+                k += 1
+                usedList(k) = i
+                groupList(k) = i
+            End If
         Next
 
         'Test of all the Groups
@@ -807,8 +814,8 @@ Partial Module RoseStatistics
             For l = k + 1 To numUsed
                 pairIndex += 1
                 ' Only the first two entries of groupList are read when the count is 2.
-                groupList(1) = k
-                groupList(2) = l
+                groupList(1) = usedList(k)
+                groupList(2) = usedList(l)
                 ' The count is passed ByRef, so it is set again before each call.
                 testIndex = 2
                 ComputeCircularRankTest(testIndex, groupList, sizes, sorted, RoseInfo.USValue(pairIndex), RoseInfo.USProb(pairIndex))
@@ -825,8 +832,10 @@ Partial Module RoseStatistics
 
             groupSize = GroupStats(i).validRowsCount
 
-            GroupStats(i).KuiperValue = -1.7E+308
-            GroupStats(i).KuiperProb = -1.7E+308
+            GroupStats(i).HodgesValue = -1.7E+308
+            GroupStats(i).HodgesProb = -1.7E+308
+            GroupStats(i).HodgesModValue = -1.7E+308
+            GroupStats(i).HodgesModProb = -1.7E+308
 
             If groupSize > 0 Then
 
@@ -973,7 +982,7 @@ Partial Module RoseStatistics
                     covar = (a3 + a1) / 2 - a1 * a2
                     varCos = (a2 + 1) / 2 - a1 * a1
 
-                    If varCos <> 0 And a2 <> 0 Then
+                    If varCos <> 0 And a2 <> 1 Then
                         varCos2 = (1 + a4) / 2 - a2 * a2 - covar / varCos * covar
                         varSin2 = (a1 - a4) / 2 - (a1 - a3) * (a1 - a3) / (1 - a2)
 
@@ -1445,7 +1454,7 @@ Partial Module RoseStatistics
                 petalWidth = halfWidth / Rose.NumGroups * 2
                 For i = 1 To Rose.NumPetals
 
-                    startAngle = RoseCount(1, i).Radian - halfWidth - petalWidth
+                    startAngle = RoseCount(1, i).Radian - halfWidth
 
                     For k = 1 To Rose.NumGroups
                         tempRadius = RoseCount(k, i).Count * radiusStep
