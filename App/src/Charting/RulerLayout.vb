@@ -118,8 +118,8 @@ Module RulerLayout
 
         ' The loop below writes TB(0) to TB(intdd - 2), one entry for each stop from intervals(2)
         ' on.
-        rulerauto.NumItems = intdd
-        rulerset.NumItems = intdd
+        rulerauto.NumItems = intdd - 1
+        rulerset.NumItems = intdd - 1
 
         'styles for minor and major range up down left right
         For i = 2 To intdd
@@ -290,8 +290,8 @@ Module RulerLayout
 
         Next
 
-        rulerauto.NumItems = intdd
-        rulerset.NumItems = intdd
+        rulerauto.NumItems = intdd - 1
+        rulerset.NumItems = intdd - 1
 
         'styles for minor and major range up down left right
         For i = 2 To intdd
