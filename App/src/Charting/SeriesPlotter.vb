@@ -160,7 +160,7 @@ Namespace Charting
                                     End If
                                 Next
                                 If yValues(innerLoop) = -1.7e+308 Then
-                                    yValues(innerLoop) = (prevValue + nextValue) / 2.0#
+                                    yValues(innerLoop) = prevValue / 2.0# + nextValue / 2.0#
                                 End If
                             ' Any other option carries the previous known value forward. If there
                             ' is none, it uses the next known value. With no known value at all,
@@ -211,7 +211,7 @@ Namespace Charting
                                     End If
                                 Next
                                 If xValues(innerLoop) = -1.7e+308 Then
-                                    xValues(innerLoop) = (prevValue + nextValue) / 2.0#
+                                    xValues(innerLoop) = prevValue / 2.0# + nextValue / 2.0#
                                 End If
                             Case Else
                                 prevValue = -1.7e+308
@@ -274,8 +274,10 @@ Namespace Charting
             ' correlation stays 0 from the ReDim.
             denominator = Sqrt(sumSqY * sumSqX)
             ' Limits the lag so at least 3 pairs remain at the widest lag. For example, 10 rows
-            ' and a requested lag of 20 give a lag of 7, with 3 pairs at lag ±7.
+            ' and a requested lag of 20 give a lag of 7, with 3 pairs at lag ±7. With fewer than 3
+            ' rows, only lag 0 is kept.
             If maxLag > (rowCount - 3) Then maxLag = rowCount - 3
+            If maxLag < 0 Then maxLag = 0
             ' Index lag + maxLag maps lags -maxLag..maxLag onto 0..2*maxLag.
             ReDim correlations(maxLag + maxLag)
             If denominator > 0.0# Then
