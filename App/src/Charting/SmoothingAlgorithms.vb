@@ -121,8 +121,8 @@ Namespace Charting
 			If itype = 1 Then
 				' Scales the factors to average one, e.g. npart=4 and a factor sum of 3.8
 				' multiplies each by 4/3.8.
-				n1 = npart / n1
 				If n1 <> 0.0# Then
+					n1 = npart / n1
 					ain = 1
 					Do While ain <= npart
 						ff(ain) = ff(ain) * n1
@@ -380,12 +380,12 @@ Namespace Charting
 						Exit Sub
 					End If
 					If iter >= itmax Then
-						alpha = p(1, 1)
+						alpha = p(ilo, 1)
 						If ndim >= 2 Then
-							beta = p(1, 2)
+							beta = p(ilo, 2)
 						End If
 						If ndim >= 3 Then
-							gamma = p(1, 3)
+							gamma = p(ilo, 3)
 						End If
 						Exit Sub
 					End If
