@@ -32,7 +32,7 @@ Partial Module HeuristicSearch
         For X1 = 2 To d.PopulationSize
 CheckInBounds:
             ' Out-of-range draws are rejected and drawn again at the label above.
-            R = d.Candidates(1) + (RandomSource.NextDouble() - 1) * d.InitialSpread * (d.MaxValue - d.MinValue)
+            R = d.Candidates(1) + (2 * RandomSource.NextDouble() - 1) * d.InitialSpread * (d.MaxValue - d.MinValue)
             If R < d.MinValue Or R > d.MaxValue Then GoTo CheckInBounds
             d.Candidates(X1) = R
             HypothesisTests.AccumulateTableProbability(d.Candidates(X1), e, d.Fitness(X1), J)

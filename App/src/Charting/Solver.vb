@@ -49,7 +49,7 @@ Module Solver
             s(i) = CType(s(1).Clone, StatTypes.FBIterType)
 
             For j = 1 To Dat.Row
-                tmp = s(1).Beta(j) + (RandomSource.NextDouble() - 1) * Dat.Bandwidth * _
+                tmp = s(1).Beta(j) + (2 * RandomSource.NextDouble() - 1) * Dat.Bandwidth * _
                              (Dat.Betas(j).UpperBound - Dat.Betas(j).LowerBound)
                 ' An out-of-bounds candidate is dropped, so that coordinate keeps the value copied
                 ' from s(1).
@@ -169,8 +169,8 @@ Module Solver
         ' FixedBound codes are 0 fixed, 1 free, -1 held at the upper bound and -2 held at the
         ' lower bound. End counts parameters with code 0. Any nonzero input first becomes free and
         ' is then clamped.
+        Msg = ""
         For i = 1 To Dat.Row
-            Msg = ""
             With Dat.Betas(i)
                 If .FixedBound <> 0 Then
                     .FixedBound = 1
@@ -358,6 +358,8 @@ NewIteration:
                                 StepLen = (.LowerBound - .FBeta) / .T
                             ElseIf .T > 0 Then
                                 StepLen = (.UpperBound - .FBeta) / .T
+                            Else
+                                StepLen = Dat.Upper
                             End If
                             If Dat.Lower >= StepLen Then
                                 Dat.Lower = StepLen

@@ -1055,10 +1055,10 @@ Module SurvivalFunctions
             For i = 1 To Series
                 For j = 1 To m
                     If j <= cg Then
-                        ' NextDouble is in [0, 1), so (NextDouble - 1) lies in [-1, 0). Every
-                        ' starting member therefore sits below the basic value by up to StepMove.
-                        ' With StepMove 0.5 and a basic value of 1.5, the range is [1.0, 1.5).
-                        Pop(i, j) = .wMLE.B(1, j) + (RandomSource.NextDouble() - 1) * StepMove
+                        ' NextDouble is in [0, 1), so (2 * NextDouble - 1) lies in [-1, 1). Every
+                        ' starting member therefore sits within StepMove of the basic value.
+                        ' With StepMove 0.5 and a basic value of 1.5, the range is [1.0, 2.0).
+                        Pop(i, j) = .wMLE.B(1, j) + (2 * RandomSource.NextDouble() - 1) * StepMove
                         ' The spread column is folded to non-negative because LogLikelihood
                         ' returns the -1.7E+308 sentinel whenever bv2 <= 0.
                         If j = 2 Then Pop(i, j) = Abs(Pop(i, j))

@@ -1019,10 +1019,9 @@ Namespace Charting
                 StepWeight = vr.Padding
                 CrossoverProb = vr.Spacing
                 For k = 1 To iterations
-                    ' NextDouble is in [0, 1), so the start candidates fall in the lower half,
-                    ' [LowerLimit, midpoint). For example, with limits 0 and 100, candidates fall
-                    ' in [0, 50).
-                    ThresholdEst(k) = (UpperLimit + LowerLimit) / 2.0# + (RandomSource.NextDouble() - 1.0#) * Bias
+                    ' NextDouble is in [0, 1), so the start candidates fall in [LowerLimit,
+                    ' UpperLimit). For example, with limits 0 and 100, candidates fall in [0, 100).
+                    ThresholdEst(k) = (UpperLimit + LowerLimit) / 2.0# + (2.0# * RandomSource.NextDouble() - 1.0#) * Bias
                     ' A candidate outside the allowed range is redrawn uniformly in [0, MaxVal).
                     If ThresholdEst(k) >= MaxVal Then
                         ThresholdEst(k) = MaxVal * RandomSource.NextDouble()
