@@ -83,6 +83,7 @@ Partial Module RegressionModule
                 If Len(arrayFile(0).FileIn) > 0 Then
                     If FileHelpers.OpenInputFile(arrayFile(0).FileIn) <> 0 Then
                         Call SpotProcessing.LoadFileRecord(arrayFile(0), Case1)
+                        If Case1 <> 0 Then Continue For
                         Call SpotProcessing.ProcessRecord(arrayFile(0))
                         MissingPattern = False
                         For Jt = 1 To ab.SelectedCount

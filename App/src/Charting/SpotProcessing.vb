@@ -58,6 +58,10 @@ Module SpotProcessing
                     If FileHelpers.FileExists(ma(0).FileIn) Then
                         Dim errflag As Integer
                         LoadFileRecord(ma(0), errflag)
+                        If errflag <> 0 Then
+                            Err.Description = ma(0).FileIn
+                            Err.Raise(33000)
+                        End If
                         gApp.m = ma(0).NumSpots
                         ReDim gApp.spotId(gApp.m)
                         ReDim gApp.sort(gApp.m)
@@ -314,6 +318,7 @@ Module SpotProcessing
             ' comparisons.
             p = 1
             spots.numMapped = 0
+            If gApp.m < 1 Then numPlain = 0
             For r = 1 To numPlain
                 found = 0
                 Do
@@ -485,6 +490,10 @@ Module SpotProcessing
                     If FileHelpers.FileExists(ma(0).FileIn) Then
                         Dim errflag As Integer
                         LoadFileRecord(ma(0), errflag)
+                        If errflag <> 0 Then
+                            Err.Description = ma(0).FileIn
+                            Err.Raise(33000)
+                        End If
                         gApp.m = ma(0).NumSpots
                         ReDim gApp.spotId(gApp.m)
                         ReDim gApp.sort(gApp.m)
