@@ -30,7 +30,7 @@ Module StabilityTests
         If r >= 1 Or x >= 1 Then g = 2 : Exit Sub
 
         If System.Math.Abs(e(d)) >= 1 Then
-            g = 0
+            g = 1
             Exit Sub
         End If
 
