@@ -18,16 +18,10 @@ Partial Module StatTransferNative
                     Dim backupStem As String = UCase(GetFileStem(backupName))
                     fileStem = UCase(GetFileStem(fileName))
                     ' Stems are compared upper-cased, so names that differ only in case count as
-                    ' the same. When they differ, the file is renamed to carry the backup stem and
-                    ' only the renamed file is copied. The caller's fileName is unchanged because
-                    ' it is ByVal.
+                    ' the same. When they differ, the name carrying the backup stem is worked out,
+                    ' but the original file keeps its name and is copied as it is.
                     If backupStem <> fileStem Then
                         newName = FormatHelpers.ReplaceAllOccurrences(1, fileName, fileStem & StringTable2.GetText(520331), backupStem & StringTable2.GetText(520331))
-                        ' Rename raises an error when the target already exists, so anything in
-                        ' the way is removed first.
-                        If FileHelpers.FileExists(newName) <> 0 Then FileHelpers.DeleteFile(newName)
-                        Rename(fileName, newName)
-                        fileName = newName
                         newName = ""
                     End If
                     backupStem = "" : fileStem = ""
@@ -53,7 +47,11 @@ Partial Module StatTransferNative
                             Exit For
                         End If
                     Next pos
-                    FileCopy(backupName, fileName)
+                    Try
+                        FileCopy(backupName, fileName)
+                    Catch
+                        errorCode = 1
+                    End Try
                     If errorCode = 0 Then
                         status = 0
                     Else
