@@ -285,6 +285,7 @@ Partial Module StatTypes
             Dim copy As TSLSType
             If AX IsNot Nothing Then copy.AX = DirectCast(AX.Clone(), Double(,))
             If Beta IsNot Nothing Then copy.Beta = DirectCast(Beta.Clone(), Double())
+            If BetaOLS IsNot Nothing Then copy.BetaOLS = DirectCast(BetaOLS.Clone(), Double())
             ' BetaStg1 and SbStg1 are two-dimensional, so Clone keeps both dimensions of the stage
             ' 1 tables.
             If BetaStg1 IsNot Nothing Then copy.BetaStg1 = DirectCast(BetaStg1.Clone(), Double(,))
@@ -300,6 +301,8 @@ Partial Module StatTypes
             If RowsNoMissing IsNot Nothing Then copy.RowsNoMissing = DirectCast(RowsNoMissing.Clone(), Integer())
             If TypeStr IsNot Nothing Then copy.TypeStr = DirectCast(TypeStr.Clone(), String())
             If VC IsNot Nothing Then copy.VC = DirectCast(VC.Clone(), Double(,))
+            If VCOLS IsNot Nothing Then copy.VCOLS = DirectCast(VCOLS.Clone(), Double(,))
+            If XZXI IsNot Nothing Then copy.XZXI = DirectCast(XZXI.Clone(), Double(,))
             ' y, yHat and Resid are Integer arrays, so Array.Clone copies their values fully.
             If y IsNot Nothing Then copy.y = DirectCast(y.Clone(), Integer())
             If yHat IsNot Nothing Then copy.yHat = DirectCast(yHat.Clone(), Integer())
@@ -323,6 +326,9 @@ Partial Module StatTypes
             copy.NumXivVars = NumXivVars
             copy.NumVenVars = NumVenVars
             copy.NumVars = NumVars
+            copy.NumRowsTotal = NumRowsTotal
+            copy.NumRowsAfterFilter = NumRowsAfterFilter
+            copy.NumRowsNoMissing = NumRowsNoMissing
             copy.Kex = Kex
             copy.Ken = Ken
             copy.Kiv = Kiv
@@ -350,12 +356,12 @@ Partial Module StatTypes
             copy.DFEOLS = DFEOLS
             copy.DFMOLS = DFMOLS
             copy.DFTOLS = DFTOLS
-            copy.XexVars = DirectCast(XexVars.Clone(), StatisticalTypes.FactorType())
-            copy.XivVars = DirectCast(XivVars.Clone(), StatisticalTypes.FactorType())
-            copy.VenVars = DirectCast(VenVars.Clone(), StatisticalTypes.FactorType())
-            copy.YVars = DirectCast(YVars.Clone(), StatisticalTypes.FactorType())
-            copy.Vars = DirectCast(Vars.Clone(), StatisticalTypes.FactorType())
-            copy.VT = DirectCast(VT.Clone(), ValueModule.ValueType())
+            If XexVars IsNot Nothing Then copy.XexVars = DirectCast(XexVars.Clone(), StatisticalTypes.FactorType())
+            If XivVars IsNot Nothing Then copy.XivVars = DirectCast(XivVars.Clone(), StatisticalTypes.FactorType())
+            If VenVars IsNot Nothing Then copy.VenVars = DirectCast(VenVars.Clone(), StatisticalTypes.FactorType())
+            If YVars IsNot Nothing Then copy.YVars = DirectCast(YVars.Clone(), StatisticalTypes.FactorType())
+            If Vars IsNot Nothing Then copy.Vars = DirectCast(Vars.Clone(), StatisticalTypes.FactorType())
+            If VT IsNot Nothing Then copy.VT = DirectCast(VT.Clone(), ValueModule.ValueType())
             Return copy
         End Function
     End Structure
@@ -549,6 +555,7 @@ Partial Module StatTypes
             copy.Precision = Precision
             copy.Format = Format
             copy.Label7 = Label7
+            copy.Prefix = Prefix
             copy.Suffix = Suffix
             ' Names is a String array; Array.Clone gives a new array, and its immutable strings
             ' can be shared.
@@ -656,6 +663,7 @@ Partial Module StatTypes
             copy.Weight = Weight
             copy.Bias = Bias
             copy.Coverage = Coverage
+            copy.Lambda = Lambda
             copy.Tau = Tau
             copy.Rho = Rho
             copy.Delta2 = Delta2
