@@ -787,11 +787,11 @@ For term = 1 To options.TermCount
                             probHF = 1.0#
                         End If
                         cells(5) = FormatHelpers.FormatNumber(probLower, StringTable2.GetText(802553))
-                        cells(6) = FormatHelpers.FormatNumber(probGG, StringTable2.GetText(802553))
-                        cells(7) = FormatHelpers.FormatNumber(probHF, StringTable2.GetText(802553))
+                        If probGG >= 0.0# Then cells(6) = FormatHelpers.FormatNumber(probGG, StringTable2.GetText(802553))
+                        If probHF >= 0.0# Then cells(7) = FormatHelpers.FormatNumber(probHF, StringTable2.GetText(802553))
                         If probLower < runOptions.Alpha Then cells(5) = cells(5) & StringTable2.GetText(181313)
-                        If probGG < runOptions.Alpha Then cells(6) = cells(6) & StringTable2.GetText(181313)
-                        If probHF < runOptions.Alpha Then cells(7) = cells(7) & StringTable2.GetText(181313)
+                        If probGG >= 0.0# And probGG < runOptions.Alpha Then cells(6) = cells(6) & StringTable2.GetText(181313)
+                        If probHF >= 0.0# And probHF < runOptions.Alpha Then cells(7) = cells(7) & StringTable2.GetText(181313)
 
                     End If
 
