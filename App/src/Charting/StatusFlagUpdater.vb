@@ -177,12 +177,12 @@ Friend NotInheritable Class StatusFlagUpdater
             ' exactly one of them.
             If (.Proc030 Or .Proc031 Or .Proc032 Or .Proc033 Or .Proc034 Or .Proc035 Or .Proc036 Or .Proc037 _
               Or .Proc038 Or .Proc039 Or .Proc040 Or .Proc041 Or .Proc042 Or .Proc043 Or .Proc049 Or .Proc050 _
-              Or .Proc051 Or .Proc063 Or .Proc064 Or .Proc065 Or .Proc072 Or .Proc073 Or .Proc074 Or .Proc079 _
+              Or .Proc051 Or .Proc063 Or .Proc064 Or .Proc065 Or .Proc071 Or .Proc072 Or .Proc073 Or .Proc079 _
               Or .Proc080 Or .Proc081 Or .Proc087 Or .Proc088 Or .Proc089 Or .Proc095 Or .Proc096 Or .Proc097 _
               Or .Proc098 Or .Proc099 Or .Proc099 Or .Proc100 Or .Proc101 Or .Proc102 Or .Proc103 Or .Proc104 _
               Or .Proc105 Or .Proc106 Or .Proc107 Or .Proc108 Or .Proc109 Or .Proc110 Or .Proc111 Or .Proc112 _
               Or .Proc118 Or .Proc119 Or .Proc120 Or .Proc135 Or .Proc136 Or .Proc137 Or .Proc144 Or .Proc145 _
-              Or .Proc146 Or .Proc151 Or .Proc152 Or .Proc143 Or .Proc153 Or .Proc159 Or .Proc160 Or .Proc161 _
+              Or .Proc151 Or .Proc152 Or .Proc143 Or .Proc153 Or .Proc159 Or .Proc160 Or .Proc161 _
               Or .Proc009 Or .Proc010 Or .Proc011 Or .Proc012 Or .Proc013 Or .Proc014 Or .Proc015 Or .Proc001 _
               Or .Proc004 Or .Proc006) <> 0 Then
                 .EFlag = 1 '### E
@@ -197,7 +197,7 @@ Friend NotInheritable Class StatusFlagUpdater
                 .RFlag = 1 '### R
             End If
             If (.Proc047 Or .Proc048 Or .Proc055 Or .Proc056 Or .Proc060 Or .Proc061 Or .Proc062 Or .Proc069 _
-             Or .Proc070 Or .Proc071 Or .Proc077 Or .Proc078 Or .Proc085 Or .Proc086 Or .Proc093 Or .Proc094 _
+             Or .Proc070 Or .Proc077 Or .Proc078 Or .Proc085 Or .Proc086 Or .Proc093 Or .Proc094 _
              Or .Proc116 Or .Proc117 Or .Proc124 Or .Proc125 Or .Proc127 Or .Proc128 Or .Proc130 Or .Proc131 _
              Or .Proc133 Or .Proc134 Or .Proc141 Or .Proc142 Or .Proc149 Or .Proc150 Or .Proc157 Or .Proc158 _
              Or .Proc165 Or .Proc166 Or .Proc022 Or .Proc023 Or .Proc024 Or .Proc025 Or .Proc026 Or .Proc027 _
