@@ -166,7 +166,7 @@ Partial Module StorageHelper
             '   Call subroutine for value sort
             BuildUniqueValues(rowCount, columnValues, valueInfo.DataType, valueInfo.ValOrder, uniqueCount, sortedValues)
             '   Assign values from sortedValues back to the column
-            For rowIndex = 1 To rowCount
+            For rowIndex = 1 To uniqueCount
                 matrix(column, rowIndex) = sortedValues(rowIndex)
             Next rowIndex
         End If
@@ -258,6 +258,7 @@ Partial Module StorageHelper
             ' front.
             If CStr(values(1)) = Nothing Then
                 uniqueCount = uniqueCount + 1
+                ReDim Preserve uniqueValues(valueCount)
                 uniqueValues(uniqueCount) = ""
             End If
         End If
@@ -268,8 +269,8 @@ Partial Module StorageHelper
             ' with no matching value adds nothing.
             orderCount = valueOrder.GetUpperBound(0)
             ' A size of orderCount + valueCount holds every value even if all of them also match
-            ' order entries. ReDim without Preserve starts a new empty array here.
-            ReDim uniqueValues(orderCount + valueCount)
+            ' order entries. ReDim Preserve keeps a blank already listed first.
+            ReDim Preserve uniqueValues(orderCount + valueCount)
             For orderIndex = 1 To orderCount
                 For valueIndex = 1 To valueCount
                     If StatisticsFunctions.AreVariantsEqual(dataKind, values(valueIndex), valueOrder(orderIndex)) Then
