@@ -70,7 +70,7 @@ Module SurvivalFunctions
                     End If
                 Case 7                   'Logistic
                     Z = (x - BV(1)) / BV(2)
-                    If Z < 300 Then Density = 1 / BV(2) / (1 + Exp(Z))
+                    If Z > -300 Then Density = 1 / BV(2) / (1 + Exp(-Z))
                 Case Else
                     Term = 1
             End Select
@@ -656,7 +656,7 @@ Module SurvivalFunctions
                                                         Else
                                                             expZ = Exp(300)
                                                         End If
-                                                        pdfN = Z - Temp1 - expZ - k
+                                                        pdfN = Z - Temp1 - expZ
                                                     End If
                                                 End If
                                         End Select
@@ -708,7 +708,7 @@ Module SurvivalFunctions
                                                 If Z < 300 Then
                                                     pdfN = -k - Temp1 + Z - 2 * Log(1 + Exp(Z))
                                                 Else
-                                                    pdfN = -Temp1 + Z - 2 * Z
+                                                    pdfN = -k - Temp1 + Z - 2 * Z
                                                 End If
                                             Case 2
                                                 ' cdf
@@ -965,7 +965,7 @@ Module SurvivalFunctions
                                 End Select
 
                             Case 3
-                                If .Time0 > 0 Then
+                                If .Time0 > 0 And (.Time + .Time0) / 2 - th > 0 Then
                                     ' Interval rows enter at the midpoint of Time0 and Time.
                                     Diff = (.Time + .Time0) / 2 - th
                                     Select Case pr.ShowErrorBars
