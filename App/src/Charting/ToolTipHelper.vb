@@ -18,12 +18,16 @@ Partial Module ToolTipHelper
       End Try
       ' Width and height are reduced by one so the border's right and bottom edges stay inside the
       ' bounds.
-      e.Graphics.DrawRectangle(New System.Drawing.Pen(ToolTipBorderColor), New System.Drawing.Rectangle(e.Bounds.X, e.Bounds.Y, e.Bounds.Width - 1, e.Bounds.Height - 1))
+      Using borderPen As New System.Drawing.Pen(ToolTipBorderColor)
+         e.Graphics.DrawRectangle(borderPen, New System.Drawing.Rectangle(e.Bounds.X, e.Bounds.Y, e.Bounds.Width - 1, e.Bounds.Height - 1))
+      End Using
 
       ' Lines are 1-based, and each one is drawn at its own stored position, font and colour.
       For i As Integer = 1 To RichToolTip.Count
-         e.Graphics.DrawString(RichToolTip.Lines(i).Text, RichToolTip.Lines(i).Font, New System.Drawing.SolidBrush(RichToolTip.Lines(i).Color), _
-            RichToolTip.Lines(i).X, RichToolTip.Lines(i).Y)
+         Using lineBrush As New System.Drawing.SolidBrush(RichToolTip.Lines(i).Color)
+            e.Graphics.DrawString(RichToolTip.Lines(i).Text, RichToolTip.Lines(i).Font, lineBrush, _
+               RichToolTip.Lines(i).X, RichToolTip.Lines(i).Y)
+         End Using
       Next
    End Sub
 
