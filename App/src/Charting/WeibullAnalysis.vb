@@ -513,6 +513,8 @@ Namespace Charting
             'INTERVAL-CENSORED (3)
             For k = 1 To vr.ShowAxis
                 With vr.Groups(k)
+                    .TMax = -1.7E+308
+                    .TMin = 1.7E+308
                     ' Each maximum starts at -1.7E+308 and each minimum at +1.7E+308, so the first
                     ' time of each type replaces both.
                     .TMaxFCensor = -1.7E+308
@@ -684,7 +686,7 @@ Namespace Charting
                         ' A right-censored row at the same time as this failure is counted as
                         ' passed before the rank is computed. DontSkip then stops that row from
                         ' adding its count to Last a second time.
-                        If j + 1 < n Then
+                        If j < n Then
                             If .Time = Row(j + 1).Time And Row(j + 1).Censor = 0 Then
                                 Last = Last + Row(j + 1).Count
                                 DontSkip = 1
@@ -880,7 +882,7 @@ Namespace Charting
                 sumxy = 0.0#
                 sumy2 = 0.0#
                 sumx2 = 0.0#
-                For m = 1 To GrandTotal
+                For m = 1 To vr.Groups(vr.ShowSymbols).N
                     With Row(m)
                         'only uncensored points with a positive count are used
                         If .Censor <> 0 And .Count > 0.0# Then
@@ -1069,8 +1071,8 @@ Namespace Charting
                         If RandomSource.NextDouble() > CrossoverProb Then
                             ThresholdStep = ThresholdStep + StepWeight * (ThresholdEst(Sample1) - ThresholdEst(Sample2))
                         End If
-                        If ThresholdStep >= MaxVal Then ThresholdStep = MaxVal * RandomSource.NextDouble()
-                        If ThresholdStep <= MinThreshold Then ThresholdStep = MaxVal * RandomSource.NextDouble()
+                        If ThresholdStep >= MaxVal Then ThresholdStep = MinThreshold + (MaxVal - MinThreshold) * RandomSource.NextDouble()
+                        If ThresholdStep <= MinThreshold Then ThresholdStep = MinThreshold + (MaxVal - MinThreshold) * RandomSource.NextDouble()
                         NewThresholdEst = ThresholdStep
                         'test the candidate threshold
                         NewR2 = GetThresholdCorrelation(NewThresholdEst, vr, Row)
@@ -1090,10 +1092,11 @@ Namespace Charting
                     If ChangeCount = 0 Then Exit For
                 Next iterp
 
-                ' Only the threshold is set from the best candidate. The wPP Shape and Scale still
-                ' hold the fit of the last candidate tried.
+                ' The threshold is set from the best candidate, and the wPP Shape and Scale are
+                ' refitted at that threshold.
                 vr.Groups(vr.ShowSymbols).wPP.Threshold.Value = ThresholdEst(topvalue)
                 vr.Groups(vr.ShowSymbols).wMLE.Threshold.Value = ThresholdEst(topvalue)
+                FitLinearRegression(vr, Row)
             Else
                 FitLinearRegression(vr, Row)
             End If
@@ -1150,7 +1153,7 @@ Namespace Charting
                     wPP.Mean = g + Math.Pow(10.0#, b + d * d * 2.30258509299405 / 2.0#)
                     wPP.median = g + Math.Pow(10.0#, b)
                     wPP.Mode = g + Math.Pow(10.0#, b - 2.30258509299405 * d * d)
-                    wPP.Variance = wPP.Mean * wPP.Mean * (Math.Pow(10.0#, 2.30258509299405 * d * d) - 1.0#)
+                    wPP.Variance = (wPP.Mean - g) * (wPP.Mean - g) * (Math.Pow(10.0#, 2.30258509299405 * d * d) - 1.0#)
                 Case 2
                     ' Natural-log lognormal, with b as the log location and d as the log scale.
                     wPP.Mean = g + Math.Exp(b + d * d / 2.0#)

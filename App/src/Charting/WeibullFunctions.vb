@@ -25,7 +25,7 @@ Partial Module WeibullFunctions
 				W.Mean = Threshold + 10 ^ (Shape + ((Scale * Scale * 2.30258509299405) / 2))
 				W.Median = Threshold + 10 ^ (Shape)
 				W.Mode = Threshold + 10 ^ (Shape - 2.30258509299405 * Scale * Scale)
-				W.Variance = W.Mean * W.Mean * (10 ^ (2.30258509299405 * Scale * Scale) - 1)
+				W.Variance = (W.Mean - Threshold) * (W.Mean - Threshold) * (10 ^ (2.30258509299405 * Scale * Scale) - 1)
 			Case Else
 				W.Mean = Threshold + Shape
 				W.Median = Threshold + Shape
@@ -173,7 +173,7 @@ Partial Module WeibullFunctions
 				X = Data(R).Time - Weib.Groups(G).wPP.Threshold.Value
 				If X > 0 Then
 					Data(R).Y = Log(X)
-					If R + 1 < N Then
+					If R < N Then
 						' A censored row tied with this failure is counted as already removed
 						' before the failure's rank increment. TValue stops it being counted again
 						' on its own turn.
