@@ -114,6 +114,7 @@ Partial Module WeibullCalculations
 			If (System.Math.Abs(x1 - x2) < tol) Then Exit For
 		Next
 L5059:
+		L1 = BetaScoreFunction(L3, meanLog1, meanLog2, L2)
 		' L2 is set only through BetaScoreFunction and is stored as P.
 		settings.Groups(Algorithm).wMLE.P.Value = L2
 		settings.Groups(Algorithm).wMLE.Q.Value = L3
@@ -190,7 +191,7 @@ L5059:
 			With rows(j)
 				settings.Groups(algorithm).Nxy = settings.Groups(algorithm).Nxy + 1
 				.Y = .Time
-				If (j + 1) < rowCount Then
+				If (j + 1) <= rowCount Then
 					If (.Time = rows(j + 1).Time) And (rows(j + 1).Censor = 0) Then
 						priorCount = priorCount + rows(j + 1).Count
 						tieFlag = 1
@@ -202,7 +203,7 @@ L5059:
 				' X is the beta quantile of the plotting position on the 0..1 scale, not mapped
 				' back to time.
 				.X = MathHelper2.InverseIncompleteBeta(WeibullFunctions.ComputePlottingPosition(settings.ShowBars, adjustedRank, totalCount), p, q)
-				priorCount = priorCount + .Count
+				If Not ((j > 1) AndAlso (rows(j - 1).Time = .Time) AndAlso (.Censor = 0)) Then priorCount = priorCount + .Count
 			End With
 		Next
 	End Sub
