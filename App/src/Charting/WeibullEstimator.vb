@@ -45,7 +45,7 @@ Module WeibullEstimator
                         ' A following Censor = 0 row at the same time is counted before this
                         ' point's rank. The flag then stops that row being counted again on the
                         ' next pass.
-                        If ((I + 1 < N) AndAlso (.Time = WRT(I + 1).Time And WRT(I + 1).Censor = 0)) Then
+                        If ((I < N) AndAlso (.Time = WRT(I + 1).Time And WRT(I + 1).Censor = 0)) Then
                             TempT = TempT + WRT(I + 1).Count
                             flag = 1
                         End If
@@ -89,14 +89,14 @@ Module WeibullEstimator
     Public Sub ComputeSummaryStatistics(ByRef wPP As StatisticalRecords.WeibullParmsType)
         Dim square As Double
 
-        wPP.Mean = wPP.Threshold.Value + wPP.Scale.Value * wPP.Shape.Value
+        wPP.Mean = wPP.Threshold.Value + wPP.Scale.Value * MathHelper2.GammaFunction(1.0# + 1.0# / wPP.Shape.Value)
         square = wPP.Scale.Value * wPP.Scale.Value
-        wPP.Variance = square * wPP.Shape.Value
+        wPP.Variance = square * (MathHelper2.GammaFunction(1.0# + 2.0# / wPP.Shape.Value) - MathHelper2.GammaFunction(1.0# + 1.0# / wPP.Shape.Value) ^ 2)
 
 
         ' A shape of 1 or below puts the mode at the threshold.
         If (wPP.Shape.Value > 1.0#) Then
-            wPP.Mode = wPP.Scale.Value * (wPP.Shape.Value - 1.0#) + wPP.Threshold.Value
+            wPP.Mode = wPP.Scale.Value * ((wPP.Shape.Value - 1.0#) / wPP.Shape.Value) ^ (1.0# / wPP.Shape.Value) + wPP.Threshold.Value
         Else
             wPP.Mode = wPP.Threshold.Value
         End If
