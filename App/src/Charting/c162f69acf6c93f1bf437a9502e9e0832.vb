@@ -74,6 +74,7 @@ Public Structure ScatPlotMakeType
         Y.ShowSurvivalCL = ShowSurvivalCL
         Y.ShowSurvival = ShowSurvival
         Y.SLab = SLab
+        Y.Title2 = Title2
         Y.TrendLine = TrendLine
         Y.VDecimalActive = VDecimalActive
         Y.VdecimalValue = VdecimalValue
