@@ -620,8 +620,22 @@ Partial Public Structure ScatterPlotType
         f = f & e & Line45FillActive.ToString
         f = f & e & Line45FillDirection.ToString
         f = f & e & Line45FillTransparency.ToString
+        f = f & ErrBarFields(YErrBar, e)
+        f = f & ErrBarFields(XErrBar, e)
+        f = f & e & RawDataSymbols.Serialize()
         '
         Return f
+    End Function
+
+    ''' <summary>
+    ''' Writes one error-bar group in the field order Deserialize reads it, each field prefixed by e.
+    ''' </summary>
+    Private Shared Function ErrBarFields(ByVal b As ScatErrorBarStructure, ByVal e As String) As String
+        Return e & b.Version.ToString & e & b.Active.ToString & e & b.ShowErrorBars.ToString &
+            e & b.CenterType.ToString & e & b.RawDataLoc.ToString & e & b.ErrorBarType.ToString &
+            e & b.ErrorBarTypeMedian.ToString & e & b.Multiplier & e & b.CILevel &
+            e & b.PercentileLow & e & b.PercentileHigh & e & b.Line.Serialize() &
+            e & b.Direction.ToString & e & b.ShowCrossBars.ToString & e & b.CrossbarPercentWidth.ToString
     End Function
 
 End Structure
