@@ -23,6 +23,7 @@ Partial Friend NotInheritable Class ImportForm
                     ' The title column takes the data column's width so the two stay aligned.
                     .VarInfoSheet.Columns(Col).Width = .DataSheet.Columns(Col).Width
                 Next Col
+                .FpSpread1.ResumeLayout()
             Catch exp As Exception
                 ' If sizing fails, all widths and heights go back to their defaults rather than
                 ' staying partly fitted.
