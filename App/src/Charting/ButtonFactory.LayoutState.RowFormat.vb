@@ -55,7 +55,7 @@ Partial Public Structure LayoutState
     Public Function FormatRange(ByVal text As String, Optional ByVal exclusions As String = "") As String
         Dim lines(0), fields(0) As String
         Dim convert As Boolean
-        Dim leadingTab, trailingTab As Boolean
+        Dim leadingTab, trailingTab, hasField As Boolean
         Dim lineCount As Int32, fieldCount As Int32, exclusionCount As Int32, result As String, excluded(0) As String
         ' Only one leading and one trailing separator are stripped; both are restored at the end.
         If Left(text, 1) = StringTable2.GetText(76844) Then
@@ -70,9 +70,11 @@ Partial Public Structure LayoutState
         lineCount = LineParser.GetColumnCount(text, StringTable2.GetText(37146), lines)
         For n1 As Int32 = 1 To lineCount
             fieldCount = LineParser.SplitFields(lines(n1), fields)
+            hasField = False
             For c1 As Int32 = 1 To fieldCount
                 ' Empty fields are skipped along with their separator.
                 If fields(c1) <> "" Then
+                    If hasField Then result &= StringTable2.GetText(50052)
                     convert = True
                     For c2 As Int32 = 1 To exclusionCount
                         If fields(c1) = excluded(c2) Then convert = False
@@ -83,7 +85,7 @@ Partial Public Structure LayoutState
                         result &= StringTable2.GetText(171998) & Math.Abs(CInt(fields(c1)))
                     Else : result &= fields(c1)
                     End If
-                    result &= If(c1 < fieldCount, StringTable2.GetText(50052), "")
+                    hasField = True
                 End If
             Next
             result &= If(n1 < lineCount, StringTable2.GetText(37146), "")
