@@ -127,12 +127,14 @@ Partial Module LineRenderer
                 ' edge.
                 gfx.FillEllipse(circleBrush, circleRect)
                 If symbol.BorderWidth > 0 Then
+                    circleBrush.Dispose()
                     circleBrush = New SolidBrush(Color.FromArgb(TransparencyToAlpha(symbol.BorderColorTransparency), symbol.BorderColor))
                     circlePen = New Pen(circleBrush, symbol.BorderWidth)
                     Using circlePen
                         gfx.DrawEllipse(circlePen, circleRect)
                     End Using
                 End If
+                circleBrush.Dispose()
 
 
             ' Case ... To ... matches every enum value lying numerically between the two members.
@@ -255,6 +257,7 @@ Partial Module LineRenderer
                 CalculatePolygonPoints(pointCount, startAngle, starRadius, centerX, centerY, starPoints)
                 gfx.FillPolygon(starBrush, starPoints)
                 If symbol.BorderWidth > 0 Then
+                    starBrush.Dispose()
                     starBrush = New SolidBrush(Color.FromArgb(TransparencyToAlpha(symbol.BorderColorTransparency), symbol.BorderColor))
                     starPen = New Pen(starBrush, symbol.BorderWidth)
                     Using starPen
@@ -306,7 +309,7 @@ Partial Module LineRenderer
                 fill.Bounds.Y = diamondTop
 
 
-                CreateFillBrush(TransparencyToAlpha(symbol.FillTransparency), 1, fill, diamondBrush)
+                CreateFillBrush(TransparencyToAlpha(symbol.FillTransparency), diamondFillMode, fill, diamondBrush)
                 gfx.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
                 'Calculate the polygon points
                 CalculatePolygonPoints(diamondPointCount, outerAngle, outerRadius, centerX, centerY, outerPoints)
@@ -345,6 +348,7 @@ Partial Module LineRenderer
 
                 gfx.FillPolygon(diamondBrush, diamondPoints)
                 If symbol.BorderWidth > 0 Then
+                    diamondBrush.Dispose()
                     diamondBrush = New SolidBrush(Color.FromArgb(TransparencyToAlpha(symbol.BorderColorTransparency), symbol.BorderColor))
                     diamondPen = New Pen(diamondBrush, symbol.BorderWidth)
                     Using diamondPen
