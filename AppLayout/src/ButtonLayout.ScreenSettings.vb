@@ -324,7 +324,6 @@ ByRef layout As LabelLayout.PanelState)
                     .Add(170, 150, True)
 
                     values(18) = .BuildHeading(StringTable.Lookup(564322))
-                    .PushState()
 
                     .SetBounds(120, 60)
                     values(21) = .AddInput(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(564405), StringTable.Lookup(559391))
