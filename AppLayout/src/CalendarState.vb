@@ -9,8 +9,10 @@ Partial Module CalendarState
 		SharedState.Store.Suffix = StringTable.Lookup(298931)
 		SharedState.ScreenMetrics.DesignDpiX = 120
 		SharedState.ScreenMetrics.DesignDpiY = 120
-		SharedState.ScreenMetrics.DpiX = My.Forms.PanelForm.CreateGraphics().DpiX
-		SharedState.ScreenMetrics.DpiY = My.Forms.PanelForm.CreateGraphics().DpiY
+		Using dpiGraphics As System.Drawing.Graphics = My.Forms.PanelForm.CreateGraphics()
+			SharedState.ScreenMetrics.DpiX = dpiGraphics.DpiX
+			SharedState.ScreenMetrics.DpiY = dpiGraphics.DpiY
+		End Using
 		' At 120 dpi both factors are 1.03, not 1. At 144 dpi they are 1.03 * 144 / 120 = 1.236.
 		SharedState.ScreenMetrics.ScaleX = 1.03 * SharedState.ScreenMetrics.DpiX / SharedState.ScreenMetrics.DesignDpiX
 		SharedState.ScreenMetrics.ScaleY = 1.03 * SharedState.ScreenMetrics.DpiY / SharedState.ScreenMetrics.DesignDpiY
