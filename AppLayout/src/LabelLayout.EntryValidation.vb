@@ -37,6 +37,7 @@ Partial Module LabelLayout
 							' numbers are still split into items. The widening is done on the
 							' object from CloneObject, not on field, because TryParseEntry takes
 							' field ByRef.
+							errorMsg = ""
 							unbounded = CType(ObjectUnwrapper.CloneObject(field), SharedTypes.PanelObjType)
 							unbounded.RangeMin = Double.MinValue
 							unbounded.RangeMax = Double.MaxValue
@@ -66,6 +67,7 @@ Partial Module LabelLayout
 				Select Case entryType
 					Case PASS_15.Enums._ParmEntryType.List, PASS_15.Enums._ParmEntryType.Series
 						If Not parsed Then
+							errorMsg = ""
 							unbounded = CType(ObjectUnwrapper.CloneObject(field), SharedTypes.PanelObjType)
 							unbounded.RangeMin = Double.MinValue
 							unbounded.RangeMax = Double.MaxValue
