@@ -217,6 +217,7 @@ Friend Module LayoutBuilder2
                 i(156) = j.AddChoice(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(600408), StringTable.Lookup(255454))
                 i(154) = j.AddChoice(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(564861), StringTable.Lookup(559413))
                 i(157) = j.AddChoice(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(564890), StringTable.Lookup(559391))
+                j.PopState()
 
             ' Designs 233 and 234 share one body. Each inner Select lists exactly these two ids. A
             ' third id added to this Case would get no i(1) row and would leave m at 0, unless
