@@ -137,6 +137,7 @@ Partial Module LayoutBuilder9
             StringTable.Lookup(740447) & 50 + cellIndex + 6 & StringTable.Lookup(740447) & 60 + cellIndex + 6 & StringTable.Lookup(740447) & 70 + cellIndex + 6 &
             StringTable.Lookup(740447) & 80 + cellIndex + 6 & StringTable.Lookup(740447) & 90 + cellIndex + 6 & StringTable.Lookup(740447) & 160 + cellIndex + 6 &
             StringTable.Lookup(740447) & 180 + cellIndex + 6 & StringTable.Lookup(740447) & 190 + cellIndex + 6 &
+            StringTable.Lookup(740447) & 200 + cellIndex + 6 &
             StringTable.Lookup(740447) & 230 + cellIndex + 6 &
             StringTable.Lookup(740447) & 250 + cellIndex + 6 & StringTable.Lookup(740447) & 280 + cellIndex + 6 & StringTable.Lookup(78786)
         Next
