@@ -189,7 +189,7 @@ Module LayoutScreens
                 labels(300) = panel.BuildHeading(ResourceStrings.Lookup(563854))
                 labels(20) = panel.AddButton(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(563923), ResourceStrings.Lookup(559391))
                 labels(408) = panel.AddButton(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(563923), ResourceStrings.Lookup(559413))
-                labels(22) = panel.AddButton(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(563990), ResourceStrings.Lookup(563965))
+                labels(22) = panel.AddButton(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(563944), ResourceStrings.Lookup(563965))
 
                 labels(443) = panel.AddButton(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(563990), ResourceStrings.Lookup(564011))
 
