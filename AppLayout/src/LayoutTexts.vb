@@ -683,7 +683,7 @@ Module LayoutTexts
 
                 fv(305) = c.BuildHeading(ResourceStrings.Lookup(725420))
                 ' Case 322 uses the OddsRatio tool button instead of StdDev.
-                fv(310) = c.AddToolButton(_ToolButton.OddsRatio)
+                fv(123) = c.AddToolButton(_ToolButton.OddsRatio)
                 fv(4) = c.AddRange(_RangeType.Prop01, ResourceStrings.Lookup(725461), ResourceStrings.Lookup(37082), 1563, 3453)
 
                 c.Add(185, 60)
