@@ -413,7 +413,7 @@ Module PageBuilder
                 keys(311) = panel.AddListEntry(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(631304), 1, 234, 3276)
                 keys(312) = panel.AddListEntry(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(631309), 1, 234, 3276)
                 keys(314) = panel.AddListEntry(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(761545), 0, 234, 3276)
-                keys(316) = panel.AddListEntry(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(761860), 0, 234, 3275)
+                keys(316) = panel.AddListEntry(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(761860), 0, 234, 3276)
                 keys(339) = panel.AddListEntry(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(559710), 1, 234, 3276)
                 keys(340) = panel.AddListEntry(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(761564), 0, 234, 3276)
                 keys(19) = panel.BuildHeading(StringTable.Lookup(564588))
