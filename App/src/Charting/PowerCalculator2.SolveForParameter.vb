@@ -77,7 +77,7 @@ Partial Module PowerCalculator2
             End If
         Else
             If P0 = -1.7E+308 Or P1 = -1.7E+308 Then
-                P0 = -1.7E+308
+                Parm = -1.7E+308
                 Return
             End If
             Select Case WhichParm
