@@ -100,9 +100,9 @@ Partial Module PageUtilities
 
     '===================================================================================
     Public Sub IndexActiveItems()
-        ' ReDim clears earlier contents; index 0 gets the count, so at most 20 records with
-        ' Status 1 fit.
-        ReDim SharedState.IndexBuffer(20)
+        ' ReDim clears earlier contents; index 0 gets the count, and the buffer holds at least
+        ' 20 entries and never fewer than the number of slots.
+        ReDim SharedState.IndexBuffer(Math.Max(20, SharedState.SlotCount))
         Dim count As Integer = 0
         Dim n As Integer, j As Integer, k As Integer
         For n = 1 To SharedState.SlotCount
