@@ -249,6 +249,7 @@ Module ReportLayoutModule
                 items(310) = panel.AddOption(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(564426), ResourceStrings.Lookup(559413))
                 panel.PopState()
 
+                panel.PushState()
                 panel.SetRange(200, 40, 60)
                 items(311) = panel.AddOption(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(564447), ResourceStrings.Lookup(632109))
                 items(312) = panel.AddOption(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(564447), ResourceStrings.Lookup(565701))
