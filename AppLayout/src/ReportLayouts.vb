@@ -275,6 +275,7 @@ Module ReportLayouts
                 entries(10) = panel.AddControl(_ButtonType.List_42, ResourceStrings.Lookup(669846), ResourceStrings.Lookup(669867) & panel.NormalizeSelection("Fail", ""), 140)
 
                 panel.PushState()
+                panel.PushState()
 
                 ' The range is derived from the current Indent and Margin, so this block moves
                 ' with any change to them.
