@@ -301,7 +301,6 @@ Module ResourceTableBuilder
                 items(0 + 5) = panel.AddRangeInput(_RangeType.Power, StringTable.Lookup(674288), StringTable.Lookup(559404), 1286, 2903)
                 items(0 + 4) = panel.AddRangeInput(_RangeType.Alpha, StringTable.Lookup(559413), StringTable.Lookup(559426), 311, 1029)
                 items(0 + 293) = panel.BuildHeading(StringTable.Lookup(315051))
-                items(0 + 293) = panel.BuildHeading(StringTable.Lookup(315051))
                 part1 = StringTable.Lookup(630386)
                 part2 = StringTable.Lookup(644130)
                 part3 = StringTable.Lookup(644165)
