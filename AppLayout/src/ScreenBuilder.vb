@@ -258,12 +258,13 @@ Module ScreenBuilder
                 LabelLayout.AddRowWithOptions(1866, _Lbls, _Structure, 150, LabelLayout.ControlIds.LabelStyle.Compact)
                 _Structure.Add(170, 150, True)
                 _Lbls(18) = _Structure.BuildHeading(ResourceStrings.Lookup(564322))
-                ' Unlike the same block in case 249, these columns have no StoreState or
-                ' RestoreStored around them. Heading 19 comes straight after the third column.
+                ' As in the same block in case 249, these columns use StoreState and
+                ' RestoreStored around them. Heading 19 comes after RestoreStored.
                 _Structure.PushState()
                 _Structure.SetBounds(60, 60)
                 _Lbls(21) = _Structure.Create_Button(_ButtonType.ListBox, ResourceStrings.Lookup(564405), ResourceStrings.Lookup(559391))
                 _Lbls(310) = _Structure.Create_Button(_ButtonType.ListBox, ResourceStrings.Lookup(564426), ResourceStrings.Lookup(559413))
+                _Structure.StoreState()
                 _Structure.PopState()
                 _Structure.SetRange(210, 60, 60)
                 _Lbls(311) = _Structure.Create_Button(_ButtonType.ListBox, ResourceStrings.Lookup(564447), ResourceStrings.Lookup(619179))
@@ -272,6 +273,7 @@ Module ScreenBuilder
                 _Structure.SetRange(390, 117, 60)
                 _Lbls(339) = _Structure.Create_Button(_ButtonType.ListBox, ResourceStrings.Lookup(564447), ResourceStrings.Lookup(564499))
                 _Lbls(340) = _Structure.Create_Button(_ButtonType.ListBox, ResourceStrings.Lookup(564534), ResourceStrings.Lookup(564555))
+                _Structure.RestoreStored()
                 _Lbls(19) = _Structure.BuildHeading(ResourceStrings.Lookup(564588))
                 _Structure.PushState()
                 _Structure.SetBounds(100, 140)
