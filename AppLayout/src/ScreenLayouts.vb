@@ -313,7 +313,7 @@ Module ScreenLayouts
 				designPanelName(293) = boxHead.BuildHeading(StringTable.Lookup(315051))
 				designPanelName(6) = boxHead.AddRange(_RangeType.NGroup, StringTable.Lookup(255454), StringTable.Lookup(2002), 1794, 3427)
 				designPanelName(294) = boxHead.BuildHeading(StringTable.Lookup(559948))
-				designPanelName(5) = boxHead.AddRange(_RangeType.CohenD, StringTable.Lookup(759531), StringTable.Lookup(323996), 1793, 3676)
+				designPanelName(5) = boxHead.AddRange(_RangeType.CohenH, StringTable.Lookup(759531), StringTable.Lookup(323996), 1793, 3676)
 				boxHead.Deactivate()
 				designPanelName(325) = boxHead.AddList(_ButtonType.ListBox, StringTable.Lookup(759531), 1, 1789, 603, "", 110)
 				boxHead.Activate()
