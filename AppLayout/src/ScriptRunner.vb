@@ -391,6 +391,11 @@ Friend Module ScriptRunner
             ' CurrentStep is advanced before each step is read. A jump that sets CurrentStep to a
             ' label step therefore resumes at the step after that label.
             scheme.CurrentStep = scheme.CurrentStep + 1
+            ' Past the last step the run ends and the last focused step stays current.
+            If scheme.CurrentStep > scheme.StepCount Then
+                scheme.CurrentStep = scheme.LastStep
+                Exit Do
+            End If
             Select Case scheme.Steps(scheme.CurrentStep).StepType
                 Case 1
                     If objs(scheme.Steps(scheme.CurrentStep).Target).Enabled = 1 Then
