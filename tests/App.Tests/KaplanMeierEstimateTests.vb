@@ -21,4 +21,27 @@ Public Class KaplanMeierEstimateTests
         Assert.Equal(4.0 / 15.0 * Math.Sqrt(0.05 + 2.0 / 3.0), rows(3).ST.SE, 9)
         Assert.Equal(0.0, rows(4).ST.Value, 9)
     End Sub
+
+    <Fact>
+    Public Sub HazardTestsTakeAFailureThatEntersAtItsOwnTime()
+        ' Group 1: a death at 1 and a censoring at 2, both entering at 0. Group 2: one subject who
+        ' enters at 5 and dies at 5, so nobody is at risk at that time. Only the death at 1 adds to
+        ' the pair's counts: observed 1, expected 2 * 1 / 2 = 1.
+        Dim rows(3) As ChartDataModule.KMRowType
+        Dim times() As Double = {0, 1, 2, 5}
+        Dim entries() As Double = {0, 0, 0, 5}
+        Dim censor() As Integer = {0, 1, 0, 1}
+        Dim groups() As Integer = {0, 1, 1, 2}
+        For i As Integer = 1 To 3
+            rows(i).Time = times(i) : rows(i).Time0 = entries(i) : rows(i).Censor = censor(i)
+            rows(i).Count = 1 : rows(i).GroupNum = groups(i)
+        Next i
+        Dim km As ChartDataModule.KMType
+        km.N = 3 : km.NumGroups = 2 : km.ZAlpha = 1.96
+        Using panel As New BRAVATRO.PanelFrm()
+            KaplanMeierAnalysis.ComputeHazardRatios(km, rows, panel)
+        End Using
+        Assert.Equal(1.0, km.HazardStrata(1, 2).ObservedA, 9)
+        Assert.Equal(1.0, km.HazardStrata(1, 2).ExpectedA, 9)
+    End Sub
 End Class
