@@ -44,4 +44,35 @@ Public Class KaplanMeierEstimateTests
         Assert.Equal(1.0, km.HazardStrata(1, 2).ObservedA, 9)
         Assert.Equal(1.0, km.HazardStrata(1, 2).ExpectedA, 9)
     End Sub
+
+    <Fact>
+    Public Sub HazardTableLeavesAGroupWithoutFailuresBlank()
+        ' At time 2 group A has its death at 1 behind it (cumulative hazard 0.3125); group B has
+        ' only censored rows, so its hazard cells stay empty instead of repeating A's.
+        Dim r(4) As ChartDataModule.KMRowType
+        Dim times() As Double = {0, 1, 2, 3, 4}
+        Dim censor() As Integer = {0, 1, 0, 0, 0}
+        Dim groups() As Integer = {0, 1, 1, 2, 2}
+        For i As Integer = 1 To 4
+            r(i).Time = times(i) : r(i).Censor = censor(i) : r(i).GroupNum = groups(i) : r(i).Risk = 5 - i
+        Next i
+        r(1).HT.Value = 0.3125 : r(1).HT.SE = 0.0625 : r(1).HT.Lower = 0.1875 : r(1).HT.Upper = 0.4375
+        Dim so As ChartDataModule.KMType
+        so.N = 4 : so.NumGroups = 2 : so.NumRelTimes = 1 : so.RelTimes = New Double() {0, 2}
+        so.GOrder = New Integer() {0, 1, 2} : so.GroupLabels = New String() {"", "A", "B"}
+        so.GroupLastObs = New Integer() {0, 2, 4}
+        so.FmtTime = "0" : so.FmtPct = "0.0000" : so.CLAlphaStr = "95"
+        Dim body(11) As PlotData.RulerType
+        Dim head As PlotData.HeType = Report("Survival")
+        Dim maxRows As Integer = ReportSettings.MaxRows
+        ReportSettings.MaxRows = 100
+        Dim text As String
+        Try
+            text = ReportText(Sub(panel) KaplanMeierAnalysis.WriteSection(6, so, r, Nothing, body, head, panel))
+        Finally
+            ReportSettings.MaxRows = maxRows
+        End Try
+        Assert.Contains("A" & vbTab & "2" & vbTab & "0.3125", text)
+        Assert.Equal(1, text.Split(New String() {"0.3125"}, StringSplitOptions.None).Length - 1)
+    End Sub
 End Class
