@@ -16,6 +16,22 @@ Public Class StatisticsModulesTests
     End Sub
 
     <Fact>
+    Public Sub BurgOrderThreeStepsUpTheOrderTwoCoefficients()
+        ' Going from order 2 to order 3 keeps the reflections and updates each pair once:
+        ' a3(1) = a2(1) + k3·a2(2) and a3(2) = a2(2) + k3·a2(1), with k3 = a3(3).
+        Dim series() As Double = {0, 1, 3, 2, 5, 4, 6, 3, 7}
+        Dim a2(2) As Double, a3(3) As Double
+        Dim variance As Double
+        Dim errorFlag As Integer
+        LinearPredictor.LevinsonDurbinRecursion(8, 2, series, variance, a2, errorFlag)
+        Assert.Equal(0, errorFlag)
+        LinearPredictor.LevinsonDurbinRecursion(8, 3, series, variance, a3, errorFlag)
+        Assert.Equal(0, errorFlag)
+        Assert.Equal(a2(1) + a3(3) * a2(2), a3(1), 12)
+        Assert.Equal(a2(2) + a3(3) * a2(1), a3(2), 12)
+    End Sub
+
+    <Fact>
     Public Sub CholeskyFactorOfATwoByTwoMatrix()
         ' [[4, 2], [2, 5]] = U'U with U = [[2, 1], [0, 2]].
         Dim m(2, 2) As Double
