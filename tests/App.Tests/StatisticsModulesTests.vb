@@ -32,6 +32,20 @@ Public Class StatisticsModulesTests
     End Sub
 
     <Fact>
+    Public Sub LoessQuadraticFitsAParabolaExactly()
+        ' y = x² at x = 0..4 with equal weights: intercept 0, slope 0 and quadratic 1.
+        Dim x() As Double = {0, 0, 1, 2, 3, 4}
+        Dim y() As Double = {0, 0, 1, 4, 9, 16}
+        Dim weights() As Double = {0, 1, 1, 1, 1, 1}
+        Dim order() As Integer = {0, 1, 2, 3, 4, 5}
+        Dim intercept, slope, quadratic As Double
+        PlotCalculations.FitWeightedLine(5, 2, x, y, weights, order, intercept, slope, quadratic)
+        Assert.Equal(0.0, intercept, 9)
+        Assert.Equal(0.0, slope, 9)
+        Assert.Equal(1.0, quadratic, 9)
+    End Sub
+
+    <Fact>
     Public Sub CholeskyFactorOfATwoByTwoMatrix()
         ' [[4, 2], [2, 5]] = U'U with U = [[2, 1], [0, 2]].
         Dim m(2, 2) As Double
