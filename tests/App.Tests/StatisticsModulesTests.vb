@@ -46,6 +46,25 @@ Public Class StatisticsModulesTests
     End Sub
 
     <Fact>
+    Public Sub PackedMatrixOfManyVariablesGivesEachCellItsOwnSlot()
+        ' 260 variables give 33930 cells, more than 32000: every cell must fall inside the size
+        ' taken from (260, 260), and no two cells may share a slot.
+        Dim n As Integer = 260
+        Dim rows, cols, block, position As Integer
+        MatrixPrinter.ComputeBlockPosition(n, n, rows, cols)
+        Dim used(rows, cols) As Boolean
+        For r As Integer = 1 To n
+            For c As Integer = 1 To r
+                MatrixPrinter.ComputeBlockPosition(r, c, block, position)
+                Assert.InRange(block, 1, rows)
+                Assert.InRange(position, 1, cols)
+                Assert.False(used(block, position))
+                used(block, position) = True
+            Next
+        Next
+    End Sub
+
+    <Fact>
     Public Sub CholeskyFactorOfATwoByTwoMatrix()
         ' [[4, 2], [2, 5]] = U'U with U = [[2, 1], [0, 2]].
         Dim m(2, 2) As Double
