@@ -25,6 +25,33 @@ Public Class ReportProcedureTests
     End Sub
 
     <Fact>
+    Public Sub ReportWriterTakesTheDateAsAnEighteenthFeature()
+        ' Seventeen feature variables (columns 1 to 17 at keys 25, 27 … 57) and the date variable
+        ' (column 18, key 20) with a valid report date (key 24) and dates shown (key 317): the date
+        ' joins the features as the eighteenth. No adjustment variable is set, so the settings
+        ' then stop with that message in the notes.
+        Dim records = PanelRecords(400)
+        For i As Integer = 1 To 17
+            records(23 + i + i).Values(0) = CStr(i)
+        Next
+        records(20).Values(0) = "18" : records(24).Values(0) = 45000 : records(317).Values(0) = 1
+        ' The price format is the text form (key 95), so the shared formats are not read.
+        records(95).Values(0) = 1
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.SortColumnIndex = 100
+        Try
+            Using panel As New BRAVATRO.PanelFrm()
+                Dim writer As New ReportWriter()
+                writer.Run(773, records, panel)
+                Assert.EndsWith(StringTable2.GetText(1180358), panel.RichTextBox_Notes.Text)
+                Assert.Equal(18, CInt(GetField(writer, "DateColumnIndex")))
+            End Using
+        Finally
+            ReportSettings.SortColumnIndex = columns
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub BootstrapTwoSampleSetupGivesTheSquaredPooledT()
         ' Samples 1, 2, 3 and 4, 5, 6: pooled variance (2 + 2) / 4 = 1, so
         ' T² = 3*3/6 * (2 - 5)^2 / 1 = 13.5 (t = 3 / sqrt(2/3) squared) on 4 degrees of freedom;
