@@ -372,7 +372,7 @@ Namespace Charting
             Next i
 
             ' Now bracket the true max of PL
-            For i = 2 To T.GridCount - 1
+            For i = 1 To T.GridCount
                 If (i = 1) Then
                     If (T.GridLikelihood(i + 1) < T.GridLikelihood(i)) Then
                         d1 = T.GridValues(i)
@@ -400,10 +400,9 @@ Namespace Charting
                         End If
                     End If
                 ElseIf (T.GridLikelihood(i - 1) < T.GridLikelihood(i)) And (T.GridLikelihood(i + 1) < T.GridLikelihood(i)) Then
-                    ' Refinement runs only at a strict interior peak, one higher than both
-                    ' neighbours. A plateau of equal values is never refined. At least three grid
-                    ' points are needed for any refinement. The Brent result replaces the maximum
-                    ' only if it is larger, so refinement can never lower PL(1).
+                    ' An interior point is refined only at a strict peak, one higher than both
+                    ' neighbours. A plateau of equal values is never refined. The Brent result
+                    ' replaces the maximum only if it is larger, so refinement can never lower PL(1).
                     d1 = T.GridValues(i - 1)
                     d2 = T.GridValues(i + 1)
                     RichTextHelper.AppendNote(frmRoot.RichTextBox_Notes, saver & StringTable2.GetText(1077851) & CStr(i))

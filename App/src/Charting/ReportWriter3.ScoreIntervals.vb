@@ -685,7 +685,7 @@ ParabolicInterpolationSuccess:
             End If
         Next
 
-        For k = 2 To Grid.NumPoints - 1
+        For k = 1 To Grid.NumPoints
             If k = 1 Then
                 If Grid.GridScore(k + 1) < Grid.GridScore(k) Then
                     XLow = Grid.GridX(k)
