@@ -79,7 +79,7 @@ Public Class ChartMetafileTests
     End Function
 
     ' The largest angle of the rose plot drawn from the angles (one group), as its angle axis holds it.
-    Private Shared Function RoseTop(ByVal angles() As Double, ByVal file As String) As Double
+    Private Shared Function RoseTop(ByVal angles() As Double, ByVal file As String, Optional ByVal bare As Boolean = False) As Double
         Dim d As New ChartStructures.RosePlotInType
         d.InputParams.NumRows = angles.Length
         d.InputParams.NumGroups = 1
@@ -93,6 +93,11 @@ Public Class ChartMetafileTests
         Next
         Dim plot As New ChartStructures.RosePlotType
         plot.Initialize()
+        If bare Then
+            ' Petals with neither fill nor border.
+            plot.ShowInteriorObjectsFills = 0
+            plot.ShowInteriorObjectsBorders = 0
+        End If
         RosePlotRenderer.RenderRosePlot(d, plot, New System.ComponentModel.BackgroundWorker)
         Assert.True(IO.File.Exists(file))
         Return plot.Axis(0).Ref.DataMax
@@ -105,6 +110,17 @@ Public Class ChartMetafileTests
         Try
             Assert.Equal(200.0, RoseTop({10, 20, 200}, IO.Path.Combine(folder, "a.emf")))
             Assert.Equal(300.0, RoseTop({10, 20, 300}, IO.Path.Combine(folder, "b.emf")))
+        Finally
+            IO.Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RosePlotWithBarePetalsIsDrawn()
+        LoadChartDefaults()
+        Dim folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
+        Try
+            Assert.Equal(200.0, RoseTop({10, 20, 200}, IO.Path.Combine(folder, "a.emf"), True))
         Finally
             IO.Directory.Delete(folder, True)
         End Try
