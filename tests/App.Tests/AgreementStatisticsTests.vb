@@ -30,6 +30,18 @@ Public Class AgreementStatisticsTests
     End Sub
 
     <Fact>
+    Public Sub OddsRatioLimitsOfATwoByTwoTableAreInOrder()
+        ' With 0.5 added to each cell, 10.5 20.5 / 5.5 15.5: odds ratio 1.44346, log SE 0.62478, so at level
+        ' 0.05 the limits are exp(0.36704 -+ 1.95996 * 0.62478) = 0.42422 and 4.91157.
+        Dim table As New RowData.TableAnalysis
+        table.a = 10 : table.b = 20 : table.c = 5 : table.d = 15
+        table.ConfLevel = 0.05
+        ReportWriter3.ComputeAllEstimates(table)
+        Assert.Equal(0.42422, table.OddsRatioLower, 4)
+        Assert.Equal(4.91157, table.OddsRatioUpper, 4)
+    End Sub
+
+    <Fact>
     Public Sub RankScoreStatisticWithTies()
         ' Groups (3, 1) and (1, 3) over two levels: S = 3*3 - 1*1 = 8, and with the tie correction
         ' Var = 4*4/7 * (64 - (64 + 64)/8) / 3 = 36.571, Z = 8 / 6.0474 = 1.3229.
