@@ -109,6 +109,52 @@ Public Class PlotFamiliesEntryTests
         Assert.Equal(-0.22981, lags(2), 5)
     End Sub
     <Fact>
+    Public Sub CrossCorrelationsOfTwoRowsKeepLagZero()
+        ChartMetafileTests.LoadChartDefaults()
+        ' X = 1, 2 and Y = 3, 1: deviations -0.5, 0.5 and 1, -1, so lag 0 is -1 / Sqrt(0.5 * 2) = -1. Two
+        ' rows leave no lag with three pairs, so only lag 0 is kept.
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim plotter As New SeriesPlotter
+        Dim vars(2) As ValueModule.ValueType
+        vars(1).VarNo = 60 : vars(1).InternalType = BRAVATRO.Enums._InternalType.Numeric
+        vars(2).VarNo = 61 : vars(2).InternalType = BRAVATRO.Enums._InternalType.Numeric
+        SetField(plotter, "valueRecords", vars)
+        SetField(plotter, "tableIndex", 60)
+        SetField(plotter, "yColumn", 61)
+        SetField(plotter, "maxRows", 2)
+        SetField(plotter, "maxLag", 1)
+        Dim he As New PlotData.HeType
+        he.PageTitle.Title = "T"
+        he.FirstTopTitle = 1
+        SetField(plotter, "reportWriter", he)
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.SortColumnIndex = 100
+        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
+        frm.StartOutputFrm()
+        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
+        ReportSettings.EditorHost = frm
+        ReportSettings.LayoutSettings.MaxCount = 100
+        ReportSettings.LayoutSettings.CurrentCount = 0
+        Try
+            ExportHelpers.SetCellValueSafe(sheet, 1, 60, 1) : ExportHelpers.SetCellValueSafe(sheet, 1, 61, 3)
+            ExportHelpers.SetCellValueSafe(sheet, 2, 60, 2) : ExportHelpers.SetCellValueSafe(sheet, 2, 61, 1)
+            Using panel As New BRAVATRO.PanelFrm()
+                plotter.Run(37, Cells(30), panel)
+            End Using
+        Finally
+            ReportSettings.SortColumnIndex = columns
+            ReportSettings.EditorHost = previous
+            frm.Dispose()
+            For r As Integer = 1 To 2
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
+                ExportHelpers.SetCellValueSafe(sheet, r, 61, "")
+            Next
+        End Try
+        Dim lags = CType(GetField(plotter, "correlations"), Double())
+        Assert.Equal(1, lags.Length)
+        Assert.Equal(-1.0, lags(0), 9)
+    End Sub
+    <Fact>
     Public Sub TwoSampleBoxPlotOfTwoColumns_VariablesReadByNoFile()
         ChartMetafileTests.LoadChartDefaults()
         ' Group 1 = 4, 1, 3, 2 in column 60, group 2 = 10, 30, 20 in column 61 (its row 4 empty).
