@@ -13,4 +13,10 @@ Public Class WeibullMomentsTests
         Assert.Equal(0.5 + Math.Sqrt(0.5), w.Mode, 9)
         Assert.Equal(0.5 + Math.Sqrt(Math.Log(2)), w.median, 9)
     End Sub
+    <Fact>
+    Public Sub LogisticHazardIsTheCdfOverTheSpread()
+        ' Logistic with location 0 and spread 1 at x = 1: the hazard f/S is F(1) = 1 / (1 + e^-1).
+        Dim bv() As Double = {0, 0, 1}
+        Assert.Equal(1 / (1 + Math.Exp(-1)), SurvivalFunctions.Density(1.0, 7, bv), 12)
+    End Sub
 End Class
