@@ -21,6 +21,24 @@ Public Class ComputeModulesTests
         Assert.Equal(1.482602, vr.Groups(1).wPP.Scale.Value, 5)
     End Sub
     <Fact>
+    Public Sub ProbabilityPlotCountsACensoredLastRowTiedWithTheFailureBeforeIt()
+        ' Failures at 1 and 2 and a right-censored unit at 2, rows sorted by time: the censored unit
+        ' leaves before the failure at 2, so its rank is 1 + (4 - 1) / (4 - 2) = 2.5 and its mean-rank
+        ' position 2.5 / 4 = 0.625, normal quantile 0.318639.
+        Dim vr As New StatisticalRecords.ChartSettings
+        vr.ShowSymbols = 1 : vr.ShowCaption = 5 : vr.ShowErrorBars = 0 : vr.ShowBars = 2
+        ReDim vr.Groups(1)
+        vr.Groups(1).N = 3 : vr.Groups(1).SumTotalCount = 3
+        Dim rows(3) As StatisticalRecords.WeibullRowType
+        Dim times() As Double = {0, 1, 2, 2}
+        Dim censors() As Integer = {0, 1, 1, 0}
+        For i As Integer = 1 To 3
+            rows(i).Time = times(i) : rows(i).Censor = censors(i) : rows(i).Count = 1
+        Next
+        WeibullAnalysis.FitLinearRegression(vr, rows)
+        Assert.Equal(0.318639, rows(2).X, 5)
+    End Sub
+    <Fact>
     Public Sub RegressionOnDataWindowRowsAndAPredictedRow()
         ' x = 1, 2, 3 with y = 2, 4, 7, and x = 4 with no y (only predicted): Sxx = 2, Sxy = 5,
         ' slope 2.5, intercept 13/3 - 2.5 * 2 = -2/3, Syy = 38/3; the fourth row is predicted at -2/3 + 10.
