@@ -65,4 +65,26 @@ Public Class MainWindowPanelTests
         panel.Dispose()
         main.Dispose()
     End Sub
+
+    <Fact>
+    Public Sub MoreThanTwentyOpenProceduresAreAllListed()
+        Dim main As PASSFrm = MainWindow()
+        If SharedState.PanelForms Is Nothing Then ReDim SharedState.PanelForms(UBound(SharedState.RecordTable))
+        Dim saved(SharedState.SlotCount) As Integer, savedBuffer() As Integer = SharedState.IndexBuffer
+        For n As Integer = 1 To SharedState.SlotCount
+            saved(n) = SharedState.RecordTable(n).Status
+            SharedState.RecordTable(n).Status = If(n <= 21, 1, 0)
+        Next
+        Try
+            PageUtilities.IndexActiveItems()
+            Assert.Equal(21, SharedState.IndexBuffer(0))
+            Assert.Equal(21, SharedState.IndexBuffer(21))
+        Finally
+            For n As Integer = 1 To SharedState.SlotCount
+                SharedState.RecordTable(n).Status = saved(n)
+            Next
+            SharedState.IndexBuffer = savedBuffer
+            main.Dispose()
+        End Try
+    End Sub
 End Class
