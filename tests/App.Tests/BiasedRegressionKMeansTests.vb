@@ -67,6 +67,35 @@ Public Class BiasedRegressionKMeansTests
     End Sub
 
     <Fact>
+    Public Sub PrincipalComponentsLeaveANearZeroComponentOutOfTheStandardErrors()
+        ' Two predictors on identity loadings, component norms 1 and 1E-12 (below the tolerance,
+        ' so its coefficient is 0). Kept with both, the second adds nothing to the variance
+        ' factors: the second standard error is 0, the first Sqrt(1 / 2) * Sqrt(2 * 0.75 / 2).
+        Dim pcr As New ReportBuilder15()
+        Dim data(2, 3) As Double
+        data(1, 3) = 0.5
+        Dim loadings(2, 2) As Double
+        loadings(1, 1) = 1 : loadings(2, 2) = 1
+        Dim fits(2) As StatTypes.ChartSeries
+        SetField(pcr, "_clusters", fits)
+        SetField(pcr, "_dataCount", 2)
+        SetField(pcr, "_column", 3)
+        SetField(pcr, "_split", 1)
+        SetField(pcr, "_dataMatrix", data)
+        SetField(pcr, "_loadings", loadings)
+        SetField(pcr, "_norms", New Double() {0, 1, 0.000000000001})
+        SetField(pcr, "_values", New Double() {0, 2, 2, 2})
+        SetField(pcr, "_means", New Double() {0, 2, 2, 2})
+        SetField(pcr, "_observationCount", 5)
+        SetField(pcr, "_labels2", New String(60) {})
+        RunStep(pcr, "ComputeStatistics")
+        Dim fit = CType(GetField(pcr, "_clusters"), StatTypes.ChartSeries())(2)
+        Assert.Equal(0.0, fit.Coefficients(2), 9)
+        Assert.Equal(Math.Sqrt(0.5 * 0.75), fit.StdErrors(1), 9)
+        Assert.Equal(0.0, fit.StdErrors(2), 9)
+    End Sub
+
+    <Fact>
     Public Sub KMeansTransferMovesTheCaseAndBothCentres()
         ' Cluster 1 = {0, 2, 4} (centre 2), cluster 2 = {10} (centre 10); moving the case 4 gives
         ' centres (6 - 4) / 2 = 1 and (10 + 4) / 2 = 7, and the case's clusters swap.
