@@ -270,7 +270,7 @@ Partial Module LineRenderer
 'used to fill a GDI+ ellipse circle
 
         Dim ShadeCopy As ChartStructures.FillStructure = Shade.Clone
-        Dim Brush As System.Drawing.Brush
+        Dim Brush As System.Drawing.Brush = Nothing
         Dim Shp As System.Drawing.RectangleF
         Dim XMin As Single
         Dim XMax As Single
@@ -285,9 +285,6 @@ Partial Module LineRenderer
             .Bounds.Height = MaxPt.Y - MinPt.Y
             .Bounds.Width = XMax - XMin
             .Bounds.X = XMin : .Bounds.Y = YMin
-            ' The Wheat brush is only the starting value handed to CreateFillBrush.
-            Dim SeedBrush As System.Drawing.Brush = New SolidBrush(Color.Wheat)
-            Brush = SeedBrush
             ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(DrawThruPt), 0, _
                 ShadeCopy, Brush)
             ' This sets smoothing on g itself, so it stays in effect for later drawing on the same
@@ -296,7 +293,6 @@ Partial Module LineRenderer
             Shp = New RectangleF(XMin, YMin, .Bounds.Width, .Bounds.Height)
             g.FillEllipse(Brush, Shp)
             Brush.Dispose()
-            If Not Object.ReferenceEquals(SeedBrush, Brush) Then SeedBrush.Dispose()
         End With
 
     End Sub
