@@ -7,7 +7,7 @@ Partial Module LineRenderer
     ''' exchanged.
     ''' </summary>
     Friend Sub DrawBar(ByVal swapAxes As Boolean, ByVal x1 As Integer, ByVal x2 As Integer, ByVal topY As Integer, ByVal leftY As Integer, ByVal rightY As Integer, ByRef line As ChartStructures.LineStructure, ByRef canvas As System.Drawing.Graphics) 'UP, RIGHT, and DOWN NON-ZERO
-        Dim height As Integer, box As ChartStructures.LinePointsStructure, left As Integer, top As Integer, linePen As New System.Drawing.Pen(System.Drawing.Color.Black, 1), length As Integer
+        Dim height As Integer, box As ChartStructures.LinePointsStructure, left As Integer, top As Integer, linePen As System.Drawing.Pen = Nothing, length As Integer
 
 
         height = MathHelper.Larger(Math.Abs(leftY - topY), Math.Abs(rightY - topY)) 'arrow height
@@ -26,10 +26,7 @@ Partial Module LineRenderer
         box.Y2 = box.BY2
         ' The box is filled before this check, but with a zero or negative width nothing is styled
         ' or drawn.
-        If line.Style.Width <= 0 Then
-            linePen.Dispose()
-            Exit Sub
-        End If
+        If line.Style.Width <= 0 Then Exit Sub
         'draw arrow
         Dim halfWidth As Single, savedWidth As Integer
         savedWidth = line.Style.Width
@@ -74,7 +71,7 @@ Partial Module LineRenderer
     ''' matter, since left and top are the minimum values and the sizes are absolute values.
     ''' </summary>
     Friend Sub DrawBracket(ByVal x1 As Integer, ByVal x2 As Integer, ByVal y1 As Integer, ByVal y2 As Integer, ByVal direction As Integer, ByRef line As ChartStructures.LineStructure, ByRef canvas As System.Drawing.Graphics) 'LEFT, RIGHT, and UP NON-ZERO
-        Dim box As ChartStructures.LinePointsStructure, height As Integer, left As Integer, top As Integer, linePen As New System.Drawing.Pen(System.Drawing.Color.Black, 1)
+        Dim box As ChartStructures.LinePointsStructure, height As Integer, left As Integer, top As Integer, linePen As System.Drawing.Pen = Nothing
 
         height = Math.Abs(y2 - y1) 'arrow height
         Dim length As Integer = Math.Abs(x2 - x1) 'length
@@ -93,7 +90,6 @@ Partial Module LineRenderer
         box.Y1 = box.BY1
         box.Y2 = box.BY2
         If line.Style.Width <= 0 Then
-            linePen.Dispose()
             Exit Sub
         End If
         'draw arrow
@@ -165,7 +161,7 @@ Partial Module LineRenderer
     ''' with meta.
     ''' </summary>
     Friend Sub DrawMetaBracket(ByVal x1 As Integer, ByVal x2 As Integer, ByVal y1 As Integer, ByVal y2 As Integer, ByVal direction As Integer, ByRef line As ChartStructures.LineStructure, ByRef meta As ChartStructures.MetaType, ByRef canvas As System.Drawing.Graphics)
-        Dim box As ChartStructures.LinePointsStructure, height As Integer, left As Integer, top As Integer, linePen As New System.Drawing.Pen(System.Drawing.Color.Black, 1)
+        Dim box As ChartStructures.LinePointsStructure, height As Integer, left As Integer, top As Integer, linePen As System.Drawing.Pen = Nothing
         height = Math.Abs(y2 - y1) 'arrow height
         Dim length As Integer = Math.Abs(x2 - x1) 'length
         left = MathHelper.GetMinimum(x1, x2) 'get x position according to increment
@@ -186,7 +182,6 @@ Partial Module LineRenderer
         box.Y1 = box.BY1
         box.Y2 = box.BY2
         If line.Style.Width <= 0 Then
-            linePen.Dispose()
             Exit Sub
         End If
         'draw arrow
