@@ -10,9 +10,7 @@ Partial Module ChartHelpers
     Public Sub RenderLineGroup(ByVal VFTheory As Integer, ByVal HFTheory As Integer, ByVal GridLines As Integer, ByVal Color As Color, ByVal Thickness As Integer, ByVal LineGroups As LineGroupsStructure, ByRef Image As Image)
         Dim ImageAreaGr As Bitmap
         Dim LPS As LinePointsStructure
-        Dim LinePen As Pen
-
-        LinePen = New Pen(Drawing.Color.Black)
+        Dim LinePen As Pen = Nothing
 
         ' The line starts GridLines in from the left and sits one pixel above GridLines. With
         ' HFTheory = 100 and GridLines = 10 it runs from x 10 to x 88 at y 9.
@@ -24,7 +22,6 @@ Partial Module ChartHelpers
         LPS.BY1 = 0
         LPS.BX2 = HFTheory
         LPS.BY2 = VFTheory
-        LinePen.Dispose()
         Call LayoutArrowBounds(0, LineGroups, LPS, LinePen)
 
         ' Width is assigned after LayoutArrowBounds, so any width set there is replaced by the

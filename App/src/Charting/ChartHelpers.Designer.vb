@@ -291,10 +291,9 @@ Partial Module ChartHelpers
         Dim axis_pen As Pen
         Dim tick_line As ChartStructures.LineGroupsStructure
         Dim tick_pts As ChartStructures.LinePointsStructure
-        Dim tick_pen As Pen
+        Dim tick_pen As Pen = Nothing
 
         axis_pen = New Pen(Color.Black)
-        tick_pen = New Pen(Color.Black)
         tick_line = New ChartStructures.LineGroupsStructure
         tick_pts = New ChartStructures.LinePointsStructure
 
@@ -311,8 +310,6 @@ Partial Module ChartHelpers
 
         'copy width
         axis_pen.Width = axisLine.Group(axisLine.Grp).Style.Width
-        tick_pen.Width = tick.Width
-        tick_pen.Dispose()
 
         Using gr As Graphics = System.Drawing.Graphics.FromImage(bmp)
             With gr

@@ -263,7 +263,7 @@ Partial Module ChartHelpers
         Dim g As Graphics
         Dim LinePoints As ChartStructures.LinePointsStructure
         Dim Grp As New Integer
-        Dim P As New Pen(Color.Black)
+        Dim P As Pen = Nothing
         frmButton.ImageAlign = ContentAlignment.MiddleLeft
         Select Case Item
             Case -1
@@ -292,7 +292,6 @@ Partial Module ChartHelpers
                 LinePoints.BY1 = 0
                 LinePoints.BX2 = CInt(frmButton.Width)
                 LinePoints.BY2 = CInt(frmButton.Height)
-                P.Dispose()
                 LayoutArrowBounds(0, NewLineGroups, LinePoints, P)
                 ' Width, caps and dash come from the style in slot Grp and are set after
                 ' LayoutArrowBounds, so they override any of these it set on P.
@@ -320,7 +319,7 @@ Partial Module ChartHelpers
         Dim g As Graphics
         Dim LinePoints As ChartStructures.LinePointsStructure
         Dim Grp As New Integer
-        Dim P As New Pen(Color.Black)
+        Dim P As Pen = Nothing
         frmButton.ImageAlign = ContentAlignment.MiddleLeft
         ' Index picks the slot that receives the preset and whose style is drawn.
         NewLineGroups.Grp = Index
@@ -348,7 +347,6 @@ Partial Module ChartHelpers
             LinePoints.BY1 = 0
             LinePoints.BX2 = CInt(frmButton.Width)
             LinePoints.BY2 = CInt(frmButton.Height)
-            P.Dispose()
             LayoutArrowBounds(0, NewLineGroups, LinePoints, P)
             With NewLineGroups.Group(NewLineGroups.Grp)
                 P.Width = .Style.Width
@@ -374,7 +372,7 @@ Partial Module ChartHelpers
         Dim g As Graphics
         Dim LinePoints As ChartStructures.LinePointsStructure
         Dim Grp As New Integer
-        Dim P As New Pen(Color.Black)
+        Dim P As Pen = Nothing
         frmButton.ImageAlign = ContentAlignment.MiddleLeft
         Select Case Item
             Case -1
@@ -395,7 +393,6 @@ Partial Module ChartHelpers
             LinePoints.BY1 = 0
             LinePoints.BX2 = CInt(frmButton.Width)
             LinePoints.BY2 = CInt(frmButton.Height)
-            P.Dispose()
             LayoutArrowBounds(0, NewLineGroups, LinePoints, P)
             With NewLineGroups.Group(NewLineGroups.Grp)
                 P.Width = .Style.Width
