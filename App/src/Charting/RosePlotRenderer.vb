@@ -1881,26 +1881,16 @@ Partial Module RosePlotRenderer
                 circleFill.Bounds.Width = diameter + penWidth
                 circleFill.Bounds.X = boundsLeft - penWidth / 2.0
                 circleFill.Bounds.Y = boundsTop - penWidth / 2.0
-                If circleBrush IsNot Nothing Then
-                    circleBrush.Dispose()
-                End If
-                If circlePen IsNot Nothing Then
-                    circlePen.Dispose()
-                End If
                 ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(plot.MagnitudeCircles.Group(0).Transparency), 1, circleFill, circleBrush)
                 canvas.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
                 circleRect = New RectangleF(boundsLeft, boundsTop, diameter, diameter)
                 circlePen = New Pen(circleBrush, penWidth)
                 ChartHelpers.ApplyDashPattern(plot.MagnitudeCircles.Group(0).Style.Pattern.PatternChoice, circlePen)
                 canvas.DrawEllipse(circlePen, circleRect)
+                circleBrush.Dispose()
+                circlePen.Dispose()
             End If
         Next circleIndex
-        If circleBrush IsNot Nothing Then
-            circleBrush.Dispose()
-        End If
-        If circlePen IsNot Nothing Then
-            circlePen.Dispose()
-        End If
     End Sub
     ''' <summary>
     ''' Draws NumRadialAxes lines from the centre (or from the base circle in histogram mode) out to
@@ -1944,12 +1934,6 @@ Partial Module RosePlotRenderer
                 angle = axisIndex / plot.NumRadialAxes * 360.0 + plot.ReferenceAngle - plot.BinOffset
             End If
             ComputeRadialOffset(plot, angle, radius, startX, startY, endX, endY)
-            If axisBrush IsNot Nothing Then
-                axisBrush.Dispose()
-            End If
-            If axisPen IsNot Nothing Then
-                axisPen.Dispose()
-            End If
             ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(plot.RadialAxesLine.Group(0).Transparency), 1, axisFill, axisBrush)
             canvas.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             axisRect = New RectangleF(boundsLeft, boundsTop, diameter, diameter)
@@ -1958,9 +1942,9 @@ Partial Module RosePlotRenderer
             ChartHelpers.ApplyArrowCap(0, plot.RadialAxesLine.Group(0).Style.BeginArrow, axisPen)
             ChartHelpers.ApplyArrowCap(1, plot.RadialAxesLine.Group(0).Style.EndArrow, axisPen)
             canvas.DrawLine(axisPen, startX, startY, endX, endY)
+            axisBrush.Dispose()
+            axisPen.Dispose()
         Next axisIndex
-        axisBrush.Dispose()
-        axisPen.Dispose()
     End Sub
     ''' <summary>
     ''' Draws NumMajorTicks ticks on the reference circle using the major tick format.
@@ -2022,20 +2006,14 @@ Partial Module RosePlotRenderer
             End Select
             ComputeTickPoint(plot, angle, radius, centerX, centerY, startOffset, startX, startY)
             ComputeTickPoint(plot, angle, radius, centerX, centerY, endOffset, endX, endY)
-            If tickBrush IsNot Nothing Then
-                tickBrush.Dispose()
-            End If
-            If tickPen IsNot Nothing Then
-                tickPen.Dispose()
-            End If
             ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(plot.ReferenceCircleMajorTickmarkFormat.Transparency), 1, tickFill, tickBrush)
             canvas.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             tickRect = New RectangleF(boundsLeft, boundsTop, diameter, diameter)
             tickPen = New Pen(tickBrush, penWidth)
             canvas.DrawLine(tickPen, startX, startY, endX, endY)
+            tickBrush.Dispose()
+            tickPen.Dispose()
         Next tickIndex
-        tickBrush.Dispose()
-        tickPen.Dispose()
     End Sub
     ''' <summary>
     ''' Draws NumMinorTicks ticks inside each major interval of the reference circle.
@@ -2095,25 +2073,15 @@ Partial Module RosePlotRenderer
                 End Select
                 ComputeTickPoint(plot, angle, radius, centerX, centerY, startOffset, startX, startY)
                 ComputeTickPoint(plot, angle, radius, centerX, centerY, endOffset, endX, endY)
-                If tickBrush IsNot Nothing Then
-                    tickBrush.Dispose()
-                End If
-                If tickPen IsNot Nothing Then
-                    tickPen.Dispose()
-                End If
                 ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(plot.ReferenceCircleMinorTickmarkFormat.Transparency), 1, tickFill, tickBrush)
                 canvas.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
                 tickRect = New RectangleF(boundsLeft, boundsTop, diameter, diameter)
                 tickPen = New Pen(tickBrush, penWidth)
                 canvas.DrawLine(tickPen, startX, startY, endX, endY)
+                tickBrush.Dispose()
+                tickPen.Dispose()
             Next minorIndex
         Next majorIndex
-        If tickBrush IsNot Nothing Then
-            tickBrush.Dispose()
-        End If
-        If tickPen IsNot Nothing Then
-            tickPen.Dispose()
-        End If
     End Sub
     ''' <summary>
     ''' Places a point on a ray from the centre at distance radius + offset. A negative offset moves
