@@ -16,9 +16,7 @@ Partial Module ReportPrinter
 		' The first file is scaled up front so that its height can size the rows before any
 		' picture is inserted.
 		mCurrentWmfStruct.WmfName = fileSpec(1)
-		If FileHelpers.FileExists(mCurrentWmfStruct.WmfName) <> 0 Then
-			ScalePictureToPage(mCurrentWmfStruct)
-		End If
+		ScalePictureToPage(mCurrentWmfStruct)
 		
 		' ColumnCount is the row height used for every page-break check and for every row advance
 		' in InsertPicture. It comes from the first picture only, so rows of taller later pictures
@@ -352,7 +350,8 @@ Partial Module ReportPrinter
 	End Sub
     ''' <summary>
     ''' Sets DisplayRatio, PictureHeight and PictureWidth, in points, for the file in WmfName so
-    ''' that the picture fits the share of the printable area that its PictureSizeFlag allows.
+    ''' that the picture fits the share of the printable area that its PictureSizeFlag allows. A
+    ''' missing file leaves them unchanged.
     ''' </summary>
     Public Sub ScalePictureToPage(ByRef mWMFRectStruct As PlotData.HeType)
 
@@ -364,6 +363,7 @@ Partial Module ReportPrinter
         Dim HightRatio, widthRatio As Double
         Dim defaultDivisor As Double
 
+        If FileHelpers.FileExists(mWMFRectStruct.WmfName) = 0 Then Exit Sub
         wmfFullName = mWMFRectStruct.WmfName
         ' Formats accepted by SupportedMediaFileFormat are read as Image and all others as
         ' Metafile. In both cases the pixel size is converted to points.

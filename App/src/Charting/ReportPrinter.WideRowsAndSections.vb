@@ -106,9 +106,7 @@ Partial Module ReportPrinter
         If pictureCount > 0 Then
             ' The first picture alone sets the row height that every later fit check uses.
             he.WmfName = wmfNames(1)
-            If FileHelpers.FileExists(he.WmfName) <> 0 Then
-                ScalePictureToPage(he)
-            End If
+            ScalePictureToPage(he)
             ' Row height in lines plus a margin of 4: the picture's height in inches at the page's
             ' lines per inch (TwipsPerPoint). For example, a PictureHeight of 3 at 6 gives 22.
             Tolerances.PageLayout.ColumnCount = CInt(he.PictureHeight * ReportSettings.LayoutSettings.TwipsPerPoint + 4)
