@@ -88,42 +88,30 @@ Partial Module ReportPrinter
          Dim s As String
          s = words(1) & separator
          For index = 2 To breaks
-            If Len(s) <= maxLength Then
-               Dim aux As String
-               aux = s & words(index)
-               ' The separator follows every word except the last, so written rows end with it and
-               ' the final row does not.
-               If index < breaks Then
-                  aux = aux & separator
-               End If
-               ' Greedy fill: the pending line s is written only when adding the next word would
-               ' pass maxLength. Example with maxLength 10, a space separator and the text "aa bbb
-               ' cccc dd": "aa bbb " (7 characters) fits, but "aa bbb cccc " (12) does not, so "aa
-               ' bbb " becomes the first row.
-               If Len(aux) > maxLength Then
-                  cells(2) = s
-                  WriteCell(cells(1), 0, cells(2), 0, info)
-                  cells(1) = ""
-                  ' Continuation rows start with this table string followed by the word that
-                  ' overflowed. The label cell was cleared just above, so only the first row
-                  ' carries values(1).
-                  s = StringTable2.GetText(271949) & words(index)
-                  If index < breaks Then
-                     s = s & separator
-                  End If
-               Else
-                  s = aux
-               End If
-            Else
-               ' A pending line already longer than maxLength cannot take another word, so it goes
-               ' out as it is and the next word starts a continuation row.
+            Dim aux As String
+            aux = s & words(index)
+            ' The separator follows every word except the last, so written rows end with it and
+            ' the final row does not.
+            If index < breaks Then
+               aux = aux & separator
+            End If
+            ' Greedy fill: the pending line s is written only when adding the next word would
+            ' pass maxLength. Example with maxLength 10, a space separator and the text "aa bbb
+            ' cccc dd": "aa bbb " (7 characters) fits, but "aa bbb cccc " (12) does not, so "aa
+            ' bbb " becomes the first row.
+            If Len(aux) > maxLength Then
                cells(2) = s
                WriteCell(cells(1), 0, cells(2), 0, info)
                cells(1) = ""
+               ' Continuation rows start with this table string followed by the word that
+               ' overflowed. The label cell was cleared just above, so only the first row
+               ' carries values(1).
                s = StringTable2.GetText(271949) & words(index)
                If index < breaks Then
                   s = s & separator
                End If
+            Else
+               s = aux
             End If
             ' The last word never causes a write on its own, so whatever is still pending goes out
             ' here once the loop reaches it.
