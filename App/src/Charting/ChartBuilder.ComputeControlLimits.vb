@@ -222,11 +222,12 @@ Partial Friend NotInheritable Class ChartBuilder
 					End If
 
 					If _gridLineCount > _chartParams.MaxCount Then _chartParams.MaxCount = _gridLineCount
-					If Index > 0 AndAlso _gridLineCount > _groupSizes(Index) Then
-						_groupSizes(Index) = _gridLineCount
+					If Index > 0 Then
+						If _gridLineCount > _groupSizes(Index) Then
+							_groupSizes(Index) = _gridLineCount
+						End If
+						_edgeWeights(Index) = _edgeWeights(Index) + 1
 					End If
-
-					If Index > 0 Then _edgeWeights(Index) = _edgeWeights(Index) + 1
 					' Subgroups of one value have no SD. They feed the count, sum and sum of
 					' squares used for an individuals SD.
 					If _gridLineCount > 1 Then
@@ -409,11 +410,12 @@ Partial Friend NotInheritable Class ChartBuilder
 							End If
 
 							If _gridLineCount > _chartParams.MaxCount Then _chartParams.MaxCount = _gridLineCount
-							If Index > 0 AndAlso _gridLineCount > _groupSizes(Index) Then
-								_groupSizes(Index) = _gridLineCount
+							If Index > 0 Then
+								If _gridLineCount > _groupSizes(Index) Then
+									_groupSizes(Index) = _gridLineCount
+								End If
+								_edgeWeights(Index) = _edgeWeights(Index) + 1
 							End If
-
-							If Index > 0 Then _edgeWeights(Index) = _edgeWeights(Index) + 1
 							If _gridLineCount > 1 Then
 								If Index > 0 Then _adjacencyList(Index) = _adjacencyList(Index) + 1
 								_seriesIndex = 0

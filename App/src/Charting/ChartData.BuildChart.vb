@@ -260,10 +260,10 @@ Partial Friend NotInheritable Class ChartData
                     If _lastIndex > _parameters.MaxCount Then
                         _parameters.MaxCount = _lastIndex
                     End If
-                    If _chartIndex2 > 0 AndAlso _lastIndex > _stepIndices(_chartIndex2) Then
-                        _stepIndices(_chartIndex2) = _lastIndex
-                    End If
                     If _chartIndex2 > 0 Then
+                        If _lastIndex > _stepIndices(_chartIndex2) Then
+                            _stepIndices(_chartIndex2) = _lastIndex
+                        End If
                         _groupOrder(_chartIndex2) += 1
                     End If
                     ' A standard deviation needs at least two values.
@@ -450,10 +450,10 @@ Partial Friend NotInheritable Class ChartData
                             If _lastIndex > _parameters.MaxCount Then
                                 _parameters.MaxCount = _lastIndex
                             End If
-                            If _chartIndex2 > 0 AndAlso _lastIndex > _stepIndices(_chartIndex2) Then
-                                _stepIndices(_chartIndex2) = _lastIndex
-                            End If
                             If _chartIndex2 > 0 Then
+                                If _lastIndex > _stepIndices(_chartIndex2) Then
+                                    _stepIndices(_chartIndex2) = _lastIndex
+                                End If
                                 _groupOrder(_chartIndex2) += 1
                             End If
                             If _lastIndex > 1 Then

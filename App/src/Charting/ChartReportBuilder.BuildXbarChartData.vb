@@ -268,8 +268,10 @@ Namespace Charting
                             If _endIndex < Parameters.mincount(GroupIndex) Then Parameters.mincount(GroupIndex) = _endIndex
                         End If
                         If _endIndex > Parameters.MaxCount Then Parameters.MaxCount = _endIndex
-                        If GroupIndex > 0 AndAlso _endIndex > _groupIds(GroupIndex) Then _groupIds(GroupIndex) = _endIndex
-                        If GroupIndex > 0 Then _noiseIndexes(GroupIndex) += 1
+                        If GroupIndex > 0 Then
+                            If _endIndex > _groupIds(GroupIndex) Then _groupIds(GroupIndex) = _endIndex
+                            _noiseIndexes(GroupIndex) += 1
+                        End If
                         ' A standard deviation needs at least two values, since it divides by n-1.
                         If _endIndex > 1 Then
                             If GroupIndex > 0 Then _signalIndexes(GroupIndex) += 1
@@ -448,8 +450,10 @@ Namespace Charting
                                     If _endIndex < Parameters.mincount(GroupIndex) Then Parameters.mincount(GroupIndex) = _endIndex
                                 End If
                                 If _endIndex > Parameters.MaxCount Then Parameters.MaxCount = _endIndex
-                                If GroupIndex > 0 AndAlso _endIndex > _groupIds(GroupIndex) Then _groupIds(GroupIndex) = _endIndex
-                                If GroupIndex > 0 Then _noiseIndexes(GroupIndex) += 1
+                                If GroupIndex > 0 Then
+                                    If _endIndex > _groupIds(GroupIndex) Then _groupIds(GroupIndex) = _endIndex
+                                    _noiseIndexes(GroupIndex) += 1
+                                End If
                                 If _endIndex > 1 Then
                                     If GroupIndex > 0 Then _signalIndexes(GroupIndex) += 1
                                     _pointCount = 0 : Bars(CurrentIndex).StandardDeviation = 0.0R

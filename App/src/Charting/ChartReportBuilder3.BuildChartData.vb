@@ -297,11 +297,10 @@ Namespace Charting
                             If SeriesIndex > _chartParams.MaxCount Then
                                 _chartParams.MaxCount = SeriesIndex
                             End If
-                            If _currentIndex > 0 AndAlso SeriesIndex > Counts(_currentIndex) Then
-                                Counts(_currentIndex) = SeriesIndex
-                            End If
-
                             If _currentIndex > 0 Then
+                                If SeriesIndex > Counts(_currentIndex) Then
+                                    Counts(_currentIndex) = SeriesIndex
+                                End If
                                 Ranks(_currentIndex) = Ranks(_currentIndex) + 1
                             End If
                             If SeriesIndex > 1 Then
@@ -513,11 +512,10 @@ Namespace Charting
                                     If SeriesIndex > _chartParams.MaxCount Then
                                         _chartParams.MaxCount = SeriesIndex
                                     End If
-                                    If _currentIndex > 0 AndAlso SeriesIndex > Counts(_currentIndex) Then
-                                        Counts(_currentIndex) = SeriesIndex
-                                    End If
-
                                     If _currentIndex > 0 Then
+                                        If SeriesIndex > Counts(_currentIndex) Then
+                                            Counts(_currentIndex) = SeriesIndex
+                                        End If
                                         Ranks(_currentIndex) = Ranks(_currentIndex) + 1
                                     End If
                                     If SeriesIndex > 1 Then
