@@ -263,11 +263,9 @@ Partial Friend NotInheritable Class ChartBuilder
 							If Index > 0 Then
 								_lowerSeries(Index) += RuleFlags(_pointIndex).StandardDeviation * RuleFlags(_pointIndex).StandardDeviation * (_gridLineCount - 1)
 								_deviationSeries(Index) += (_gridLineCount - 1)
-							End If
-							MathHelper.MinMax(RuleFlags(_pointIndex).StandardDeviation, _confidenceHigh, _confidenceLow)
-							If Index > 0 Then
 								_baselineSeries(Index) += RuleFlags(_pointIndex).StandardDeviation
 							End If
+							MathHelper.MinMax(RuleFlags(_pointIndex).StandardDeviation, _confidenceHigh, _confidenceLow)
 						End If
 					Else
 						If Not _flags(1) Then '1 variable data input
@@ -442,11 +440,9 @@ Partial Friend NotInheritable Class ChartBuilder
 									If Index > 0 Then
 										_lowerSeries(Index) += RuleFlags(_pointIndex).StandardDeviation * RuleFlags(_pointIndex).StandardDeviation * (_gridLineCount - 1)
 										_deviationSeries(Index) += (_gridLineCount - 1)
-									End If
-									MathHelper.MinMax(RuleFlags(_pointIndex).StandardDeviation, _confidenceHigh, _confidenceLow)
-									If Index > 0 Then
 										_baselineSeries(Index) += RuleFlags(_pointIndex).StandardDeviation
 									End If
+									MathHelper.MinMax(RuleFlags(_pointIndex).StandardDeviation, _confidenceHigh, _confidenceLow)
 								End If
 							Else
 								If Not _valuesA(1).IsMissing Then '1 variable data

@@ -307,11 +307,9 @@ Partial Friend NotInheritable Class ChartData
                                 If _chartIndex2 > 0 Then
                                     _startValues(_chartIndex2) += .StandardDeviation * .StandardDeviation * (_lastIndex - 1)
                                     _endValues(_chartIndex2) += _lastIndex - 1
-                                End If
-                                MathHelper.UpdateMinMax(.StandardDeviation, _sdMin, _sdMax)
-                                If _chartIndex2 > 0 Then
                                     _stdDevs(_chartIndex2) += .StandardDeviation
                                 End If
+                                MathHelper.UpdateMinMax(.StandardDeviation, _sdMin, _sdMax)
                             End If
                         End With
                     Else
@@ -486,11 +484,9 @@ Partial Friend NotInheritable Class ChartData
                                         If _chartIndex2 > 0 Then
                                             _startValues(_chartIndex2) += .StandardDeviation * .StandardDeviation * (_lastIndex - 1)
                                             _endValues(_chartIndex2) += _lastIndex - 1
-                                        End If
-                                        MathHelper.UpdateMinMax(.StandardDeviation, _sdMin, _sdMax)
-                                        If _chartIndex2 > 0 Then
                                             _stdDevs(_chartIndex2) += .StandardDeviation
                                         End If
+                                        MathHelper.UpdateMinMax(.StandardDeviation, _sdMin, _sdMax)
                                     End If
                                 End With
                             Else

@@ -305,13 +305,11 @@ Namespace Charting
                                 If GroupIndex > 0 Then
                                     _zCoordinates(GroupIndex) += Bars(CurrentIndex).StandardDeviation * Bars(CurrentIndex).StandardDeviation * (_endIndex - 1)
                                     _wCoordinates(GroupIndex) += _endIndex - 1
+                                    _referenceVector(GroupIndex) += Bars(CurrentIndex).StandardDeviation
                                 End If
 
                                 'Computation variables
                                 MathHelper.TrackMinMax(Bars(CurrentIndex).StandardDeviation, _sdMin, _sdMax)
-                                If GroupIndex > 0 Then
-                                    _referenceVector(GroupIndex) += Bars(CurrentIndex).StandardDeviation
-                                End If
                             End If
                         ElseIf CBool(_flagStates(1)) = False Then
                             If GroupIndex > 0 Then
@@ -478,13 +476,11 @@ Namespace Charting
                                         If GroupIndex > 0 Then
                                             _zCoordinates(GroupIndex) += Bars(CurrentIndex).StandardDeviation * Bars(CurrentIndex).StandardDeviation * (_endIndex - 1) 'ss from subgroups
                                             _wCoordinates(GroupIndex) += _endIndex - 1 'number of degrees of freedom from subgroups (n-1)
+                                            _referenceVector(GroupIndex) += Bars(CurrentIndex).StandardDeviation
                                         End If
 
                                         'Computation variables
                                         MathHelper.TrackMinMax(Bars(CurrentIndex).StandardDeviation, _sdMin, _sdMax)
-                                        If GroupIndex > 0 Then
-                                            _referenceVector(GroupIndex) += Bars(CurrentIndex).StandardDeviation
-                                        End If
                                     End If
                                 ElseIf CBool(_valueTypesPrimary(1).IsMissing) = False Then
                                     If GroupIndex > 0 Then

@@ -343,14 +343,11 @@ Namespace Charting
                                     If _currentIndex > 0 Then
                                         Percentiles(_currentIndex) += .StandardDeviation * .StandardDeviation * (SeriesIndex - 1)
                                         Envelope(_currentIndex) += (SeriesIndex - 1)
+                                        TickPositions(_currentIndex) += .StandardDeviation
                                     End If
 
                                     'min/max of subgroup S.D.
                                     MathHelper.TrackMinMax(.StandardDeviation, SdMin, SdMax)
-
-                                    If _currentIndex > 0 Then
-                                        TickPositions(_currentIndex) += .StandardDeviation
-                                    End If
                                 End If
                             Else
                                 ' A one-value subgroup has no spread of its own; its count, sum
@@ -554,14 +551,11 @@ Namespace Charting
                                             If _currentIndex > 0 Then
                                                 Percentiles(_currentIndex) += .StandardDeviation * .StandardDeviation * (SeriesIndex - 1)
                                                 Envelope(_currentIndex) += (SeriesIndex - 1)
+                                                TickPositions(_currentIndex) += .StandardDeviation
                                             End If
 
                                             'min/max of subgroup S.D.
                                             MathHelper.TrackMinMax(.StandardDeviation, SdMin, SdMax)
-
-                                            If _currentIndex > 0 Then
-                                                TickPositions(_currentIndex) += .StandardDeviation
-                                            End If
                                         End If
                                     Else
                                         ' One-value subgroups feed the individuals sums, as with
