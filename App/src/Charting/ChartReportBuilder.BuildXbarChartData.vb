@@ -638,9 +638,8 @@ Namespace Charting
                         _matrixB(GroupIndex, 2) = _standardError : _matrixB(GroupIndex, 3) = _standardError : _matrixB(GroupIndex, 1) = _standardError
                         _rotationMatrix(GroupIndex, 3) = 0.0R
                         _rotationMatrix(GroupIndex, 2) = 0.0R
-                        If _pointsX(GroupIndex) > 0.0R Then
+                        If _pointsX(GroupIndex) > 1.0R Then
                             _pointsZ(GroupIndex) = _pointsZ(GroupIndex) / _pointsX(GroupIndex)
-                            If _pointsX(GroupIndex) > 1.0R Then
                             ' This is the sample variance from running sums, (sum of squares -
                             ' n*mean*mean)/(n-1). Example: 10, 12, 9 give (325 - 320.333)/2 =
                             ' 2.333, so s = 1.528. Rounding can push it just below zero, hence the
@@ -650,7 +649,6 @@ Namespace Charting
                             _rotationMatrix(GroupIndex, 1) = Math.Sqrt(_rotationMatrix(GroupIndex, 1))
                             _upperControlLimit = MathHelper2.GetBiasFactor(_pointsX(GroupIndex))
                             _correlationMatrix(GroupIndex, 1) = _rotationMatrix(GroupIndex, 1) / _upperControlLimit
-                            End If
                         End If
                     End If
                 End If
