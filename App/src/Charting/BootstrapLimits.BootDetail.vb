@@ -185,8 +185,6 @@ Partial Module BootstrapLimits
                     df2 = DataSet1.N - 1.0#
                 Else
                     OutputInfo.FRatio = DataSet1.StdDev / DataSet2.StdDev
-                    df1 = DataSet1.N - 1.0#
-                    df2 = DataSet2.N - 1.0#
                 End If
             ElseIf DataSet1.StdDev = 0.0# And DataSet2.StdDev = 0.0# Then
                 ' Two zero deviations give 1. Every other case without two positive deviations
