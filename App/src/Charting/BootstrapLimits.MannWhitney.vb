@@ -250,8 +250,8 @@ Partial Module BootstrapLimits
 
         ' Now Perform F-Test for Equal Variances
         If g1.N > 1 And g2.N > 1 Then
-            Dim dfd As Double
-            Dim dfr As Double
+            Dim dfd As Double = g1.N - 1
+            Dim dfr As Double = g2.N - 1
             If g1.StdDev > 0 And g2.StdDev > 0 Then
                 If g1.StdDev < g2.StdDev Then
                     ttest2.FRatio = g2.StdDev / g1.StdDev
@@ -259,8 +259,6 @@ Partial Module BootstrapLimits
                     dfr = g1.N - 1
                 Else
                     ttest2.FRatio = g1.StdDev / g2.StdDev
-                    dfd = g1.N - 1
-                    dfr = g2.N - 1
                 End If
             ElseIf g1.StdDev = 0 And g2.StdDev > 0 Then
                 ttest2.FRatio = 99999
@@ -268,12 +266,8 @@ Partial Module BootstrapLimits
                 dfr = g1.N - 1
             ElseIf g1.StdDev = 0 And g2.StdDev = 0 Then
                 ttest2.FRatio = 1
-                dfd = g1.N - 1
-                dfr = g2.N - 1
             Else
                 ttest2.FRatio = 99999
-                dfd = g1.N - 1
-                dfr = g2.N - 1
             End If
             ' The ratio is built from standard deviations, larger over smaller, and squared here
             ' into a variance ratio. The numerator df belongs to the larger group.
