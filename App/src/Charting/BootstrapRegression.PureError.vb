@@ -246,8 +246,7 @@ Partial Module BootstrapRegression
                     RichTextHelper.AppendNote(Frm.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(J))
                 End If
                 If Y(J) <> -1.7E+308 Then
-                    XTmp = -Mean
-                    XPower = Y(J) + XTmp
+                    XPower = Y(J) - Mean
                     XTmp = XPower
                     ' YC(KB) sums XPower raised to the power KB, weighted by Yw in the weighted
                     ' branch.
@@ -264,8 +263,7 @@ Partial Module BootstrapRegression
                     RichTextHelper.AppendNote(Frm.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(J))
                 End If
                 If Not (Y(J) = -1.7E+308) And Yw(J) > 0.0# Then
-                    XTmp = -Mean
-                    XPower = Y(J) + XTmp
+                    XPower = Y(J) - Mean
                     XTmp = XPower
                     For KB = 2 To NBins
                         XTmp = XTmp * XPower : YC(KB) = YC(KB) + XTmp * Yw(J)
