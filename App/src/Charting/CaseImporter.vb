@@ -96,6 +96,7 @@ Friend NotInheritable Class CaseImporter
         Dim intKey As Integer
         Dim intLabel As Integer
         Dim intLabel2 As Integer
+        Dim intOldLabelCount As Integer
         Dim row1 As Integer
         Dim row2 As Integer
 
@@ -156,12 +157,13 @@ Friend NotInheritable Class CaseImporter
                         spectr2.ValueLabels.LabelLists(intLabel).Name = strTemp
                     Loop
                 Next intLabel
+                intOldLabelCount = AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelCount
                 AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelCount += spectr2.ValueLabels.LabelCount
                 ReDim Preserve AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelCount)
                 For intLabel2 = 1 To spectr2.ValueLabels.LabelCount
                     ' File-2 label lists are placed after the lists already in the workbook, in
                     ' the slots just added.
-                    AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelCount - spectr2.ValueLabels.LabelCount + intLabel2) = CType(spectr2.ValueLabels.LabelLists(intLabel2).Clone(), ImportSettings.ValueLabelListType)
+                    AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(intOldLabelCount + intLabel2) = CType(spectr2.ValueLabels.LabelLists(intLabel2).Clone(), ImportSettings.ValueLabelListType)
                 Next intLabel2
             End If
 
