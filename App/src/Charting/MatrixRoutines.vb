@@ -443,15 +443,12 @@ Public Sub SolveLinearSystem(ByRef a As Double(,), ByRef inv As Double(,), ByRef
     Dim n2 As Integer = n + n
     ReDim aug(n, n2)
     Dim sign As Integer
-    ' perm(r) records which original row now sits at position r.
-    Dim perm(n) As Integer
     ' sign toggles on every row swap, so it holds the parity of the swaps.
     sign = 0
     Dim pivot As Double
     Dim r, k, row, best As Integer
     Dim t, work As Double
     For r = 1 To n
-        perm(r) = r
         aug(r, r + n) = 1.0
         For col = 1 To n
             aug(r, col) = a(r, col)
@@ -470,7 +467,6 @@ Public Sub SolveLinearSystem(ByRef a As Double(,), ByRef inv As Double(,), ByRef
             End If
         Next r
         If (best <> k) Then
-            Call MathHelper.Swap(perm(best), perm(k))
             For c = pc To n2
                 Call MathHelper.OrderLimits(aug(best, c), aug(k, c))
             Next c
@@ -548,7 +544,6 @@ Public Sub SolveLinearSystem(ByRef a As Double(,), ByRef inv As Double(,), ByRef
     ReDim inv(n, n2)
     For r = 1 To n
         ' The row swaps were applied to the right-hand block too, so row r goes to row r of inv.
-        row = perm(r)
         For col = 1 To n
             inv(r, col) = aug(r, col + n)
         Next col
