@@ -516,9 +516,6 @@ Partial Module KaplanMeierAnalysis
 				Call ReportPrinter.SetTabStops(body(11), 7, 0.5, 1.8, 2.8, 3.8, 4.8, 5.8, 6.5, 0, 1, 1, 1, 1, 1, 1)
 				For rowNum = 1 To so.NumRelTimes
 					maxt = so.RelTimes(rowNum)
-					' v is cleared once per time, at each new heading and again for each group. The
-					' group label is passed to WriteCell separately rather than through v.
-					v = New Object(8) {}
 					For strat = 1 To so.NumGroups
 						If (odg = 0) Then
 							head.TitleRuler = body(1)
@@ -526,7 +523,6 @@ Partial Module KaplanMeierAnalysis
 							Call AppHelpers.Tick()
 							Call ReportPrinter.SetPosition(head, 1, 1)
 							Call ReportPrinter.WriteTitle(StringTable2.GetText(974636), 0, head)
-							v = New Object(8) {}
 							Call ReportPrinter.ApplyTabsToSelection(body(11), head)
 							If (so.NumGroups = 1) Then
 								Call ReportPrinter.WriteCell("", 0, StringTable2.GetText(528267), 0, StringTable2.GetText(127550), 0, StringTable2.GetText(83975), 0, StringTable2.GetText(84038), 0, "", 0, head)
@@ -542,6 +538,8 @@ Partial Module KaplanMeierAnalysis
 						End If
 						gn = so.GOrder(strat)
 						so.GroupCount = gn
+						' v is cleared for each group. The group label is passed to WriteCell separately
+						' rather than through v.
 						v = New Object(8) {}
 						tsum = 0
 						atRisk = 0
