@@ -27,9 +27,11 @@ Partial Module MatrixSolver
     Dim depCol As Integer
     Dim termRow As Integer
     Dim termCol As Integer
+    ' The dependent variable goes in the last slot, so elimination also reduces its column;
+    ' back-substitution and the error sum of squares read from that reduced column.
+    varIndex(numVars + 1) = depVar
     ' Copy the upper triangle of the cross-product matrix into inverse first, because the
     ' elimination below overwrites sscp in place and the sweep needs the unreduced values.
-    varIndex(numVars + 1) = depVar
     For row = 1 To numVars + 1
       For col = row To numVars + 1
         MatrixPrinter.ComputeBlockPosition(varIndex(row), varIndex(col), cellRow, cellCol)
@@ -38,9 +40,6 @@ Partial Module MatrixSolver
     Next
     AppHelpers.Tick()
     numTerms = numVars + 1
-    ' The dependent variable goes in the last slot, so elimination also reduces its column;
-    ' back-substitution and the error sum of squares read from that reduced column.
-    varIndex(numTerms) = depVar
     For k = 2 To numTerms
       If k Mod 50 = 0 Then
         AppHelpers.Tick()
