@@ -984,12 +984,7 @@ Friend NotInheritable Class ProfileReport
                     For paramIndex = 1 To varCount
                         ' -1.7E+308 is the missing-value flag used across this class. The same
                         ' value is printed for an SD that cannot be computed.
-                        If Not IsDBNull(rawValues(columnIds(paramIndex))) AndAlso rawValues(columnIds(paramIndex)) = -1.7E+308 Then            'Plottable variable contains nan flag
-                            allMissing = -1
-                        End If
-                        If IsDBNull(rawValues(columnIds(paramIndex))) Then
-                            allMissing = -1
-                        End If
+                        If IsDBNull(rawValues(columnIds(paramIndex))) OrElse rawValues(columnIds(paramIndex)) = -1.7E+308 Then allMissing = -1            'Plottable variable contains nan flag
                     Next  '++++ Loop End Of For 
                     ' Only rows with no missing analysis variable move the output row counter.
                     If allMissing = 0 Then lastPrintedObs = lastPrintedObs + 1       'increment if have blank line in output
