@@ -651,8 +651,8 @@ RestartLayout:
 	'Purpose:  Break a string at spaces so that no piece is longer than maxLength.
 	Private Function WrapText(ByVal text As String, ByVal maxLength As Integer) As String
 		' Returns text unchanged when it fits. Otherwise it searches back from each limit for the
-		' character given by one resource string and replaces it with another. Each replacement
-		' moves the limit maxLength further on. Position 0 is never checked.
+		' character given by one resource string and replaces it with another. Each pass, with or
+		' without a replacement, moves the limit maxLength further on. Position 0 is never checked.
 		If text.Length <= maxLength Then
 			Return text
 		End If
@@ -669,13 +669,10 @@ RestartLayout:
 				If ch = ResourceStrings.GetString(50052) Then
 					wrapped = wrapped.Remove(CInt(pos), 1)
 					wrapped = wrapped.Insert(CInt(pos), ResourceStrings.GetString(175687))
-					limit = limit + maxLength
 					Exit For
 				End If
 			Next pos
-			If pos < 1 Then
-				limit = limit + maxLength
-			End If
+			limit = limit + maxLength
 		Loop
 		Return wrapped
 	End Function
