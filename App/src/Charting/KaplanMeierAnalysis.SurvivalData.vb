@@ -15,7 +15,6 @@ Namespace Charting
             Dim ObsValues() As Object
             Dim NumRows As Integer
             Dim NumPossGroups As Integer
-            Dim N As Integer
 
             'Initialize Analysis
 
