@@ -7,7 +7,6 @@ Partial Friend NotInheritable Class GridBuilder
     ''' totals.
     ''' </summary>
     Private Sub ComputeGroupMatrices()
-        Dim siDuCap As Short
         RichTextHelper.AppendNote(Panel.RichTextBox_Notes, SectionTitles(91))
 
         ReDim GroupCounts(MaxIndex)
@@ -62,10 +61,7 @@ Partial Friend NotInheritable Class GridBuilder
                 Next InnerStep
             End If
         Next _rowIndex
-        ' The bound is captured once, so the loop runs down from the original group count while
-        ' MaxIndex shrinks.
-        siDuCap = CShort(MaxIndex)
-        For PivotIndex = siDuCap To 1 Step -1
+        For PivotIndex = MaxIndex To 1 Step -1
             If GroupCounts(PivotIndex) = 0 Then
                 For InnerStep = PivotIndex + 1 To MaxIndex
                     _previousIndex = InnerStep - 1
