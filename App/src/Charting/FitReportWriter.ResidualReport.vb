@@ -101,11 +101,14 @@ Partial Friend NotInheritable Class FitReportWriter
         Dim AlphaM As Double
 
 
+        ComputeFittedValue(d)
+
+        ' This is the unperturbed prediction that each forward difference is measured from.
+        ' Every perturbed parameter is restored before the next, so it holds for all of them.
+        d.Yhat0 = d.YYHat
+
         ' With no parameters the gradient term is empty, and the standard error is just SdErr.
         If d.FPT.NumParms > 0 Then
-
-            ComputeFittedValue(d)
-            d.Yhat0 = d.YYHat
 
             For p = 1 To d.FPT.NumParms
 
@@ -114,12 +117,6 @@ Partial Friend NotInheritable Class FitReportWriter
                 d.FPT.Gradient(p) = 0.0R
 
                 If d.FPT.FixedBound(p) <> 0.0R Then
-
-                    ComputeFittedValue(d)
-
-                    ' This is the unperturbed prediction that each forward difference is measured
-                    ' from.
-                    d.Yhat0 = d.YYHat
 
                     If d.Yhat0 <> -1.7E+308 Then
 
@@ -162,9 +159,6 @@ Partial Friend NotInheritable Class FitReportWriter
             d.SdErrYhat = d.FPT.SdErr * Math.Sqrt(dd)
 
         Else
-
-            ComputeFittedValue(d)
-            d.Yhat0 = d.YYHat
 
             d.SdErrYhat = d.FPT.SdErr
 
