@@ -1096,10 +1096,8 @@ Namespace Charting
                 ' refitted at that threshold.
                 vr.Groups(vr.ShowSymbols).wPP.Threshold.Value = ThresholdEst(topvalue)
                 vr.Groups(vr.ShowSymbols).wMLE.Threshold.Value = ThresholdEst(topvalue)
-                FitLinearRegression(vr, Row)
-            Else
-                FitLinearRegression(vr, Row)
             End If
+            FitLinearRegression(vr, Row)
         End Sub
 
         ''' <summary>
