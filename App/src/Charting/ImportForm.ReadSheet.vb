@@ -23,15 +23,14 @@ Partial Friend NotInheritable Class ImportForm
                     ' The title column takes the data column's width so the two stay aligned.
                     .VarInfoSheet.Columns(Col).Width = .DataSheet.Columns(Col).Width
                 Next Col
-                .FpSpread1.ResumeLayout()
             Catch exp As Exception
                 ' If sizing fails, all widths and heights go back to their defaults rather than
                 ' staying partly fitted.
                 .DataSheet.Columns(0, .DataSheet.ColumnCount - 1).ResetWidth()
                 .DataSheet.Rows(0, .DataSheet.RowCount - 1).ResetHeight()
                 .VarInfoSheet.Columns(0, .VarInfoSheet.ColumnCount - 1).ResetWidth()
-                .FpSpread1.ResumeLayout()
             End Try
+            .FpSpread1.ResumeLayout()
         End With
     End Sub
 
