@@ -95,7 +95,6 @@ Partial Module ColorConversion
         Dim i As Integer
         For i = 1 To 10
             InitializeColor(s.RegionColors(i))
-            s.BitMapData(i) = s.BitMapData(0)
             ReDim s.BitMapData(i).Values(2)
         Next i
     End Sub
