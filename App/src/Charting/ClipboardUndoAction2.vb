@@ -149,9 +149,8 @@ Friend NotInheritable Class ClipboardUndoAction2
 
         End If
 
-        ' The clear must cover whichever is taller, the original area or the pasted rows. For
-        ' example, 50 original rows and 80 pasted rows clear 80 rows.
-        Dim row_count As Integer = MathHelper.Max(originalRange.RowCount, dataRange.RowCount)
+        ' dataRange already covers the taller of the original area and the pasted rows.
+        Dim row_count As Integer = dataRange.RowCount
 
         ' Clearing first means that rows past the saved text do not keep pasted values.
         AppContext.ChartFormFactory.ActiveForm().DataSheet().ClearRange(0, snapshot.FirstColumn - 1, row_count, snapshot.ColumnCount, True)
@@ -343,8 +342,8 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
 
         End If
 
-        ' The clear covers the taller of the original area and the pasted rows.
-        Dim row_count As Integer = MathHelper.Max(originalRange.RowCount, dataRange.RowCount)
+        ' dataRange already covers the taller of the original area and the pasted rows.
+        Dim row_count As Integer = dataRange.RowCount
 
         ' Clearing first means that rows past the saved text do not keep pasted values.
         AppContext.ChartFormFactory.ActiveForm().DataSheet().ClearRange(0, clipboardSnapshot.FirstColumn - 1, row_count, clipboardSnapshot.ColumnCount, True)
