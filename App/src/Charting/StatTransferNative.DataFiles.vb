@@ -7,25 +7,13 @@ Partial Module StatTransferNative
     ''' </summary>
     Public Sub CopyOrReplaceFile(ByVal action As Integer, ByVal fileName As String, ByVal backupName As String, ByRef status As Integer)
         Dim pos, length As Integer
-        Dim folder, newName, shortName, fileStem As String
+        Dim folder, shortName As String
         Dim errorCode As Integer
 
         Select Case action
             Case 0 'Create a back-up copy of the StatTransfer file.
                 If FileHelpers.FileExists(fileName) <> 0 Then
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-                    'Be sure the original and the copy are not the same file name!
-                    Dim backupStem As String = UCase(GetFileStem(backupName))
-                    fileStem = UCase(GetFileStem(fileName))
-                    ' Stems are compared upper-cased, so names that differ only in case count as
-                    ' the same. When they differ, the name carrying the backup stem is worked out,
-                    ' but the original file keeps its name and is copied as it is.
-                    If backupStem <> fileStem Then
-                        newName = FormatHelpers.ReplaceAllOccurrences(1, fileName, fileStem & StringTable2.GetText(520331), backupStem & StringTable2.GetText(520331))
-                        newName = ""
-                    End If
-                    backupStem = "" : fileStem = ""
-
                     ' Any earlier backup is removed before copying.
                     If FileHelpers.FileExists(backupName) <> 0 Then FileHelpers.DeleteFile(backupName)
                     FileCopy(fileName, backupName)
