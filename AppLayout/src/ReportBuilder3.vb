@@ -759,7 +759,7 @@ Module ReportBuilder3
             ' factorCodes(f) holds statistics table f's slots, as BuildGroupCodes gives them. For
             ' f = 1 that is 57, 67, 77, 87, 97, 167, 187, 197, 207, 237, 257 and 287. Index 0 stays
             ' empty.
-            factorCodes(factorIndex) = Lookup(740447) & (50 + factorIndex + 6).ToString & Lookup(740447) & (60 + factorIndex + 6).ToString & Lookup(740447) & (70 + factorIndex + 6).ToString & Lookup(740447) & (80 + factorIndex + 6).ToString & Lookup(740447) & (90 + factorIndex + 6).ToString & Lookup(740447) & (160 + factorIndex + 6).ToString & Lookup(740447) & (180 + factorIndex + 6).ToString & Lookup(740447) & (190 + factorIndex + 6).ToString & Lookup(740447) & (200 + factorIndex + 6).ToString & Lookup(740447) & (230 + factorIndex + 6).ToString & Lookup(740447) & (250 + factorIndex + 6).ToString & Lookup(740447) & (280 + factorIndex + 6).ToString & Lookup(78786)
+            factorCodes(factorIndex) = BuildGroupCodes(factorIndex + 3) & Lookup(78786)
         Next
 
         factorText = Lookup(742703)
