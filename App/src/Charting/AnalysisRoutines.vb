@@ -623,7 +623,7 @@ Partial Module AnalysisRoutines
         Dim det As Double
         Dim rank As Integer
         Dim tol As Double
-        Dim note, notesText As String
+        Dim note As String
         Dim i, p, q, ni, numXs As Integer
         Dim sData(0) As MixedModelTypes.MxM_SDataType
 
@@ -662,7 +662,6 @@ Partial Module AnalysisRoutines
 
             'Accumulate derivative pieces over all subjects
             '----------------------------------------------
-            notesText = panel.RichTextBox_Notes.Text
             For i = 1 To state.NumSubjects
                 note = StringTable2.GetText(1038957) & i
                 Call RichTextHelper.AppendNote(panel.RichTextBox_Notes, note)
