@@ -54,15 +54,10 @@ Public Class PlotFamiliesEntryTests
             DeleteFiles(files)
         End Try
     End Sub
-    <Fact>
-    Public Sub CrossCorrelationsOfTwoColumns_Layout37NotInFiles()
-        ChartMetafileTests.LoadChartDefaults()
-        ' X = 1..5 in column 60, Y = 3, 1, 4, 1, 5 in column 61. Deviations: x -2, -1, 0, 1, 2 (sum of
-        ' squares 10), y 0.2, -1.8, 1.2, -1.8, 2.2 (12.8); denominator Sqrt(128) = 11.3137.
-        ' Lag -1: sum x(t) y(t+1) = 3.6 - 1.2 + 0 + 2.2 = 4.6, r = 0.40659; lag 0: 4 / 11.3137 = 0.35355;
-        ' lag +1: sum y(t) x(t+1) = -0.2 + 0 + 1.2 - 3.6 = -2.6, r = -0.22981.
+    ''' <summary>Runs layout 37 on X = 1, 2, ... in column 60 and ys in column 61, with maxLag 1.</summary>
+    Private Shared Function RunCrossCorrelations(ys() As Object) As SeriesPlotter
+        Dim rows As Integer = ys.Length
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
-        Dim ys() As Double = {3, 1, 4, 1, 5}
         Dim plotter As New SeriesPlotter
         Dim vars(2) As ValueModule.ValueType
         vars(1).VarNo = 60 : vars(1).InternalType = BRAVATRO.Enums._InternalType.Numeric
@@ -70,7 +65,7 @@ Public Class PlotFamiliesEntryTests
         SetField(plotter, "valueRecords", vars)
         SetField(plotter, "tableIndex", 60)
         SetField(plotter, "yColumn", 61)
-        SetField(plotter, "maxRows", 5)
+        SetField(plotter, "maxRows", rows)
         SetField(plotter, "maxLag", 1)
         ' The report's page title, as the panel's start leaves it.
         Dim he As New PlotData.HeType
@@ -86,7 +81,7 @@ Public Class PlotFamiliesEntryTests
         ReportSettings.LayoutSettings.MaxCount = 100
         ReportSettings.LayoutSettings.CurrentCount = 0
         Try
-            For r As Integer = 1 To 5
+            For r As Integer = 1 To rows
                 ExportHelpers.SetCellValueSafe(sheet, r, 60, r)
                 ExportHelpers.SetCellValueSafe(sheet, r, 61, ys(r - 1))
             Next
@@ -97,11 +92,21 @@ Public Class PlotFamiliesEntryTests
             ReportSettings.SortColumnIndex = columns
             ReportSettings.EditorHost = previous
             frm.Dispose()
-            For r As Integer = 1 To 5
+            For r As Integer = 1 To rows
                 ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
                 ExportHelpers.SetCellValueSafe(sheet, r, 61, "")
             Next
         End Try
+        Return plotter
+    End Function
+    <Fact>
+    Public Sub CrossCorrelationsOfTwoColumns_Layout37NotInFiles()
+        ChartMetafileTests.LoadChartDefaults()
+        ' X = 1..5 in column 60, Y = 3, 1, 4, 1, 5 in column 61. Deviations: x -2, -1, 0, 1, 2 (sum of
+        ' squares 10), y 0.2, -1.8, 1.2, -1.8, 2.2 (12.8); denominator Sqrt(128) = 11.3137.
+        ' Lag -1: sum x(t) y(t+1) = 3.6 - 1.2 + 0 + 2.2 = 4.6, r = 0.40659; lag 0: 4 / 11.3137 = 0.35355;
+        ' lag +1: sum y(t) x(t+1) = -0.2 + 0 + 1.2 - 3.6 = -2.6, r = -0.22981.
+        Dim plotter = RunCrossCorrelations(New Object() {3.0, 1.0, 4.0, 1.0, 5.0})
         Assert.Null(GetField(plotter, "errorMessage"))
         Dim lags = CType(GetField(plotter, "correlations"), Double())
         Assert.Equal(0.40659, lags(0), 5)
@@ -113,43 +118,7 @@ Public Class PlotFamiliesEntryTests
         ChartMetafileTests.LoadChartDefaults()
         ' X = 1, 2 and Y = 3, 1: deviations -0.5, 0.5 and 1, -1, so lag 0 is -1 / Sqrt(0.5 * 2) = -1. Two
         ' rows leave no lag with three pairs, so only lag 0 is kept.
-        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
-        Dim plotter As New SeriesPlotter
-        Dim vars(2) As ValueModule.ValueType
-        vars(1).VarNo = 60 : vars(1).InternalType = BRAVATRO.Enums._InternalType.Numeric
-        vars(2).VarNo = 61 : vars(2).InternalType = BRAVATRO.Enums._InternalType.Numeric
-        SetField(plotter, "valueRecords", vars)
-        SetField(plotter, "tableIndex", 60)
-        SetField(plotter, "yColumn", 61)
-        SetField(plotter, "maxRows", 2)
-        SetField(plotter, "maxLag", 1)
-        Dim he As New PlotData.HeType
-        he.PageTitle.Title = "T"
-        he.FirstTopTitle = 1
-        SetField(plotter, "reportWriter", he)
-        Dim columns As Integer = ReportSettings.SortColumnIndex
-        ReportSettings.SortColumnIndex = 100
-        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
-        frm.StartOutputFrm()
-        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
-        ReportSettings.EditorHost = frm
-        ReportSettings.LayoutSettings.MaxCount = 100
-        ReportSettings.LayoutSettings.CurrentCount = 0
-        Try
-            ExportHelpers.SetCellValueSafe(sheet, 1, 60, 1) : ExportHelpers.SetCellValueSafe(sheet, 1, 61, 3)
-            ExportHelpers.SetCellValueSafe(sheet, 2, 60, 2) : ExportHelpers.SetCellValueSafe(sheet, 2, 61, 1)
-            Using panel As New BRAVATRO.PanelFrm()
-                plotter.Run(37, Cells(30), panel)
-            End Using
-        Finally
-            ReportSettings.SortColumnIndex = columns
-            ReportSettings.EditorHost = previous
-            frm.Dispose()
-            For r As Integer = 1 To 2
-                ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
-                ExportHelpers.SetCellValueSafe(sheet, r, 61, "")
-            Next
-        End Try
+        Dim plotter = RunCrossCorrelations(New Object() {3, 1})
         Dim lags = CType(GetField(plotter, "correlations"), Double())
         Assert.Equal(1, lags.Length)
         Assert.Equal(-1.0, lags(0), 9)
