@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         If (Band = 1) Then
 
             For Me.Bucket = 1 To Position2
-                Weights(Bucket) = Weights(Bucket) + Speed + Momentum * RankValues(Bucket)
+                Weights(Bucket) = Weights(Bucket) + Speed + TrendSlope * RankValues(Bucket)
             Next
 
         Else
@@ -189,15 +189,15 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         Next
 
-        Momentum = 0.0#
+        TrendSlope = 0.0#
 
         If (Density > 0.000000001) Then
             ' With Stations 1, Density is 0 and the slope stays 0. For values 2, 4, 6, the slope
             ' is 2 and the intercept 0.
-            Momentum = Viscosity / Density
+            TrendSlope = Viscosity / Density
         End If
 
-        Speed = Power - Momentum * Weight
+        Speed = Power - TrendSlope * Weight
 
     End Sub
 
@@ -206,7 +206,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             If (Band = 1) Then
                 ' Samples overwrite InitialValues here. With neither flag set, InitialValues is
                 ' left unchanged.
-                InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - (Speed + Momentum * RankValues(Me.LastIndex))
+                InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - (Speed + TrendSlope * RankValues(Me.LastIndex))
             ElseIf (Shelf = 1) Then
 
                 InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - Power

@@ -59,7 +59,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Force As Double
 	Private ResidualVariance As Double
 	Private Power As Double
-	Private Momentum As Double
+	Private TrendSlope As Double
 	Private Speed As Double
 	Private [Step] As Integer
 	Private Position2 As Integer
