@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         If (Band = 1) Then
 
             For Me.Bucket = 1 To Position2
-                Weights(Bucket) = Weights(Bucket) + Speed + TrendSlope * RankValues(Bucket)
+                Weights(Bucket) = Weights(Bucket) + TrendIntercept + TrendSlope * RankValues(Bucket)
             Next
 
         Else
@@ -197,7 +197,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             TrendSlope = Viscosity / Density
         End If
 
-        Speed = Power - TrendSlope * Weight
+        TrendIntercept = Power - TrendSlope * Weight
 
     End Sub
 
@@ -206,7 +206,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             If (Band = 1) Then
                 ' Samples overwrite InitialValues here. With neither flag set, InitialValues is
                 ' left unchanged.
-                InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - (Speed + TrendSlope * RankValues(Me.LastIndex))
+                InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - (TrendIntercept + TrendSlope * RankValues(Me.LastIndex))
             ElseIf (Shelf = 1) Then
 
                 InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - Power

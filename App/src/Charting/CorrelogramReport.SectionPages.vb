@@ -114,7 +114,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         If Band = 1 Then
             ' CSng narrows each value to single precision before CStr, which shortens the printed
             ' digits.
-            Tag = (ResourceStrings.GetString(37187) & CStr(CSng(Speed)) & ResourceStrings.GetString(524510) & CStr(CSng(TrendSlope)) & _labels(43))
+            Tag = (ResourceStrings.GetString(37187) & CStr(CSng(TrendIntercept)) & ResourceStrings.GetString(524510) & CStr(CSng(TrendSlope)) & _labels(43))
             FormatHelpers.ReplaceString(Tag, ResourceStrings.GetString(50052))
             ReportPrinter.WriteCell(_labels(42), 0, Tag, 0, Document)
         ElseIf Shelf = 1 Then

@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private ResidualVariance As Double
 	Private Power As Double
 	Private TrendSlope As Double
-	Private Speed As Double
+	Private TrendIntercept As Double
 	Private [Step] As Integer
 	Private Position2 As Integer
 	Private ResultValue As Double
