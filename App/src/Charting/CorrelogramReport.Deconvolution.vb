@@ -90,7 +90,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             If (Shelf = 1) Then
 
                 For Me.Bucket = 1 To Position2
-                    Weights(Bucket) = Weights(Bucket) + Power
+                    Weights(Bucket) = Weights(Bucket) + SeriesMean
                 Next
 
             End If
@@ -172,14 +172,14 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         Call AppHelpers.Tick()
 
-        Power = Mass / Stations
+        SeriesMean = Mass / Stations
         Weight = Weight / Stations
         Viscosity = 0.0#
         Density = 0.0#
         Moisture = 0.0#
 
         For Me.LastIndex = 1 To Stations
-            Area = InitialValues(Me.LastIndex) - Power
+            Area = InitialValues(Me.LastIndex) - SeriesMean
             Volume = Me.LastIndex - Weight
             Viscosity = Viscosity + Volume * Area
 
@@ -197,7 +197,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             TrendSlope = Viscosity / Density
         End If
 
-        TrendIntercept = Power - TrendSlope * Weight
+        TrendIntercept = SeriesMean - TrendSlope * Weight
 
     End Sub
 
@@ -209,7 +209,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - (TrendIntercept + TrendSlope * RankValues(Me.LastIndex))
             ElseIf (Shelf = 1) Then
 
-                InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - Power
+                InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - SeriesMean
             End If
 
         Next

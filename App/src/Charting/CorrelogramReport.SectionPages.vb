@@ -118,7 +118,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             FormatHelpers.ReplaceString(Tag, ResourceStrings.GetString(50052))
             ReportPrinter.WriteCell(_labels(42), 0, Tag, 0, Document)
         ElseIf Shelf = 1 Then
-            ReportPrinter.WriteCell(_labels(6), 0, Power, CellWidth, Document)
+            ReportPrinter.WriteCell(_labels(6), 0, SeriesMean, CellWidth, Document)
         End If
         ReportPrinter.Commit(Document)
         ReportPrinter.WriteCell(ResourceStrings.GetString(735349), 0, Marker, CellWidth, Document)

@@ -58,7 +58,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Angle As Double
 	Private Force As Double
 	Private ResidualVariance As Double
-	Private Power As Double
+	Private SeriesMean As Double
 	Private TrendSlope As Double
 	Private TrendIntercept As Double
 	Private [Step] As Integer
