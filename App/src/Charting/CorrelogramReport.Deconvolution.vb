@@ -158,13 +158,13 @@ Partial Friend NotInheritable Class CorrelogramReport
     End Sub
 
     Private Sub ComputeRegression()
-        Weight = 0.0#
+        TimeMean = 0.0#
         Mass = 0.0#
 
         For Me.LastIndex = 1 To Stations
             Area = InitialValues(Me.LastIndex)
             Volume = Me.LastIndex
-            Weight = Weight + Volume
+            TimeMean = TimeMean + Volume
 
             Mass = Mass + Area
 
@@ -173,14 +173,14 @@ Partial Friend NotInheritable Class CorrelogramReport
         Call AppHelpers.Tick()
 
         SeriesMean = Mass / Stations
-        Weight = Weight / Stations
+        TimeMean = TimeMean / Stations
         Viscosity = 0.0#
         Density = 0.0#
         Moisture = 0.0#
 
         For Me.LastIndex = 1 To Stations
             Area = InitialValues(Me.LastIndex) - SeriesMean
-            Volume = Me.LastIndex - Weight
+            Volume = Me.LastIndex - TimeMean
             Viscosity = Viscosity + Volume * Area
 
             Density = Density + Volume * Volume
@@ -197,7 +197,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             TrendSlope = Viscosity / Density
         End If
 
-        TrendIntercept = SeriesMean - TrendSlope * Weight
+        TrendIntercept = SeriesMean - TrendSlope * TimeMean
 
     End Sub
 

@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Volume As Double
 	Private Area As Double
 	Private Mass As Double
-	Private Weight As Double
+	Private TimeMean As Double
 	Private Sequence As Integer
 	Private Angle As Double
 	Private Force As Double
