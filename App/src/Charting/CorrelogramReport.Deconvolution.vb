@@ -159,20 +159,20 @@ Partial Friend NotInheritable Class CorrelogramReport
 
     Private Sub ComputeRegression()
         TimeMean = 0.0#
-        Mass = 0.0#
+        SeriesSum = 0.0#
 
         For Me.LastIndex = 1 To Stations
             Area = InitialValues(Me.LastIndex)
             Volume = Me.LastIndex
             TimeMean = TimeMean + Volume
 
-            Mass = Mass + Area
+            SeriesSum = SeriesSum + Area
 
         Next
 
         Call AppHelpers.Tick()
 
-        SeriesMean = Mass / Stations
+        SeriesMean = SeriesSum / Stations
         TimeMean = TimeMean / Stations
         Viscosity = 0.0#
         Density = 0.0#

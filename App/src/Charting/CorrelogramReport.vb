@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Viscosity As Double
 	Private Volume As Double
 	Private Area As Double
-	Private Mass As Double
+	Private SeriesSum As Double
 	Private TimeMean As Double
 	Private Sequence As Integer
 	Private Angle As Double
