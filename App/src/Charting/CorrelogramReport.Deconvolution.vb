@@ -174,14 +174,14 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         SeriesMean = SeriesSum / Stations
         TimeMean = TimeMean / Stations
-        Viscosity = 0.0#
+        CrossProductSum = 0.0#
         Density = 0.0#
         Moisture = 0.0#
 
         For Me.LastIndex = 1 To Stations
             Area = InitialValues(Me.LastIndex) - SeriesMean
             Volume = Me.LastIndex - TimeMean
-            Viscosity = Viscosity + Volume * Area
+            CrossProductSum = CrossProductSum + Volume * Area
 
             Density = Density + Volume * Volume
 
@@ -194,7 +194,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         If (Density > 0.000000001) Then
             ' With Stations 1, Density is 0 and the slope stays 0. For values 2, 4, 6, the slope
             ' is 2 and the intercept 0.
-            TrendSlope = Viscosity / Density
+            TrendSlope = CrossProductSum / Density
         End If
 
         TrendIntercept = SeriesMean - TrendSlope * TimeMean

@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private DiffLag As Integer
 	Private Moisture As Double
 	Private Density As Double
-	Private Viscosity As Double
+	Private CrossProductSum As Double
 	Private Volume As Double
 	Private Area As Double
 	Private SeriesSum As Double
