@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         SeriesMean = SeriesSum / Stations
         TimeMean = TimeMean / Stations
         CrossProductSum = 0.0#
-        Density = 0.0#
+        TimeSumOfSquares = 0.0#
         Moisture = 0.0#
 
         For Me.LastIndex = 1 To Stations
@@ -183,7 +183,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             Volume = Me.LastIndex - TimeMean
             CrossProductSum = CrossProductSum + Volume * Area
 
-            Density = Density + Volume * Volume
+            TimeSumOfSquares = TimeSumOfSquares + Volume * Volume
 
             Moisture = Moisture + Area * Area
 
@@ -191,10 +191,10 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         TrendSlope = 0.0#
 
-        If (Density > 0.000000001) Then
-            ' With Stations 1, Density is 0 and the slope stays 0. For values 2, 4, 6, the slope
+        If (TimeSumOfSquares > 0.000000001) Then
+            ' With Stations 1, TimeSumOfSquares is 0 and the slope stays 0. For values 2, 4, 6, the slope
             ' is 2 and the intercept 0.
-            TrendSlope = CrossProductSum / Density
+            TrendSlope = CrossProductSum / TimeSumOfSquares
         End If
 
         TrendIntercept = SeriesMean - TrendSlope * TimeMean

@@ -48,7 +48,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Cycle As Integer
 	Private DiffLag As Integer
 	Private Moisture As Double
-	Private Density As Double
+	Private TimeSumOfSquares As Double
 	Private CrossProductSum As Double
 	Private Volume As Double
 	Private Area As Double
