@@ -176,7 +176,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         TimeMean = TimeMean / Stations
         CrossProductSum = 0.0#
         TimeSumOfSquares = 0.0#
-        Moisture = 0.0#
+        SeriesSumOfSquares = 0.0#
 
         For Me.LastIndex = 1 To Stations
             Area = InitialValues(Me.LastIndex) - SeriesMean
@@ -185,7 +185,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 
             TimeSumOfSquares = TimeSumOfSquares + Volume * Volume
 
-            Moisture = Moisture + Area * Area
+            SeriesSumOfSquares = SeriesSumOfSquares + Area * Area
 
         Next
 

@@ -97,9 +97,9 @@ Partial Friend NotInheritable Class CorrelogramReport
         ' Load of 180.
         Load = ResidualVariance * (Stations - ArOrder - MaOrder - SeasonalArOrder - SeasonalMaOrder)
         Pressure = 0.0#
-        ' The Moisture guard avoids division by zero and leaves the result at 0. With Load 180 and
-        ' Moisture 200, the result is 100 * (1 - 0.9) = 10.
-        If Moisture > 0.0# Then Pressure = 100.0# * (1.0# - Load / Moisture)
+        ' The SeriesSumOfSquares guard avoids division by zero and leaves the result at 0. With Load 180 and
+        ' SeriesSumOfSquares 200, the result is 100 * (1 - 0.9) = 10.
+        If SeriesSumOfSquares > 0.0# Then Pressure = 100.0# * (1.0# - Load / SeriesSumOfSquares)
         Tag = (ResourceStrings.GetString(37187) & ArOrder & ResourceStrings.GetString(37146) & DiffOrder & ResourceStrings.GetString(37146) & MaOrder & ResourceStrings.GetString(36886))
         FormatHelpers.ReplaceString(Tag, ResourceStrings.GetString(50052))
         If SeasonalPeriod = 0 Then

@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Pass As Integer
 	Private Cycle As Integer
 	Private DiffLag As Integer
-	Private Moisture As Double
+	Private SeriesSumOfSquares As Double
 	Private TimeSumOfSquares As Double
 	Private CrossProductSum As Double
 	Private Volume As Double
