@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Name As String
 	Private Tag As String
 	Private Pressure As Double
-	Private Load As Double
+	Private ResidualSumOfSquares As Double
 	Private Iteration As Integer
 	Private Moment As Double
 	Private Rank As Integer
