@@ -96,10 +96,10 @@ Partial Friend NotInheritable Class CorrelogramReport
         ' For example, ResidualVariance 2, Stations 100 and the five subtracted counts summing to 10 give a
         ' ResidualSumOfSquares of 180.
         ResidualSumOfSquares = ResidualVariance * (Stations - ArOrder - MaOrder - SeasonalArOrder - SeasonalMaOrder)
-        Pressure = 0.0#
+        RSquaredPercent = 0.0#
         ' The SeriesSumOfSquares guard avoids division by zero and leaves the result at 0. With ResidualSumOfSquares 180 and
         ' SeriesSumOfSquares 200, the result is 100 * (1 - 0.9) = 10.
-        If SeriesSumOfSquares > 0.0# Then Pressure = 100.0# * (1.0# - ResidualSumOfSquares / SeriesSumOfSquares)
+        If SeriesSumOfSquares > 0.0# Then RSquaredPercent = 100.0# * (1.0# - ResidualSumOfSquares / SeriesSumOfSquares)
         Tag = (ResourceStrings.GetString(37187) & ArOrder & ResourceStrings.GetString(37146) & DiffOrder & ResourceStrings.GetString(37146) & MaOrder & ResourceStrings.GetString(36886))
         FormatHelpers.ReplaceString(Tag, ResourceStrings.GetString(50052))
         If SeasonalPeriod = 0 Then
@@ -135,7 +135,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ReportPrinter.WriteCell(ResourceStrings.GetString(575306), 0, ResourceStrings.GetString(152145), 0, Document)
         End Select
         ReportPrinter.WriteCell(ResourceStrings.GetString(723139), 0, IterationIndex, CellWidth, Document)
-        ReportPrinter.WriteCell(ResourceStrings.GetString(734830), 0, FormatHelpers.FormatNumber(Pressure, ResourceStrings.GetString(802553)), CellWidth, Document)
+        ReportPrinter.WriteCell(ResourceStrings.GetString(734830), 0, FormatHelpers.FormatNumber(RSquaredPercent, ResourceStrings.GetString(802553)), CellWidth, Document)
         ReportPrinter.WriteCell(ResourceStrings.GetString(735374), 0, ResidualSumOfSquares, CellWidth, Document)
         ReportPrinter.WriteCell(ResourceStrings.GetString(735421), 0, ResidualVariance, CellWidth, Document)
         ' A negative ResidualVariance gives NaN.

@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Ordinal As Integer
 	Private Name As String
 	Private Tag As String
-	Private Pressure As Double
+	Private RSquaredPercent As Double
 	Private ResidualSumOfSquares As Double
 	Private Iteration As Integer
 	Private Moment As Double
