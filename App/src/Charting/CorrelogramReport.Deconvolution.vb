@@ -112,8 +112,8 @@ Partial Friend NotInheritable Class CorrelogramReport
             Differences(Me.Bucket) = Math.Sqrt(Differences(Me.Bucket))
         Next
 
-        Force = 1.0# - Beta / 2.0#
-        Angle = MathHelper2.ToAbsoluteValue(Force)
+        CriticalProbability = 1.0# - Beta / 2.0#
+        Angle = MathHelper2.ToAbsoluteValue(CriticalProbability)
         Abscissas2 = New Double(SeriesLength) {}
         Mean = 0.0#
 

@@ -56,7 +56,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private TimeMean As Double
 	Private Sequence As Integer
 	Private Angle As Double
-	Private Force As Double
+	Private CriticalProbability As Double
 	Private ResidualVariance As Double
 	Private SeriesMean As Double
 	Private TrendSlope As Double
