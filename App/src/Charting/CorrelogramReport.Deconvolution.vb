@@ -113,19 +113,19 @@ Partial Friend NotInheritable Class CorrelogramReport
         Next
 
         CriticalProbability = 1.0# - Beta / 2.0#
-        Angle = MathHelper2.ToAbsoluteValue(CriticalProbability)
+        CriticalZ = MathHelper2.ToAbsoluteValue(CriticalProbability)
         Abscissas2 = New Double(SeriesLength) {}
         Mean = 0.0#
 
         For Me.Count = 1 To Position2
             If (Me.Count <= Cell) Then
-                Spans2(Me.Count) = Weights(Me.Count) + Angle * Differences(1)
-                Cumulative(Me.Count) = Weights(Me.Count) - Angle * Differences(1)
+                Spans2(Me.Count) = Weights(Me.Count) + CriticalZ * Differences(1)
+                Cumulative(Me.Count) = Weights(Me.Count) - CriticalZ * Differences(1)
             Else
                 ' Differences is read up to index ExtraCount here, so lagCount must be at least
                 ' ExtraCount.
-                Spans2(Me.Count) = Weights(Me.Count) + Angle * Differences(Me.Count - Cell)
-                Cumulative(Me.Count) = Weights(Me.Count) - Angle * Differences(Me.Count - Cell)
+                Spans2(Me.Count) = Weights(Me.Count) + CriticalZ * Differences(Me.Count - Cell)
+                Cumulative(Me.Count) = Weights(Me.Count) - CriticalZ * Differences(Me.Count - Cell)
             End If
             If (UseLog = 1) Then
                 ' Limits are built before the base-10 back-transform, so the bands are symmetric

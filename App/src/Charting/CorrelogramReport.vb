@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private SeriesSum As Double
 	Private TimeMean As Double
 	Private Sequence As Integer
-	Private Angle As Double
+	Private CriticalZ As Double
 	Private CriticalProbability As Double
 	Private ResidualVariance As Double
 	Private SeriesMean As Double
