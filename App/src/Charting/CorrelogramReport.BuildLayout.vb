@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                     Cells(Bucket) = Cursor
                 End If
                 'unpacking values
-                Depth = Weights(LastIndex)
+                Depth = Forecasts(LastIndex)
                 Height = Cumulative(LastIndex)
                 Width = Spans2(LastIndex)
                 If Pivot = 1 Then
@@ -178,7 +178,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         For LastIndex = 1 To Position2
             'unpacking values
-            Depth = Weights(LastIndex)
+            Depth = Forecasts(LastIndex)
             Height = Cumulative(LastIndex)
             Width = Spans2(LastIndex)
             ' Each adjustment runs only when its setting is above zero.

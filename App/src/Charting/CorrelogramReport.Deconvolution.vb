@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         End If
         Position2 = Cell + ExtraCount
-        Weights = New Double(Position2) {}
+        Forecasts = New Double(Position2) {}
 
         For Me.Count = 1 To Position2
             Bucket = Me.Count + Offset2
@@ -58,9 +58,9 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ' earlier forecasts are used; Count - InnerIndex is then above Cell, so the index
                 ' stays positive.
                 If ([Step] <= Cell + Offset2) Then
-                    Weights(Me.Count) = Weights(Me.Count) + ExpandedAr(Me.InnerIndex) * Predictions([Step])
+                    Forecasts(Me.Count) = Forecasts(Me.Count) + ExpandedAr(Me.InnerIndex) * Predictions([Step])
                 Else
-                    Weights(Me.Count) = Weights(Me.Count) + ExpandedAr(Me.InnerIndex) * Weights(Me.Count - Me.InnerIndex)
+                    Forecasts(Me.Count) = Forecasts(Me.Count) + ExpandedAr(Me.InnerIndex) * Forecasts(Me.Count - Me.InnerIndex)
                 End If
 
             Next Me.InnerIndex
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ' Moving-average terms count only inside the observed span. Past it, their
                 ' contribution is dropped.
                 If ([Step] <= Cell + Offset2) Then
-                    Weights(Me.Count) = Weights(Me.Count) - ExpandedMa(Me.InnerIndex) * ScratchA([Step])
+                    Forecasts(Me.Count) = Forecasts(Me.Count) - ExpandedMa(Me.InnerIndex) * ScratchA([Step])
                 End If
 
             Next Me.InnerIndex
@@ -83,14 +83,14 @@ Partial Friend NotInheritable Class CorrelogramReport
         If (Band = 1) Then
 
             For Me.Bucket = 1 To Position2
-                Weights(Bucket) = Weights(Bucket) + TrendIntercept + TrendSlope * RankValues(Bucket)
+                Forecasts(Bucket) = Forecasts(Bucket) + TrendIntercept + TrendSlope * RankValues(Bucket)
             Next
 
         Else
             If (Shelf = 1) Then
 
                 For Me.Bucket = 1 To Position2
-                    Weights(Bucket) = Weights(Bucket) + SeriesMean
+                    Forecasts(Bucket) = Forecasts(Bucket) + SeriesMean
                 Next
 
             End If
@@ -119,18 +119,18 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         For Me.Count = 1 To Position2
             If (Me.Count <= Cell) Then
-                Spans2(Me.Count) = Weights(Me.Count) + CriticalZ * Differences(1)
-                Cumulative(Me.Count) = Weights(Me.Count) - CriticalZ * Differences(1)
+                Spans2(Me.Count) = Forecasts(Me.Count) + CriticalZ * Differences(1)
+                Cumulative(Me.Count) = Forecasts(Me.Count) - CriticalZ * Differences(1)
             Else
                 ' Differences is read up to index ExtraCount here, so lagCount must be at least
                 ' ExtraCount.
-                Spans2(Me.Count) = Weights(Me.Count) + CriticalZ * Differences(Me.Count - Cell)
-                Cumulative(Me.Count) = Weights(Me.Count) - CriticalZ * Differences(Me.Count - Cell)
+                Spans2(Me.Count) = Forecasts(Me.Count) + CriticalZ * Differences(Me.Count - Cell)
+                Cumulative(Me.Count) = Forecasts(Me.Count) - CriticalZ * Differences(Me.Count - Cell)
             End If
             If (UseLog = 1) Then
                 ' Limits are built before the base-10 back-transform, so the bands are symmetric
                 ' only on the log scale.
-                Weights(Me.Count) = 10.0# ^ Weights(Me.Count)
+                Forecasts(Me.Count) = 10.0# ^ Forecasts(Me.Count)
                 Cumulative(Me.Count) = 10.0# ^ Cumulative(Me.Count)
                 Spans2(Me.Count) = 10.0# ^ Spans2(Me.Count)
             End If
@@ -138,9 +138,9 @@ Partial Friend NotInheritable Class CorrelogramReport
             If (Me.Count <= SeriesLength) Then
                 If (UseLog = 1) Then
                     ' Samples hold logs here, so the residual is taken in original units.
-                    Abscissas2(Me.Count) = 10.0# ^ Samples(Me.Count) - Weights(Me.Count)
+                    Abscissas2(Me.Count) = 10.0# ^ Samples(Me.Count) - Forecasts(Me.Count)
                 Else
-                    Abscissas2(Me.Count) = Samples(Me.Count) - Weights(Me.Count)
+                    Abscissas2(Me.Count) = Samples(Me.Count) - Forecasts(Me.Count)
                 End If
                 Mean = Mean + Abscissas2(Me.Count)
             End If

@@ -157,7 +157,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Samples() As Double
 	Private Indices() As Integer
 	Private RankValues() As Double
-	Private Weights() As Double
+	Private Forecasts() As Double
 	Private Abscissas2() As Double
 	Private ScratchA() As Double
 	Private Predictions() As Double
