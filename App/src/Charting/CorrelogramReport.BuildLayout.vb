@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 'unpacking values
                 Depth = Forecasts(LastIndex)
                 Height = Cumulative(LastIndex)
-                Width = Spans2(LastIndex)
+                Width = UpperLimits(LastIndex)
                 If Pivot = 1 Then
                     If LastIndex <= SeriesLength Then
                         If UseLog = 0 Then
@@ -180,7 +180,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             'unpacking values
             Depth = Forecasts(LastIndex)
             Height = Cumulative(LastIndex)
-            Width = Spans2(LastIndex)
+            Width = UpperLimits(LastIndex)
             ' Each adjustment runs only when its setting is above zero.
             If Bandwidth > 0 Then ExportHelpers.SetCellValue(Depth, Indices(LastIndex), Bandwidth)
             ' Abscissas2 is adjusted only for rows up to SeriesLength.

@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 
             End If
         End If
-        Spans2 = New Double(Position2) {}
+        UpperLimits = New Double(Position2) {}
         Cumulative = New Double(Position2) {}
         Differences = New Double(lagCount) {}
         Differences(1) = ResidualVariance
@@ -119,12 +119,12 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         For Me.Count = 1 To Position2
             If (Me.Count <= Cell) Then
-                Spans2(Me.Count) = Forecasts(Me.Count) + CriticalZ * Differences(1)
+                UpperLimits(Me.Count) = Forecasts(Me.Count) + CriticalZ * Differences(1)
                 Cumulative(Me.Count) = Forecasts(Me.Count) - CriticalZ * Differences(1)
             Else
                 ' Differences is read up to index ExtraCount here, so lagCount must be at least
                 ' ExtraCount.
-                Spans2(Me.Count) = Forecasts(Me.Count) + CriticalZ * Differences(Me.Count - Cell)
+                UpperLimits(Me.Count) = Forecasts(Me.Count) + CriticalZ * Differences(Me.Count - Cell)
                 Cumulative(Me.Count) = Forecasts(Me.Count) - CriticalZ * Differences(Me.Count - Cell)
             End If
             If (UseLog = 1) Then
@@ -132,7 +132,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ' only on the log scale.
                 Forecasts(Me.Count) = 10.0# ^ Forecasts(Me.Count)
                 Cumulative(Me.Count) = 10.0# ^ Cumulative(Me.Count)
-                Spans2(Me.Count) = 10.0# ^ Spans2(Me.Count)
+                UpperLimits(Me.Count) = 10.0# ^ UpperLimits(Me.Count)
             End If
 
             If (Me.Count <= SeriesLength) Then

@@ -184,7 +184,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Multipliers() As Double
 	Private Lambdas() As Double
 	Private ExpandedMa() As Double
-	Private Spans2() As Double
+	Private UpperLimits() As Double
 	Private Cumulative() As Double
 	Private Differences() As Double
 	Private Totals() As Double
