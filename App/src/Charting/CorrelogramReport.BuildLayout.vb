@@ -120,7 +120,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 End If
                 'unpacking values
                 Depth = Forecasts(LastIndex)
-                Height = Cumulative(LastIndex)
+                Height = LowerLimits(LastIndex)
                 Width = UpperLimits(LastIndex)
                 If Pivot = 1 Then
                     If LastIndex <= SeriesLength Then
@@ -179,7 +179,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         For LastIndex = 1 To Position2
             'unpacking values
             Depth = Forecasts(LastIndex)
-            Height = Cumulative(LastIndex)
+            Height = LowerLimits(LastIndex)
             Width = UpperLimits(LastIndex)
             ' Each adjustment runs only when its setting is above zero.
             If Bandwidth > 0 Then ExportHelpers.SetCellValue(Depth, Indices(LastIndex), Bandwidth)

@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             End If
         End If
         UpperLimits = New Double(Position2) {}
-        Cumulative = New Double(Position2) {}
+        LowerLimits = New Double(Position2) {}
         Differences = New Double(lagCount) {}
         Differences(1) = ResidualVariance
 
@@ -120,18 +120,18 @@ Partial Friend NotInheritable Class CorrelogramReport
         For Me.Count = 1 To Position2
             If (Me.Count <= Cell) Then
                 UpperLimits(Me.Count) = Forecasts(Me.Count) + CriticalZ * Differences(1)
-                Cumulative(Me.Count) = Forecasts(Me.Count) - CriticalZ * Differences(1)
+                LowerLimits(Me.Count) = Forecasts(Me.Count) - CriticalZ * Differences(1)
             Else
                 ' Differences is read up to index ExtraCount here, so lagCount must be at least
                 ' ExtraCount.
                 UpperLimits(Me.Count) = Forecasts(Me.Count) + CriticalZ * Differences(Me.Count - Cell)
-                Cumulative(Me.Count) = Forecasts(Me.Count) - CriticalZ * Differences(Me.Count - Cell)
+                LowerLimits(Me.Count) = Forecasts(Me.Count) - CriticalZ * Differences(Me.Count - Cell)
             End If
             If (UseLog = 1) Then
                 ' Limits are built before the base-10 back-transform, so the bands are symmetric
                 ' only on the log scale.
                 Forecasts(Me.Count) = 10.0# ^ Forecasts(Me.Count)
-                Cumulative(Me.Count) = 10.0# ^ Cumulative(Me.Count)
+                LowerLimits(Me.Count) = 10.0# ^ LowerLimits(Me.Count)
                 UpperLimits(Me.Count) = 10.0# ^ UpperLimits(Me.Count)
             End If
 

@@ -229,7 +229,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 End If
             Next
 
-            ' This loop reads Forecasts, Cumulative and UpperLimits up to Position2, so each needs that
+            ' This loop reads Forecasts, LowerLimits and UpperLimits up to Position2, so each needs that
             ' many entries.
             For InnerIndex = SeriesLength + 1 To Position2
                 If Forecasts(InnerIndex) <> -1.7E+308 Then
@@ -239,7 +239,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                         Thickness = RankValues(InnerIndex)
                     End If
 
-                    KMPlotHelpers.AddDataPoint(Thickness, Forecasts(InnerIndex), Cumulative(InnerIndex), UpperLimits(InnerIndex), -1, PlotData(1).Groups(1))
+                    KMPlotHelpers.AddDataPoint(Thickness, Forecasts(InnerIndex), LowerLimits(InnerIndex), UpperLimits(InnerIndex), -1, PlotData(1).Groups(1))
 
                 End If
             Next

@@ -185,7 +185,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Lambdas() As Double
 	Private ExpandedMa() As Double
 	Private UpperLimits() As Double
-	Private Cumulative() As Double
+	Private LowerLimits() As Double
 	Private Differences() As Double
 	Private Totals() As Double
 	Private Fractions() As Double
