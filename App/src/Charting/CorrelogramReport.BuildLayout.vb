@@ -183,8 +183,8 @@ Partial Friend NotInheritable Class CorrelogramReport
             Width = UpperLimits(LastIndex)
             ' Each adjustment runs only when its setting is above zero.
             If Bandwidth > 0 Then ExportHelpers.SetCellValue(Depth, Indices(LastIndex), Bandwidth)
-            ' Abscissas2 is adjusted only for rows up to SeriesLength.
-            If Buffer > 0 AndAlso LastIndex <= SeriesLength Then ExportHelpers.SetCellValue(Abscissas2(LastIndex), Indices(LastIndex), Buffer)
+            ' Residuals is adjusted only for rows up to SeriesLength.
+            If Buffer > 0 AndAlso LastIndex <= SeriesLength Then ExportHelpers.SetCellValue(Residuals(LastIndex), Indices(LastIndex), Buffer)
             If Degree > 0 Then ExportHelpers.SetCellValue(Height, Indices(LastIndex), Degree)
             If Lag > 0 Then ExportHelpers.SetCellValue(Width, Indices(LastIndex), Lag)
         Next LastIndex

@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         ' n−1.
         For LastIndex = 1 To SeriesLength
             Constant = Constant + _
-            ((Abscissas2(LastIndex) - Mean) ^ 2)
+            ((Residuals(LastIndex) - Mean) ^ 2)
         Next LastIndex
         Constant = Constant / SampleSize
         ' If the variance is within tolerance, every correlation and statistic stays zero from the
@@ -31,8 +31,8 @@ Partial Friend NotInheritable Class CorrelogramReport
                 If InnerIndex Mod 5 = 0 Then AppHelpers.Tick()
                 For LastIndex = 1 To SeriesLength - InnerIndex
                     Accumulator = Accumulator + _
-                    ((Abscissas2(LastIndex) - Mean) _
-                    * (Abscissas2(LastIndex + InnerIndex) - Mean))
+                    ((Residuals(LastIndex) - Mean) _
+                    * (Residuals(LastIndex + InnerIndex) - Mean))
                 Next LastIndex
                 ' Both sums divide by n, so r_k = c_k / c_0 regardless of lag.
                 Correlations(InnerIndex) = Accumulator / SampleSize / Constant

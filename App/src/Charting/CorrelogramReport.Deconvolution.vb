@@ -114,7 +114,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         CriticalProbability = 1.0# - Beta / 2.0#
         CriticalZ = MathHelper2.ToAbsoluteValue(CriticalProbability)
-        Abscissas2 = New Double(SeriesLength) {}
+        Residuals = New Double(SeriesLength) {}
         Mean = 0.0#
 
         For Me.Count = 1 To Position2
@@ -138,11 +138,11 @@ Partial Friend NotInheritable Class CorrelogramReport
             If (Me.Count <= SeriesLength) Then
                 If (UseLog = 1) Then
                     ' Samples hold logs here, so the residual is taken in original units.
-                    Abscissas2(Me.Count) = 10.0# ^ Samples(Me.Count) - Forecasts(Me.Count)
+                    Residuals(Me.Count) = 10.0# ^ Samples(Me.Count) - Forecasts(Me.Count)
                 Else
-                    Abscissas2(Me.Count) = Samples(Me.Count) - Forecasts(Me.Count)
+                    Residuals(Me.Count) = Samples(Me.Count) - Forecasts(Me.Count)
                 End If
-                Mean = Mean + Abscissas2(Me.Count)
+                Mean = Mean + Residuals(Me.Count)
             End If
 
         Next

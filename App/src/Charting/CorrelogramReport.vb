@@ -158,7 +158,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Indices() As Integer
 	Private RankValues() As Double
 	Private Forecasts() As Double
-	Private Abscissas2() As Double
+	Private Residuals() As Double
 	Private ScratchA() As Double
 	Private Predictions() As Double
 	Private CurrentVector() As Double
