@@ -152,7 +152,7 @@ Public Class FitCorrEntryTests
                                                              End Try
                                                          End Sub)
         Dim s2 = CDbl(GetField(arima, "ResidualVariance"))
-        Dim errors = CType(GetField(arima, "Differences"), Double())
+        Dim errors = CType(GetField(arima, "ForecastStdErrors"), Double())
         Assert.True(s2 > 0)
         Assert.Equal(Math.Sqrt(s2), errors(1), 12)
         Assert.Equal(Math.Sqrt(2 * s2), errors(2), 12)

@@ -97,19 +97,19 @@ Partial Friend NotInheritable Class CorrelogramReport
         End If
         UpperLimits = New Double(Position2) {}
         LowerLimits = New Double(Position2) {}
-        Differences = New Double(lagCount) {}
-        Differences(1) = ResidualVariance
+        ForecastStdErrors = New Double(lagCount) {}
+        ForecastStdErrors(1) = ResidualVariance
 
         For Me.Bucket = 2 To lagCount
             ' This is a running sum of ResidualVariance times squared weights, square-rooted below. With
             ' ResidualVariance 2 and PsiWeights(1) 0.5, entry 1 is 2 and entry 2 is 2.5, which becomes about 1.58.
-            Differences(Me.Bucket) = Differences(Me.Bucket - 1) + ResidualVariance * PsiWeights(Me.Bucket - 1) * PsiWeights(Me.Bucket - 1)
+            ForecastStdErrors(Me.Bucket) = ForecastStdErrors(Me.Bucket - 1) + ResidualVariance * PsiWeights(Me.Bucket - 1) * PsiWeights(Me.Bucket - 1)
         Next
 
         Call AppHelpers.Tick()
 
         For Me.Bucket = 1 To lagCount
-            Differences(Me.Bucket) = Math.Sqrt(Differences(Me.Bucket))
+            ForecastStdErrors(Me.Bucket) = Math.Sqrt(ForecastStdErrors(Me.Bucket))
         Next
 
         CriticalProbability = 1.0# - Beta / 2.0#
@@ -119,13 +119,13 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         For Me.Count = 1 To Position2
             If (Me.Count <= Cell) Then
-                UpperLimits(Me.Count) = Forecasts(Me.Count) + CriticalZ * Differences(1)
-                LowerLimits(Me.Count) = Forecasts(Me.Count) - CriticalZ * Differences(1)
+                UpperLimits(Me.Count) = Forecasts(Me.Count) + CriticalZ * ForecastStdErrors(1)
+                LowerLimits(Me.Count) = Forecasts(Me.Count) - CriticalZ * ForecastStdErrors(1)
             Else
-                ' Differences is read up to index ExtraCount here, so lagCount must be at least
+                ' ForecastStdErrors is read up to index ExtraCount here, so lagCount must be at least
                 ' ExtraCount.
-                UpperLimits(Me.Count) = Forecasts(Me.Count) + CriticalZ * Differences(Me.Count - Cell)
-                LowerLimits(Me.Count) = Forecasts(Me.Count) - CriticalZ * Differences(Me.Count - Cell)
+                UpperLimits(Me.Count) = Forecasts(Me.Count) + CriticalZ * ForecastStdErrors(Me.Count - Cell)
+                LowerLimits(Me.Count) = Forecasts(Me.Count) - CriticalZ * ForecastStdErrors(Me.Count - Cell)
             End If
             If (UseLog = 1) Then
                 ' Limits are built before the base-10 back-transform, so the bands are symmetric

@@ -186,7 +186,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private ExpandedMa() As Double
 	Private UpperLimits() As Double
 	Private LowerLimits() As Double
-	Private Differences() As Double
+	Private ForecastStdErrors() As Double
 	Private Totals() As Double
 	Private Fractions() As Double
 	Private Table(,) As Double
