@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
         ReDim CorrelationMatrix(EndColumn, 3)
         ReDim ChartStats(EndColumn, 3)
         ReDim Timeline(EndColumn)
-        ReDim Gains(EndColumn)
+        ReDim PhaseSumOfSquares(EndColumn)
         ReDim Biases(EndColumn)
         If Version = 1 Then
             ReDim BaseValues(EndColumn, 3)
@@ -282,7 +282,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                 SquaredDeviation = Percentiles(LineIndex) - SubgroupMean
                                 SquaredDeviation = SquaredDeviation * SquaredDeviation
                                 _points(_pointIndex).SSTotal += SquaredDeviation
-                                If Phase > 0 Then Gains(Phase) += SquaredDeviation
+                                If Phase > 0 Then PhaseSumOfSquares(Phase) += SquaredDeviation
                                 _points(_pointIndex).StandardDeviation += SquaredDeviation
                                 ' RowCount skips the first present value, so SsTotalCount and
                                 ' Biases grow by LastIndex - 1 per subgroup, its degrees of
@@ -302,7 +302,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                             _points(_pointIndex).StandardDeviation = Math.Sqrt(_points(_pointIndex).StandardDeviation / (LastIndex - 1))
                             If Phase > 0 Then
                                 ' Thresholds and Momentum pool the sum of squares and degrees of
-                                ' freedom only over subgroups with nonzero spread. Gains and
+                                ' freedom only over subgroups with nonzero spread. PhaseSumOfSquares and
                                 ' Biases above include every subgroup with two or more values.
                                 ' BaseValues(Phase,1) at 500 is built from this pair, and Timeline
                                 ' at 499 from the other.
@@ -467,7 +467,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                         SquaredDeviation = Percentiles(LineIndex) - SubgroupMean
                                         SquaredDeviation = SquaredDeviation * SquaredDeviation
                                         _points(_pointIndex).SSTotal += SquaredDeviation
-                                        If Phase > 0 Then Gains(Phase) += SquaredDeviation
+                                        If Phase > 0 Then PhaseSumOfSquares(Phase) += SquaredDeviation
                                         _points(_pointIndex).StandardDeviation += SquaredDeviation
                                         If RowCount = 1 Then
                                             _points(_pointIndex).SsTotalCount += 1
@@ -552,7 +552,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
             End If
             ' Pooling needs more than one degree of freedom; otherwise Timeline is set to 0.
             If Biases(Phase) > 1 Then
-                Timeline(Phase) = Gains(Phase) / Biases(Phase)
+                Timeline(Phase) = PhaseSumOfSquares(Phase) / Biases(Phase)
                 If Version = 1 AndAlso Momentum(Phase) > 0 Then BaseValues(Phase, 1) = Math.Sqrt(Thresholds(Phase) / Momentum(Phase))
             Else
                 Timeline(Phase) = 0.0#

@@ -275,7 +275,7 @@ Namespace Charting
 		Private Label As String
 		Private ScatterBuilder As ScatPlotMakeType
 		Private SpreadValue As Double
-		Private Gains() As Double
+		Private PhaseSumOfSquares() As Double
 		Private Biases() As Double
 		Private Thresholds() As Double
 		Private Momentum() As Double
