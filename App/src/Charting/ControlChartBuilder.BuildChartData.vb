@@ -51,7 +51,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
         ReDim ChartStats(EndColumn, 3)
         ReDim Timeline(EndColumn)
         ReDim PhaseSumOfSquares(EndColumn)
-        ReDim Biases(EndColumn)
+        ReDim PhaseDegreesOfFreedom(EndColumn)
         If Version = 1 Then
             ReDim BaseValues(EndColumn, 3)
             ReDim BaseMeans(EndColumn, 3)
@@ -285,13 +285,13 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                 If Phase > 0 Then PhaseSumOfSquares(Phase) += SquaredDeviation
                                 _points(_pointIndex).StandardDeviation += SquaredDeviation
                                 ' RowCount skips the first present value, so SsTotalCount and
-                                ' Biases grow by LastIndex - 1 per subgroup, its degrees of
+                                ' PhaseDegreesOfFreedom grow by LastIndex - 1 per subgroup, its degrees of
                                 ' freedom. Example: values 4, 6 and 8 have mean 6, squared
                                 ' deviations 4 + 0 + 4 = 8, two degrees of freedom and a standard
                                 ' deviation of sqrt(8 / 2) = 2.
                                 If RowCount = 1 Then
                                     _points(_pointIndex).SsTotalCount += 1
-                                    If Phase > 0 Then Biases(Phase) += 1.0#
+                                    If Phase > 0 Then PhaseDegreesOfFreedom(Phase) += 1.0#
                                 End If
                                 RowCount = 1
                             End If
@@ -303,7 +303,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                             If Phase > 0 Then
                                 ' Thresholds and Momentum pool the sum of squares and degrees of
                                 ' freedom only over subgroups with nonzero spread. PhaseSumOfSquares and
-                                ' Biases above include every subgroup with two or more values.
+                                ' PhaseDegreesOfFreedom above include every subgroup with two or more values.
                                 ' BaseValues(Phase,1) at 500 is built from this pair, and Timeline
                                 ' at 499 from the other.
                                 Thresholds(Phase) += _points(_pointIndex).StandardDeviation * _points(_pointIndex).StandardDeviation * (LastIndex - 1)
@@ -471,7 +471,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                         _points(_pointIndex).StandardDeviation += SquaredDeviation
                                         If RowCount = 1 Then
                                             _points(_pointIndex).SsTotalCount += 1
-                                            If Phase > 0 Then Biases(Phase) += 1.0#
+                                            If Phase > 0 Then PhaseDegreesOfFreedom(Phase) += 1.0#
                                         End If
                                         RowCount = 1
                                     End If
@@ -551,8 +551,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 _parameters.FirstMeanConstant = MathHelper2.GetF1(2, OriginX)
             End If
             ' Pooling needs more than one degree of freedom; otherwise Timeline is set to 0.
-            If Biases(Phase) > 1 Then
-                Timeline(Phase) = PhaseSumOfSquares(Phase) / Biases(Phase)
+            If PhaseDegreesOfFreedom(Phase) > 1 Then
+                Timeline(Phase) = PhaseSumOfSquares(Phase) / PhaseDegreesOfFreedom(Phase)
                 If Version = 1 AndAlso Momentum(Phase) > 0 Then BaseValues(Phase, 1) = Math.Sqrt(Thresholds(Phase) / Momentum(Phase))
             Else
                 Timeline(Phase) = 0.0#

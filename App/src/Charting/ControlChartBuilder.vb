@@ -276,7 +276,7 @@ Namespace Charting
 		Private ScatterBuilder As ScatPlotMakeType
 		Private SpreadValue As Double
 		Private PhaseSumOfSquares() As Double
-		Private Biases() As Double
+		Private PhaseDegreesOfFreedom() As Double
 		Private Thresholds() As Double
 		Private Momentum() As Double
 		Private Bins() As Integer
