@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
         ReDim SdStats(EndColumn, 3)
         ReDim CorrelationMatrix(EndColumn, 3)
         ReDim ChartStats(EndColumn, 3)
-        ReDim Timeline(EndColumn)
+        ReDim PhasePooledVariance(EndColumn)
         ReDim PhaseSumOfSquares(EndColumn)
         ReDim PhaseDegreesOfFreedom(EndColumn)
         If Version = 1 Then
@@ -304,7 +304,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                 ' Thresholds and Momentum pool the sum of squares and degrees of
                                 ' freedom only over subgroups with nonzero spread. PhaseSumOfSquares and
                                 ' PhaseDegreesOfFreedom above include every subgroup with two or more values.
-                                ' BaseValues(Phase,1) at 500 is built from this pair, and Timeline
+                                ' BaseValues(Phase,1) at 500 is built from this pair, and PhasePooledVariance
                                 ' at 499 from the other.
                                 Thresholds(Phase) += _points(_pointIndex).StandardDeviation * _points(_pointIndex).StandardDeviation * (LastIndex - 1)
                                 Momentum(Phase) += (LastIndex - 1)
@@ -550,12 +550,12 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 OriginX = MathHelper2.GetC4(2)
                 _parameters.FirstMeanConstant = MathHelper2.GetF1(2, OriginX)
             End If
-            ' Pooling needs more than one degree of freedom; otherwise Timeline is set to 0.
+            ' Pooling needs more than one degree of freedom; otherwise PhasePooledVariance is set to 0.
             If PhaseDegreesOfFreedom(Phase) > 1 Then
-                Timeline(Phase) = PhaseSumOfSquares(Phase) / PhaseDegreesOfFreedom(Phase)
+                PhasePooledVariance(Phase) = PhaseSumOfSquares(Phase) / PhaseDegreesOfFreedom(Phase)
                 If Version = 1 AndAlso Momentum(Phase) > 0 Then BaseValues(Phase, 1) = Math.Sqrt(Thresholds(Phase) / Momentum(Phase))
             Else
-                Timeline(Phase) = 0.0#
+                PhasePooledVariance(Phase) = 0.0#
                 BaseValues(Phase, 1) = 0.0#
             End If
             ' With at most one value per subgroup the range chart is switched off. Each point's

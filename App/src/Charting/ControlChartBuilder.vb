@@ -290,7 +290,7 @@ Namespace Charting
 		Private PooledObserved As Double
 		Private UpperCusum As Double
 		Private LowerCusum As Double
-		Private Timeline() As Double
+		Private PhasePooledVariance() As Double
 		Private PooledVariance As Double
 		Private ShapiroW As Double
 		Private ShapiroProb As Double
