@@ -277,7 +277,7 @@ Namespace Charting
 		Private SpreadValue As Double
 		Private PhaseSumOfSquares() As Double
 		Private PhaseDegreesOfFreedom() As Double
-		Private Thresholds() As Double
+		Private SpreadSumOfSquares() As Double
 		Private Momentum() As Double
 		Private Bins() As Integer
 		Private SsCountSum As Double
