@@ -56,7 +56,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
             ReDim BaseValues(EndColumn, 3)
             ReDim BaseMeans(EndColumn, 3)
         End If
-        ReDim Momentum(EndColumn)
+        ReDim SpreadDegreesOfFreedom(EndColumn)
         ReDim SpreadSumOfSquares(EndColumn)
         ReDim MeanTable(EndColumn, 3)
         ReDim ErrorMatrix(EndColumn, 3)
@@ -301,13 +301,13 @@ Partial Friend NotInheritable Class ControlChartBuilder
                         If _points(_pointIndex).StandardDeviation > 0.0 Then
                             _points(_pointIndex).StandardDeviation = Math.Sqrt(_points(_pointIndex).StandardDeviation / (LastIndex - 1))
                             If Phase > 0 Then
-                                ' SpreadSumOfSquares and Momentum pool the sum of squares and degrees of
+                                ' SpreadSumOfSquares and SpreadDegreesOfFreedom pool the sum of squares and degrees of
                                 ' freedom only over subgroups with nonzero spread. PhaseSumOfSquares and
                                 ' PhaseDegreesOfFreedom above include every subgroup with two or more values.
                                 ' BaseValues(Phase,1) at 500 is built from this pair, and PhasePooledVariance
                                 ' at 499 from the other.
                                 SpreadSumOfSquares(Phase) += _points(_pointIndex).StandardDeviation * _points(_pointIndex).StandardDeviation * (LastIndex - 1)
-                                Momentum(Phase) += (LastIndex - 1)
+                                SpreadDegreesOfFreedom(Phase) += (LastIndex - 1)
                             End If
                             MathHelper.UpdateMinMax(_points(_pointIndex).StandardDeviation, SdMin, SdMax)
                             If Phase > 0 Then DataRanges(Phase) += _points(_pointIndex).StandardDeviation
@@ -480,7 +480,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                     _points(_pointIndex).StandardDeviation = Math.Sqrt(_points(_pointIndex).StandardDeviation / (LastIndex - 1))
                                     If Phase > 0 Then
                                         SpreadSumOfSquares(Phase) += _points(_pointIndex).StandardDeviation * _points(_pointIndex).StandardDeviation * (LastIndex - 1)
-                                        Momentum(Phase) += (LastIndex - 1)
+                                        SpreadDegreesOfFreedom(Phase) += (LastIndex - 1)
                                     End If
                                     MathHelper.UpdateMinMax(_points(_pointIndex).StandardDeviation, SdMin, SdMax)
                                     If Phase > 0 Then DataRanges(Phase) += _points(_pointIndex).StandardDeviation
@@ -553,7 +553,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
             ' Pooling needs more than one degree of freedom; otherwise PhasePooledVariance is set to 0.
             If PhaseDegreesOfFreedom(Phase) > 1 Then
                 PhasePooledVariance(Phase) = PhaseSumOfSquares(Phase) / PhaseDegreesOfFreedom(Phase)
-                If Version = 1 AndAlso Momentum(Phase) > 0 Then BaseValues(Phase, 1) = Math.Sqrt(SpreadSumOfSquares(Phase) / Momentum(Phase))
+                If Version = 1 AndAlso SpreadDegreesOfFreedom(Phase) > 0 Then BaseValues(Phase, 1) = Math.Sqrt(SpreadSumOfSquares(Phase) / SpreadDegreesOfFreedom(Phase))
             Else
                 PhasePooledVariance(Phase) = 0.0#
                 BaseValues(Phase, 1) = 0.0#

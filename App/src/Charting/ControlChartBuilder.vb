@@ -278,7 +278,7 @@ Namespace Charting
 		Private PhaseSumOfSquares() As Double
 		Private PhaseDegreesOfFreedom() As Double
 		Private SpreadSumOfSquares() As Double
-		Private Momentum() As Double
+		Private SpreadDegreesOfFreedom() As Double
 		Private Bins() As Integer
 		Private SsCountSum As Double
 		Private SsTotalSum As Double
