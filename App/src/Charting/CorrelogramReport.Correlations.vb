@@ -152,9 +152,9 @@ Partial Friend NotInheritable Class CorrelogramReport
                 Cells(2) = Delta
                 Cells(3) = FormatHelpers.FormatNumber(Intercepts(Bucket), StringTable2.GetText(804256))
                 ' The p-value is one minus Evaluate at Q(m) with Delta as its second argument.
-                Heat = 1 - MathHelper2.Evaluate(Intercepts(Bucket), Delta)
-                Cells(4) = FormatHelpers.FormatNumber(Heat, StringTable2.GetText(802553))
-                If Heat < 0.05 Then
+                PValue = 1 - MathHelper2.Evaluate(Intercepts(Bucket), Delta)
+                Cells(4) = FormatHelpers.FormatNumber(PValue, StringTable2.GetText(802553))
+                If PValue < 0.05 Then
                     Cells(5) = _labels(64)
                 Else
                     Cells(5) = _labels(65)

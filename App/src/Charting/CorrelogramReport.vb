@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Row As Integer
 	Private ExpandedMaOrder As Integer
 	Private ExpandedArOrder As Integer
-	Private Heat As Double
+	Private PValue As Double
 	Private Delta As Double
 	Private MatrixSize As Integer
 	Private Bin As Integer
