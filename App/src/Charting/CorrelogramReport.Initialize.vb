@@ -102,8 +102,8 @@ Partial Friend NotInheritable Class CorrelogramReport
             Exit Sub
         End If
         Call FillGroupTable()
-        ' Deflection always holds the sum of squares of the last accepted estimates.
-        Deflection = ResultValue 'recording ss for previous estimates
+        ' PreviousSumOfSquares always holds the sum of squares of the last accepted estimates.
+        PreviousSumOfSquares = ResultValue 'recording ss for previous estimates
 
         'set up for iteration loop
         CurrentVector = New Double(Flag) {}
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ' accepted sum of squares is restored.
                 If IterationIndex > Axis Then
                     IterationIndex = IterationIndex - 1
-                    ResultValue = Deflection
+                    ResultValue = PreviousSumOfSquares
                     Grade = StringTable2.GetText(807650)
                     GoTo IterationsDone
                 End If
@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 Call FillGroupTable()
                 ' A step is kept when the sum of squares does not rise. Otherwise Gamma grows
                 ' tenfold and the step is retried; the 1.0E-20 lets a zero Gamma grow.
-                If Not (Deflection < ResultValue) Then
+                If Not (PreviousSumOfSquares < ResultValue) Then
                     Exit Do
                 End If
                 Gamma = Gamma * 10.0 + 1.0E-20
@@ -148,11 +148,11 @@ Partial Friend NotInheritable Class CorrelogramReport
             Gamma = Gamma * 0.4
             ' Relative change, e.g. 100 to 99 gives 0.0101. A zero ResultValue gives Infinity or
             ' NaN, so this test fails.
-            If Math.Abs(Deflection - ResultValue) / ResultValue < Alpha Then
+            If Math.Abs(PreviousSumOfSquares - ResultValue) / ResultValue < Alpha Then
                 Grade = StringTable2.GetText(807707)
                 Exit Do
             End If
-            Deflection = ResultValue
+            PreviousSumOfSquares = ResultValue
         Loop
 
 IterationsDone:

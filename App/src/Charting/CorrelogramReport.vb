@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Damping As Double
 	Private Grade As String
 	Private Code As String
-	Private Deflection As Double
+	Private PreviousSumOfSquares As Double
 	Private ReducedSize As Integer
 	Private ConvergenceStep As Double
 	Private IterationIndex As Integer
