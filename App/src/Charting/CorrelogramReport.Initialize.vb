@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 If IterationIndex > Axis Then
                     IterationIndex = IterationIndex - 1
                     ResultValue = PreviousSumOfSquares
-                    Grade = StringTable2.GetText(807650)
+                    ConvergenceNote = StringTable2.GetText(807650)
                     GoTo IterationsDone
                 End If
                 Call SolveNormalEquations()
@@ -149,7 +149,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             ' Relative change, e.g. 100 to 99 gives 0.0101. A zero ResultValue gives Infinity or
             ' NaN, so this test fails.
             If Math.Abs(PreviousSumOfSquares - ResultValue) / ResultValue < Alpha Then
-                Grade = StringTable2.GetText(807707)
+                ConvergenceNote = StringTable2.GetText(807707)
                 Exit Do
             End If
             PreviousSumOfSquares = ResultValue

@@ -55,8 +55,8 @@ Partial Friend NotInheritable Class CorrelogramReport
         Next LastIndex
 
 
-        If Len(Grade) > 0 Then
-            ReportPrinter.WriteCell(Grade, 0, Document)
+        If Len(ConvergenceNote) > 0 Then
+            ReportPrinter.WriteCell(ConvergenceNote, 0, Document)
         End If
 
 

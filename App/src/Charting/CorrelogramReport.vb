@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Group As Integer
 	Private ScaleFactor As Double
 	Private Damping As Double
-	Private Grade As String
+	Private ConvergenceNote As String
 	Private Code As String
 	Private PreviousSumOfSquares As Double
 	Private ReducedSize As Integer
