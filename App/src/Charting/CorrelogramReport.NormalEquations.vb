@@ -92,13 +92,13 @@ Partial Friend NotInheritable Class CorrelogramReport
 
 #End Region
         For Bucket = 1 To MatrixSize
-            ' store the value in Moment which is 
+            ' store the value in SavedCoefficient which is 
             '   about to be updated
             Rank = Int(RecordIds(Bucket) / 1000)
             LastIndex = RecordIds(Bucket) - Rank * 1000
             Select Case Rank
                 Case 1
-                    Moment = ArCoefficients(LastIndex)
+                    SavedCoefficient = ArCoefficients(LastIndex)
 
                     ' Only this one parameter is shifted by ConvergenceStep, so the following pass
                     ' measures its effect alone; it must be restored before the next one is
@@ -106,13 +106,13 @@ Partial Friend NotInheritable Class CorrelogramReport
                     ArCoefficients(LastIndex) = ArCoefficients(LastIndex) + ConvergenceStep
 
                 Case 2
-                    Moment = SeasonalArCoefficients(LastIndex)
+                    SavedCoefficient = SeasonalArCoefficients(LastIndex)
                     SeasonalArCoefficients(LastIndex) = SeasonalArCoefficients(LastIndex) + ConvergenceStep
                 Case 3
-                    Moment = MaCoefficients(LastIndex)
+                    SavedCoefficient = MaCoefficients(LastIndex)
                     MaCoefficients(LastIndex) = MaCoefficients(LastIndex) + ConvergenceStep
                 Case Else
-                    Moment = SeasonalMaCoefficients(LastIndex)
+                    SavedCoefficient = SeasonalMaCoefficients(LastIndex)
                     SeasonalMaCoefficients(LastIndex) = SeasonalMaCoefficients(LastIndex) + ConvergenceStep
 
             End Select
@@ -132,13 +132,13 @@ Partial Friend NotInheritable Class CorrelogramReport
             ' restore the value which has already been updated
             Select Case Rank
                 Case 1
-                    ArCoefficients(LastIndex) = Moment
+                    ArCoefficients(LastIndex) = SavedCoefficient
                 Case 2
-                    SeasonalArCoefficients(LastIndex) = Moment
+                    SeasonalArCoefficients(LastIndex) = SavedCoefficient
                 Case 3
-                    MaCoefficients(LastIndex) = Moment
+                    MaCoefficients(LastIndex) = SavedCoefficient
                 Case Else
-                    SeasonalMaCoefficients(LastIndex) = Moment
+                    SeasonalMaCoefficients(LastIndex) = SavedCoefficient
             End Select
 
             For InnerIndex = 1 To Flag

@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private RSquaredPercent As Double
 	Private ResidualSumOfSquares As Double
 	Private Iteration As Integer
-	Private Moment As Double
+	Private SavedCoefficient As Double
 	Private Rank As Integer
 	Private Group As Integer
 	Private ScaleFactor As Double
