@@ -160,7 +160,7 @@ IterationsDone:
         ResidualVariance = ResultValue / (Stations - ArOrder - MaOrder - SeasonalArOrder - SeasonalMaOrder)
 
         ' The parentheses pass ScaleFactor by value, so the call cannot change it.
-        Call MatrixPrinter.InvertGaussJordan(CorrelationMatrix, MatrixSize, Damping, (ScaleFactor))
+        Call MatrixPrinter.InvertGaussJordan(CorrelationMatrix, MatrixSize, Determinant, (ScaleFactor))
 
         Call AppHelpers.Tick()
 

@@ -34,10 +34,10 @@ Partial Friend NotInheritable Class CorrelogramReport
 
 #Region "Check whether correlation matrix of prediction errors is singular"
 
-        Call MatrixPrinter.InvertGaussJordan(Grid, MatrixSize, Damping, ReportSettings.Tolerance)
-        ' When Damping comes back below the tolerance, the scaled matrix is treated as singular
+        Call MatrixPrinter.InvertGaussJordan(Grid, MatrixSize, Determinant, ReportSettings.Tolerance)
+        ' When Determinant comes back below the tolerance, the scaled matrix is treated as singular
         ' and no parameter is changed.
-        If Damping < ReportSettings.Tolerance Then
+        If Determinant < ReportSettings.Tolerance Then
             ErrorMessage = StringTable2.GetText(807746)
             Exit Sub
         End If

@@ -37,7 +37,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Rank As Integer
 	Private Group As Integer
 	Private ScaleFactor As Double
-	Private Damping As Double
+	Private Determinant As Double
 	Private ConvergenceNote As String
 	Private Code As String
 	Private PreviousSumOfSquares As Double
