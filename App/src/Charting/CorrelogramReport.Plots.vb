@@ -78,7 +78,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 StartIndex = Bucket
                 SegmentCount = 1
 
-                Bias = ArCoefficients(Bucket)
+                Estimate = ArCoefficients(Bucket)
                 Gain = DiagonalRoots(Bucket)
 
                 Comment = "Table X2.1-" & CStr(StartIndex) & " "
@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ' entries.
                 StartIndex = Bucket - ArOrder
                 SegmentCount = SeasonalPeriod
-                Bias = SeasonalArCoefficients(StartIndex)
+                Estimate = SeasonalArCoefficients(StartIndex)
                 Gain = DiagonalRoots(Bucket)
 
                 Comment = "Table X2.2-" & CStr(StartIndex) & " "
@@ -96,16 +96,16 @@ Partial Friend NotInheritable Class CorrelogramReport
 
             If StartIndex > 0 Then
                 If Gain > 0 Then
-                    ' Worked example: Bias 0.36 and Gain 1 give Limit 0.36, square root 0.6, so
+                    ' Worked example: Estimate 0.36 and Gain 1 give Limit 0.36, square root 0.6, so
                     ' Scale is 2 * (1 - 0.6) = 0.8.
-                    Limit = Bias / Gain
+                    Limit = Estimate / Gain
                     Scale = 2 * (1 - MathHelper2.SquareRoot(Abs(Limit)))
                 Else
                     Limit = 0
                     Scale = 0
                 End If
             End If
-            ReportPrinter.WriteCell(Comment, 0, Bias, CellWidth, Gain, CellWidth, FormatHelpers.FormatNumber(Limit, "e3"), CellWidth, FormatHelpers.FormatNumber(Scale, "F3"), CellWidth, Document)
+            ReportPrinter.WriteCell(Comment, 0, Estimate, CellWidth, Gain, CellWidth, FormatHelpers.FormatNumber(Limit, "e3"), CellWidth, FormatHelpers.FormatNumber(Scale, "F3"), CellWidth, Document)
 
         Next
 

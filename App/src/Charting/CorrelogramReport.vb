@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Limit As Double
 	Private Comment As String
 	Private Gain As Double
-	Private Bias As Double
+	Private Estimate As Double
 	Private SegmentCount As Integer
 	Private StartIndex As Integer
 	Private EndIndex As Integer
