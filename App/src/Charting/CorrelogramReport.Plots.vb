@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 SegmentCount = 1
 
                 Estimate = ArCoefficients(Bucket)
-                Gain = DiagonalRoots(Bucket)
+                StandardError = DiagonalRoots(Bucket)
 
                 Comment = "Table X2.1-" & CStr(StartIndex) & " "
 
@@ -89,23 +89,23 @@ Partial Friend NotInheritable Class CorrelogramReport
                 StartIndex = Bucket - ArOrder
                 SegmentCount = SeasonalPeriod
                 Estimate = SeasonalArCoefficients(StartIndex)
-                Gain = DiagonalRoots(Bucket)
+                StandardError = DiagonalRoots(Bucket)
 
                 Comment = "Table X2.2-" & CStr(StartIndex) & " "
             End If
 
             If StartIndex > 0 Then
-                If Gain > 0 Then
-                    ' Worked example: Estimate 0.36 and Gain 1 give Limit 0.36, square root 0.6, so
+                If StandardError > 0 Then
+                    ' Worked example: Estimate 0.36 and StandardError 1 give Limit 0.36, square root 0.6, so
                     ' Scale is 2 * (1 - 0.6) = 0.8.
-                    Limit = Estimate / Gain
+                    Limit = Estimate / StandardError
                     Scale = 2 * (1 - MathHelper2.SquareRoot(Abs(Limit)))
                 Else
                     Limit = 0
                     Scale = 0
                 End If
             End If
-            ReportPrinter.WriteCell(Comment, 0, Estimate, CellWidth, Gain, CellWidth, FormatHelpers.FormatNumber(Limit, "e3"), CellWidth, FormatHelpers.FormatNumber(Scale, "F3"), CellWidth, Document)
+            ReportPrinter.WriteCell(Comment, 0, Estimate, CellWidth, StandardError, CellWidth, FormatHelpers.FormatNumber(Limit, "e3"), CellWidth, FormatHelpers.FormatNumber(Scale, "F3"), CellWidth, Document)
 
         Next
 

@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Scale As Double
 	Private Limit As Double
 	Private Comment As String
-	Private Gain As Double
+	Private StandardError As Double
 	Private Estimate As Double
 	Private SegmentCount As Integer
 	Private StartIndex As Integer
