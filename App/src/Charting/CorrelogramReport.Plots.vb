@@ -216,15 +216,15 @@ Partial Friend NotInheritable Class CorrelogramReport
                     Spacing = 10 ^ (Samples(LastIndex))
                 End If
                 If Begin = 0 Then
-                    Thickness = Indices(LastIndex)
+                    PlotX = Indices(LastIndex)
                 Else
-                    Thickness = RankValues(LastIndex)
+                    PlotX = RankValues(LastIndex)
                 End If
                 ' Values exactly equal to -1.7E+308 are skipped, so they never become plot points
                 ' and do not appear on either line.
                 If Spacing <> -1.7E+308 Then
-                    KMPlotHelpers.AddDataPoint(Thickness, Spacing, PlotData(1).Groups(1))
-                    KMPlotHelpers.AddDataPoint(Thickness, Spacing, PlotData(2).Groups(1))
+                    KMPlotHelpers.AddDataPoint(PlotX, Spacing, PlotData(1).Groups(1))
+                    KMPlotHelpers.AddDataPoint(PlotX, Spacing, PlotData(2).Groups(1))
 
                 End If
             Next
@@ -234,12 +234,12 @@ Partial Friend NotInheritable Class CorrelogramReport
             For InnerIndex = SeriesLength + 1 To Position2
                 If Forecasts(InnerIndex) <> -1.7E+308 Then
                     If Begin = 0 Then
-                        Thickness = Indices(InnerIndex)
+                        PlotX = Indices(InnerIndex)
                     Else
-                        Thickness = RankValues(InnerIndex)
+                        PlotX = RankValues(InnerIndex)
                     End If
 
-                    KMPlotHelpers.AddDataPoint(Thickness, Forecasts(InnerIndex), LowerLimits(InnerIndex), UpperLimits(InnerIndex), -1, PlotData(1).Groups(1))
+                    KMPlotHelpers.AddDataPoint(PlotX, Forecasts(InnerIndex), LowerLimits(InnerIndex), UpperLimits(InnerIndex), -1, PlotData(1).Groups(1))
 
                 End If
             Next

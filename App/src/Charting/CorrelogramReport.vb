@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private ColumnCount As Integer
 	Private RowCount As Integer
 	Private Label As String
-	Private Thickness As Double
+	Private PlotX As Double
 	Private Spacing As Double
 	Private Index As Integer
 	Private Offset As Double
