@@ -125,16 +125,16 @@ Partial Friend NotInheritable Class CorrelogramReport
                 If Pivot = 1 Then
                     If LastIndex <= SeriesLength Then
                         If UseLog = 0 Then
-                            Spacing = Samples(LastIndex)
+                            ObservedValue = Samples(LastIndex)
                         Else
                             ' Samples hold base-10 logs here, so a stored 2 prints as 100.
-                            Spacing = 10 ^ Samples(LastIndex)
+                            ObservedValue = 10 ^ Samples(LastIndex)
                         End If
                         'antilog
                         Bucket = Bucket + 1
-                        Cells(Bucket) = FormatHelpers.FormatNumber(Spacing, StatusText)
+                        Cells(Bucket) = FormatHelpers.FormatNumber(ObservedValue, StatusText)
                         Bucket = Bucket + 1
-                        Cells(Bucket) = FormatHelpers.FormatNumber(Spacing - Depth, StatusText)
+                        Cells(Bucket) = FormatHelpers.FormatNumber(ObservedValue - Depth, StatusText)
                     Else
                         ' Rows beyond SeriesLength leave both value cells empty. Cells is
                         ' reallocated for every row, so they hold nothing from the previous row.

@@ -207,13 +207,13 @@ Partial Friend NotInheritable Class CorrelogramReport
 
             For LastIndex = 1 To SeriesLength
                 If UseLog = 0 Then
-                    Spacing = Samples(LastIndex)
+                    ObservedValue = Samples(LastIndex)
                 ElseIf Samples(LastIndex) = -1.7E+308 Then
-                    Spacing = -1.7E+308
+                    ObservedValue = -1.7E+308
                 Else
                     ' A non-zero UseLog treats each sample as a base-10 exponent, so a sample of 2
                     ' plots as 100.
-                    Spacing = 10 ^ (Samples(LastIndex))
+                    ObservedValue = 10 ^ (Samples(LastIndex))
                 End If
                 If Begin = 0 Then
                     PlotX = Indices(LastIndex)
@@ -222,9 +222,9 @@ Partial Friend NotInheritable Class CorrelogramReport
                 End If
                 ' Values exactly equal to -1.7E+308 are skipped, so they never become plot points
                 ' and do not appear on either line.
-                If Spacing <> -1.7E+308 Then
-                    KMPlotHelpers.AddDataPoint(PlotX, Spacing, PlotData(1).Groups(1))
-                    KMPlotHelpers.AddDataPoint(PlotX, Spacing, PlotData(2).Groups(1))
+                If ObservedValue <> -1.7E+308 Then
+                    KMPlotHelpers.AddDataPoint(PlotX, ObservedValue, PlotData(1).Groups(1))
+                    KMPlotHelpers.AddDataPoint(PlotX, ObservedValue, PlotData(2).Groups(1))
 
                 End If
             Next

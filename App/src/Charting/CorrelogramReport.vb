@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private RowCount As Integer
 	Private Label As String
 	Private PlotX As Double
-	Private Spacing As Double
+	Private ObservedValue As Double
 	Private Index As Integer
 	Private Offset As Double
 	Private Length As Double
