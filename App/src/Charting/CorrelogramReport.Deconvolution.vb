@@ -161,7 +161,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         TimeMean = 0.0#
         SeriesSum = 0.0#
 
-        For Me.LastIndex = 1 To Stations
+        For Me.LastIndex = 1 To ObservationCount
             Area = InitialValues(Me.LastIndex)
             Volume = Me.LastIndex
             TimeMean = TimeMean + Volume
@@ -172,13 +172,13 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         Call AppHelpers.Tick()
 
-        SeriesMean = SeriesSum / Stations
-        TimeMean = TimeMean / Stations
+        SeriesMean = SeriesSum / ObservationCount
+        TimeMean = TimeMean / ObservationCount
         CrossProductSum = 0.0#
         TimeSumOfSquares = 0.0#
         SeriesSumOfSquares = 0.0#
 
-        For Me.LastIndex = 1 To Stations
+        For Me.LastIndex = 1 To ObservationCount
             Area = InitialValues(Me.LastIndex) - SeriesMean
             Volume = Me.LastIndex - TimeMean
             CrossProductSum = CrossProductSum + Volume * Area
@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         TrendSlope = 0.0#
 
         If (TimeSumOfSquares > 0.000000001) Then
-            ' With Stations 1, TimeSumOfSquares is 0 and the slope stays 0. For values 2, 4, 6, the slope
+            ' With ObservationCount 1, TimeSumOfSquares is 0 and the slope stays 0. For values 2, 4, 6, the slope
             ' is 2 and the intercept 0.
             TrendSlope = CrossProductSum / TimeSumOfSquares
         End If
@@ -240,17 +240,17 @@ Partial Friend NotInheritable Class CorrelogramReport
     End Sub
 
     Private Sub DifferenceSeries()
-        ' Stations shrinks before the length check and stays reduced if the check fails.
-        Stations = Stations - DiffLag
-        If (Stations < ArOrder + MaOrder + SeasonalArOrder + SeasonalMaOrder) Then
+        ' ObservationCount shrinks before the length check and stays reduced if the check fails.
+        ObservationCount = ObservationCount - DiffLag
+        If (ObservationCount < ArOrder + MaOrder + SeasonalArOrder + SeasonalMaOrder) Then
             ErrorMessage = StringTable2.GetText(807484)
             Exit Sub
         End If
 
-        For Me.LastIndex = 1 To Stations
+        For Me.LastIndex = 1 To ObservationCount
             ' An ascending in-place update is safe because each step reads index LastIndex +
             ' DiffLag, which has not yet been overwritten. For example, 3, 5, 9 at lag 1 becomes 2,
-            ' 4, and Stations drops to 2.
+            ' 4, and ObservationCount drops to 2.
             InitialValues(Me.LastIndex) = InitialValues(Me.LastIndex + DiffLag) - InitialValues(Me.LastIndex)
 
         Next

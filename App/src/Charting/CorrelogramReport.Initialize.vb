@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         For Bucket = 1 To SeasonalMaOrder
             SeasonalMaCoefficients(Bucket) = 0.1
         Next Bucket
-        Cell = Stations
+        Cell = ObservationCount
         If SeasonalArOrder + SeasonalMaOrder = 0 Then
             BandWidth = 4 * (ArOrder + MaOrder)
         Else
@@ -156,8 +156,8 @@ Partial Friend NotInheritable Class CorrelogramReport
         Loop
 
 IterationsDone:
-        ' Residual variance is the sum of squares over Stations minus the parameter count.
-        ResidualVariance = ResultValue / (Stations - ArOrder - MaOrder - SeasonalArOrder - SeasonalMaOrder)
+        ' Residual variance is the sum of squares over ObservationCount minus the parameter count.
+        ResidualVariance = ResultValue / (ObservationCount - ArOrder - MaOrder - SeasonalArOrder - SeasonalMaOrder)
 
         ' The parentheses pass ScaleFactor by value, so the call cannot change it.
         Call MatrixPrinter.InvertGaussJordan(CorrelationMatrix, MatrixSize, Determinant, (ScaleFactor))

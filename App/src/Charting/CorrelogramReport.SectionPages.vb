@@ -93,9 +93,9 @@ Partial Friend NotInheritable Class CorrelogramReport
         ReportPrinter.AddSection(124, 5, RunLength, Sections)
         ReportPrinter.SetPosition(Document, 0, 0)
         ReportPrinter.ApplyTabsToSelection(Rulers(9), Document)
-        ' For example, ResidualVariance 2, Stations 100 and the five subtracted counts summing to 10 give a
+        ' For example, ResidualVariance 2, ObservationCount 100 and the five subtracted counts summing to 10 give a
         ' ResidualSumOfSquares of 180.
-        ResidualSumOfSquares = ResidualVariance * (Stations - ArOrder - MaOrder - SeasonalArOrder - SeasonalMaOrder)
+        ResidualSumOfSquares = ResidualVariance * (ObservationCount - ArOrder - MaOrder - SeasonalArOrder - SeasonalMaOrder)
         RSquaredPercent = 0.0#
         ' The SeriesSumOfSquares guard avoids division by zero and leaves the result at 0. With ResidualSumOfSquares 180 and
         ' SeriesSumOfSquares 200, the result is 100 * (1 - 0.9) = 10.

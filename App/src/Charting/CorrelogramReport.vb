@@ -101,7 +101,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Minimum As Double
 	Private Maximum As Double
 	Private RunLength As Integer
-	Private Stations As Integer
+	Private ObservationCount As Integer
 	Private ErrorMessage As String
 	Private StatusText As String
 	Private Revision As Integer
@@ -343,16 +343,16 @@ Partial Friend NotInheritable Class CorrelogramReport
 				RankValues(LastIndex) = Cursor
 			End If
 		Next
-		Stations = SeriesLength
+		ObservationCount = SeriesLength
 		AppHelpers.Tick()
-		' Stations counts kept values, including filled gaps but not rows dropped by method 2.
+		' ObservationCount counts kept values, including filled gaps but not rows dropped by method 2.
 		' Below five, the message is set and InitialValues keeps its previous contents.
-		If Stations < 5 Then
+		If ObservationCount < 5 Then
 			ErrorMessage = StringTable2.GetText(735278)
 			Exit Sub
 		End If
-		Marker = Stations
-		ReDim InitialValues(Stations)
+		Marker = ObservationCount
+		ReDim InitialValues(ObservationCount)
 		For LastIndex = 1 To Marker
 			InitialValues(LastIndex) = Samples(LastIndex)
 		Next LastIndex
