@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 
             End If
             Bucket = Me.Count + Offset2
-            If (Shelf = 1 Or Band = 1) Then
+            If (Shelf = 1 Or RemoveTrend = 1) Then
                 Predictions(Bucket) = InitialValues(Me.Count)
             Else
                 Predictions(Bucket) = Samples(Me.Count)
@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         Call AppHelpers.Tick()
 
         ' This adds back exactly the trend or mean that ComputeResiduals removed.
-        If (Band = 1) Then
+        If (RemoveTrend = 1) Then
 
             For Me.Bucket = 1 To Position2
                 Forecasts(Bucket) = Forecasts(Bucket) + TrendIntercept + TrendSlope * RankValues(Bucket)
@@ -203,7 +203,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 
     Private Sub ComputeResiduals()
         For Me.LastIndex = 1 To Marker
-            If (Band = 1) Then
+            If (RemoveTrend = 1) Then
                 ' Samples overwrite InitialValues here. With neither flag set, InitialValues is
                 ' left unchanged.
                 InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - (TrendIntercept + TrendSlope * RankValues(Me.LastIndex))

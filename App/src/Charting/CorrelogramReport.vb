@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Stride As Integer
 	Private SeasonalPeriod As Integer
 	Private TieGroupSize As Integer
-	Private Band As Integer
+	Private RemoveTrend As Integer
 	Private Shelf As Integer
 	Private SeasonalMaOrder As Integer
 	Private SeasonalDiffOrder As Integer
