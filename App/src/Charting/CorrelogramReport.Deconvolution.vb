@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 
             End If
             Bucket = Me.Count + Offset2
-            If (Shelf = 1 Or RemoveTrend = 1) Then
+            If (RemoveMean = 1 Or RemoveTrend = 1) Then
                 Predictions(Bucket) = InitialValues(Me.Count)
             Else
                 Predictions(Bucket) = Samples(Me.Count)
@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             Next
 
         Else
-            If (Shelf = 1) Then
+            If (RemoveMean = 1) Then
 
                 For Me.Bucket = 1 To Position2
                     Forecasts(Bucket) = Forecasts(Bucket) + SeriesMean
@@ -207,7 +207,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ' Samples overwrite InitialValues here. With neither flag set, InitialValues is
                 ' left unchanged.
                 InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - (TrendIntercept + TrendSlope * RankValues(Me.LastIndex))
-            ElseIf (Shelf = 1) Then
+            ElseIf (RemoveMean = 1) Then
 
                 InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - SeriesMean
             End If

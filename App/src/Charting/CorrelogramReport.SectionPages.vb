@@ -110,14 +110,14 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         ReportPrinter.WriteCell((_labels(48)), 0, Header, 0, Document)
         ReportPrinter.WriteCell(_labels(44), 0, (_labels(45) & Tag & ResourceStrings.GetString(529827) & _labels(46) & Name), 0, Document)
-        ' RemoveTrend is checked first, so when both RemoveTrend and Shelf are 1 only the RemoveTrend line is printed.
+        ' RemoveTrend is checked first, so when both RemoveTrend and RemoveMean are 1 only the RemoveTrend line is printed.
         If RemoveTrend = 1 Then
             ' CSng narrows each value to single precision before CStr, which shortens the printed
             ' digits.
             Tag = (ResourceStrings.GetString(37187) & CStr(CSng(TrendIntercept)) & ResourceStrings.GetString(524510) & CStr(CSng(TrendSlope)) & _labels(43))
             FormatHelpers.ReplaceString(Tag, ResourceStrings.GetString(50052))
             ReportPrinter.WriteCell(_labels(42), 0, Tag, 0, Document)
-        ElseIf Shelf = 1 Then
+        ElseIf RemoveMean = 1 Then
             ReportPrinter.WriteCell(_labels(6), 0, SeriesMean, CellWidth, Document)
         End If
         ReportPrinter.Commit(Document)

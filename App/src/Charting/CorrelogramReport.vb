@@ -137,7 +137,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private SeasonalPeriod As Integer
 	Private TieGroupSize As Integer
 	Private RemoveTrend As Integer
-	Private Shelf As Integer
+	Private RemoveMean As Integer
 	Private SeasonalMaOrder As Integer
 	Private SeasonalDiffOrder As Integer
 	Private SeasonalArOrder As Integer
