@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class ChartParameters
                 Depth = Spacing * _sigmaTable(SegmentIndex, ReferenceCount)
                 Density = Width * _sigmaTable(SegmentIndex, ReferenceCount)
                 Height = MathHelper.Larger(Depth, Density)
-                MidValue = Inertia
+                MidValue = SdDisplayMin
                 EndValue = Exponent
             End If
 
@@ -74,8 +74,8 @@ Partial Friend NotInheritable Class ChartParameters
                     If Exponent < Range Then
                         Exponent = Range
                     End If
-                    If Inertia > Mean Then
-                        Inertia = Mean
+                    If SdDisplayMin > Mean Then
+                        SdDisplayMin = Mean
                     End If
                     _chartParams.rbarLow(SegmentIndex) = 0
                     _chartParams.rbarUp(SegmentIndex) = 0
@@ -103,8 +103,8 @@ Partial Friend NotInheritable Class ChartParameters
                     If Exponent < Range Then
                         Exponent = Range
                     End If
-                    If Inertia > Mean Then
-                        Inertia = Mean
+                    If SdDisplayMin > Mean Then
+                        SdDisplayMin = Mean
                     End If
                 End If
             End If

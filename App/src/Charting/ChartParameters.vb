@@ -250,7 +250,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private BoundValues() As Double
     Private _altMeanTable(,) As Double
     Private Exponent As Double
-    Private Inertia As Double
+    Private SdDisplayMin As Double
     Private SmoothingMatrix(,) As Double
     Private SmoothingFactor As Double
     Private TransitionMatrix(,) As Double
