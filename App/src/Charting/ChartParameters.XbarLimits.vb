@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class ChartParameters
                 Density = Width * _sigmaTable(SegmentIndex, ReferenceCount)
                 Height = MathHelper.Larger(Depth, Density)
                 MidValue = SdDisplayMin
-                EndValue = Exponent
+                EndValue = SdDisplayMax
             End If
 
             ' The centre and sigma are stored even when both limit bands are switched off.
@@ -71,8 +71,8 @@ Partial Friend NotInheritable Class ChartParameters
                     _chartParams.sbarLow(SegmentIndex) = 0
                     _chartParams.sbarUp(SegmentIndex) = 0
                 Else
-                    If Exponent < Range Then
-                        Exponent = Range
+                    If SdDisplayMax < Range Then
+                        SdDisplayMax = Range
                     End If
                     If SdDisplayMin > Mean Then
                         SdDisplayMin = Mean
@@ -100,8 +100,8 @@ Partial Friend NotInheritable Class ChartParameters
                         LowerControlLimit = Mean
                     End If
                 Else
-                    If Exponent < Range Then
-                        Exponent = Range
+                    If SdDisplayMax < Range Then
+                        SdDisplayMax = Range
                     End If
                     If SdDisplayMin > Mean Then
                         SdDisplayMin = Mean

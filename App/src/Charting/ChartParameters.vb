@@ -249,7 +249,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private LowerBound As Double 'value
     Private BoundValues() As Double
     Private _altMeanTable(,) As Double
-    Private Exponent As Double
+    Private SdDisplayMax As Double
     Private SdDisplayMin As Double
     Private SmoothingMatrix(,) As Double
     Private SmoothingFactor As Double
