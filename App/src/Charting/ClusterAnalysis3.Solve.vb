@@ -144,13 +144,13 @@ Namespace Charting
         End Sub
 
         Private Sub ComputeColumnExtremes()
-            ReDim Buffer2(ColumnCount)
+            ReDim ColumnMinima(ColumnCount)
             ReDim Buffer(ColumnCount)
             Weight = 1.7E+308
             Slope = 0.0
             For CurrentRow = 1 To ColumnCount
                 Slope += Math.Abs(Corrections(CurrentRow))
-                Buffer2(CurrentRow) = Weight
+                ColumnMinima(CurrentRow) = Weight
                 Buffer(CurrentRow) = -1.7E+308
             Next
             AppHelpers.Tick()
@@ -159,8 +159,8 @@ Namespace Charting
                     ' Rows of _dataMatrix are axes: row r is column r of Tolerances scaled by the
                     ' square root of |Corrections(r)|. The extremes below use the unscaled values.
                     _dataMatrix(CurrentRow, CurrentColumn) = Tolerances(CurrentColumn, CurrentRow) * Math.Sqrt(Math.Abs(Corrections(CurrentRow)))
-                    If Tolerances(CurrentRow, CurrentColumn) < Buffer2(CurrentColumn) Then
-                        Buffer2(CurrentColumn) = Tolerances(CurrentRow, CurrentColumn)
+                    If Tolerances(CurrentRow, CurrentColumn) < ColumnMinima(CurrentColumn) Then
+                        ColumnMinima(CurrentColumn) = Tolerances(CurrentRow, CurrentColumn)
                     End If
                     If Tolerances(CurrentRow, CurrentColumn) > Buffer(CurrentColumn) Then
                         Buffer(CurrentColumn) = Tolerances(CurrentRow, CurrentColumn)

@@ -34,7 +34,7 @@ Friend NotInheritable Partial Class ClusterAnalysis3
 	Private Span As Double 'pval3
 	Private Index As Integer 'pval4
 	Private Buffer As Double() 'reallabel
-	Private Buffer2 As Double() 'reallabeld
+	Private ColumnMinima As Double() 'reallabeld
 	Private CumulativePercent As Double 'rmse
 	Private Corrections As Double() 'rw
 	Private Tolerances As Double(,) 'simdist
