@@ -145,13 +145,13 @@ Namespace Charting
 
         Private Sub ComputeColumnExtremes()
             ReDim ColumnMinima(ColumnCount)
-            ReDim Buffer(ColumnCount)
+            ReDim ColumnMaxima(ColumnCount)
             Weight = 1.7E+308
             Slope = 0.0
             For CurrentRow = 1 To ColumnCount
                 Slope += Math.Abs(Corrections(CurrentRow))
                 ColumnMinima(CurrentRow) = Weight
-                Buffer(CurrentRow) = -1.7E+308
+                ColumnMaxima(CurrentRow) = -1.7E+308
             Next
             AppHelpers.Tick()
             For CurrentRow = 1 To ColumnCount
@@ -162,8 +162,8 @@ Namespace Charting
                     If Tolerances(CurrentRow, CurrentColumn) < ColumnMinima(CurrentColumn) Then
                         ColumnMinima(CurrentColumn) = Tolerances(CurrentRow, CurrentColumn)
                     End If
-                    If Tolerances(CurrentRow, CurrentColumn) > Buffer(CurrentColumn) Then
-                        Buffer(CurrentColumn) = Tolerances(CurrentRow, CurrentColumn)
+                    If Tolerances(CurrentRow, CurrentColumn) > ColumnMaxima(CurrentColumn) Then
+                        ColumnMaxima(CurrentColumn) = Tolerances(CurrentRow, CurrentColumn)
                     End If
                 Next
             Next

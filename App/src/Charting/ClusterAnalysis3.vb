@@ -33,7 +33,7 @@ Friend NotInheritable Partial Class ClusterAnalysis3
 	Private Midpoint As Double 'pval2
 	Private Span As Double 'pval3
 	Private Index As Integer 'pval4
-	Private Buffer As Double() 'reallabel
+	Private ColumnMaxima As Double() 'reallabel
 	Private ColumnMinima As Double() 'reallabeld
 	Private CumulativePercent As Double 'rmse
 	Private Corrections As Double() 'rw
