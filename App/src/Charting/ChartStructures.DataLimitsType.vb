@@ -57,11 +57,11 @@ Partial Module ChartStructures
          NVer += 1 : NumGroups = CInt(ColorConversion.ToDouble2(E(NVer)))
          NVer += 1 : NumSubGroups = CInt(ColorConversion.ToDouble2(E(NVer)))
          NVer += 1 : NumPointsPerGroup = CInt(ColorConversion.ToDouble2(E(NVer)))
-         NVer += 1 : XMin = CDbl(ColorConversion.ToDouble2(E(NVer)))
-         NVer += 1 : XMax = CDbl(ColorConversion.ToDouble2(E(NVer)))
+         NVer += 1 : XMin = ColorConversion.ToDouble2(E(NVer))
+         NVer += 1 : XMax = ColorConversion.ToDouble2(E(NVer))
          NVer += 1 : XIntsOnly = CInt(ColorConversion.ToDouble2(E(NVer)))
-         NVer += 1 : YMin = CDbl(ColorConversion.ToDouble2(E(NVer)))
-         NVer += 1 : YMax = CDbl(ColorConversion.ToDouble2(E(NVer)))
+         NVer += 1 : YMin = ColorConversion.ToDouble2(E(NVer))
+         NVer += 1 : YMax = ColorConversion.ToDouble2(E(NVer))
          NVer += 1 : If NVer <= Ec Then YIntsOnly = CInt(ColorConversion.ToDouble2(E(NVer))) Else YIntsOnly = 0
          NVer += 1 : If NVer <= Ec Then Custom = CInt(ColorConversion.ToDouble2(E(NVer))) Else Custom = 0
       End Sub

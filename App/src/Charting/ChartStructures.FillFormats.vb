@@ -407,11 +407,11 @@ Partial Module ChartStructures
                 J += 1
                 Me.BarWidth.ParseFields(Fld(J))
                 J += 1
-                Me.DensityPercent = CDbl(ColorConversion.ToDouble2(Fld(J)))
+                Me.DensityPercent = ColorConversion.ToDouble2(Fld(J))
                 J += 1
-                Me.DSum = CDbl(ColorConversion.ToDouble2(Fld(J)))
+                Me.DSum = ColorConversion.ToDouble2(Fld(J))
                 J += 1
-                Me.MaxDensity = CDbl(ColorConversion.ToDouble2(Fld(J)))
+                Me.MaxDensity = ColorConversion.ToDouble2(Fld(J))
                 J += 1
                 Me.NumDensities = CInt(ColorConversion.ToDouble2(Fld(J)))
                 J += 1
@@ -419,7 +419,7 @@ Partial Module ChartStructures
                 J += 1
                 Me.Type = CInt(ColorConversion.ToDouble2(Fld(J)))
                 J += 1
-                Me.Wide = CDbl(ColorConversion.ToDouble2(Fld(J)))
+                Me.Wide = ColorConversion.ToDouble2(Fld(J))
             End If
 
         End Sub

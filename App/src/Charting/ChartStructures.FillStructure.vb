@@ -291,14 +291,14 @@ Partial Module ChartStructures
 
 			fieldIndex = 0
 			fieldIndex = fieldIndex + 1 : Version = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
-			fieldIndex = fieldIndex + 1 : OuterFence = CDbl(ColorConversion.ToDouble2(fields(fieldIndex)))
-			fieldIndex = fieldIndex + 1 : InnerFence = CDbl(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : OuterFence = ColorConversion.ToDouble2(fields(fieldIndex))
+			fieldIndex = fieldIndex + 1 : InnerFence = ColorConversion.ToDouble2(fields(fieldIndex))
 			fieldIndex = fieldIndex + 1 : Percentile = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
-			fieldIndex = fieldIndex + 1 : UpperAdjacent = CDbl(ColorConversion.ToDouble2(fields(fieldIndex)))
-			fieldIndex = fieldIndex + 1 : Q75 = CDbl(ColorConversion.ToDouble2(fields(fieldIndex)))
-			fieldIndex = fieldIndex + 1 : Q50 = CDbl(ColorConversion.ToDouble2(fields(fieldIndex)))
-			fieldIndex = fieldIndex + 1 : Q25 = CDbl(ColorConversion.ToDouble2(fields(fieldIndex)))
-			fieldIndex = fieldIndex + 1 : LowerAdjacent = CDbl(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : UpperAdjacent = ColorConversion.ToDouble2(fields(fieldIndex))
+			fieldIndex = fieldIndex + 1 : Q75 = ColorConversion.ToDouble2(fields(fieldIndex))
+			fieldIndex = fieldIndex + 1 : Q50 = ColorConversion.ToDouble2(fields(fieldIndex))
+			fieldIndex = fieldIndex + 1 : Q25 = ColorConversion.ToDouble2(fields(fieldIndex))
+			fieldIndex = fieldIndex + 1 : LowerAdjacent = ColorConversion.ToDouble2(fields(fieldIndex))
 
 		End Sub
 

@@ -400,7 +400,7 @@ Partial Module ChartStructures
                 j = j + 1
                 MaxRefPtStr = Temp(j)
                 j = j + 1
-                Maximum = CDbl(ColorConversion.ToDouble2(Temp(j)))
+                Maximum = ColorConversion.ToDouble2(Temp(j))
                 j = j + 1
                 MinHold = Temp(j)
                 j = j + 1
@@ -408,17 +408,17 @@ Partial Module ChartStructures
                 j = j + 1
                 MinRefPtStr = Temp(j)
                 j = j + 1
-                Minimum = CDbl(ColorConversion.ToDouble2(Temp(j)))
+                Minimum = ColorConversion.ToDouble2(Temp(j))
                 j = j + 1
                 MajorCountIn = CInt(ColorConversion.ToDouble2(Temp(j)))
                 j = j + 1
                 MajorList = Temp(j)
                 j = j + 1
-                MajorUnitIn = CDbl(ColorConversion.ToDouble2(Temp(j)))
+                MajorUnitIn = ColorConversion.ToDouble2(Temp(j))
                 j = j + 1
                 ' CInt rounds half to even, so a stored 2.5 becomes 2 and a stored 3.5 becomes 4.
                 ' The same applies to every CInt conversion in this method.
-                MajorUnitType = CInt(CDbl(ColorConversion.ToDouble2(Temp(j))))
+                MajorUnitType = CInt(ColorConversion.ToDouble2(Temp(j)))
                 j = j + 1
                 MajorType = CInt(ColorConversion.ToDouble2(Temp(j)))
                 j = j + 1

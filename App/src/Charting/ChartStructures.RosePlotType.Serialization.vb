@@ -132,10 +132,10 @@ Partial Public Structure RosePlotType
                 ExtraSymbols.Deserialize(pList(i))
 
                 i += 1
-                Xfactor = CDbl(ColorConversion.ToDouble2(pList(i)))
+                Xfactor = ColorConversion.ToDouble2(pList(i))
 
                 i += 1
-                Yfactor = CDbl(ColorConversion.ToDouble2(pList(i)))
+                Yfactor = ColorConversion.ToDouble2(pList(i))
 
                 i += 1
                 DataLimits.Parse(pList(i))

@@ -118,7 +118,7 @@ Partial Module ContourRenderer
             iField = iField + 1
             ObsPerGridPt = CInt(ColorConversion.ToDouble2(TString(iField)))
             iField = iField + 1
-            SmoothFactor = CDbl(ColorConversion.ToDouble2(TString(iField)))
+            SmoothFactor = ColorConversion.ToDouble2(TString(iField))
 
             'Data Symbols
             iField = iField + 1
@@ -146,9 +146,9 @@ Partial Module ContourRenderer
             iField = iField + 1
             GradientRangeType = CInt(ColorConversion.ToDouble2(TString(iField)))
             iField = iField + 1
-            GradientRangeCustomMin = CDbl(ColorConversion.ToDouble2(TString(iField)))
+            GradientRangeCustomMin = ColorConversion.ToDouble2(TString(iField))
             iField = iField + 1
-            GradientRangeCustomMax = CDbl(ColorConversion.ToDouble2(TString(iField)))
+            GradientRangeCustomMax = ColorConversion.ToDouble2(TString(iField))
 
             'Gradient Legend attributes
             iField = iField + 1
