@@ -31,8 +31,7 @@ Partial Module ChartHelpers
                     ' Array Clone is shallow: the dialog gets a new array holding the same
                     ' elements.
                     .Frm.XYData = plotData.Clone
-                    Dim result As DialogResult = _
-                     ScatterPlotFrm1.ShowDialog
+                    ScatterPlotFrm1.ShowDialog()
                     If ScatterPlotFrm1.Cancelled = False Then
                         inputText = .Frm.InString
                     End If
@@ -69,8 +68,7 @@ Partial Module ChartHelpers
                     .Frm.SPL.GraphicsInitType = 2
                     .Frm.InString = inputText
                     .Frm.XYData = plotData.Clone
-                    Dim result As DialogResult = _
-                     ScatterPlotErrorFrm.ShowDialog
+                    ScatterPlotErrorFrm.ShowDialog()
                     If ScatterPlotErrorFrm.Cancelled = False Then
                         inputText = .Frm.InString
                     End If

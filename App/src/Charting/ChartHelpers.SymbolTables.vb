@@ -537,7 +537,7 @@ Partial Module ChartHelpers
         ' The form edits its own clone, so borderBox changes only when the dialog is accepted.
         BorderBoxF.DefBorderBox = borderBox.Clone
 		BorderBoxF.ContextHelpId = helpId
-		Dim dlgRslt As DialogResult = BorderBoxF.ShowDialog
+		BorderBoxF.ShowDialog()
 		
 		' The outcome is read from Cancelled, not from the dialog result.
 		If BorderBoxF.Cancelled Then

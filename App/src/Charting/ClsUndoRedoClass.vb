@@ -211,7 +211,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
         NumSelected = sel_SheetView.SelectionCount - 1
         ' Multiple selections are refused, because one source range has to define the paste.
         If NumSelected > 0 Then
-            Dim msgResult As DialogResult = MessageBox.Show(StringTable2.GetText(1236677), StringTable2.GetText(1236833), MessageBoxButtons.OK)
+            MessageBox.Show(StringTable2.GetText(1236677), StringTable2.GetText(1236833), MessageBoxButtons.OK)
             Suspend_SetActiveCell = True
             Exit Sub
         End If
@@ -227,7 +227,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
 
             If ClipTextLength <= 0 Then
                 'display a attention message
-                Dim msgResult As DialogResult = MessageBox.Show(StringTable2.GetText(1237360), StringTable2.GetText(1236833), MessageBoxButtons.OK)
+                MessageBox.Show(StringTable2.GetText(1237360), StringTable2.GetText(1236833), MessageBoxButtons.OK)
                 Suspend_SetActiveCell = True
                 Exit Sub
             End If
@@ -261,7 +261,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
             ElseIf sel_SheetView Is My.Forms.GridForm.VarInfoSheet Then
                 ' The Y view allows the pasted rows to reach row 10 at most.
                 If SourceRange.Row + ClipRowCount > 10 Then
-                    Dim msgResult As DialogResult = MessageBox.Show(StringTable2.GetText(1236864), StringTable2.GetText(1236833), MessageBoxButtons.OK)
+                    MessageBox.Show(StringTable2.GetText(1236864), StringTable2.GetText(1236833), MessageBoxButtons.OK)
                     Suspend_SetActiveCell = True
                     Exit Sub
                 Else
@@ -270,7 +270,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
             ElseIf sel_SheetView Is My.Forms.GridForm.VarInfoSheetVertical Then
                 ' The Z view allows the pasted columns to reach column 10 at most.
                 If SourceRange.Column + ClipColumnCount > 10 Then
-                    Dim msgResult As DialogResult = MessageBox.Show(StringTable2.GetText(1236864), StringTable2.GetText(1236833), MessageBoxButtons.OK)
+                    MessageBox.Show(StringTable2.GetText(1236864), StringTable2.GetText(1236833), MessageBoxButtons.OK)
                     Suspend_SetActiveCell = True
                     Exit Sub
                 Else
@@ -300,14 +300,14 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
             If sel_SheetView Is My.Forms.GridForm.DataSheet Then
                 ' On the X view, a paste that touches blank columns is refused.
                 If FormulaHelpers.IsBlank(PasteRange.Column + 1, PasteRange.ColumnCount) = True Then
-                    Dim msgResult As DialogResult = MessageBox.Show(StringTable2.GetText(1237030), StringTable2.GetText(1236833), MessageBoxButtons.OK)
+                    MessageBox.Show(StringTable2.GetText(1237030), StringTable2.GetText(1236833), MessageBoxButtons.OK)
                     Suspend_SetActiveCell = True
                     Exit Sub
                 End If
             End If
         Else
             'display a attention message
-            Dim msgResult As DialogResult = MessageBox.Show(StringTable2.GetText(1237360), StringTable2.GetText(1236833), MessageBoxButtons.OK)
+            MessageBox.Show(StringTable2.GetText(1237360), StringTable2.GetText(1236833), MessageBoxButtons.OK)
             Suspend_SetActiveCell = True
             Exit Sub
         End If
@@ -343,7 +343,7 @@ Friend NotInheritable Class CellValueUndoAction : Inherits UndoAction
                     msgText &= StringTable2.GetText(1237548)
                     msgText &= StringTable2.GetText(1237671)
                     msgText &= StringTable2.GetText(1237768)
-                    Dim msgResult As DialogResult = MessageBox.Show(msgText, StringTable2.GetText(299358), MessageBoxButtons.OK)
+                    MessageBox.Show(msgText, StringTable2.GetText(299358), MessageBoxButtons.OK)
                     Return False
                 End If
                 cellContents = ExportHelpers.GetCellValue(My.Forms.GridForm.DataSheet, obsIndex, ColIndex)

@@ -232,7 +232,7 @@ Partial Module ConditionChecker
 					Dim b As Boolean = ff.Open(FileHelpers.StorageFormat.Input, d.FileName, False)
 					ReadFilterFromStore(k, ff)
 				Catch ex
-					Dim r2 As DialogResult = MessageBox.Show(StringTable2.GetText(519951) & FormatHelpers.FileNameOnly(d.FileName, False), StringTable2.GetText(520008), MessageBoxButtons.OK, MessageBoxIcon.Error)
+					MessageBox.Show(StringTable2.GetText(519951) & FormatHelpers.FileNameOnly(d.FileName, False), StringTable2.GetText(520008), MessageBoxButtons.OK, MessageBoxIcon.Error)
 				End Try
 			End If
 		End With
@@ -264,12 +264,12 @@ Partial Module ConditionChecker
 				Try
 					If ff.Open(FileHelpers.StorageFormat.Output, d.FileName, False) Then
 						WriteFilterToStore(k, ff)
-						Dim r2 As DialogResult = MessageBox.Show(StringTable2.GetText(520084) & FormatHelpers.FileNameOnly(d.FileName, False), StringTable2.GetText(520145), MessageBoxButtons.OK, MessageBoxIcon.Information)
+						MessageBox.Show(StringTable2.GetText(520084) & FormatHelpers.FileNameOnly(d.FileName, False), StringTable2.GetText(520145), MessageBoxButtons.OK, MessageBoxIcon.Information)
 					Else
-						Dim r3 As DialogResult = MessageBox.Show(StringTable2.GetText(520170) & FormatHelpers.FileNameOnly(d.FileName, False) & StringTable2.GetText(520233), StringTable2.GetText(520294), MessageBoxButtons.OK, MessageBoxIcon.Error)
+						MessageBox.Show(StringTable2.GetText(520170) & FormatHelpers.FileNameOnly(d.FileName, False) & StringTable2.GetText(520233), StringTable2.GetText(520294), MessageBoxButtons.OK, MessageBoxIcon.Error)
 					End If
 				Catch ex
-					Dim r2 As DialogResult = MessageBox.Show(StringTable2.GetText(520170) & FormatHelpers.FileNameOnly(d.FileName, False), StringTable2.GetText(520294), MessageBoxButtons.OK, MessageBoxIcon.Error)
+					MessageBox.Show(StringTable2.GetText(520170) & FormatHelpers.FileNameOnly(d.FileName, False), StringTable2.GetText(520294), MessageBoxButtons.OK, MessageBoxIcon.Error)
 				End Try
 			End If
 			Dim ioStat As Boolean = ff.Close()

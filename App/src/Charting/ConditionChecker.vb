@@ -286,7 +286,7 @@ ErrLbL:
                 msg = msg & StringTable2.GetText(518143)
                 msg = msg & StringTable2.GetText(518242)
 
-                Dim result As System.Windows.Forms.DialogResult = Windows.Forms.MessageBox.Show(msg, StringTable2.GetText(518283), Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
+                Windows.Forms.MessageBox.Show(msg, StringTable2.GetText(518283), Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
 
                 ' Show the Var Information
                 If AppContext.ChartFormFactory.ActiveForm.VarInfoShowingFlag = False Then

@@ -46,7 +46,7 @@ Partial Module ContourRenderer
                     .ContourInput.SPL.GraphicsInitType = 2
                     .ContourInput.InString = variables(variableIndex).Options(0)
                     .ContourInput.XYZData = plotPoints.Clone
-                    Dim result As System.Windows.Forms.DialogResult = AppContext.ChartFormFactory.ContourPlotForm().ShowDialog
+                    AppContext.ChartFormFactory.ContourPlotForm().ShowDialog()
                     If Not AppContext.ChartFormFactory.ContourPlotForm().Cancelled Then variables(variableIndex).Options(0) = .ContourInput.InString
                 End With
                 ' The form is disposed after every dialog, cancelled or not.
