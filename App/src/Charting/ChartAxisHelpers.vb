@@ -113,12 +113,11 @@ Partial Module ChartAxisHelpers
     ''' false, and the form is disposed either way.
     ''' </summary>
     Public Sub ShowFillDialog(ByRef FillBack As ChartStructures.FillStructure)
-        Dim Col As DialogResult
 
         Dim f As BRAVATRO.FillColorFrm = AppContext.ChartFormFactory.GetFillColorFrm()
         f.Fill = CType(FillBack.Clone(), ChartStructures.FillStructure)
 
-        Col = AppContext.ChartFormFactory.GetFillColorFrm().ShowDialog()
+        AppContext.ChartFormFactory.GetFillColorFrm().ShowDialog()
         If Not AppContext.ChartFormFactory.GetFillColorFrm().Cancelled Then
             FillBack = CType(AppContext.ChartFormFactory.GetFillColorFrm().Fill.Clone(), ChartStructures.FillStructure)
 

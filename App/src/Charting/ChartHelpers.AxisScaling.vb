@@ -26,7 +26,6 @@ Partial Module ChartHelpers
         Dim cOBottom As Integer
         Dim cORight As Integer
         Dim cOCex As Double
-        Dim result As DialogResult
 
         X = New BRAVATRO.SpinValueFrm(cUnitNumber)
 
@@ -54,7 +53,7 @@ Partial Module ChartHelpers
         ' The form reads the variable number back from the control's Tag.
         X.NumericUpDown1.Tag = cVarNum
 
-        result = X.ShowDialog()
+        X.ShowDialog()
         ' On quit the ByRef placement and size get the snapshot back. Otherwise they take whatever
         ' the form holds when it closes.
         If X.Cancelled Then
@@ -99,9 +98,8 @@ Partial Module ChartHelpers
             ' is accepted.
             .cSymbol = cSymbolIn.Clone
             .cGraphicsInit = cGraphicsInit
-            Dim result As DialogResult
 
-            result = .ShowDialog()
+            .ShowDialog()
             If .Cancelled Then
                 ' A cancel restores the copy taken before the dialog opened.
                 cSymbolIn = cOrigSymbol.Clone
