@@ -800,7 +800,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				_sampleSizes(_chartIndex, _dataRows) = _tableB(_chartIndex, _dataRows)
                 _altCenterTable(_chartIndex, _dataRows) = _normalMatrix(_chartIndex, _dataRows)
                 ' This overwrites _centerTable(,1), which until now held the segment's running sum
-                ' of values. Step 630 must consume that sum before this loop runs.
+                ' of values, so that sum must be read before this loop runs.
                 _centerTable(_chartIndex, _dataRows) = _matrixC(_chartIndex, _dataRows)
                 _centerFactors(_chartIndex, _dataRows) = _matrixB(_chartIndex, _dataRows)
 			Next 
