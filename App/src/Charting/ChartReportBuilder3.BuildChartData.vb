@@ -765,20 +765,20 @@ Namespace Charting
                     End If
                 End If
 
-                ' Capacity selects which sigma column every segment takes after this loop: 0 the
+                ' SigmaColumn selects which sigma column every segment takes after this loop: 0 the
                 ' known sigma, 1 the pooled or individuals S.D., 2 R-bar over the D2 factor, 3
                 ' S-bar over the C4 factor.
                 Select Case Segment
                     Case 0
                         If _chartParams.RangeChart = 0 Then
-                            Capacity = 2
+                            SigmaColumn = 2
                         Else
-                            Capacity = 3
+                            SigmaColumn = 3
                         End If
                     Case 1
-                        Capacity = 1
+                        SigmaColumn = 1
                     Case 2, 3
-                        Capacity = 0
+                        SigmaColumn = 0
                 End Select
                 OriginX = StepX
                 _chartParams.ThirdMeanConstant = Gamma
@@ -848,9 +848,9 @@ Namespace Charting
             If IterationCount = 1 Then
                 For _currentIndex = 1 To Iterations
 
-                    ' Each segment's sigma comes from the column chosen by Capacity; its centre is
+                    ' Each segment's sigma comes from the column chosen by SigmaColumn; its centre is
                     ' the grand mean unless a known mean is in use.
-                    ScaleMatrix(_currentIndex, 0) = OffsetMatrix(_currentIndex, Capacity)
+                    ScaleMatrix(_currentIndex, 0) = OffsetMatrix(_currentIndex, SigmaColumn)
 
                     If _chartParams.FixedMeanInt = 0 Then
                         Lattice(_currentIndex, 0) = Mesh(_currentIndex, 1)

@@ -22,9 +22,9 @@ Namespace Charting
                     Beta = MathHelper2.LookupSampleFactor(_chartParams.mincount(_currentIndex), Samples)
                     Tolerance = MathHelper2.LookupValueFactor(_chartParams.mincount(_currentIndex), Values)
                     Precision = MathHelper.Larger(Ratio, Tolerance)
-                    CenterValue = Matrix(_currentIndex, Capacity)
-                    Deviation = Alpha * OffsetMatrix(_currentIndex, Capacity)
-                    Variance = Beta * OffsetMatrix(_currentIndex, Capacity)
+                    CenterValue = Matrix(_currentIndex, SigmaColumn)
+                    Deviation = Alpha * OffsetMatrix(_currentIndex, SigmaColumn)
+                    Variance = Beta * OffsetMatrix(_currentIndex, SigmaColumn)
                     CombinedSpread = MathHelper.Larger(Deviation, Variance)
                     SpreadAxisMin = RangePlotMin
                     SpreadAxisMax = RangePlotMax
@@ -35,9 +35,9 @@ Namespace Charting
                     ControlUpperLimit = MathHelper2.ComputeUpperFactor(_chartParams.mincount(_currentIndex), OriginY)
                     StepX = MathHelper.Larger(MaxY, OriginY)
                     Maximum = MathHelper.Larger(Centerline, ControlUpperLimit)
-                    CenterValue = Transform(_currentIndex, Capacity)
-                    Deviation = Centerline * OffsetMatrix(_currentIndex, Capacity)
-                    Variance = ControlUpperLimit * OffsetMatrix(_currentIndex, Capacity)
+                    CenterValue = Transform(_currentIndex, SigmaColumn)
+                    Deviation = Centerline * OffsetMatrix(_currentIndex, SigmaColumn)
+                    Variance = ControlUpperLimit * OffsetMatrix(_currentIndex, SigmaColumn)
                     CombinedSpread = MathHelper.Larger(Deviation, Variance)
                     SpreadAxisMin = SdPlotMin
                     SpreadAxisMax = SdPlotMax
@@ -120,7 +120,7 @@ Namespace Charting
                 End If
                 _chartParams.XCenter(_currentIndex) = CenterValue
                 ' Example: a spread of 6 with MaxCount 4 gives an XSigma of 3.
-                _chartParams.XSigma(_currentIndex) = OffsetMatrix(_currentIndex, Capacity) / StandardError
+                _chartParams.XSigma(_currentIndex) = OffsetMatrix(_currentIndex, SigmaColumn) / StandardError
 
                 If _chartParams.PrimaryMult <> 0 Then
                     _chartParams.xbarUp(_currentIndex) = CenterValue + _chartParams.PrimaryMult * _chartParams.XSigma(_currentIndex)
@@ -128,7 +128,7 @@ Namespace Charting
                     ' The bounds use this subgroup's mincount rather than MaxCount, so they can
                     ' differ from the stored xbarUp/xbarLow. Example: PrimaryMult 3, spread 6 and
                     ' mincount 4 give a half-width of 9.
-                    AxisLimitWidth = _chartParams.PrimaryMult * OffsetMatrix(_currentIndex, Capacity) / System.Math.Sqrt(_chartParams.mincount(_currentIndex))
+                    AxisLimitWidth = _chartParams.PrimaryMult * OffsetMatrix(_currentIndex, SigmaColumn) / System.Math.Sqrt(_chartParams.mincount(_currentIndex))
                     If MeanPlotMax < (CenterValue + AxisLimitWidth) Then MeanPlotMax = CenterValue + AxisLimitWidth
                     If MeanPlotMin > (CenterValue - AxisLimitWidth) Then MeanPlotMin = CenterValue - AxisLimitWidth
                 End If
@@ -137,7 +137,7 @@ Namespace Charting
                 If _chartParams.SecondaryFlag <> 0 Then
                     SecondaryUpper = CenterValue + _chartParams.SecondaryMult * _chartParams.XSigma(_currentIndex)
                     SecondaryLower = CenterValue - _chartParams.SecondaryMult * _chartParams.XSigma(_currentIndex)
-                    AxisLimitWidth = _chartParams.SecondaryMult * OffsetMatrix(_currentIndex, Capacity) / System.Math.Sqrt(_chartParams.mincount(_currentIndex))
+                    AxisLimitWidth = _chartParams.SecondaryMult * OffsetMatrix(_currentIndex, SigmaColumn) / System.Math.Sqrt(_chartParams.mincount(_currentIndex))
                     If MeanPlotMax < (CenterValue + AxisLimitWidth) Then MeanPlotMax = CenterValue + AxisLimitWidth
                     If MeanPlotMin > (CenterValue - AxisLimitWidth) Then MeanPlotMin = CenterValue - AxisLimitWidth
                 End If

@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
             ' A zero count is skipped, so Sqrt(0) never divides.
             If _xbarRecords(_pointIndex).Count > 0 And _currentIndex > 0 Then
                 ' For example, OffsetMatrix 2.0 and count 4 give 2.0 / 2 = 1.0.
-                Hue = OffsetMatrix(_currentIndex, Capacity) / Sqrt(_xbarRecords(_pointIndex).Count)
+                Hue = OffsetMatrix(_currentIndex, SigmaColumn) / Sqrt(_xbarRecords(_pointIndex).Count)
                 ' FixedMeanInt 0 takes the centre from column 1, and any other value takes column
                 ' 0.
                 If _chartParams.FixedMeanInt = 0 Then _chartParams.Mean(_currentIndex) = Mesh(_currentIndex, 1) Else _chartParams.Mean(_currentIndex) = Mesh(_currentIndex, 0)
@@ -103,11 +103,11 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
                     ' Mean(_currentIndex) is overwritten here with the range centre line, so both
                     ' X-bar limit blocks above must run before this step.
-                    _chartParams.Mean(_currentIndex) = Matrix(_currentIndex, Capacity)
+                    _chartParams.Mean(_currentIndex) = Matrix(_currentIndex, SigmaColumn)
                     ' Subgroups at MaxCount reuse the precomputed constant, and smaller subgroups
                     ' get a factor computed for their own size.
                     If _xbarRecords(_pointIndex).Count = _chartParams.MaxCount Then Gamma = _chartParams.ThirdMeanConstant Else Gamma = MathHelper2.d3Compute(_xbarRecords(_pointIndex).Count, Samples)
-                    Hue = Gamma * OffsetMatrix(_currentIndex, Capacity)
+                    Hue = Gamma * OffsetMatrix(_currentIndex, SigmaColumn)
 
                 Else ' standard deviation
 
@@ -122,8 +122,8 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
                     ' As with ranges, Mean(_currentIndex) now holds the standard-deviation centre
                     ' line, and the X-bar mean is no longer in it.
-                    _chartParams.Mean(_currentIndex) = Transform(_currentIndex, Capacity)
-                    Hue = Maximum * OffsetMatrix(_currentIndex, Capacity)
+                    _chartParams.Mean(_currentIndex) = Transform(_currentIndex, SigmaColumn)
+                    Hue = Maximum * OffsetMatrix(_currentIndex, SigmaColumn)
                 End If
 
                 If _chartParams.PrimaryFlag = 1 Then
@@ -179,7 +179,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                 End If
                 ' Each pass over the points handles only the samples of one segment.
                 If _currentIndex = System.Math.Abs(_xbarRecords(_pointIndex).Segment) Then
-                    Call ControlChartHelpers.EvaluateRunRules(_currentIndex, _pointIndex, Capacity, _chartParams, Mesh, OffsetMatrix, Matrix, Transform, _xbarRecords, Permutation, _panel)
+                    Call ControlChartHelpers.EvaluateRunRules(_currentIndex, _pointIndex, SigmaColumn, _chartParams, Mesh, OffsetMatrix, Matrix, Transform, _xbarRecords, Permutation, _panel)
 
                     ' Only the lowest-numbered test that fired is recorded.
                     For ItemIndex = 1 To TickIndex

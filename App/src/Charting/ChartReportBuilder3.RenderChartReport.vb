@@ -67,12 +67,12 @@ Namespace Charting
                 ReportPrinter.WriteCell(StringTable2.GetText(820311), 0, Mesh(_currentIndex, 0), RowIndex, HeKind)
             End If
 
-            ' Segment picks which sigma or constant inputs are listed. With 0, Capacity picks the
+            ' Segment picks which sigma or constant inputs are listed. With 0, SigmaColumn picks the
             ' Matrix or Transform column. With 1, RangeChart picks the column. Any other value
             ' lists the OffsetMatrix value plus a RangeChart-dependent column.
             Select Case Segment
                 Case 0
-                    If Capacity = 2 Then
+                    If SigmaColumn = 2 Then
                         ReportPrinter.WriteCell(StringTable2.GetText(875185), 0, Matrix(_currentIndex, 1), RowIndex, HeKind)
                     Else
                         ReportPrinter.WriteCell(StringTable2.GetText(875196), 0, Transform(_currentIndex, 3), RowIndex, HeKind)
@@ -148,9 +148,9 @@ Namespace Charting
             ReportPrinter.SetPosition(HeKind, 0, 0)
 
             ' Title is set twice on purpose. This value only affects the label on the next row,
-            ' when Capacity is 2. The value set after that row is what the Segment 2 or 3 block
+            ' when SigmaColumn is 2. The value set after that row is what the Segment 2 or 3 block
             ' reads. Moving either assignment changes which row gets the suffix.
-            If Capacity = 2 Then
+            If SigmaColumn = 2 Then
                 Title = StringTable2.GetText(181313)
             Else
                 Title = ""
@@ -158,7 +158,7 @@ Namespace Charting
 
             ReportPrinter.WriteCell(StringTable2.GetText(972551) & Title, 0, Matrix(_currentIndex, 2), RowIndex, OffsetMatrix(_currentIndex, 2), RowIndex, HeKind)
 
-            If Capacity = 3 Then
+            If SigmaColumn = 3 Then
                 Title = StringTable2.GetText(181313)
             Else
                 Title = ""

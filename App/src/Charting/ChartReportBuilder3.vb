@@ -526,7 +526,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim Buffer As Double
 
-    Dim Capacity As Integer
+    Dim SigmaColumn As Integer
 
     Dim Magnitude As Double
 
