@@ -76,14 +76,14 @@ Partial Friend NotInheritable Class ChartReportBuilder3
             ' A zero count is skipped, so Sqrt(0) never divides.
             If _xbarRecords(_pointIndex).Count > 0 And _currentIndex > 0 Then
                 ' For example, OffsetMatrix 2.0 and count 4 give 2.0 / 2 = 1.0.
-                Hue = OffsetMatrix(_currentIndex, SigmaColumn) / Sqrt(_xbarRecords(_pointIndex).Count)
+                LimitSigma = OffsetMatrix(_currentIndex, SigmaColumn) / Sqrt(_xbarRecords(_pointIndex).Count)
                 ' FixedMeanInt 0 takes the centre from column 1, and any other value takes column
                 ' 0.
                 If _chartParams.FixedMeanInt = 0 Then _chartParams.Mean(_currentIndex) = Mesh(_currentIndex, 1) Else _chartParams.Mean(_currentIndex) = Mesh(_currentIndex, 0)
 
                 If _chartParams.PrimaryFlag = 1 Then
-                    ' For example, mean 10, PrimaryMult 3 and Hue 1 give limits of 13 and 7.
-                    Dispersion = _chartParams.PrimaryMult * Hue
+                    ' For example, mean 10, PrimaryMult 3 and LimitSigma 1 give limits of 13 and 7.
+                    Dispersion = _chartParams.PrimaryMult * LimitSigma
                     _xbarRecords(_pointIndex).XPriLimits.Upper = _chartParams.Mean(_currentIndex) + Dispersion
                     _xbarRecords(_pointIndex).XPriLimits.Lower = _chartParams.Mean(_currentIndex) - Dispersion
                     Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).XPriLimits.Upper, XLimitsMin, XLimitsMax)
@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                 End If
 
                 If _chartParams.SecondaryFlag = 1 Then
-                    Dispersion = _chartParams.SecondaryMult * Hue
+                    Dispersion = _chartParams.SecondaryMult * LimitSigma
                     _xbarRecords(_pointIndex).XSecLimits.Upper = _chartParams.Mean(_currentIndex) + Dispersion
                     _xbarRecords(_pointIndex).XSecLimits.Lower = _chartParams.Mean(_currentIndex) - Dispersion
                     Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).XSecLimits.Upper, XLimitsMin, XLimitsMax)
@@ -107,7 +107,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                     ' Subgroups at MaxCount reuse the precomputed constant, and smaller subgroups
                     ' get a factor computed for their own size.
                     If _xbarRecords(_pointIndex).Count = _chartParams.MaxCount Then Gamma = _chartParams.ThirdMeanConstant Else Gamma = MathHelper2.d3Compute(_xbarRecords(_pointIndex).Count, Samples)
-                    Hue = Gamma * OffsetMatrix(_currentIndex, SigmaColumn)
+                    LimitSigma = Gamma * OffsetMatrix(_currentIndex, SigmaColumn)
 
                 Else ' standard deviation
 
@@ -123,11 +123,11 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                     ' As with ranges, Mean(_currentIndex) now holds the standard-deviation centre
                     ' line, and the X-bar mean is no longer in it.
                     _chartParams.Mean(_currentIndex) = Transform(_currentIndex, SigmaColumn)
-                    Hue = Maximum * OffsetMatrix(_currentIndex, SigmaColumn)
+                    LimitSigma = Maximum * OffsetMatrix(_currentIndex, SigmaColumn)
                 End If
 
                 If _chartParams.PrimaryFlag = 1 Then
-                    Dispersion = _chartParams.PrimaryMult * Hue
+                    Dispersion = _chartParams.PrimaryMult * LimitSigma
                     _xbarRecords(_pointIndex).Rprilimits.Upper = _chartParams.Mean(_currentIndex) + Dispersion
                     ' A range cannot be negative, so the lower limit is floored at zero. For
                     ' example, a mean of 2 with a spread of 3 gives 0, not -1.
@@ -137,7 +137,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                 End If
 
                 If _chartParams.SecondaryFlag = 1 Then
-                    Dispersion = _chartParams.SecondaryMult * Hue
+                    Dispersion = _chartParams.SecondaryMult * LimitSigma
                     _xbarRecords(_pointIndex).RSecLimits.Upper = _chartParams.Mean(_currentIndex) + Dispersion
                     If _chartParams.Mean(_currentIndex) - Dispersion < 0 Then _xbarRecords(_pointIndex).RSecLimits.Lower = 0 Else _xbarRecords(_pointIndex).RSecLimits.Lower = _chartParams.Mean(_currentIndex) - Dispersion
                     Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).RSecLimits.Upper, RLimitsMin, RLimitsMax)

@@ -502,7 +502,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim RotationMatrix(,) As Double
 
-    Dim Hue As Double
+    Dim LimitSigma As Double
 
     Dim ScatterPlots() As ChartStructures.ScatterPlotType
 
