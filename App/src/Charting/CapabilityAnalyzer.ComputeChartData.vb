@@ -438,7 +438,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             If _chartParams.MaxCount = 1 Then
                 _chartParams.RangeChart = 0
                 RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captions(133))
-                _sequenceNumber = 0 : _yieldValue = 0.0#
+                _sequenceNumber = 0 : _movingRangeSum = 0.0#
                 _offsetValue = -1.7E+308
                 For _obsIndex = 1 To _chartParams.obscount
                     If _obsIndex Mod 1000 = 0 Then
@@ -452,14 +452,14 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                         _sequenceNumber += 1
                         _observations(_obsIndex).Range = Math.Abs(_offsetValue - _currentXbar)
                         MathHelper.UpdateMinMax(_observations(_obsIndex).Range, _rangePlotMin, _rangePlotMax)
-                        _yieldValue = _yieldValue + _observations(_obsIndex).Range
+                        _movingRangeSum = _movingRangeSum + _observations(_obsIndex).Range
                     Else
                         _observations(_obsIndex).Range = -1.7E+308
                     End If
                     If _currentXbar <> -1.7E+308 Then _offsetValue = _currentXbar
                 Next
                 AppHelpers.Tick()
-                If _sequenceNumber > 0 Then _scaleRatio = _yieldValue / _sequenceNumber Else _scaleRatio = 0.0#
+                If _sequenceNumber > 0 Then _scaleRatio = _movingRangeSum / _sequenceNumber Else _scaleRatio = 0.0#
             End If
             If _columnOrder(_segmentIndex) > 0 Then
                 _initialMeans(_segmentIndex, 1) = _segmentCenters(_segmentIndex, 1) / _columnOrder(_segmentIndex)

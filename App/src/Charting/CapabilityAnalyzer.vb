@@ -233,7 +233,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _currentRow As Integer
     Dim _currentLabel As String
     Dim _chartRangeLabel As String
-    Dim _yieldValue As Double
+    Dim _movingRangeSum As Double
     Dim _captions() As String
     Dim _rulers() As PlotData.RulerType
     ''' <summary>
