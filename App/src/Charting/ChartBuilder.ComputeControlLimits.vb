@@ -527,16 +527,16 @@ Partial Friend NotInheritable Class ChartBuilder
 						AppHelpers.Tick()
 						RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_pointIndex))
 					End If
-					_drift = RuleFlags(_pointIndex).xbar
-					If Not (_offsetY = -LGHT) And Not (_drift = -LGHT) Then
+					_currentXbar = RuleFlags(_pointIndex).xbar
+					If Not (_offsetY = -LGHT) And Not (_currentXbar = -LGHT) Then
 						_flagCount = _flagCount + 1
-						RuleFlags(_pointIndex).Range = Abs(_offsetY - _drift)
+						RuleFlags(_pointIndex).Range = Abs(_offsetY - _currentXbar)
 						MathHelper.MinMax(RuleFlags(_pointIndex).Range, MinLower, MaxUpper)
 						_gaugeValue = _gaugeValue + RuleFlags(_pointIndex).Range
 					Else
 						RuleFlags(_pointIndex).Range = -LGHT
 					End If
-					If _drift <> -LGHT Then _offsetY = _drift
+					If _currentXbar <> -LGHT Then _offsetY = _currentXbar
 				Next
 				AppHelpers.Tick()
 				If _flagCount > 0 Then

@@ -286,7 +286,7 @@ Partial Friend NotInheritable Class ChartBuilder
 	Private _runFlags() As Integer
 	Private _stepSize As Double
 	Private _reportMode As Integer
-	Private _drift As Double
+	Private _currentXbar As Double
 	Private _driftWindow As Integer
 	Private _factorsWeights() As StatisticalTypes.FactorType
 	Private _varInfo As ImportSettings.VarInfoType
