@@ -133,7 +133,7 @@ Namespace Charting
             End If
 
             ' Example: MaxCount 4 gives 2, so a table sigma of 2 becomes an XSigma of 1.
-            _dampingFactor = Math.Sqrt(Parameters.MaxCount)
+            _sqrtMaxCount = Math.Sqrt(Parameters.MaxCount)
 
             For GroupIndex = 1 To GroupCount2
 
@@ -145,7 +145,7 @@ Namespace Charting
                 End If
 
                 Parameters.XCenter(GroupIndex) = _centerValue
-                Parameters.XSigma(GroupIndex) = SigmaTable(GroupIndex, ColumnIndex) / _dampingFactor
+                Parameters.XSigma(GroupIndex) = SigmaTable(GroupIndex, ColumnIndex) / _sqrtMaxCount
 
                 If Parameters.PrimaryMult <> 0 Then
 

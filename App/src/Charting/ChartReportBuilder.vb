@@ -235,7 +235,7 @@ Namespace Charting
         Private _iterationCount As Integer
         Private _convergenceTolerance As Double
         Private _maxIterations As Integer
-        Private _dampingFactor As Double
+        Private _sqrtMaxCount As Double
         Private CurrentRow As Integer
         Private _inputPath As String
         Private _chartText As String
