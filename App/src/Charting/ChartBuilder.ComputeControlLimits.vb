@@ -521,22 +521,22 @@ Partial Friend NotInheritable Class ChartBuilder
 				RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captionTexts(133))
 				_flagCount = 0
 				_gaugeValue = 0
-				_offsetY = -LGHT
+				_previousXbar = -LGHT
 				For _pointIndex = 1 To _chartParams.obscount
 					If _pointIndex Mod 1000 = 0 Then
 						AppHelpers.Tick()
 						RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_pointIndex))
 					End If
 					_currentXbar = RuleFlags(_pointIndex).xbar
-					If Not (_offsetY = -LGHT) And Not (_currentXbar = -LGHT) Then
+					If Not (_previousXbar = -LGHT) And Not (_currentXbar = -LGHT) Then
 						_flagCount = _flagCount + 1
-						RuleFlags(_pointIndex).Range = Abs(_offsetY - _currentXbar)
+						RuleFlags(_pointIndex).Range = Abs(_previousXbar - _currentXbar)
 						MathHelper.MinMax(RuleFlags(_pointIndex).Range, MinLower, MaxUpper)
 						_gaugeValue = _gaugeValue + RuleFlags(_pointIndex).Range
 					Else
 						RuleFlags(_pointIndex).Range = -LGHT
 					End If
-					If _currentXbar <> -LGHT Then _offsetY = _currentXbar
+					If _currentXbar <> -LGHT Then _previousXbar = _currentXbar
 				Next
 				AppHelpers.Tick()
 				If _flagCount > 0 Then

@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class ChartBuilder
 	Private _digitCount As Integer
 	Private _precision As Integer
 	Private _baselineShift As Double
-	Private _offsetY As Double
+	Private _previousXbar As Double
 	Private _factorsPrimary() As StatisticalTypes.FactorType
 	Private _factorsSecondary() As StatisticalTypes.FactorType
 	Private _factorsTertiary() As StatisticalTypes.FactorType
