@@ -439,7 +439,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                 _chartParams.RangeChart = 0
                 RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captions(133))
                 _sequenceNumber = 0 : _movingRangeSum = 0.0#
-                _offsetValue = -1.7E+308
+                _previousXbar = -1.7E+308
                 For _obsIndex = 1 To _chartParams.obscount
                     If _obsIndex Mod 1000 = 0 Then
                         AppHelpers.Tick()
@@ -448,15 +448,15 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     _currentXbar = _observations(_obsIndex).xbar
                     ' −1.7E+308 also serves as the no-value marker, so a marked mean neither gets
                     ' a range nor becomes the previous point.
-                    If _offsetValue <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
+                    If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
                         _sequenceNumber += 1
-                        _observations(_obsIndex).Range = Math.Abs(_offsetValue - _currentXbar)
+                        _observations(_obsIndex).Range = Math.Abs(_previousXbar - _currentXbar)
                         MathHelper.UpdateMinMax(_observations(_obsIndex).Range, _rangePlotMin, _rangePlotMax)
                         _movingRangeSum = _movingRangeSum + _observations(_obsIndex).Range
                     Else
                         _observations(_obsIndex).Range = -1.7E+308
                     End If
-                    If _currentXbar <> -1.7E+308 Then _offsetValue = _currentXbar
+                    If _currentXbar <> -1.7E+308 Then _previousXbar = _currentXbar
                 Next
                 AppHelpers.Tick()
                 If _sequenceNumber > 0 Then _scaleRatio = _movingRangeSum / _sequenceNumber Else _scaleRatio = 0.0#

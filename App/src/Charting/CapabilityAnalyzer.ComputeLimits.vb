@@ -48,7 +48,7 @@ Namespace Charting
                 If _chartParams.MaxCount = 1 Then
                     ' -1.7E+308 marks that no earlier in-limit value exists yet; the same value
                     ' also marks a missing xbar.
-                    _offsetValue = -1.7E+308
+                    _previousXbar = -1.7E+308
                     For _obsIndex = 1 To _chartParams.obscount
                         If _obsIndex Mod 1000 = 0 Then
                             AppHelpers.Tick()
@@ -57,13 +57,13 @@ Namespace Charting
                         If _segmentIndex = _observations(_obsIndex).Segment Then
                             _currentXbar = _observations(_obsIndex).xbar
                             If (_observations(_obsIndex).xbar >= _lowerLimit And _observations(_obsIndex).xbar <= _upperTrimLimit) Then
-                                ' The first in-limit value of the segment only seeds _offsetValue;
+                                ' The first in-limit value of the segment only seeds _previousXbar;
                                 ' it adds nothing to the counts or sums.
-                                If Not (_offsetValue = -1.7E+308) And Not (_currentXbar = -1.7E+308) Then
+                                If Not (_previousXbar = -1.7E+308) And Not (_currentXbar = -1.7E+308) Then
                                     _maxTickIndex = _maxTickIndex + 1
                                     ' Moving range between this value and the last accepted one;
                                     ' excluded values are skipped, so a range can span over them.
-                                    _rangeSum = _rangeSum + Math.Abs(_offsetValue - _currentXbar)
+                                    _rangeSum = _rangeSum + Math.Abs(_previousXbar - _currentXbar)
                                     _codeIndex = _codeIndex + 1
                                     _meanXbar = _meanXbar + _observations(_obsIndex).xbar * _observations(_obsIndex).Count
                                     _countSum = _countSum + _observations(_obsIndex).Count
@@ -77,13 +77,13 @@ Namespace Charting
 
                             Else
 
-                                ' An out-of-limit value leaves _offsetValue unchanged, so the
+                                ' An out-of-limit value leaves _previousXbar unchanged, so the
                                 ' chain resumes from the last accepted value.
                                 _currentXbar = -1.7E+308
                             End If
 
                             If _currentXbar <> -1.7E+308 Then
-                                _offsetValue = _currentXbar
+                                _previousXbar = _currentXbar
 
                             End If
 

@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _columnIndex As Integer
     Dim _tableRows As Integer
     Dim _lowerLimit As Double
-    Dim _offsetValue As Double
+    Dim _previousXbar As Double
     ''' <summary>
     ''' All fourteen factor arrays start as Nothing and are sized independently. A length taken from
     ''' one says nothing about the others.
