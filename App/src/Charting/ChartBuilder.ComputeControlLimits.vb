@@ -520,7 +520,7 @@ Partial Friend NotInheritable Class ChartBuilder
 				_chartParams.RangeChart = 0
 				RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captionTexts(133))
 				_flagCount = 0
-				_gaugeValue = 0
+				_movingRangeSum = 0
 				_previousXbar = -LGHT
 				For _pointIndex = 1 To _chartParams.obscount
 					If _pointIndex Mod 1000 = 0 Then
@@ -532,7 +532,7 @@ Partial Friend NotInheritable Class ChartBuilder
 						_flagCount = _flagCount + 1
 						RuleFlags(_pointIndex).Range = Abs(_previousXbar - _currentXbar)
 						MathHelper.MinMax(RuleFlags(_pointIndex).Range, MinLower, MaxUpper)
-						_gaugeValue = _gaugeValue + RuleFlags(_pointIndex).Range
+						_movingRangeSum = _movingRangeSum + RuleFlags(_pointIndex).Range
 					Else
 						RuleFlags(_pointIndex).Range = -LGHT
 					End If
@@ -540,7 +540,7 @@ Partial Friend NotInheritable Class ChartBuilder
 				Next
 				AppHelpers.Tick()
 				If _flagCount > 0 Then
-					_lineWidth = _gaugeValue / _flagCount
+					_lineWidth = _movingRangeSum / _flagCount
 				Else
 					_lineWidth = 0
 				End If

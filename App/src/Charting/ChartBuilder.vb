@@ -231,7 +231,7 @@ Partial Friend NotInheritable Class ChartBuilder
 	Private _currentRow As Integer
 	Private _currentRowLabel As String
 	Private _xbarLabel As String
-	Private _gaugeValue As Double
+	Private _movingRangeSum As Double
 	Private _captionTexts() As String
 	Private _rulers() As PlotData.RulerType
 	Private _rulerCount2 As Integer
