@@ -519,7 +519,7 @@ Partial Friend NotInheritable Class ChartBuilder
 			If _chartParams.MaxCount = 1 Then
 				_chartParams.RangeChart = 0
 				RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captionTexts(133))
-				_flagCount = 0
+				_movingRangeCount = 0
 				_movingRangeSum = 0
 				_previousXbar = -LGHT
 				For _pointIndex = 1 To _chartParams.obscount
@@ -529,7 +529,7 @@ Partial Friend NotInheritable Class ChartBuilder
 					End If
 					_currentXbar = RuleFlags(_pointIndex).xbar
 					If Not (_previousXbar = -LGHT) And Not (_currentXbar = -LGHT) Then
-						_flagCount = _flagCount + 1
+						_movingRangeCount = _movingRangeCount + 1
 						RuleFlags(_pointIndex).Range = Abs(_previousXbar - _currentXbar)
 						MathHelper.MinMax(RuleFlags(_pointIndex).Range, MinLower, MaxUpper)
 						_movingRangeSum = _movingRangeSum + RuleFlags(_pointIndex).Range
@@ -539,8 +539,8 @@ Partial Friend NotInheritable Class ChartBuilder
 					If _currentXbar <> -LGHT Then _previousXbar = _currentXbar
 				Next
 				AppHelpers.Tick()
-				If _flagCount > 0 Then
-					_lineWidth = _movingRangeSum / _flagCount
+				If _movingRangeCount > 0 Then
+					_lineWidth = _movingRangeSum / _movingRangeCount
 				Else
 					_lineWidth = 0
 				End If

@@ -212,7 +212,7 @@ Partial Friend NotInheritable Class ChartBuilder
 	''' </summary>
 	Private _cellGrid(,) As Object
 	Private _flags() As Boolean
-	Private _flagCount As Integer
+	Private _movingRangeCount As Integer
 	Private _thresholdLow As Double
 	Private MaxUpper As Double
 	Private MinLower As Double
