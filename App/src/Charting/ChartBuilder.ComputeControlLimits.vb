@@ -514,7 +514,7 @@ Partial Friend NotInheritable Class ChartBuilder
 			End If
 
 			' With only single values, the range becomes the moving range between consecutive
-			' points. For xbar 5, 8, 6 the ranges are -LGHT, 3 and 2, and _lineWidth is 2.5.
+			' points. For xbar 5, 8, 6 the ranges are -LGHT, 3 and 2, and _averageMovingRange is 2.5.
 			' Points whose xbar is -LGHT are skipped and do not reset the previous value.
 			If _chartParams.MaxCount = 1 Then
 				_chartParams.RangeChart = 0
@@ -540,9 +540,9 @@ Partial Friend NotInheritable Class ChartBuilder
 				Next
 				AppHelpers.Tick()
 				If _movingRangeCount > 0 Then
-					_lineWidth = _movingRangeSum / _movingRangeCount
+					_averageMovingRange = _movingRangeSum / _movingRangeCount
 				Else
-					_lineWidth = 0
+					_averageMovingRange = 0
 				End If
 			End If
 
@@ -561,9 +561,9 @@ Partial Friend NotInheritable Class ChartBuilder
 					_transformMatrix(Index, 2) = _transformMatrix(Index, 3)
 					_transformMatrix(Index, 1) = _rightMatrix(Index, 1)
 				Else
-					_matrixB(Index, 2) = _lineWidth
-					_matrixB(Index, 3) = _lineWidth
-					_matrixB(Index, 1) = _lineWidth
+					_matrixB(Index, 2) = _averageMovingRange
+					_matrixB(Index, 3) = _averageMovingRange
+					_matrixB(Index, 1) = _averageMovingRange
 					_transformMatrix(Index, 3) = 0
 					_transformMatrix(Index, 2) = 0
 					If _bufferX(Index) > 1 Then

@@ -128,7 +128,7 @@ Partial Friend NotInheritable Class ChartBuilder
 	Private _gridSpacingY As Integer
 	Private _markerShape As Integer
 	Private _markerColor As Integer
-	Private _lineWidth As Double
+	Private _averageMovingRange As Double
 	Private _legendPosition As Integer
 	Private _printMode As MatrixPrinter.MatPrintType
 	Private _printCopies As Integer
