@@ -735,13 +735,13 @@ Namespace Charting
                             AppHelpers.Tick()
                             RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_pointIndex))
                         End If
-                        _percentile = XbarTypes(_pointIndex).xbar
+                        _currentXbar = XbarTypes(_pointIndex).xbar
                         ' -1.7E+308 marks "no value". A moving range is formed only when both this
                         ' point and its predecessor hold a value, otherwise the range itself is
                         ' set to the marker.
-                        If _maximumValue <> -1.7E+308 And _percentile <> -1.7E+308 Then
+                        If _maximumValue <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
                             _visibleSeriesCount = _visibleSeriesCount + 1
-                            XbarTypes(_pointIndex).Range = Math.Abs(_maximumValue - _percentile)
+                            XbarTypes(_pointIndex).Range = Math.Abs(_maximumValue - _currentXbar)
                             MathHelper.UpdateMinMax(XbarTypes(_pointIndex).Range, LowerEnvelope, UpperEnvelope)
                             _axisPadding = _axisPadding + XbarTypes(_pointIndex).Range
                         Else
@@ -749,7 +749,7 @@ Namespace Charting
                         End If
                         ' The predecessor advances only on a real value, so a point without a
                         ' value is bridged: values 5, (none), 8 give one range of 3.
-                        If _percentile <> -1.7E+308 Then _maximumValue = _percentile
+                        If _currentXbar <> -1.7E+308 Then _maximumValue = _currentXbar
                     Next _pointIndex
                     AppHelpers.Tick()
 

@@ -324,7 +324,7 @@ Namespace Charting
         Private _runFlags() As Integer
         Private _confidenceLevel As Double
         Private _chartKind As Integer
-        Private _percentile As Double
+        Private _currentXbar As Double
         Private _percentileIndex As Integer
         Private _factorsSelected() As StatisticalTypes.FactorType
         Private _variableInfo As ImportSettings.VarInfoType
