@@ -723,12 +723,12 @@ Namespace Charting
                     _axisPadding = 0
                     If _parameters.CalcRows.Method = 1 Or _parameters.CalcRows.Method = 3 Then
                         If _parameters.First > 1 Then
-                            _maximumValue = _offsetX
+                            _previousXbar = _offsetX
                         Else
-                            _maximumValue = -1.7E+308
+                            _previousXbar = -1.7E+308
                         End If
                     Else
-                        _maximumValue = -1.7E+308
+                        _previousXbar = -1.7E+308
                     End If
                     For _pointIndex = 1 To _parameters.obscount
                         If _pointIndex Mod 1000 = 0 Then
@@ -739,9 +739,9 @@ Namespace Charting
                         ' -1.7E+308 marks "no value". A moving range is formed only when both this
                         ' point and its predecessor hold a value, otherwise the range itself is
                         ' set to the marker.
-                        If _maximumValue <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
+                        If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
                             _visibleSeriesCount = _visibleSeriesCount + 1
-                            XbarTypes(_pointIndex).Range = Math.Abs(_maximumValue - _currentXbar)
+                            XbarTypes(_pointIndex).Range = Math.Abs(_previousXbar - _currentXbar)
                             MathHelper.UpdateMinMax(XbarTypes(_pointIndex).Range, LowerEnvelope, UpperEnvelope)
                             _axisPadding = _axisPadding + XbarTypes(_pointIndex).Range
                         Else
@@ -749,7 +749,7 @@ Namespace Charting
                         End If
                         ' The predecessor advances only on a real value, so a point without a
                         ' value is bridged: values 5, (none), 8 give one range of 3.
-                        If _currentXbar <> -1.7E+308 Then _maximumValue = _currentXbar
+                        If _currentXbar <> -1.7E+308 Then _previousXbar = _currentXbar
                     Next _pointIndex
                     AppHelpers.Tick()
 

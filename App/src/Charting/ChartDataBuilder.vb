@@ -116,7 +116,7 @@ Namespace Charting
         Private _rowEnd As Integer
         Private _pointsInZone As Integer
         Private _minimumValue As Double
-        Private _maximumValue As Double
+        Private _previousXbar As Double
         Private _factorTableA() As StatisticalTypes.FactorType
         Private _factorTableB() As StatisticalTypes.FactorType
         Private _factorTableC() As StatisticalTypes.FactorType
