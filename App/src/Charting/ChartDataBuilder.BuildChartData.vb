@@ -719,7 +719,7 @@ Namespace Charting
                     _parameters.RangeChart = 0
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(133))
 
-                    _visibleSeriesCount = 0
+                    _movingRangeCount = 0
                     _axisPadding = 0
                     If _parameters.CalcRows.Method = 1 Or _parameters.CalcRows.Method = 3 Then
                         If _parameters.First > 1 Then
@@ -740,7 +740,7 @@ Namespace Charting
                         ' point and its predecessor hold a value, otherwise the range itself is
                         ' set to the marker.
                         If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
-                            _visibleSeriesCount = _visibleSeriesCount + 1
+                            _movingRangeCount = _movingRangeCount + 1
                             XbarTypes(_pointIndex).Range = Math.Abs(_previousXbar - _currentXbar)
                             MathHelper.UpdateMinMax(XbarTypes(_pointIndex).Range, LowerEnvelope, UpperEnvelope)
                             _axisPadding = _axisPadding + XbarTypes(_pointIndex).Range
@@ -755,8 +755,8 @@ Namespace Charting
 
                     ' Average moving range, for example means 5, 7, 4 give ranges 2 and 3 and an
                     ' average of 2.5. It stays 0 when no range could be formed.
-                    If _visibleSeriesCount > 0 Then
-                        _angleOffset = _axisPadding / _visibleSeriesCount
+                    If _movingRangeCount > 0 Then
+                        _angleOffset = _axisPadding / _movingRangeCount
                     Else
                         _angleOffset = 0
                     End If

@@ -234,7 +234,7 @@ Namespace Charting
         ''' </summary>
         Private _cellGrid(,) As Object
         Private _visibleSeries() As Boolean
-        Private _visibleSeriesCount As Integer
+        Private _movingRangeCount As Integer
         Private _offsetX As Double
         Private _offsetY As Double
         Private UpperEnvelope As Double
