@@ -720,7 +720,7 @@ Namespace Charting
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(133))
 
                     _movingRangeCount = 0
-                    _axisPadding = 0
+                    _movingRangeSum = 0
                     If _parameters.CalcRows.Method = 1 Or _parameters.CalcRows.Method = 3 Then
                         If _parameters.First > 1 Then
                             _previousXbar = _offsetX
@@ -743,7 +743,7 @@ Namespace Charting
                             _movingRangeCount = _movingRangeCount + 1
                             XbarTypes(_pointIndex).Range = Math.Abs(_previousXbar - _currentXbar)
                             MathHelper.UpdateMinMax(XbarTypes(_pointIndex).Range, LowerEnvelope, UpperEnvelope)
-                            _axisPadding = _axisPadding + XbarTypes(_pointIndex).Range
+                            _movingRangeSum = _movingRangeSum + XbarTypes(_pointIndex).Range
                         Else
                             XbarTypes(_pointIndex).Range = -1.7E+308
                         End If
@@ -756,7 +756,7 @@ Namespace Charting
                     ' Average moving range, for example means 5, 7, 4 give ranges 2 and 3 and an
                     ' average of 2.5. It stays 0 when no range could be formed.
                     If _movingRangeCount > 0 Then
-                        _angleOffset = _axisPadding / _movingRangeCount
+                        _angleOffset = _movingRangeSum / _movingRangeCount
                     Else
                         _angleOffset = 0
                     End If

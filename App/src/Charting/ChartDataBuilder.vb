@@ -261,7 +261,7 @@ Namespace Charting
         Private _currentRow As Integer
         Private _leftLabel As String
         Private _chartLabel As String
-        Private _axisPadding As Double
+        Private _movingRangeSum As Double
         Private _messages() As String
         Private _rulers() As PlotData.RulerType
         ''' <summary>
