@@ -756,9 +756,9 @@ Namespace Charting
                     ' Average moving range, for example means 5, 7, 4 give ranges 2 and 3 and an
                     ' average of 2.5. It stays 0 when no range could be formed.
                     If _movingRangeCount > 0 Then
-                        _angleOffset = _movingRangeSum / _movingRangeCount
+                        _averageMovingRange = _movingRangeSum / _movingRangeCount
                     Else
-                        _angleOffset = 0
+                        _averageMovingRange = 0
                     End If
                 End If
 
@@ -784,9 +784,9 @@ Namespace Charting
                         _blendMatrix(Index, 1) = _gridOffsets(Index, 1)
                     Else
 
-                        _correlationMatrix(Index, 2) = _angleOffset
-                        _correlationMatrix(Index, 3) = _angleOffset
-                        _correlationMatrix(Index, 1) = _angleOffset
+                        _correlationMatrix(Index, 2) = _averageMovingRange
+                        _correlationMatrix(Index, 3) = _averageMovingRange
+                        _correlationMatrix(Index, 1) = _averageMovingRange
 
                         _blendMatrix(Index, 3) = 0
                         _blendMatrix(Index, 2) = 0

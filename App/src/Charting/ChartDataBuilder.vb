@@ -147,7 +147,7 @@ Namespace Charting
         Private _minRunSize As Integer
         Private _maxRunSize As Integer
         Private _tickCount As Integer
-        Private _angleOffset As Double
+        Private _averageMovingRange As Double
         Private _printWidth As Integer
         Private _printOptions As MatrixPrinter.MatPrintType
         Private _printRow As Integer
