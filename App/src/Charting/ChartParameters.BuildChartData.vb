@@ -593,10 +593,10 @@ Partial Friend NotInheritable Class ChartParameters
 							RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(268331) & SubgroupIndex)
 						End With
 					End If
-					Tally = XbarCharts(SubgroupIndex).xbar
-					If YOffset <> -1.7E+308 And Tally <> -1.7E+308 Then
+					CurrentXbar = XbarCharts(SubgroupIndex).xbar
+					If YOffset <> -1.7E+308 And CurrentXbar <> -1.7E+308 Then
 						RoundingDigits += 1
-						XbarCharts(SubgroupIndex).Range = Abs(YOffset - Tally)
+						XbarCharts(SubgroupIndex).Range = Abs(YOffset - CurrentXbar)
 						MathHelper.CompareLess(XbarCharts(SubgroupIndex).Range, LowerControlLimit, UpperControlLimit)
 						AxisScale += XbarCharts(SubgroupIndex).Range
 					Else
@@ -605,8 +605,8 @@ Partial Friend NotInheritable Class ChartParameters
 
 					' A sentinel mean leaves the previous mean in place, so the next range spans
 					' the gap.
-					If Tally <> -1.7E+308 Then
-						YOffset = Tally
+					If CurrentXbar <> -1.7E+308 Then
+						YOffset = CurrentXbar
 					End If
 				Next SubgroupIndex
 

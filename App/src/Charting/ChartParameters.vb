@@ -301,7 +301,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private Ordering() As Integer 'flags
     Private ShapeParameter As Double 'sum of squares
     Private ReferenceGroup As Integer 'value
-    Private Tally As Double 'value
+    Private CurrentXbar As Double 'value
     Private CellCount As Integer 'last col
     Private PrimaryFactors() As StatisticalTypes.FactorType
     ''' <summary>
