@@ -575,12 +575,12 @@ Partial Friend NotInheritable Class ChartParameters
 				AxisScale = 0
 				If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
 					If _chartParams.First > 1 Then
-						YOffset = AlphaRisk
+						PreviousXbar = AlphaRisk
 					Else
-						YOffset = -1.7E+308
+						PreviousXbar = -1.7E+308
 					End If
 				Else
-					YOffset = -1.7E+308
+					PreviousXbar = -1.7E+308
 				End If
 				' This runs once per segment but walks every subgroup, so Precision pools moving
 				' ranges from all segments. Each range is the absolute change from the previous
@@ -594,9 +594,9 @@ Partial Friend NotInheritable Class ChartParameters
 						End With
 					End If
 					CurrentXbar = XbarCharts(SubgroupIndex).xbar
-					If YOffset <> -1.7E+308 And CurrentXbar <> -1.7E+308 Then
+					If PreviousXbar <> -1.7E+308 And CurrentXbar <> -1.7E+308 Then
 						RoundingDigits += 1
-						XbarCharts(SubgroupIndex).Range = Abs(YOffset - CurrentXbar)
+						XbarCharts(SubgroupIndex).Range = Abs(PreviousXbar - CurrentXbar)
 						MathHelper.CompareLess(XbarCharts(SubgroupIndex).Range, LowerControlLimit, UpperControlLimit)
 						AxisScale += XbarCharts(SubgroupIndex).Range
 					Else
@@ -606,7 +606,7 @@ Partial Friend NotInheritable Class ChartParameters
 					' A sentinel mean leaves the previous mean in place, so the next range spans
 					' the gap.
 					If CurrentXbar <> -1.7E+308 Then
-						YOffset = CurrentXbar
+						PreviousXbar = CurrentXbar
 					End If
 				Next SubgroupIndex
 

@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private FillStyle As Integer 'count
     Private AxisIndex As Integer 'count
     Private XOffset As Double 'value
-    Private YOffset As Double 'value
+    Private PreviousXbar As Double 'value
     Private RowFactors() As StatisticalTypes.FactorType 'value
     Private ColumnFactors() As StatisticalTypes.FactorType 'value
     Private NestedFactors() As StatisticalTypes.FactorType 'value
