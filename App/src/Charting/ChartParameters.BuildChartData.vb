@@ -571,7 +571,7 @@ Partial Friend NotInheritable Class ChartParameters
 					RichTextHelper.AppendNote(.RichTextBox_Notes, _messages(133))
 				End With
 				'Compute Rbar for one obs samples
-				RoundingDigits = 0
+				MovingRangeCount = 0
 				AxisScale = 0
 				If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
 					If _chartParams.First > 1 Then
@@ -595,7 +595,7 @@ Partial Friend NotInheritable Class ChartParameters
 					End If
 					CurrentXbar = XbarCharts(SubgroupIndex).xbar
 					If PreviousXbar <> -1.7E+308 And CurrentXbar <> -1.7E+308 Then
-						RoundingDigits += 1
+						MovingRangeCount += 1
 						XbarCharts(SubgroupIndex).Range = Abs(PreviousXbar - CurrentXbar)
 						MathHelper.CompareLess(XbarCharts(SubgroupIndex).Range, LowerControlLimit, UpperControlLimit)
 						AxisScale += XbarCharts(SubgroupIndex).Range
@@ -611,8 +611,8 @@ Partial Friend NotInheritable Class ChartParameters
 				Next SubgroupIndex
 
 				AppHelpers.Tick()
-				If RoundingDigits > 0 Then
-					Precision = AxisScale / RoundingDigits
+				If MovingRangeCount > 0 Then
+					Precision = AxisScale / MovingRangeCount
 				Else
 					Precision = 0
 				End If

@@ -217,7 +217,7 @@ Partial Friend NotInheritable Class ChartParameters
     ''' </summary>
     Private CellGrid(,) As Object 'xx matrix
     Private IsMissing() As Boolean 'value
-    Private RoundingDigits As Integer 'number of levels of variable
+    Private MovingRangeCount As Integer 'number of levels of variable
     Private AlphaRisk As Double 'value
     Private BetaRisk As Double 'value
     Private UpperControlLimit As Double 'value
