@@ -572,7 +572,7 @@ Partial Friend NotInheritable Class ChartParameters
 				End With
 				'Compute Rbar for one obs samples
 				MovingRangeCount = 0
-				AxisScale = 0
+				MovingRangeSum = 0
 				If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
 					If _chartParams.First > 1 Then
 						PreviousXbar = AlphaRisk
@@ -598,7 +598,7 @@ Partial Friend NotInheritable Class ChartParameters
 						MovingRangeCount += 1
 						XbarCharts(SubgroupIndex).Range = Abs(PreviousXbar - CurrentXbar)
 						MathHelper.CompareLess(XbarCharts(SubgroupIndex).Range, LowerControlLimit, UpperControlLimit)
-						AxisScale += XbarCharts(SubgroupIndex).Range
+						MovingRangeSum += XbarCharts(SubgroupIndex).Range
 					Else
 						XbarCharts(SubgroupIndex).Range = -1.7E+308
 					End If
@@ -612,7 +612,7 @@ Partial Friend NotInheritable Class ChartParameters
 
 				AppHelpers.Tick()
 				If MovingRangeCount > 0 Then
-					Precision = AxisScale / MovingRangeCount
+					Precision = MovingRangeSum / MovingRangeCount
 				Else
 					Precision = 0
 				End If

@@ -241,7 +241,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private CurrentRow As Integer 'compile order
     Private XAxisLabel As String 'X value for curve label
     Private YAxisLabel As String 'label for y values
-    Private AxisScale As Double 'value
+    Private MovingRangeSum As Double 'value
     Private _messages() As String 'id strings for variables
     Private _rulers() As PlotData.RulerType 'ruler types
     Private RulerCount As Integer 'spread ruler type
