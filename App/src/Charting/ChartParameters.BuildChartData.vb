@@ -582,10 +582,10 @@ Partial Friend NotInheritable Class ChartParameters
 				Else
 					PreviousXbar = -1.7E+308
 				End If
-				' This runs once per segment but walks every subgroup, so Precision pools moving
+				' This runs once per segment but walks every subgroup, so AverageMovingRange pools moving
 				' ranges from all segments. Each range is the absolute change from the previous
 				' mean that is not a sentinel. With no seed, the first range is the sentinel.
-				' Example: means 5, 8, 6 give ranges sentinel, 3, 2, so Precision is 2.5.
+				' Example: means 5, 8, 6 give ranges sentinel, 3, 2, so AverageMovingRange is 2.5.
 				For SubgroupIndex = 1 To _chartParams.obscount
 					If SubgroupIndex Mod 1000 = 0 Then
 						AppHelpers.Tick()
@@ -612,9 +612,9 @@ Partial Friend NotInheritable Class ChartParameters
 
 				AppHelpers.Tick()
 				If MovingRangeCount > 0 Then
-					Precision = MovingRangeSum / MovingRangeCount
+					AverageMovingRange = MovingRangeSum / MovingRangeCount
 				Else
-					Precision = 0
+					AverageMovingRange = 0
 				End If
 			End If
 
@@ -635,9 +635,9 @@ Partial Friend NotInheritable Class ChartParameters
 					SmoothingMatrix(SegmentIndex, 2) = SmoothingMatrix(SegmentIndex, 3)
 					SmoothingMatrix(SegmentIndex, 1) = ScatterWeights(SegmentIndex, 1)
 				Else
-					CorrelationMatrix(SegmentIndex, 2) = Precision
-					CorrelationMatrix(SegmentIndex, 3) = Precision
-					CorrelationMatrix(SegmentIndex, 1) = Precision
+					CorrelationMatrix(SegmentIndex, 2) = AverageMovingRange
+					CorrelationMatrix(SegmentIndex, 3) = AverageMovingRange
+					CorrelationMatrix(SegmentIndex, 1) = AverageMovingRange
 					SmoothingMatrix(SegmentIndex, 3) = 0
 					SmoothingMatrix(SegmentIndex, 2) = 0
 

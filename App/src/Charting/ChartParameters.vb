@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private PrintWidth As Integer 'row
     Private PrintDigits As Integer 'row
     Private ExportFormat As Integer 'row number 
-    Private Precision As Double 'value
+    Private AverageMovingRange As Double 'value
     Private ReportPageWidth As Integer 'solview row
     Private PrintOptions As MatrixPrinter.MatPrintType ' type of matrix to print
     Private RowLabelWidth As Integer 'Flag numeric column type
