@@ -594,12 +594,12 @@ Namespace Charting
                             RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CurrentIndex)
                         End If
 
-                        _gridRatio = Bars(CurrentIndex).xbar
-                        If _scatterMaximum <> -1.7E+308 And _gridRatio <> -1.7E+308 Then
+                        _currentXbar = Bars(CurrentIndex).xbar
+                        If _scatterMaximum <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
                             _flagCount += 1
                             ' Example: values 10, 12, 9 give moving ranges 2 and 3, so
                             ' _standardError = 5 / 2 = 2.5.
-                            Bars(CurrentIndex).Range = Math.Abs(_scatterMaximum - _gridRatio)
+                            Bars(CurrentIndex).Range = Math.Abs(_scatterMaximum - _currentXbar)
                             MathHelper.TrackMinMax(Bars(CurrentIndex).Range, _minLowerBound, _maxUpperBound)
                             _scaleRatio = _scaleRatio + Bars(CurrentIndex).Range
                         Else
@@ -608,7 +608,7 @@ Namespace Charting
 
                         ' A missing value (-1.7E+308) does not reset the chain. The next valid
                         ' value is compared with the last valid one.
-                        If _gridRatio <> -1.7E+308 Then _scatterMaximum = _gridRatio
+                        If _currentXbar <> -1.7E+308 Then _scatterMaximum = _currentXbar
                     Next
 
                     AppHelpers.Tick()

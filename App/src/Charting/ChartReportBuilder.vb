@@ -299,7 +299,7 @@ Namespace Charting
         Private RunFlags() As Integer
         Private _gridScale As Double
         Private _chartKind As Integer
-        Private _gridRatio As Double
+        Private _currentXbar As Double
         Private _gridIndexCount As Integer
         Private _factorsExtra() As StatisticalTypes.FactorType
         Private _varInfo As ImportSettings.VarInfoType
