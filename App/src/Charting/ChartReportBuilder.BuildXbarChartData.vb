@@ -578,12 +578,12 @@ Namespace Charting
                             ' The predecessor read above seeds the chain only for Method 1 or 3
                             ' with rows before First. Otherwise the first observation has no
                             ' moving range.
-                            _scatterMaximum = _lowerSpecLimit
+                            _previousXbar = _lowerSpecLimit
                         Else
-                            _scatterMaximum = -1.7E+308
+                            _previousXbar = -1.7E+308
                         End If
                     Else
-                        _scatterMaximum = -1.7E+308
+                        _previousXbar = -1.7E+308
                     End If
                     ' Moving ranges run over all observations in order, across segment boundaries.
                     ' This loop sits inside the segment loop, so it repeats with the same result
@@ -595,11 +595,11 @@ Namespace Charting
                         End If
 
                         _currentXbar = Bars(CurrentIndex).xbar
-                        If _scatterMaximum <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
+                        If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
                             _flagCount += 1
                             ' Example: values 10, 12, 9 give moving ranges 2 and 3, so
                             ' _standardError = 5 / 2 = 2.5.
-                            Bars(CurrentIndex).Range = Math.Abs(_scatterMaximum - _currentXbar)
+                            Bars(CurrentIndex).Range = Math.Abs(_previousXbar - _currentXbar)
                             MathHelper.TrackMinMax(Bars(CurrentIndex).Range, _minLowerBound, _maxUpperBound)
                             _scaleRatio = _scaleRatio + Bars(CurrentIndex).Range
                         Else
@@ -608,7 +608,7 @@ Namespace Charting
 
                         ' A missing value (-1.7E+308) does not reset the chain. The next valid
                         ' value is compared with the last valid one.
-                        If _currentXbar <> -1.7E+308 Then _scatterMaximum = _currentXbar
+                        If _currentXbar <> -1.7E+308 Then _previousXbar = _currentXbar
                     Next
 
                     AppHelpers.Tick()

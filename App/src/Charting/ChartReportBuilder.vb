@@ -88,7 +88,7 @@ Namespace Charting
         Private LastRowIndex As Integer
         Private _columnCount As Integer
         Private _scatterMinimum As Double
-        Private _scatterMaximum As Double
+        Private _previousXbar As Double
         ''' <summary>
         ''' These fourteen FactorType arrays are separate fields. Allocating or resizing one leaves
         ''' the others as they were, still Nothing if they have never been set.
