@@ -571,7 +571,7 @@ Namespace Charting
                     Parameters.RangeChart = 0
 
                     RichTextHelper.AppendNote(Panel.RichTextBox_Notes, Messages(133))
-                    _flagCount = 0
+                    _movingRangeCount = 0
                     _scaleRatio = 0.0R
                     If Parameters.CalcRows.Method = 1 Or Parameters.CalcRows.Method = 3 Then
                         If Parameters.First > 1 Then
@@ -596,7 +596,7 @@ Namespace Charting
 
                         _currentXbar = Bars(CurrentIndex).xbar
                         If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
-                            _flagCount += 1
+                            _movingRangeCount += 1
                             ' Example: values 10, 12, 9 give moving ranges 2 and 3, so
                             ' _standardError = 5 / 2 = 2.5.
                             Bars(CurrentIndex).Range = Math.Abs(_previousXbar - _currentXbar)
@@ -613,8 +613,8 @@ Namespace Charting
 
                     AppHelpers.Tick()
 
-                    If _flagCount > 0 Then
-                        _standardError = _scaleRatio / (_flagCount)
+                    If _movingRangeCount > 0 Then
+                        _standardError = _scaleRatio / (_movingRangeCount)
                     Else
                         _standardError = 0.0R
                     End If

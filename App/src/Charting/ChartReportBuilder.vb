@@ -214,7 +214,7 @@ Namespace Charting
         ''' </summary>
         Private OutputGrid(,) As Object
         Private _flagStates() As Boolean
-        Private _flagCount As Integer
+        Private _movingRangeCount As Integer
         Private _lowerSpecLimit As Double
         Private _upperSpecLimit As Double
         Private _maxUpperBound As Double
