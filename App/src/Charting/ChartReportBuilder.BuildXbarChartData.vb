@@ -572,7 +572,7 @@ Namespace Charting
 
                     RichTextHelper.AppendNote(Panel.RichTextBox_Notes, Messages(133))
                     _movingRangeCount = 0
-                    _scaleRatio = 0.0R
+                    _movingRangeSum = 0.0R
                     If Parameters.CalcRows.Method = 1 Or Parameters.CalcRows.Method = 3 Then
                         If Parameters.First > 1 Then
                             ' The predecessor read above seeds the chain only for Method 1 or 3
@@ -601,7 +601,7 @@ Namespace Charting
                             ' _standardError = 5 / 2 = 2.5.
                             Bars(CurrentIndex).Range = Math.Abs(_previousXbar - _currentXbar)
                             MathHelper.TrackMinMax(Bars(CurrentIndex).Range, _minLowerBound, _maxUpperBound)
-                            _scaleRatio = _scaleRatio + Bars(CurrentIndex).Range
+                            _movingRangeSum = _movingRangeSum + Bars(CurrentIndex).Range
                         Else
                             Bars(CurrentIndex).Range = -1.7E+308
                         End If
@@ -614,7 +614,7 @@ Namespace Charting
                     AppHelpers.Tick()
 
                     If _movingRangeCount > 0 Then
-                        _standardError = _scaleRatio / (_movingRangeCount)
+                        _standardError = _movingRangeSum / (_movingRangeCount)
                     Else
                         _standardError = 0.0R
                     End If

@@ -239,7 +239,7 @@ Namespace Charting
         Private CurrentRow As Integer
         Private _inputPath As String
         Private _chartText As String
-        Private _scaleRatio As Double
+        Private _movingRangeSum As Double
         Private Messages() As String
         Private _rulers() As PlotData.RulerType
         Private _majorRulerIndex As Integer
