@@ -598,7 +598,7 @@ Namespace Charting
                         If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
                             _movingRangeCount += 1
                             ' Example: values 10, 12, 9 give moving ranges 2 and 3, so
-                            ' _standardError = 5 / 2 = 2.5.
+                            ' _averageMovingRange = 5 / 2 = 2.5.
                             Bars(CurrentIndex).Range = Math.Abs(_previousXbar - _currentXbar)
                             MathHelper.TrackMinMax(Bars(CurrentIndex).Range, _minLowerBound, _maxUpperBound)
                             _movingRangeSum = _movingRangeSum + Bars(CurrentIndex).Range
@@ -614,9 +614,9 @@ Namespace Charting
                     AppHelpers.Tick()
 
                     If _movingRangeCount > 0 Then
-                        _standardError = _movingRangeSum / (_movingRangeCount)
+                        _averageMovingRange = _movingRangeSum / (_movingRangeCount)
                     Else
-                        _standardError = 0.0R
+                        _averageMovingRange = 0.0R
                     End If
                 End If
                 ' The center is the sum of all values over the count of values, so larger
@@ -635,7 +635,7 @@ Namespace Charting
                     Else 'Individuals chart
                         ' Individuals use the average moving range as the range center in all
                         ' three columns. The standard deviation center is zero.
-                        _matrixB(GroupIndex, 2) = _standardError : _matrixB(GroupIndex, 3) = _standardError : _matrixB(GroupIndex, 1) = _standardError
+                        _matrixB(GroupIndex, 2) = _averageMovingRange : _matrixB(GroupIndex, 3) = _averageMovingRange : _matrixB(GroupIndex, 1) = _averageMovingRange
                         _rotationMatrix(GroupIndex, 3) = 0.0R
                         _rotationMatrix(GroupIndex, 2) = 0.0R
                         If _pointsX(GroupIndex) > 1.0R Then

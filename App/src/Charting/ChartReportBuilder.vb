@@ -123,7 +123,7 @@ Namespace Charting
         Private _zoneCount As Integer
         Private _subgroupCount As Integer
         Private _subgroupSize As Integer
-        Private _standardError As Double
+        Private _averageMovingRange As Double
         Private _chartWidth As Integer
         Private _printSettings As MatrixPrinter.MatPrintType
         Private _printMargin As Integer
