@@ -438,7 +438,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             If _chartParams.MaxCount = 1 Then
                 _chartParams.RangeChart = 0
                 RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captions(133))
-                _sequenceNumber = 0 : _movingRangeSum = 0.0#
+                _movingRangeCount = 0 : _movingRangeSum = 0.0#
                 _previousXbar = -1.7E+308
                 For _obsIndex = 1 To _chartParams.obscount
                     If _obsIndex Mod 1000 = 0 Then
@@ -449,7 +449,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     ' −1.7E+308 also serves as the no-value marker, so a marked mean neither gets
                     ' a range nor becomes the previous point.
                     If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
-                        _sequenceNumber += 1
+                        _movingRangeCount += 1
                         _observations(_obsIndex).Range = Math.Abs(_previousXbar - _currentXbar)
                         MathHelper.UpdateMinMax(_observations(_obsIndex).Range, _rangePlotMin, _rangePlotMax)
                         _movingRangeSum = _movingRangeSum + _observations(_obsIndex).Range
@@ -459,7 +459,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     If _currentXbar <> -1.7E+308 Then _previousXbar = _currentXbar
                 Next
                 AppHelpers.Tick()
-                If _sequenceNumber > 0 Then _scaleRatio = _movingRangeSum / _sequenceNumber Else _scaleRatio = 0.0#
+                If _movingRangeCount > 0 Then _scaleRatio = _movingRangeSum / _movingRangeCount Else _scaleRatio = 0.0#
             End If
             If _columnOrder(_segmentIndex) > 0 Then
                 _initialMeans(_segmentIndex, 1) = _segmentCenters(_segmentIndex, 1) / _columnOrder(_segmentIndex)

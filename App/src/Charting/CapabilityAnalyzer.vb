@@ -211,7 +211,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     ''' </summary>
     Dim _cells(,) As Object
     Dim _flagArray() As Boolean
-    Dim _sequenceNumber As Integer
+    Dim _movingRangeCount As Integer
     Dim _thresholdHigh As Double
     Dim _rangePlotMax As Double
     Dim _rangePlotMin As Double
