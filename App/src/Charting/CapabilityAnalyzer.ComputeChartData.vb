@@ -434,7 +434,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             ' Individuals case: the moving range runs over all observations in order, across
             ' segment boundaries, and is rebuilt the same way on each pass of the segment loop.
             ' The first observation gets the −1.7E+308 marker. Example: means 5, 7 and 4 give
-            ' ranges 2 and 3, so _scaleRatio is 2.5.
+            ' ranges 2 and 3, so _averageMovingRange is 2.5.
             If _chartParams.MaxCount = 1 Then
                 _chartParams.RangeChart = 0
                 RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captions(133))
@@ -459,7 +459,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     If _currentXbar <> -1.7E+308 Then _previousXbar = _currentXbar
                 Next
                 AppHelpers.Tick()
-                If _movingRangeCount > 0 Then _scaleRatio = _movingRangeSum / _movingRangeCount Else _scaleRatio = 0.0#
+                If _movingRangeCount > 0 Then _averageMovingRange = _movingRangeSum / _movingRangeCount Else _averageMovingRange = 0.0#
             End If
             If _columnOrder(_segmentIndex) > 0 Then
                 _initialMeans(_segmentIndex, 1) = _segmentCenters(_segmentIndex, 1) / _columnOrder(_segmentIndex)
@@ -477,9 +477,9 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     _correlationMatrix(_segmentIndex, 2) = _correlationMatrix(_segmentIndex, 3)
                     _correlationMatrix(_segmentIndex, 1) = _initialSigmas(_segmentIndex, 1)
                 Else
-                    _initialRangeLimits(_segmentIndex, 2) = _scaleRatio
-                    _initialRangeLimits(_segmentIndex, 3) = _scaleRatio
-                    _initialRangeLimits(_segmentIndex, 1) = _scaleRatio
+                    _initialRangeLimits(_segmentIndex, 2) = _averageMovingRange
+                    _initialRangeLimits(_segmentIndex, 3) = _averageMovingRange
+                    _initialRangeLimits(_segmentIndex, 1) = _averageMovingRange
                     _correlationMatrix(_segmentIndex, 3) = 0.0#
                     _correlationMatrix(_segmentIndex, 2) = 0.0#
                     If _segmentSizes(_segmentIndex) > 1 Then

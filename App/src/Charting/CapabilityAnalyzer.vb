@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _capacity As Integer
     Dim _pageWidth As Integer
     Dim _pageHeight As Integer
-    Dim _scaleRatio As Double
+    Dim _averageMovingRange As Double
     Dim _mode As Integer
     Dim _matPrintSetting As MatrixPrinter.MatPrintType
     Dim _gridRows As Integer
