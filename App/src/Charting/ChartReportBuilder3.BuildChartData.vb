@@ -657,7 +657,7 @@ Namespace Charting
                 If _chartParams.MaxCount = 1 Then
                     _chartParams.RangeChart = 0
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, AxisLabels(133))
-                    Marker = 0
+                    MovingRangeCount = 0
                     Quantile = 0.0
                     If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
                         If _chartParams.First > 1 Then
@@ -683,7 +683,7 @@ Namespace Charting
                             ' When either side is the -1.7E+308 marker the range itself gets the
                             ' marker and is left out of the average.
                             If (PreviousXbar <> -1.7E+308) And (CurrentXbar <> -1.7E+308) Then
-                                Marker = Marker + 1
+                                MovingRangeCount = MovingRangeCount + 1
                                 _xbarRecords(_pointIndex).Range = Math.Abs(PreviousXbar - CurrentXbar)
                                 MathHelper.TrackMinMax(_xbarRecords(_pointIndex).Range, RangePlotMin, RangePlotMax)
                                 Quantile = Quantile + _xbarRecords(_pointIndex).Range
@@ -698,10 +698,10 @@ Namespace Charting
 
                     AppHelpers.Tick()
 
-                    If Marker > 0 Then
+                    If MovingRangeCount > 0 Then
                         ' For individuals RowWeights is replaced by the average moving range,
                         ' which serves as R-bar below.
-                        RowWeights(_currentIndex) = Quantile / Marker
+                        RowWeights(_currentIndex) = Quantile / MovingRangeCount
                     Else
                         RowWeights(_currentIndex) = 0.0
                     End If

@@ -411,7 +411,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim VisibilityFlags() As Boolean
 
-    Dim Marker As Integer
+    Dim MovingRangeCount As Integer
 
     Dim Lambda As Double
 
