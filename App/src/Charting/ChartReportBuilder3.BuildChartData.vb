@@ -658,7 +658,7 @@ Namespace Charting
                     _chartParams.RangeChart = 0
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, AxisLabels(133))
                     MovingRangeCount = 0
-                    Quantile = 0.0
+                    MovingRangeSum = 0.0
                     If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
                         If _chartParams.First > 1 Then
                             PreviousXbar = Lambda
@@ -686,7 +686,7 @@ Namespace Charting
                                 MovingRangeCount = MovingRangeCount + 1
                                 _xbarRecords(_pointIndex).Range = Math.Abs(PreviousXbar - CurrentXbar)
                                 MathHelper.TrackMinMax(_xbarRecords(_pointIndex).Range, RangePlotMin, RangePlotMax)
-                                Quantile = Quantile + _xbarRecords(_pointIndex).Range
+                                MovingRangeSum = MovingRangeSum + _xbarRecords(_pointIndex).Range
                             Else
                                 _xbarRecords(_pointIndex).Range = -1.7E+308
                             End If
@@ -701,7 +701,7 @@ Namespace Charting
                     If MovingRangeCount > 0 Then
                         ' For individuals RowWeights is replaced by the average moving range,
                         ' which serves as R-bar below.
-                        RowWeights(_currentIndex) = Quantile / MovingRangeCount
+                        RowWeights(_currentIndex) = MovingRangeSum / MovingRangeCount
                     Else
                         RowWeights(_currentIndex) = 0.0
                     End If

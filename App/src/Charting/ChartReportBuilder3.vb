@@ -452,7 +452,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim Subtitle As String
 
-    Dim Quantile As Double
+    Dim MovingRangeSum As Double
 
     Dim AxisLabels() As String
 
