@@ -587,9 +587,9 @@ Namespace Charting
                         Metadata = New Object(1) {}
                         ExportHelpers.ApplyRowValues(_chartParams.First - 1, MaxCount, valueRecords, Metadata, CopyCount)
                         If valueRecords(1).IsMissing = False Then
-                            Lambda = CDbl(Metadata(valueRecords(1).VarNo))
+                            XbarBeforeFirst = CDbl(Metadata(valueRecords(1).VarNo))
                         Else
-                            Lambda = -1.7E+308
+                            XbarBeforeFirst = -1.7E+308
                         End If
                     End If
                 End If
@@ -661,7 +661,7 @@ Namespace Charting
                     MovingRangeSum = 0.0
                     If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
                         If _chartParams.First > 1 Then
-                            PreviousXbar = Lambda
+                            PreviousXbar = XbarBeforeFirst
                         Else
                             PreviousXbar = -1.7E+308
                         End If

@@ -413,7 +413,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim MovingRangeCount As Integer
 
-    Dim Lambda As Double
+    Dim XbarBeforeFirst As Double
 
     Dim UpperSpec As Double
 
