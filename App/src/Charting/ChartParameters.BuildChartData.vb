@@ -500,9 +500,9 @@ Partial Friend NotInheritable Class ChartParameters
 				ReDim DisplayValues(1)
 				ExportHelpers.ApplyRowValues(_chartParams.First - 1, ReplicationIndex, ValueEntries, DisplayValues, PrintDigits)
 				If Not ValueEntries(1).IsMissing Then
-					AlphaRisk = CDbl(DisplayValues(ValueEntries(1).VarNo))
+					XbarBeforeFirst = CDbl(DisplayValues(ValueEntries(1).VarNo))
 				Else
-					AlphaRisk = -1.7E+308
+					XbarBeforeFirst = -1.7E+308
 				End If
 			End If
 		End If
@@ -575,7 +575,7 @@ Partial Friend NotInheritable Class ChartParameters
 				MovingRangeSum = 0
 				If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
 					If _chartParams.First > 1 Then
-						PreviousXbar = AlphaRisk
+						PreviousXbar = XbarBeforeFirst
 					Else
 						PreviousXbar = -1.7E+308
 					End If

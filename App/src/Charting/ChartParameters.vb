@@ -218,7 +218,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private CellGrid(,) As Object 'xx matrix
     Private IsMissing() As Boolean 'value
     Private MovingRangeCount As Integer 'number of levels of variable
-    Private AlphaRisk As Double 'value
+    Private XbarBeforeFirst As Double 'value
     Private BetaRisk As Double 'value
     Private UpperControlLimit As Double 'value
     Private LowerControlLimit As Double 'value
