@@ -500,9 +500,9 @@ Namespace Charting
                         ReDim _objectBuffer(1)
                         ExportHelpers.ApplyRowValues(Parameters.First - 1, LabelVarIndex, _valueTypesPrimary, _objectBuffer, _subgroupCount)
                         If CBool(_valueTypesPrimary(1).IsMissing) = False Then
-                            _lowerSpecLimit = _objectBuffer(_valueTypesPrimary(1).VarNo)
+                            _xbarBeforeFirst = _objectBuffer(_valueTypesPrimary(1).VarNo)
                         Else
-                            _lowerSpecLimit = -1.7E+308
+                            _xbarBeforeFirst = -1.7E+308
                         End If
                     End If
 
@@ -578,7 +578,7 @@ Namespace Charting
                             ' The predecessor read above seeds the chain only for Method 1 or 3
                             ' with rows before First. Otherwise the first observation has no
                             ' moving range.
-                            _previousXbar = _lowerSpecLimit
+                            _previousXbar = _xbarBeforeFirst
                         Else
                             _previousXbar = -1.7E+308
                         End If

@@ -215,7 +215,7 @@ Namespace Charting
         Private OutputGrid(,) As Object
         Private _flagStates() As Boolean
         Private _movingRangeCount As Integer
-        Private _lowerSpecLimit As Double
+        Private _xbarBeforeFirst As Double
         Private _upperSpecLimit As Double
         Private _maxUpperBound As Double
         Private _minLowerBound As Double
