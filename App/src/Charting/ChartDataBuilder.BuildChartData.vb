@@ -624,9 +624,9 @@ Namespace Charting
                     ExportHelpers.ApplyRowValues(_parameters.First - 1, _labelIndex, _valueRecords, _footerCells,
                                                  _maxRunSize)
                     If _valueRecords(1).IsMissing = False Then
-                        _offsetX = CDbl(_footerCells(_valueRecords(1).VarNo))
+                        _xbarBeforeFirst = CDbl(_footerCells(_valueRecords(1).VarNo))
                     Else
-                        _offsetX = -1.7E+308
+                        _xbarBeforeFirst = -1.7E+308
                     End If
                 End If
             End If
@@ -723,7 +723,7 @@ Namespace Charting
                     _movingRangeSum = 0
                     If _parameters.CalcRows.Method = 1 Or _parameters.CalcRows.Method = 3 Then
                         If _parameters.First > 1 Then
-                            _previousXbar = _offsetX
+                            _previousXbar = _xbarBeforeFirst
                         Else
                             _previousXbar = -1.7E+308
                         End If

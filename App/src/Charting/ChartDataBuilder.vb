@@ -235,7 +235,7 @@ Namespace Charting
         Private _cellGrid(,) As Object
         Private _visibleSeries() As Boolean
         Private _movingRangeCount As Integer
-        Private _offsetX As Double
+        Private _xbarBeforeFirst As Double
         Private _offsetY As Double
         Private UpperEnvelope As Double
         Private LowerEnvelope As Double
