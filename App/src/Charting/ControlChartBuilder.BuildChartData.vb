@@ -565,7 +565,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
             If _parameters.MaxCount = 1 Then
                 _parameters.RangeChart = 0
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(133))
-                Capacity = 0
+                MovingRangeCount = 0
                 RangeSum = 0.0#
                 PreviousXbar = VLMin
                 For _pointIndex = 1 To _parameters.obscount
@@ -575,7 +575,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     End If
                     CurrentXbar = _points(_pointIndex).xbar
                     If ((PreviousXbar <> VLMin) = True) And ((CurrentXbar <> VLMin) = True) Then
-                        Capacity = Capacity + 1
+                        MovingRangeCount = MovingRangeCount + 1
                         _points(_pointIndex).Range = Math.Abs(PreviousXbar - CurrentXbar)
                         MathHelper.UpdateMinMax(_points(_pointIndex).Range, RangePlotMin, RangePlotMax)
                         RangeSum = RangeSum + _points(_pointIndex).Range
@@ -585,8 +585,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     If CurrentXbar <> VLMin Then PreviousXbar = CurrentXbar
                 Next _pointIndex
                 AppHelpers.Tick()
-                If Capacity > 0 Then
-                    Ordinate = RangeSum / Capacity
+                If MovingRangeCount > 0 Then
+                    Ordinate = RangeSum / MovingRangeCount
                 Else
                     Ordinate = 0.0#
                 End If

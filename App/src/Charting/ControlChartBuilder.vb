@@ -226,7 +226,7 @@ Namespace Charting
 		''' </summary>
 		Private GridCells(,) As Object
 		Private EnabledFlags() As Boolean
-		Private Capacity As Integer
+		Private MovingRangeCount As Integer
 		Private SpreadCutoff As Double
 		Private RangePlotMax As Double
 		Private RangePlotMin As Double
