@@ -561,7 +561,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
             ' With at most one value per subgroup the range chart is switched off. Each point's
             ' Range becomes the moving range between its xbar and the previous one, taken across
             ' segment boundaries, and the first point keeps VLMin. Example: xbar values 10, 13 and
-            ' 11 give ranges VLMin, 3 and 2, and Ordinate = 2.5.
+            ' 11 give ranges VLMin, 3 and 2, and AverageMovingRange = 2.5.
             If _parameters.MaxCount = 1 Then
                 _parameters.RangeChart = 0
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(133))
@@ -586,9 +586,9 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 Next _pointIndex
                 AppHelpers.Tick()
                 If MovingRangeCount > 0 Then
-                    Ordinate = RangeSum / MovingRangeCount
+                    AverageMovingRange = RangeSum / MovingRangeCount
                 Else
-                    Ordinate = 0.0#
+                    AverageMovingRange = 0.0#
                 End If
             End If
             ' The grand mean divides the total of all values by their count, so larger subgroups
@@ -611,9 +611,9 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     DistanceMatrix(Phase, 2) = DistanceMatrix(Phase, 3)
                     DistanceMatrix(Phase, 1) = BaseValues(Phase, 1)
                 Else
-                    CovarianceMatrix(Phase, 2) = Ordinate
-                    CovarianceMatrix(Phase, 3) = Ordinate
-                    CovarianceMatrix(Phase, 1) = Ordinate
+                    CovarianceMatrix(Phase, 2) = AverageMovingRange
+                    CovarianceMatrix(Phase, 3) = AverageMovingRange
+                    CovarianceMatrix(Phase, 1) = AverageMovingRange
                     DistanceMatrix(Phase, 3) = 0.0
                     DistanceMatrix(Phase, 2) = 0.0
                     If XValues(Phase) > 0.0# Then

@@ -144,7 +144,7 @@ Namespace Charting
 		Private Capacity2 As Integer
 		Private Flags As Integer
 		Private Priority As Integer
-		Private Ordinate As Double
+		Private AverageMovingRange As Double
 		Private LayoutMode As Integer
 		Private PrintFormat As MatPrintType
 		Private Indent As Integer
