@@ -517,7 +517,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
             If _chartParams.MaxCount = 1 Then
                 _chartParams.RangeChart = 0
                 RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _labels(133))
-                Rank = 0
+                MovingRangeCount = 0
                 Factor = 0.0R
                 If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
                     If _chartParams.First > 1 Then
@@ -535,7 +535,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     End If
                     CurrentXbar = _subgroups(SubgroupIndex).xbar
                     If PreviousXbar <> -1.7E+308 And CurrentXbar <> -1.7E+308 Then
-                        Rank += 1
+                        MovingRangeCount += 1
                         _subgroups(SubgroupIndex).Range = Abs(PreviousXbar - CurrentXbar)
                         MathHelper.UpdateRange(_subgroups(SubgroupIndex).Range, RangePlotMin, RangePlotMax)
                         Factor += _subgroups(SubgroupIndex).Range
@@ -549,8 +549,8 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     End If
                 Next
                 AppHelpers.Tick()
-                If Rank > 0 Then
-                    Ratio = Factor / Rank
+                If MovingRangeCount > 0 Then
+                    Ratio = Factor / MovingRangeCount
                 Else
                     Ratio = 0.0R
                 End If

@@ -199,7 +199,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Sample As Integer
 	Private IsEnabled As Boolean
 	Private Masks() As Boolean
-	Private Rank As Integer
+	Private MovingRangeCount As Integer
 	Private Cost As Double
 	Private Loss As Double
 	Private RangePlotMax As Double
