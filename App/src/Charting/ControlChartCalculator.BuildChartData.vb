@@ -518,7 +518,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                 _chartParams.RangeChart = 0
                 RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _labels(133))
                 MovingRangeCount = 0
-                Factor = 0.0R
+                MovingRangeSum = 0.0R
                 If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
                     If _chartParams.First > 1 Then
                         PreviousXbar = Cost
@@ -538,7 +538,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                         MovingRangeCount += 1
                         _subgroups(SubgroupIndex).Range = Abs(PreviousXbar - CurrentXbar)
                         MathHelper.UpdateRange(_subgroups(SubgroupIndex).Range, RangePlotMin, RangePlotMax)
-                        Factor += _subgroups(SubgroupIndex).Range
+                        MovingRangeSum += _subgroups(SubgroupIndex).Range
                     Else
                         _subgroups(SubgroupIndex).Range = -1.7E+308
                     End If
@@ -550,7 +550,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                 Next
                 AppHelpers.Tick()
                 If MovingRangeCount > 0 Then
-                    Ratio = Factor / MovingRangeCount
+                    Ratio = MovingRangeSum / MovingRangeCount
                 Else
                     Ratio = 0.0R
                 End If

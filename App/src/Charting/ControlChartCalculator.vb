@@ -217,7 +217,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Baseline As Double
 	Private Row As Integer
 	Private Unit As String
-	Private Factor As Double
+	Private MovingRangeSum As Double
 	Private Tally As Integer
 	Private Serial As Integer
 	Private Deviation As Double
