@@ -512,8 +512,8 @@ Partial Friend NotInheritable Class ControlChartCalculator
             End If
             ' With a largest subgroup of one value, each point's Range becomes the moving range
             ' |previous - current|, and the range chart is switched off. Values 10, 13, 11 give
-            ' ranges sentinel, 3, 2 and Ratio 2.5. The loop runs over every observation regardless
-            ' of segment, so each segment gets the same Ratio.
+            ' ranges sentinel, 3, 2 and AverageMovingRange 2.5. The loop runs over every observation regardless
+            ' of segment, so each segment gets the same AverageMovingRange.
             If _chartParams.MaxCount = 1 Then
                 _chartParams.RangeChart = 0
                 RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _labels(133))
@@ -550,9 +550,9 @@ Partial Friend NotInheritable Class ControlChartCalculator
                 Next
                 AppHelpers.Tick()
                 If MovingRangeCount > 0 Then
-                    Ratio = MovingRangeSum / MovingRangeCount
+                    AverageMovingRange = MovingRangeSum / MovingRangeCount
                 Else
-                    Ratio = 0.0R
+                    AverageMovingRange = 0.0R
                 End If
             End If
             If Ids(SegmentIndex) > 0 Then
@@ -573,9 +573,9 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     Jacobian(SegmentIndex, 2) = Jacobian(SegmentIndex, 3)
                     Jacobian(SegmentIndex, 1) = Surface(SegmentIndex, 1)
                 Else
-                    Covariance(SegmentIndex, 2) = Ratio
-                    Covariance(SegmentIndex, 3) = Ratio
-                    Covariance(SegmentIndex, 1) = Ratio
+                    Covariance(SegmentIndex, 2) = AverageMovingRange
+                    Covariance(SegmentIndex, 3) = AverageMovingRange
+                    Covariance(SegmentIndex, 1) = AverageMovingRange
                     Jacobian(SegmentIndex, 3) = 0.0R
                     Jacobian(SegmentIndex, 2) = 0.0R
                     ' This is the sample variance from running sums, (sum of x² - n·mean²) / (n -

@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Seed As Integer
 	Private Sequence As Integer
 	Private Cycle As Integer
-	Private Ratio As Double
+	Private AverageMovingRange As Double
 	Private Mode As Integer
 	Private PrintFormat As MatrixPrinter.MatPrintType
 	Private PrintWidth As Integer
