@@ -444,16 +444,16 @@ Partial Friend NotInheritable Class ControlChartCalculator
                 End If
             Next
             ' For an individuals chart under method 1 or 3, the value in the row just before First
-            ' is read into Cost. The first moving range can then reach back across the start of
+            ' is read into XbarBeforeFirst. The first moving range can then reach back across the start of
             ' the span. A missing value there leaves the -1.7E+308 sentinel.
             If _chartParams.MaxCount = 1 AndAlso (_chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3) Then
                 If _chartParams.First > 1 Then
                     Results = New Object(1) {}
                     ExportHelpers.ApplyRowValues(_chartParams.First - 1, Maximum, Inputs, Results, Sequence)
                     If Inputs(1).IsMissing = False Then
-                        Cost = CDbl(Results(Inputs(1).VarNo))
+                        XbarBeforeFirst = CDbl(Results(Inputs(1).VarNo))
                     Else
-                        Cost = -1.7E+308
+                        XbarBeforeFirst = -1.7E+308
                     End If
                 End If
             End If
@@ -521,7 +521,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                 MovingRangeSum = 0.0R
                 If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
                     If _chartParams.First > 1 Then
-                        PreviousXbar = Cost
+                        PreviousXbar = XbarBeforeFirst
                     Else
                         PreviousXbar = -1.7E+308
                     End If

@@ -200,7 +200,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private IsEnabled As Boolean
 	Private Masks() As Boolean
 	Private MovingRangeCount As Integer
-	Private Cost As Double
+	Private XbarBeforeFirst As Double
 	Private Loss As Double
 	Private RangePlotMax As Double
 	Private RangePlotMin As Double
