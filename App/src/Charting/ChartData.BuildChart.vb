@@ -574,7 +574,7 @@ Partial Friend NotInheritable Class ChartData
             If _parameters.MaxCount = 1 Then
                 _parameters.RangeChart = 0
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(133))
-                _lineCount = 0
+                _movingRangeCount = 0
                 _threshold = 0.0R
                 _sigmaEstimate = -1.7E+308
                 For _pointIndex = 1 To _parameters.obscount
@@ -587,7 +587,7 @@ Partial Friend NotInheritable Class ChartData
                     ' marker and is left out of the average. Example: means 5, 7, 4 give ranges 2
                     ' and 3 and an average of 2.5.
                     If _sigmaEstimate <> -1.7E+308 And _avgDeviation <> -1.7E+308 Then
-                        _lineCount += 1
+                        _movingRangeCount += 1
                         With _subgroups(_pointIndex)
                             .Range = System.Math.Abs(_sigmaEstimate - _avgDeviation)
                         End With
@@ -601,8 +601,8 @@ Partial Friend NotInheritable Class ChartData
                     End If
                 Next
                 AppHelpers.Tick()
-                If _lineCount > 0 Then
-                    _weightFactor = _threshold / _lineCount
+                If _movingRangeCount > 0 Then
+                    _weightFactor = _threshold / _movingRangeCount
                 Else
                     _weightFactor = 0.0R
                 End If

@@ -229,7 +229,7 @@ Partial Friend NotInheritable Class ChartData
     ''' </summary>
     Dim _cellValues(,) As Object
     Dim _flags() As Boolean
-    Dim _lineCount As Integer
+    Dim _movingRangeCount As Integer
     Dim _meanSpread As Double
     Dim _rangePlotMax As Double
     Dim _rangePlotMin As Double
