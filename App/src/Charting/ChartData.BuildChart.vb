@@ -575,7 +575,7 @@ Partial Friend NotInheritable Class ChartData
                 _parameters.RangeChart = 0
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(133))
                 _movingRangeCount = 0
-                _threshold = 0.0R
+                _movingRangeSum = 0.0R
                 _sigmaEstimate = -1.7E+308
                 For _pointIndex = 1 To _parameters.obscount
                     If _pointIndex Mod 1000 = 0 Then
@@ -592,7 +592,7 @@ Partial Friend NotInheritable Class ChartData
                             .Range = System.Math.Abs(_sigmaEstimate - _avgDeviation)
                         End With
                         MathHelper.UpdateMinMax(_subgroups(_pointIndex).Range, _rangePlotMin, _rangePlotMax)
-                        _threshold += _subgroups(_pointIndex).Range
+                        _movingRangeSum += _subgroups(_pointIndex).Range
                     Else
                         _subgroups(_pointIndex).Range = -1.7E+308
                     End If
@@ -602,7 +602,7 @@ Partial Friend NotInheritable Class ChartData
                 Next
                 AppHelpers.Tick()
                 If _movingRangeCount > 0 Then
-                    _weightFactor = _threshold / _movingRangeCount
+                    _weightFactor = _movingRangeSum / _movingRangeCount
                 Else
                     _weightFactor = 0.0R
                 End If

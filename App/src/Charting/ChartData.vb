@@ -253,7 +253,7 @@ Partial Friend NotInheritable Class ChartData
     Dim _rowCursor As Integer
     Dim _currentLabel As String
     Dim _exceptionText As String
-    Dim _threshold As Double
+    Dim _movingRangeSum As Double
     Dim _messages() As String
     Dim _rulers() As PlotData.RulerType
     Dim _rulerCount As Integer
