@@ -576,7 +576,7 @@ Partial Friend NotInheritable Class ChartData
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(133))
                 _movingRangeCount = 0
                 _movingRangeSum = 0.0R
-                _sigmaEstimate = -1.7E+308
+                _previousXbar = -1.7E+308
                 For _pointIndex = 1 To _parameters.obscount
                     If _pointIndex Mod 1000 = 0 Then
                         AppHelpers.Tick()
@@ -586,10 +586,10 @@ Partial Friend NotInheritable Class ChartData
                     ' The first subgroup has no predecessor, so its range stays at the -1.7E+308
                     ' marker and is left out of the average. Example: means 5, 7, 4 give ranges 2
                     ' and 3 and an average of 2.5.
-                    If _sigmaEstimate <> -1.7E+308 And _avgDeviation <> -1.7E+308 Then
+                    If _previousXbar <> -1.7E+308 And _avgDeviation <> -1.7E+308 Then
                         _movingRangeCount += 1
                         With _subgroups(_pointIndex)
-                            .Range = System.Math.Abs(_sigmaEstimate - _avgDeviation)
+                            .Range = System.Math.Abs(_previousXbar - _avgDeviation)
                         End With
                         MathHelper.UpdateMinMax(_subgroups(_pointIndex).Range, _rangePlotMin, _rangePlotMax)
                         _movingRangeSum += _subgroups(_pointIndex).Range
@@ -597,7 +597,7 @@ Partial Friend NotInheritable Class ChartData
                         _subgroups(_pointIndex).Range = -1.7E+308
                     End If
                     If _avgDeviation <> -1.7E+308 Then
-                        _sigmaEstimate = _avgDeviation
+                        _previousXbar = _avgDeviation
                     End If
                 Next
                 AppHelpers.Tick()

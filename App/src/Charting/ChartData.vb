@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class ChartData
     Dim _convergenceCount As Integer
     Dim _linesOnPage As Integer
     Dim _lambdaValue As Double
-    Dim _sigmaEstimate As Double
+    Dim _previousXbar As Double
     ''' <summary>
     ''' Each of these fourteen factor arrays is a separate reference and starts as Nothing. Filling
     ''' one leaves the others unallocated.
