@@ -582,22 +582,22 @@ Partial Friend NotInheritable Class ChartData
                         AppHelpers.Tick()
                         RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & _pointIndex)
                     End If
-                    _avgDeviation = _subgroups(_pointIndex).xbar
+                    _currentXbar = _subgroups(_pointIndex).xbar
                     ' The first subgroup has no predecessor, so its range stays at the -1.7E+308
                     ' marker and is left out of the average. Example: means 5, 7, 4 give ranges 2
                     ' and 3 and an average of 2.5.
-                    If _previousXbar <> -1.7E+308 And _avgDeviation <> -1.7E+308 Then
+                    If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
                         _movingRangeCount += 1
                         With _subgroups(_pointIndex)
-                            .Range = System.Math.Abs(_previousXbar - _avgDeviation)
+                            .Range = System.Math.Abs(_previousXbar - _currentXbar)
                         End With
                         MathHelper.UpdateMinMax(_subgroups(_pointIndex).Range, _rangePlotMin, _rangePlotMax)
                         _movingRangeSum += _subgroups(_pointIndex).Range
                     Else
                         _subgroups(_pointIndex).Range = -1.7E+308
                     End If
-                    If _avgDeviation <> -1.7E+308 Then
-                        _previousXbar = _avgDeviation
+                    If _currentXbar <> -1.7E+308 Then
+                        _previousXbar = _currentXbar
                     End If
                 Next
                 AppHelpers.Tick()

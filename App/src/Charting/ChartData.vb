@@ -308,7 +308,7 @@ Partial Friend NotInheritable Class ChartData
     Dim _runFlags() As Integer
     Dim _totalSum As Double
     Dim _groupTotal As Integer
-    Dim _avgDeviation As Double
+    Dim _currentXbar As Double
     Dim _maxLag As Integer
     Dim _factorsO() As StatisticalTypes.FactorType
     Dim _varInfo As ImportSettings.VarInfoType
