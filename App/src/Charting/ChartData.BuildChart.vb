@@ -602,9 +602,9 @@ Partial Friend NotInheritable Class ChartData
                 Next
                 AppHelpers.Tick()
                 If _movingRangeCount > 0 Then
-                    _weightFactor = _movingRangeSum / _movingRangeCount
+                    _averageMovingRange = _movingRangeSum / _movingRangeCount
                 Else
-                    _weightFactor = 0.0R
+                    _averageMovingRange = 0.0R
                 End If
             End If
             If _countsPerGroup(_chartIndex2) > 0 Then
@@ -627,9 +627,9 @@ Partial Friend NotInheritable Class ChartData
                     _correlationMatrix(_chartIndex2, 1) = _residualTable(_chartIndex2, 1)
 
                 Else
-                    _matrixB(_chartIndex2, 2) = _weightFactor
-                    _matrixB(_chartIndex2, 3) = _weightFactor
-                    _matrixB(_chartIndex2, 1) = _weightFactor
+                    _matrixB(_chartIndex2, 2) = _averageMovingRange
+                    _matrixB(_chartIndex2, 3) = _averageMovingRange
+                    _matrixB(_chartIndex2, 1) = _averageMovingRange
                     _correlationMatrix(_chartIndex2, 3) = 0.0R
                     _correlationMatrix(_chartIndex2, 2) = 0.0R
                     If _xValues(_chartIndex2) > 1.0R Then

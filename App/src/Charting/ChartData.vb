@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class ChartData
     Dim _minCount As Integer
     Dim _maxCount As Integer
     Dim _trialCount As Integer
-    Dim _weightFactor As Double
+    Dim _averageMovingRange As Double
     Dim _decimalDigits As Integer
     Dim _matPrintFormat As MatrixPrinter.MatPrintType
     Dim _pageWidth As Integer
