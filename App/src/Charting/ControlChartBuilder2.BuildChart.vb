@@ -638,7 +638,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				_barParams.RangeChart = 0
 				
 				Call RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _messages(133))
-				_spinCount = 0
+				_movingRangeCount = 0
 				_baselineY = 0
 				_minY = -1.7E+308
 				For _currentRow = 1 To _barParams.obscount
@@ -653,7 +653,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					' point gets the -1.7E+308 marker. Ranges run across segment boundaries. For
 					' 5, 8, 6 the ranges are 3 and 2, averaging 2.5.
 					If _minY <> -1.7E+308 And _trendValue <> -1.7E+308 Then
-						_spinCount = _spinCount + 1
+						_movingRangeCount = _movingRangeCount + 1
 						_points(_currentRow).Range = System.Math.Abs(_minY - _trendValue)
 						
 						Call MathHelper.UpdateMinMax(_points(_currentRow).Range, _rangePlotMin, _rangePlotMax)
@@ -669,8 +669,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				
 				Call AppHelpers.Tick()
 				
-				If _spinCount > 0 Then
-					_logScale = _baselineY / _spinCount
+				If _movingRangeCount > 0 Then
+					_logScale = _baselineY / _movingRangeCount
 				Else
 					_logScale = 0
 				End If

@@ -218,7 +218,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	''' </summary>
 	Private _cellGrid(,) As Object
 	Private _flags() As Boolean
-	Private _spinCount As Integer
+	Private _movingRangeCount As Integer
 	Private _marginTop As Double
 	Private _rangePlotMax As Double
 	Private _rangePlotMin As Double
