@@ -639,7 +639,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				
 				Call RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _messages(133))
 				_movingRangeCount = 0
-				_baselineY = 0
+				_movingRangeSum = 0
 				_minY = -1.7E+308
 				For _currentRow = 1 To _barParams.obscount
 					If _currentRow Mod 1000 = 0 Then
@@ -658,7 +658,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 						
 						Call MathHelper.UpdateMinMax(_points(_currentRow).Range, _rangePlotMin, _rangePlotMax)
 						
-						_baselineY = _baselineY + _points(_currentRow).Range
+						_movingRangeSum = _movingRangeSum + _points(_currentRow).Range
 					Else
 						_points(_currentRow).Range = -1.7E+308
 					End If
@@ -670,7 +670,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				Call AppHelpers.Tick()
 				
 				If _movingRangeCount > 0 Then
-					_logScale = _baselineY / _movingRangeCount
+					_logScale = _movingRangeSum / _movingRangeCount
 				Else
 					_logScale = 0
 				End If

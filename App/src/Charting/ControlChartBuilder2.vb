@@ -237,7 +237,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	Private _decimalIndex As Integer
 	Private _formatString As String
 	Private _chartText As String
-	Private _baselineY As Double
+	Private _movingRangeSum As Double
 	''' <summary>
 	''' Nothing until assigned, the same as the other array fields here. A loop over it must check
 	''' for Nothing first, because For Each on a Nothing array throws.
