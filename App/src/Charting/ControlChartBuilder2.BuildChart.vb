@@ -640,7 +640,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				Call RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _messages(133))
 				_movingRangeCount = 0
 				_movingRangeSum = 0
-				_minY = -1.7E+308
+				_previousXbar = -1.7E+308
 				For _currentRow = 1 To _barParams.obscount
 					If _currentRow Mod 1000 = 0 Then
 						Call AppHelpers.Tick()
@@ -652,9 +652,9 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					' Each point's moving range is its distance from the previous point. The first
 					' point gets the -1.7E+308 marker. Ranges run across segment boundaries. For
 					' 5, 8, 6 the ranges are 3 and 2, averaging 2.5.
-					If _minY <> -1.7E+308 And _trendValue <> -1.7E+308 Then
+					If _previousXbar <> -1.7E+308 And _trendValue <> -1.7E+308 Then
 						_movingRangeCount = _movingRangeCount + 1
-						_points(_currentRow).Range = System.Math.Abs(_minY - _trendValue)
+						_points(_currentRow).Range = System.Math.Abs(_previousXbar - _trendValue)
 						
 						Call MathHelper.UpdateMinMax(_points(_currentRow).Range, _rangePlotMin, _rangePlotMax)
 						
@@ -663,7 +663,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 						_points(_currentRow).Range = -1.7E+308
 					End If
 					If _trendValue <> -1.7E+308 Then
-						_minY = _trendValue
+						_previousXbar = _trendValue
 					End If
 				Next
 				

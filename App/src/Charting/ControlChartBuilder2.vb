@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	Private _loopIndex As Integer
 	Private _colorIndex As Integer
 	Private _minX As Double
-	Private _minY As Double
+	Private _previousXbar As Double
 	''' <summary>
 	''' These factor tables, A through N and O further down, are all Nothing until allocated.
 	''' Indexing any of them earlier throws, so each one must be sized before lookups begin.
