@@ -647,14 +647,14 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                         Call RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & _currentRow)
 					End If
 					
-					_trendValue = _points(_currentRow).xbar
+					_currentXbar = _points(_currentRow).xbar
 					
 					' Each point's moving range is its distance from the previous point. The first
 					' point gets the -1.7E+308 marker. Ranges run across segment boundaries. For
 					' 5, 8, 6 the ranges are 3 and 2, averaging 2.5.
-					If _previousXbar <> -1.7E+308 And _trendValue <> -1.7E+308 Then
+					If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
 						_movingRangeCount = _movingRangeCount + 1
-						_points(_currentRow).Range = System.Math.Abs(_previousXbar - _trendValue)
+						_points(_currentRow).Range = System.Math.Abs(_previousXbar - _currentXbar)
 						
 						Call MathHelper.UpdateMinMax(_points(_currentRow).Range, _rangePlotMin, _rangePlotMax)
 						
@@ -662,8 +662,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					Else
 						_points(_currentRow).Range = -1.7E+308
 					End If
-					If _trendValue <> -1.7E+308 Then
-						_previousXbar = _trendValue
+					If _currentXbar <> -1.7E+308 Then
+						_previousXbar = _currentXbar
 					End If
 				Next
 				

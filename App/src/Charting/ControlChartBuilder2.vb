@@ -296,7 +296,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	Private _groupSizes() As Integer
 	Private _stepSize As Double
 	Private _blockSize As Integer
-	Private _trendValue As Double
+	Private _currentXbar As Double
 	Private _windowSize As Integer
 	Private _factorsO() As StatisticalTypes.FactorType
 	Private _varInfo As ImportSettings.VarInfoType
