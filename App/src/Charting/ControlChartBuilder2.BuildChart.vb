@@ -670,9 +670,9 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				Call AppHelpers.Tick()
 				
 				If _movingRangeCount > 0 Then
-					_logScale = _movingRangeSum / _movingRangeCount
+					_averageMovingRange = _movingRangeSum / _movingRangeCount
 				Else
-					_logScale = 0
+					_averageMovingRange = 0
 				End If
 			End If
 			
@@ -696,9 +696,9 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					' Column 1 takes the pooled sigma computed at 583.
 					_normalMatrix(_chartIndex, 1) = _tableB(_chartIndex, 1)
 				Else
-					_matrixB(_chartIndex, 2) = _logScale
-					_matrixB(_chartIndex, 3) = _logScale
-					_matrixB(_chartIndex, 1) = _logScale
+					_matrixB(_chartIndex, 2) = _averageMovingRange
+					_matrixB(_chartIndex, 3) = _averageMovingRange
+					_matrixB(_chartIndex, 1) = _averageMovingRange
 					_normalMatrix(_chartIndex, 3) = 0
 					_normalMatrix(_chartIndex, 2) = 0
 					

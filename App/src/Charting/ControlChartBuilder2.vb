@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	''' </summary>
 	Private _binCount As Integer
 	Private _binWidthIndex As Integer
-	Private _logScale As Double
+	Private _averageMovingRange As Double
 	Private _printWidth As Integer
 	Private _matPrint As MatrixPrinter.MatPrintType
 	Private _rowHeight As Integer
