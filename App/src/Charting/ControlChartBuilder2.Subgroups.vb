@@ -112,7 +112,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	''' </summary>
 	Private Sub BuildSubgroupsWithLabels()
 		Dim T1 As Object
-		Dim Y_Packet As ValueModule.ValueType
+		Dim ResponseCell As ValueModule.ValueType
 		Dim GroupPtr, CGrpPtr As Integer
 		Dim IGrp As Integer
 		
@@ -134,8 +134,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			ReDim _cellGrid(_columnCount, _barParams.SubgroupSize)
 		End If
 		
-		Y_Packet.VarNo = _barParams.RespVar
-		Y_Packet.InternalType = BRAVATRO.Enums._InternalType.Numeric
+		ResponseCell.VarNo = _barParams.RespVar
+		ResponseCell.InternalType = BRAVATRO.Enums._InternalType.Numeric
 		
 		Dim LastY As Object
 		Dim T_Packet As ValueModule.ValueType
@@ -157,7 +157,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					If _isDirty Then
 						If _isFirstRow Then
 							T_Packet.Row = _decimalIndex
-							Y_Packet.Row = _decimalIndex
+							ResponseCell.Row = _decimalIndex
 							T1 = ExportHelpers.GetRowValue(T_Packet)
 							LastY = ExportHelpers.GetRowValue(T_Packet)
 							
@@ -165,7 +165,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 								_isFirstRow = False
 								GroupPtr = 1
 								CGrpPtr = 1
-								_cellGrid(GroupPtr, CGrpPtr) = ExportHelpers.GetRowValue(Y_Packet)
+								_cellGrid(GroupPtr, CGrpPtr) = ExportHelpers.GetRowValue(ResponseCell)
 								Call RecordRowSegment(GroupPtr)
 								If _barParams.LabelVar > 0 Then
 									LabelCol.Row = _decimalIndex
@@ -178,12 +178,12 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 							End If
 						Else
 							T_Packet.Row = _decimalIndex
-							Y_Packet.Row = _decimalIndex
+							ResponseCell.Row = _decimalIndex
 							T1 = ExportHelpers.GetRowValue(T_Packet)
 							If T1 <> "" Then
 								If T1 = LastY Then
 									CGrpPtr = CGrpPtr + 1
-									_cellGrid(GroupPtr, CGrpPtr) = ExportHelpers.GetRowValue(Y_Packet)
+									_cellGrid(GroupPtr, CGrpPtr) = ExportHelpers.GetRowValue(ResponseCell)
 									Call RecordRowSegment(GroupPtr)
 								Else
 									If CGrpPtr < _barParams.SubgroupSize Then
@@ -194,12 +194,12 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 										Next 
 										CGrpPtr = 1
 										GroupPtr = GroupPtr + 1
-										_cellGrid(GroupPtr, CGrpPtr) = ExportHelpers.GetRowValue(Y_Packet)
+										_cellGrid(GroupPtr, CGrpPtr) = ExportHelpers.GetRowValue(ResponseCell)
 										Call RecordRowSegment(GroupPtr)
 									Else
 										CGrpPtr = 1
 										GroupPtr = GroupPtr + 1
-										_cellGrid(GroupPtr, CGrpPtr) = ExportHelpers.GetRowValue(Y_Packet)
+										_cellGrid(GroupPtr, CGrpPtr) = ExportHelpers.GetRowValue(ResponseCell)
 										Call RecordRowSegment(GroupPtr)
 									End If
 									
@@ -266,8 +266,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 								_cellGrid(GroupPtr, _barParams.SubgroupSize + 2) = ExportHelpers.GetRowValue(PointLabelCol)
 							End If
 						End If
-						Y_Packet.Row = _decimalIndex
-						_cellGrid(GroupPtr, CGrpPtr) = ExportHelpers.GetRowValue(Y_Packet)
+						ResponseCell.Row = _decimalIndex
+						_cellGrid(GroupPtr, CGrpPtr) = ExportHelpers.GetRowValue(ResponseCell)
 						Call RecordRowSegment(GroupPtr)
 					End If
 				Else
