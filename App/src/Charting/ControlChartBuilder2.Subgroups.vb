@@ -138,9 +138,9 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 		ResponseCell.InternalType = BRAVATRO.Enums._InternalType.Numeric
 		
 		Dim LastY As Object
-		Dim T_Packet As ValueModule.ValueType
-		T_Packet.VarNo = _barParams.SubgroupVar
-		T_Packet.InternalType = BRAVATRO.Enums._InternalType.Text
+		Dim SubgroupCell As ValueModule.ValueType
+		SubgroupCell.VarNo = _barParams.SubgroupVar
+		SubgroupCell.InternalType = BRAVATRO.Enums._InternalType.Text
 		
 		_isFirstRow = True
 		' This must run before any RecordRowSegment call. It keeps the row-based ranges in the
@@ -156,10 +156,10 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					_isDirty = ControlChartHelpers.RowInUse(_decimalIndex, _barParams)
 					If _isDirty Then
 						If _isFirstRow Then
-							T_Packet.Row = _decimalIndex
+							SubgroupCell.Row = _decimalIndex
 							ResponseCell.Row = _decimalIndex
-							T1 = ExportHelpers.GetRowValue(T_Packet)
-							LastY = ExportHelpers.GetRowValue(T_Packet)
+							T1 = ExportHelpers.GetRowValue(SubgroupCell)
+							LastY = ExportHelpers.GetRowValue(SubgroupCell)
 							
 							If T1 <> "" Then
 								_isFirstRow = False
@@ -177,9 +177,9 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 								End If
 							End If
 						Else
-							T_Packet.Row = _decimalIndex
+							SubgroupCell.Row = _decimalIndex
 							ResponseCell.Row = _decimalIndex
-							T1 = ExportHelpers.GetRowValue(T_Packet)
+							T1 = ExportHelpers.GetRowValue(SubgroupCell)
 							If T1 <> "" Then
 								If T1 = LastY Then
 									CGrpPtr = CGrpPtr + 1
