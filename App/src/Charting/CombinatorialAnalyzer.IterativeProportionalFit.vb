@@ -96,24 +96,24 @@ Namespace Charting
             End If
 
             _loadScale = 0
-            _loadMoment = 0
+            _expectedTotal = 0
             For Column = 1 To _reserveCount
                 If _cellValues(Column) < 0 Or _baseValues2(Column) < 0 Then
                     _fitErrorCode = 4
                     Exit Sub
                 End If
                 _loadScale += _cellValues(Column)
-                _loadMoment += _baseValues2(Column)
+                _expectedTotal += _baseValues2(Column)
             Next
             ' A zero expected total would make the rescaling divide by zero, so it is reported as
             ' code 4.
-            If _loadMoment = 0 Then
+            If _expectedTotal = 0 Then
                 _fitErrorCode = 4
                 Exit Sub
             End If
             ' Rescale expected counts so their total equals the observed total; for example,
             ' observed sum 100 and expected sum 50 give a factor of 2.
-            _loadScale /= _loadMoment
+            _loadScale /= _expectedTotal
             For Column = 1 To _reserveCount
                 _baseValues2(Column) = _loadScale * _baseValues2(Column)
             Next

@@ -226,7 +226,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private _loadRatio As Double
     Private _passChange As Double
     Private _rawValues() As Object
-    Private _loadMoment As Double
+    Private _expectedTotal As Double
     Private _includeFlags() As Integer
     Private _loadSource As String
     Private _pendingItems() As Object
