@@ -14,7 +14,7 @@ Namespace Charting
     Partial Module SheetExportHelpers
 
         '---------------------- Program Code Comments ----------------------------------------
-        'Filename:   CFunctionsRToolsM.vb
+        'Filename:   SheetExportHelpers.vb
         'Description:
         'This module contains R function related code. 
 
