@@ -125,7 +125,7 @@ Public Class FitCorrEntryTests
                                                           End Try
                                                       End Sub)
         Dim r = CType(GetField(arima, "Correlations"), Double())
-        Dim q = CType(GetField(arima, "Intercepts"), Double())
+        Dim q = CType(GetField(arima, "LjungBoxQ"), Double())
         Assert.Equal(0.4, r(1), 12) : Assert.Equal(-0.1, r(2), 12)
         Assert.Equal(1.4, q(1), 12) : Assert.Equal(1.4 + 0.35 / 3, q(2), 12)
     End Sub

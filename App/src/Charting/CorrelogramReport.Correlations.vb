@@ -2,7 +2,7 @@ Namespace Charting
 Partial Friend NotInheritable Class CorrelogramReport
 
     Private Sub ComputeCorrelations()
-        ' Fewer than four points leave MaxLag, Correlations and Intercepts as they were, because
+        ' Fewer than four points leave MaxLag, Correlations and LjungBoxQ as they were, because
         ' n−3 must allow at least one lag.
         If SeriesLength < 4 Then Exit Sub
         SampleSize = SeriesLength
@@ -14,7 +14,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             MaxLag = 48
         End If
         ReDim Correlations(MaxLag)
-        ReDim Intercepts(MaxLag)
+        ReDim LjungBoxQ(MaxLag)
         Constant = 0
         ' The series is 1-based. Constant is the lag-0 autocovariance, with divisor n rather than
         ' n−1.
@@ -44,9 +44,9 @@ Partial Friend NotInheritable Class CorrelogramReport
                 Abscissa = Correlations(InnerIndex) * _
                 Coefficient * Correlations(InnerIndex) / (SampleSize - InnerIndex)
                 ' Each lag's term is added to its own entry and every later entry, so
-                ' Intercepts(m) ends as Q(m) accumulated over lags 1..m.
+                ' LjungBoxQ(m) ends as Q(m) accumulated over lags 1..m.
                 For LastIndex = InnerIndex To MaxLag
-                    Intercepts(LastIndex) = Intercepts(LastIndex) + _
+                    LjungBoxQ(LastIndex) = LjungBoxQ(LastIndex) + _
                     Abscissa
                 Next LastIndex
             Next InnerIndex
@@ -150,9 +150,9 @@ Partial Friend NotInheritable Class CorrelogramReport
             If Delta > 0 Then
                 Cells(1) = Bucket
                 Cells(2) = Delta
-                Cells(3) = FormatHelpers.FormatNumber(Intercepts(Bucket), StringTable2.GetText(804256))
+                Cells(3) = FormatHelpers.FormatNumber(LjungBoxQ(Bucket), StringTable2.GetText(804256))
                 ' The p-value is one minus Evaluate at Q(m) with Delta as its second argument.
-                PValue = 1 - MathHelper2.Evaluate(Intercepts(Bucket), Delta)
+                PValue = 1 - MathHelper2.Evaluate(LjungBoxQ(Bucket), Delta)
                 Cells(4) = FormatHelpers.FormatNumber(PValue, StringTable2.GetText(802553))
                 If PValue < 0.05 Then
                     Cells(5) = _labels(64)

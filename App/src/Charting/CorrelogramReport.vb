@@ -178,7 +178,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Vector() As Double
 	Private Covariance(,) As Double
 	Private Correlations() As Double
-	Private Intercepts() As Double
+	Private LjungBoxQ() As Double
 	Private Grid(,) As Double
 	Private Coefficients() As Double
 	Private Multipliers() As Double
