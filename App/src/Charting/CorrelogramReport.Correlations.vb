@@ -41,13 +41,13 @@ Partial Friend NotInheritable Class CorrelogramReport
             Coefficient = SampleSize * (SampleSize + 2)
             For InnerIndex = 1 To MaxLag
                 If InnerIndex Mod 5 = 0 Then AppHelpers.Tick()
-                Abscissa = Correlations(InnerIndex) * _
+                LjungBoxTerm = Correlations(InnerIndex) * _
                 Coefficient * Correlations(InnerIndex) / (SampleSize - InnerIndex)
                 ' Each lag's term is added to its own entry and every later entry, so
                 ' LjungBoxQ(m) ends as Q(m) accumulated over lags 1..m.
                 For LastIndex = InnerIndex To MaxLag
                     LjungBoxQ(LastIndex) = LjungBoxQ(LastIndex) + _
-                    Abscissa
+                    LjungBoxTerm
                 Next LastIndex
             Next InnerIndex
         End If

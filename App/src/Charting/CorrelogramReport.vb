@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Position As Integer
 	Private BlockCount As Integer
 	Private ConfidenceBound As Double
-	Private Abscissa As Double
+	Private LjungBoxTerm As Double
 	Private Coefficient As Double
 	Private Accumulator As Double
 	Private Mean As Double
