@@ -15,17 +15,17 @@ Partial Friend NotInheritable Class CorrelogramReport
         End If
         ReDim Correlations(MaxLag)
         ReDim LjungBoxQ(MaxLag)
-        Constant = 0
-        ' The series is 1-based. Constant is the lag-0 autocovariance, with divisor n rather than
+        LagZeroCovariance = 0
+        ' The series is 1-based. LagZeroCovariance is the lag-0 autocovariance, with divisor n rather than
         ' n−1.
         For LastIndex = 1 To SeriesLength
-            Constant = Constant + _
+            LagZeroCovariance = LagZeroCovariance + _
             ((Residuals(LastIndex) - Mean) ^ 2)
         Next LastIndex
-        Constant = Constant / SampleSize
+        LagZeroCovariance = LagZeroCovariance / SampleSize
         ' If the variance is within tolerance, every correlation and statistic stays zero from the
         ' ReDim.
-        If Constant > ReportSettings.Tolerance Then
+        If LagZeroCovariance > ReportSettings.Tolerance Then
             For InnerIndex = 1 To MaxLag
                 Accumulator = 0
                 If InnerIndex Mod 5 = 0 Then AppHelpers.Tick()
@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                     * (Residuals(LastIndex + InnerIndex) - Mean))
                 Next LastIndex
                 ' Both sums divide by n, so r_k = c_k / c_0 regardless of lag.
-                Correlations(InnerIndex) = Accumulator / SampleSize / Constant
+                Correlations(InnerIndex) = Accumulator / SampleSize / LagZeroCovariance
             Next InnerIndex
             ' The Ljung–Box statistic is Q(m) = n(n+2) Σ r_k² / (n−k) for k = 1..m.
             Coefficient = SampleSize * (SampleSize + 2)

@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Coefficient As Double
 	Private Accumulator As Double
 	Private Mean As Double
-	Private Constant As Double
+	Private LagZeroCovariance As Double
 	Private MaxLag As Integer
 	Private SampleSize As Double
 	Private Marker As Integer
