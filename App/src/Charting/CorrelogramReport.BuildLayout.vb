@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                     Cells(Bucket) = Cursor
                 End If
                 'unpacking values
-                Depth = Forecasts(LastIndex)
+                Forecast = Forecasts(LastIndex)
                 Height = LowerLimits(LastIndex)
                 Width = UpperLimits(LastIndex)
                 If Pivot = 1 Then
@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                         Bucket = Bucket + 1
                         Cells(Bucket) = FormatHelpers.FormatNumber(ObservedValue, StatusText)
                         Bucket = Bucket + 1
-                        Cells(Bucket) = FormatHelpers.FormatNumber(ObservedValue - Depth, StatusText)
+                        Cells(Bucket) = FormatHelpers.FormatNumber(ObservedValue - Forecast, StatusText)
                     Else
                         ' Rows beyond SeriesLength leave both value cells empty. Cells is
                         ' reallocated for every row, so they hold nothing from the previous row.
@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                     End If
                 End If
                 Bucket = Bucket + 1
-                Cells(Bucket) = FormatHelpers.FormatNumber(Depth, StatusText)
+                Cells(Bucket) = FormatHelpers.FormatNumber(Forecast, StatusText)
                 Bucket = Bucket + 1
                 Cells(Bucket) = FormatHelpers.FormatNumber(Height, StatusText)
                 Bucket = Bucket + 1
@@ -178,11 +178,11 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         For LastIndex = 1 To Position2
             'unpacking values
-            Depth = Forecasts(LastIndex)
+            Forecast = Forecasts(LastIndex)
             Height = LowerLimits(LastIndex)
             Width = UpperLimits(LastIndex)
             ' Each adjustment runs only when its setting is above zero.
-            If Bandwidth > 0 Then ExportHelpers.SetCellValue(Depth, Indices(LastIndex), Bandwidth)
+            If Bandwidth > 0 Then ExportHelpers.SetCellValue(Forecast, Indices(LastIndex), Bandwidth)
             ' Residuals is adjusted only for rows up to SeriesLength.
             If Buffer > 0 AndAlso LastIndex <= SeriesLength Then ExportHelpers.SetCellValue(Residuals(LastIndex), Indices(LastIndex), Buffer)
             If Degree > 0 Then ExportHelpers.SetCellValue(Height, Indices(LastIndex), Degree)

@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 #Region "Variables"
 	Private Width As Double
 	Private Height As Double
-	Private Depth As Double
+	Private Forecast As Double
 	Private LayerCount As Integer
 	Private Title As String
 	Private ColumnCount As Integer
