@@ -120,7 +120,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 End If
                 'unpacking values
                 Forecast = Forecasts(LastIndex)
-                Height = LowerLimits(LastIndex)
+                LowerLimit = LowerLimits(LastIndex)
                 Width = UpperLimits(LastIndex)
                 If Pivot = 1 Then
                     If LastIndex <= SeriesLength Then
@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 Bucket = Bucket + 1
                 Cells(Bucket) = FormatHelpers.FormatNumber(Forecast, StatusText)
                 Bucket = Bucket + 1
-                Cells(Bucket) = FormatHelpers.FormatNumber(Height, StatusText)
+                Cells(Bucket) = FormatHelpers.FormatNumber(LowerLimit, StatusText)
                 Bucket = Bucket + 1
                 Cells(Bucket) = FormatHelpers.FormatNumber(Width, StatusText)
                 ' The first two cells, the index and the label, are written with width 0, and the
@@ -179,13 +179,13 @@ Partial Friend NotInheritable Class CorrelogramReport
         For LastIndex = 1 To Position2
             'unpacking values
             Forecast = Forecasts(LastIndex)
-            Height = LowerLimits(LastIndex)
+            LowerLimit = LowerLimits(LastIndex)
             Width = UpperLimits(LastIndex)
             ' Each adjustment runs only when its setting is above zero.
             If Bandwidth > 0 Then ExportHelpers.SetCellValue(Forecast, Indices(LastIndex), Bandwidth)
             ' Residuals is adjusted only for rows up to SeriesLength.
             If Buffer > 0 AndAlso LastIndex <= SeriesLength Then ExportHelpers.SetCellValue(Residuals(LastIndex), Indices(LastIndex), Buffer)
-            If Degree > 0 Then ExportHelpers.SetCellValue(Height, Indices(LastIndex), Degree)
+            If Degree > 0 Then ExportHelpers.SetCellValue(LowerLimit, Indices(LastIndex), Degree)
             If Lag > 0 Then ExportHelpers.SetCellValue(Width, Indices(LastIndex), Lag)
         Next LastIndex
     End Sub

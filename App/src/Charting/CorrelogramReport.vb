@@ -2,7 +2,7 @@ Namespace Charting
 Partial Friend NotInheritable Class CorrelogramReport
 #Region "Variables"
 	Private Width As Double
-	Private Height As Double
+	Private LowerLimit As Double
 	Private Forecast As Double
 	Private LayerCount As Integer
 	Private Title As String
