@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 'unpacking values
                 Forecast = Forecasts(LastIndex)
                 LowerLimit = LowerLimits(LastIndex)
-                Width = UpperLimits(LastIndex)
+                UpperLimit = UpperLimits(LastIndex)
                 If Pivot = 1 Then
                     If LastIndex <= SeriesLength Then
                         If UseLog = 0 Then
@@ -146,7 +146,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 Bucket = Bucket + 1
                 Cells(Bucket) = FormatHelpers.FormatNumber(LowerLimit, StatusText)
                 Bucket = Bucket + 1
-                Cells(Bucket) = FormatHelpers.FormatNumber(Width, StatusText)
+                Cells(Bucket) = FormatHelpers.FormatNumber(UpperLimit, StatusText)
                 ' The first two cells, the index and the label, are written with width 0, and the
                 ' numeric cells with CellWidth.
                 Select Case Bucket
@@ -180,13 +180,13 @@ Partial Friend NotInheritable Class CorrelogramReport
             'unpacking values
             Forecast = Forecasts(LastIndex)
             LowerLimit = LowerLimits(LastIndex)
-            Width = UpperLimits(LastIndex)
+            UpperLimit = UpperLimits(LastIndex)
             ' Each adjustment runs only when its setting is above zero.
             If Bandwidth > 0 Then ExportHelpers.SetCellValue(Forecast, Indices(LastIndex), Bandwidth)
             ' Residuals is adjusted only for rows up to SeriesLength.
             If Buffer > 0 AndAlso LastIndex <= SeriesLength Then ExportHelpers.SetCellValue(Residuals(LastIndex), Indices(LastIndex), Buffer)
             If Degree > 0 Then ExportHelpers.SetCellValue(LowerLimit, Indices(LastIndex), Degree)
-            If Lag > 0 Then ExportHelpers.SetCellValue(Width, Indices(LastIndex), Lag)
+            If Lag > 0 Then ExportHelpers.SetCellValue(UpperLimit, Indices(LastIndex), Lag)
         Next LastIndex
     End Sub
 End Class

@@ -1,7 +1,7 @@
 Namespace Charting
 Partial Friend NotInheritable Class CorrelogramReport
 #Region "Variables"
-	Private Width As Double
+	Private UpperLimit As Double
 	Private LowerLimit As Double
 	Private Forecast As Double
 	Private LayerCount As Integer
