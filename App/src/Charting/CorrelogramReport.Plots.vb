@@ -115,7 +115,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 Mode = Bucket
                 Stage = 1
 
-                Ceiling = MaCoefficients(Bucket)
+                MaEstimate = MaCoefficients(Bucket)
                 ' DiagonalRoots is read past the first EndIndex entries here, so it must hold at
                 ' least EndIndex + Ordinal values.
                 Ratio = DiagonalRoots(Bucket + EndIndex)
@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             Else
                 Mode = Bucket - MaOrder
                 Stage = SeasonalPeriod
-                Ceiling = SeasonalMaCoefficients(Mode)
+                MaEstimate = SeasonalMaCoefficients(Mode)
                 Ratio = DiagonalRoots(Bucket + EndIndex)
 
                 Caption = "Table X3.2-" & CStr(Mode) & " "
@@ -133,14 +133,14 @@ Partial Friend NotInheritable Class CorrelogramReport
 
             If Ratio > 0 Then
 
-                Length = Ceiling / Ratio
+                Length = MaEstimate / Ratio
                 Offset = 2 * (1 - MathHelper2.SquareRoot(Abs(Length)))
 
             Else
                 Length = 0
                 Offset = 0
             End If
-            ReportPrinter.WriteCell(Caption, 0, Ceiling, CellWidth, Ratio, CellWidth, FormatHelpers.FormatNumber(Length, "e3"), CellWidth, FormatHelpers.FormatNumber(Offset, "F3"), CellWidth, Document)
+            ReportPrinter.WriteCell(Caption, 0, MaEstimate, CellWidth, Ratio, CellWidth, FormatHelpers.FormatNumber(Length, "e3"), CellWidth, FormatHelpers.FormatNumber(Offset, "F3"), CellWidth, Document)
 
         Next
 

@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Length As Double
 	Private Caption As String
 	Private Ratio As Double
-	Private Ceiling As Double
+	Private MaEstimate As Double
 	Private Stage As Integer
 	Private Mode As Integer
 	Private Scale As Double
