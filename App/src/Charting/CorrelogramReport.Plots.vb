@@ -118,7 +118,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 MaEstimate = MaCoefficients(Bucket)
                 ' DiagonalRoots is read past the first EndIndex entries here, so it must hold at
                 ' least EndIndex + Ordinal values.
-                Ratio = DiagonalRoots(Bucket + EndIndex)
+                MaStandardError = DiagonalRoots(Bucket + EndIndex)
 
                 Caption = "Table X3.1-" & CStr(Mode) & " "
 
@@ -126,21 +126,21 @@ Partial Friend NotInheritable Class CorrelogramReport
                 Mode = Bucket - MaOrder
                 Stage = SeasonalPeriod
                 MaEstimate = SeasonalMaCoefficients(Mode)
-                Ratio = DiagonalRoots(Bucket + EndIndex)
+                MaStandardError = DiagonalRoots(Bucket + EndIndex)
 
                 Caption = "Table X3.2-" & CStr(Mode) & " "
             End If
 
-            If Ratio > 0 Then
+            If MaStandardError > 0 Then
 
-                Length = MaEstimate / Ratio
+                Length = MaEstimate / MaStandardError
                 Offset = 2 * (1 - MathHelper2.SquareRoot(Abs(Length)))
 
             Else
                 Length = 0
                 Offset = 0
             End If
-            ReportPrinter.WriteCell(Caption, 0, MaEstimate, CellWidth, Ratio, CellWidth, FormatHelpers.FormatNumber(Length, "e3"), CellWidth, FormatHelpers.FormatNumber(Offset, "F3"), CellWidth, Document)
+            ReportPrinter.WriteCell(Caption, 0, MaEstimate, CellWidth, MaStandardError, CellWidth, FormatHelpers.FormatNumber(Length, "e3"), CellWidth, FormatHelpers.FormatNumber(Offset, "F3"), CellWidth, Document)
 
         Next
 

@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Offset As Double
 	Private Length As Double
 	Private Caption As String
-	Private Ratio As Double
+	Private MaStandardError As Double
 	Private MaEstimate As Double
 	Private Stage As Integer
 	Private Mode As Integer
