@@ -162,11 +162,11 @@ Partial Friend NotInheritable Class CorrelogramReport
         SeriesSum = 0.0#
 
         For Me.LastIndex = 1 To ObservationCount
-            Area = InitialValues(Me.LastIndex)
+            SeriesTerm = InitialValues(Me.LastIndex)
             Volume = Me.LastIndex
             TimeMean = TimeMean + Volume
 
-            SeriesSum = SeriesSum + Area
+            SeriesSum = SeriesSum + SeriesTerm
 
         Next
 
@@ -179,13 +179,13 @@ Partial Friend NotInheritable Class CorrelogramReport
         SeriesSumOfSquares = 0.0#
 
         For Me.LastIndex = 1 To ObservationCount
-            Area = InitialValues(Me.LastIndex) - SeriesMean
+            SeriesTerm = InitialValues(Me.LastIndex) - SeriesMean
             Volume = Me.LastIndex - TimeMean
-            CrossProductSum = CrossProductSum + Volume * Area
+            CrossProductSum = CrossProductSum + Volume * SeriesTerm
 
             TimeSumOfSquares = TimeSumOfSquares + Volume * Volume
 
-            SeriesSumOfSquares = SeriesSumOfSquares + Area * Area
+            SeriesSumOfSquares = SeriesSumOfSquares + SeriesTerm * SeriesTerm
 
         Next
 

@@ -51,7 +51,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private TimeSumOfSquares As Double
 	Private CrossProductSum As Double
 	Private Volume As Double
-	Private Area As Double
+	Private SeriesTerm As Double
 	Private SeriesSum As Double
 	Private TimeMean As Double
 	Private Sequence As Integer
