@@ -163,8 +163,8 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         For Me.LastIndex = 1 To ObservationCount
             SeriesTerm = InitialValues(Me.LastIndex)
-            Volume = Me.LastIndex
-            TimeMean = TimeMean + Volume
+            TimeTerm = Me.LastIndex
+            TimeMean = TimeMean + TimeTerm
 
             SeriesSum = SeriesSum + SeriesTerm
 
@@ -180,10 +180,10 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         For Me.LastIndex = 1 To ObservationCount
             SeriesTerm = InitialValues(Me.LastIndex) - SeriesMean
-            Volume = Me.LastIndex - TimeMean
-            CrossProductSum = CrossProductSum + Volume * SeriesTerm
+            TimeTerm = Me.LastIndex - TimeMean
+            CrossProductSum = CrossProductSum + TimeTerm * SeriesTerm
 
-            TimeSumOfSquares = TimeSumOfSquares + Volume * Volume
+            TimeSumOfSquares = TimeSumOfSquares + TimeTerm * TimeTerm
 
             SeriesSumOfSquares = SeriesSumOfSquares + SeriesTerm * SeriesTerm
 

@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private SeriesSumOfSquares As Double
 	Private TimeSumOfSquares As Double
 	Private CrossProductSum As Double
-	Private Volume As Double
+	Private TimeTerm As Double
 	Private SeriesTerm As Double
 	Private SeriesSum As Double
 	Private TimeMean As Double
