@@ -96,16 +96,16 @@ Partial Friend NotInheritable Class CorrelogramReport
 
             If StartIndex > 0 Then
                 If StandardError > 0 Then
-                    ' Worked example: Estimate 0.36 and StandardError 1 give Limit 0.36, square root 0.6, so
+                    ' Worked example: Estimate 0.36 and StandardError 1 give ArZRatio 0.36, square root 0.6, so
                     ' Scale is 2 * (1 - 0.6) = 0.8.
-                    Limit = Estimate / StandardError
-                    Scale = 2 * (1 - MathHelper2.SquareRoot(Abs(Limit)))
+                    ArZRatio = Estimate / StandardError
+                    Scale = 2 * (1 - MathHelper2.SquareRoot(Abs(ArZRatio)))
                 Else
-                    Limit = 0
+                    ArZRatio = 0
                     Scale = 0
                 End If
             End If
-            ReportPrinter.WriteCell(Comment, 0, Estimate, CellWidth, StandardError, CellWidth, FormatHelpers.FormatNumber(Limit, "e3"), CellWidth, FormatHelpers.FormatNumber(Scale, "F3"), CellWidth, Document)
+            ReportPrinter.WriteCell(Comment, 0, Estimate, CellWidth, StandardError, CellWidth, FormatHelpers.FormatNumber(ArZRatio, "e3"), CellWidth, FormatHelpers.FormatNumber(Scale, "F3"), CellWidth, Document)
 
         Next
 

@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Stage As Integer
 	Private Mode As Integer
 	Private Scale As Double
-	Private Limit As Double
+	Private ArZRatio As Double
 	Private Comment As String
 	Private StandardError As Double
 	Private Estimate As Double
