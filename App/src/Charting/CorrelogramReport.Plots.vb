@@ -97,15 +97,15 @@ Partial Friend NotInheritable Class CorrelogramReport
             If StartIndex > 0 Then
                 If StandardError > 0 Then
                     ' Worked example: Estimate 0.36 and StandardError 1 give ArZRatio 0.36, square root 0.6, so
-                    ' Scale is 2 * (1 - 0.6) = 0.8.
+                    ' ArPValue is 2 * (1 - 0.6) = 0.8.
                     ArZRatio = Estimate / StandardError
-                    Scale = 2 * (1 - MathHelper2.SquareRoot(Abs(ArZRatio)))
+                    ArPValue = 2 * (1 - MathHelper2.SquareRoot(Abs(ArZRatio)))
                 Else
                     ArZRatio = 0
-                    Scale = 0
+                    ArPValue = 0
                 End If
             End If
-            ReportPrinter.WriteCell(Comment, 0, Estimate, CellWidth, StandardError, CellWidth, FormatHelpers.FormatNumber(ArZRatio, "e3"), CellWidth, FormatHelpers.FormatNumber(Scale, "F3"), CellWidth, Document)
+            ReportPrinter.WriteCell(Comment, 0, Estimate, CellWidth, StandardError, CellWidth, FormatHelpers.FormatNumber(ArZRatio, "e3"), CellWidth, FormatHelpers.FormatNumber(ArPValue, "F3"), CellWidth, Document)
 
         Next
 

@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private MaEstimate As Double
 	Private Stage As Integer
 	Private Mode As Integer
-	Private Scale As Double
+	Private ArPValue As Double
 	Private ArZRatio As Double
 	Private Comment As String
 	Private StandardError As Double
