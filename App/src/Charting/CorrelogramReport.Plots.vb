@@ -133,14 +133,14 @@ Partial Friend NotInheritable Class CorrelogramReport
 
             If MaStandardError > 0 Then
 
-                Length = MaEstimate / MaStandardError
-                Offset = 2 * (1 - MathHelper2.SquareRoot(Abs(Length)))
+                MaZRatio = MaEstimate / MaStandardError
+                Offset = 2 * (1 - MathHelper2.SquareRoot(Abs(MaZRatio)))
 
             Else
-                Length = 0
+                MaZRatio = 0
                 Offset = 0
             End If
-            ReportPrinter.WriteCell(Caption, 0, MaEstimate, CellWidth, MaStandardError, CellWidth, FormatHelpers.FormatNumber(Length, "e3"), CellWidth, FormatHelpers.FormatNumber(Offset, "F3"), CellWidth, Document)
+            ReportPrinter.WriteCell(Caption, 0, MaEstimate, CellWidth, MaStandardError, CellWidth, FormatHelpers.FormatNumber(MaZRatio, "e3"), CellWidth, FormatHelpers.FormatNumber(Offset, "F3"), CellWidth, Document)
 
         Next
 

@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private ObservedValue As Double
 	Private Index As Integer
 	Private Offset As Double
-	Private Length As Double
+	Private MaZRatio As Double
 	Private Caption As String
 	Private MaStandardError As Double
 	Private MaEstimate As Double
