@@ -134,13 +134,13 @@ Partial Friend NotInheritable Class CorrelogramReport
             If MaStandardError > 0 Then
 
                 MaZRatio = MaEstimate / MaStandardError
-                Offset = 2 * (1 - MathHelper2.SquareRoot(Abs(MaZRatio)))
+                MaPValue = 2 * (1 - MathHelper2.SquareRoot(Abs(MaZRatio)))
 
             Else
                 MaZRatio = 0
-                Offset = 0
+                MaPValue = 0
             End If
-            ReportPrinter.WriteCell(Caption, 0, MaEstimate, CellWidth, MaStandardError, CellWidth, FormatHelpers.FormatNumber(MaZRatio, "e3"), CellWidth, FormatHelpers.FormatNumber(Offset, "F3"), CellWidth, Document)
+            ReportPrinter.WriteCell(Caption, 0, MaEstimate, CellWidth, MaStandardError, CellWidth, FormatHelpers.FormatNumber(MaZRatio, "e3"), CellWidth, FormatHelpers.FormatNumber(MaPValue, "F3"), CellWidth, Document)
 
         Next
 

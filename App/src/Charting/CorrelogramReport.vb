@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private PlotX As Double
 	Private ObservedValue As Double
 	Private Index As Integer
-	Private Offset As Double
+	Private MaPValue As Double
 	Private MaZRatio As Double
 	Private Caption As String
 	Private MaStandardError As Double
