@@ -39,7 +39,7 @@ Friend NotInheritable Class CorrelationAnalysis
     Private rankSum As Integer
     Private sortedIndex As Integer
     Private meanRank As Double
-    Private LogLikelihood As Double
+    Private sumXY As Double
     Private sumYY As Double
     Private sumXX As Double
     Private varIndex As Integer
@@ -268,7 +268,7 @@ Friend NotInheritable Class CorrelationAnalysis
         RankUtilities.SortIndices(0, validRowsCount, orderY, rankOfY)
         sumXX = 0
         sumYY = 0
-        LogLikelihood = 0
+        sumXY = 0
         ' Ranks are centred on their mean (n + 1) / 2, so the result is a Pearson correlation of
         ' the ranks. Example: n = 4 gives a mean rank of 2.5.
         meanRank = (validRowsCount + 1.0) / 2
@@ -318,12 +318,12 @@ Friend NotInheritable Class CorrelationAnalysis
             rowProductsB = rankY - meanRank
             sumXX = sumXX + obsValues * obsValues
             sumYY = sumYY + rowProductsB * rowProductsB
-            LogLikelihood = LogLikelihood + obsValues * rowProductsB
+            sumXY = sumXY + obsValues * rowProductsB
         Next innerLoop
         ' If either variable is constant, all its ranks equal the mean and the product is near
         ' zero. The coefficient is then reported as 0.
         If Math.Abs(sumYY * sumXX) >= 0.000001 Then
-            rankCorrelation = LogLikelihood / Math.Sqrt(sumXX * sumYY)
+            rankCorrelation = sumXY / Math.Sqrt(sumXX * sumYY)
         Else
             rankCorrelation = 0
         End If
