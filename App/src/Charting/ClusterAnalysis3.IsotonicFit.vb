@@ -35,10 +35,10 @@ Namespace Charting
 
             Do While True
                 ' Bound alternates between checking the next block (2) and the previous block (3).
-                ' Bias counts checks in a row that merged nothing, and two such checks end the
+                ' UnmergedChecks counts checks in a row that merged nothing, and two such checks end the
                 ' scan of this block.
                 Bound = 2
-                Bias = 0
+                UnmergedChecks = 0
                 Do
                     BlockSize = BlockSizes(Position)
                     EndIndex = Position + BlockSize - 1
@@ -50,7 +50,7 @@ Namespace Charting
                     CurrentRatio = Centroids(Position) / LeftWeight
                     If Bound = 2 Then
                         If EndIndex = Count Then
-                            Bias += 1
+                            UnmergedChecks += 1
                         Else
                             Label = EndIndex + 1
                             Repeat = BlockSizes(Label)
@@ -65,14 +65,14 @@ Namespace Charting
                             ' falling, the two blocks are pooled: sums are added and weights are
                             ' added.
                             If CurrentRatio < PreviousRatio Then
-                                Bias += 1
+                                UnmergedChecks += 1
                             Else
                                 MergedSize = BlockSize + Repeat
                                 BlockSizes(Position) = MergedSize
                                 BlockSizes(Bit) = MergedSize
                                 Centroids(Position) += Centroids(Label)
                                 Centroids(Bit) = LeftWeight + LowerBound
-                                Bias = 0
+                                UnmergedChecks = 0
                             End If
                         End If
                     Else
@@ -87,7 +87,7 @@ Namespace Charting
                             End If
                             CandidateRatio = Centroids(Pair) / Gap
                             ' After a backward merge the scan moves to the merged block's start.
-                            ' Bias goes to 0, then down and up again, so this block gets both
+                            ' UnmergedChecks goes to 0, then down and up again, so this block gets both
                             ' checks again.
                             If CandidateRatio >= CurrentRatio Then
                                 MergedSize = BlockSize + LeftBlockSize
@@ -95,15 +95,15 @@ Namespace Charting
                                 BlockSizes(EndIndex) = MergedSize
                                 Centroids(Pair) += Centroids(Position)
                                 Centroids(EndIndex) = LeftWeight + Gap
-                                Bias = 0
+                                UnmergedChecks = 0
                                 Position = Pair
-                                Bias -= 1
+                                UnmergedChecks -= 1
                             End If
                         End If
-                        Bias += 1
+                        UnmergedChecks += 1
                     End If
                     Bound = 3 - Bound
-                Loop While Bias <= 1
+                Loop While UnmergedChecks <= 1
                 ' Blocks only move forward after both neighbours are in order, so reaching the
                 ' last block means the whole fit is monotone.
                 If EndIndex = Count Then Exit Do

@@ -126,7 +126,7 @@ Friend NotInheritable Partial Class ClusterAnalysis3
 	Private MaxRows As Integer 'number of variables indata
 	Private RangeEnd As Integer 'fallate
 	Private RangeStart As Integer
-	Private Bias As Integer
+	Private UnmergedChecks As Integer
 	Private Sections() As PlotData.VariableInfo
 	Private CellValues() As Object
 	Private Ranks As Integer()
