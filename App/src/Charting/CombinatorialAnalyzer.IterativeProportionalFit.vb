@@ -47,7 +47,7 @@ Namespace Charting
 
             ' BuildTables reads these results from slot 0, because it sets PendingCount to 0.
             Scores(PendingCount) = _loadRatio
-            Weights(PendingCount) = _thickness
+            Weights(PendingCount) = _likelihoodRatioChiSquare
             If StartWord > StringTable2.GetText(50052) Then
                 Labels(PendingCount) = StartWord
             Else
@@ -57,7 +57,7 @@ Namespace Charting
         End Sub
 
         Private Sub ComputeDivergence()
-            _thickness = 0
+            _likelihoodRatioChiSquare = 0
             _loadRatio = 0
             For Column = 1 To _lowIndex
                 ' Pearson chi-square term (observed - expected)^2 / expected, summed over every
@@ -65,12 +65,12 @@ Namespace Charting
                 If _baseValues2(Column) > 0 Then
                     _loadRatio += (_cellValues(Column) - _baseValues2(Column)) ^ 2 / _baseValues2(Column)
                     If _cellValues(Column) > 0 Then
-                        _thickness += _cellValues(Column) * Math.Log(_cellValues(Column) / _baseValues2(Column))
+                        _likelihoodRatioChiSquare += _cellValues(Column) * Math.Log(_cellValues(Column) / _baseValues2(Column))
                     End If
                 End If
             Next
             ' Doubling turns the summed n*ln(n/e) terms into the likelihood-ratio statistic G^2.
-            _thickness *= 2
+            _likelihoodRatioChiSquare *= 2
         End Sub
 
         Private Sub IterativeProportionalFit()

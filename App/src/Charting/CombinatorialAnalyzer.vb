@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private _stepIndex As Integer
     Private _panel As BRAVATRO.PanelFrm
     Private Vocabulary() As String
-    Private _thickness As Double
+    Private _likelihoodRatioChiSquare As Double
     Private _document As PlotData.HeType
     Private _spacing As Double
     Private _tolerance As Double
