@@ -46,7 +46,7 @@ Namespace Charting
             ComputeDivergence()
 
             ' BuildTables reads these results from slot 0, because it sets PendingCount to 0.
-            Scores(PendingCount) = _loadRatio
+            Scores(PendingCount) = _pearsonChiSquare
             Weights(PendingCount) = _likelihoodRatioChiSquare
             If StartWord > StringTable2.GetText(50052) Then
                 Labels(PendingCount) = StartWord
@@ -58,12 +58,12 @@ Namespace Charting
 
         Private Sub ComputeDivergence()
             _likelihoodRatioChiSquare = 0
-            _loadRatio = 0
+            _pearsonChiSquare = 0
             For Column = 1 To _lowIndex
                 ' Pearson chi-square term (observed - expected)^2 / expected, summed over every
                 ' cell with a positive expected count.
                 If _baseValues2(Column) > 0 Then
-                    _loadRatio += (_cellValues(Column) - _baseValues2(Column)) ^ 2 / _baseValues2(Column)
+                    _pearsonChiSquare += (_cellValues(Column) - _baseValues2(Column)) ^ 2 / _baseValues2(Column)
                     If _cellValues(Column) > 0 Then
                         _likelihoodRatioChiSquare += _cellValues(Column) * Math.Log(_cellValues(Column) / _baseValues2(Column))
                     End If

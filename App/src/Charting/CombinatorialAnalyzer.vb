@@ -223,7 +223,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private _loadStart As Integer
     Private _valueItems() As ValueModule.ValueType
     Private _loadScale As Double
-    Private _loadRatio As Double
+    Private _pearsonChiSquare As Double
     Private _passChange As Double
     Private _rawValues() As Object
     Private _expectedTotal As Double
