@@ -40,7 +40,7 @@ Namespace Charting
                 UpdateNotesPanel()
                 If Len(_errorMessage) > 0 Then Exit Sub
                 LineWidths(OutputIndex) = Scores(0)
-                Costs(OutputIndex) = Weights(0)
+                Costs(OutputIndex) = LikelihoodRatioStats(0)
                 Positions(OutputIndex) = Counts(0)
                 Words(OutputIndex) = Labels(0)
             Next ColumnIndex
@@ -78,7 +78,7 @@ Namespace Charting
                     Words(OutputIndex) = Fragment
                     ' A term's figures are the difference between the order fit without it and the
                     ' full order fit.
-                    Costs(OutputIndex) = Weights(0) - Costs(BlockIndex + 1)
+                    Costs(OutputIndex) = LikelihoodRatioStats(0) - Costs(BlockIndex + 1)
                     Positions(OutputIndex) = Counts(0) - Positions(BlockIndex + 1)
                 Next ColumnIndex
             Next BlockIndex
@@ -98,9 +98,9 @@ Namespace Charting
                         If Len(_errorMessage) > 0 Then Exit Sub
                         UpdateNotesPanel()
                         If Len(_errorMessage) > 0 Then Exit Sub
-                        ' Costs(1) still holds Weights(0) from the base fit, so a one-letter term
+                        ' Costs(1) still holds LikelihoodRatioStats(0) from the base fit, so a one-letter term
                         ' is measured against the base.
-                        LineWidths(ColumnIndex) = Costs(1) - Weights(0)
+                        LineWidths(ColumnIndex) = Costs(1) - LikelihoodRatioStats(0)
 
                     Case 2
                         Combined = CurrentToken
@@ -108,14 +108,14 @@ Namespace Charting
                         If Len(_errorMessage) > 0 Then Exit Sub
                         UpdateNotesPanel()
                         If Len(_errorMessage) > 0 Then Exit Sub
-                        LastWidth = Weights(0)
+                        LastWidth = LikelihoodRatioStats(0)
                         ' A pair is measured against the fit of its two letters as separate terms.
                         Combined = Left(CurrentToken, 1) & StringTable2.GetText(37146) & Right(CurrentToken, 1)
                         Calculate()
                         If Len(_errorMessage) > 0 Then Exit Sub
                         UpdateNotesPanel()
                         If Len(_errorMessage) > 0 Then Exit Sub
-                        LineWidths(ColumnIndex) = Weights(0) - LastWidth
+                        LineWidths(ColumnIndex) = LikelihoodRatioStats(0) - LastWidth
 
                     Case 3
                         Combined = CurrentToken
@@ -123,7 +123,7 @@ Namespace Charting
                         If Len(_errorMessage) > 0 Then Exit Sub
                         UpdateNotesPanel()
                         If Len(_errorMessage) > 0 Then Exit Sub
-                        LastWidth = Weights(0)
+                        LastWidth = LikelihoodRatioStats(0)
                         FirstChar = Left(CurrentToken, 1)
                         SecondChar = Mid(CurrentToken, 2, 1)
                         LastChar = Right(CurrentToken, 1)
@@ -133,7 +133,7 @@ Namespace Charting
                         If Len(_errorMessage) > 0 Then Exit Sub
                         UpdateNotesPanel()
                         If Len(_errorMessage) > 0 Then Exit Sub
-                        LineWidths(ColumnIndex) = Weights(0) - LastWidth
+                        LineWidths(ColumnIndex) = LikelihoodRatioStats(0) - LastWidth
                 End Select
             Next ColumnIndex
 

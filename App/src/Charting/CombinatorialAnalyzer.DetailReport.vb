@@ -103,10 +103,10 @@ Namespace Charting
 
 				ReDim _cachedObjects(6)
 				_cachedObjects(1) = Counts(_rowIndex2)
-				_cachedObjects(2) = FormatHelpers.FormatNumber(Weights(_rowIndex2), StringTable2.GetText(804256))
+				_cachedObjects(2) = FormatHelpers.FormatNumber(LikelihoodRatioStats(_rowIndex2), StringTable2.GetText(804256))
 				' The complement is 1 minus the Evaluate result for this weight and count, not 1
 				' minus the weight itself.
-				_cachedObjects(3) = FormatHelpers.FormatNumber(1 - MathHelper2.Evaluate(Weights(_rowIndex2), Counts(_rowIndex2)), StringTable2.GetText(804723))
+				_cachedObjects(3) = FormatHelpers.FormatNumber(1 - MathHelper2.Evaluate(LikelihoodRatioStats(_rowIndex2), Counts(_rowIndex2)), StringTable2.GetText(804723))
 				_cachedObjects(4) = FormatHelpers.FormatNumber(Scores(_rowIndex2), StringTable2.GetText(804256))
 				_cachedObjects(5) = FormatHelpers.FormatNumber(1 - MathHelper2.Evaluate(Scores(_rowIndex2), Counts(_rowIndex2)), StringTable2.GetText(804723))
 				_cachedObjects(6) = Labels(_rowIndex2)

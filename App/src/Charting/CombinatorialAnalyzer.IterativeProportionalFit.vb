@@ -47,7 +47,7 @@ Namespace Charting
 
             ' BuildTables reads these results from slot 0, because it sets PendingCount to 0.
             Scores(PendingCount) = _pearsonChiSquare
-            Weights(PendingCount) = _likelihoodRatioChiSquare
+            LikelihoodRatioStats(PendingCount) = _likelihoodRatioChiSquare
             If StartWord > StringTable2.GetText(50052) Then
                 Labels(PendingCount) = StartWord
             Else
@@ -229,7 +229,7 @@ Namespace Charting
                 _lastRow = _lastRow + 1
                 UpdateNotesPanel()
                 If Len(_errorMessage) > 0 Then Exit Sub
-                _rowValues(_lastRow) = Weights(0)
+                _rowValues(_lastRow) = LikelihoodRatioStats(0)
                 _secondaryValues(_lastRow) = Scores(0)
                 _levelIndices(_lastRow) = Counts(0)
                 _labels(_lastRow) = Chr(ColumnIndex + 49) & _messages(64)

@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private TokenLength As Integer
     Private _bandSizes() As Integer
     Private PassMode As Integer
-    Private Weights() As Double
+    Private LikelihoodRatioStats() As Double
     Private _cellValue As Double
     Private LastWidth As Double
     Private _patternLength As Integer
@@ -248,7 +248,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
 
         PendingCount = PendingCount + 1
         ' One more fitted model in the summary (WriteSummaryReport lists 1 to PendingCount).
-        ReDim Preserve Scores(PendingCount), Weights(PendingCount), Labels(PendingCount), Counts(PendingCount)
+        ReDim Preserve Scores(PendingCount), LikelihoodRatioStats(PendingCount), Labels(PendingCount), Counts(PendingCount)
         UpdateNotesPanel()
         If Len(_errorMessage) > 0 Then Return
 
