@@ -55,7 +55,7 @@ Public Class CombinatorialBoxPlot2Tests
         ' 37146 and stops at that message; the figures come from the steps before it.
         Assert.Equal(4, CInt(GetField(c, "_sigmaCount")))
         Dim x2 = 4 / 12.0 + 4 / 18.0 + 4 / 28.0 + 4 / 42.0
-        Assert.Equal(x2, CType(GetField(c, "Scores"), Double())(1), 6)
+        Assert.Equal(x2, CType(GetField(c, "PearsonStats"), Double())(1), 6)
         Assert.Equal(1, CType(GetField(c, "Counts"), Integer())(1))
         Assert.Equal(x2, CType(GetField(c, "_secondaryValues"), Double())(2), 6)
     End Sub

@@ -39,7 +39,7 @@ Namespace Charting
                 OutputIndex = OutputIndex + 1
                 UpdateNotesPanel()
                 If Len(_errorMessage) > 0 Then Exit Sub
-                LineWidths(OutputIndex) = Scores(0)
+                LineWidths(OutputIndex) = PearsonStats(0)
                 Costs(OutputIndex) = LikelihoodRatioStats(0)
                 Positions(OutputIndex) = Counts(0)
                 Words(OutputIndex) = Labels(0)

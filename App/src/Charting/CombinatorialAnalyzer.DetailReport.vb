@@ -107,8 +107,8 @@ Namespace Charting
 				' The complement is 1 minus the Evaluate result for this weight and count, not 1
 				' minus the weight itself.
 				_cachedObjects(3) = FormatHelpers.FormatNumber(1 - MathHelper2.Evaluate(LikelihoodRatioStats(_rowIndex2), Counts(_rowIndex2)), StringTable2.GetText(804723))
-				_cachedObjects(4) = FormatHelpers.FormatNumber(Scores(_rowIndex2), StringTable2.GetText(804256))
-				_cachedObjects(5) = FormatHelpers.FormatNumber(1 - MathHelper2.Evaluate(Scores(_rowIndex2), Counts(_rowIndex2)), StringTable2.GetText(804723))
+				_cachedObjects(4) = FormatHelpers.FormatNumber(PearsonStats(_rowIndex2), StringTable2.GetText(804256))
+				_cachedObjects(5) = FormatHelpers.FormatNumber(1 - MathHelper2.Evaluate(PearsonStats(_rowIndex2), Counts(_rowIndex2)), StringTable2.GetText(804723))
 				_cachedObjects(6) = Labels(_rowIndex2)
 
 				ReportPrinter.WriteCell(_cachedObjects(1), _cellSpacing, _cachedObjects(2), _cellSpacing, _cachedObjects(3), _cellSpacing, _cachedObjects(4), _cellSpacing, _cachedObjects(5), _cellSpacing, _cachedObjects(6), 0, _document)

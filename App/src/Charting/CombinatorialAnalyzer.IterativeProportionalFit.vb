@@ -46,7 +46,7 @@ Namespace Charting
             ComputeDivergence()
 
             ' BuildTables reads these results from slot 0, because it sets PendingCount to 0.
-            Scores(PendingCount) = _pearsonChiSquare
+            PearsonStats(PendingCount) = _pearsonChiSquare
             LikelihoodRatioStats(PendingCount) = _likelihoodRatioChiSquare
             If StartWord > StringTable2.GetText(50052) Then
                 Labels(PendingCount) = StartWord
@@ -230,7 +230,7 @@ Namespace Charting
                 UpdateNotesPanel()
                 If Len(_errorMessage) > 0 Then Exit Sub
                 _rowValues(_lastRow) = LikelihoodRatioStats(0)
-                _secondaryValues(_lastRow) = Scores(0)
+                _secondaryValues(_lastRow) = PearsonStats(0)
                 _levelIndices(_lastRow) = Counts(0)
                 _labels(_lastRow) = Chr(ColumnIndex + 49) & _messages(64)
             Next

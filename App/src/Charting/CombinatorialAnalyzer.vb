@@ -162,7 +162,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private _dataOffset As Integer
     Private _dataRatio As Double
     Private _dataScale As Double
-    Private Scores() As Double
+    Private PearsonStats() As Double
     Private _dataRowCount As Integer
     Private Phase As Integer
     Private ImprovedCount As Integer
@@ -248,7 +248,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
 
         PendingCount = PendingCount + 1
         ' One more fitted model in the summary (WriteSummaryReport lists 1 to PendingCount).
-        ReDim Preserve Scores(PendingCount), LikelihoodRatioStats(PendingCount), Labels(PendingCount), Counts(PendingCount)
+        ReDim Preserve PearsonStats(PendingCount), LikelihoodRatioStats(PendingCount), Labels(PendingCount), Counts(PendingCount)
         UpdateNotesPanel()
         If Len(_errorMessage) > 0 Then Return
 
