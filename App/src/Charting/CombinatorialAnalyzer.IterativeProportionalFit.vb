@@ -80,24 +80,24 @@ Namespace Charting
             End If
 
             AppHelpers.Tick()
-            _reserveCount = 1
+            _tableCellCount = 1
             For _rowIndex2 = 1 To InputSize
                 If _levels(_rowIndex2) <= 0 Then
                     _fitErrorCode = 4
                     Exit Sub
                 End If
-                _reserveCount = _reserveCount * _levels(_rowIndex2)
+                _tableCellCount = _tableCellCount * _levels(_rowIndex2)
             Next
             ' The full table has the product of all factor levels as cells; for example, levels 2,
             ' 3 and 4 need 24 cells, which must not exceed _lowIndex.
-            If _reserveCount > _lowIndex Then
+            If _tableCellCount > _lowIndex Then
                 _fitErrorCode = 2
                 Exit Sub
             End If
 
             _loadScale = 0
             _expectedTotal = 0
-            For Column = 1 To _reserveCount
+            For Column = 1 To _tableCellCount
                 If _cellValues(Column) < 0 Or _baseValues2(Column) < 0 Then
                     _fitErrorCode = 4
                     Exit Sub
@@ -114,7 +114,7 @@ Namespace Charting
             ' Rescale expected counts so their total equals the observed total; for example,
             ' observed sum 100 and expected sum 50 give a factor of 2.
             _loadScale /= _expectedTotal
-            For Column = 1 To _reserveCount
+            For Column = 1 To _tableCellCount
                 _baseValues2(Column) = _loadScale * _baseValues2(Column)
             Next
 
@@ -125,7 +125,7 @@ Namespace Charting
             _dataOffset = 1
             For Column = 1 To MaxWordLength
                 If _matrixIndex(1, Column) = 0 Then Exit For
-                _reserveCount = 1
+                _tableCellCount = 1
                 For _rowIndex2 = 1 To InputSize
                     _combinationSizes(_rowIndex2) = 0
                 Next
@@ -143,16 +143,16 @@ Namespace Charting
                     ' Marking each factor with -1 lets a factor repeated within one margin be
                     ' caught as code 1.
                     _combinationSizes(_caseIndex) = -1
-                    _reserveCount = _reserveCount * _levels(_caseIndex)
+                    _tableCellCount = _tableCellCount * _levels(_caseIndex)
                 Next
-                If _reserveCount > _highIndex Then
+                If _tableCellCount > _highIndex Then
                     _fitErrorCode = 2
                     Exit Sub
                 End If
                 ' Margins are packed end to end in _indexValues; for example, sizes 6 and 8 start
                 ' at 1 and 7, leaving _dataOffset at 15.
                 _bandSizes(Column) = _dataOffset
-                _dataOffset = _dataOffset + _reserveCount
+                _dataOffset = _dataOffset + _tableCellCount
             Next
 
             _levelCount = Column - 1

@@ -194,7 +194,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private _subFlag As Integer
     Private _checkFlag As Integer
     Private _reserveIndex As Integer
-    Private _reserveCount As Integer
+    Private _tableCellCount As Integer
     Private _reserveValue As Double
     Private _reserveOffset As Integer
     Private _offset As Double
