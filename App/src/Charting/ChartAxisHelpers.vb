@@ -134,7 +134,7 @@ Partial Module ChartAxisHelpers
     Public Function GetScaleFactor(ByVal WhichScale As Integer, ByVal XData As Double) As Double
 
         Dim Project As Double
-        Dim Phantom As Integer
+        Dim Exponent As Integer
         Dim XTemp As Decimal
 
         Project = 1
@@ -146,8 +146,8 @@ Partial Module ChartAxisHelpers
 
                 If XData > 0 Then
                     If XData < 1 Then
-                        Phantom = CInt(Floor(MathHelper.Log10(XData)))
-                        Project = 10 ^ (1 - Phantom)
+                        Exponent = CInt(Floor(MathHelper.Log10(XData)))
+                        Project = 10 ^ (1 - Exponent)
                     ElseIf XData = 1 Then
                         Project = 100
                     ElseIf XData < 10 Then
@@ -165,8 +165,8 @@ Partial Module ChartAxisHelpers
                     ElseIf XData < 10000000 Then
                         Project = 0.00001
                     Else
-                        Phantom = CInt(Floor(MathHelper.Log10(XData)))
-                        Project = 10 ^ (1 - Phantom)
+                        Exponent = CInt(Floor(MathHelper.Log10(XData)))
+                        Project = 10 ^ (1 - Exponent)
                     End If
                 End If
 
@@ -176,8 +176,8 @@ Partial Module ChartAxisHelpers
 
                 If XData > 0 Then
                     If XData < 1 Then
-                        Phantom = CInt(Floor(MathHelper.Log10(XData)))
-                        Project = 10 ^ (1 - Phantom)
+                        Exponent = CInt(Floor(MathHelper.Log10(XData)))
+                        Project = 10 ^ (1 - Exponent)
                     ElseIf XData = 1 Then
                         Project = 100
                     ElseIf XData <= 10 Then
@@ -195,8 +195,8 @@ Partial Module ChartAxisHelpers
                     ElseIf XData <= 10000000 Then
                         Project = 0.00001
                     Else
-                        Phantom = CInt(Floor(MathHelper.Log10(XData)))
-                        Project = 10 ^ (1 - Phantom)
+                        Exponent = CInt(Floor(MathHelper.Log10(XData)))
+                        Project = 10 ^ (1 - Exponent)
                     End If
 
                 End If
