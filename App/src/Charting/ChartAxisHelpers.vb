@@ -133,11 +133,11 @@ Partial Module ChartAxisHelpers
     ''' </summary>
     Public Function GetScaleFactor(ByVal WhichScale As Integer, ByVal XData As Double) As Double
 
-        Dim Project As Double
+        Dim Factor As Double
         Dim Exponent As Integer
         Dim XTemp As Decimal
 
-        Project = 1
+        Factor = 1
         XTemp = CDec(XData)
 
         Select Case WhichScale
@@ -147,26 +147,26 @@ Partial Module ChartAxisHelpers
                 If XData > 0 Then
                     If XData < 1 Then
                         Exponent = CInt(Floor(MathHelper.Log10(XData)))
-                        Project = 10 ^ (1 - Exponent)
+                        Factor = 10 ^ (1 - Exponent)
                     ElseIf XData = 1 Then
-                        Project = 100
+                        Factor = 100
                     ElseIf XData < 10 Then
-                        Project = 10
+                        Factor = 10
                     ElseIf XData < 100 Then
-                        Project = 1
+                        Factor = 1
                     ElseIf XData < 1000 Then
-                        Project = 0.1
+                        Factor = 0.1
                     ElseIf XData < 10000 Then
-                        Project = 0.01
+                        Factor = 0.01
                     ElseIf XData < 100000 Then
-                        Project = 0.001
+                        Factor = 0.001
                     ElseIf XData < 1000000.0# Then
-                        Project = 0.0001
+                        Factor = 0.0001
                     ElseIf XData < 10000000 Then
-                        Project = 0.00001
+                        Factor = 0.00001
                     Else
                         Exponent = CInt(Floor(MathHelper.Log10(XData)))
-                        Project = 10 ^ (1 - Exponent)
+                        Factor = 10 ^ (1 - Exponent)
                     End If
                 End If
 
@@ -177,33 +177,33 @@ Partial Module ChartAxisHelpers
                 If XData > 0 Then
                     If XData < 1 Then
                         Exponent = CInt(Floor(MathHelper.Log10(XData)))
-                        Project = 10 ^ (1 - Exponent)
+                        Factor = 10 ^ (1 - Exponent)
                     ElseIf XData = 1 Then
-                        Project = 100
+                        Factor = 100
                     ElseIf XData <= 10 Then
-                        Project = 10
+                        Factor = 10
                     ElseIf XData <= 100 Then
-                        Project = 1
+                        Factor = 1
                     ElseIf XData <= 1000 Then
-                        Project = 0.1
+                        Factor = 0.1
                     ElseIf XData <= 10000 Then
-                        Project = 0.01
+                        Factor = 0.01
                     ElseIf XData <= 100000 Then
-                        Project = 0.001
+                        Factor = 0.001
                     ElseIf XData <= 1000000.0# Then
-                        Project = 0.0001
+                        Factor = 0.0001
                     ElseIf XData <= 10000000 Then
-                        Project = 0.00001
+                        Factor = 0.00001
                     Else
                         Exponent = CInt(Floor(MathHelper.Log10(XData)))
-                        Project = 10 ^ (1 - Exponent)
+                        Factor = 10 ^ (1 - Exponent)
                     End If
 
                 End If
 
         End Select
 
-        GetScaleFactor = Project
+        GetScaleFactor = Factor
 
     End Function
 
