@@ -15,9 +15,9 @@ Namespace Charting
                     CombinedError = MathHelper.Larger(NominalCenter, Intercept)
 
                     CenterLine = CoefficientTable(SegmentIndex, ColumnIndex)
-                    Kurtosis = Alpha * SegmentSigmas(SegmentIndex, ColumnIndex)
+                    PrimarySigma = Alpha * SegmentSigmas(SegmentIndex, ColumnIndex)
                     Coefficient = Beta * SegmentSigmas(SegmentIndex, ColumnIndex)
-                    SigmaCenter = MathHelper.Larger(Kurtosis, Coefficient)
+                    SigmaCenter = MathHelper.Larger(PrimarySigma, Coefficient)
                     ' Holds the outer bounds as they stood before this row updates them.
                     SpreadAxisMin = RangePlotMin
                     SpreadAxisMax = RangePlotMax
@@ -30,9 +30,9 @@ Namespace Charting
                     SecondaryCombinedSpread = MathHelper.Larger(MeanSquare, SecondarySigma)
 
                     CenterLine = SecondaryCoefficients(SegmentIndex, ColumnIndex)
-                    Kurtosis = MeanSquare * SegmentSigmas(SegmentIndex, ColumnIndex)
+                    PrimarySigma = MeanSquare * SegmentSigmas(SegmentIndex, ColumnIndex)
                     Coefficient = SecondarySigma * SegmentSigmas(SegmentIndex, ColumnIndex)
-                    SigmaCenter = MathHelper.Larger(Kurtosis, Coefficient)
+                    SigmaCenter = MathHelper.Larger(PrimarySigma, Coefficient)
                     SpreadAxisMin = SdPlotMin
                     SpreadAxisMax = SdPlotMax
                 End If
@@ -41,11 +41,11 @@ Namespace Charting
                 _chartParams.rsigma(SegmentIndex) = SigmaCenter
                 '//// Primary limits
                 If _chartParams.PrimaryMult <> 0 Then
-                    ' Primary limits use Kurtosis, not SigmaCenter. Example: centre 10,
-                    ' PrimaryMult 3 and Kurtosis 0.5 give 8.5 to 11.5. When PrimaryMult is 0, this
+                    ' Primary limits use PrimarySigma, not SigmaCenter. Example: centre 10,
+                    ' PrimaryMult 3 and PrimarySigma 0.5 give 8.5 to 11.5. When PrimaryMult is 0, this
                     ' row's limit arrays are left untouched.
-                    LimitUpper = CenterLine + _chartParams.PrimaryMult * Kurtosis
-                    LowerLimit = CenterLine - _chartParams.PrimaryMult * Kurtosis
+                    LimitUpper = CenterLine + _chartParams.PrimaryMult * PrimarySigma
+                    LowerLimit = CenterLine - _chartParams.PrimaryMult * PrimarySigma
                     If _chartParams.RangeChart = 0 Then '//// Xbar chart
                         ' RangePlotMax and RangePlotMin (SdPlotMax and SdPlotMin on the spread chart) are
                         ' running extremes across all rows, so they must be seeded before the

@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private MeanSquare As Double
 	Private SecondarySigma As Double
 	Private SigmaCenter As Double
-	Private Kurtosis As Double
+	Private PrimarySigma As Double
 	Private Coefficient As Double
 	Private Precision As Integer
 	Private DecimalPlaces As Integer
