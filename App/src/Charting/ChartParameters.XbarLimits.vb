@@ -21,9 +21,9 @@ Partial Friend NotInheritable Class ChartParameters
                 Variance = MathHelper2.AnnXSigmaSecondary(_chartParams.mincount(SegmentIndex), SampleValues)
                 Residual = MathHelper.Larger(Slope, Variance)
                 Tolerance = CovarianceMatrix(SegmentIndex, ReferenceCount)
-                Depth = LimitLow * _sigmaTable(SegmentIndex, ReferenceCount)
+                PrimarySigma = LimitLow * _sigmaTable(SegmentIndex, ReferenceCount)
                 Density = LimitHigh * _sigmaTable(SegmentIndex, ReferenceCount)
-                Height = MathHelper.Larger(Depth, Density)
+                Height = MathHelper.Larger(PrimarySigma, Density)
                 ' MidValue and EndValue hold the display range as it was before this subgroup
                 ' widens it.
                 MidValue = LowerControlLimit
@@ -36,9 +36,9 @@ Partial Friend NotInheritable Class ChartParameters
                 MarginRight = MathHelper.Larger(UpperLimit, MarginLeft)
                 MaximumY = MathHelper.Larger(Spacing, Width)
                 Tolerance = _altMeanTable(SegmentIndex, ReferenceCount)
-                Depth = Spacing * _sigmaTable(SegmentIndex, ReferenceCount)
+                PrimarySigma = Spacing * _sigmaTable(SegmentIndex, ReferenceCount)
                 Density = Width * _sigmaTable(SegmentIndex, ReferenceCount)
-                Height = MathHelper.Larger(Depth, Density)
+                Height = MathHelper.Larger(PrimarySigma, Density)
                 MidValue = SdDisplayMin
                 EndValue = SdDisplayMax
             End If
@@ -50,10 +50,10 @@ Partial Friend NotInheritable Class ChartParameters
             ' A zero PrimaryMult skips the primary limits, so the stored limit arrays for this
             ' subgroup keep their earlier values.
             If _chartParams.PrimaryMult <> 0 Then
-                ' The primary band is built from Depth. For example, Tolerance 10, PrimaryMult 3
-                ' and Depth 2 give 16 and 4.
-                Range = Tolerance + _chartParams.PrimaryMult * Depth
-                Mean = Tolerance - _chartParams.PrimaryMult * Depth
+                ' The primary band is built from PrimarySigma. For example, Tolerance 10, PrimaryMult 3
+                ' and PrimarySigma 2 give 16 and 4.
+                Range = Tolerance + _chartParams.PrimaryMult * PrimarySigma
+                Mean = Tolerance - _chartParams.PrimaryMult * PrimarySigma
 
                 ' Only the active chart's limits are filled in. The pair for the other chart is
                 ' set to zero.

@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private Spacing As Double 'sqr (n12)
     Private Width As Double 'mu 1 - mu 0
     Private Height As Double 'delta
-    Private Depth As Double 'gamma square
+    Private PrimarySigma As Double 'gamma square
     Private Density As Double 'mean scaling factor
     Private CategoryCount As Integer 'n reps
     Private DecimalPlaces As Integer 'delta column
