@@ -782,7 +782,7 @@ Namespace Charting
                 End Select
                 OriginX = StepX
                 _chartParams.ThirdMeanConstant = Gamma
-                Weight = Precision
+                D2Constant = Precision
 
                 If IterationCount = 1 Then
                     If PanelHeight = 0 Then
@@ -801,7 +801,7 @@ Namespace Charting
                 ' Column 0 turns the known sigma into an expected range (sigma times the D2
                 ' factor) and, unless TickCount is 1, an expected S.D. (sigma times the C4
                 ' factor).
-                CovarianceMatrix(_currentIndex, 0) = ScaleMatrix(_currentIndex, 0) * Weight
+                CovarianceMatrix(_currentIndex, 0) = ScaleMatrix(_currentIndex, 0) * D2Constant
                 If TickCount = 1 Then
                     Distances(_currentIndex, 0) = ScaleMatrix(_currentIndex, 0)
                 Else
@@ -831,7 +831,7 @@ Namespace Charting
                 Mesh(_currentIndex, 0) = Lattice(_currentIndex, 0)
                 ' Columns 2 and 3 become sigma estimates: R-bar over the D2 factor and S-bar over
                 ' the C4 factor. With R-bar 4.65 and n = 5, D2 about 2.326, this gives about 2.0.
-                ScaleMatrix(_currentIndex, 2) = CovarianceMatrix(_currentIndex, 2) / Weight
+                ScaleMatrix(_currentIndex, 2) = CovarianceMatrix(_currentIndex, 2) / D2Constant
                 ScaleMatrix(_currentIndex, 3) = Distances(_currentIndex, 3) / OriginX
                 If _chartParams.MaxCount > 1 Then ScaleMatrix(_currentIndex, 1) = Distances(_currentIndex, 1)
                 For ItemIndex = 1 To 3

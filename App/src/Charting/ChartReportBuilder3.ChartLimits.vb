@@ -18,7 +18,7 @@ Namespace Charting
                 ' other value takes it from Transform and widens SdPlotMax/SdPlotMin.
                 If _chartParams.RangeChart = 0 Then
                     Alpha = _chartParams.ThirdMeanConstant
-                    Ratio = Weight
+                    Ratio = D2Constant
                     Beta = MathHelper2.LookupSampleFactor(_chartParams.mincount(_currentIndex), Samples)
                     Tolerance = MathHelper2.LookupValueFactor(_chartParams.mincount(_currentIndex), Values)
                     Precision = MathHelper.Larger(Ratio, Tolerance)

@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
     ''' <summary>
     ''' Arrays for the new procedure supporting CUSUM
     ''' </summary>
-    Dim Weight As Double
+    Dim D2Constant As Double
 
     Dim Tolerance As Double
 
