@@ -780,7 +780,7 @@ Namespace Charting
                     Case 2, 3
                         SigmaColumn = 0
                 End Select
-                OriginX = StepX
+                C4Constant = StepX
                 _chartParams.ThirdMeanConstant = Gamma
                 D2Constant = Precision
 
@@ -805,7 +805,7 @@ Namespace Charting
                 If TickCount = 1 Then
                     Distances(_currentIndex, 0) = ScaleMatrix(_currentIndex, 0)
                 Else
-                    Distances(_currentIndex, 0) = ScaleMatrix(_currentIndex, 0) * OriginX
+                    Distances(_currentIndex, 0) = ScaleMatrix(_currentIndex, 0) * C4Constant
                 End If
 
                 'Known mean
@@ -832,7 +832,7 @@ Namespace Charting
                 ' Columns 2 and 3 become sigma estimates: R-bar over the D2 factor and S-bar over
                 ' the C4 factor. With R-bar 4.65 and n = 5, D2 about 2.326, this gives about 2.0.
                 ScaleMatrix(_currentIndex, 2) = CovarianceMatrix(_currentIndex, 2) / D2Constant
-                ScaleMatrix(_currentIndex, 3) = Distances(_currentIndex, 3) / OriginX
+                ScaleMatrix(_currentIndex, 3) = Distances(_currentIndex, 3) / C4Constant
                 If _chartParams.MaxCount > 1 Then ScaleMatrix(_currentIndex, 1) = Distances(_currentIndex, 1)
                 For ItemIndex = 1 To 3
 

@@ -29,7 +29,7 @@ Namespace Charting
                     SpreadAxisMin = RangePlotMin
                     SpreadAxisMax = RangePlotMax
                 Else
-                    MaxY = OriginX
+                    MaxY = C4Constant
                     Centerline = _chartParams.FirstMeanConstant
                     OriginY = MathHelper2.ComputeOrigin(_chartParams.mincount(_currentIndex))
                     ControlUpperLimit = MathHelper2.ComputeUpperFactor(_chartParams.mincount(_currentIndex), OriginY)

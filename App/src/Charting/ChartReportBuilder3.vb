@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Private MaxY As Double
 
-    Private OriginX As Double
+    Private C4Constant As Double
 
     Private OriginY As Double
 
