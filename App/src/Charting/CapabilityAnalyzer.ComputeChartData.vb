@@ -434,12 +434,12 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             ' Individuals case: the moving range runs over all observations in order, across
             ' segment boundaries, and is rebuilt the same way on each pass of the segment loop.
             ' The first observation gets the −1.7E+308 marker. Example: means 5, 7 and 4 give
-            ' ranges 2 and 3, so _scaleRatio is 2.5.
+            ' ranges 2 and 3, so _averageMovingRange is 2.5.
             If _chartParams.MaxCount = 1 Then
                 _chartParams.RangeChart = 0
                 RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captions(133))
-                _sequenceNumber = 0 : _yieldValue = 0.0#
-                _offsetValue = -1.7E+308
+                _movingRangeCount = 0 : _movingRangeSum = 0.0#
+                _previousXbar = -1.7E+308
                 For _obsIndex = 1 To _chartParams.obscount
                     If _obsIndex Mod 1000 = 0 Then
                         AppHelpers.Tick()
@@ -448,18 +448,18 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     _currentXbar = _observations(_obsIndex).xbar
                     ' −1.7E+308 also serves as the no-value marker, so a marked mean neither gets
                     ' a range nor becomes the previous point.
-                    If _offsetValue <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
-                        _sequenceNumber += 1
-                        _observations(_obsIndex).Range = Math.Abs(_offsetValue - _currentXbar)
+                    If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
+                        _movingRangeCount += 1
+                        _observations(_obsIndex).Range = Math.Abs(_previousXbar - _currentXbar)
                         MathHelper.UpdateMinMax(_observations(_obsIndex).Range, _rangePlotMin, _rangePlotMax)
-                        _yieldValue = _yieldValue + _observations(_obsIndex).Range
+                        _movingRangeSum = _movingRangeSum + _observations(_obsIndex).Range
                     Else
                         _observations(_obsIndex).Range = -1.7E+308
                     End If
-                    If _currentXbar <> -1.7E+308 Then _offsetValue = _currentXbar
+                    If _currentXbar <> -1.7E+308 Then _previousXbar = _currentXbar
                 Next
                 AppHelpers.Tick()
-                If _sequenceNumber > 0 Then _scaleRatio = _yieldValue / _sequenceNumber Else _scaleRatio = 0.0#
+                If _movingRangeCount > 0 Then _averageMovingRange = _movingRangeSum / _movingRangeCount Else _averageMovingRange = 0.0#
             End If
             If _columnOrder(_segmentIndex) > 0 Then
                 _initialMeans(_segmentIndex, 1) = _segmentCenters(_segmentIndex, 1) / _columnOrder(_segmentIndex)
@@ -477,9 +477,9 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     _correlationMatrix(_segmentIndex, 2) = _correlationMatrix(_segmentIndex, 3)
                     _correlationMatrix(_segmentIndex, 1) = _initialSigmas(_segmentIndex, 1)
                 Else
-                    _initialRangeLimits(_segmentIndex, 2) = _scaleRatio
-                    _initialRangeLimits(_segmentIndex, 3) = _scaleRatio
-                    _initialRangeLimits(_segmentIndex, 1) = _scaleRatio
+                    _initialRangeLimits(_segmentIndex, 2) = _averageMovingRange
+                    _initialRangeLimits(_segmentIndex, 3) = _averageMovingRange
+                    _initialRangeLimits(_segmentIndex, 1) = _averageMovingRange
                     _correlationMatrix(_segmentIndex, 3) = 0.0#
                     _correlationMatrix(_segmentIndex, 2) = 0.0#
                     If _segmentSizes(_segmentIndex) > 1 Then

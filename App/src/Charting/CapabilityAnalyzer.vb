@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _columnIndex As Integer
     Dim _tableRows As Integer
     Dim _lowerLimit As Double
-    Dim _offsetValue As Double
+    Dim _previousXbar As Double
     ''' <summary>
     ''' All fourteen factor arrays start as Nothing and are sized independently. A length taken from
     ''' one says nothing about the others.
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _capacity As Integer
     Dim _pageWidth As Integer
     Dim _pageHeight As Integer
-    Dim _scaleRatio As Double
+    Dim _averageMovingRange As Double
     Dim _mode As Integer
     Dim _matPrintSetting As MatrixPrinter.MatPrintType
     Dim _gridRows As Integer
@@ -211,7 +211,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     ''' </summary>
     Dim _cells(,) As Object
     Dim _flagArray() As Boolean
-    Dim _sequenceNumber As Integer
+    Dim _movingRangeCount As Integer
     Dim _thresholdHigh As Double
     Dim _rangePlotMax As Double
     Dim _rangePlotMin As Double
@@ -233,7 +233,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _currentRow As Integer
     Dim _currentLabel As String
     Dim _chartRangeLabel As String
-    Dim _yieldValue As Double
+    Dim _movingRangeSum As Double
     Dim _captions() As String
     Dim _rulers() As PlotData.RulerType
     ''' <summary>

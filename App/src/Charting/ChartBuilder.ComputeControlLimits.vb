@@ -514,35 +514,35 @@ Partial Friend NotInheritable Class ChartBuilder
 			End If
 
 			' With only single values, the range becomes the moving range between consecutive
-			' points. For xbar 5, 8, 6 the ranges are -LGHT, 3 and 2, and _lineWidth is 2.5.
+			' points. For xbar 5, 8, 6 the ranges are -LGHT, 3 and 2, and _averageMovingRange is 2.5.
 			' Points whose xbar is -LGHT are skipped and do not reset the previous value.
 			If _chartParams.MaxCount = 1 Then
 				_chartParams.RangeChart = 0
 				RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captionTexts(133))
-				_flagCount = 0
-				_gaugeValue = 0
-				_offsetY = -LGHT
+				_movingRangeCount = 0
+				_movingRangeSum = 0
+				_previousXbar = -LGHT
 				For _pointIndex = 1 To _chartParams.obscount
 					If _pointIndex Mod 1000 = 0 Then
 						AppHelpers.Tick()
 						RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_pointIndex))
 					End If
-					_drift = RuleFlags(_pointIndex).xbar
-					If Not (_offsetY = -LGHT) And Not (_drift = -LGHT) Then
-						_flagCount = _flagCount + 1
-						RuleFlags(_pointIndex).Range = Abs(_offsetY - _drift)
+					_currentXbar = RuleFlags(_pointIndex).xbar
+					If Not (_previousXbar = -LGHT) And Not (_currentXbar = -LGHT) Then
+						_movingRangeCount = _movingRangeCount + 1
+						RuleFlags(_pointIndex).Range = Abs(_previousXbar - _currentXbar)
 						MathHelper.MinMax(RuleFlags(_pointIndex).Range, MinLower, MaxUpper)
-						_gaugeValue = _gaugeValue + RuleFlags(_pointIndex).Range
+						_movingRangeSum = _movingRangeSum + RuleFlags(_pointIndex).Range
 					Else
 						RuleFlags(_pointIndex).Range = -LGHT
 					End If
-					If _drift <> -LGHT Then _offsetY = _drift
+					If _currentXbar <> -LGHT Then _previousXbar = _currentXbar
 				Next
 				AppHelpers.Tick()
-				If _flagCount > 0 Then
-					_lineWidth = _gaugeValue / _flagCount
+				If _movingRangeCount > 0 Then
+					_averageMovingRange = _movingRangeSum / _movingRangeCount
 				Else
-					_lineWidth = 0
+					_averageMovingRange = 0
 				End If
 			End If
 
@@ -561,9 +561,9 @@ Partial Friend NotInheritable Class ChartBuilder
 					_transformMatrix(Index, 2) = _transformMatrix(Index, 3)
 					_transformMatrix(Index, 1) = _rightMatrix(Index, 1)
 				Else
-					_matrixB(Index, 2) = _lineWidth
-					_matrixB(Index, 3) = _lineWidth
-					_matrixB(Index, 1) = _lineWidth
+					_matrixB(Index, 2) = _averageMovingRange
+					_matrixB(Index, 3) = _averageMovingRange
+					_matrixB(Index, 1) = _averageMovingRange
 					_transformMatrix(Index, 3) = 0
 					_transformMatrix(Index, 2) = 0
 					If _bufferX(Index) > 1 Then

@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class ChartBuilder
 	Private _digitCount As Integer
 	Private _precision As Integer
 	Private _baselineShift As Double
-	Private _offsetY As Double
+	Private _previousXbar As Double
 	Private _factorsPrimary() As StatisticalTypes.FactorType
 	Private _factorsSecondary() As StatisticalTypes.FactorType
 	Private _factorsTertiary() As StatisticalTypes.FactorType
@@ -128,7 +128,7 @@ Partial Friend NotInheritable Class ChartBuilder
 	Private _gridSpacingY As Integer
 	Private _markerShape As Integer
 	Private _markerColor As Integer
-	Private _lineWidth As Double
+	Private _averageMovingRange As Double
 	Private _legendPosition As Integer
 	Private _printMode As MatrixPrinter.MatPrintType
 	Private _printCopies As Integer
@@ -212,7 +212,7 @@ Partial Friend NotInheritable Class ChartBuilder
 	''' </summary>
 	Private _cellGrid(,) As Object
 	Private _flags() As Boolean
-	Private _flagCount As Integer
+	Private _movingRangeCount As Integer
 	Private _thresholdLow As Double
 	Private MaxUpper As Double
 	Private MinLower As Double
@@ -231,7 +231,7 @@ Partial Friend NotInheritable Class ChartBuilder
 	Private _currentRow As Integer
 	Private _currentRowLabel As String
 	Private _xbarLabel As String
-	Private _gaugeValue As Double
+	Private _movingRangeSum As Double
 	Private _captionTexts() As String
 	Private _rulers() As PlotData.RulerType
 	Private _rulerCount2 As Integer
@@ -286,7 +286,7 @@ Partial Friend NotInheritable Class ChartBuilder
 	Private _runFlags() As Integer
 	Private _stepSize As Double
 	Private _reportMode As Integer
-	Private _drift As Double
+	Private _currentXbar As Double
 	Private _driftWindow As Integer
 	Private _factorsWeights() As StatisticalTypes.FactorType
 	Private _varInfo As ImportSettings.VarInfoType

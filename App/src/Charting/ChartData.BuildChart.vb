@@ -574,37 +574,37 @@ Partial Friend NotInheritable Class ChartData
             If _parameters.MaxCount = 1 Then
                 _parameters.RangeChart = 0
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(133))
-                _lineCount = 0
-                _threshold = 0.0R
-                _sigmaEstimate = -1.7E+308
+                _movingRangeCount = 0
+                _movingRangeSum = 0.0R
+                _previousXbar = -1.7E+308
                 For _pointIndex = 1 To _parameters.obscount
                     If _pointIndex Mod 1000 = 0 Then
                         AppHelpers.Tick()
                         RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & _pointIndex)
                     End If
-                    _avgDeviation = _subgroups(_pointIndex).xbar
+                    _currentXbar = _subgroups(_pointIndex).xbar
                     ' The first subgroup has no predecessor, so its range stays at the -1.7E+308
                     ' marker and is left out of the average. Example: means 5, 7, 4 give ranges 2
                     ' and 3 and an average of 2.5.
-                    If _sigmaEstimate <> -1.7E+308 And _avgDeviation <> -1.7E+308 Then
-                        _lineCount += 1
+                    If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
+                        _movingRangeCount += 1
                         With _subgroups(_pointIndex)
-                            .Range = System.Math.Abs(_sigmaEstimate - _avgDeviation)
+                            .Range = System.Math.Abs(_previousXbar - _currentXbar)
                         End With
                         MathHelper.UpdateMinMax(_subgroups(_pointIndex).Range, _rangePlotMin, _rangePlotMax)
-                        _threshold += _subgroups(_pointIndex).Range
+                        _movingRangeSum += _subgroups(_pointIndex).Range
                     Else
                         _subgroups(_pointIndex).Range = -1.7E+308
                     End If
-                    If _avgDeviation <> -1.7E+308 Then
-                        _sigmaEstimate = _avgDeviation
+                    If _currentXbar <> -1.7E+308 Then
+                        _previousXbar = _currentXbar
                     End If
                 Next
                 AppHelpers.Tick()
-                If _lineCount > 0 Then
-                    _weightFactor = _threshold / _lineCount
+                If _movingRangeCount > 0 Then
+                    _averageMovingRange = _movingRangeSum / _movingRangeCount
                 Else
-                    _weightFactor = 0.0R
+                    _averageMovingRange = 0.0R
                 End If
             End If
             If _countsPerGroup(_chartIndex2) > 0 Then
@@ -627,9 +627,9 @@ Partial Friend NotInheritable Class ChartData
                     _correlationMatrix(_chartIndex2, 1) = _residualTable(_chartIndex2, 1)
 
                 Else
-                    _matrixB(_chartIndex2, 2) = _weightFactor
-                    _matrixB(_chartIndex2, 3) = _weightFactor
-                    _matrixB(_chartIndex2, 1) = _weightFactor
+                    _matrixB(_chartIndex2, 2) = _averageMovingRange
+                    _matrixB(_chartIndex2, 3) = _averageMovingRange
+                    _matrixB(_chartIndex2, 1) = _averageMovingRange
                     _correlationMatrix(_chartIndex2, 3) = 0.0R
                     _correlationMatrix(_chartIndex2, 2) = 0.0R
                     If _xValues(_chartIndex2) > 1.0R Then

@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class ChartData
     Dim _convergenceCount As Integer
     Dim _linesOnPage As Integer
     Dim _lambdaValue As Double
-    Dim _sigmaEstimate As Double
+    Dim _previousXbar As Double
     ''' <summary>
     ''' Each of these fourteen factor arrays is a separate reference and starts as Nothing. Filling
     ''' one leaves the others unallocated.
@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class ChartData
     Dim _minCount As Integer
     Dim _maxCount As Integer
     Dim _trialCount As Integer
-    Dim _weightFactor As Double
+    Dim _averageMovingRange As Double
     Dim _decimalDigits As Integer
     Dim _matPrintFormat As MatrixPrinter.MatPrintType
     Dim _pageWidth As Integer
@@ -229,7 +229,7 @@ Partial Friend NotInheritable Class ChartData
     ''' </summary>
     Dim _cellValues(,) As Object
     Dim _flags() As Boolean
-    Dim _lineCount As Integer
+    Dim _movingRangeCount As Integer
     Dim _meanSpread As Double
     Dim _rangePlotMax As Double
     Dim _rangePlotMin As Double
@@ -253,7 +253,7 @@ Partial Friend NotInheritable Class ChartData
     Dim _rowCursor As Integer
     Dim _currentLabel As String
     Dim _exceptionText As String
-    Dim _threshold As Double
+    Dim _movingRangeSum As Double
     Dim _messages() As String
     Dim _rulers() As PlotData.RulerType
     Dim _rulerCount As Integer
@@ -308,7 +308,7 @@ Partial Friend NotInheritable Class ChartData
     Dim _runFlags() As Integer
     Dim _totalSum As Double
     Dim _groupTotal As Integer
-    Dim _avgDeviation As Double
+    Dim _currentXbar As Double
     Dim _maxLag As Integer
     Dim _factorsO() As StatisticalTypes.FactorType
     Dim _varInfo As ImportSettings.VarInfoType

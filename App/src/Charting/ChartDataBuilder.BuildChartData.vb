@@ -624,9 +624,9 @@ Namespace Charting
                     ExportHelpers.ApplyRowValues(_parameters.First - 1, _labelIndex, _valueRecords, _footerCells,
                                                  _maxRunSize)
                     If _valueRecords(1).IsMissing = False Then
-                        _offsetX = CDbl(_footerCells(_valueRecords(1).VarNo))
+                        _xbarBeforeFirst = CDbl(_footerCells(_valueRecords(1).VarNo))
                     Else
-                        _offsetX = -1.7E+308
+                        _xbarBeforeFirst = -1.7E+308
                     End If
                 End If
             End If
@@ -719,46 +719,46 @@ Namespace Charting
                     _parameters.RangeChart = 0
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(133))
 
-                    _visibleSeriesCount = 0
-                    _axisPadding = 0
+                    _movingRangeCount = 0
+                    _movingRangeSum = 0
                     If _parameters.CalcRows.Method = 1 Or _parameters.CalcRows.Method = 3 Then
                         If _parameters.First > 1 Then
-                            _maximumValue = _offsetX
+                            _previousXbar = _xbarBeforeFirst
                         Else
-                            _maximumValue = -1.7E+308
+                            _previousXbar = -1.7E+308
                         End If
                     Else
-                        _maximumValue = -1.7E+308
+                        _previousXbar = -1.7E+308
                     End If
                     For _pointIndex = 1 To _parameters.obscount
                         If _pointIndex Mod 1000 = 0 Then
                             AppHelpers.Tick()
                             RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_pointIndex))
                         End If
-                        _percentile = XbarTypes(_pointIndex).xbar
+                        _currentXbar = XbarTypes(_pointIndex).xbar
                         ' -1.7E+308 marks "no value". A moving range is formed only when both this
                         ' point and its predecessor hold a value, otherwise the range itself is
                         ' set to the marker.
-                        If _maximumValue <> -1.7E+308 And _percentile <> -1.7E+308 Then
-                            _visibleSeriesCount = _visibleSeriesCount + 1
-                            XbarTypes(_pointIndex).Range = Math.Abs(_maximumValue - _percentile)
+                        If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
+                            _movingRangeCount = _movingRangeCount + 1
+                            XbarTypes(_pointIndex).Range = Math.Abs(_previousXbar - _currentXbar)
                             MathHelper.UpdateMinMax(XbarTypes(_pointIndex).Range, LowerEnvelope, UpperEnvelope)
-                            _axisPadding = _axisPadding + XbarTypes(_pointIndex).Range
+                            _movingRangeSum = _movingRangeSum + XbarTypes(_pointIndex).Range
                         Else
                             XbarTypes(_pointIndex).Range = -1.7E+308
                         End If
                         ' The predecessor advances only on a real value, so a point without a
                         ' value is bridged: values 5, (none), 8 give one range of 3.
-                        If _percentile <> -1.7E+308 Then _maximumValue = _percentile
+                        If _currentXbar <> -1.7E+308 Then _previousXbar = _currentXbar
                     Next _pointIndex
                     AppHelpers.Tick()
 
                     ' Average moving range, for example means 5, 7, 4 give ranges 2 and 3 and an
                     ' average of 2.5. It stays 0 when no range could be formed.
-                    If _visibleSeriesCount > 0 Then
-                        _angleOffset = _axisPadding / _visibleSeriesCount
+                    If _movingRangeCount > 0 Then
+                        _averageMovingRange = _movingRangeSum / _movingRangeCount
                     Else
-                        _angleOffset = 0
+                        _averageMovingRange = 0
                     End If
                 End If
 
@@ -784,9 +784,9 @@ Namespace Charting
                         _blendMatrix(Index, 1) = _gridOffsets(Index, 1)
                     Else
 
-                        _correlationMatrix(Index, 2) = _angleOffset
-                        _correlationMatrix(Index, 3) = _angleOffset
-                        _correlationMatrix(Index, 1) = _angleOffset
+                        _correlationMatrix(Index, 2) = _averageMovingRange
+                        _correlationMatrix(Index, 3) = _averageMovingRange
+                        _correlationMatrix(Index, 1) = _averageMovingRange
 
                         _blendMatrix(Index, 3) = 0
                         _blendMatrix(Index, 2) = 0

@@ -116,7 +116,7 @@ Namespace Charting
         Private _rowEnd As Integer
         Private _pointsInZone As Integer
         Private _minimumValue As Double
-        Private _maximumValue As Double
+        Private _previousXbar As Double
         Private _factorTableA() As StatisticalTypes.FactorType
         Private _factorTableB() As StatisticalTypes.FactorType
         Private _factorTableC() As StatisticalTypes.FactorType
@@ -147,7 +147,7 @@ Namespace Charting
         Private _minRunSize As Integer
         Private _maxRunSize As Integer
         Private _tickCount As Integer
-        Private _angleOffset As Double
+        Private _averageMovingRange As Double
         Private _printWidth As Integer
         Private _printOptions As MatrixPrinter.MatPrintType
         Private _printRow As Integer
@@ -234,8 +234,8 @@ Namespace Charting
         ''' </summary>
         Private _cellGrid(,) As Object
         Private _visibleSeries() As Boolean
-        Private _visibleSeriesCount As Integer
-        Private _offsetX As Double
+        Private _movingRangeCount As Integer
+        Private _xbarBeforeFirst As Double
         Private _offsetY As Double
         Private UpperEnvelope As Double
         Private LowerEnvelope As Double
@@ -261,7 +261,7 @@ Namespace Charting
         Private _currentRow As Integer
         Private _leftLabel As String
         Private _chartLabel As String
-        Private _axisPadding As Double
+        Private _movingRangeSum As Double
         Private _messages() As String
         Private _rulers() As PlotData.RulerType
         ''' <summary>
@@ -324,7 +324,7 @@ Namespace Charting
         Private _runFlags() As Integer
         Private _confidenceLevel As Double
         Private _chartKind As Integer
-        Private _percentile As Double
+        Private _currentXbar As Double
         Private _percentileIndex As Integer
         Private _factorsSelected() As StatisticalTypes.FactorType
         Private _variableInfo As ImportSettings.VarInfoType

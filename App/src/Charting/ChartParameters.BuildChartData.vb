@@ -500,9 +500,9 @@ Partial Friend NotInheritable Class ChartParameters
 				ReDim DisplayValues(1)
 				ExportHelpers.ApplyRowValues(_chartParams.First - 1, ReplicationIndex, ValueEntries, DisplayValues, PrintDigits)
 				If Not ValueEntries(1).IsMissing Then
-					AlphaRisk = CDbl(DisplayValues(ValueEntries(1).VarNo))
+					XbarBeforeFirst = CDbl(DisplayValues(ValueEntries(1).VarNo))
 				Else
-					AlphaRisk = -1.7E+308
+					XbarBeforeFirst = -1.7E+308
 				End If
 			End If
 		End If
@@ -571,21 +571,21 @@ Partial Friend NotInheritable Class ChartParameters
 					RichTextHelper.AppendNote(.RichTextBox_Notes, _messages(133))
 				End With
 				'Compute Rbar for one obs samples
-				RoundingDigits = 0
-				AxisScale = 0
+				MovingRangeCount = 0
+				MovingRangeSum = 0
 				If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
 					If _chartParams.First > 1 Then
-						YOffset = AlphaRisk
+						PreviousXbar = XbarBeforeFirst
 					Else
-						YOffset = -1.7E+308
+						PreviousXbar = -1.7E+308
 					End If
 				Else
-					YOffset = -1.7E+308
+					PreviousXbar = -1.7E+308
 				End If
-				' This runs once per segment but walks every subgroup, so Precision pools moving
+				' This runs once per segment but walks every subgroup, so AverageMovingRange pools moving
 				' ranges from all segments. Each range is the absolute change from the previous
 				' mean that is not a sentinel. With no seed, the first range is the sentinel.
-				' Example: means 5, 8, 6 give ranges sentinel, 3, 2, so Precision is 2.5.
+				' Example: means 5, 8, 6 give ranges sentinel, 3, 2, so AverageMovingRange is 2.5.
 				For SubgroupIndex = 1 To _chartParams.obscount
 					If SubgroupIndex Mod 1000 = 0 Then
 						AppHelpers.Tick()
@@ -593,28 +593,28 @@ Partial Friend NotInheritable Class ChartParameters
 							RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(268331) & SubgroupIndex)
 						End With
 					End If
-					Tally = XbarCharts(SubgroupIndex).xbar
-					If YOffset <> -1.7E+308 And Tally <> -1.7E+308 Then
-						RoundingDigits += 1
-						XbarCharts(SubgroupIndex).Range = Abs(YOffset - Tally)
+					CurrentXbar = XbarCharts(SubgroupIndex).xbar
+					If PreviousXbar <> -1.7E+308 And CurrentXbar <> -1.7E+308 Then
+						MovingRangeCount += 1
+						XbarCharts(SubgroupIndex).Range = Abs(PreviousXbar - CurrentXbar)
 						MathHelper.CompareLess(XbarCharts(SubgroupIndex).Range, LowerControlLimit, UpperControlLimit)
-						AxisScale += XbarCharts(SubgroupIndex).Range
+						MovingRangeSum += XbarCharts(SubgroupIndex).Range
 					Else
 						XbarCharts(SubgroupIndex).Range = -1.7E+308
 					End If
 
 					' A sentinel mean leaves the previous mean in place, so the next range spans
 					' the gap.
-					If Tally <> -1.7E+308 Then
-						YOffset = Tally
+					If CurrentXbar <> -1.7E+308 Then
+						PreviousXbar = CurrentXbar
 					End If
 				Next SubgroupIndex
 
 				AppHelpers.Tick()
-				If RoundingDigits > 0 Then
-					Precision = AxisScale / RoundingDigits
+				If MovingRangeCount > 0 Then
+					AverageMovingRange = MovingRangeSum / MovingRangeCount
 				Else
-					Precision = 0
+					AverageMovingRange = 0
 				End If
 			End If
 
@@ -635,9 +635,9 @@ Partial Friend NotInheritable Class ChartParameters
 					SmoothingMatrix(SegmentIndex, 2) = SmoothingMatrix(SegmentIndex, 3)
 					SmoothingMatrix(SegmentIndex, 1) = ScatterWeights(SegmentIndex, 1)
 				Else
-					CorrelationMatrix(SegmentIndex, 2) = Precision
-					CorrelationMatrix(SegmentIndex, 3) = Precision
-					CorrelationMatrix(SegmentIndex, 1) = Precision
+					CorrelationMatrix(SegmentIndex, 2) = AverageMovingRange
+					CorrelationMatrix(SegmentIndex, 3) = AverageMovingRange
+					CorrelationMatrix(SegmentIndex, 1) = AverageMovingRange
 					SmoothingMatrix(SegmentIndex, 3) = 0
 					SmoothingMatrix(SegmentIndex, 2) = 0
 

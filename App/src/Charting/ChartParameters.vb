@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private Spacing As Double 'sqr (n12)
     Private Width As Double 'mu 1 - mu 0
     Private Height As Double 'delta
-    Private Depth As Double 'gamma square
+    Private PrimarySigma As Double 'gamma square
     Private Density As Double 'mean scaling factor
     Private CategoryCount As Integer 'n reps
     Private DecimalPlaces As Integer 'delta column
@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private FillStyle As Integer 'count
     Private AxisIndex As Integer 'count
     Private XOffset As Double 'value
-    Private YOffset As Double 'value
+    Private PreviousXbar As Double 'value
     Private RowFactors() As StatisticalTypes.FactorType 'value
     Private ColumnFactors() As StatisticalTypes.FactorType 'value
     Private NestedFactors() As StatisticalTypes.FactorType 'value
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private PrintWidth As Integer 'row
     Private PrintDigits As Integer 'row
     Private ExportFormat As Integer 'row number 
-    Private Precision As Double 'value
+    Private AverageMovingRange As Double 'value
     Private ReportPageWidth As Integer 'solview row
     Private PrintOptions As MatrixPrinter.MatPrintType ' type of matrix to print
     Private RowLabelWidth As Integer 'Flag numeric column type
@@ -217,8 +217,8 @@ Partial Friend NotInheritable Class ChartParameters
     ''' </summary>
     Private CellGrid(,) As Object 'xx matrix
     Private IsMissing() As Boolean 'value
-    Private RoundingDigits As Integer 'number of levels of variable
-    Private AlphaRisk As Double 'value
+    Private MovingRangeCount As Integer 'number of levels of variable
+    Private XbarBeforeFirst As Double 'value
     Private BetaRisk As Double 'value
     Private UpperControlLimit As Double 'value
     Private LowerControlLimit As Double 'value
@@ -241,7 +241,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private CurrentRow As Integer 'compile order
     Private XAxisLabel As String 'X value for curve label
     Private YAxisLabel As String 'label for y values
-    Private AxisScale As Double 'value
+    Private MovingRangeSum As Double 'value
     Private _messages() As String 'id strings for variables
     Private _rulers() As PlotData.RulerType 'ruler types
     Private RulerCount As Integer 'spread ruler type
@@ -249,8 +249,8 @@ Partial Friend NotInheritable Class ChartParameters
     Private LowerBound As Double 'value
     Private BoundValues() As Double
     Private _altMeanTable(,) As Double
-    Private Exponent As Double
-    Private Inertia As Double
+    Private SdDisplayMax As Double
+    Private SdDisplayMin As Double
     Private SmoothingMatrix(,) As Double
     Private SmoothingFactor As Double
     Private TransitionMatrix(,) As Double
@@ -301,7 +301,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private Ordering() As Integer 'flags
     Private ShapeParameter As Double 'sum of squares
     Private ReferenceGroup As Integer 'value
-    Private Tally As Double 'value
+    Private CurrentXbar As Double 'value
     Private CellCount As Integer 'last col
     Private PrimaryFactors() As StatisticalTypes.FactorType
     ''' <summary>

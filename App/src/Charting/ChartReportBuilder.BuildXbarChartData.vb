@@ -500,9 +500,9 @@ Namespace Charting
                         ReDim _objectBuffer(1)
                         ExportHelpers.ApplyRowValues(Parameters.First - 1, LabelVarIndex, _valueTypesPrimary, _objectBuffer, _subgroupCount)
                         If CBool(_valueTypesPrimary(1).IsMissing) = False Then
-                            _lowerSpecLimit = _objectBuffer(_valueTypesPrimary(1).VarNo)
+                            _xbarBeforeFirst = _objectBuffer(_valueTypesPrimary(1).VarNo)
                         Else
-                            _lowerSpecLimit = -1.7E+308
+                            _xbarBeforeFirst = -1.7E+308
                         End If
                     End If
 
@@ -571,19 +571,19 @@ Namespace Charting
                     Parameters.RangeChart = 0
 
                     RichTextHelper.AppendNote(Panel.RichTextBox_Notes, Messages(133))
-                    _flagCount = 0
-                    _scaleRatio = 0.0R
+                    _movingRangeCount = 0
+                    _movingRangeSum = 0.0R
                     If Parameters.CalcRows.Method = 1 Or Parameters.CalcRows.Method = 3 Then
                         If Parameters.First > 1 Then
                             ' The predecessor read above seeds the chain only for Method 1 or 3
                             ' with rows before First. Otherwise the first observation has no
                             ' moving range.
-                            _scatterMaximum = _lowerSpecLimit
+                            _previousXbar = _xbarBeforeFirst
                         Else
-                            _scatterMaximum = -1.7E+308
+                            _previousXbar = -1.7E+308
                         End If
                     Else
-                        _scatterMaximum = -1.7E+308
+                        _previousXbar = -1.7E+308
                     End If
                     ' Moving ranges run over all observations in order, across segment boundaries.
                     ' This loop sits inside the segment loop, so it repeats with the same result
@@ -594,29 +594,29 @@ Namespace Charting
                             RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CurrentIndex)
                         End If
 
-                        _gridRatio = Bars(CurrentIndex).xbar
-                        If _scatterMaximum <> -1.7E+308 And _gridRatio <> -1.7E+308 Then
-                            _flagCount += 1
+                        _currentXbar = Bars(CurrentIndex).xbar
+                        If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
+                            _movingRangeCount += 1
                             ' Example: values 10, 12, 9 give moving ranges 2 and 3, so
-                            ' _standardError = 5 / 2 = 2.5.
-                            Bars(CurrentIndex).Range = Math.Abs(_scatterMaximum - _gridRatio)
+                            ' _averageMovingRange = 5 / 2 = 2.5.
+                            Bars(CurrentIndex).Range = Math.Abs(_previousXbar - _currentXbar)
                             MathHelper.TrackMinMax(Bars(CurrentIndex).Range, _minLowerBound, _maxUpperBound)
-                            _scaleRatio = _scaleRatio + Bars(CurrentIndex).Range
+                            _movingRangeSum = _movingRangeSum + Bars(CurrentIndex).Range
                         Else
                             Bars(CurrentIndex).Range = -1.7E+308
                         End If
 
                         ' A missing value (-1.7E+308) does not reset the chain. The next valid
                         ' value is compared with the last valid one.
-                        If _gridRatio <> -1.7E+308 Then _scatterMaximum = _gridRatio
+                        If _currentXbar <> -1.7E+308 Then _previousXbar = _currentXbar
                     Next
 
                     AppHelpers.Tick()
 
-                    If _flagCount > 0 Then
-                        _standardError = _scaleRatio / (_flagCount)
+                    If _movingRangeCount > 0 Then
+                        _averageMovingRange = _movingRangeSum / (_movingRangeCount)
                     Else
-                        _standardError = 0.0R
+                        _averageMovingRange = 0.0R
                     End If
                 End If
                 ' The center is the sum of all values over the count of values, so larger
@@ -635,7 +635,7 @@ Namespace Charting
                     Else 'Individuals chart
                         ' Individuals use the average moving range as the range center in all
                         ' three columns. The standard deviation center is zero.
-                        _matrixB(GroupIndex, 2) = _standardError : _matrixB(GroupIndex, 3) = _standardError : _matrixB(GroupIndex, 1) = _standardError
+                        _matrixB(GroupIndex, 2) = _averageMovingRange : _matrixB(GroupIndex, 3) = _averageMovingRange : _matrixB(GroupIndex, 1) = _averageMovingRange
                         _rotationMatrix(GroupIndex, 3) = 0.0R
                         _rotationMatrix(GroupIndex, 2) = 0.0R
                         If _pointsX(GroupIndex) > 1.0R Then

@@ -88,7 +88,7 @@ Namespace Charting
         Private LastRowIndex As Integer
         Private _columnCount As Integer
         Private _scatterMinimum As Double
-        Private _scatterMaximum As Double
+        Private _previousXbar As Double
         ''' <summary>
         ''' These fourteen FactorType arrays are separate fields. Allocating or resizing one leaves
         ''' the others as they were, still Nothing if they have never been set.
@@ -123,7 +123,7 @@ Namespace Charting
         Private _zoneCount As Integer
         Private _subgroupCount As Integer
         Private _subgroupSize As Integer
-        Private _standardError As Double
+        Private _averageMovingRange As Double
         Private _chartWidth As Integer
         Private _printSettings As MatrixPrinter.MatPrintType
         Private _printMargin As Integer
@@ -214,8 +214,8 @@ Namespace Charting
         ''' </summary>
         Private OutputGrid(,) As Object
         Private _flagStates() As Boolean
-        Private _flagCount As Integer
-        Private _lowerSpecLimit As Double
+        Private _movingRangeCount As Integer
+        Private _xbarBeforeFirst As Double
         Private _upperSpecLimit As Double
         Private _maxUpperBound As Double
         Private _minLowerBound As Double
@@ -235,11 +235,11 @@ Namespace Charting
         Private _iterationCount As Integer
         Private _convergenceTolerance As Double
         Private _maxIterations As Integer
-        Private _dampingFactor As Double
+        Private _sqrtMaxCount As Double
         Private CurrentRow As Integer
         Private _inputPath As String
         Private _chartText As String
-        Private _scaleRatio As Double
+        Private _movingRangeSum As Double
         Private Messages() As String
         Private _rulers() As PlotData.RulerType
         Private _majorRulerIndex As Integer
@@ -299,7 +299,7 @@ Namespace Charting
         Private RunFlags() As Integer
         Private _gridScale As Double
         Private _chartKind As Integer
-        Private _gridRatio As Double
+        Private _currentXbar As Double
         Private _gridIndexCount As Integer
         Private _factorsExtra() As StatisticalTypes.FactorType
         Private _varInfo As ImportSettings.VarInfoType

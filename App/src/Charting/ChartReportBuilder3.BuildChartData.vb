@@ -587,9 +587,9 @@ Namespace Charting
                         Metadata = New Object(1) {}
                         ExportHelpers.ApplyRowValues(_chartParams.First - 1, MaxCount, valueRecords, Metadata, CopyCount)
                         If valueRecords(1).IsMissing = False Then
-                            Lambda = CDbl(Metadata(valueRecords(1).VarNo))
+                            XbarBeforeFirst = CDbl(Metadata(valueRecords(1).VarNo))
                         Else
-                            Lambda = -1.7E+308
+                            XbarBeforeFirst = -1.7E+308
                         End If
                     End If
                 End If
@@ -657,11 +657,11 @@ Namespace Charting
                 If _chartParams.MaxCount = 1 Then
                     _chartParams.RangeChart = 0
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, AxisLabels(133))
-                    Marker = 0
-                    Quantile = 0.0
+                    MovingRangeCount = 0
+                    MovingRangeSum = 0.0
                     If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
                         If _chartParams.First > 1 Then
-                            PreviousXbar = Lambda
+                            PreviousXbar = XbarBeforeFirst
                         Else
                             PreviousXbar = -1.7E+308
                         End If
@@ -683,10 +683,10 @@ Namespace Charting
                             ' When either side is the -1.7E+308 marker the range itself gets the
                             ' marker and is left out of the average.
                             If (PreviousXbar <> -1.7E+308) And (CurrentXbar <> -1.7E+308) Then
-                                Marker = Marker + 1
+                                MovingRangeCount = MovingRangeCount + 1
                                 _xbarRecords(_pointIndex).Range = Math.Abs(PreviousXbar - CurrentXbar)
                                 MathHelper.TrackMinMax(_xbarRecords(_pointIndex).Range, RangePlotMin, RangePlotMax)
-                                Quantile = Quantile + _xbarRecords(_pointIndex).Range
+                                MovingRangeSum = MovingRangeSum + _xbarRecords(_pointIndex).Range
                             Else
                                 _xbarRecords(_pointIndex).Range = -1.7E+308
                             End If
@@ -698,10 +698,10 @@ Namespace Charting
 
                     AppHelpers.Tick()
 
-                    If Marker > 0 Then
+                    If MovingRangeCount > 0 Then
                         ' For individuals RowWeights is replaced by the average moving range,
                         ' which serves as R-bar below.
-                        RowWeights(_currentIndex) = Quantile / Marker
+                        RowWeights(_currentIndex) = MovingRangeSum / MovingRangeCount
                     Else
                         RowWeights(_currentIndex) = 0.0
                     End If
@@ -765,24 +765,24 @@ Namespace Charting
                     End If
                 End If
 
-                ' Capacity selects which sigma column every segment takes after this loop: 0 the
+                ' SigmaColumn selects which sigma column every segment takes after this loop: 0 the
                 ' known sigma, 1 the pooled or individuals S.D., 2 R-bar over the D2 factor, 3
                 ' S-bar over the C4 factor.
                 Select Case Segment
                     Case 0
                         If _chartParams.RangeChart = 0 Then
-                            Capacity = 2
+                            SigmaColumn = 2
                         Else
-                            Capacity = 3
+                            SigmaColumn = 3
                         End If
                     Case 1
-                        Capacity = 1
+                        SigmaColumn = 1
                     Case 2, 3
-                        Capacity = 0
+                        SigmaColumn = 0
                 End Select
-                OriginX = StepX
+                C4Constant = StepX
                 _chartParams.ThirdMeanConstant = Gamma
-                Weight = Precision
+                D2Constant = Precision
 
                 If IterationCount = 1 Then
                     If PanelHeight = 0 Then
@@ -801,11 +801,11 @@ Namespace Charting
                 ' Column 0 turns the known sigma into an expected range (sigma times the D2
                 ' factor) and, unless TickCount is 1, an expected S.D. (sigma times the C4
                 ' factor).
-                CovarianceMatrix(_currentIndex, 0) = ScaleMatrix(_currentIndex, 0) * Weight
+                CovarianceMatrix(_currentIndex, 0) = ScaleMatrix(_currentIndex, 0) * D2Constant
                 If TickCount = 1 Then
                     Distances(_currentIndex, 0) = ScaleMatrix(_currentIndex, 0)
                 Else
-                    Distances(_currentIndex, 0) = ScaleMatrix(_currentIndex, 0) * OriginX
+                    Distances(_currentIndex, 0) = ScaleMatrix(_currentIndex, 0) * C4Constant
                 End If
 
                 'Known mean
@@ -831,8 +831,8 @@ Namespace Charting
                 Mesh(_currentIndex, 0) = Lattice(_currentIndex, 0)
                 ' Columns 2 and 3 become sigma estimates: R-bar over the D2 factor and S-bar over
                 ' the C4 factor. With R-bar 4.65 and n = 5, D2 about 2.326, this gives about 2.0.
-                ScaleMatrix(_currentIndex, 2) = CovarianceMatrix(_currentIndex, 2) / Weight
-                ScaleMatrix(_currentIndex, 3) = Distances(_currentIndex, 3) / OriginX
+                ScaleMatrix(_currentIndex, 2) = CovarianceMatrix(_currentIndex, 2) / D2Constant
+                ScaleMatrix(_currentIndex, 3) = Distances(_currentIndex, 3) / C4Constant
                 If _chartParams.MaxCount > 1 Then ScaleMatrix(_currentIndex, 1) = Distances(_currentIndex, 1)
                 For ItemIndex = 1 To 3
 
@@ -848,9 +848,9 @@ Namespace Charting
             If IterationCount = 1 Then
                 For _currentIndex = 1 To Iterations
 
-                    ' Each segment's sigma comes from the column chosen by Capacity; its centre is
+                    ' Each segment's sigma comes from the column chosen by SigmaColumn; its centre is
                     ' the grand mean unless a known mean is in use.
-                    ScaleMatrix(_currentIndex, 0) = OffsetMatrix(_currentIndex, Capacity)
+                    ScaleMatrix(_currentIndex, 0) = OffsetMatrix(_currentIndex, SigmaColumn)
 
                     If _chartParams.FixedMeanInt = 0 Then
                         Lattice(_currentIndex, 0) = Mesh(_currentIndex, 1)

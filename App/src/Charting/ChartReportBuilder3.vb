@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Private MaxY As Double
 
-    Private OriginX As Double
+    Private C4Constant As Double
 
     Private OriginY As Double
 
@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
     ''' <summary>
     ''' Arrays for the new procedure supporting CUSUM
     ''' </summary>
-    Dim Weight As Double
+    Dim D2Constant As Double
 
     Dim Tolerance As Double
 
@@ -411,9 +411,9 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim VisibilityFlags() As Boolean
 
-    Dim Marker As Integer
+    Dim MovingRangeCount As Integer
 
-    Dim Lambda As Double
+    Dim XbarBeforeFirst As Double
 
     Dim UpperSpec As Double
 
@@ -452,7 +452,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim Subtitle As String
 
-    Dim Quantile As Double
+    Dim MovingRangeSum As Double
 
     Dim AxisLabels() As String
 
@@ -502,7 +502,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim RotationMatrix(,) As Double
 
-    Dim Hue As Double
+    Dim LimitSigma As Double
 
     Dim ScatterPlots() As ChartStructures.ScatterPlotType
 
@@ -526,7 +526,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim Buffer As Double
 
-    Dim Capacity As Integer
+    Dim SigmaColumn As Integer
 
     Dim Magnitude As Double
 

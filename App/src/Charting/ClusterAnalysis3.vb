@@ -33,8 +33,8 @@ Friend NotInheritable Partial Class ClusterAnalysis3
 	Private Midpoint As Double 'pval2
 	Private Span As Double 'pval3
 	Private Index As Integer 'pval4
-	Private Buffer As Double() 'reallabel
-	Private Buffer2 As Double() 'reallabeld
+	Private ColumnMaxima As Double() 'reallabel
+	Private ColumnMinima As Double() 'reallabeld
 	Private CumulativePercent As Double 'rmse
 	Private Corrections As Double() 'rw
 	Private Tolerances As Double(,) 'simdist
@@ -126,7 +126,7 @@ Friend NotInheritable Partial Class ClusterAnalysis3
 	Private MaxRows As Integer 'number of variables indata
 	Private RangeEnd As Integer 'fallate
 	Private RangeStart As Integer
-	Private Bias As Integer
+	Private UnmergedChecks As Integer
 	Private Sections() As PlotData.VariableInfo
 	Private CellValues() As Object
 	Private Ranks As Integer()

@@ -46,8 +46,8 @@ Namespace Charting
             ComputeDivergence()
 
             ' BuildTables reads these results from slot 0, because it sets PendingCount to 0.
-            Scores(PendingCount) = _loadRatio
-            Weights(PendingCount) = _thickness
+            PearsonStats(PendingCount) = _pearsonChiSquare
+            LikelihoodRatioStats(PendingCount) = _likelihoodRatioChiSquare
             If StartWord > StringTable2.GetText(50052) Then
                 Labels(PendingCount) = StartWord
             Else
@@ -57,20 +57,20 @@ Namespace Charting
         End Sub
 
         Private Sub ComputeDivergence()
-            _thickness = 0
-            _loadRatio = 0
+            _likelihoodRatioChiSquare = 0
+            _pearsonChiSquare = 0
             For Column = 1 To _lowIndex
                 ' Pearson chi-square term (observed - expected)^2 / expected, summed over every
                 ' cell with a positive expected count.
                 If _baseValues2(Column) > 0 Then
-                    _loadRatio += (_cellValues(Column) - _baseValues2(Column)) ^ 2 / _baseValues2(Column)
+                    _pearsonChiSquare += (_cellValues(Column) - _baseValues2(Column)) ^ 2 / _baseValues2(Column)
                     If _cellValues(Column) > 0 Then
-                        _thickness += _cellValues(Column) * Math.Log(_cellValues(Column) / _baseValues2(Column))
+                        _likelihoodRatioChiSquare += _cellValues(Column) * Math.Log(_cellValues(Column) / _baseValues2(Column))
                     End If
                 End If
             Next
             ' Doubling turns the summed n*ln(n/e) terms into the likelihood-ratio statistic G^2.
-            _thickness *= 2
+            _likelihoodRatioChiSquare *= 2
         End Sub
 
         Private Sub IterativeProportionalFit()
@@ -80,41 +80,41 @@ Namespace Charting
             End If
 
             AppHelpers.Tick()
-            _reserveCount = 1
+            _tableCellCount = 1
             For _rowIndex2 = 1 To InputSize
                 If _levels(_rowIndex2) <= 0 Then
                     _fitErrorCode = 4
                     Exit Sub
                 End If
-                _reserveCount = _reserveCount * _levels(_rowIndex2)
+                _tableCellCount = _tableCellCount * _levels(_rowIndex2)
             Next
             ' The full table has the product of all factor levels as cells; for example, levels 2,
             ' 3 and 4 need 24 cells, which must not exceed _lowIndex.
-            If _reserveCount > _lowIndex Then
+            If _tableCellCount > _lowIndex Then
                 _fitErrorCode = 2
                 Exit Sub
             End If
 
             _loadScale = 0
-            _loadMoment = 0
-            For Column = 1 To _reserveCount
+            _expectedTotal = 0
+            For Column = 1 To _tableCellCount
                 If _cellValues(Column) < 0 Or _baseValues2(Column) < 0 Then
                     _fitErrorCode = 4
                     Exit Sub
                 End If
                 _loadScale += _cellValues(Column)
-                _loadMoment += _baseValues2(Column)
+                _expectedTotal += _baseValues2(Column)
             Next
             ' A zero expected total would make the rescaling divide by zero, so it is reported as
             ' code 4.
-            If _loadMoment = 0 Then
+            If _expectedTotal = 0 Then
                 _fitErrorCode = 4
                 Exit Sub
             End If
             ' Rescale expected counts so their total equals the observed total; for example,
             ' observed sum 100 and expected sum 50 give a factor of 2.
-            _loadScale /= _loadMoment
-            For Column = 1 To _reserveCount
+            _loadScale /= _expectedTotal
+            For Column = 1 To _tableCellCount
                 _baseValues2(Column) = _loadScale * _baseValues2(Column)
             Next
 
@@ -125,7 +125,7 @@ Namespace Charting
             _dataOffset = 1
             For Column = 1 To MaxWordLength
                 If _matrixIndex(1, Column) = 0 Then Exit For
-                _reserveCount = 1
+                _tableCellCount = 1
                 For _rowIndex2 = 1 To InputSize
                     _combinationSizes(_rowIndex2) = 0
                 Next
@@ -143,16 +143,16 @@ Namespace Charting
                     ' Marking each factor with -1 lets a factor repeated within one margin be
                     ' caught as code 1.
                     _combinationSizes(_caseIndex) = -1
-                    _reserveCount = _reserveCount * _levels(_caseIndex)
+                    _tableCellCount = _tableCellCount * _levels(_caseIndex)
                 Next
-                If _reserveCount > _highIndex Then
+                If _tableCellCount > _highIndex Then
                     _fitErrorCode = 2
                     Exit Sub
                 End If
                 ' Margins are packed end to end in _indexValues; for example, sizes 6 and 8 start
                 ' at 1 and 7, leaving _dataOffset at 15.
                 _bandSizes(Column) = _dataOffset
-                _dataOffset = _dataOffset + _reserveCount
+                _dataOffset = _dataOffset + _tableCellCount
             Next
 
             _levelCount = Column - 1
@@ -229,8 +229,8 @@ Namespace Charting
                 _lastRow = _lastRow + 1
                 UpdateNotesPanel()
                 If Len(_errorMessage) > 0 Then Exit Sub
-                _rowValues(_lastRow) = Weights(0)
-                _secondaryValues(_lastRow) = Scores(0)
+                _rowValues(_lastRow) = LikelihoodRatioStats(0)
+                _secondaryValues(_lastRow) = PearsonStats(0)
                 _levelIndices(_lastRow) = Counts(0)
                 _labels(_lastRow) = Chr(ColumnIndex + 49) & _messages(64)
             Next

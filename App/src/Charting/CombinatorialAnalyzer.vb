@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private _stepIndex As Integer
     Private _panel As BRAVATRO.PanelFrm
     Private Vocabulary() As String
-    Private _thickness As Double
+    Private _likelihoodRatioChiSquare As Double
     Private _document As PlotData.HeType
     Private _spacing As Double
     Private _tolerance As Double
@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private TokenLength As Integer
     Private _bandSizes() As Integer
     Private PassMode As Integer
-    Private Weights() As Double
+    Private LikelihoodRatioStats() As Double
     Private _cellValue As Double
     Private LastWidth As Double
     Private _patternLength As Integer
@@ -162,7 +162,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private _dataOffset As Integer
     Private _dataRatio As Double
     Private _dataScale As Double
-    Private Scores() As Double
+    Private PearsonStats() As Double
     Private _dataRowCount As Integer
     Private Phase As Integer
     Private ImprovedCount As Integer
@@ -194,7 +194,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private _subFlag As Integer
     Private _checkFlag As Integer
     Private _reserveIndex As Integer
-    Private _reserveCount As Integer
+    Private _tableCellCount As Integer
     Private _reserveValue As Double
     Private _reserveOffset As Integer
     Private _offset As Double
@@ -223,10 +223,10 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private _loadStart As Integer
     Private _valueItems() As ValueModule.ValueType
     Private _loadScale As Double
-    Private _loadRatio As Double
+    Private _pearsonChiSquare As Double
     Private _passChange As Double
     Private _rawValues() As Object
-    Private _loadMoment As Double
+    Private _expectedTotal As Double
     Private _includeFlags() As Integer
     Private _loadSource As String
     Private _pendingItems() As Object
@@ -248,7 +248,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
 
         PendingCount = PendingCount + 1
         ' One more fitted model in the summary (WriteSummaryReport lists 1 to PendingCount).
-        ReDim Preserve Scores(PendingCount), Weights(PendingCount), Labels(PendingCount), Counts(PendingCount)
+        ReDim Preserve PearsonStats(PendingCount), LikelihoodRatioStats(PendingCount), Labels(PendingCount), Counts(PendingCount)
         UpdateNotesPanel()
         If Len(_errorMessage) > 0 Then Return
 

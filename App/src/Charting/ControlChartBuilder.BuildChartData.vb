@@ -49,15 +49,15 @@ Partial Friend NotInheritable Class ControlChartBuilder
         ReDim SdStats(EndColumn, 3)
         ReDim CorrelationMatrix(EndColumn, 3)
         ReDim ChartStats(EndColumn, 3)
-        ReDim Timeline(EndColumn)
-        ReDim Gains(EndColumn)
-        ReDim Biases(EndColumn)
+        ReDim PhasePooledVariance(EndColumn)
+        ReDim PhaseSumOfSquares(EndColumn)
+        ReDim PhaseDegreesOfFreedom(EndColumn)
         If Version = 1 Then
             ReDim BaseValues(EndColumn, 3)
             ReDim BaseMeans(EndColumn, 3)
         End If
-        ReDim Momentum(EndColumn)
-        ReDim Thresholds(EndColumn)
+        ReDim SpreadDegreesOfFreedom(EndColumn)
+        ReDim SpreadSumOfSquares(EndColumn)
         ReDim MeanTable(EndColumn, 3)
         ReDim ErrorMatrix(EndColumn, 3)
         ReDim SortedIndices(EndColumn)
@@ -282,16 +282,16 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                 SquaredDeviation = Percentiles(LineIndex) - SubgroupMean
                                 SquaredDeviation = SquaredDeviation * SquaredDeviation
                                 _points(_pointIndex).SSTotal += SquaredDeviation
-                                If Phase > 0 Then Gains(Phase) += SquaredDeviation
+                                If Phase > 0 Then PhaseSumOfSquares(Phase) += SquaredDeviation
                                 _points(_pointIndex).StandardDeviation += SquaredDeviation
                                 ' RowCount skips the first present value, so SsTotalCount and
-                                ' Biases grow by LastIndex - 1 per subgroup, its degrees of
+                                ' PhaseDegreesOfFreedom grow by LastIndex - 1 per subgroup, its degrees of
                                 ' freedom. Example: values 4, 6 and 8 have mean 6, squared
                                 ' deviations 4 + 0 + 4 = 8, two degrees of freedom and a standard
                                 ' deviation of sqrt(8 / 2) = 2.
                                 If RowCount = 1 Then
                                     _points(_pointIndex).SsTotalCount += 1
-                                    If Phase > 0 Then Biases(Phase) += 1.0#
+                                    If Phase > 0 Then PhaseDegreesOfFreedom(Phase) += 1.0#
                                 End If
                                 RowCount = 1
                             End If
@@ -301,13 +301,13 @@ Partial Friend NotInheritable Class ControlChartBuilder
                         If _points(_pointIndex).StandardDeviation > 0.0 Then
                             _points(_pointIndex).StandardDeviation = Math.Sqrt(_points(_pointIndex).StandardDeviation / (LastIndex - 1))
                             If Phase > 0 Then
-                                ' Thresholds and Momentum pool the sum of squares and degrees of
-                                ' freedom only over subgroups with nonzero spread. Gains and
-                                ' Biases above include every subgroup with two or more values.
-                                ' BaseValues(Phase,1) at 500 is built from this pair, and Timeline
+                                ' SpreadSumOfSquares and SpreadDegreesOfFreedom pool the sum of squares and degrees of
+                                ' freedom only over subgroups with nonzero spread. PhaseSumOfSquares and
+                                ' PhaseDegreesOfFreedom above include every subgroup with two or more values.
+                                ' BaseValues(Phase,1) at 500 is built from this pair, and PhasePooledVariance
                                 ' at 499 from the other.
-                                Thresholds(Phase) += _points(_pointIndex).StandardDeviation * _points(_pointIndex).StandardDeviation * (LastIndex - 1)
-                                Momentum(Phase) += (LastIndex - 1)
+                                SpreadSumOfSquares(Phase) += _points(_pointIndex).StandardDeviation * _points(_pointIndex).StandardDeviation * (LastIndex - 1)
+                                SpreadDegreesOfFreedom(Phase) += (LastIndex - 1)
                             End If
                             MathHelper.UpdateMinMax(_points(_pointIndex).StandardDeviation, SdMin, SdMax)
                             If Phase > 0 Then DataRanges(Phase) += _points(_pointIndex).StandardDeviation
@@ -467,11 +467,11 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                         SquaredDeviation = Percentiles(LineIndex) - SubgroupMean
                                         SquaredDeviation = SquaredDeviation * SquaredDeviation
                                         _points(_pointIndex).SSTotal += SquaredDeviation
-                                        If Phase > 0 Then Gains(Phase) += SquaredDeviation
+                                        If Phase > 0 Then PhaseSumOfSquares(Phase) += SquaredDeviation
                                         _points(_pointIndex).StandardDeviation += SquaredDeviation
                                         If RowCount = 1 Then
                                             _points(_pointIndex).SsTotalCount += 1
-                                            If Phase > 0 Then Biases(Phase) += 1.0#
+                                            If Phase > 0 Then PhaseDegreesOfFreedom(Phase) += 1.0#
                                         End If
                                         RowCount = 1
                                     End If
@@ -479,8 +479,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                 If _points(_pointIndex).StandardDeviation > 0.0 Then
                                     _points(_pointIndex).StandardDeviation = Math.Sqrt(_points(_pointIndex).StandardDeviation / (LastIndex - 1))
                                     If Phase > 0 Then
-                                        Thresholds(Phase) += _points(_pointIndex).StandardDeviation * _points(_pointIndex).StandardDeviation * (LastIndex - 1)
-                                        Momentum(Phase) += (LastIndex - 1)
+                                        SpreadSumOfSquares(Phase) += _points(_pointIndex).StandardDeviation * _points(_pointIndex).StandardDeviation * (LastIndex - 1)
+                                        SpreadDegreesOfFreedom(Phase) += (LastIndex - 1)
                                     End If
                                     MathHelper.UpdateMinMax(_points(_pointIndex).StandardDeviation, SdMin, SdMax)
                                     If Phase > 0 Then DataRanges(Phase) += _points(_pointIndex).StandardDeviation
@@ -550,22 +550,22 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 OriginX = MathHelper2.GetC4(2)
                 _parameters.FirstMeanConstant = MathHelper2.GetF1(2, OriginX)
             End If
-            ' Pooling needs more than one degree of freedom; otherwise Timeline is set to 0.
-            If Biases(Phase) > 1 Then
-                Timeline(Phase) = Gains(Phase) / Biases(Phase)
-                If Version = 1 AndAlso Momentum(Phase) > 0 Then BaseValues(Phase, 1) = Math.Sqrt(Thresholds(Phase) / Momentum(Phase))
+            ' Pooling needs more than one degree of freedom; otherwise PhasePooledVariance is set to 0.
+            If PhaseDegreesOfFreedom(Phase) > 1 Then
+                PhasePooledVariance(Phase) = PhaseSumOfSquares(Phase) / PhaseDegreesOfFreedom(Phase)
+                If Version = 1 AndAlso SpreadDegreesOfFreedom(Phase) > 0 Then BaseValues(Phase, 1) = Math.Sqrt(SpreadSumOfSquares(Phase) / SpreadDegreesOfFreedom(Phase))
             Else
-                Timeline(Phase) = 0.0#
+                PhasePooledVariance(Phase) = 0.0#
                 BaseValues(Phase, 1) = 0.0#
             End If
             ' With at most one value per subgroup the range chart is switched off. Each point's
             ' Range becomes the moving range between its xbar and the previous one, taken across
             ' segment boundaries, and the first point keeps VLMin. Example: xbar values 10, 13 and
-            ' 11 give ranges VLMin, 3 and 2, and Ordinate = 2.5.
+            ' 11 give ranges VLMin, 3 and 2, and AverageMovingRange = 2.5.
             If _parameters.MaxCount = 1 Then
                 _parameters.RangeChart = 0
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(133))
-                Capacity = 0
+                MovingRangeCount = 0
                 RangeSum = 0.0#
                 PreviousXbar = VLMin
                 For _pointIndex = 1 To _parameters.obscount
@@ -575,7 +575,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     End If
                     CurrentXbar = _points(_pointIndex).xbar
                     If ((PreviousXbar <> VLMin) = True) And ((CurrentXbar <> VLMin) = True) Then
-                        Capacity = Capacity + 1
+                        MovingRangeCount = MovingRangeCount + 1
                         _points(_pointIndex).Range = Math.Abs(PreviousXbar - CurrentXbar)
                         MathHelper.UpdateMinMax(_points(_pointIndex).Range, RangePlotMin, RangePlotMax)
                         RangeSum = RangeSum + _points(_pointIndex).Range
@@ -585,10 +585,10 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     If CurrentXbar <> VLMin Then PreviousXbar = CurrentXbar
                 Next _pointIndex
                 AppHelpers.Tick()
-                If Capacity > 0 Then
-                    Ordinate = RangeSum / Capacity
+                If MovingRangeCount > 0 Then
+                    AverageMovingRange = RangeSum / MovingRangeCount
                 Else
-                    Ordinate = 0.0#
+                    AverageMovingRange = 0.0#
                 End If
             End If
             ' The grand mean divides the total of all values by their count, so larger subgroups
@@ -611,9 +611,9 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     DistanceMatrix(Phase, 2) = DistanceMatrix(Phase, 3)
                     DistanceMatrix(Phase, 1) = BaseValues(Phase, 1)
                 Else
-                    CovarianceMatrix(Phase, 2) = Ordinate
-                    CovarianceMatrix(Phase, 3) = Ordinate
-                    CovarianceMatrix(Phase, 1) = Ordinate
+                    CovarianceMatrix(Phase, 2) = AverageMovingRange
+                    CovarianceMatrix(Phase, 3) = AverageMovingRange
+                    CovarianceMatrix(Phase, 1) = AverageMovingRange
                     DistanceMatrix(Phase, 3) = 0.0
                     DistanceMatrix(Phase, 2) = 0.0
                     If XValues(Phase) > 0.0# Then

@@ -144,7 +144,7 @@ Namespace Charting
 		Private Capacity2 As Integer
 		Private Flags As Integer
 		Private Priority As Integer
-		Private Ordinate As Double
+		Private AverageMovingRange As Double
 		Private LayoutMode As Integer
 		Private PrintFormat As MatPrintType
 		Private Indent As Integer
@@ -226,7 +226,7 @@ Namespace Charting
 		''' </summary>
 		Private GridCells(,) As Object
 		Private EnabledFlags() As Boolean
-		Private Capacity As Integer
+		Private MovingRangeCount As Integer
 		Private SpreadCutoff As Double
 		Private RangePlotMax As Double
 		Private RangePlotMin As Double
@@ -275,10 +275,10 @@ Namespace Charting
 		Private Label As String
 		Private ScatterBuilder As ScatPlotMakeType
 		Private SpreadValue As Double
-		Private Gains() As Double
-		Private Biases() As Double
-		Private Thresholds() As Double
-		Private Momentum() As Double
+		Private PhaseSumOfSquares() As Double
+		Private PhaseDegreesOfFreedom() As Double
+		Private SpreadSumOfSquares() As Double
+		Private SpreadDegreesOfFreedom() As Double
 		Private Bins() As Integer
 		Private SsCountSum As Double
 		Private SsTotalSum As Double
@@ -290,7 +290,7 @@ Namespace Charting
 		Private PooledObserved As Double
 		Private UpperCusum As Double
 		Private LowerCusum As Double
-		Private Timeline() As Double
+		Private PhasePooledVariance() As Double
 		Private PooledVariance As Double
 		Private ShapiroW As Double
 		Private ShapiroProb As Double

@@ -638,41 +638,41 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				_barParams.RangeChart = 0
 				
 				Call RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _messages(133))
-				_spinCount = 0
-				_baselineY = 0
-				_minY = -1.7E+308
+				_movingRangeCount = 0
+				_movingRangeSum = 0
+				_previousXbar = -1.7E+308
 				For _currentRow = 1 To _barParams.obscount
 					If _currentRow Mod 1000 = 0 Then
 						Call AppHelpers.Tick()
                         Call RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & _currentRow)
 					End If
 					
-					_trendValue = _points(_currentRow).xbar
+					_currentXbar = _points(_currentRow).xbar
 					
 					' Each point's moving range is its distance from the previous point. The first
 					' point gets the -1.7E+308 marker. Ranges run across segment boundaries. For
 					' 5, 8, 6 the ranges are 3 and 2, averaging 2.5.
-					If _minY <> -1.7E+308 And _trendValue <> -1.7E+308 Then
-						_spinCount = _spinCount + 1
-						_points(_currentRow).Range = System.Math.Abs(_minY - _trendValue)
+					If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
+						_movingRangeCount = _movingRangeCount + 1
+						_points(_currentRow).Range = System.Math.Abs(_previousXbar - _currentXbar)
 						
 						Call MathHelper.UpdateMinMax(_points(_currentRow).Range, _rangePlotMin, _rangePlotMax)
 						
-						_baselineY = _baselineY + _points(_currentRow).Range
+						_movingRangeSum = _movingRangeSum + _points(_currentRow).Range
 					Else
 						_points(_currentRow).Range = -1.7E+308
 					End If
-					If _trendValue <> -1.7E+308 Then
-						_minY = _trendValue
+					If _currentXbar <> -1.7E+308 Then
+						_previousXbar = _currentXbar
 					End If
 				Next
 				
 				Call AppHelpers.Tick()
 				
-				If _spinCount > 0 Then
-					_logScale = _baselineY / _spinCount
+				If _movingRangeCount > 0 Then
+					_averageMovingRange = _movingRangeSum / _movingRangeCount
 				Else
-					_logScale = 0
+					_averageMovingRange = 0
 				End If
 			End If
 			
@@ -696,9 +696,9 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					' Column 1 takes the pooled sigma computed at 583.
 					_normalMatrix(_chartIndex, 1) = _tableB(_chartIndex, 1)
 				Else
-					_matrixB(_chartIndex, 2) = _logScale
-					_matrixB(_chartIndex, 3) = _logScale
-					_matrixB(_chartIndex, 1) = _logScale
+					_matrixB(_chartIndex, 2) = _averageMovingRange
+					_matrixB(_chartIndex, 3) = _averageMovingRange
+					_matrixB(_chartIndex, 1) = _averageMovingRange
 					_normalMatrix(_chartIndex, 3) = 0
 					_normalMatrix(_chartIndex, 2) = 0
 					
@@ -800,7 +800,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				_sampleSizes(_chartIndex, _dataRows) = _tableB(_chartIndex, _dataRows)
                 _altCenterTable(_chartIndex, _dataRows) = _normalMatrix(_chartIndex, _dataRows)
                 ' This overwrites _centerTable(,1), which until now held the segment's running sum
-                ' of values. Step 630 must consume that sum before this loop runs.
+                ' of values, so that sum must be read before this loop runs.
                 _centerTable(_chartIndex, _dataRows) = _matrixC(_chartIndex, _dataRows)
                 _centerFactors(_chartIndex, _dataRows) = _matrixB(_chartIndex, _dataRows)
 			Next 

@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	Private _loopIndex As Integer
 	Private _colorIndex As Integer
 	Private _minX As Double
-	Private _minY As Double
+	Private _previousXbar As Double
 	''' <summary>
 	''' These factor tables, A through N and O further down, are all Nothing until allocated.
 	''' Indexing any of them earlier throws, so each one must be sized before lookups begin.
@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	''' </summary>
 	Private _binCount As Integer
 	Private _binWidthIndex As Integer
-	Private _logScale As Double
+	Private _averageMovingRange As Double
 	Private _printWidth As Integer
 	Private _matPrint As MatrixPrinter.MatPrintType
 	Private _rowHeight As Integer
@@ -218,7 +218,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	''' </summary>
 	Private _cellGrid(,) As Object
 	Private _flags() As Boolean
-	Private _spinCount As Integer
+	Private _movingRangeCount As Integer
 	Private _marginTop As Double
 	Private _rangePlotMax As Double
 	Private _rangePlotMin As Double
@@ -237,7 +237,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	Private _decimalIndex As Integer
 	Private _formatString As String
 	Private _chartText As String
-	Private _baselineY As Double
+	Private _movingRangeSum As Double
 	''' <summary>
 	''' Nothing until assigned, the same as the other array fields here. A loop over it must check
 	''' for Nothing first, because For Each on a Nothing array throws.
@@ -296,7 +296,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	Private _groupSizes() As Integer
 	Private _stepSize As Double
 	Private _blockSize As Integer
-	Private _trendValue As Double
+	Private _currentXbar As Double
 	Private _windowSize As Integer
 	Private _factorsO() As StatisticalTypes.FactorType
 	Private _varInfo As ImportSettings.VarInfoType

@@ -444,16 +444,16 @@ Partial Friend NotInheritable Class ControlChartCalculator
                 End If
             Next
             ' For an individuals chart under method 1 or 3, the value in the row just before First
-            ' is read into Cost. The first moving range can then reach back across the start of
+            ' is read into XbarBeforeFirst. The first moving range can then reach back across the start of
             ' the span. A missing value there leaves the -1.7E+308 sentinel.
             If _chartParams.MaxCount = 1 AndAlso (_chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3) Then
                 If _chartParams.First > 1 Then
                     Results = New Object(1) {}
                     ExportHelpers.ApplyRowValues(_chartParams.First - 1, Maximum, Inputs, Results, Sequence)
                     If Inputs(1).IsMissing = False Then
-                        Cost = CDbl(Results(Inputs(1).VarNo))
+                        XbarBeforeFirst = CDbl(Results(Inputs(1).VarNo))
                     Else
-                        Cost = -1.7E+308
+                        XbarBeforeFirst = -1.7E+308
                     End If
                 End If
             End If
@@ -512,16 +512,16 @@ Partial Friend NotInheritable Class ControlChartCalculator
             End If
             ' With a largest subgroup of one value, each point's Range becomes the moving range
             ' |previous - current|, and the range chart is switched off. Values 10, 13, 11 give
-            ' ranges sentinel, 3, 2 and Ratio 2.5. The loop runs over every observation regardless
-            ' of segment, so each segment gets the same Ratio.
+            ' ranges sentinel, 3, 2 and AverageMovingRange 2.5. The loop runs over every observation regardless
+            ' of segment, so each segment gets the same AverageMovingRange.
             If _chartParams.MaxCount = 1 Then
                 _chartParams.RangeChart = 0
                 RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _labels(133))
-                Rank = 0
-                Factor = 0.0R
+                MovingRangeCount = 0
+                MovingRangeSum = 0.0R
                 If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
                     If _chartParams.First > 1 Then
-                        PreviousXbar = Cost
+                        PreviousXbar = XbarBeforeFirst
                     Else
                         PreviousXbar = -1.7E+308
                     End If
@@ -535,10 +535,10 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     End If
                     CurrentXbar = _subgroups(SubgroupIndex).xbar
                     If PreviousXbar <> -1.7E+308 And CurrentXbar <> -1.7E+308 Then
-                        Rank += 1
+                        MovingRangeCount += 1
                         _subgroups(SubgroupIndex).Range = Abs(PreviousXbar - CurrentXbar)
                         MathHelper.UpdateRange(_subgroups(SubgroupIndex).Range, RangePlotMin, RangePlotMax)
-                        Factor += _subgroups(SubgroupIndex).Range
+                        MovingRangeSum += _subgroups(SubgroupIndex).Range
                     Else
                         _subgroups(SubgroupIndex).Range = -1.7E+308
                     End If
@@ -549,10 +549,10 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     End If
                 Next
                 AppHelpers.Tick()
-                If Rank > 0 Then
-                    Ratio = Factor / Rank
+                If MovingRangeCount > 0 Then
+                    AverageMovingRange = MovingRangeSum / MovingRangeCount
                 Else
-                    Ratio = 0.0R
+                    AverageMovingRange = 0.0R
                 End If
             End If
             If Ids(SegmentIndex) > 0 Then
@@ -573,9 +573,9 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     Jacobian(SegmentIndex, 2) = Jacobian(SegmentIndex, 3)
                     Jacobian(SegmentIndex, 1) = Surface(SegmentIndex, 1)
                 Else
-                    Covariance(SegmentIndex, 2) = Ratio
-                    Covariance(SegmentIndex, 3) = Ratio
-                    Covariance(SegmentIndex, 1) = Ratio
+                    Covariance(SegmentIndex, 2) = AverageMovingRange
+                    Covariance(SegmentIndex, 3) = AverageMovingRange
+                    Covariance(SegmentIndex, 1) = AverageMovingRange
                     Jacobian(SegmentIndex, 3) = 0.0R
                     Jacobian(SegmentIndex, 2) = 0.0R
                     ' This is the sample variance from running sums, (sum of x² - n·mean²) / (n -

@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private MeanSquare As Double
 	Private SecondarySigma As Double
 	Private SigmaCenter As Double
-	Private Kurtosis As Double
+	Private PrimarySigma As Double
 	Private Coefficient As Double
 	Private Precision As Integer
 	Private DecimalPlaces As Integer
@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Seed As Integer
 	Private Sequence As Integer
 	Private Cycle As Integer
-	Private Ratio As Double
+	Private AverageMovingRange As Double
 	Private Mode As Integer
 	Private PrintFormat As MatrixPrinter.MatPrintType
 	Private PrintWidth As Integer
@@ -199,8 +199,8 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Sample As Integer
 	Private IsEnabled As Boolean
 	Private Masks() As Boolean
-	Private Rank As Integer
-	Private Cost As Double
+	Private MovingRangeCount As Integer
+	Private XbarBeforeFirst As Double
 	Private Loss As Double
 	Private RangePlotMax As Double
 	Private RangePlotMin As Double
@@ -217,7 +217,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Baseline As Double
 	Private Row As Integer
 	Private Unit As String
-	Private Factor As Double
+	Private MovingRangeSum As Double
 	Private Tally As Integer
 	Private Serial As Integer
 	Private Deviation As Double

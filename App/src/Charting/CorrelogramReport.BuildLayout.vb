@@ -119,22 +119,22 @@ Partial Friend NotInheritable Class CorrelogramReport
                     Cells(Bucket) = Cursor
                 End If
                 'unpacking values
-                Depth = Weights(LastIndex)
-                Height = Cumulative(LastIndex)
-                Width = Spans2(LastIndex)
+                Forecast = Forecasts(LastIndex)
+                LowerLimit = LowerLimits(LastIndex)
+                UpperLimit = UpperLimits(LastIndex)
                 If Pivot = 1 Then
                     If LastIndex <= SeriesLength Then
                         If UseLog = 0 Then
-                            Spacing = Samples(LastIndex)
+                            ObservedValue = Samples(LastIndex)
                         Else
                             ' Samples hold base-10 logs here, so a stored 2 prints as 100.
-                            Spacing = 10 ^ Samples(LastIndex)
+                            ObservedValue = 10 ^ Samples(LastIndex)
                         End If
                         'antilog
                         Bucket = Bucket + 1
-                        Cells(Bucket) = FormatHelpers.FormatNumber(Spacing, StatusText)
+                        Cells(Bucket) = FormatHelpers.FormatNumber(ObservedValue, StatusText)
                         Bucket = Bucket + 1
-                        Cells(Bucket) = FormatHelpers.FormatNumber(Spacing - Depth, StatusText)
+                        Cells(Bucket) = FormatHelpers.FormatNumber(ObservedValue - Forecast, StatusText)
                     Else
                         ' Rows beyond SeriesLength leave both value cells empty. Cells is
                         ' reallocated for every row, so they hold nothing from the previous row.
@@ -142,11 +142,11 @@ Partial Friend NotInheritable Class CorrelogramReport
                     End If
                 End If
                 Bucket = Bucket + 1
-                Cells(Bucket) = FormatHelpers.FormatNumber(Depth, StatusText)
+                Cells(Bucket) = FormatHelpers.FormatNumber(Forecast, StatusText)
                 Bucket = Bucket + 1
-                Cells(Bucket) = FormatHelpers.FormatNumber(Height, StatusText)
+                Cells(Bucket) = FormatHelpers.FormatNumber(LowerLimit, StatusText)
                 Bucket = Bucket + 1
-                Cells(Bucket) = FormatHelpers.FormatNumber(Width, StatusText)
+                Cells(Bucket) = FormatHelpers.FormatNumber(UpperLimit, StatusText)
                 ' The first two cells, the index and the label, are written with width 0, and the
                 ' numeric cells with CellWidth.
                 Select Case Bucket
@@ -178,15 +178,15 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         For LastIndex = 1 To Position2
             'unpacking values
-            Depth = Weights(LastIndex)
-            Height = Cumulative(LastIndex)
-            Width = Spans2(LastIndex)
+            Forecast = Forecasts(LastIndex)
+            LowerLimit = LowerLimits(LastIndex)
+            UpperLimit = UpperLimits(LastIndex)
             ' Each adjustment runs only when its setting is above zero.
-            If Bandwidth > 0 Then ExportHelpers.SetCellValue(Depth, Indices(LastIndex), Bandwidth)
-            ' Abscissas2 is adjusted only for rows up to SeriesLength.
-            If Buffer > 0 AndAlso LastIndex <= SeriesLength Then ExportHelpers.SetCellValue(Abscissas2(LastIndex), Indices(LastIndex), Buffer)
-            If Degree > 0 Then ExportHelpers.SetCellValue(Height, Indices(LastIndex), Degree)
-            If Lag > 0 Then ExportHelpers.SetCellValue(Width, Indices(LastIndex), Lag)
+            If Bandwidth > 0 Then ExportHelpers.SetCellValue(Forecast, Indices(LastIndex), Bandwidth)
+            ' Residuals is adjusted only for rows up to SeriesLength.
+            If Buffer > 0 AndAlso LastIndex <= SeriesLength Then ExportHelpers.SetCellValue(Residuals(LastIndex), Indices(LastIndex), Buffer)
+            If Degree > 0 Then ExportHelpers.SetCellValue(LowerLimit, Indices(LastIndex), Degree)
+            If Lag > 0 Then ExportHelpers.SetCellValue(UpperLimit, Indices(LastIndex), Lag)
         Next LastIndex
     End Sub
 End Class

@@ -2,7 +2,7 @@ Namespace Charting
 Partial Friend NotInheritable Class CorrelogramReport
 
     Private Sub ComputeCorrelations()
-        ' Fewer than four points leave MaxLag, Correlations and Intercepts as they were, because
+        ' Fewer than four points leave MaxLag, Correlations and LjungBoxQ as they were, because
         ' n−3 must allow at least one lag.
         If SeriesLength < 4 Then Exit Sub
         SampleSize = SeriesLength
@@ -14,40 +14,40 @@ Partial Friend NotInheritable Class CorrelogramReport
             MaxLag = 48
         End If
         ReDim Correlations(MaxLag)
-        ReDim Intercepts(MaxLag)
-        Constant = 0
-        ' The series is 1-based. Constant is the lag-0 autocovariance, with divisor n rather than
+        ReDim LjungBoxQ(MaxLag)
+        LagZeroCovariance = 0
+        ' The series is 1-based. LagZeroCovariance is the lag-0 autocovariance, with divisor n rather than
         ' n−1.
         For LastIndex = 1 To SeriesLength
-            Constant = Constant + _
-            ((Abscissas2(LastIndex) - Mean) ^ 2)
+            LagZeroCovariance = LagZeroCovariance + _
+            ((Residuals(LastIndex) - Mean) ^ 2)
         Next LastIndex
-        Constant = Constant / SampleSize
+        LagZeroCovariance = LagZeroCovariance / SampleSize
         ' If the variance is within tolerance, every correlation and statistic stays zero from the
         ' ReDim.
-        If Constant > ReportSettings.Tolerance Then
+        If LagZeroCovariance > ReportSettings.Tolerance Then
             For InnerIndex = 1 To MaxLag
                 Accumulator = 0
                 If InnerIndex Mod 5 = 0 Then AppHelpers.Tick()
                 For LastIndex = 1 To SeriesLength - InnerIndex
                     Accumulator = Accumulator + _
-                    ((Abscissas2(LastIndex) - Mean) _
-                    * (Abscissas2(LastIndex + InnerIndex) - Mean))
+                    ((Residuals(LastIndex) - Mean) _
+                    * (Residuals(LastIndex + InnerIndex) - Mean))
                 Next LastIndex
                 ' Both sums divide by n, so r_k = c_k / c_0 regardless of lag.
-                Correlations(InnerIndex) = Accumulator / SampleSize / Constant
+                Correlations(InnerIndex) = Accumulator / SampleSize / LagZeroCovariance
             Next InnerIndex
             ' The Ljung–Box statistic is Q(m) = n(n+2) Σ r_k² / (n−k) for k = 1..m.
             Coefficient = SampleSize * (SampleSize + 2)
             For InnerIndex = 1 To MaxLag
                 If InnerIndex Mod 5 = 0 Then AppHelpers.Tick()
-                Abscissa = Correlations(InnerIndex) * _
+                LjungBoxTerm = Correlations(InnerIndex) * _
                 Coefficient * Correlations(InnerIndex) / (SampleSize - InnerIndex)
                 ' Each lag's term is added to its own entry and every later entry, so
-                ' Intercepts(m) ends as Q(m) accumulated over lags 1..m.
+                ' LjungBoxQ(m) ends as Q(m) accumulated over lags 1..m.
                 For LastIndex = InnerIndex To MaxLag
-                    Intercepts(LastIndex) = Intercepts(LastIndex) + _
-                    Abscissa
+                    LjungBoxQ(LastIndex) = LjungBoxQ(LastIndex) + _
+                    LjungBoxTerm
                 Next LastIndex
             Next InnerIndex
         End If
@@ -150,11 +150,11 @@ Partial Friend NotInheritable Class CorrelogramReport
             If Delta > 0 Then
                 Cells(1) = Bucket
                 Cells(2) = Delta
-                Cells(3) = FormatHelpers.FormatNumber(Intercepts(Bucket), StringTable2.GetText(804256))
+                Cells(3) = FormatHelpers.FormatNumber(LjungBoxQ(Bucket), StringTable2.GetText(804256))
                 ' The p-value is one minus Evaluate at Q(m) with Delta as its second argument.
-                Heat = 1 - MathHelper2.Evaluate(Intercepts(Bucket), Delta)
-                Cells(4) = FormatHelpers.FormatNumber(Heat, StringTable2.GetText(802553))
-                If Heat < 0.05 Then
+                PValue = 1 - MathHelper2.Evaluate(LjungBoxQ(Bucket), Delta)
+                Cells(4) = FormatHelpers.FormatNumber(PValue, StringTable2.GetText(802553))
+                If PValue < 0.05 Then
                     Cells(5) = _labels(64)
                 Else
                     Cells(5) = _labels(65)

@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 
             End If
             Bucket = Me.Count + Offset2
-            If (Shelf = 1 Or Band = 1) Then
+            If (RemoveMean = 1 Or RemoveTrend = 1) Then
                 Predictions(Bucket) = InitialValues(Me.Count)
             Else
                 Predictions(Bucket) = Samples(Me.Count)
@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         End If
         Position2 = Cell + ExtraCount
-        Weights = New Double(Position2) {}
+        Forecasts = New Double(Position2) {}
 
         For Me.Count = 1 To Position2
             Bucket = Me.Count + Offset2
@@ -58,9 +58,9 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ' earlier forecasts are used; Count - InnerIndex is then above Cell, so the index
                 ' stays positive.
                 If ([Step] <= Cell + Offset2) Then
-                    Weights(Me.Count) = Weights(Me.Count) + ExpandedAr(Me.InnerIndex) * Predictions([Step])
+                    Forecasts(Me.Count) = Forecasts(Me.Count) + ExpandedAr(Me.InnerIndex) * Predictions([Step])
                 Else
-                    Weights(Me.Count) = Weights(Me.Count) + ExpandedAr(Me.InnerIndex) * Weights(Me.Count - Me.InnerIndex)
+                    Forecasts(Me.Count) = Forecasts(Me.Count) + ExpandedAr(Me.InnerIndex) * Forecasts(Me.Count - Me.InnerIndex)
                 End If
 
             Next Me.InnerIndex
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ' Moving-average terms count only inside the observed span. Past it, their
                 ' contribution is dropped.
                 If ([Step] <= Cell + Offset2) Then
-                    Weights(Me.Count) = Weights(Me.Count) - ExpandedMa(Me.InnerIndex) * ScratchA([Step])
+                    Forecasts(Me.Count) = Forecasts(Me.Count) - ExpandedMa(Me.InnerIndex) * ScratchA([Step])
                 End If
 
             Next Me.InnerIndex
@@ -80,69 +80,69 @@ Partial Friend NotInheritable Class CorrelogramReport
         Call AppHelpers.Tick()
 
         ' This adds back exactly the trend or mean that ComputeResiduals removed.
-        If (Band = 1) Then
+        If (RemoveTrend = 1) Then
 
             For Me.Bucket = 1 To Position2
-                Weights(Bucket) = Weights(Bucket) + Speed + Momentum * RankValues(Bucket)
+                Forecasts(Bucket) = Forecasts(Bucket) + TrendIntercept + TrendSlope * RankValues(Bucket)
             Next
 
         Else
-            If (Shelf = 1) Then
+            If (RemoveMean = 1) Then
 
                 For Me.Bucket = 1 To Position2
-                    Weights(Bucket) = Weights(Bucket) + Power
+                    Forecasts(Bucket) = Forecasts(Bucket) + SeriesMean
                 Next
 
             End If
         End If
-        Spans2 = New Double(Position2) {}
-        Cumulative = New Double(Position2) {}
-        Differences = New Double(lagCount) {}
-        Differences(1) = ResidualVariance
+        UpperLimits = New Double(Position2) {}
+        LowerLimits = New Double(Position2) {}
+        ForecastStdErrors = New Double(lagCount) {}
+        ForecastStdErrors(1) = ResidualVariance
 
         For Me.Bucket = 2 To lagCount
             ' This is a running sum of ResidualVariance times squared weights, square-rooted below. With
             ' ResidualVariance 2 and PsiWeights(1) 0.5, entry 1 is 2 and entry 2 is 2.5, which becomes about 1.58.
-            Differences(Me.Bucket) = Differences(Me.Bucket - 1) + ResidualVariance * PsiWeights(Me.Bucket - 1) * PsiWeights(Me.Bucket - 1)
+            ForecastStdErrors(Me.Bucket) = ForecastStdErrors(Me.Bucket - 1) + ResidualVariance * PsiWeights(Me.Bucket - 1) * PsiWeights(Me.Bucket - 1)
         Next
 
         Call AppHelpers.Tick()
 
         For Me.Bucket = 1 To lagCount
-            Differences(Me.Bucket) = Math.Sqrt(Differences(Me.Bucket))
+            ForecastStdErrors(Me.Bucket) = Math.Sqrt(ForecastStdErrors(Me.Bucket))
         Next
 
-        Force = 1.0# - Beta / 2.0#
-        Angle = MathHelper2.ToAbsoluteValue(Force)
-        Abscissas2 = New Double(SeriesLength) {}
+        CriticalProbability = 1.0# - Beta / 2.0#
+        CriticalZ = MathHelper2.ToAbsoluteValue(CriticalProbability)
+        Residuals = New Double(SeriesLength) {}
         Mean = 0.0#
 
         For Me.Count = 1 To Position2
             If (Me.Count <= Cell) Then
-                Spans2(Me.Count) = Weights(Me.Count) + Angle * Differences(1)
-                Cumulative(Me.Count) = Weights(Me.Count) - Angle * Differences(1)
+                UpperLimits(Me.Count) = Forecasts(Me.Count) + CriticalZ * ForecastStdErrors(1)
+                LowerLimits(Me.Count) = Forecasts(Me.Count) - CriticalZ * ForecastStdErrors(1)
             Else
-                ' Differences is read up to index ExtraCount here, so lagCount must be at least
+                ' ForecastStdErrors is read up to index ExtraCount here, so lagCount must be at least
                 ' ExtraCount.
-                Spans2(Me.Count) = Weights(Me.Count) + Angle * Differences(Me.Count - Cell)
-                Cumulative(Me.Count) = Weights(Me.Count) - Angle * Differences(Me.Count - Cell)
+                UpperLimits(Me.Count) = Forecasts(Me.Count) + CriticalZ * ForecastStdErrors(Me.Count - Cell)
+                LowerLimits(Me.Count) = Forecasts(Me.Count) - CriticalZ * ForecastStdErrors(Me.Count - Cell)
             End If
             If (UseLog = 1) Then
                 ' Limits are built before the base-10 back-transform, so the bands are symmetric
                 ' only on the log scale.
-                Weights(Me.Count) = 10.0# ^ Weights(Me.Count)
-                Cumulative(Me.Count) = 10.0# ^ Cumulative(Me.Count)
-                Spans2(Me.Count) = 10.0# ^ Spans2(Me.Count)
+                Forecasts(Me.Count) = 10.0# ^ Forecasts(Me.Count)
+                LowerLimits(Me.Count) = 10.0# ^ LowerLimits(Me.Count)
+                UpperLimits(Me.Count) = 10.0# ^ UpperLimits(Me.Count)
             End If
 
             If (Me.Count <= SeriesLength) Then
                 If (UseLog = 1) Then
                     ' Samples hold logs here, so the residual is taken in original units.
-                    Abscissas2(Me.Count) = 10.0# ^ Samples(Me.Count) - Weights(Me.Count)
+                    Residuals(Me.Count) = 10.0# ^ Samples(Me.Count) - Forecasts(Me.Count)
                 Else
-                    Abscissas2(Me.Count) = Samples(Me.Count) - Weights(Me.Count)
+                    Residuals(Me.Count) = Samples(Me.Count) - Forecasts(Me.Count)
                 End If
-                Mean = Mean + Abscissas2(Me.Count)
+                Mean = Mean + Residuals(Me.Count)
             End If
 
         Next
@@ -158,58 +158,58 @@ Partial Friend NotInheritable Class CorrelogramReport
     End Sub
 
     Private Sub ComputeRegression()
-        Weight = 0.0#
-        Mass = 0.0#
+        TimeMean = 0.0#
+        SeriesSum = 0.0#
 
-        For Me.LastIndex = 1 To Stations
-            Area = InitialValues(Me.LastIndex)
-            Volume = Me.LastIndex
-            Weight = Weight + Volume
+        For Me.LastIndex = 1 To ObservationCount
+            SeriesTerm = InitialValues(Me.LastIndex)
+            TimeTerm = Me.LastIndex
+            TimeMean = TimeMean + TimeTerm
 
-            Mass = Mass + Area
+            SeriesSum = SeriesSum + SeriesTerm
 
         Next
 
         Call AppHelpers.Tick()
 
-        Power = Mass / Stations
-        Weight = Weight / Stations
-        Viscosity = 0.0#
-        Density = 0.0#
-        Moisture = 0.0#
+        SeriesMean = SeriesSum / ObservationCount
+        TimeMean = TimeMean / ObservationCount
+        CrossProductSum = 0.0#
+        TimeSumOfSquares = 0.0#
+        SeriesSumOfSquares = 0.0#
 
-        For Me.LastIndex = 1 To Stations
-            Area = InitialValues(Me.LastIndex) - Power
-            Volume = Me.LastIndex - Weight
-            Viscosity = Viscosity + Volume * Area
+        For Me.LastIndex = 1 To ObservationCount
+            SeriesTerm = InitialValues(Me.LastIndex) - SeriesMean
+            TimeTerm = Me.LastIndex - TimeMean
+            CrossProductSum = CrossProductSum + TimeTerm * SeriesTerm
 
-            Density = Density + Volume * Volume
+            TimeSumOfSquares = TimeSumOfSquares + TimeTerm * TimeTerm
 
-            Moisture = Moisture + Area * Area
+            SeriesSumOfSquares = SeriesSumOfSquares + SeriesTerm * SeriesTerm
 
         Next
 
-        Momentum = 0.0#
+        TrendSlope = 0.0#
 
-        If (Density > 0.000000001) Then
-            ' With Stations 1, Density is 0 and the slope stays 0. For values 2, 4, 6, the slope
+        If (TimeSumOfSquares > 0.000000001) Then
+            ' With ObservationCount 1, TimeSumOfSquares is 0 and the slope stays 0. For values 2, 4, 6, the slope
             ' is 2 and the intercept 0.
-            Momentum = Viscosity / Density
+            TrendSlope = CrossProductSum / TimeSumOfSquares
         End If
 
-        Speed = Power - Momentum * Weight
+        TrendIntercept = SeriesMean - TrendSlope * TimeMean
 
     End Sub
 
     Private Sub ComputeResiduals()
         For Me.LastIndex = 1 To Marker
-            If (Band = 1) Then
+            If (RemoveTrend = 1) Then
                 ' Samples overwrite InitialValues here. With neither flag set, InitialValues is
                 ' left unchanged.
-                InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - (Speed + Momentum * RankValues(Me.LastIndex))
-            ElseIf (Shelf = 1) Then
+                InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - (TrendIntercept + TrendSlope * RankValues(Me.LastIndex))
+            ElseIf (RemoveMean = 1) Then
 
-                InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - Power
+                InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - SeriesMean
             End If
 
         Next
@@ -240,17 +240,17 @@ Partial Friend NotInheritable Class CorrelogramReport
     End Sub
 
     Private Sub DifferenceSeries()
-        ' Stations shrinks before the length check and stays reduced if the check fails.
-        Stations = Stations - DiffLag
-        If (Stations < ArOrder + MaOrder + SeasonalArOrder + SeasonalMaOrder) Then
+        ' ObservationCount shrinks before the length check and stays reduced if the check fails.
+        ObservationCount = ObservationCount - DiffLag
+        If (ObservationCount < ArOrder + MaOrder + SeasonalArOrder + SeasonalMaOrder) Then
             ErrorMessage = StringTable2.GetText(807484)
             Exit Sub
         End If
 
-        For Me.LastIndex = 1 To Stations
+        For Me.LastIndex = 1 To ObservationCount
             ' An ascending in-place update is safe because each step reads index LastIndex +
             ' DiffLag, which has not yet been overwritten. For example, 3, 5, 9 at lag 1 becomes 2,
-            ' 4, and Stations drops to 2.
+            ' 4, and ObservationCount drops to 2.
             InitialValues(Me.LastIndex) = InitialValues(Me.LastIndex + DiffLag) - InitialValues(Me.LastIndex)
 
         Next

@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         For Bucket = 1 To SeasonalMaOrder
             SeasonalMaCoefficients(Bucket) = 0.1
         Next Bucket
-        Cell = Stations
+        Cell = ObservationCount
         If SeasonalArOrder + SeasonalMaOrder = 0 Then
             BandWidth = 4 * (ArOrder + MaOrder)
         Else
@@ -102,8 +102,8 @@ Partial Friend NotInheritable Class CorrelogramReport
             Exit Sub
         End If
         Call FillGroupTable()
-        ' Deflection always holds the sum of squares of the last accepted estimates.
-        Deflection = ResultValue 'recording ss for previous estimates
+        ' PreviousSumOfSquares always holds the sum of squares of the last accepted estimates.
+        PreviousSumOfSquares = ResultValue 'recording ss for previous estimates
 
         'set up for iteration loop
         CurrentVector = New Double(Flag) {}
@@ -123,8 +123,8 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ' accepted sum of squares is restored.
                 If IterationIndex > Axis Then
                     IterationIndex = IterationIndex - 1
-                    ResultValue = Deflection
-                    Grade = StringTable2.GetText(807650)
+                    ResultValue = PreviousSumOfSquares
+                    ConvergenceNote = StringTable2.GetText(807650)
                     GoTo IterationsDone
                 End If
                 Call SolveNormalEquations()
@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 Call FillGroupTable()
                 ' A step is kept when the sum of squares does not rise. Otherwise Gamma grows
                 ' tenfold and the step is retried; the 1.0E-20 lets a zero Gamma grow.
-                If Not (Deflection < ResultValue) Then
+                If Not (PreviousSumOfSquares < ResultValue) Then
                     Exit Do
                 End If
                 Gamma = Gamma * 10.0 + 1.0E-20
@@ -148,19 +148,19 @@ Partial Friend NotInheritable Class CorrelogramReport
             Gamma = Gamma * 0.4
             ' Relative change, e.g. 100 to 99 gives 0.0101. A zero ResultValue gives Infinity or
             ' NaN, so this test fails.
-            If Math.Abs(Deflection - ResultValue) / ResultValue < Alpha Then
-                Grade = StringTable2.GetText(807707)
+            If Math.Abs(PreviousSumOfSquares - ResultValue) / ResultValue < Alpha Then
+                ConvergenceNote = StringTable2.GetText(807707)
                 Exit Do
             End If
-            Deflection = ResultValue
+            PreviousSumOfSquares = ResultValue
         Loop
 
 IterationsDone:
-        ' Residual variance is the sum of squares over Stations minus the parameter count.
-        ResidualVariance = ResultValue / (Stations - ArOrder - MaOrder - SeasonalArOrder - SeasonalMaOrder)
+        ' Residual variance is the sum of squares over ObservationCount minus the parameter count.
+        ResidualVariance = ResultValue / (ObservationCount - ArOrder - MaOrder - SeasonalArOrder - SeasonalMaOrder)
 
         ' The parentheses pass ScaleFactor by value, so the call cannot change it.
-        Call MatrixPrinter.InvertGaussJordan(CorrelationMatrix, MatrixSize, Damping, (ScaleFactor))
+        Call MatrixPrinter.InvertGaussJordan(CorrelationMatrix, MatrixSize, Determinant, (ScaleFactor))
 
         Call AppHelpers.Tick()
 

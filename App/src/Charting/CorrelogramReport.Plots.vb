@@ -78,8 +78,8 @@ Partial Friend NotInheritable Class CorrelogramReport
                 StartIndex = Bucket
                 SegmentCount = 1
 
-                Bias = ArCoefficients(Bucket)
-                Gain = DiagonalRoots(Bucket)
+                Estimate = ArCoefficients(Bucket)
+                StandardError = DiagonalRoots(Bucket)
 
                 Comment = "Table X2.1-" & CStr(StartIndex) & " "
 
@@ -88,24 +88,24 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ' entries.
                 StartIndex = Bucket - ArOrder
                 SegmentCount = SeasonalPeriod
-                Bias = SeasonalArCoefficients(StartIndex)
-                Gain = DiagonalRoots(Bucket)
+                Estimate = SeasonalArCoefficients(StartIndex)
+                StandardError = DiagonalRoots(Bucket)
 
                 Comment = "Table X2.2-" & CStr(StartIndex) & " "
             End If
 
             If StartIndex > 0 Then
-                If Gain > 0 Then
-                    ' Worked example: Bias 0.36 and Gain 1 give Limit 0.36, square root 0.6, so
-                    ' Scale is 2 * (1 - 0.6) = 0.8.
-                    Limit = Bias / Gain
-                    Scale = 2 * (1 - MathHelper2.SquareRoot(Abs(Limit)))
+                If StandardError > 0 Then
+                    ' Worked example: Estimate 0.36 and StandardError 1 give ArZRatio 0.36, square root 0.6, so
+                    ' ArPValue is 2 * (1 - 0.6) = 0.8.
+                    ArZRatio = Estimate / StandardError
+                    ArPValue = 2 * (1 - MathHelper2.SquareRoot(Abs(ArZRatio)))
                 Else
-                    Limit = 0
-                    Scale = 0
+                    ArZRatio = 0
+                    ArPValue = 0
                 End If
             End If
-            ReportPrinter.WriteCell(Comment, 0, Bias, CellWidth, Gain, CellWidth, FormatHelpers.FormatNumber(Limit, "e3"), CellWidth, FormatHelpers.FormatNumber(Scale, "F3"), CellWidth, Document)
+            ReportPrinter.WriteCell(Comment, 0, Estimate, CellWidth, StandardError, CellWidth, FormatHelpers.FormatNumber(ArZRatio, "e3"), CellWidth, FormatHelpers.FormatNumber(ArPValue, "F3"), CellWidth, Document)
 
         Next
 
@@ -115,32 +115,32 @@ Partial Friend NotInheritable Class CorrelogramReport
                 Mode = Bucket
                 Stage = 1
 
-                Ceiling = MaCoefficients(Bucket)
+                MaEstimate = MaCoefficients(Bucket)
                 ' DiagonalRoots is read past the first EndIndex entries here, so it must hold at
                 ' least EndIndex + Ordinal values.
-                Ratio = DiagonalRoots(Bucket + EndIndex)
+                MaStandardError = DiagonalRoots(Bucket + EndIndex)
 
                 Caption = "Table X3.1-" & CStr(Mode) & " "
 
             Else
                 Mode = Bucket - MaOrder
                 Stage = SeasonalPeriod
-                Ceiling = SeasonalMaCoefficients(Mode)
-                Ratio = DiagonalRoots(Bucket + EndIndex)
+                MaEstimate = SeasonalMaCoefficients(Mode)
+                MaStandardError = DiagonalRoots(Bucket + EndIndex)
 
                 Caption = "Table X3.2-" & CStr(Mode) & " "
             End If
 
-            If Ratio > 0 Then
+            If MaStandardError > 0 Then
 
-                Length = Ceiling / Ratio
-                Offset = 2 * (1 - MathHelper2.SquareRoot(Abs(Length)))
+                MaZRatio = MaEstimate / MaStandardError
+                MaPValue = 2 * (1 - MathHelper2.SquareRoot(Abs(MaZRatio)))
 
             Else
-                Length = 0
-                Offset = 0
+                MaZRatio = 0
+                MaPValue = 0
             End If
-            ReportPrinter.WriteCell(Caption, 0, Ceiling, CellWidth, Ratio, CellWidth, FormatHelpers.FormatNumber(Length, "e3"), CellWidth, FormatHelpers.FormatNumber(Offset, "F3"), CellWidth, Document)
+            ReportPrinter.WriteCell(Caption, 0, MaEstimate, CellWidth, MaStandardError, CellWidth, FormatHelpers.FormatNumber(MaZRatio, "e3"), CellWidth, FormatHelpers.FormatNumber(MaPValue, "F3"), CellWidth, Document)
 
         Next
 
@@ -207,39 +207,39 @@ Partial Friend NotInheritable Class CorrelogramReport
 
             For LastIndex = 1 To SeriesLength
                 If UseLog = 0 Then
-                    Spacing = Samples(LastIndex)
+                    ObservedValue = Samples(LastIndex)
                 ElseIf Samples(LastIndex) = -1.7E+308 Then
-                    Spacing = -1.7E+308
+                    ObservedValue = -1.7E+308
                 Else
                     ' A non-zero UseLog treats each sample as a base-10 exponent, so a sample of 2
                     ' plots as 100.
-                    Spacing = 10 ^ (Samples(LastIndex))
+                    ObservedValue = 10 ^ (Samples(LastIndex))
                 End If
                 If Begin = 0 Then
-                    Thickness = Indices(LastIndex)
+                    PlotX = Indices(LastIndex)
                 Else
-                    Thickness = RankValues(LastIndex)
+                    PlotX = RankValues(LastIndex)
                 End If
                 ' Values exactly equal to -1.7E+308 are skipped, so they never become plot points
                 ' and do not appear on either line.
-                If Spacing <> -1.7E+308 Then
-                    KMPlotHelpers.AddDataPoint(Thickness, Spacing, PlotData(1).Groups(1))
-                    KMPlotHelpers.AddDataPoint(Thickness, Spacing, PlotData(2).Groups(1))
+                If ObservedValue <> -1.7E+308 Then
+                    KMPlotHelpers.AddDataPoint(PlotX, ObservedValue, PlotData(1).Groups(1))
+                    KMPlotHelpers.AddDataPoint(PlotX, ObservedValue, PlotData(2).Groups(1))
 
                 End If
             Next
 
-            ' This loop reads Weights, Cumulative and Spans2 up to Position2, so each needs that
+            ' This loop reads Forecasts, LowerLimits and UpperLimits up to Position2, so each needs that
             ' many entries.
             For InnerIndex = SeriesLength + 1 To Position2
-                If Weights(InnerIndex) <> -1.7E+308 Then
+                If Forecasts(InnerIndex) <> -1.7E+308 Then
                     If Begin = 0 Then
-                        Thickness = Indices(InnerIndex)
+                        PlotX = Indices(InnerIndex)
                     Else
-                        Thickness = RankValues(InnerIndex)
+                        PlotX = RankValues(InnerIndex)
                     End If
 
-                    KMPlotHelpers.AddDataPoint(Thickness, Weights(InnerIndex), Cumulative(InnerIndex), Spans2(InnerIndex), -1, PlotData(1).Groups(1))
+                    KMPlotHelpers.AddDataPoint(PlotX, Forecasts(InnerIndex), LowerLimits(InnerIndex), UpperLimits(InnerIndex), -1, PlotData(1).Groups(1))
 
                 End If
             Next

@@ -55,8 +55,8 @@ Partial Friend NotInheritable Class CorrelogramReport
         Next LastIndex
 
 
-        If Len(Grade) > 0 Then
-            ReportPrinter.WriteCell(Grade, 0, Document)
+        If Len(ConvergenceNote) > 0 Then
+            ReportPrinter.WriteCell(ConvergenceNote, 0, Document)
         End If
 
 
@@ -93,13 +93,13 @@ Partial Friend NotInheritable Class CorrelogramReport
         ReportPrinter.AddSection(124, 5, RunLength, Sections)
         ReportPrinter.SetPosition(Document, 0, 0)
         ReportPrinter.ApplyTabsToSelection(Rulers(9), Document)
-        ' For example, ResidualVariance 2, Stations 100 and the five subtracted counts summing to 10 give a
-        ' Load of 180.
-        Load = ResidualVariance * (Stations - ArOrder - MaOrder - SeasonalArOrder - SeasonalMaOrder)
-        Pressure = 0.0#
-        ' The Moisture guard avoids division by zero and leaves the result at 0. With Load 180 and
-        ' Moisture 200, the result is 100 * (1 - 0.9) = 10.
-        If Moisture > 0.0# Then Pressure = 100.0# * (1.0# - Load / Moisture)
+        ' For example, ResidualVariance 2, ObservationCount 100 and the five subtracted counts summing to 10 give a
+        ' ResidualSumOfSquares of 180.
+        ResidualSumOfSquares = ResidualVariance * (ObservationCount - ArOrder - MaOrder - SeasonalArOrder - SeasonalMaOrder)
+        RSquaredPercent = 0.0#
+        ' The SeriesSumOfSquares guard avoids division by zero and leaves the result at 0. With ResidualSumOfSquares 180 and
+        ' SeriesSumOfSquares 200, the result is 100 * (1 - 0.9) = 10.
+        If SeriesSumOfSquares > 0.0# Then RSquaredPercent = 100.0# * (1.0# - ResidualSumOfSquares / SeriesSumOfSquares)
         Tag = (ResourceStrings.GetString(37187) & ArOrder & ResourceStrings.GetString(37146) & DiffOrder & ResourceStrings.GetString(37146) & MaOrder & ResourceStrings.GetString(36886))
         FormatHelpers.ReplaceString(Tag, ResourceStrings.GetString(50052))
         If SeasonalPeriod = 0 Then
@@ -110,15 +110,15 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         ReportPrinter.WriteCell((_labels(48)), 0, Header, 0, Document)
         ReportPrinter.WriteCell(_labels(44), 0, (_labels(45) & Tag & ResourceStrings.GetString(529827) & _labels(46) & Name), 0, Document)
-        ' Band is checked first, so when both Band and Shelf are 1 only the Band line is printed.
-        If Band = 1 Then
+        ' RemoveTrend is checked first, so when both RemoveTrend and RemoveMean are 1 only the RemoveTrend line is printed.
+        If RemoveTrend = 1 Then
             ' CSng narrows each value to single precision before CStr, which shortens the printed
             ' digits.
-            Tag = (ResourceStrings.GetString(37187) & CStr(CSng(Speed)) & ResourceStrings.GetString(524510) & CStr(CSng(Momentum)) & _labels(43))
+            Tag = (ResourceStrings.GetString(37187) & CStr(CSng(TrendIntercept)) & ResourceStrings.GetString(524510) & CStr(CSng(TrendSlope)) & _labels(43))
             FormatHelpers.ReplaceString(Tag, ResourceStrings.GetString(50052))
             ReportPrinter.WriteCell(_labels(42), 0, Tag, 0, Document)
-        ElseIf Shelf = 1 Then
-            ReportPrinter.WriteCell(_labels(6), 0, Power, CellWidth, Document)
+        ElseIf RemoveMean = 1 Then
+            ReportPrinter.WriteCell(_labels(6), 0, SeriesMean, CellWidth, Document)
         End If
         ReportPrinter.Commit(Document)
         ReportPrinter.WriteCell(ResourceStrings.GetString(735349), 0, Marker, CellWidth, Document)
@@ -135,8 +135,8 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ReportPrinter.WriteCell(ResourceStrings.GetString(575306), 0, ResourceStrings.GetString(152145), 0, Document)
         End Select
         ReportPrinter.WriteCell(ResourceStrings.GetString(723139), 0, IterationIndex, CellWidth, Document)
-        ReportPrinter.WriteCell(ResourceStrings.GetString(734830), 0, FormatHelpers.FormatNumber(Pressure, ResourceStrings.GetString(802553)), CellWidth, Document)
-        ReportPrinter.WriteCell(ResourceStrings.GetString(735374), 0, Load, CellWidth, Document)
+        ReportPrinter.WriteCell(ResourceStrings.GetString(734830), 0, FormatHelpers.FormatNumber(RSquaredPercent, ResourceStrings.GetString(802553)), CellWidth, Document)
+        ReportPrinter.WriteCell(ResourceStrings.GetString(735374), 0, ResidualSumOfSquares, CellWidth, Document)
         ReportPrinter.WriteCell(ResourceStrings.GetString(735421), 0, ResidualVariance, CellWidth, Document)
         ' A negative ResidualVariance gives NaN.
         ReportPrinter.WriteCell(ResourceStrings.GetString(735456), 0, Math.Sqrt(ResidualVariance), CellWidth, Document)

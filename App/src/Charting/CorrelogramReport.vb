@@ -1,66 +1,66 @@
 Namespace Charting
 Partial Friend NotInheritable Class CorrelogramReport
 #Region "Variables"
-	Private Width As Double
-	Private Height As Double
-	Private Depth As Double
+	Private UpperLimit As Double
+	Private LowerLimit As Double
+	Private Forecast As Double
 	Private LayerCount As Integer
 	Private Title As String
 	Private ColumnCount As Integer
 	Private RowCount As Integer
 	Private Label As String
-	Private Thickness As Double
-	Private Spacing As Double
+	Private PlotX As Double
+	Private ObservedValue As Double
 	Private Index As Integer
-	Private Offset As Double
-	Private Length As Double
+	Private MaPValue As Double
+	Private MaZRatio As Double
 	Private Caption As String
-	Private Ratio As Double
-	Private Ceiling As Double
+	Private MaStandardError As Double
+	Private MaEstimate As Double
 	Private Stage As Integer
 	Private Mode As Integer
-	Private Scale As Double
-	Private Limit As Double
+	Private ArPValue As Double
+	Private ArZRatio As Double
 	Private Comment As String
-	Private Gain As Double
-	Private Bias As Double
+	Private StandardError As Double
+	Private Estimate As Double
 	Private SegmentCount As Integer
 	Private StartIndex As Integer
 	Private EndIndex As Integer
 	Private Ordinal As Integer
 	Private Name As String
 	Private Tag As String
-	Private Pressure As Double
-	Private Load As Double
+	Private RSquaredPercent As Double
+	Private ResidualSumOfSquares As Double
 	Private Iteration As Integer
-	Private Moment As Double
+	Private SavedCoefficient As Double
 	Private Rank As Integer
 	Private Group As Integer
 	Private ScaleFactor As Double
-	Private Damping As Double
-	Private Grade As String
+	Private Determinant As Double
+	Private ConvergenceNote As String
 	Private Code As String
-	Private Deflection As Double
+	Private PreviousSumOfSquares As Double
 	Private ReducedSize As Integer
 	Private ConvergenceStep As Double
 	Private IterationIndex As Integer
 	Private Pass As Integer
 	Private Cycle As Integer
 	Private DiffLag As Integer
-	Private Moisture As Double
-	Private Density As Double
-	Private Viscosity As Double
-	Private Volume As Double
-	Private Area As Double
-	Private Mass As Double
-	Private Weight As Double
+	Private SeriesSumOfSquares As Double
+	Private TimeSumOfSquares As Double
+	Private CrossProductSum As Double
+	Private TimeTerm As Double
+	Private SeriesTerm As Double
+	Private SeriesSum As Double
+	Private TimeMean As Double
 	Private Sequence As Integer
-	Private Angle As Double
-	Private Force As Double
+	Private CriticalZ As Double
+	Private CriticalProbability As Double
 	Private ResidualVariance As Double
-	Private Power As Double
-	Private Momentum As Double
-	Private Speed As Double
+	Private SeriesMean As Double
+	Private TrendSlope As Double
+	Private TrendIntercept As Double
 	Private [Step] As Integer
 	Private Position2 As Integer
 	Private ResultValue As Double
@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Row As Integer
 	Private ExpandedMaOrder As Integer
 	Private ExpandedArOrder As Integer
-	Private Heat As Double
+	Private PValue As Double
 	Private Delta As Double
 	Private MatrixSize As Integer
 	Private Bin As Integer
@@ -80,11 +80,11 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Position As Integer
 	Private BlockCount As Integer
 	Private ConfidenceBound As Double
-	Private Abscissa As Double
+	Private LjungBoxTerm As Double
 	Private Coefficient As Double
 	Private Accumulator As Double
 	Private Mean As Double
-	Private Constant As Double
+	Private LagZeroCovariance As Double
 	Private MaxLag As Integer
 	Private SampleSize As Double
 	Private Marker As Integer
@@ -101,7 +101,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Minimum As Double
 	Private Maximum As Double
 	Private RunLength As Integer
-	Private Stations As Integer
+	Private ObservationCount As Integer
 	Private ErrorMessage As String
 	Private StatusText As String
 	Private Revision As Integer
@@ -136,8 +136,8 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Stride As Integer
 	Private SeasonalPeriod As Integer
 	Private TieGroupSize As Integer
-	Private Band As Integer
-	Private Shelf As Integer
+	Private RemoveTrend As Integer
+	Private RemoveMean As Integer
 	Private SeasonalMaOrder As Integer
 	Private SeasonalDiffOrder As Integer
 	Private SeasonalArOrder As Integer
@@ -157,8 +157,8 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Samples() As Double
 	Private Indices() As Integer
 	Private RankValues() As Double
-	Private Weights() As Double
-	Private Abscissas2() As Double
+	Private Forecasts() As Double
+	Private Residuals() As Double
 	Private ScratchA() As Double
 	Private Predictions() As Double
 	Private CurrentVector() As Double
@@ -178,15 +178,15 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Vector() As Double
 	Private Covariance(,) As Double
 	Private Correlations() As Double
-	Private Intercepts() As Double
+	Private LjungBoxQ() As Double
 	Private Grid(,) As Double
 	Private Coefficients() As Double
 	Private Multipliers() As Double
 	Private Lambdas() As Double
 	Private ExpandedMa() As Double
-	Private Spans2() As Double
-	Private Cumulative() As Double
-	Private Differences() As Double
+	Private UpperLimits() As Double
+	Private LowerLimits() As Double
+	Private ForecastStdErrors() As Double
 	Private Totals() As Double
 	Private Fractions() As Double
 	Private Table(,) As Double
@@ -343,16 +343,16 @@ Partial Friend NotInheritable Class CorrelogramReport
 				RankValues(LastIndex) = Cursor
 			End If
 		Next
-		Stations = SeriesLength
+		ObservationCount = SeriesLength
 		AppHelpers.Tick()
-		' Stations counts kept values, including filled gaps but not rows dropped by method 2.
+		' ObservationCount counts kept values, including filled gaps but not rows dropped by method 2.
 		' Below five, the message is set and InitialValues keeps its previous contents.
-		If Stations < 5 Then
+		If ObservationCount < 5 Then
 			ErrorMessage = StringTable2.GetText(735278)
 			Exit Sub
 		End If
-		Marker = Stations
-		ReDim InitialValues(Stations)
+		Marker = ObservationCount
+		ReDim InitialValues(ObservationCount)
 		For LastIndex = 1 To Marker
 			InitialValues(LastIndex) = Samples(LastIndex)
 		Next LastIndex
