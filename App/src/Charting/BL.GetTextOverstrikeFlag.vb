@@ -17,7 +17,7 @@ Partial Module BL
     ''' correction, exact binomial (D0 = 0 only) and Wald. Ratios: score (Tang, Tang and Chan 2003)
     ''' and the Wald interval of the log ratio. Equivalence: two one-sided score tests.
     ''' </summary>
-    Public Sub GetTextOverstrikeFlag(ByRef co As Context.ColumnOptionsType)
+    Public Sub ComputePairedProportionStatistics(ByRef co As Context.ColumnOptionsType)
         Dim a As Double = co.Proportions.Proportion1, b As Double = co.Proportions.Proportion2
         Dim c As Double = co.Proportions.Proportion3, d As Double = co.Proportions.Proportion4
         Dim n As Double = a + b + c + d
