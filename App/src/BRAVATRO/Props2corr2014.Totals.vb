@@ -67,7 +67,7 @@ Private Sub ComputeTotals()
 		If (_crossTab.ErrorFlag <> 0) Then
 			Exit Sub
 		End If
-		Charting.BL.ComputePairedProportionStatistics(ColumnOptions)
+		Charting.PairedProportions.ComputePairedProportionStatistics(ColumnOptions)
 		Charting.ReportSettings.LayoutSettings.FactorCh = -1
 		If (Charting.ReportSettings.LayoutSettings.EntireCorrelations > 0) Then
 			Charting.ReportPrinter.EndTable(_report)

@@ -4,7 +4,7 @@ Namespace Charting
 ''' holds the counts n11, n12, n21, n22 (Proportions.Proportion1 to 4) of the pairs; the two
 ''' proportions are P1 = (n11 + n12) / n and P2 = (n11 + n21) / n.
 ''' </summary>
-Partial Module BL
+Partial Module PairedProportions
 
     Private Const Missing As Double = -1.7E+308
 
