@@ -48,25 +48,25 @@ Partial Public NotInheritable Class Props2corr2014
         Select Case Limit
             Case 339
                 ColumnOptions.SamplingMethodCode = CellGrid(469).Con(0)
-                ColumnOptions.SamplingRate.Value = MathHelper.ReadDouble(CellGrid(470).Con(0))
+                ColumnOptions.NullDifference.Value = MathHelper.ReadDouble(CellGrid(470).Con(0))
 
             Case 351
                 Select Case CellGrid(469).Con(0)
                     Case 0
                         ColumnOptions.SamplingMethodCode = 1
-                        ColumnOptions.SamplingRate.Value = MathHelper.ReadDouble(CellGrid(470).Con(0))
+                        ColumnOptions.NullDifference.Value = MathHelper.ReadDouble(CellGrid(470).Con(0))
                     Case 1
                         ColumnOptions.SamplingMethodCode = 2
-                        ColumnOptions.SamplingRate.Value = MathHelper.ReadDouble(CellGrid(471).Con(0))
+                        ColumnOptions.NullDifference.Value = MathHelper.ReadDouble(CellGrid(471).Con(0))
                 End Select
             Case 349
                 Select Case CellGrid(469).Con(0)
                     Case 0
                         ColumnOptions.SamplingMethodCode = 1
-                        ColumnOptions.SamplingRate.Value = MathHelper.ReadDouble(CellGrid(470).Con(0))
+                        ColumnOptions.NullDifference.Value = MathHelper.ReadDouble(CellGrid(470).Con(0))
                     Case 1
                         ColumnOptions.SamplingMethodCode = 2
-                        ColumnOptions.SamplingRate.Value = MathHelper.ReadDouble(CellGrid(471).Con(0))
+                        ColumnOptions.NullDifference.Value = MathHelper.ReadDouble(CellGrid(471).Con(0))
                 End Select
             Case 350
                 ColumnOptions.SamplingMethodCode = 99
@@ -91,7 +91,7 @@ Partial Public NotInheritable Class Props2corr2014
 
                 ' The rate must lie strictly between -1 and 1: 0.5 and -0.5 pass, while 1 and -1
                 ' fail.
-                If ColumnOptions.SamplingRate.Value >= 1 Or ColumnOptions.SamplingRate.Value <= -1 Then
+                If ColumnOptions.NullDifference.Value >= 1 Or ColumnOptions.NullDifference.Value <= -1 Then
                     _crossTab.FormError = StringTable2.GetText(1084011)
                     _crossTab.ErrorFlag = 1
                     Exit Sub
@@ -107,7 +107,7 @@ Partial Public NotInheritable Class Props2corr2014
                 ColumnOptions.UpperBoundThird = 0
                 ColumnOptions.ExpectedCount = 0
 
-                If ColumnOptions.SamplingRate.Value >= 1 Or ColumnOptions.SamplingRate.Value <= -1 Then
+                If ColumnOptions.NullDifference.Value >= 1 Or ColumnOptions.NullDifference.Value <= -1 Then
                     _crossTab.FormError = StringTable2.GetText(1084011)
                     _crossTab.ErrorFlag = 1
                     Exit Sub
@@ -121,7 +121,7 @@ Partial Public NotInheritable Class Props2corr2014
                 ColumnOptions.UpperBoundSecond = 0
                 ColumnOptions.ExpectedCount = 0
 
-                If ColumnOptions.SamplingRate.Value >= 1 Or ColumnOptions.SamplingRate.Value <= -1 Then
+                If ColumnOptions.NullDifference.Value >= 1 Or ColumnOptions.NullDifference.Value <= -1 Then
                     _crossTab.FormError = StringTable2.GetText(1084011)
                     _crossTab.ErrorFlag = 1
                     Exit Sub
@@ -247,16 +247,16 @@ Partial Public NotInheritable Class Props2corr2014
                 End If
         End Select
 
-        ' For method 99 this procedure never reads SamplingRate, so these copies carry whatever
+        ' For method 99 this procedure never reads NullDifference, so these copies carry whatever
         ' value it already holds.
-        ColumnOptions.FourthSample.Value = ColumnOptions.SamplingRate.Value
-        ColumnOptions.FifthSample.Value = ColumnOptions.SamplingRate.Value
-        ColumnOptions.SecondSample.Value = ColumnOptions.SamplingRate.Value
-        ColumnOptions.SeventhSample.Value = ColumnOptions.SamplingRate.Value
-        ColumnOptions.ThirdSample.Value = ColumnOptions.SamplingRate.Value
+        ColumnOptions.FourthSample.Value = ColumnOptions.NullDifference.Value
+        ColumnOptions.FifthSample.Value = ColumnOptions.NullDifference.Value
+        ColumnOptions.SecondSample.Value = ColumnOptions.NullDifference.Value
+        ColumnOptions.SeventhSample.Value = ColumnOptions.NullDifference.Value
+        ColumnOptions.ThirdSample.Value = ColumnOptions.NullDifference.Value
 
         ColumnOptions.Alpha2 = MathHelper.ReadDouble(CellGrid(6).Con(0))
-        ColumnOptions.SamplingRate.AlphaLevel = ColumnOptions.Alpha2
+        ColumnOptions.NullDifference.AlphaLevel = ColumnOptions.Alpha2
         ColumnOptions.FourthSample.AlphaLevel = ColumnOptions.Alpha2
         ColumnOptions.ThirdSample.AlphaLevel = ColumnOptions.Alpha2
         ColumnOptions.SeventhSample.AlphaLevel = ColumnOptions.Alpha2

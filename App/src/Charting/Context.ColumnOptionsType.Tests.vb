@@ -61,7 +61,7 @@ Partial Module Context
         Public StatFormat As String
         Public ProbabilityFormat As String
         Public ProbFormat As String
-        Public SamplingRate As ColumnTestType
+        Public NullDifference As ColumnTestType
         Public FirstRate As ColumnTestType
         Public SecondRate As ColumnTestType
         Public ThirdRate As ColumnTestType

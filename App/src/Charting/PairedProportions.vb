@@ -10,7 +10,7 @@ Partial Module PairedProportions
 
     ''' <summary>
     ''' Fills every estimate, interval and test of the report from the counts and the settings that
-    ''' Props2corr2014 read in: the difference D0 (SamplingRate.Value), the ratio R0
+    ''' Props2corr2014 read in: the difference D0 (NullDifference.Value), the ratio R0
     ''' (SecondRate.Value), the equivalence bounds (FirstRange, SecondRange), alpha and the critical
     ''' values. Differences: score (Tango 1998), hybrid score (Newcombe 1998), Wald and Wald with
     ''' continuity correction; tests of D0: score (McNemar's test when D0 = 0), score with continuity
@@ -46,7 +46,7 @@ Partial Module PairedProportions
         co.RatioInterval = RatioScoreInterval(a, b, c, n, co.AbsoluteAlpha)
 
         ' Tests of the difference D0: two-sided (method 0), upper tail (the one-sided sections).
-        Dim d0 As Double = co.SamplingRate.Value
+        Dim d0 As Double = co.NullDifference.Value
         Dim zs As Double = DifferenceScoreZ(b, c, n, d0)
         co.SeventhSample = TestResult(d0, zs, TwoSided(zs), alpha)
         Dim zcc As Double = Missing
