@@ -62,15 +62,15 @@ Partial Friend NotInheritable Class ActiveSetSolver
         D.ShowAlpha = Entries(Plot_Index).XY_ShowAlpha
         D.ShowNoInt = Entries(Plot_Index).XY_ShowNoInt
 
-        Revision = 0
+        PointCount = 0
         D.NumRows = LastIndex
         ReDim Plot(D.NumRows)
         For Version = 1 To LastIndex
-            ' Cases whose value is missing are skipped. Revision counts only the points kept, so
+            ' Cases whose value is missing are skipped. PointCount counts only the points kept, so
             ' Plot is filled densely from 1.
             If RawValues(Version) <> -1.7E+308 Then
-                Revision = Revision + 1
-                With Plot(Revision)
+                PointCount = PointCount + 1
+                With Plot(PointCount)
                     ' The point label is the case number, not the position in Plot.
                     .Text = Version.ToString
                     .W = 1
@@ -78,27 +78,27 @@ Partial Friend NotInheritable Class ActiveSetSolver
                     .Group = 1
                     Select Case Section
                         Case 2
-                            Plot(Revision).Y = RawValues(Version)
+                            Plot(PointCount).Y = RawValues(Version)
                             ' This plot uses the case number itself as X.
-                            Plot(Revision).X = Version
+                            Plot(PointCount).X = Version
                         Case 4
-                            Plot(Revision).Y = RawValues(Version)
-                            Plot(Revision).X = MarkerArray(Version)
+                            Plot(PointCount).Y = RawValues(Version)
+                            Plot(PointCount).X = MarkerArray(Version)
                         Case 5
                             ' Row must be set before GetRowValue, which reads the value at that
                             ' row.
                             ArgumentArray(ColumnIndex).Row = Version
-                            Plot(Revision).Y = RawValues(Version)
-                            Plot(Revision).X = ExportHelpers.GetRowValue(ArgumentArray(ColumnIndex))
+                            Plot(PointCount).Y = RawValues(Version)
+                            Plot(PointCount).X = ExportHelpers.GetRowValue(ArgumentArray(ColumnIndex))
                     End Select
                 End With
             End If
         Next Version
         AppHelpers.Tick()
-        If Revision > 0 Then
+        If PointCount > 0 Then
             ' Plot was sized for every row. NumRows is cut to the points actually filled, and
             ' nothing is shown when every case is missing.
-            D.NumRows = Revision
+            D.NumRows = PointCount
             ChartHelpers.ShowScatterPlot(D, Plot, Dimension, Headers, Entries(Plot_Index).List(0), Panel)
         End If
     End Sub

@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Dpi As Integer
     Private DateText As String
     Private Version As Integer
-    Private Revision As Integer
+    Private PointCount As Integer
     Private Author As String
     Private Company As String
     Private ArgIndex As Integer
