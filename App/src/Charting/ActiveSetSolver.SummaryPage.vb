@@ -32,14 +32,14 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' Re-dimensioning on every pass clears both limits, so when ShowInterval is not
             ' positive the limit cells are empty rather than carrying over the previous group's
             ' values.
-            ReDim Sheets(2)
+            ReDim GroupLimits(2)
             If ShowInterval > 0 Then
                 ' Limits are the mean plus or minus BottomMargin times the group multiplier. For
                 ' example, mean 10, margin 2 and multiplier 1.5 give 7 to 13.
-                Sheets(1) = Means(CharCode) - BottomMargin * Multipliers(CharCode)
-                Sheets(2) = Means(CharCode) + BottomMargin * Multipliers(CharCode)
+                GroupLimits(1) = Means(CharCode) - BottomMargin * Multipliers(CharCode)
+                GroupLimits(2) = Means(CharCode) + BottomMargin * Multipliers(CharCode)
             End If
-            ReportPrinter.WriteCell(Items(CharCode), 0, Means(CharCode), Alignment2, Multipliers(CharCode), Alignment2, Sheets(1), Alignment2, Sheets(2), Alignment2, HeData)
+            ReportPrinter.WriteCell(Items(CharCode), 0, Means(CharCode), Alignment2, Multipliers(CharCode), Alignment2, GroupLimits(1), Alignment2, GroupLimits(2), Alignment2, HeData)
         Next
         ReportPrinter.Commit(HeData)
 

@@ -180,7 +180,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Perimeter As Double
     Private Payload As Object()
     Private Extras As Object()
-    Private Sheets As Object()
+    Private GroupLimits As Object()
     Private Matrix As Double(,)
     Private Grid As Double(,)
     Private Titles As String()
