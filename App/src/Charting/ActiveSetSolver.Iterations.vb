@@ -195,16 +195,16 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReportPrinter.Commit(HeData)
         ' Index 0 is unused. Only the first four items are shown; slots beyond GroupCount stay
         ' Nothing and print as empty cells.
-        ReDim Payload(4)
+        ReDim HeaderItems(4)
         For ColumnIndex = 1 To 4
             If ColumnIndex <= GroupCount Then
-                Payload(ColumnIndex) = Items(ColumnIndex)
+                HeaderItems(ColumnIndex) = Items(ColumnIndex)
             End If
         Next ColumnIndex
 
         ReportPrinter.ApplyTabsToSelection(Rulers(4), HeData)
         ReportPrinter.WriteCell(StringTable2.GetText(807781), 0, Labels(30), 0, "", 0, HeData)
-        ReportPrinter.WriteCell(Labels(28), 0, Labels(32), 0, Labels(32), 0, Payload(1), 0, Payload(2), 0, Payload(3), 0, Payload(4), 0, HeData)
+        ReportPrinter.WriteCell(Labels(28), 0, Labels(32), 0, Labels(32), 0, HeaderItems(1), 0, HeaderItems(2), 0, HeaderItems(3), 0, HeaderItems(4), 0, HeData)
         ReportPrinter.SetPosition(HeData, 0, 0)
         ReportPrinter.AddSection(144, 13, RowCount, SectionList)
 

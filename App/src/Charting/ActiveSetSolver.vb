@@ -178,7 +178,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Headers As String()
     Private Area As Double
     Private Perimeter As Double
-    Private Payload As Object()
+    Private HeaderItems As Object()
     Private Extras As Object()
     Private GroupLimits As Object()
     Private Matrix As Double(,)
