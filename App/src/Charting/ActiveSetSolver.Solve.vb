@@ -101,9 +101,9 @@ NextIteration:
 
         AppHelpers.Tick()
 
-        ColorIndex += 1
+        IterationCount += 1
 
-        RichTextHelper.AppendNote(Panel.RichTextBox_Notes, ReportSettings.Messages(589) & StringTable2.GetText(50052) & CStr(ColorIndex))
+        RichTextHelper.AppendNote(Panel.RichTextBox_Notes, ReportSettings.Messages(589) & StringTable2.GetText(50052) & CStr(IterationCount))
 
         AppHelpers.Tick()
 
@@ -237,13 +237,13 @@ RebuildMatrix:
                         ReportPrinter.WriteCell(Labels(22), 0, HeData)
                         ReportPrinter.Commit(HeData)
                     End If
-                    ColorIndex -= 1
+                    IterationCount -= 1
                     Return
                 End If
 
                 ' Stop once the iteration count passes Marker.
-                If ColorIndex > Marker Then
-                    ColorIndex -= 1
+                If IterationCount > Marker Then
+                    IterationCount -= 1
                     If Mode2 <> 1 Then
                         Return
                     End If

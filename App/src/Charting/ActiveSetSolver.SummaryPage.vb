@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         If Minimum < 0 Then Minimum = 0
         ReportPrinter.WriteCell(Labels(37), 0, FormatHelpers.FormatNumber(Minimum, StringTable2.GetText(802553)), Alignment2, HeData)
 
-        ReportPrinter.WriteCell(Labels(7), 0, ColorIndex, 0, HeData)
+        ReportPrinter.WriteCell(Labels(7), 0, IterationCount, 0, HeData)
         ReportPrinter.WriteCell(StringTable2.GetText(824292), 0, HeData)
         ReportPrinter.WriteCell(Caption2, 0, HeData)
         ReportPrinter.Commit(HeData)

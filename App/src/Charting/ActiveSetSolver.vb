@@ -104,7 +104,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Dimension As Integer
     Private Section As Integer
     Private Ordinate As Double
-    Private ColorIndex As Integer
+    Private IterationCount As Integer
     Private LastIndex As Integer
     Private Caption2 As String
     Private HeaderText As String
