@@ -241,8 +241,8 @@ RebuildMatrix:
                     Return
                 End If
 
-                ' Stop once the iteration count passes Marker.
-                If IterationCount > Marker Then
+                ' Stop once the iteration count passes MaxIterations.
+                If IterationCount > MaxIterations Then
                     IterationCount -= 1
                     If Mode2 <> 1 Then
                         Return

@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Reference As Integer
     Private Sequence As Integer
     Private Mode2 As Integer
-    Private Marker As Integer
+    Private MaxIterations As Integer
     Private Message As String
     Private Smoothing As Double
     Private Decay As Double
