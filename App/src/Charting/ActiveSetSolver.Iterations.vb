@@ -228,7 +228,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             WriteSummaryTable()
         End If
 
-        ReportPrinter.WriteCell(IterationCount, Alignment2, RangeStart, Alignment2, Gain, Alignment2, Extras(1), Alignment2, Extras(2), Alignment2, Extras(3), Alignment2, Extras(4), Alignment2, HeData)
+        ReportPrinter.WriteCell(IterationCount, Alignment2, RangeStart, Alignment2, MarquardtLambda, Alignment2, Extras(1), Alignment2, Extras(2), Alignment2, Extras(3), Alignment2, Extras(4), Alignment2, HeData)
 
     End Sub
 #End Region

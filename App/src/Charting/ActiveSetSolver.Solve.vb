@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 NextIteration:
 
-        Gain = Decay * Gain / Damping
+        MarquardtLambda = Decay * MarquardtLambda / Damping
 
         AppHelpers.Tick()
 
@@ -109,7 +109,7 @@ NextIteration:
 
         'set up the variables
         For CharCode = 1 To SecondCode
-            ' Keep an undamped copy so a failed trial can rebuild with a larger Gain without
+            ' Keep an undamped copy so a failed trial can rebuild with a larger MarquardtLambda without
             ' repeating the row passes.
             Forecasts(CharCode) = Errors(CharCode)
         Next
@@ -144,9 +144,9 @@ RebuildMatrix:
         For CharCode = 1 To GroupCount
             ' Diagonal position in the packed layout; CharCode 3 gives 6.
             SampleCount = CInt(CharCode * (CharCode + 1) / 2)
-            ' Damp only the diagonal: for example Forecasts 4, Gain 0.5, Smoothing 1 gives
+            ' Damp only the diagonal: for example Forecasts 4, MarquardtLambda 0.5, Smoothing 1 gives
             ' 4*1.5+0.5=6.5.
-            Errors(SampleCount) = Forecasts(SampleCount) * (1 + Gain) + Smoothing * Gain
+            Errors(SampleCount) = Forecasts(SampleCount) * (1 + MarquardtLambda) + Smoothing * MarquardtLambda
             Targets(CharCode) = -Residuals(CharCode)
 
             If CharCode > 1 Then
@@ -164,7 +164,7 @@ RebuildMatrix:
 
         AppHelpers.Tick()
 
-        ' A failed decomposition falls through to a larger Gain and another try.
+        ' A failed decomposition falls through to a larger MarquardtLambda and another try.
         If Columns <> 0 Then
             If Mode2 = 1 Then
                 If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
@@ -185,7 +185,7 @@ RebuildMatrix:
                 Width += Residuals(CharCode) * Targets(CharCode) 'projection onto gradient vector
             Next
 
-            ' A positive projection skips the step and goes on to raise Gain.
+            ' A positive projection skips the step and goes on to raise MarquardtLambda.
             If Width <= 0.0 Then
                 Ordinate = 1.0
                 YPosition = Ordinate
@@ -295,11 +295,11 @@ RebuildMatrix:
             End If
         End If
 
-        Gain *= Damping
+        MarquardtLambda *= Damping
 
-        ' A Gain of zero could never grow by multiplying, so restart it at Radius.
-        If Gain <= 0.0 Then
-            Gain = Radius
+        ' A MarquardtLambda of zero could never grow by multiplying, so restart it at Radius.
+        If MarquardtLambda <= 0.0 Then
+            MarquardtLambda = Radius
         End If
 
         GoTo RebuildMatrix

@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Smoothing As Double
     Private Decay As Double
     Private Damping As Double
-    Private Gain As Double
+    Private MarquardtLambda As Double
     Private Suffix2 As String
     Private OutputPrefix As String
     Private ColumnIndex2 As Integer
