@@ -269,7 +269,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	Private Sub ComputeSummary()
 
 
-		RangeEnd = 0.0
+		ResidualSS = 0.0
 		Columns = 0
 		ParseLabels()
 
@@ -294,7 +294,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 				FirstCode = FirstCode + 1
 
-				RangeEnd = RangeEnd + CurrentResidual * CurrentResidual
+				ResidualSS = ResidualSS + CurrentResidual * CurrentResidual
 
 				RightMargin = CDbl(RightMargin + Cells(ColumnIndex2))
 

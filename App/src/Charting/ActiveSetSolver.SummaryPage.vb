@@ -45,10 +45,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
         ReportPrinter.WriteCell(Labels(6), 0, Items(0) & StringTable2.GetText(519221) & Suffix2, 0, HeData)
 
-        ' Derived from the totals. For example, SumOfSquares 100, BaseCount 60 and RangeEnd 30
+        ' Derived from the totals. For example, SumOfSquares 100, BaseCount 60 and ResidualSS 30
         ' give Average 40, Maximum 30 and Minimum 0.5. A negative result is shown as 0.
         Average = SumOfSquares - BaseCount
-        Maximum = SumOfSquares - RangeEnd - Average
+        Maximum = SumOfSquares - ResidualSS - Average
         Minimum = Maximum / BaseCount
         If Minimum < 0 Then Minimum = 0
         ReportPrinter.WriteCell(Labels(37), 0, FormatHelpers.FormatNumber(Minimum, StringTable2.GetText(802553)), Alignment2, HeData)
@@ -73,11 +73,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ReportPrinter.WriteCell(Labels(39), 0, 1, Alignment2, Average, Alignment2, Average, Alignment2, HeData)
             ' Each mean square is the sum of squares divided by the degrees of freedom in the same
             ' row.
-            ReportPrinter.WriteCell(Labels(43), 0, GroupCount, Alignment2, SumOfSquares - RangeEnd, Alignment2, (SumOfSquares - RangeEnd) / GroupCount, Alignment2, HeData)
+            ReportPrinter.WriteCell(Labels(43), 0, GroupCount, Alignment2, SumOfSquares - ResidualSS, Alignment2, (SumOfSquares - ResidualSS) / GroupCount, Alignment2, HeData)
             ' This row is skipped for a single group so that its mean square never divides by
             ' zero.
             If GroupCount - 1 > 0 Then ReportPrinter.WriteCell(Labels(46), 0, GroupCount - 1, Alignment2, Maximum, Alignment2, Maximum / (GroupCount - 1), Alignment2, HeData)
-            If FirstCode - GroupCount > 0 Then ReportPrinter.WriteCell(Labels(45), 0, FirstCode - GroupCount, Alignment2, RangeEnd, Alignment2, RangeEnd / (FirstCode - GroupCount), Alignment2, HeData)
+            If FirstCode - GroupCount > 0 Then ReportPrinter.WriteCell(Labels(45), 0, FirstCode - GroupCount, Alignment2, ResidualSS, Alignment2, ResidualSS / (FirstCode - GroupCount), Alignment2, HeData)
             ReportPrinter.WriteCell(Labels(47), 0, FirstCode - 1, Alignment2, BaseCount, Alignment2, HeData)
             ReportPrinter.WriteCell(Labels(44), 0, FirstCode, Alignment2, SumOfSquares, Alignment2, HeData)
             ReportPrinter.Commit(HeData)

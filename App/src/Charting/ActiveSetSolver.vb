@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Intercept As Double
     Private IsCollecting As Integer
     Private RangeStart As Double
-    Private RangeEnd As Double
+    Private ResidualSS As Double
     Private FirstCode As Integer
     Private SecondCode As Integer
     Private ThirdCode As Integer
