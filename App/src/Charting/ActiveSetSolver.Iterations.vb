@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' This is a residual variance. For FirstCode = 20, GroupCount = 3 and Mode = 1 the
             ' divisor is 18. A zero or negative divisor gives 0 instead of a division error.
             If FirstCode - GroupCount + Mode > 0 Then
-                Offset = RangeStart / (FirstCode - GroupCount + Mode)
+                Offset = PreviousResidualSS / (FirstCode - GroupCount + Mode)
             Else
                 Offset = 0
             End If
@@ -228,7 +228,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             WriteSummaryTable()
         End If
 
-        ReportPrinter.WriteCell(IterationCount, Alignment2, RangeStart, Alignment2, MarquardtLambda, Alignment2, Extras(1), Alignment2, Extras(2), Alignment2, Extras(3), Alignment2, Extras(4), Alignment2, HeData)
+        ReportPrinter.WriteCell(IterationCount, Alignment2, PreviousResidualSS, Alignment2, MarquardtLambda, Alignment2, Extras(1), Alignment2, Extras(2), Alignment2, Extras(3), Alignment2, Extras(4), Alignment2, HeData)
 
     End Sub
 #End Region

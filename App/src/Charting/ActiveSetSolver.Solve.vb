@@ -29,7 +29,7 @@ NextIteration:
         AppHelpers.Tick()
 
         ' Keep the last objective so the trial point can be compared with it.
-        RangeStart = ResidualSS
+        PreviousResidualSS = ResidualSS
 
         WriteResultTable()
 
@@ -264,7 +264,7 @@ RebuildMatrix:
 
                 ' The objective improved: pin parameters now within Radius of a limit and start a
                 ' new outer iteration.
-                If ResidualSS < RangeStart Then
+                If ResidualSS < PreviousResidualSS Then
                     For CharCode = 1 To GroupCount
                         If Baselines(CharCode) > 0.0 Then
                             If Means(CharCode) - Samples(CharCode) <= Radius * (Math.Abs(Samples(CharCode)) + Radius) Then

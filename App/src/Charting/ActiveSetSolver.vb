@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Phase As Integer
     Private Intercept As Double
     Private IsCollecting As Integer
-    Private RangeStart As Double
+    Private PreviousResidualSS As Double
     Private ResidualSS As Double
     Private FirstCode As Integer
     Private SecondCode As Integer
