@@ -45,16 +45,16 @@ Partial Friend NotInheritable Class ActiveSetSolver
             End If
             ' This must be reset before the call; a nonzero value afterwards takes the all-zero
             ' branch below.
-            Columns = 0
+            DecompositionFailed = 0
             Call CurveFitMath.CholeskyDecompose(GroupCount, _
-                                                Columns, _
+                                                DecompositionFailed, _
                                                 Height, _
                                                 Baselines, _
                                                 Errors)
             ' ReDim leaves Matrix all zeros, which is what the failed-decomposition branch
             ' reports.
             ReDim Matrix(GroupCount, GroupCount)
-            If Columns <> 0 Then
+            If DecompositionFailed <> 0 Then
                 For CharCode = 1 To GroupCount
                     Multipliers(CharCode) = 0
                 Next CharCode

@@ -270,7 +270,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 
 		ResidualSS = 0.0
-		Columns = 0
+		DecompositionFailed = 0
 		ParseLabels()
 
 		FirstCode = 0

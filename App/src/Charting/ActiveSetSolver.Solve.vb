@@ -159,13 +159,13 @@ RebuildMatrix:
             End If
         Next
 
-        Columns = 0
-        CurveFitMath.CholeskyDecompose(GroupCount, Columns, Height, Baselines, Errors)
+        DecompositionFailed = 0
+        CurveFitMath.CholeskyDecompose(GroupCount, DecompositionFailed, Height, Baselines, Errors)
 
         AppHelpers.Tick()
 
         ' A failed decomposition falls through to a larger MarquardtLambda and another try.
-        If Columns <> 0 Then
+        If DecompositionFailed <> 0 Then
             If Mode2 = 1 Then
                 If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                     WriteSummaryTable()
@@ -257,7 +257,7 @@ RebuildMatrix:
 
                 ComputeSummary()
 
-                If Columns <> 0 Then
+                If DecompositionFailed <> 0 Then
                     Message = ReportSettings.Messages(590)
                     Return
                 End If

@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private YPosition As Double
     Private Width As Double
     Private Height As Double
-    Private Columns As Integer
+    Private DecompositionFailed As Integer
     Private Rows As Integer
     Private SampleCount As Integer
     Private CurrentResidual As Double
