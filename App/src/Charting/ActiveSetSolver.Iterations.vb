@@ -22,9 +22,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ' The parentheses pass Ceiling by value, so the call cannot change the field.
         Call MatrixPrinter.InvertGaussJordan(Grid, GroupCount, Scale, (Ceiling))
 
-        ' Only the first SecondCode packed entries are copied, so Forecasts itself is never handed
+        ' Only the first PackedSize packed entries are copied, so Forecasts itself is never handed
         ' to the Cholesky routines.
-        For CharCode = 1 To SecondCode
+        For CharCode = 1 To PackedSize
             Errors(CharCode) = Forecasts(CharCode)
         Next CharCode
         ' With too few rows for the parameters, Offset = -1 and every multiplier is set to -9999
@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                     Next CharCode
                     Targets(ColumnCount) = 1
                     Call CurveFitMath.CholeskySolve(GroupCount, _
-                                                    SecondCode, _
+                                                    PackedSize, _
                                                     Height, _
                                                     Baselines, _
                                                     Errors, _

@@ -6,10 +6,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ThirdCode = 10
 
         ' Size of a packed symmetric matrix; GroupCount 3 gives 6. Arrays are used from index 1.
-        SecondCode = CInt(GroupCount * (GroupCount + 1) / 2)
+        PackedSize = CInt(GroupCount * (GroupCount + 1) / 2)
 
-        Errors = New Double(SecondCode) {}
-        Forecasts = New Double(SecondCode) {}
+        Errors = New Double(PackedSize) {}
+        Forecasts = New Double(PackedSize) {}
 
         Targets = New Double(GroupCount) {}
         Residuals = New Double(GroupCount) {}
@@ -35,7 +35,7 @@ NextIteration:
 
         Residuals = New Double(GroupCount) {}
 
-        Errors = New Double(SecondCode) {}
+        Errors = New Double(PackedSize) {}
 
         ParseLabels()
 
@@ -108,7 +108,7 @@ NextIteration:
         AppHelpers.Tick()
 
         'set up the variables
-        For CharCode = 1 To SecondCode
+        For CharCode = 1 To PackedSize
             ' Keep an undamped copy so a failed trial can rebuild with a larger MarquardtLambda without
             ' repeating the row passes.
             Forecasts(CharCode) = Errors(CharCode)
@@ -173,7 +173,7 @@ RebuildMatrix:
                 ReportPrinter.WriteCell(Labels(48), 0, HeData)
             End If
         Else
-            CurveFitMath.CholeskySolve(GroupCount, SecondCode, Height, Baselines, Errors, Targets)
+            CurveFitMath.CholeskySolve(GroupCount, PackedSize, Height, Baselines, Errors, Targets)
             AppHelpers.Tick()
 
             Width = 0.0

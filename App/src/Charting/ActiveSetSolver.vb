@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private PreviousResidualSS As Double
     Private ResidualSS As Double
     Private FirstCode As Integer
-    Private SecondCode As Integer
+    Private PackedSize As Integer
     Private ThirdCode As Integer
     Private Mode As Integer
     Private Flags As Integer
