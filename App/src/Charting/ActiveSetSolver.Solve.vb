@@ -176,17 +176,17 @@ RebuildMatrix:
             CurveFitMath.CholeskySolve(GroupCount, PackedSize, Height, Baselines, Errors, Targets)
             AppHelpers.Tick()
 
-            Width = 0.0
+            GradientProjection = 0.0
             For CharCode = 1 To GroupCount
                 ' Only free parameters (Baselines = 1) take a step.
                 If Baselines(CharCode) <> 1 Then
                     Targets(CharCode) = 0.0
                 End If
-                Width += Residuals(CharCode) * Targets(CharCode) 'projection onto gradient vector
+                GradientProjection += Residuals(CharCode) * Targets(CharCode) 'projection onto gradient vector
             Next
 
             ' A positive projection skips the step and goes on to raise MarquardtLambda.
-            If Width <= 0.0 Then
+            If GradientProjection <= 0.0 Then
                 Ordinate = 1.0
                 YPosition = Ordinate
 

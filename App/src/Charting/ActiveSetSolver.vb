@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private SectionIndex As Integer
     Private XPosition As Double
     Private YPosition As Double
-    Private Width As Double
+    Private GradientProjection As Double
     Private Height As Double
     Private DecompositionFailed As Integer
     Private Rows As Integer
