@@ -188,9 +188,9 @@ RebuildMatrix:
             ' A positive projection skips the step and goes on to raise MarquardtLambda.
             If GradientProjection <= 0.0 Then
                 Ordinate = 1.0
-                YPosition = Ordinate
+                StepFraction = Ordinate
 
-                ' Shrink the step fraction YPosition to the nearest bound any moving parameter
+                ' Shrink the step fraction StepFraction to the nearest bound any moving parameter
                 ' would reach, so Means never leaves its limits.
                 For CharCode = 1 To GroupCount
                     If Targets(CharCode) < 0.0 Then
@@ -198,25 +198,25 @@ RebuildMatrix:
                     ElseIf Targets(CharCode) > 0.0 Then
                         XPosition = (Offsets(CharCode) - Weights(CharCode)) / Targets(CharCode) 'dist from LB
                     End If
-                    If Targets(CharCode) <> 0.0 AndAlso YPosition >= XPosition Then 'We WANT >= to safely force elimination
-                        YPosition = XPosition
+                    If Targets(CharCode) <> 0.0 AndAlso StepFraction >= XPosition Then 'We WANT >= to safely force elimination
+                        StepFraction = XPosition
                     End If
                 Next
 
-                If YPosition < Ordinate Then
+                If StepFraction < Ordinate Then
                     If Mode2 = 1 Then
                         If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                             WriteSummaryTable()
                         End If
 
-                        ReportPrinter.WriteCell(StringTable2.GetText(824190) & CStr(CSng(YPosition)) & StringTable2.GetText(824231), 0, HeData)
+                        ReportPrinter.WriteCell(StringTable2.GetText(824190) & CStr(CSng(StepFraction)) & StringTable2.GetText(824231), 0, HeData)
                     End If
                 End If
 
                 SectionIndex = 0
                 For CharCode = 1 To GroupCount
                     If Baselines(CharCode) <> 0.0 Then
-                        Means(CharCode) = Weights(CharCode) + YPosition * Targets(CharCode)
+                        Means(CharCode) = Weights(CharCode) + StepFraction * Targets(CharCode)
                         ' Comparing in single precision after adding ThirdCode treats a move too
                         ' small to show at that size as no move; such a parameter is reset to its
                         ' base value and counted.

@@ -28,7 +28,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private LineCount As Integer
     Private SectionIndex As Integer
     Private XPosition As Double
-    Private YPosition As Double
+    Private StepFraction As Double
     Private GradientProjection As Double
     Private Height As Double
     Private DecompositionFailed As Integer
