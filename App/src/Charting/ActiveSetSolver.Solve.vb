@@ -194,12 +194,12 @@ RebuildMatrix:
                 ' would reach, so Means never leaves its limits.
                 For CharCode = 1 To GroupCount
                     If Targets(CharCode) < 0.0 Then
-                        XPosition = (Samples(CharCode) - Weights(CharCode)) / Targets(CharCode) 'dist from UB
+                        BoundStepFraction = (Samples(CharCode) - Weights(CharCode)) / Targets(CharCode) 'dist from UB
                     ElseIf Targets(CharCode) > 0.0 Then
-                        XPosition = (Offsets(CharCode) - Weights(CharCode)) / Targets(CharCode) 'dist from LB
+                        BoundStepFraction = (Offsets(CharCode) - Weights(CharCode)) / Targets(CharCode) 'dist from LB
                     End If
-                    If Targets(CharCode) <> 0.0 AndAlso StepFraction >= XPosition Then 'We WANT >= to safely force elimination
-                        StepFraction = XPosition
+                    If Targets(CharCode) <> 0.0 AndAlso StepFraction >= BoundStepFraction Then 'We WANT >= to safely force elimination
+                        StepFraction = BoundStepFraction
                     End If
                 Next
 

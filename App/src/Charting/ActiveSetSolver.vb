@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private EndIndex As Integer
     Private LineCount As Integer
     Private SectionIndex As Integer
-    Private XPosition As Double
+    Private BoundStepFraction As Double
     Private StepFraction As Double
     Private GradientProjection As Double
     Private Height As Double
