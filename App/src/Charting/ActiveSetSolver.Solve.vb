@@ -187,8 +187,8 @@ RebuildMatrix:
 
             ' A positive projection skips the step and goes on to raise MarquardtLambda.
             If GradientProjection <= 0.0 Then
-                Ordinate = 1.0
-                StepFraction = Ordinate
+                FullStep = 1.0
+                StepFraction = FullStep
 
                 ' Shrink the step fraction StepFraction to the nearest bound any moving parameter
                 ' would reach, so Means never leaves its limits.
@@ -203,7 +203,7 @@ RebuildMatrix:
                     End If
                 Next
 
-                If StepFraction < Ordinate Then
+                If StepFraction < FullStep Then
                     If Mode2 = 1 Then
                         If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                             WriteSummaryTable()

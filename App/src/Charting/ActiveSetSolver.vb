@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private RowCount As Integer
     Private Dimension As Integer
     Private Section As Integer
-    Private Ordinate As Double
+    Private FullStep As Double
     Private IterationCount As Integer
     Private LastIndex As Integer
     Private Caption2 As String
