@@ -213,7 +213,7 @@ RebuildMatrix:
                     End If
                 End If
 
-                SectionIndex = 0
+                UnmovedCount = 0
                 For CharCode = 1 To GroupCount
                     If Baselines(CharCode) <> 0.0 Then
                         Means(CharCode) = Weights(CharCode) + StepFraction * Targets(CharCode)
@@ -222,13 +222,13 @@ RebuildMatrix:
                         ' base value and counted.
                         If CSng(Means(CharCode)) + ThirdCode = CSng(Weights(CharCode)) + ThirdCode Then
                             Means(CharCode) = Weights(CharCode)
-                            SectionIndex += 1
+                            UnmovedCount += 1
                         End If
                     End If
                 Next
 
                 ' Enough parameters stopped moving, so the fit has converged.
-                If SectionIndex = GroupCount - Mode Then
+                If UnmovedCount = GroupCount - Mode Then
                     If Mode2 = 1 Then
                         If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount - 1 Then
                             WriteSummaryTable()

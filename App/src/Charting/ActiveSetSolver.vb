@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private RowState As Integer
     Private EndIndex As Integer
     Private LineCount As Integer
-    Private SectionIndex As Integer
+    Private UnmovedCount As Integer
     Private BoundStepFraction As Double
     Private StepFraction As Double
     Private GradientProjection As Double
