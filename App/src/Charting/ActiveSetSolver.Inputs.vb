@@ -129,15 +129,15 @@ Partial Friend NotInheritable Class ActiveSetSolver
                     Delta = Means(PosX)
                     If CenterValue <> -1.7E+308 Then
                         ' Forward-difference step scaled to the size of the value, e.g. Threshold
-                        ' 0.001 and Delta 2 give Bias 0.001 * 2.001 = 0.002001. Adding Threshold
+                        ' 0.001 and Delta 2 give DifferenceStep 0.001 * 2.001 = 0.002001. Adding Threshold
                         ' inside keeps the step non-zero when Delta is 0.
-                        Bias = Threshold * (Math.Abs(Delta) + Threshold)
-                        Means(PosX) = Means(PosX) + Bias
+                        DifferenceStep = Threshold * (Math.Abs(Delta) + Threshold)
+                        Means(PosX) = Means(PosX) + DifferenceStep
                         ComputeSeriesResult()
                         If Extent <> -1.7E+308 Then
                             ' Derivative of the result with respect to this value. It stays 0 when
                             ' either evaluation returns the missing sentinel.
-                            Residuals(PosX) = (Extent - CenterValue) / Bias
+                            Residuals(PosX) = (Extent - CenterValue) / DifferenceStep
                         End If
                     End If
                     ' Restore the original value so the next derivative is taken around the

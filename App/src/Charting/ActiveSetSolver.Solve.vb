@@ -64,9 +64,9 @@ NextIteration:
 
                     ' The step grows with the parameter's size: Threshold 0.001 and Slope 2 give
                     ' 0.001*2.001=0.002001.
-                    Bias = Threshold * (Math.Abs(Slope) + Threshold)
+                    DifferenceStep = Threshold * (Math.Abs(Slope) + Threshold)
 
-                    Means(Phase) = Means(Phase) + Bias
+                    Means(Phase) = Means(Phase) + DifferenceStep
 
                     ParseLabels()
                     ProcessRow()
@@ -74,7 +74,7 @@ NextIteration:
                     If RawValues(CurrentIndex) <> -1.7E+308 And Math.Abs(Intercept) <> Ratio Then
                         ' Forward-difference slope of this row with respect to the parameter; rows
                         ' marked -1.7E+308 or with magnitude Ratio keep the earlier value.
-                        Multipliers(Phase) = (Intercept - CurrentResidual) / Bias
+                        Multipliers(Phase) = (Intercept - CurrentResidual) / DifferenceStep
                     End If
                     ' Restore the parameter before the next one is perturbed.
                     Means(Phase) = Slope

@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Repeat As Integer
     Private Gap As Double
     Private Ratio As Double
-    Private Bias As Double
+    Private DifferenceStep As Double
     Private Threshold As Double
     Private Delta As Double
     Private CenterValue As Double
