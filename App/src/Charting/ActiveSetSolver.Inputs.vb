@@ -128,10 +128,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
                     CenterValue = Extent
                     Delta = Means(PosX)
                     If CenterValue <> -1.7E+308 Then
-                        ' Forward-difference step scaled to the size of the value, e.g. Threshold
-                        ' 0.001 and Delta 2 give DifferenceStep 0.001 * 2.001 = 0.002001. Adding Threshold
+                        ' Forward-difference step scaled to the size of the value, e.g. RelativeStep
+                        ' 0.001 and Delta 2 give DifferenceStep 0.001 * 2.001 = 0.002001. Adding RelativeStep
                         ' inside keeps the step non-zero when Delta is 0.
-                        DifferenceStep = Threshold * (Math.Abs(Delta) + Threshold)
+                        DifferenceStep = RelativeStep * (Math.Abs(Delta) + RelativeStep)
                         Means(PosX) = Means(PosX) + DifferenceStep
                         ComputeSeriesResult()
                         If Extent <> -1.7E+308 Then

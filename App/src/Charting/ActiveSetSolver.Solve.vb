@@ -50,7 +50,7 @@ NextIteration:
             ProcessRow()
         Next
 
-        Threshold = ThirdCode * Math.Sqrt(Radius)
+        RelativeStep = ThirdCode * Math.Sqrt(Radius)
         For CurrentIndex = 1 To LastIndex
             If CurrentIndex Mod 1000 = 0 Then
                 AppHelpers.Tick()
@@ -62,9 +62,9 @@ NextIteration:
                 If Baselines(Phase) <> 0.0 Then
                     Slope = Means(Phase)
 
-                    ' The step grows with the parameter's size: Threshold 0.001 and Slope 2 give
+                    ' The step grows with the parameter's size: RelativeStep 0.001 and Slope 2 give
                     ' 0.001*2.001=0.002001.
-                    DifferenceStep = Threshold * (Math.Abs(Slope) + Threshold)
+                    DifferenceStep = RelativeStep * (Math.Abs(Slope) + RelativeStep)
 
                     Means(Phase) = Means(Phase) + DifferenceStep
 

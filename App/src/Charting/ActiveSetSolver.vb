@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Gap As Double
     Private Ratio As Double
     Private DifferenceStep As Double
-    Private Threshold As Double
+    Private RelativeStep As Double
     Private Delta As Double
     Private CenterValue As Double
     Private Extent As Double
