@@ -37,7 +37,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private CurrentResidual As Double
     Private Slope As Double
     Private Phase As Integer
-    Private Intercept As Double
+    Private UnperturbedRowValue As Double
     Private IsCollecting As Integer
     Private PreviousResidualSS As Double
     Private ResidualSS As Double
