@@ -36,10 +36,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
                 Multipliers(CharCode) = -9999
             Next CharCode
         Else
-            ' This is a residual variance. For FirstCode = 20, GroupCount = 3 and Mode = 1 the
+            ' This is a residual variance. For UsedRowCount = 20, GroupCount = 3 and Mode = 1 the
             ' divisor is 18. A zero or negative divisor gives 0 instead of a division error.
-            If FirstCode - GroupCount + Mode > 0 Then
-                Offset = PreviousResidualSS / (FirstCode - GroupCount + Mode)
+            If UsedRowCount - GroupCount + Mode > 0 Then
+                Offset = PreviousResidualSS / (UsedRowCount - GroupCount + Mode)
             Else
                 Offset = 0
             End If
@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         End If
         ' Abs keeps this defined when Offset is the -1 singular marker; in that case Top = 1.
         Top = System.Math.Sqrt(System.Math.Abs(Offset))
-        ShowInterval = FirstCode - GroupCount + Mode
+        ShowInterval = UsedRowCount - GroupCount + Mode
 
         ' With no degrees of freedom the margin is 0, so both limits equal the center value.
         If ShowInterval > 0 Then

@@ -273,7 +273,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		DecompositionFailed = 0
 		ParseLabels()
 
-		FirstCode = 0
+		UsedRowCount = 0
 		SumOfSquares = 0.0#
 		RightMargin = 0.0#
 		' This setting makes ProcessRow fill MarkerArray during this pass. It is cleared
@@ -292,7 +292,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			'If everything is OK, add the residual and the Y value to the sums.
 			If RowState = 0 And Math.Abs(CurrentResidual) <> Ratio Then
 
-				FirstCode = FirstCode + 1
+				UsedRowCount = UsedRowCount + 1
 
 				ResidualSS = ResidualSS + CurrentResidual * CurrentResidual
 
@@ -309,9 +309,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		' This is the corrected sum of squares, Σy² − (Σy)²/n. For y = 1, 2, 3 it gives 14 − 36/3
 		' = 2. With no valid rows, BaseCount keeps its previous value and no division by zero
 		' happens.
-		If FirstCode > 0 Then
+		If UsedRowCount > 0 Then
 			'Corrected sum of squares.
-			BaseCount = SumOfSquares - RightMargin * RightMargin / FirstCode
+			BaseCount = SumOfSquares - RightMargin * RightMargin / UsedRowCount
 
 
 		End If

@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
         ComputeSummary()
 
-        If FirstCode < GroupCount Then
+        If UsedRowCount < GroupCount Then
             Message = ReportSettings.Messages(588)
             Return
         End If

@@ -58,9 +58,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReportPrinter.WriteCell(Caption2, 0, HeData)
         ReportPrinter.Commit(HeData)
 
-        ' The variance table is written only when FirstCode exceeds GroupCount, which keeps its
+        ' The variance table is written only when UsedRowCount exceeds GroupCount, which keeps its
         ' residual degrees of freedom positive.
-        If FirstCode - GroupCount > 0 Then
+        If UsedRowCount - GroupCount > 0 Then
             ReportPrinter.ApplyTabsToSelection(Rulers(3), HeData)
             ReportPrinter.Commit(HeData)
             ReportPrinter.SetPosition(HeData, 1, 1)
@@ -77,9 +77,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' This row is skipped for a single group so that its mean square never divides by
             ' zero.
             If GroupCount - 1 > 0 Then ReportPrinter.WriteCell(Labels(46), 0, GroupCount - 1, Alignment2, Maximum, Alignment2, Maximum / (GroupCount - 1), Alignment2, HeData)
-            If FirstCode - GroupCount > 0 Then ReportPrinter.WriteCell(Labels(45), 0, FirstCode - GroupCount, Alignment2, ResidualSS, Alignment2, ResidualSS / (FirstCode - GroupCount), Alignment2, HeData)
-            ReportPrinter.WriteCell(Labels(47), 0, FirstCode - 1, Alignment2, BaseCount, Alignment2, HeData)
-            ReportPrinter.WriteCell(Labels(44), 0, FirstCode, Alignment2, SumOfSquares, Alignment2, HeData)
+            If UsedRowCount - GroupCount > 0 Then ReportPrinter.WriteCell(Labels(45), 0, UsedRowCount - GroupCount, Alignment2, ResidualSS, Alignment2, ResidualSS / (UsedRowCount - GroupCount), Alignment2, HeData)
+            ReportPrinter.WriteCell(Labels(47), 0, UsedRowCount - 1, Alignment2, BaseCount, Alignment2, HeData)
+            ReportPrinter.WriteCell(Labels(44), 0, UsedRowCount, Alignment2, SumOfSquares, Alignment2, HeData)
             ReportPrinter.Commit(HeData)
         End If
 

@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private IsCollecting As Integer
     Private PreviousResidualSS As Double
     Private ResidualSS As Double
-    Private FirstCode As Integer
+    Private UsedRowCount As Integer
     Private PackedSize As Integer
     Private ThirdCode As Integer
     Private Mode As Integer
