@@ -60,11 +60,11 @@ NextIteration:
 
             For Phase = 1 To GroupCount
                 If Baselines(Phase) <> 0.0 Then
-                    Slope = Means(Phase)
+                    UnperturbedParameter = Means(Phase)
 
-                    ' The step grows with the parameter's size: RelativeStep 0.001 and Slope 2 give
+                    ' The step grows with the parameter's size: RelativeStep 0.001 and UnperturbedParameter 2 give
                     ' 0.001*2.001=0.002001.
-                    DifferenceStep = RelativeStep * (Math.Abs(Slope) + RelativeStep)
+                    DifferenceStep = RelativeStep * (Math.Abs(UnperturbedParameter) + RelativeStep)
 
                     Means(Phase) = Means(Phase) + DifferenceStep
 
@@ -77,7 +77,7 @@ NextIteration:
                         Multipliers(Phase) = (UnperturbedRowValue - CurrentResidual) / DifferenceStep
                     End If
                     ' Restore the parameter before the next one is perturbed.
-                    Means(Phase) = Slope
+                    Means(Phase) = UnperturbedParameter
                 End If
             Next
 

@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Rows As Integer
     Private SampleCount As Integer
     Private CurrentResidual As Double
-    Private Slope As Double
+    Private UnperturbedParameter As Double
     Private Phase As Integer
     Private UnperturbedRowValue As Double
     Private IsCollecting As Integer
