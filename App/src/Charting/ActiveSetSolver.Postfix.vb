@@ -232,7 +232,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				End If
 			End If
 
-			Weights(CharCode) = Means(CharCode)
+			StepStartValues(CharCode) = Means(CharCode)
 		Next
 	End Sub
 End Class

@@ -115,7 +115,7 @@ NextIteration:
         Next
 
         For CharCode = 1 To GroupCount
-            Weights(CharCode) = Means(CharCode)
+            StepStartValues(CharCode) = Means(CharCode)
         Next
 
         For CharCode = 1 To GroupCount
@@ -194,9 +194,9 @@ RebuildMatrix:
                 ' would reach, so Means never leaves its limits.
                 For CharCode = 1 To GroupCount
                     If Targets(CharCode) < 0.0 Then
-                        BoundStepFraction = (Samples(CharCode) - Weights(CharCode)) / Targets(CharCode) 'dist from UB
+                        BoundStepFraction = (Samples(CharCode) - StepStartValues(CharCode)) / Targets(CharCode) 'dist from UB
                     ElseIf Targets(CharCode) > 0.0 Then
-                        BoundStepFraction = (Offsets(CharCode) - Weights(CharCode)) / Targets(CharCode) 'dist from LB
+                        BoundStepFraction = (Offsets(CharCode) - StepStartValues(CharCode)) / Targets(CharCode) 'dist from LB
                     End If
                     If Targets(CharCode) <> 0.0 AndAlso StepFraction >= BoundStepFraction Then 'We WANT >= to safely force elimination
                         StepFraction = BoundStepFraction
@@ -216,12 +216,12 @@ RebuildMatrix:
                 UnmovedCount = 0
                 For CharCode = 1 To GroupCount
                     If Baselines(CharCode) <> 0.0 Then
-                        Means(CharCode) = Weights(CharCode) + StepFraction * Targets(CharCode)
+                        Means(CharCode) = StepStartValues(CharCode) + StepFraction * Targets(CharCode)
                         ' Comparing in single precision after adding ThirdCode treats a move too
                         ' small to show at that size as no move; such a parameter is reset to its
                         ' base value and counted.
-                        If CSng(Means(CharCode)) + ThirdCode = CSng(Weights(CharCode)) + ThirdCode Then
-                            Means(CharCode) = Weights(CharCode)
+                        If CSng(Means(CharCode)) + ThirdCode = CSng(StepStartValues(CharCode)) + ThirdCode Then
+                            Means(CharCode) = StepStartValues(CharCode)
                             UnmovedCount += 1
                         End If
                     End If

@@ -188,7 +188,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Samples As Double()
     Private Captions As String()
     Private Means As Double()
-    Private Weights As Double()
+    Private StepStartValues As Double()
     Private Baselines As Double()
     Private Errors As Double()
     Private Forecasts As Double()
