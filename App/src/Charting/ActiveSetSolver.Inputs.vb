@@ -126,13 +126,13 @@ Partial Friend NotInheritable Class ActiveSetSolver
                 If Baselines(PosX) <> 0 Then
                     ComputeSeriesResult()
                     CenterValue = Extent
-                    Delta = Means(PosX)
+                    Delta = ParameterValues(PosX)
                     If CenterValue <> -1.7E+308 Then
                         ' Forward-difference step scaled to the size of the value, e.g. RelativeStep
                         ' 0.001 and Delta 2 give DifferenceStep 0.001 * 2.001 = 0.002001. Adding RelativeStep
                         ' inside keeps the step non-zero when Delta is 0.
                         DifferenceStep = RelativeStep * (Math.Abs(Delta) + RelativeStep)
-                        Means(PosX) = Means(PosX) + DifferenceStep
+                        ParameterValues(PosX) = ParameterValues(PosX) + DifferenceStep
                         ComputeSeriesResult()
                         If Extent <> -1.7E+308 Then
                             ' Derivative of the result with respect to this value. It stays 0 when
@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                     End If
                     ' Restore the original value so the next derivative is taken around the
                     ' unperturbed point.
-                    Means(PosX) = Delta
+                    ParameterValues(PosX) = Delta
                 End If
             Next PosX
 

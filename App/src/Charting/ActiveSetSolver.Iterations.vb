@@ -219,7 +219,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReDim Extras(4)
         For CharCode = 1 To GroupCount
             If CharCode <= 4 Then
-                Extras(CharCode) = Means(CharCode)
+                Extras(CharCode) = ParameterValues(CharCode)
             End If
         Next CharCode
 

@@ -197,27 +197,27 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			If Baselines(CharCode) <> 0 Then
 				Baselines(CharCode) = 1
 				Mode = Mode - 1
-				If Means(CharCode) <= Samples(CharCode) Then
+				If ParameterValues(CharCode) <= Samples(CharCode) Then
 					If Mode2 = 1 Then
 						If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
 							WriteSummaryTable()
 						End If
-						ReportPrinter.WriteCell(Items(CharCode) + StringTable2.GetText(824062) + CStr(CSng(Means(CharCode))) + StringTable2.GetText(819697) + CStr(CSng(Samples(CharCode))), 0, HeData)
+						ReportPrinter.WriteCell(Items(CharCode) + StringTable2.GetText(824062) + CStr(CSng(ParameterValues(CharCode))) + StringTable2.GetText(819697) + CStr(CSng(Samples(CharCode))), 0, HeData)
 					End If
-					Means(CharCode) = Samples(CharCode)
+					ParameterValues(CharCode) = Samples(CharCode)
 					Baselines(CharCode) = -2
 				End If
-				If Means(CharCode) >= Offsets(CharCode) Then
+				If ParameterValues(CharCode) >= Offsets(CharCode) Then
 					If Mode2 = 1 Then
 						If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
 							WriteSummaryTable()
 						End If
-						ReportPrinter.WriteCell(Items(CharCode) + StringTable2.GetText(824062) + CStr(CSng(Means(CharCode))) + StringTable2.GetText(819697) + CStr(CSng(Offsets(CharCode))), 0, HeData)
+						ReportPrinter.WriteCell(Items(CharCode) + StringTable2.GetText(824062) + CStr(CSng(ParameterValues(CharCode))) + StringTable2.GetText(819697) + CStr(CSng(Offsets(CharCode))), 0, HeData)
 					End If
 					' -2 means the lower bound was already hit. Reaching the upper bound as well
 					' fixes the parameter at flag 0.
 					If Baselines(CharCode) > -2 Then
-						Means(CharCode) = Offsets(CharCode)
+						ParameterValues(CharCode) = Offsets(CharCode)
 						Baselines(CharCode) = -1
 					Else
 						Baselines(CharCode) = 0
@@ -232,7 +232,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				End If
 			End If
 
-			StepStartValues(CharCode) = Means(CharCode)
+			StepStartValues(CharCode) = ParameterValues(CharCode)
 		Next
 	End Sub
 End Class

@@ -14,10 +14,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		For ErrorCount = 1 To FontSize
 			LengthValue = Len(Captions(Indexes(ErrorCount)))
 			' The first character of the caption is dropped and the leading number of the rest
-			' picks the Means entry, so every caption needs at least one character before that
+			' picks the ParameterValues entry, so every caption needs at least one character before that
 			' number.
 			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(Captions(Indexes(ErrorCount)), LengthValue - 1)))
-			Labels2(Indexes(ErrorCount)) = Trim(Means(LengthValue))
+			Labels2(Indexes(ErrorCount)) = Trim(ParameterValues(LengthValue))
 		Next ErrorCount
 
 		For ErrorCount = 1 To Dpi
@@ -260,7 +260,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		For ErrorCount = 1 To FontSize
 			LengthValue = Len(Captions(Indexes(ErrorCount)))
 			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(Captions(Indexes(ErrorCount)), LengthValue - 1)))
-			Labels2(Indexes(ErrorCount)) = Trim(Means(LengthValue))
+			Labels2(Indexes(ErrorCount)) = Trim(ParameterValues(LengthValue))
 
 		Next ErrorCount
 

@@ -60,13 +60,13 @@ NextIteration:
 
             For Phase = 1 To GroupCount
                 If Baselines(Phase) <> 0.0 Then
-                    UnperturbedParameter = Means(Phase)
+                    UnperturbedParameter = ParameterValues(Phase)
 
                     ' The step grows with the parameter's size: RelativeStep 0.001 and UnperturbedParameter 2 give
                     ' 0.001*2.001=0.002001.
                     DifferenceStep = RelativeStep * (Math.Abs(UnperturbedParameter) + RelativeStep)
 
-                    Means(Phase) = Means(Phase) + DifferenceStep
+                    ParameterValues(Phase) = ParameterValues(Phase) + DifferenceStep
 
                     ParseLabels()
                     ProcessRow()
@@ -77,7 +77,7 @@ NextIteration:
                         Multipliers(Phase) = (UnperturbedRowValue - CurrentResidual) / DifferenceStep
                     End If
                     ' Restore the parameter before the next one is perturbed.
-                    Means(Phase) = UnperturbedParameter
+                    ParameterValues(Phase) = UnperturbedParameter
                 End If
             Next
 
@@ -115,7 +115,7 @@ NextIteration:
         Next
 
         For CharCode = 1 To GroupCount
-            StepStartValues(CharCode) = Means(CharCode)
+            StepStartValues(CharCode) = ParameterValues(CharCode)
         Next
 
         For CharCode = 1 To GroupCount
@@ -191,7 +191,7 @@ RebuildMatrix:
                 StepFraction = FullStep
 
                 ' Shrink the step fraction StepFraction to the nearest bound any moving parameter
-                ' would reach, so Means never leaves its limits.
+                ' would reach, so ParameterValues never leaves its limits.
                 For CharCode = 1 To GroupCount
                     If Targets(CharCode) < 0.0 Then
                         BoundStepFraction = (Samples(CharCode) - StepStartValues(CharCode)) / Targets(CharCode) 'dist from UB
@@ -216,12 +216,12 @@ RebuildMatrix:
                 UnmovedCount = 0
                 For CharCode = 1 To GroupCount
                     If Baselines(CharCode) <> 0.0 Then
-                        Means(CharCode) = StepStartValues(CharCode) + StepFraction * Targets(CharCode)
+                        ParameterValues(CharCode) = StepStartValues(CharCode) + StepFraction * Targets(CharCode)
                         ' Comparing in single precision after adding ThirdCode treats a move too
                         ' small to show at that size as no move; such a parameter is reset to its
                         ' base value and counted.
-                        If CSng(Means(CharCode)) + ThirdCode = CSng(StepStartValues(CharCode)) + ThirdCode Then
-                            Means(CharCode) = StepStartValues(CharCode)
+                        If CSng(ParameterValues(CharCode)) + ThirdCode = CSng(StepStartValues(CharCode)) + ThirdCode Then
+                            ParameterValues(CharCode) = StepStartValues(CharCode)
                             UnmovedCount += 1
                         End If
                     End If
@@ -267,7 +267,7 @@ RebuildMatrix:
                 If ResidualSS < PreviousResidualSS Then
                     For CharCode = 1 To GroupCount
                         If Baselines(CharCode) > 0.0 Then
-                            If Means(CharCode) - Samples(CharCode) <= Radius * (Math.Abs(Samples(CharCode)) + Radius) Then
+                            If ParameterValues(CharCode) - Samples(CharCode) <= Radius * (Math.Abs(Samples(CharCode)) + Radius) Then
                                 If Mode2 = 1 Then
                                     If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                                         WriteSummaryTable()
@@ -277,7 +277,7 @@ RebuildMatrix:
                                 End If
                                 Baselines(CharCode) = -2.0
                             End If
-                            If Offsets(CharCode) - Means(CharCode) <= Radius * (Math.Abs(Offsets(CharCode)) + Radius) Then
+                            If Offsets(CharCode) - ParameterValues(CharCode) <= Radius * (Math.Abs(Offsets(CharCode)) + Radius) Then
                                 If Mode2 = 1 Then
                                     If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                                         WriteSummaryTable()

@@ -36,10 +36,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
             If ShowInterval > 0 Then
                 ' Limits are the mean plus or minus BottomMargin times the group multiplier. For
                 ' example, mean 10, margin 2 and multiplier 1.5 give 7 to 13.
-                GroupLimits(1) = Means(CharCode) - BottomMargin * Multipliers(CharCode)
-                GroupLimits(2) = Means(CharCode) + BottomMargin * Multipliers(CharCode)
+                GroupLimits(1) = ParameterValues(CharCode) - BottomMargin * Multipliers(CharCode)
+                GroupLimits(2) = ParameterValues(CharCode) + BottomMargin * Multipliers(CharCode)
             End If
-            ReportPrinter.WriteCell(Items(CharCode), 0, Means(CharCode), Alignment2, Multipliers(CharCode), Alignment2, GroupLimits(1), Alignment2, GroupLimits(2), Alignment2, HeData)
+            ReportPrinter.WriteCell(Items(CharCode), 0, ParameterValues(CharCode), Alignment2, Multipliers(CharCode), Alignment2, GroupLimits(1), Alignment2, GroupLimits(2), Alignment2, HeData)
         Next
         ReportPrinter.Commit(HeData)
 

@@ -187,7 +187,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Items As String()
     Private Samples As Double()
     Private Captions As String()
-    Private Means As Double()
+    Private ParameterValues As Double()
     Private StepStartValues As Double()
     Private Baselines As Double()
     Private Errors As Double()
@@ -257,9 +257,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' With Alignment2 = 2 the mean is cut to single precision before it is turned into
             ' text, so 1/3 appears as 0.3333333 rather than 0.333333333333333.
             If Alignment2 = 2 Then
-                CellText = Trim(CStr(CSng(Means(ColumnIndex))))
+                CellText = Trim(CStr(CSng(ParameterValues(ColumnIndex))))
             Else
-                CellText = Trim(CStr(Means(ColumnIndex)))
+                CellText = Trim(CStr(ParameterValues(ColumnIndex)))
             End If
             CellText = StringTable2.GetText(37187) & CellText & StringTable2.GetText(36886)
             ' The replacements run one after another on the updated caption, so text put in for an
