@@ -32,14 +32,14 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' Re-dimensioning on every pass clears both limits, so when ShowInterval is not
             ' positive the limit cells are empty rather than carrying over the previous group's
             ' values.
-            ReDim GroupLimits(2)
+            ReDim ConfidenceLimits(2)
             If ShowInterval > 0 Then
                 ' Limits are the mean plus or minus BottomMargin times the group multiplier. For
                 ' example, mean 10, margin 2 and multiplier 1.5 give 7 to 13.
-                GroupLimits(1) = ParameterValues(CharCode) - BottomMargin * Multipliers(CharCode)
-                GroupLimits(2) = ParameterValues(CharCode) + BottomMargin * Multipliers(CharCode)
+                ConfidenceLimits(1) = ParameterValues(CharCode) - BottomMargin * Multipliers(CharCode)
+                ConfidenceLimits(2) = ParameterValues(CharCode) + BottomMargin * Multipliers(CharCode)
             End If
-            ReportPrinter.WriteCell(Items(CharCode), 0, ParameterValues(CharCode), Alignment2, Multipliers(CharCode), Alignment2, GroupLimits(1), Alignment2, GroupLimits(2), Alignment2, HeData)
+            ReportPrinter.WriteCell(Items(CharCode), 0, ParameterValues(CharCode), Alignment2, Multipliers(CharCode), Alignment2, ConfidenceLimits(1), Alignment2, ConfidenceLimits(2), Alignment2, HeData)
         Next
         ReportPrinter.Commit(HeData)
 

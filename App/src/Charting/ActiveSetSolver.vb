@@ -180,7 +180,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Perimeter As Double
     Private HeaderItems As Object()
     Private Extras As Object()
-    Private GroupLimits As Object()
+    Private ConfidenceLimits As Object()
     Private Matrix As Double(,)
     Private Grid As Double(,)
     Private Titles As String()
