@@ -15,19 +15,19 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				Codes(Category) = CurrentToken
 				Category = Category + 1
 			ElseIf CurrentToken = StringTable2.GetText(37187) Then
-				Keys(Index) = CurrentToken
+				OperatorStack(Index) = CurrentToken
 				Index = Index + 1
 			ElseIf CurrentToken = StringTable2.GetText(36886) Then
 				Index = Index - 1
 				If Index < 0 Then
-					' Index is the next free slot in Keys, so after the decrement Keys(Index) is
+					' Index is the next free slot in OperatorStack, so after the decrement OperatorStack(Index) is
 					' the top of the stack.
 					Error 244
 				End If
-				' The matching opener is left at Keys(Index) and is overwritten by the next push,
+				' The matching opener is left at OperatorStack(Index) and is overwritten by the next push,
 				' so it never reaches the output.
-				Do While Keys(Index) <> StringTable2.GetText(37187) And Keys(Index) <> ValueModule.DefaultCode
-					Codes(Category) = Keys(Index)
+				Do While OperatorStack(Index) <> StringTable2.GetText(37187) And OperatorStack(Index) <> ValueModule.DefaultCode
+					Codes(Category) = OperatorStack(Index)
 					Category = Category + 1
 					Index = Index - 1
 					If Index < 0 Then
@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				If Kind < 1 Then
 					Kind = 1
 				End If
-				Footer = Keys(Kind)
+				Footer = OperatorStack(Kind)
 				' A first character missing from Extension makes InStr return 0, so Counts(0)
 				' gives its precedence.
 				Status = Counts(InStr(Extension, Strings.Left(CurrentToken, 1)))
@@ -53,27 +53,27 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					If Index < 0 Then
 						Error 244
 					End If
-					Footer = Keys(Index)
+					Footer = OperatorStack(Index)
 					Kind = Index - 1
 					If Kind < 1 Then
 						Kind = 1
 					End If
-					Footer = Keys(Kind)
+					Footer = OperatorStack(Kind)
 				Loop
-				Keys(Index) = CurrentToken
+				OperatorStack(Index) = CurrentToken
 				Index = Index + 1
 			End If
 		ErrorCount = ErrorCount + 1
 		Loop
 
-		' Draining goes down to Keys(0), which no push in this routine writes.
+		' Draining goes down to OperatorStack(0), which no push in this routine writes.
 		Do While Index > 0
 			Index = Index - 1
-			Codes(Category) = Keys(Index)
+			Codes(Category) = OperatorStack(Index)
 			Category = Category + 1
 		Loop
 
-		' For "a + b", Codes holds a, b, +, then the Keys(0) copy. Category ends at 5, so Dpi is 3
+		' For "a + b", Codes holds a, b, +, then the OperatorStack(0) copy. Category ends at 5, so Dpi is 3
 		' and leaves out that last entry.
 		Dpi = Category - 2
 	End Sub

@@ -203,7 +203,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Descriptions As String()
     Private Aliases As String()
     Private ResultSeries As Double()
-    Private Keys As String()
+    Private OperatorStack As String()
     Private Codes As String()
     Private Ids As String()
     Private Buffer As Double()
