@@ -39,26 +39,26 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				If Kind < 1 Then
 					Kind = 1
 				End If
-				Footer = OperatorStack(Kind)
+				TopOperator = OperatorStack(Kind)
 				' A first character missing from Extension makes InStr return 0, so Counts(0)
 				' gives its precedence.
 				Status = Counts(InStr(Extension, Strings.Left(CurrentToken, 1)))
 				' Operators of equal or higher precedence are popped first, so equal-precedence
 				' operators group left to right. Index > 1 stops the loop on an empty stack.
-				Do While Counts(InStr(Extension, Strings.Left(Footer, 1))) >= Status And Index > 1 _
-					And Footer <> StringTable2.GetText(36886) And Footer <> StringTable2.GetText(37187) And Footer <> ValueModule.DefaultCode
-					Codes(Category) = Footer
+				Do While Counts(InStr(Extension, Strings.Left(TopOperator, 1))) >= Status And Index > 1 _
+					And TopOperator <> StringTable2.GetText(36886) And TopOperator <> StringTable2.GetText(37187) And TopOperator <> ValueModule.DefaultCode
+					Codes(Category) = TopOperator
 					Category = Category + 1
 					Index = Index - 1
 					If Index < 0 Then
 						Error 244
 					End If
-					Footer = OperatorStack(Index)
+					TopOperator = OperatorStack(Index)
 					Kind = Index - 1
 					If Kind < 1 Then
 						Kind = 1
 					End If
-					Footer = OperatorStack(Kind)
+					TopOperator = OperatorStack(Kind)
 				Loop
 				OperatorStack(Index) = CurrentToken
 				Index = Index + 1

@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Title As String
     Private Pass As Integer
     Private Status As Integer
-    Private Footer As String
+    Private TopOperator As String
     Private Kind As Integer
     Private Level As Integer
     Private Index As Integer
