@@ -48,7 +48,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Flags As Integer
     Private Title As String
     Private Pass As Integer
-    Private Status As Integer
+    Private TokenPrecedence As Integer
     Private TopOperator As String
     Private Kind As Integer
     Private Level As Integer
