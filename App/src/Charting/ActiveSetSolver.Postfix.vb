@@ -35,11 +35,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					End If
 				Loop
 			Else
-				Kind = Index - 1
-				If Kind < 1 Then
-					Kind = 1
+				StackTop = Index - 1
+				If StackTop < 1 Then
+					StackTop = 1
 				End If
-				TopOperator = OperatorStack(Kind)
+				TopOperator = OperatorStack(StackTop)
 				' A first character missing from Extension makes InStr return 0, so Counts(0)
 				' gives its precedence.
 				TokenPrecedence = Counts(InStr(Extension, Strings.Left(CurrentToken, 1)))
@@ -54,11 +54,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
 						Error 244
 					End If
 					TopOperator = OperatorStack(Index)
-					Kind = Index - 1
-					If Kind < 1 Then
-						Kind = 1
+					StackTop = Index - 1
+					If StackTop < 1 Then
+						StackTop = 1
 					End If
-					TopOperator = OperatorStack(Kind)
+					TopOperator = OperatorStack(StackTop)
 				Loop
 				OperatorStack(Index) = CurrentToken
 				Index = Index + 1

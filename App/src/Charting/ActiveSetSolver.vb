@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Pass As Integer
     Private TokenPrecedence As Integer
     Private TopOperator As String
-    Private Kind As Integer
+    Private StackTop As Integer
     Private Level As Integer
     Private Index As Integer
     Private Category As Integer
