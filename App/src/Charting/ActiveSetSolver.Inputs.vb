@@ -192,11 +192,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
             Exit Sub
         End If
 
-        ReDim Captions(Dpi)
-        ReDim Labels2(Dpi)
-        ReDim Indexes(Dpi)
+        ReDim Captions(PostfixLength)
+        ReDim Labels2(PostfixLength)
+        ReDim Indexes(PostfixLength)
         FontSize = 0
-        For ErrorCount = 1 To Dpi
+        For ErrorCount = 1 To PostfixLength
             Labels2(ErrorCount) = Codes(ErrorCount)
             Captions(ErrorCount) = Codes(ErrorCount)
             ' Indexes collects the positions of codes containing this text, and FontSize counts

@@ -73,9 +73,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			Category = Category + 1
 		Loop
 
-		' For "a + b", Codes holds a, b, +, then the OperatorStack(0) copy. Category ends at 5, so Dpi is 3
+		' For "a + b", Codes holds a, b, +, then the OperatorStack(0) copy. Category ends at 5, so PostfixLength is 3
 		' and leaves out that last entry.
-		Dpi = Category - 2
+		PostfixLength = Category - 2
 	End Sub
 
 	Private Sub ReadQuotedToken()

@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			Labels2(Indexes(ErrorCount)) = Trim(ParameterValues(LengthValue))
 		Next ErrorCount
 
-		For ErrorCount = 1 To Dpi
+		For ErrorCount = 1 To PostfixLength
 			Codes(ErrorCount) = Labels2(ErrorCount)
 		Next ErrorCount
 
@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		' Codes is read as a stack program: simple variables and transformation codes push onto
 		' ResultSeries at Level, and the remaining codes go to Evaluate, so the final value sits
 		' at Level - 1.
-		Do While ErrorCount <= Dpi
+		Do While ErrorCount <= PostfixLength
 			CurrentToken = Codes(ErrorCount)
 			CurrentPrefix = Strings.Left(CurrentToken, 1)
 			If CurrentPrefix = ResourceStrings.GetString(498776) Then
@@ -138,7 +138,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		Next ErrorCount
 
 		' Codes is reloaded every row so each row starts from the same formula.
-		For ErrorCount = 1 To Dpi
+		For ErrorCount = 1 To PostfixLength
 			Codes(ErrorCount) = Labels2(ErrorCount)
 		Next ErrorCount
 
@@ -147,7 +147,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		LineCount = 0
 		ErrorCount = 1
 		transformCodes = Tolerances.Separator & ResourceStrings.GetString(524767)
-		Do While ErrorCount <= Dpi
+		Do While ErrorCount <= PostfixLength
 			CurrentToken = Codes(ErrorCount)
 			CurrentPrefix = Strings.Left(CurrentToken, 1)
 			If CurrentPrefix = ResourceStrings.GetString(498776) Then

@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private HeaderRows As Integer
     Private ErrorCount As Integer
     Private FontSize As Integer
-    Private Dpi As Integer
+    Private PostfixLength As Integer
     Private DateText As String
     Private Version As Integer
     Private PointCount As Integer
