@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		Index = 1
 		Level = 1
 		Do While ErrorCount <= [Option]
-			CurrentToken = Ids(ErrorCount)
+			CurrentToken = InfixTokens(ErrorCount)
 			ClassifyPrefix()
 			' Tokens whose classified prefix matches either text are operands and go straight to
 			' the output in Codes.
@@ -95,10 +95,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 		Depth = Depth + 1
 		ErrorCount = ErrorCount + 1
-		Ids(ErrorCount) = CurrentChar
+		InfixTokens(ErrorCount) = CurrentChar
 		' A token made only of the separator is stored as the lowest Double in text form.
-		If Ids(ErrorCount) = ReportSettings.Separator Then
-			Ids(ErrorCount) = Trim(CStr(-1.7E+308))
+		If InfixTokens(ErrorCount) = ReportSettings.Separator Then
+			InfixTokens(ErrorCount) = Trim(CStr(-1.7E+308))
 		End If
 
 		FormatHelpers.CountOccurrences(CurrentChar, StringTable2.GetText(512915), Flags)
@@ -140,7 +140,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 		Depth = Depth + 1
 		ErrorCount = ErrorCount + 1
-		Ids(ErrorCount) = CurrentChar
+		InfixTokens(ErrorCount) = CurrentChar
 	End Sub
 
 	Private Sub ReadLiteral()
@@ -155,9 +155,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 		Depth = Depth + 1
 		ErrorCount = ErrorCount + 1
-		Ids(ErrorCount) = CurrentChar
+		InfixTokens(ErrorCount) = CurrentChar
 		FormatHelpers.StripChars(CurrentChar, StringTable2.GetText(498776))
-		' Ids keeps the raw text; only the stripped copy is range-checked, from 1 to
+		' InfixTokens keeps the raw text; only the stripped copy is range-checked, from 1 to
 		' SortColumnIndex.
 		Lengths(Mode3) = CInt(MathHelper.ParseIntegerPart(CurrentChar))
 
@@ -186,7 +186,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			Exit Sub
 		End If
 		ErrorCount = ErrorCount + 1
-		Ids(ErrorCount) = CurrentChar
+		InfixTokens(ErrorCount) = CurrentChar
 	End Sub
 
 	Private Sub UpdateBounds()

@@ -205,7 +205,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private ResultSeries As Double()
     Private OperatorStack As String()
     Private Codes As String()
-    Private Ids As String()
+    Private InfixTokens As String()
     Private Buffer As Double()
     Private Positions As Integer()
     Private Lengths As Integer()
