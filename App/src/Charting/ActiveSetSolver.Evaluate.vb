@@ -2,7 +2,7 @@ Namespace Charting
 Partial Friend NotInheritable Class ActiveSetSolver
 
     ''' <summary>
-    ''' Applies the operator at position EndIndex of Extension to the top of ResultSeries, whose
+    ''' Applies the operator at position EndIndex of OperatorChars to the top of ResultSeries, whose
     ''' entries run from 1 to Level - 1: CurveFitMath.EvaluateOperator works on the same stack
     ''' (top at Level - 1, a binary operator leaves its result one lower and lowers Level).
     ''' Too few operands set the same message as CheckTrailingSentinels.

@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					'Otherwise, check for group variables.
 					Caption = ResourceStrings.GetString(498253)
 					'Can it be found in the grouping variables?
-					EndIndex = InStr(Extension, Strings.Left(Codes(ErrorCount), 1))
+					EndIndex = InStr(OperatorChars, Strings.Left(Codes(ErrorCount), 1))
 					Evaluate()
 				End If
 			End If
@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					'Otherwise, check for group variables.
 					Caption = ResourceStrings.GetString(498253)
 					'Can it be found in the grouping variables?
-					EndIndex = InStr(Extension, Strings.Left(Codes(ErrorCount), 1))
+					EndIndex = InStr(OperatorChars, Strings.Left(Codes(ErrorCount), 1))
 					Evaluate()
 				End If
 			End If

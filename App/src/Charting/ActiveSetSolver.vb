@@ -151,7 +151,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private ColumnIndex As Integer
     Private ColumnCursor As Integer
     Private Path As String
-    Private Extension As String
+    Private OperatorChars As String
     Private Precedence As Integer
     Private Mode3 As Integer
     Private Opacity As Integer
