@@ -197,8 +197,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReDim Indexes(PostfixLength)
         FontSize = 0
         For ErrorCount = 1 To PostfixLength
-            Labels2(ErrorCount) = Codes(ErrorCount)
-            Captions(ErrorCount) = Codes(ErrorCount)
+            Labels2(ErrorCount) = PostfixTokens(ErrorCount)
+            Captions(ErrorCount) = PostfixTokens(ErrorCount)
             ' Indexes collects the positions of codes containing this text, and FontSize counts
             ' them.
             If InStr(Captions(ErrorCount), StringTable2.GetText(512915)) > 0 Then

@@ -10,9 +10,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			CurrentToken = InfixTokens(ErrorCount)
 			ClassifyPrefix()
 			' Tokens whose classified prefix matches either text are operands and go straight to
-			' the output in Codes.
+			' the output in PostfixTokens.
 			If Caption = StringTable2.GetText(513502) Or Caption = StringTable2.GetText(413405) Then
-				Codes(Category) = CurrentToken
+				PostfixTokens(Category) = CurrentToken
 				Category = Category + 1
 			ElseIf CurrentToken = StringTable2.GetText(37187) Then
 				OperatorStack(Index) = CurrentToken
@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				' The matching opener is left at OperatorStack(Index) and is overwritten by the next push,
 				' so it never reaches the output.
 				Do While OperatorStack(Index) <> StringTable2.GetText(37187) And OperatorStack(Index) <> ValueModule.DefaultCode
-					Codes(Category) = OperatorStack(Index)
+					PostfixTokens(Category) = OperatorStack(Index)
 					Category = Category + 1
 					Index = Index - 1
 					If Index < 0 Then
@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				' operators group left to right. Index > 1 stops the loop on an empty stack.
 				Do While Counts(InStr(OperatorChars, Strings.Left(TopOperator, 1))) >= TokenPrecedence And Index > 1 _
 					And TopOperator <> StringTable2.GetText(36886) And TopOperator <> StringTable2.GetText(37187) And TopOperator <> ValueModule.DefaultCode
-					Codes(Category) = TopOperator
+					PostfixTokens(Category) = TopOperator
 					Category = Category + 1
 					Index = Index - 1
 					If Index < 0 Then
@@ -69,11 +69,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		' Draining goes down to OperatorStack(0), which no push in this routine writes.
 		Do While Index > 0
 			Index = Index - 1
-			Codes(Category) = OperatorStack(Index)
+			PostfixTokens(Category) = OperatorStack(Index)
 			Category = Category + 1
 		Loop
 
-		' For "a + b", Codes holds a, b, +, then the OperatorStack(0) copy. Category ends at 5, so PostfixLength is 3
+		' For "a + b", PostfixTokens holds a, b, +, then the OperatorStack(0) copy. Category ends at 5, so PostfixLength is 3
 		' and leaves out that last entry.
 		PostfixLength = Category - 2
 	End Sub

@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		Next ErrorCount
 
 		For ErrorCount = 1 To PostfixLength
-			Codes(ErrorCount) = Labels2(ErrorCount)
+			PostfixTokens(ErrorCount) = Labels2(ErrorCount)
 		Next ErrorCount
 
 		Category = 1
@@ -29,17 +29,17 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		LineCount = 0
 		ErrorCount = 1
 		transformCodes = Tolerances.Separator & ResourceStrings.GetString(524767)
-		' Codes is read as a stack program: simple variables and transformation codes push onto
+		' PostfixTokens is read as a stack program: simple variables and transformation codes push onto
 		' ResultSeries at Level, and the remaining codes go to Evaluate, so the final value sits
 		' at Level - 1.
 		Do While ErrorCount <= PostfixLength
-			CurrentToken = Codes(ErrorCount)
+			CurrentToken = PostfixTokens(ErrorCount)
 			CurrentPrefix = Strings.Left(CurrentToken, 1)
 			If CurrentPrefix = ResourceStrings.GetString(498776) Then
 				'This is a simple variable.
 				Caption = ResourceStrings.GetString(413405)
 				LineCount = LineCount + 1
-				' Simple variables take Buffer values strictly in order, so their order in Codes
+				' Simple variables take Buffer values strictly in order, so their order in PostfixTokens
 				' must match the order of Lengths.
 				ResultSeries(Level) = Buffer(LineCount)
 				Level = Level + 1
@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					'Otherwise, check for group variables.
 					Caption = ResourceStrings.GetString(498253)
 					'Can it be found in the grouping variables?
-					EndIndex = InStr(OperatorChars, Strings.Left(Codes(ErrorCount), 1))
+					EndIndex = InStr(OperatorChars, Strings.Left(PostfixTokens(ErrorCount), 1))
 					Evaluate()
 				End If
 			End If
@@ -137,9 +137,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			Buffer(ErrorCount) = CDbl(Cells(Lengths(ErrorCount)))
 		Next ErrorCount
 
-		' Codes is reloaded every row so each row starts from the same formula.
+		' PostfixTokens is reloaded every row so each row starts from the same formula.
 		For ErrorCount = 1 To PostfixLength
-			Codes(ErrorCount) = Labels2(ErrorCount)
+			PostfixTokens(ErrorCount) = Labels2(ErrorCount)
 		Next ErrorCount
 
 		Category = 1
@@ -148,7 +148,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		ErrorCount = 1
 		transformCodes = Tolerances.Separator & ResourceStrings.GetString(524767)
 		Do While ErrorCount <= PostfixLength
-			CurrentToken = Codes(ErrorCount)
+			CurrentToken = PostfixTokens(ErrorCount)
 			CurrentPrefix = Strings.Left(CurrentToken, 1)
 			If CurrentPrefix = ResourceStrings.GetString(498776) Then
 				'This is a simple variable.
@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					'Otherwise, check for group variables.
 					Caption = ResourceStrings.GetString(498253)
 					'Can it be found in the grouping variables?
-					EndIndex = InStr(OperatorChars, Strings.Left(Codes(ErrorCount), 1))
+					EndIndex = InStr(OperatorChars, Strings.Left(PostfixTokens(ErrorCount), 1))
 					Evaluate()
 				End If
 			End If

@@ -204,7 +204,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Aliases As String()
     Private ResultSeries As Double()
     Private OperatorStack As String()
-    Private Codes As String()
+    Private PostfixTokens As String()
     Private InfixTokens As String()
     Private Buffer As Double()
     Private Positions As Integer()
