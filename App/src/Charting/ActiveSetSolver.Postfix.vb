@@ -40,12 +40,12 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					StackTop = 1
 				End If
 				TopOperator = OperatorStack(StackTop)
-				' A first character missing from OperatorChars makes InStr return 0, so Counts(0)
+				' A first character missing from OperatorChars makes InStr return 0, so Precedences(0)
 				' gives its precedence.
-				TokenPrecedence = Counts(InStr(OperatorChars, Strings.Left(CurrentToken, 1)))
+				TokenPrecedence = Precedences(InStr(OperatorChars, Strings.Left(CurrentToken, 1)))
 				' Operators of equal or higher precedence are popped first, so equal-precedence
 				' operators group left to right. Index > 1 stops the loop on an empty stack.
-				Do While Counts(InStr(OperatorChars, Strings.Left(TopOperator, 1))) >= TokenPrecedence And Index > 1 _
+				Do While Precedences(InStr(OperatorChars, Strings.Left(TopOperator, 1))) >= TokenPrecedence And Index > 1 _
 					And TopOperator <> StringTable2.GetText(36886) And TopOperator <> StringTable2.GetText(37187) And TopOperator <> ValueModule.DefaultCode
 					PostfixTokens(Category) = TopOperator
 					Category = Category + 1

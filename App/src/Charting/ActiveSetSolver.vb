@@ -199,7 +199,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Indexes As Integer()
     Private Ordinals As Integer()
     Private Labels2 As String()
-    Private Counts As Integer()
+    Private Precedences As Integer()
     Private Descriptions As String()
     Private Aliases As String()
     Private ResultSeries As Double()
