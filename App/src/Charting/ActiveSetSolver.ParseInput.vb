@@ -167,7 +167,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		Loop
 		
 		' This is reached only when every token was read without a message.
-		[Option] = ErrorCount
+		TokenCount = ErrorCount
 		
 	End Sub
 	

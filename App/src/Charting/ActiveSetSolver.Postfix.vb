@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		Category = 1
 		Index = 1
 		Level = 1
-		Do While ErrorCount <= [Option]
+		Do While ErrorCount <= TokenCount
 			CurrentToken = InfixTokens(ErrorCount)
 			ClassifyPrefix()
 			' Tokens whose classified prefix matches either text are operands and go straight to

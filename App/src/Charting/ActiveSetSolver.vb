@@ -57,7 +57,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Caption As String
     Private CurrentPrefix As String
     Private CurrentToken As String
-    Private [Option] As Integer
+    Private TokenCount As Integer
     Private Format As String
     Private CurrentLength As Integer
     Private MaxLength As Integer
