@@ -176,7 +176,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 #End Region
 
     Private Sub LoadVariables()
-        If HeaderText <= StringTable2.GetText(50052) Then
+        If ModelText <= StringTable2.GetText(50052) Then
             Exit Sub
         End If
         ParseInput()

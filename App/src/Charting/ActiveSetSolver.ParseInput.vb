@@ -10,57 +10,57 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		Message = ""
 		Mode3 = 0
 		
-		If Strings.Left(HeaderText, 1) = StringTable2.GetText(171998) Then
-			HeaderText = StringTable2.GetText(5584) & HeaderText
+		If Strings.Left(ModelText, 1) = StringTable2.GetText(171998) Then
+			ModelText = StringTable2.GetText(5584) & ModelText
 		End If
 		
-		If InStr(HeaderText, StringTable2.GetText(826256)) > 0 Then
+		If InStr(ModelText, StringTable2.GetText(826256)) > 0 Then
 			Message = ReportSettings.Messages(591)
 			Exit Sub
 		End If
 		
-		HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, StringTable2.GetText(524517), StringTable2.GetText(524522))
+		ModelText = FormatHelpers.ReplaceAllOccurrences(0, ModelText, StringTable2.GetText(524517), StringTable2.GetText(524522))
 		' The next line also rewrites this step's output, so both forms end up as the same text.
 		' The Format copy below maps it back.
-		HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, StringTable2.GetText(171998), StringTable2.GetText(524534))
-		HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, StringTable2.GetText(524534), StringTable2.GetText(524539))
+		ModelText = FormatHelpers.ReplaceAllOccurrences(0, ModelText, StringTable2.GetText(171998), StringTable2.GetText(524534))
+		ModelText = FormatHelpers.ReplaceAllOccurrences(0, ModelText, StringTable2.GetText(524534), StringTable2.GetText(524539))
 		
 		'** Opening and closing counts must match
-		FormatHelpers.CountOccurrences(HeaderText, StringTable2.GetText(37187), ColumnIndex)
+		FormatHelpers.CountOccurrences(ModelText, StringTable2.GetText(37187), ColumnIndex)
 		' ColumnIndex and CharCode only hold counts here and are reused afterwards.
-		FormatHelpers.CountOccurrences(HeaderText, StringTable2.GetText(36886), CharCode)
+		FormatHelpers.CountOccurrences(ModelText, StringTable2.GetText(36886), CharCode)
 		If ColumnIndex <> CharCode Then
 			Message = ReportSettings.Messages(586)
 			Exit Sub
 		End If
 		
-		If InStr(HeaderText, StringTable2.GetText(512915)) > 0 Then
+		If InStr(ModelText, StringTable2.GetText(512915)) > 0 Then
 			Message = ReportSettings.Messages(586)
 			Exit Sub
 		End If
 		
 		For ColumnIndex = 1 To ItemCount
 			Suffix = Descriptions(ColumnIndex) & StringTable2.GetText(37187)
-			If InStr(HeaderText, Suffix) > 0 Then
+			If InStr(ModelText, Suffix) > 0 Then
 				Prefix = StringTable2.GetText(521985) & Suffix
-				HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, Suffix, Prefix)
+				ModelText = FormatHelpers.ReplaceAllOccurrences(0, ModelText, Suffix, Prefix)
 			End If
 		Next ColumnIndex
 		
-		HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, StringTable2.GetText(522965), StringTable2.GetText(521985))
+		ModelText = FormatHelpers.ReplaceAllOccurrences(0, ModelText, StringTable2.GetText(522965), StringTable2.GetText(521985))
 		
-		InputLength = Len(HeaderText)
+		InputLength = Len(ModelText)
 		' The loop stops three characters short of the end, so the three characters read after a
 		' marker always lie inside the string.
 		For Depth = 1 To InputLength - 3
-			If Mid(HeaderText, Depth, 1) = StringTable2.GetText(521985) Then
+			If Mid(ModelText, Depth, 1) = StringTable2.GetText(521985) Then
 				For ColumnIndex = 1 To 3
-					CurrentChar = Mid(HeaderText, Depth + ColumnIndex, 1)
+					CurrentChar = Mid(ModelText, Depth + ColumnIndex, 1)
 					CharCode = Asc(CurrentChar)
 					' Adding 32 turns an upper-case ASCII letter into its lower-case form (for
 					' example 65 'A' becomes 97 'a'), so these letters pass the upper-case letter
 					' check below.
-					Mid(HeaderText, Depth + ColumnIndex, 1) = Chr(CharCode + 32)
+					Mid(ModelText, Depth + ColumnIndex, 1) = Chr(CharCode + 32)
 				Next ColumnIndex
 			End If
 		Next Depth
@@ -86,9 +86,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				For ColumnIndex = 1 To ReportSettings.SortColumnIndex
 					LineBuffer = UCase(ReportSettings.ColumnLabels(ColumnIndex))
 					If Len(LineBuffer) = CurrentLength Then
-						If InStr(HeaderText, LineBuffer) > 0 Then
+						If InStr(ModelText, LineBuffer) > 0 Then
 							CellLabel = StringTable2.GetText(498776) & Trim(CStr(ColumnIndex))
-							HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, LineBuffer, CellLabel)
+							ModelText = FormatHelpers.ReplaceAllOccurrences(0, ModelText, LineBuffer, CellLabel)
 						End If
 					End If
 				Next ColumnIndex
@@ -98,9 +98,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			' LongestItem.
 			For ColumnIndex = 1 To GroupCount
 				If Len(Items(ColumnIndex)) = CurrentLength Then
-					If InStr(HeaderText, Items(ColumnIndex)) > 0 Then
+					If InStr(ModelText, Items(ColumnIndex)) > 0 Then
 						CellLabel = StringTable2.GetText(512915) & Trim(CStr(ColumnIndex))
-						HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, Items(ColumnIndex), CellLabel)
+						ModelText = FormatHelpers.ReplaceAllOccurrences(0, ModelText, Items(ColumnIndex), CellLabel)
 					Else
 						' An item of the current length that is not in the text stops parsing with
 						' its index and name.
@@ -111,12 +111,12 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			Next ColumnIndex
 		Next CurrentLength
 		
-		HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, StringTable2.GetText(522996), StringTable2.GetText(523011))
+		ModelText = FormatHelpers.ReplaceAllOccurrences(0, ModelText, StringTable2.GetText(522996), StringTable2.GetText(523011))
 		
 		'** No letters may remain except E
 		For ColumnIndex = 65 To 90
 			If ColumnIndex <> 69 Then
-				If InStr(HeaderText, Chr(ColumnIndex)) > 0 Then
+				If InStr(ModelText, Chr(ColumnIndex)) > 0 Then
 					Message = StringTable2.GetText(1067588) & Chr(ColumnIndex) & StringTable2.GetText(1067625) & Suffix2
 					Exit Sub
 				End If
@@ -124,22 +124,22 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		Next ColumnIndex
 		
 		' This restores the characters lowered above, now that the letter check is done.
-		HeaderText = UCase(HeaderText)
+		ModelText = UCase(ModelText)
 		
-		' Format is a display copy with the substitutions reversed. HeaderText keeps the internal
+		' Format is a display copy with the substitutions reversed. ModelText keeps the internal
 		' references.
-		Format = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, StringTable2.GetText(524539), StringTable2.GetText(171998))
+		Format = FormatHelpers.ReplaceAllOccurrences(0, ModelText, StringTable2.GetText(524539), StringTable2.GetText(171998))
 		Format = FormatHelpers.ReplaceAllOccurrences(0, Format, StringTable2.GetText(524522), StringTable2.GetText(524517))
 		FormatHelpers.RemoveAll(Format, StringTable2.GetText(521985))
 		
 		'** Tokenize
-		InputLength = Len(HeaderText)
+		InputLength = Len(ModelText)
 		ErrorCount = 0
 		Depth = 1
 		tokenChars = ReportSettings.Separator & StringTable2.GetText(958239)
 		' Depth is not advanced in this loop, so each reader must move it on.
 		Do While Depth <= InputLength And Message = ""
-			CurrentChar = Mid(HeaderText, Depth, 1)
+			CurrentChar = Mid(ModelText, Depth, 1)
 			If CurrentChar = StringTable2.GetText(521985) Then
 				ReadFunctionName()
 				If Len(Message) > 0 Then

@@ -79,18 +79,18 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	End Sub
 
 	Private Sub ReadQuotedToken()
-		Pass = Len(HeaderText)
-		Title = Mid(HeaderText, Depth + 1, 1)
+		Pass = Len(ModelText)
+		Title = Mid(ModelText, Depth + 1, 1)
 		Do While InStr(StringTable2.GetText(171998) + ReportSettings.Separator + StringTable2.GetText(826397), Title) > 0 And Pass >= Depth
 			CurrentChar = CurrentChar + Title
 			Depth = Depth + 1
 			' This character escapes the next one, which is taken as it stands even if it is
 			' outside the allowed set.
 			If Title = StringTable2.GetText(276859) Then
-				CurrentChar = CurrentChar + Mid(HeaderText, Depth + 1, 1)
+				CurrentChar = CurrentChar + Mid(ModelText, Depth + 1, 1)
 				Depth = Depth + 1
 			End If
-			Title = Mid(HeaderText, Depth + 1, 1)
+			Title = Mid(ModelText, Depth + 1, 1)
 		Loop
 
 		Depth = Depth + 1
@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	Private Sub ReadLogicalOperator()
 
 		If CurrentChar <> StringTable2.GetText(36886) Then
-			Title = Mid(HeaderText, Depth + 1, 1)
+			Title = Mid(ModelText, Depth + 1, 1)
 
 			Do While Title = StringTable2.GetText(180058) Or Title = StringTable2.GetText(180519) Or Title = StringTable2.GetText(180016)
 				' A character is rejected when it directly follows the same single character.
@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				End If
 				CurrentChar = CurrentChar + Title
 				Depth = Depth + 1
-				Title = Mid(HeaderText, Depth + 1, 1)
+				Title = Mid(ModelText, Depth + 1, 1)
 			Loop
 
 			' Each two-character spelling is normalized to one form; any other multi-character run
@@ -144,12 +144,12 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	End Sub
 
 	Private Sub ReadLiteral()
-		Title = Mid(HeaderText, Depth + 1, 1)
+		Title = Mid(ModelText, Depth + 1, 1)
 
 		Do While InStr(StringTable2.GetText(826422), Title) > 0 And Depth <= InputLength
 			Depth = Depth + 1
 			CurrentChar = CurrentChar + Title
-			Title = Mid(HeaderText, Depth + 1, 1)
+			Title = Mid(ModelText, Depth + 1, 1)
 		Loop
 		Mode3 = Mode3 + 1
 
@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	End Sub
 
 	Private Sub ReadFunctionName()
-		CurrentChar = Mid(HeaderText, Depth + 1, 3)
+		CurrentChar = Mid(ModelText, Depth + 1, 3)
 		' This skips the three-character name and one character after it.
 		Depth = Depth + 4
 

@@ -107,7 +107,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private IterationCount As Integer
     Private LastIndex As Integer
     Private Caption2 As String
-    Private HeaderText As String
+    Private ModelText As String
     Private Lines As Integer
     Private Print As Integer
     Private Cursor As Integer
