@@ -80,17 +80,17 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 	Private Sub ReadQuotedToken()
 		Pass = Len(ModelText)
-		Title = Mid(ModelText, Depth + 1, 1)
-		Do While InStr(StringTable2.GetText(171998) + ReportSettings.Separator + StringTable2.GetText(826397), Title) > 0 And Pass >= Depth
-			CurrentChar = CurrentChar + Title
+		NextChar = Mid(ModelText, Depth + 1, 1)
+		Do While InStr(StringTable2.GetText(171998) + ReportSettings.Separator + StringTable2.GetText(826397), NextChar) > 0 And Pass >= Depth
+			CurrentChar = CurrentChar + NextChar
 			Depth = Depth + 1
 			' This character escapes the next one, which is taken as it stands even if it is
 			' outside the allowed set.
-			If Title = StringTable2.GetText(276859) Then
+			If NextChar = StringTable2.GetText(276859) Then
 				CurrentChar = CurrentChar + Mid(ModelText, Depth + 1, 1)
 				Depth = Depth + 1
 			End If
-			Title = Mid(ModelText, Depth + 1, 1)
+			NextChar = Mid(ModelText, Depth + 1, 1)
 		Loop
 
 		Depth = Depth + 1
@@ -111,17 +111,17 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	Private Sub ReadLogicalOperator()
 
 		If CurrentChar <> StringTable2.GetText(36886) Then
-			Title = Mid(ModelText, Depth + 1, 1)
+			NextChar = Mid(ModelText, Depth + 1, 1)
 
-			Do While Title = StringTable2.GetText(180058) Or Title = StringTable2.GetText(180519) Or Title = StringTable2.GetText(180016)
+			Do While NextChar = StringTable2.GetText(180058) Or NextChar = StringTable2.GetText(180519) Or NextChar = StringTable2.GetText(180016)
 				' A character is rejected when it directly follows the same single character.
-				If CurrentChar = Title Then
-					Message = StringTable2.GetText(826650) + Title + StringTable2.GetText(523263)
+				If CurrentChar = NextChar Then
+					Message = StringTable2.GetText(826650) + NextChar + StringTable2.GetText(523263)
 					Exit Sub
 				End If
-				CurrentChar = CurrentChar + Title
+				CurrentChar = CurrentChar + NextChar
 				Depth = Depth + 1
-				Title = Mid(ModelText, Depth + 1, 1)
+				NextChar = Mid(ModelText, Depth + 1, 1)
 			Loop
 
 			' Each two-character spelling is normalized to one form; any other multi-character run
@@ -144,12 +144,12 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	End Sub
 
 	Private Sub ReadLiteral()
-		Title = Mid(ModelText, Depth + 1, 1)
+		NextChar = Mid(ModelText, Depth + 1, 1)
 
-		Do While InStr(StringTable2.GetText(826422), Title) > 0 And Depth <= InputLength
+		Do While InStr(StringTable2.GetText(826422), NextChar) > 0 And Depth <= InputLength
 			Depth = Depth + 1
-			CurrentChar = CurrentChar + Title
-			Title = Mid(ModelText, Depth + 1, 1)
+			CurrentChar = CurrentChar + NextChar
+			NextChar = Mid(ModelText, Depth + 1, 1)
 		Loop
 		Mode3 = Mode3 + 1
 

@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private ThirdCode As Integer
     Private Mode As Integer
     Private Flags As Integer
-    Private Title As String
+    Private NextChar As String
     Private Pass As Integer
     Private TokenPrecedence As Integer
     Private TopOperator As String
