@@ -52,18 +52,18 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		InputLength = Len(ModelText)
 		' The loop stops three characters short of the end, so the three characters read after a
 		' marker always lie inside the string.
-		For Depth = 1 To InputLength - 3
-			If Mid(ModelText, Depth, 1) = StringTable2.GetText(521985) Then
+		For CharPosition = 1 To InputLength - 3
+			If Mid(ModelText, CharPosition, 1) = StringTable2.GetText(521985) Then
 				For ColumnIndex = 1 To 3
-					CurrentChar = Mid(ModelText, Depth + ColumnIndex, 1)
+					CurrentChar = Mid(ModelText, CharPosition + ColumnIndex, 1)
 					CharCode = Asc(CurrentChar)
 					' Adding 32 turns an upper-case ASCII letter into its lower-case form (for
 					' example 65 'A' becomes 97 'a'), so these letters pass the upper-case letter
 					' check below.
-					Mid(ModelText, Depth + ColumnIndex, 1) = Chr(CharCode + 32)
+					Mid(ModelText, CharPosition + ColumnIndex, 1) = Chr(CharCode + 32)
 				Next ColumnIndex
 			End If
-		Next Depth
+		Next CharPosition
 		
 		'** Find the longest column label
 		LongestItem = 0
@@ -135,11 +135,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		'** Tokenize
 		InputLength = Len(ModelText)
 		ErrorCount = 0
-		Depth = 1
+		CharPosition = 1
 		tokenChars = ReportSettings.Separator & StringTable2.GetText(958239)
-		' Depth is not advanced in this loop, so each reader must move it on.
-		Do While Depth <= InputLength And Message = ""
-			CurrentChar = Mid(ModelText, Depth, 1)
+		' CharPosition is not advanced in this loop, so each reader must move it on.
+		Do While CharPosition <= InputLength And Message = ""
+			CurrentChar = Mid(ModelText, CharPosition, 1)
 			If CurrentChar = StringTable2.GetText(521985) Then
 				ReadFunctionName()
 				If Len(Message) > 0 Then

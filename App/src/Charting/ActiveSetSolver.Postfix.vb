@@ -80,20 +80,20 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 	Private Sub ReadQuotedToken()
 		Pass = Len(ModelText)
-		NextChar = Mid(ModelText, Depth + 1, 1)
-		Do While InStr(StringTable2.GetText(171998) + ReportSettings.Separator + StringTable2.GetText(826397), NextChar) > 0 And Pass >= Depth
+		NextChar = Mid(ModelText, CharPosition + 1, 1)
+		Do While InStr(StringTable2.GetText(171998) + ReportSettings.Separator + StringTable2.GetText(826397), NextChar) > 0 And Pass >= CharPosition
 			CurrentChar = CurrentChar + NextChar
-			Depth = Depth + 1
+			CharPosition = CharPosition + 1
 			' This character escapes the next one, which is taken as it stands even if it is
 			' outside the allowed set.
 			If NextChar = StringTable2.GetText(276859) Then
-				CurrentChar = CurrentChar + Mid(ModelText, Depth + 1, 1)
-				Depth = Depth + 1
+				CurrentChar = CurrentChar + Mid(ModelText, CharPosition + 1, 1)
+				CharPosition = CharPosition + 1
 			End If
-			NextChar = Mid(ModelText, Depth + 1, 1)
+			NextChar = Mid(ModelText, CharPosition + 1, 1)
 		Loop
 
-		Depth = Depth + 1
+		CharPosition = CharPosition + 1
 		ErrorCount = ErrorCount + 1
 		InfixTokens(ErrorCount) = CurrentChar
 		' A token made only of the separator is stored as the lowest Double in text form.
@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	Private Sub ReadLogicalOperator()
 
 		If CurrentChar <> StringTable2.GetText(36886) Then
-			NextChar = Mid(ModelText, Depth + 1, 1)
+			NextChar = Mid(ModelText, CharPosition + 1, 1)
 
 			Do While NextChar = StringTable2.GetText(180058) Or NextChar = StringTable2.GetText(180519) Or NextChar = StringTable2.GetText(180016)
 				' A character is rejected when it directly follows the same single character.
@@ -120,8 +120,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					Exit Sub
 				End If
 				CurrentChar = CurrentChar + NextChar
-				Depth = Depth + 1
-				NextChar = Mid(ModelText, Depth + 1, 1)
+				CharPosition = CharPosition + 1
+				NextChar = Mid(ModelText, CharPosition + 1, 1)
 			Loop
 
 			' Each two-character spelling is normalized to one form; any other multi-character run
@@ -138,22 +138,22 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			End If
 		End If
 
-		Depth = Depth + 1
+		CharPosition = CharPosition + 1
 		ErrorCount = ErrorCount + 1
 		InfixTokens(ErrorCount) = CurrentChar
 	End Sub
 
 	Private Sub ReadLiteral()
-		NextChar = Mid(ModelText, Depth + 1, 1)
+		NextChar = Mid(ModelText, CharPosition + 1, 1)
 
-		Do While InStr(StringTable2.GetText(826422), NextChar) > 0 And Depth <= InputLength
-			Depth = Depth + 1
+		Do While InStr(StringTable2.GetText(826422), NextChar) > 0 And CharPosition <= InputLength
+			CharPosition = CharPosition + 1
 			CurrentChar = CurrentChar + NextChar
-			NextChar = Mid(ModelText, Depth + 1, 1)
+			NextChar = Mid(ModelText, CharPosition + 1, 1)
 		Loop
 		Mode3 = Mode3 + 1
 
-		Depth = Depth + 1
+		CharPosition = CharPosition + 1
 		ErrorCount = ErrorCount + 1
 		InfixTokens(ErrorCount) = CurrentChar
 		FormatHelpers.StripChars(CurrentChar, StringTable2.GetText(498776))
@@ -168,9 +168,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	End Sub
 
 	Private Sub ReadFunctionName()
-		CurrentChar = Mid(ModelText, Depth + 1, 3)
+		CurrentChar = Mid(ModelText, CharPosition + 1, 3)
 		' This skips the three-character name and one character after it.
-		Depth = Depth + 4
+		CharPosition = CharPosition + 4
 
 		For ColumnIndex = 1 To ItemCount
 			If Descriptions(ColumnIndex) = CurrentChar Then

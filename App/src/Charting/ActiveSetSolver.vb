@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private ItemLength As Integer
     Private LongestItem As Integer
     Private CurrentChar As String
-    Private Depth As Integer
+    Private CharPosition As Integer
     Private InputLength As Integer
     Private Prefix As String
     Private Suffix As String
