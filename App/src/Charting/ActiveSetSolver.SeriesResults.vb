@@ -307,11 +307,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 		IsCollecting = 0
 		' This is the corrected sum of squares, Σy² − (Σy)²/n. For y = 1, 2, 3 it gives 14 − 36/3
-		' = 2. With no valid rows, BaseCount keeps its previous value and no division by zero
+		' = 2. With no valid rows, CorrectedTotalSS keeps its previous value and no division by zero
 		' happens.
 		If UsedRowCount > 0 Then
 			'Corrected sum of squares.
-			BaseCount = SumOfSquares - RightMargin * RightMargin / UsedRowCount
+			CorrectedTotalSS = SumOfSquares - RightMargin * RightMargin / UsedRowCount
 
 
 		End If

@@ -45,11 +45,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
         ReportPrinter.WriteCell(Labels(6), 0, Items(0) & StringTable2.GetText(519221) & Suffix2, 0, HeData)
 
-        ' Derived from the totals. For example, SumOfSquares 100, BaseCount 60 and ResidualSS 30
+        ' Derived from the totals. For example, SumOfSquares 100, CorrectedTotalSS 60 and ResidualSS 30
         ' give Average 40, Maximum 30 and Minimum 0.5. A negative result is shown as 0.
-        Average = SumOfSquares - BaseCount
+        Average = SumOfSquares - CorrectedTotalSS
         Maximum = SumOfSquares - ResidualSS - Average
-        Minimum = Maximum / BaseCount
+        Minimum = Maximum / CorrectedTotalSS
         If Minimum < 0 Then Minimum = 0
         ReportPrinter.WriteCell(Labels(37), 0, FormatHelpers.FormatNumber(Minimum, StringTable2.GetText(802553)), Alignment2, HeData)
 
@@ -78,7 +78,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' zero.
             If GroupCount - 1 > 0 Then ReportPrinter.WriteCell(Labels(46), 0, GroupCount - 1, Alignment2, Maximum, Alignment2, Maximum / (GroupCount - 1), Alignment2, HeData)
             If UsedRowCount - GroupCount > 0 Then ReportPrinter.WriteCell(Labels(45), 0, UsedRowCount - GroupCount, Alignment2, ResidualSS, Alignment2, ResidualSS / (UsedRowCount - GroupCount), Alignment2, HeData)
-            ReportPrinter.WriteCell(Labels(47), 0, UsedRowCount - 1, Alignment2, BaseCount, Alignment2, HeData)
+            ReportPrinter.WriteCell(Labels(47), 0, UsedRowCount - 1, Alignment2, CorrectedTotalSS, Alignment2, HeData)
             ReportPrinter.WriteCell(Labels(44), 0, UsedRowCount, Alignment2, SumOfSquares, Alignment2, HeData)
             ReportPrinter.Commit(HeData)
         End If

@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Offset As Double
     Private Scale As Double
     Private PageNumber As Integer
-    Private BaseCount As Double
+    Private CorrectedTotalSS As Double
     Private RightMargin As Double
     Private SumOfSquares As Double
     Private BottomMargin As Double
