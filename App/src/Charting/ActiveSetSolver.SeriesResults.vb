@@ -275,7 +275,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 		UsedRowCount = 0
 		SumOfSquares = 0.0#
-		RightMargin = 0.0#
+		SumY = 0.0#
 		' This setting makes ProcessRow fill MarkerArray during this pass. It is cleared
 		' afterwards.
 		IsCollecting = 1
@@ -296,7 +296,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 				ResidualSS = ResidualSS + CurrentResidual * CurrentResidual
 
-				RightMargin = CDbl(RightMargin + Cells(ColumnIndex2))
+				SumY = CDbl(SumY + Cells(ColumnIndex2))
 
 
 				SumOfSquares = CDbl(SumOfSquares + Cells(ColumnIndex2) * Cells(ColumnIndex2))
@@ -311,7 +311,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		' happens.
 		If UsedRowCount > 0 Then
 			'Corrected sum of squares.
-			CorrectedTotalSS = SumOfSquares - RightMargin * RightMargin / UsedRowCount
+			CorrectedTotalSS = SumOfSquares - SumY * SumY / UsedRowCount
 
 
 		End If

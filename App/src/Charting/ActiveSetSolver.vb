@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Scale As Double
     Private PageNumber As Integer
     Private CorrectedTotalSS As Double
-    Private RightMargin As Double
+    Private SumY As Double
     Private SumOfSquares As Double
     Private BottomMargin As Double
     Private GroupIndex As Integer
