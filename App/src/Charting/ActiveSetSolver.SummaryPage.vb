@@ -46,9 +46,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReportPrinter.WriteCell(Labels(6), 0, Items(0) & StringTable2.GetText(519221) & Suffix2, 0, HeData)
 
         ' Derived from the totals. For example, SumOfSquares 100, CorrectedTotalSS 60 and ResidualSS 30
-        ' give Average 40, Maximum 30 and Minimum 0.5. A negative result is shown as 0.
-        Average = SumOfSquares - CorrectedTotalSS
-        Maximum = SumOfSquares - ResidualSS - Average
+        ' give MeanSS 40, Maximum 30 and Minimum 0.5. A negative result is shown as 0.
+        MeanSS = SumOfSquares - CorrectedTotalSS
+        Maximum = SumOfSquares - ResidualSS - MeanSS
         Minimum = Maximum / CorrectedTotalSS
         If Minimum < 0 Then Minimum = 0
         ReportPrinter.WriteCell(Labels(37), 0, FormatHelpers.FormatNumber(Minimum, StringTable2.GetText(802553)), Alignment2, HeData)
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ReportPrinter.WriteCell("", 0, "", 0, Labels(38), 0, Labels(39), 0, HeData)
             ReportPrinter.WriteCell(Labels(41), 0, StringTable2.GetText(527415), 0, Labels(40), 0, Labels(42), 0, HeData)
             ReportPrinter.SetPosition(HeData, 0, 0)
-            ReportPrinter.WriteCell(Labels(39), 0, 1, Alignment2, Average, Alignment2, Average, Alignment2, HeData)
+            ReportPrinter.WriteCell(Labels(39), 0, 1, Alignment2, MeanSS, Alignment2, MeanSS, Alignment2, HeData)
             ' Each mean square is the sum of squares divided by the degrees of freedom in the same
             ' row.
             ReportPrinter.WriteCell(Labels(43), 0, GroupCount, Alignment2, SumOfSquares - ResidualSS, Alignment2, (SumOfSquares - ResidualSS) / GroupCount, Alignment2, HeData)

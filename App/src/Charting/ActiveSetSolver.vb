@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Last As Double
     Private Minimum As Double
     Private Maximum As Double
-    Private Average As Double
+    Private MeanSS As Double
     Private ItemCount2 As Integer
     Private RowIndex As Integer
     Private ShowInterval As Double
