@@ -46,10 +46,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReportPrinter.WriteCell(Labels(6), 0, Items(0) & StringTable2.GetText(519221) & Suffix2, 0, HeData)
 
         ' Derived from the totals. For example, SumOfSquares 100, CorrectedTotalSS 60 and ResidualSS 30
-        ' give MeanSS 40, Maximum 30 and Minimum 0.5. A negative result is shown as 0.
+        ' give MeanSS 40, CorrectedModelSS 30 and Minimum 0.5. A negative result is shown as 0.
         MeanSS = SumOfSquares - CorrectedTotalSS
-        Maximum = SumOfSquares - ResidualSS - MeanSS
-        Minimum = Maximum / CorrectedTotalSS
+        CorrectedModelSS = SumOfSquares - ResidualSS - MeanSS
+        Minimum = CorrectedModelSS / CorrectedTotalSS
         If Minimum < 0 Then Minimum = 0
         ReportPrinter.WriteCell(Labels(37), 0, FormatHelpers.FormatNumber(Minimum, StringTable2.GetText(802553)), Alignment2, HeData)
 
@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ReportPrinter.WriteCell(Labels(43), 0, GroupCount, Alignment2, SumOfSquares - ResidualSS, Alignment2, (SumOfSquares - ResidualSS) / GroupCount, Alignment2, HeData)
             ' This row is skipped for a single group so that its mean square never divides by
             ' zero.
-            If GroupCount - 1 > 0 Then ReportPrinter.WriteCell(Labels(46), 0, GroupCount - 1, Alignment2, Maximum, Alignment2, Maximum / (GroupCount - 1), Alignment2, HeData)
+            If GroupCount - 1 > 0 Then ReportPrinter.WriteCell(Labels(46), 0, GroupCount - 1, Alignment2, CorrectedModelSS, Alignment2, CorrectedModelSS / (GroupCount - 1), Alignment2, HeData)
             If UsedRowCount - GroupCount > 0 Then ReportPrinter.WriteCell(Labels(45), 0, UsedRowCount - GroupCount, Alignment2, ResidualSS, Alignment2, ResidualSS / (UsedRowCount - GroupCount), Alignment2, HeData)
             ReportPrinter.WriteCell(Labels(47), 0, UsedRowCount - 1, Alignment2, CorrectedTotalSS, Alignment2, HeData)
             ReportPrinter.WriteCell(Labels(44), 0, UsedRowCount, Alignment2, SumOfSquares, Alignment2, HeData)

@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private SecondLast As Double
     Private Last As Double
     Private Minimum As Double
-    Private Maximum As Double
+    Private CorrectedModelSS As Double
     Private MeanSS As Double
     Private ItemCount2 As Integer
     Private RowIndex As Integer
