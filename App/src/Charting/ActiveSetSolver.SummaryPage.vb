@@ -46,12 +46,12 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReportPrinter.WriteCell(Labels(6), 0, Items(0) & StringTable2.GetText(519221) & Suffix2, 0, HeData)
 
         ' Derived from the totals. For example, SumOfSquares 100, CorrectedTotalSS 60 and ResidualSS 30
-        ' give MeanSS 40, CorrectedModelSS 30 and Minimum 0.5. A negative result is shown as 0.
+        ' give MeanSS 40, CorrectedModelSS 30 and RSquared 0.5. A negative result is shown as 0.
         MeanSS = SumOfSquares - CorrectedTotalSS
         CorrectedModelSS = SumOfSquares - ResidualSS - MeanSS
-        Minimum = CorrectedModelSS / CorrectedTotalSS
-        If Minimum < 0 Then Minimum = 0
-        ReportPrinter.WriteCell(Labels(37), 0, FormatHelpers.FormatNumber(Minimum, StringTable2.GetText(802553)), Alignment2, HeData)
+        RSquared = CorrectedModelSS / CorrectedTotalSS
+        If RSquared < 0 Then RSquared = 0
+        ReportPrinter.WriteCell(Labels(37), 0, FormatHelpers.FormatNumber(RSquared, StringTable2.GetText(802553)), Alignment2, HeData)
 
         ReportPrinter.WriteCell(Labels(7), 0, IterationCount, 0, HeData)
         ReportPrinter.WriteCell(StringTable2.GetText(824292), 0, HeData)

@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private NullMarker As Double
     Private SecondLast As Double
     Private Last As Double
-    Private Minimum As Double
+    Private RSquared As Double
     Private CorrectedModelSS As Double
     Private MeanSS As Double
     Private ItemCount2 As Integer
