@@ -92,11 +92,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
         End If
         ' Abs keeps this defined when Offset is the -1 singular marker; in that case Top = 1.
         Top = System.Math.Sqrt(System.Math.Abs(Offset))
-        ShowInterval = UsedRowCount - GroupCount + Mode
+        ResidualDF = UsedRowCount - GroupCount + Mode
 
         ' With no degrees of freedom the margin is 0, so both limits equal the center value.
-        If ShowInterval > 0 Then
-            BottomMargin = System.Math.Abs(MathHelper2.InverseT(Coefficient / 2, ShowInterval))
+        If ResidualDF > 0 Then
+            BottomMargin = System.Math.Abs(MathHelper2.InverseT(Coefficient / 2, ResidualDF))
         Else
             BottomMargin = 0
         End If

@@ -29,11 +29,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
         ReportPrinter.SetPosition(HeData, 0, 0)
         For CharCode = 1 To GroupCount
-            ' Re-dimensioning on every pass clears both limits, so when ShowInterval is not
+            ' Re-dimensioning on every pass clears both limits, so when ResidualDF is not
             ' positive the limit cells are empty rather than carrying over the previous group's
             ' values.
             ReDim ConfidenceLimits(2)
-            If ShowInterval > 0 Then
+            If ResidualDF > 0 Then
                 ' Limits are the mean plus or minus BottomMargin times the group multiplier. For
                 ' example, mean 10, margin 2 and multiplier 1.5 give 7 to 13.
                 ConfidenceLimits(1) = ParameterValues(CharCode) - BottomMargin * Multipliers(CharCode)

@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private MeanSS As Double
     Private ItemCount2 As Integer
     Private RowIndex As Integer
-    Private ShowInterval As Double
+    Private ResidualDF As Double
     Private StdDev As Double
     Private ColumnCount As Integer
     Private Offset As Double
