@@ -96,9 +96,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
         ' With no degrees of freedom the margin is 0, so both limits equal the center value.
         If ResidualDF > 0 Then
-            BottomMargin = System.Math.Abs(MathHelper2.InverseT(Coefficient / 2, ResidualDF))
+            CriticalT = System.Math.Abs(MathHelper2.InverseT(Coefficient / 2, ResidualDF))
         Else
-            BottomMargin = 0
+            CriticalT = 0
         End If
 
     End Sub
@@ -159,8 +159,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' -1.7E+308 marks a missing value. It is passed on to both limits and never used in
             ' arithmetic.
             If CenterValue <> -1.7E+308 Then
-                Perimeter = CenterValue + BottomMargin * Left
-                Area = CenterValue - BottomMargin * Left
+                Perimeter = CenterValue + CriticalT * Left
+                Area = CenterValue - CriticalT * Left
             Else
                 Perimeter = -1.7E+308
                 Area = -1.7E+308

@@ -223,10 +223,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					'We need the forecast, lower and upper values to calculate.
 					ComputeCorrelation()
 					If CenterValue <> -1.7E+308 Then
-						' For example, a center of 10, BottomMargin 2 and Left 1.5 give an upper
+						' For example, a center of 10, CriticalT 2 and Left 1.5 give an upper
 						' band of 13 and a lower band of 7.
-						Perimeter = CenterValue + BottomMargin * Left
-						Area = CenterValue - BottomMargin * Left
+						Perimeter = CenterValue + CriticalT * Left
+						Area = CenterValue - CriticalT * Left
 					Else
 						Perimeter = -1.7E+308
 						Area = -1.7E+308

@@ -34,10 +34,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' values.
             ReDim ConfidenceLimits(2)
             If ResidualDF > 0 Then
-                ' Limits are the mean plus or minus BottomMargin times the group multiplier. For
+                ' Limits are the mean plus or minus CriticalT times the group multiplier. For
                 ' example, mean 10, margin 2 and multiplier 1.5 give 7 to 13.
-                ConfidenceLimits(1) = ParameterValues(CharCode) - BottomMargin * Multipliers(CharCode)
-                ConfidenceLimits(2) = ParameterValues(CharCode) + BottomMargin * Multipliers(CharCode)
+                ConfidenceLimits(1) = ParameterValues(CharCode) - CriticalT * Multipliers(CharCode)
+                ConfidenceLimits(2) = ParameterValues(CharCode) + CriticalT * Multipliers(CharCode)
             End If
             ReportPrinter.WriteCell(Items(CharCode), 0, ParameterValues(CharCode), Alignment2, Multipliers(CharCode), Alignment2, ConfidenceLimits(1), Alignment2, ConfidenceLimits(2), Alignment2, HeData)
         Next

@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private CorrectedTotalSS As Double
     Private SumY As Double
     Private SumOfSquares As Double
-    Private BottomMargin As Double
+    Private CriticalT As Double
     Private GroupIndex As Integer
     Private PreviousValue As Double
     Private RowState As Integer
