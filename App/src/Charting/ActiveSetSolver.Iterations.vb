@@ -159,14 +159,14 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' -1.7E+308 marks a missing value. It is passed on to both limits and never used in
             ' arithmetic.
             If CenterValue <> -1.7E+308 Then
-                Perimeter = CenterValue + CriticalT * Left
+                UpperLimit = CenterValue + CriticalT * Left
                 Area = CenterValue - CriticalT * Left
             Else
-                Perimeter = -1.7E+308
+                UpperLimit = -1.7E+308
                 Area = -1.7E+308
             End If
 
-            ReportPrinter.WriteCell(CurrentIndex, 0, Minimums(CurrentIndex), Alignment2, CenterValue, Alignment2, Area, Alignment2, Perimeter, Alignment2, RawValues(CurrentIndex), Alignment2, HeData)
+            ReportPrinter.WriteCell(CurrentIndex, 0, Minimums(CurrentIndex), Alignment2, CenterValue, Alignment2, Area, Alignment2, UpperLimit, Alignment2, RawValues(CurrentIndex), Alignment2, HeData)
             ' When the page is full, the next row starts a new page with its header.
             If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                 RowIndex = 0

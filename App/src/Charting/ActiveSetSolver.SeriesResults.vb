@@ -217,7 +217,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					AppHelpers.Tick()
 				End If
 
-				' ComputeCorrelation runs only when a band column is written, so Perimeter and
+				' ComputeCorrelation runs only when a band column is written, so UpperLimit and
 				' Area are stale otherwise.
 				If Stride > 0 Or LowerWindowCount > 0 Then
 					'We need the forecast, lower and upper values to calculate.
@@ -225,16 +225,16 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					If CenterValue <> -1.7E+308 Then
 						' For example, a center of 10, CriticalT 2 and Left 1.5 give an upper
 						' band of 13 and a lower band of 7.
-						Perimeter = CenterValue + CriticalT * Left
+						UpperLimit = CenterValue + CriticalT * Left
 						Area = CenterValue - CriticalT * Left
 					Else
-						Perimeter = -1.7E+308
+						UpperLimit = -1.7E+308
 						Area = -1.7E+308
 					End If
 				End If
 
 				If Stride > 0 Then
-					ExportHelpers.SetCellValue(Perimeter, CurrentIndex, Stride)
+					ExportHelpers.SetCellValue(UpperLimit, CurrentIndex, Stride)
 				End If
 
 				If LowerWindowCount > 0 Then

@@ -177,7 +177,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private SortOrder As Integer()
     Private Headers As String()
     Private Area As Double
-    Private Perimeter As Double
+    Private UpperLimit As Double
     Private HeaderItems As Object()
     Private Extras As Object()
     Private ConfidenceLimits As Object()
