@@ -160,13 +160,13 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' arithmetic.
             If CenterValue <> -1.7E+308 Then
                 UpperLimit = CenterValue + CriticalT * Left
-                Area = CenterValue - CriticalT * Left
+                LowerLimit = CenterValue - CriticalT * Left
             Else
                 UpperLimit = -1.7E+308
-                Area = -1.7E+308
+                LowerLimit = -1.7E+308
             End If
 
-            ReportPrinter.WriteCell(CurrentIndex, 0, Minimums(CurrentIndex), Alignment2, CenterValue, Alignment2, Area, Alignment2, UpperLimit, Alignment2, RawValues(CurrentIndex), Alignment2, HeData)
+            ReportPrinter.WriteCell(CurrentIndex, 0, Minimums(CurrentIndex), Alignment2, CenterValue, Alignment2, LowerLimit, Alignment2, UpperLimit, Alignment2, RawValues(CurrentIndex), Alignment2, HeData)
             ' When the page is full, the next row starts a new page with its header.
             If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                 RowIndex = 0

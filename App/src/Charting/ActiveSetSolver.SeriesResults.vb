@@ -218,7 +218,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				End If
 
 				' ComputeCorrelation runs only when a band column is written, so UpperLimit and
-				' Area are stale otherwise.
+				' LowerLimit are stale otherwise.
 				If Stride > 0 Or LowerWindowCount > 0 Then
 					'We need the forecast, lower and upper values to calculate.
 					ComputeCorrelation()
@@ -226,10 +226,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
 						' For example, a center of 10, CriticalT 2 and Left 1.5 give an upper
 						' band of 13 and a lower band of 7.
 						UpperLimit = CenterValue + CriticalT * Left
-						Area = CenterValue - CriticalT * Left
+						LowerLimit = CenterValue - CriticalT * Left
 					Else
 						UpperLimit = -1.7E+308
-						Area = -1.7E+308
+						LowerLimit = -1.7E+308
 					End If
 				End If
 
@@ -238,7 +238,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				End If
 
 				If LowerWindowCount > 0 Then
-					ExportHelpers.SetCellValue(Area, CurrentIndex, LowerWindowCount)
+					ExportHelpers.SetCellValue(LowerLimit, CurrentIndex, LowerWindowCount)
 				End If
 
 				If BandCount > 0 Then

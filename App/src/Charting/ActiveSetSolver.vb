@@ -176,7 +176,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Panel As BRAVATRO.PanelFrm
     Private SortOrder As Integer()
     Private Headers As String()
-    Private Area As Double
+    Private LowerLimit As Double
     Private UpperLimit As Double
     Private HeaderItems As Object()
     Private Extras As Object()
