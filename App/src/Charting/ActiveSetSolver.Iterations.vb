@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
         ' With no degrees of freedom the margin is 0, so both limits equal the center value.
         If ResidualDF > 0 Then
-            CriticalT = System.Math.Abs(MathHelper2.InverseT(Coefficient / 2, ResidualDF))
+            CriticalT = System.Math.Abs(MathHelper2.InverseT(Alpha / 2, ResidualDF))
         Else
             CriticalT = 0
         End If

@@ -24,8 +24,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReportPrinter.SetPosition(HeData, 1, 1)
         ReportPrinter.WriteCell(Labels(8), 0, Labels(8), 0, Labels(10), 0, Labels(29), 0, Labels(35), 0, HeData)
 
-        ' Both limit headers show 100 * (1 - Coefficient), so Coefficient 0.05 shows 95.
-        ReportPrinter.WriteCell(Labels(12), 0, Labels(9), 0, Labels(11), 0, Strings.Format(100 * (1 - Coefficient), "") & StringTable2.GetText(812047), 0, Strings.Format(100 * (1 - Coefficient), "") & StringTable2.GetText(812047), 0, HeData)
+        ' Both limit headers show 100 * (1 - Alpha), so Alpha 0.05 shows 95.
+        ReportPrinter.WriteCell(Labels(12), 0, Labels(9), 0, Labels(11), 0, Strings.Format(100 * (1 - Alpha), "") & StringTable2.GetText(812047), 0, Strings.Format(100 * (1 - Alpha), "") & StringTable2.GetText(812047), 0, HeData)
 
         ReportPrinter.SetPosition(HeData, 0, 0)
         For CharCode = 1 To GroupCount

@@ -126,7 +126,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private BandCount As Integer
     Private Cycle As Integer
     Private Heading As String
-    Private Coefficient As Double
+    Private Alpha As Double
     Private Lower As Integer
     Private Upper As Integer
     Private Direction As Integer
