@@ -27,11 +27,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
         For CharCode = 1 To PackedSize
             Errors(CharCode) = Forecasts(CharCode)
         Next CharCode
-        ' With too few rows for the parameters, Offset = -1 and every multiplier is set to -9999
+        ' With too few rows for the parameters, ResidualVariance = -1 and every multiplier is set to -9999
         ' to mark it as not estimated.
         If LastIndex <= GroupCount - Mode Then
             '  Singular.  No estimation
-            Offset = -1
+            ResidualVariance = -1
             For CharCode = 1 To GroupCount
                 Multipliers(CharCode) = -9999
             Next CharCode
@@ -39,9 +39,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' This is a residual variance. For UsedRowCount = 20, GroupCount = 3 and Mode = 1 the
             ' divisor is 18. A zero or negative divisor gives 0 instead of a division error.
             If UsedRowCount - GroupCount + Mode > 0 Then
-                Offset = PreviousResidualSS / (UsedRowCount - GroupCount + Mode)
+                ResidualVariance = PreviousResidualSS / (UsedRowCount - GroupCount + Mode)
             Else
-                Offset = 0
+                ResidualVariance = 0
             End If
             ' This must be reset before the call; a nonzero value afterwards takes the all-zero
             ' branch below.
@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                                                     Targets)
                     ' The diagonal entry of the solved column, scaled by the variance, gives this
                     ' parameter's standard error.
-                    Multipliers(ColumnCount) = System.Math.Sqrt(Targets(ColumnCount) * System.Math.Abs(Offset))
+                    Multipliers(ColumnCount) = System.Math.Sqrt(Targets(ColumnCount) * System.Math.Abs(ResidualVariance))
 
                     ' Only the first ColumnCount entries are read here, and the result is
                     ' mirrored. This fills the symmetric matrix once the outer loop ends.
@@ -84,14 +84,14 @@ Partial Friend NotInheritable Class ActiveSetSolver
                         If StdDev = 0 Then
                             StdDev = 1
                         End If
-                        Matrix(ColumnCount, CharCode) = System.Math.Abs(Offset) * Targets(CharCode) / StdDev
+                        Matrix(ColumnCount, CharCode) = System.Math.Abs(ResidualVariance) * Targets(CharCode) / StdDev
                         Matrix(CharCode, ColumnCount) = Matrix(ColumnCount, CharCode)
                     Next CharCode
                 Next ColumnCount
             End If
         End If
-        ' Abs keeps this defined when Offset is the -1 singular marker; in that case Top = 1.
-        Top = System.Math.Sqrt(System.Math.Abs(Offset))
+        ' Abs keeps this defined when ResidualVariance is the -1 singular marker; in that case Top = 1.
+        Top = System.Math.Sqrt(System.Math.Abs(ResidualVariance))
         ResidualDF = UsedRowCount - GroupCount + Mode
 
         ' With no degrees of freedom the margin is 0, so both limits equal the center value.

@@ -14,7 +14,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private ResidualDF As Double
     Private StdDev As Double
     Private ColumnCount As Integer
-    Private Offset As Double
+    Private ResidualVariance As Double
     Private Scale As Double
     Private PageNumber As Integer
     Private CorrectedTotalSS As Double
