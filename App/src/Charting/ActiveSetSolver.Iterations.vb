@@ -90,8 +90,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
                 Next ColumnCount
             End If
         End If
-        ' Abs keeps this defined when ResidualVariance is the -1 singular marker; in that case Top = 1.
-        Top = System.Math.Sqrt(System.Math.Abs(ResidualVariance))
+        ' Abs keeps this defined when ResidualVariance is the -1 singular marker; in that case ResidualSD = 1.
+        ResidualSD = System.Math.Sqrt(System.Math.Abs(ResidualVariance))
         ResidualDF = UsedRowCount - GroupCount + Mode
 
         ' With no degrees of freedom the margin is 0, so both limits equal the center value.

@@ -69,7 +69,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Prefix As String
     Private Suffix As String
     Private Left As Double
-    Private Top As Double
+    Private ResidualSD As Double
     Private Repeat As Integer
     Private Gap As Double
     Private Ratio As Double
