@@ -146,8 +146,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
                 End If
             Next PosX
 
-            ' Gap = 1 + r'Gr over the derivative vector r and matrix Grid. Left is then ResidualSD scaled
-            ' by its square root, e.g. Gap 1.44 gives Left = 1.2 * ResidualSD.
+            ' Gap = 1 + r'Gr over the derivative vector r and matrix Grid. PredictionSE is then ResidualSD scaled
+            ' by its square root, e.g. Gap 1.44 gives PredictionSE = 1.2 * ResidualSD.
             Gap = 1
             For Repeat = 1 To GroupCount
                 For PosX = 1 To GroupCount
@@ -158,17 +158,17 @@ Partial Friend NotInheritable Class ActiveSetSolver
                 Next PosX
             Next Repeat
 
-            Left = ResidualSD * Math.Sqrt(Gap)
+            PredictionSE = ResidualSD * Math.Sqrt(Gap)
         Else
             ComputeSeriesResult()
             If Extent <> -1.7E+308 Then
                 CenterValue = Extent
                 ' With no independent variables there are no derivatives, so the scale factor is
                 ' 1.
-                Left = ResidualSD
+                PredictionSE = ResidualSD
             Else
                 ' A missing result gives a zero standard error instead of a sentinel.
-                Left = 0
+                PredictionSE = 0
             End If
         End If
     End Sub

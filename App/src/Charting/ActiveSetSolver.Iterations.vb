@@ -159,8 +159,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' -1.7E+308 marks a missing value. It is passed on to both limits and never used in
             ' arithmetic.
             If CenterValue <> -1.7E+308 Then
-                UpperLimit = CenterValue + CriticalT * Left
-                LowerLimit = CenterValue - CriticalT * Left
+                UpperLimit = CenterValue + CriticalT * PredictionSE
+                LowerLimit = CenterValue - CriticalT * PredictionSE
             Else
                 UpperLimit = -1.7E+308
                 LowerLimit = -1.7E+308

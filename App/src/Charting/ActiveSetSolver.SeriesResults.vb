@@ -223,10 +223,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					'We need the forecast, lower and upper values to calculate.
 					ComputeCorrelation()
 					If CenterValue <> -1.7E+308 Then
-						' For example, a center of 10, CriticalT 2 and Left 1.5 give an upper
+						' For example, a center of 10, CriticalT 2 and PredictionSE 1.5 give an upper
 						' band of 13 and a lower band of 7.
-						UpperLimit = CenterValue + CriticalT * Left
-						LowerLimit = CenterValue - CriticalT * Left
+						UpperLimit = CenterValue + CriticalT * PredictionSE
+						LowerLimit = CenterValue - CriticalT * PredictionSE
 					Else
 						UpperLimit = -1.7E+308
 						LowerLimit = -1.7E+308

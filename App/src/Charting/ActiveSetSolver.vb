@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private InputLength As Integer
     Private Prefix As String
     Private Suffix As String
-    Private Left As Double
+    Private PredictionSE As Double
     Private ResidualSD As Double
     Private Repeat As Integer
     Private Gap As Double
