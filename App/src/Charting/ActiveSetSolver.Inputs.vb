@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         End If
     End Sub
 
-    Private Sub ComputeCorrelation()
+    Private Sub ComputePredictionSE()
         ExportHelpers.ApplyRowValues(CurrentIndex, ArgIndex, ArgumentArray, Cells, Anchor)
         ModeFlag = 0
 

@@ -154,7 +154,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                 Call WriteReportHeader()
             End If
 
-            Call ComputeCorrelation()
+            Call ComputePredictionSE()
 
             ' -1.7E+308 marks a missing value. It is passed on to both limits and never used in
             ' arithmetic.

@@ -217,11 +217,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					AppHelpers.Tick()
 				End If
 
-				' ComputeCorrelation runs only when a band column is written, so UpperLimit and
+				' ComputePredictionSE runs only when a band column is written, so UpperLimit and
 				' LowerLimit are stale otherwise.
 				If Stride > 0 Or LowerWindowCount > 0 Then
 					'We need the forecast, lower and upper values to calculate.
-					ComputeCorrelation()
+					ComputePredictionSE()
 					If CenterValue <> -1.7E+308 Then
 						' For example, a center of 10, CriticalT 2 and PredictionSE 1.5 give an upper
 						' band of 13 and a lower band of 7.
