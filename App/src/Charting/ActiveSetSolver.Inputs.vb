@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                 ' A zero here skips the derivative, so it contributes 0 to Gap.
                 If Baselines(PosX) <> 0 Then
                     ComputeSeriesResult()
-                    CenterValue = Extent
+                    CenterValue = PredictedValue
                     Delta = ParameterValues(PosX)
                     If CenterValue <> -1.7E+308 Then
                         ' Forward-difference step scaled to the size of the value, e.g. RelativeStep
@@ -134,10 +134,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
                         DifferenceStep = RelativeStep * (Math.Abs(Delta) + RelativeStep)
                         ParameterValues(PosX) = ParameterValues(PosX) + DifferenceStep
                         ComputeSeriesResult()
-                        If Extent <> -1.7E+308 Then
+                        If PredictedValue <> -1.7E+308 Then
                             ' Derivative of the result with respect to this value. It stays 0 when
                             ' either evaluation returns the missing sentinel.
-                            Residuals(PosX) = (Extent - CenterValue) / DifferenceStep
+                            Residuals(PosX) = (PredictedValue - CenterValue) / DifferenceStep
                         End If
                     End If
                     ' Restore the original value so the next derivative is taken around the
@@ -161,8 +161,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
             PredictionSE = ResidualSD * Math.Sqrt(Gap)
         Else
             ComputeSeriesResult()
-            If Extent <> -1.7E+308 Then
-                CenterValue = Extent
+            If PredictedValue <> -1.7E+308 Then
+                CenterValue = PredictedValue
                 ' With no independent variables there are no derivatives, so the scale factor is
                 ' 1.
                 PredictionSE = ResidualSD

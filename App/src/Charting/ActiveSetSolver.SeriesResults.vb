@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		' With ModeFlag = 1 no formula is evaluated and the predicted value is marked missing with
 		' -1.7E+308.
 		If ModeFlag = 1 Then
-			Extent = -1.7E+308
+			PredictedValue = -1.7E+308
 			Exit Sub
 		End If
 
@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			ErrorCount = ErrorCount + 1
 		Loop
 
-		Extent = ResultSeries(Level - 1)
+		PredictedValue = ResultSeries(Level - 1)
 
 
 	End Sub
@@ -87,13 +87,13 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					If Anchor = 1 Then
 						RowState = 2
 						PreviousValue = -1.7E+308
-						Extent = -1.7E+308
+						PredictedValue = -1.7E+308
 						CurrentResidual = -1.7E+308
 						RawValues(CurrentIndex) = -1.7E+308
 						Minimums(CurrentIndex) = -1.7E+308
 					Else
 						RowState = 1
-						Extent = -1.7E+308
+						PredictedValue = -1.7E+308
 						PreviousValue = -1.7E+308
 						CurrentResidual = -1.7E+308
 						RawValues(CurrentIndex) = -1.7E+308
@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					End If
 					RowState = 1
 					PreviousValue = -1.7E+308
-					Extent = -1.7E+308
+					PredictedValue = -1.7E+308
 					CurrentResidual = -1.7E+308
 					RawValues(CurrentIndex) = -1.7E+308
 					Minimums(CurrentIndex) = -1.7E+308
@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 			'Excluded duplicate record.
 			RowState = 1
-			Extent = -1.7E+308
+			PredictedValue = -1.7E+308
 			PreviousValue = -1.7E+308
 			CurrentResidual = -1.7E+308
 			RawValues(CurrentIndex) = -1.7E+308
@@ -175,13 +175,13 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			ErrorCount = ErrorCount + 1
 		Loop
 
-		Extent = ResultSeries(Level - 1)
+		PredictedValue = ResultSeries(Level - 1)
 
 		'Calculate the residual.
 		If Cells(ColumnIndex2) <> -1.7E+308 Then
 			' For example, Y = 10 and a prediction of 7.5 give a residual of 2.5.
-			CurrentResidual = CDbl(Cells(ColumnIndex2) - Extent)
-			PreviousValue = Extent
+			CurrentResidual = CDbl(Cells(ColumnIndex2) - PredictedValue)
+			PreviousValue = PredictedValue
 			RawValues(CurrentIndex) = CurrentResidual
 		Else
 			'Missing Y
@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 		' The prediction is recorded even when Y is missing.
 		If IsCollecting = 1 Then
-			MarkerArray(CurrentIndex) = Extent
+			MarkerArray(CurrentIndex) = PredictedValue
 		End If
 
 	End Sub

@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private RelativeStep As Double
     Private Delta As Double
     Private CenterValue As Double
-    Private Extent As Double
+    Private PredictedValue As Double
     Private PosX As Integer
     Private ModeFlag As Integer
     Private Anchor As Integer
