@@ -105,16 +105,16 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
     Private Sub ComputePredictionSE()
         ExportHelpers.ApplyRowValues(CurrentIndex, ArgIndex, ArgumentArray, Cells, Anchor)
-        ModeFlag = 0
+        RowMissing = 0
 
         For ErrorCount = 1 To Mode3
             ' The value is copied before the check, so Buffer can hold the sentinel at the slot
             ' that stops the loop.
             Buffer(ErrorCount) = CDbl(Cells(Lengths(ErrorCount)))
-            ' -1.7E+308 marks a missing value. ModeFlag 1 flags the case and later variables are
+            ' -1.7E+308 marks a missing value. RowMissing 1 flags the case and later variables are
             ' not read.
             If Cells(Lengths(ErrorCount)) = -1.7E+308 Then
-                ModeFlag = 1
+                RowMissing = 1
                 Exit For
             End If
         Next ErrorCount

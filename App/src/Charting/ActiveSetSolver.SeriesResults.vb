@@ -4,9 +4,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Sub ComputeSeriesResult()
 		Dim transformCodes As String
 
-		' With ModeFlag = 1 no formula is evaluated and the predicted value is marked missing with
+		' With RowMissing = 1 no formula is evaluated and the predicted value is marked missing with
 		' -1.7E+308.
-		If ModeFlag = 1 Then
+		If RowMissing = 1 Then
 			PredictedValue = -1.7E+308
 			Exit Sub
 		End If

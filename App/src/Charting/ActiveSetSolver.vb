@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private CenterValue As Double
     Private PredictedValue As Double
     Private PosX As Integer
-    Private ModeFlag As Integer
+    Private RowMissing As Integer
     Private Anchor As Integer
     Private Alignment As Integer
     Private Border As Integer
