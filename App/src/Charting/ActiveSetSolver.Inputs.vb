@@ -108,9 +108,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
         RowMissing = 0
 
         For ErrorCount = 1 To Mode3
-            ' The value is copied before the check, so Buffer can hold the sentinel at the slot
+            ' The value is copied before the check, so VariableValues can hold the sentinel at the slot
             ' that stops the loop.
-            Buffer(ErrorCount) = CDbl(Cells(Lengths(ErrorCount)))
+            VariableValues(ErrorCount) = CDbl(Cells(Lengths(ErrorCount)))
             ' -1.7E+308 marks a missing value. RowMissing 1 flags the case and later variables are
             ' not read.
             If Cells(Lengths(ErrorCount)) = -1.7E+308 Then

@@ -39,9 +39,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				'This is a simple variable.
 				Caption = ResourceStrings.GetString(413405)
 				LineCount = LineCount + 1
-				' Simple variables take Buffer values strictly in order, so their order in PostfixTokens
+				' Simple variables take VariableValues values strictly in order, so their order in PostfixTokens
 				' must match the order of Lengths.
-				ResultSeries(Level) = Buffer(LineCount)
+				ResultSeries(Level) = VariableValues(LineCount)
 				Level = Level + 1
 			Else
 				'Is it a transformation variable?
@@ -133,8 +133,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		'Simple variables are read directly from the row. Other variables are formulas.
 
 		For ErrorCount = 1 To Mode3
-			' Buffer must be filled before the formula loop, which consumes it through LineCount.
-			Buffer(ErrorCount) = CDbl(Cells(Lengths(ErrorCount)))
+			' VariableValues must be filled before the formula loop, which consumes it through LineCount.
+			VariableValues(ErrorCount) = CDbl(Cells(Lengths(ErrorCount)))
 		Next ErrorCount
 
 		' PostfixTokens is reloaded every row so each row starts from the same formula.
@@ -154,7 +154,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				'This is a simple variable.
 				Caption = ResourceStrings.GetString(413405)
 				LineCount = LineCount + 1
-				ResultSeries(Level) = Buffer(LineCount)
+				ResultSeries(Level) = VariableValues(LineCount)
 				Level = Level + 1
 			Else
 				'Is it a transformation variable?

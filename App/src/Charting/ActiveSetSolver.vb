@@ -206,7 +206,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private OperatorStack As String()
     Private PostfixTokens As String()
     Private InfixTokens As String()
-    Private Buffer As Double()
+    Private VariableValues As Double()
     Private Positions As Integer()
     Private Lengths As Integer()
     Private RowLabels As String()
