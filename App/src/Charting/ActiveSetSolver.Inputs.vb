@@ -107,7 +107,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ExportHelpers.ApplyRowValues(CurrentIndex, ArgIndex, ArgumentArray, Cells, Anchor)
         RowMissing = 0
 
-        For ErrorCount = 1 To Mode3
+        For ErrorCount = 1 To VariableCount
             ' The value is copied before the check, so VariableValues can hold the sentinel at the slot
             ' that stops the loop.
             VariableValues(ErrorCount) = CDbl(Cells(Lengths(ErrorCount)))
@@ -212,8 +212,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
             Exit Sub
         End If
 
-        ' One slot past the model variables holds input variable 1, so ArgIndex = Mode3 + 1.
-        ArgIndex = Mode3 + 1
+        ' One slot past the model variables holds input variable 1, so ArgIndex = VariableCount + 1.
+        ArgIndex = VariableCount + 1
         RowIndexes = New Integer(ArgIndex) {}
         ArgumentArray = New ValueModule.ValueType(ArgIndex) {}
         RowIndexes(ArgIndex) = ColumnIndex2
@@ -222,7 +222,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ' Spacing becomes the largest last filled row over the input variable and every model
         ' variable.
         Spacing = ExportHelpers.FindLastFilledRow(ColumnIndex2, HeaderRows)
-        For ColumnIndex = 1 To Mode3
+        For ColumnIndex = 1 To VariableCount
             ArgumentArray(ColumnIndex).VarNo = Lengths(ColumnIndex)
             RowIndexes(ColumnIndex) = Lengths(ColumnIndex)
             Padding = ExportHelpers.FindLastFilledRow(RowIndexes(ColumnIndex), HeaderRows)
@@ -231,11 +231,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
             End If
         Next ColumnIndex
 
-        Ordinals = New Integer(Mode3) {}
+        Ordinals = New Integer(VariableCount) {}
         Border = 0
         ' Builds the distinct entries of Lengths in first-seen order. Border ends as their count,
         ' and duplicates are dropped.
-        For ColumnIndex = 1 To Mode3
+        For ColumnIndex = 1 To VariableCount
             Alignment = Lengths(ColumnIndex)
             Lines = 0
             For CharCode = 1 To Border

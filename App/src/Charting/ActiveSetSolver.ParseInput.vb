@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		Dim tokenChars As String
 		
 		Message = ""
-		Mode3 = 0
+		VariableCount = 0
 		
 		If Strings.Left(ModelText, 1) = StringTable2.GetText(171998) Then
 			ModelText = StringTable2.GetText(5584) & ModelText

@@ -151,7 +151,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			CurrentChar = CurrentChar + NextChar
 			NextChar = Mid(ModelText, CharPosition + 1, 1)
 		Loop
-		Mode3 = Mode3 + 1
+		VariableCount = VariableCount + 1
 
 		CharPosition = CharPosition + 1
 		ErrorCount = ErrorCount + 1
@@ -159,10 +159,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		FormatHelpers.StripChars(CurrentChar, StringTable2.GetText(498776))
 		' InfixTokens keeps the raw text; only the stripped copy is range-checked, from 1 to
 		' SortColumnIndex.
-		Lengths(Mode3) = CInt(MathHelper.ParseIntegerPart(CurrentChar))
+		Lengths(VariableCount) = CInt(MathHelper.ParseIntegerPart(CurrentChar))
 
-		If Lengths(Mode3) < 1 Or Lengths(Mode3) > ReportSettings.SortColumnIndex Then
-			Message = StringTable2.GetText(724760) + CStr(Lengths(Mode3)) + StringTable2.GetText(1067652)
+		If Lengths(VariableCount) < 1 Or Lengths(VariableCount) > ReportSettings.SortColumnIndex Then
+			Message = StringTable2.GetText(724760) + CStr(Lengths(VariableCount)) + StringTable2.GetText(1067652)
 			Exit Sub
 		End If
 	End Sub

@@ -132,7 +132,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 		'Simple variables are read directly from the row. Other variables are formulas.
 
-		For ErrorCount = 1 To Mode3
+		For ErrorCount = 1 To VariableCount
 			' VariableValues must be filled before the formula loop, which consumes it through LineCount.
 			VariableValues(ErrorCount) = CDbl(Cells(Lengths(ErrorCount)))
 		Next ErrorCount

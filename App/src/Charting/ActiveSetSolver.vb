@@ -153,7 +153,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Path As String
     Private OperatorChars As String
     Private Precedence As Integer
-    Private Mode3 As Integer
+    Private VariableCount As Integer
     Private Opacity As Integer
     Private Radius As Double
     Private HeData As PlotData.HeType
