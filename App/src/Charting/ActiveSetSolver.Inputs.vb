@@ -110,10 +110,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
         For ErrorCount = 1 To VariableCount
             ' The value is copied before the check, so VariableValues can hold the sentinel at the slot
             ' that stops the loop.
-            VariableValues(ErrorCount) = CDbl(Cells(Lengths(ErrorCount)))
+            VariableValues(ErrorCount) = CDbl(Cells(VariableColumns(ErrorCount)))
             ' -1.7E+308 marks a missing value. RowMissing 1 flags the case and later variables are
             ' not read.
-            If Cells(Lengths(ErrorCount)) = -1.7E+308 Then
+            If Cells(VariableColumns(ErrorCount)) = -1.7E+308 Then
                 RowMissing = 1
                 Exit For
             End If
@@ -223,8 +223,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ' variable.
         Spacing = ExportHelpers.FindLastFilledRow(ColumnIndex2, HeaderRows)
         For ColumnIndex = 1 To VariableCount
-            ArgumentArray(ColumnIndex).VarNo = Lengths(ColumnIndex)
-            RowIndexes(ColumnIndex) = Lengths(ColumnIndex)
+            ArgumentArray(ColumnIndex).VarNo = VariableColumns(ColumnIndex)
+            RowIndexes(ColumnIndex) = VariableColumns(ColumnIndex)
             Padding = ExportHelpers.FindLastFilledRow(RowIndexes(ColumnIndex), HeaderRows)
             If Padding > Spacing Then
                 Spacing = Padding
@@ -233,10 +233,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
         Ordinals = New Integer(VariableCount) {}
         Border = 0
-        ' Builds the distinct entries of Lengths in first-seen order. Border ends as their count,
+        ' Builds the distinct entries of VariableColumns in first-seen order. Border ends as their count,
         ' and duplicates are dropped.
         For ColumnIndex = 1 To VariableCount
-            Alignment = Lengths(ColumnIndex)
+            Alignment = VariableColumns(ColumnIndex)
             Lines = 0
             For CharCode = 1 To Border
                 If Ordinals(CharCode) = Alignment Then

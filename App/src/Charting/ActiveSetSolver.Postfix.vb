@@ -159,10 +159,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		FormatHelpers.StripChars(CurrentChar, StringTable2.GetText(498776))
 		' InfixTokens keeps the raw text; only the stripped copy is range-checked, from 1 to
 		' SortColumnIndex.
-		Lengths(VariableCount) = CInt(MathHelper.ParseIntegerPart(CurrentChar))
+		VariableColumns(VariableCount) = CInt(MathHelper.ParseIntegerPart(CurrentChar))
 
-		If Lengths(VariableCount) < 1 Or Lengths(VariableCount) > ReportSettings.SortColumnIndex Then
-			Message = StringTable2.GetText(724760) + CStr(Lengths(VariableCount)) + StringTable2.GetText(1067652)
+		If VariableColumns(VariableCount) < 1 Or VariableColumns(VariableCount) > ReportSettings.SortColumnIndex Then
+			Message = StringTable2.GetText(724760) + CStr(VariableColumns(VariableCount)) + StringTable2.GetText(1067652)
 			Exit Sub
 		End If
 	End Sub

@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				Caption = ResourceStrings.GetString(413405)
 				LineCount = LineCount + 1
 				' Simple variables take VariableValues values strictly in order, so their order in PostfixTokens
-				' must match the order of Lengths.
+				' must match the order of VariableColumns.
 				ResultSeries(Level) = VariableValues(LineCount)
 				Level = Level + 1
 			Else
@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 		For ErrorCount = 1 To VariableCount
 			' VariableValues must be filled before the formula loop, which consumes it through LineCount.
-			VariableValues(ErrorCount) = CDbl(Cells(Lengths(ErrorCount)))
+			VariableValues(ErrorCount) = CDbl(Cells(VariableColumns(ErrorCount)))
 		Next ErrorCount
 
 		' PostfixTokens is reloaded every row so each row starts from the same formula.

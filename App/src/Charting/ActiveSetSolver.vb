@@ -208,7 +208,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private InfixTokens As String()
     Private VariableValues As Double()
     Private Positions As Integer()
-    Private Lengths As Integer()
+    Private VariableColumns As Integer()
     Private RowLabels As String()
     Private ColumnLabels As String()
     Private Minimums As Double()
