@@ -195,15 +195,15 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReDim Captions(PostfixLength)
         ReDim Labels2(PostfixLength)
         ReDim Indexes(PostfixLength)
-        FontSize = 0
+        ParameterTokenCount = 0
         For ErrorCount = 1 To PostfixLength
             Labels2(ErrorCount) = PostfixTokens(ErrorCount)
             Captions(ErrorCount) = PostfixTokens(ErrorCount)
-            ' Indexes collects the positions of codes containing this text, and FontSize counts
+            ' Indexes collects the positions of codes containing this text, and ParameterTokenCount counts
             ' them.
             If InStr(Captions(ErrorCount), StringTable2.GetText(512915)) > 0 Then
-                FontSize = FontSize + 1
-                Indexes(FontSize) = ErrorCount
+                ParameterTokenCount = ParameterTokenCount + 1
+                Indexes(ParameterTokenCount) = ErrorCount
             End If
         Next ErrorCount
 

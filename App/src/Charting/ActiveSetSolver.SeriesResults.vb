@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			Exit Sub
 		End If
 
-		For ErrorCount = 1 To FontSize
+		For ErrorCount = 1 To ParameterTokenCount
 			LengthValue = Len(Captions(Indexes(ErrorCount)))
 			' The first character of the caption is dropped and the leading number of the rest
 			' picks the ParameterValues entry, so every caption needs at least one character before that
@@ -257,7 +257,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 	Private Sub ParseLabels()
 
-		For ErrorCount = 1 To FontSize
+		For ErrorCount = 1 To ParameterTokenCount
 			LengthValue = Len(Captions(Indexes(ErrorCount)))
 			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(Captions(Indexes(ErrorCount)), LengthValue - 1)))
 			Labels2(Indexes(ErrorCount)) = Trim(ParameterValues(LengthValue))

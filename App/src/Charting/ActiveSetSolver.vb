@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Spacing As Integer
     Private HeaderRows As Integer
     Private ErrorCount As Integer
-    Private FontSize As Integer
+    Private ParameterTokenCount As Integer
     Private PostfixLength As Integer
     Private DateText As String
     Private Version As Integer
