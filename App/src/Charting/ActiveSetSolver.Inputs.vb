@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                             Plot(PointCount).X = Version
                         Case 4
                             Plot(PointCount).Y = RawValues(Version)
-                            Plot(PointCount).X = MarkerArray(Version)
+                            Plot(PointCount).X = PredictedValues(Version)
                         Case 5
                             ' Row must be set before GetRowValue, which reads the value at that
                             ' row.
@@ -255,7 +255,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ' Message is set.
         If LastIndex >= 2 Then
             ReDim RawValues(LastIndex)
-            ReDim MarkerArray(LastIndex)
+            ReDim PredictedValues(LastIndex)
         Else
             Message = ReportSettings.Messages(585)
         End If

@@ -99,13 +99,13 @@ Partial Friend NotInheritable Class ActiveSetSolver
 						RawValues(CurrentIndex) = -1.7E+308
 						Minimums(CurrentIndex) = -1.7E+308
 						If IsCollecting <> 1 Then Exit Sub
-						MarkerArray(CurrentIndex) = -1.7E+308
+						PredictedValues(CurrentIndex) = -1.7E+308
 						Exit Sub
 					End If
 				Else
 					' When Anchor > 0, a row whose argument is present is excluded.
 					If IsCollecting = 1 Then
-						MarkerArray(CurrentIndex) = -1.7E+308
+						PredictedValues(CurrentIndex) = -1.7E+308
 					End If
 					RowState = 1
 					PreviousValue = -1.7E+308
@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 		' The prediction is recorded even when Y is missing.
 		If IsCollecting = 1 Then
-			MarkerArray(CurrentIndex) = PredictedValue
+			PredictedValues(CurrentIndex) = PredictedValue
 		End If
 
 	End Sub
@@ -246,7 +246,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				End If
 
 				If Cycle > 0 Then
-					ExportHelpers.SetCellValue(MarkerArray(CurrentIndex), CurrentIndex, Cycle)
+					ExportHelpers.SetCellValue(PredictedValues(CurrentIndex), CurrentIndex, Cycle)
 				End If
 
 			Next CurrentIndex
@@ -276,7 +276,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		UsedRowCount = 0
 		SumOfSquares = 0.0#
 		SumY = 0.0#
-		' This setting makes ProcessRow fill MarkerArray during this pass. It is cleared
+		' This setting makes ProcessRow fill PredictedValues during this pass. It is cleared
 		' afterwards.
 		IsCollecting = 1
 

@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Labels As String()
     Private Cells As Object()
     Private Xs As Double()
-    Private MarkerArray As Double()
+    Private PredictedValues As Double()
     Private Zs As Double()
     Private RawValues As Double()
     Private PlotMaker As PlotData.ScatPlotMakeType
