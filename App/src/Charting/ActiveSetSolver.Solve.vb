@@ -56,7 +56,7 @@ NextIteration:
                 AppHelpers.Tick()
                 RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentIndex))
             End If
-            UnperturbedRowValue = RawValues(CurrentIndex)
+            UnperturbedResidual = RawValues(CurrentIndex)
 
             For Phase = 1 To GroupCount
                 If Baselines(Phase) <> 0.0 Then
@@ -71,10 +71,10 @@ NextIteration:
                     ParseLabels()
                     ProcessRow()
 
-                    If RawValues(CurrentIndex) <> -1.7E+308 And Math.Abs(UnperturbedRowValue) <> Ratio Then
+                    If RawValues(CurrentIndex) <> -1.7E+308 And Math.Abs(UnperturbedResidual) <> Ratio Then
                         ' Forward-difference slope of this row with respect to the parameter; rows
                         ' marked -1.7E+308 or with magnitude Ratio keep the earlier value.
-                        Multipliers(Phase) = (UnperturbedRowValue - CurrentResidual) / DifferenceStep
+                        Multipliers(Phase) = (UnperturbedResidual - CurrentResidual) / DifferenceStep
                     End If
                     ' Restore the parameter before the next one is perturbed.
                     ParameterValues(Phase) = UnperturbedParameter
@@ -82,8 +82,8 @@ NextIteration:
             Next
 
             ' ProcessRow overwrote this row's value, so put back the unperturbed one.
-            CurrentResidual = UnperturbedRowValue
-            RawValues(CurrentIndex) = UnperturbedRowValue
+            CurrentResidual = UnperturbedResidual
+            RawValues(CurrentIndex) = UnperturbedResidual
 
             If Math.Abs(RawValues(CurrentIndex)) <> Ratio Then
                 For CharCode = 1 To GroupCount

@@ -37,7 +37,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private CurrentResidual As Double
     Private UnperturbedParameter As Double
     Private Phase As Integer
-    Private UnperturbedRowValue As Double
+    Private UnperturbedResidual As Double
     Private IsCollecting As Integer
     Private PreviousResidualSS As Double
     Private ResidualSS As Double
