@@ -14,8 +14,8 @@ Public Class ActiveSetSolverEntryTests
             solver.Run(15, Nothing, panel)
         End Using
         Dim field = Function(name As String) GetType(ActiveSetSolver).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(solver)
-        ' No rows were read (RawValues unsized) and no iteration ran (IterationCount counts them).
-        Assert.Null(field("RawValues"))
+        ' No rows were read (RowResiduals unsized) and no iteration ran (IterationCount counts them).
+        Assert.Null(field("RowResiduals"))
         Assert.Equal(0, CInt(field("IterationCount")))
     End Sub
 End Class

@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         For Version = 1 To LastIndex
             ' Cases whose value is missing are skipped. PointCount counts only the points kept, so
             ' Plot is filled densely from 1.
-            If RawValues(Version) <> -1.7E+308 Then
+            If RowResiduals(Version) <> -1.7E+308 Then
                 PointCount = PointCount + 1
                 With Plot(PointCount)
                     ' The point label is the case number, not the position in Plot.
@@ -78,17 +78,17 @@ Partial Friend NotInheritable Class ActiveSetSolver
                     .Group = 1
                     Select Case Section
                         Case 2
-                            Plot(PointCount).Y = RawValues(Version)
+                            Plot(PointCount).Y = RowResiduals(Version)
                             ' This plot uses the case number itself as X.
                             Plot(PointCount).X = Version
                         Case 4
-                            Plot(PointCount).Y = RawValues(Version)
+                            Plot(PointCount).Y = RowResiduals(Version)
                             Plot(PointCount).X = PredictedValues(Version)
                         Case 5
                             ' Row must be set before GetRowValue, which reads the value at that
                             ' row.
                             ArgumentArray(ColumnIndex).Row = Version
-                            Plot(PointCount).Y = RawValues(Version)
+                            Plot(PointCount).Y = RowResiduals(Version)
                             Plot(PointCount).X = ExportHelpers.GetRowValue(ArgumentArray(ColumnIndex))
                     End Select
                 End With
@@ -254,7 +254,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ' At least two data rows are required. With fewer, the value arrays are not allocated and
         ' Message is set.
         If LastIndex >= 2 Then
-            ReDim RawValues(LastIndex)
+            ReDim RowResiduals(LastIndex)
             ReDim PredictedValues(LastIndex)
         Else
             Message = ReportSettings.Messages(585)

@@ -89,14 +89,14 @@ Partial Friend NotInheritable Class ActiveSetSolver
 						PreviousValue = -1.7E+308
 						PredictedValue = -1.7E+308
 						CurrentResidual = -1.7E+308
-						RawValues(CurrentIndex) = -1.7E+308
+						RowResiduals(CurrentIndex) = -1.7E+308
 						Minimums(CurrentIndex) = -1.7E+308
 					Else
 						RowState = 1
 						PredictedValue = -1.7E+308
 						PreviousValue = -1.7E+308
 						CurrentResidual = -1.7E+308
-						RawValues(CurrentIndex) = -1.7E+308
+						RowResiduals(CurrentIndex) = -1.7E+308
 						Minimums(CurrentIndex) = -1.7E+308
 						If IsCollecting <> 1 Then Exit Sub
 						PredictedValues(CurrentIndex) = -1.7E+308
@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					PreviousValue = -1.7E+308
 					PredictedValue = -1.7E+308
 					CurrentResidual = -1.7E+308
-					RawValues(CurrentIndex) = -1.7E+308
+					RowResiduals(CurrentIndex) = -1.7E+308
 					Minimums(CurrentIndex) = -1.7E+308
 					Exit Sub
 				End If
@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			PredictedValue = -1.7E+308
 			PreviousValue = -1.7E+308
 			CurrentResidual = -1.7E+308
-			RawValues(CurrentIndex) = -1.7E+308
+			RowResiduals(CurrentIndex) = -1.7E+308
 			Minimums(CurrentIndex) = -1.7E+308
 			Exit Sub
 
@@ -182,12 +182,12 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			' For example, Y = 10 and a prediction of 7.5 give a residual of 2.5.
 			CurrentResidual = CDbl(Cells(ColumnIndex2) - PredictedValue)
 			PreviousValue = PredictedValue
-			RawValues(CurrentIndex) = CurrentResidual
+			RowResiduals(CurrentIndex) = CurrentResidual
 		Else
 			'Missing Y
 			CurrentResidual = -1.7E+308
 			PreviousValue = -1.7E+308
-			RawValues(CurrentIndex) = -1.7E+308
+			RowResiduals(CurrentIndex) = -1.7E+308
 		End If
 
 		' The prediction is recorded even when Y is missing.
@@ -242,7 +242,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				End If
 
 				If BandCount > 0 Then
-					ExportHelpers.SetCellValue(RawValues(CurrentIndex), CurrentIndex, BandCount)
+					ExportHelpers.SetCellValue(RowResiduals(CurrentIndex), CurrentIndex, BandCount)
 				End If
 
 				If Cycle > 0 Then

@@ -56,7 +56,7 @@ NextIteration:
                 AppHelpers.Tick()
                 RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentIndex))
             End If
-            UnperturbedResidual = RawValues(CurrentIndex)
+            UnperturbedResidual = RowResiduals(CurrentIndex)
 
             For Phase = 1 To GroupCount
                 If Baselines(Phase) <> 0.0 Then
@@ -71,7 +71,7 @@ NextIteration:
                     ParseLabels()
                     ProcessRow()
 
-                    If RawValues(CurrentIndex) <> -1.7E+308 And Math.Abs(UnperturbedResidual) <> Ratio Then
+                    If RowResiduals(CurrentIndex) <> -1.7E+308 And Math.Abs(UnperturbedResidual) <> Ratio Then
                         ' Forward-difference slope of this row with respect to the parameter; rows
                         ' marked -1.7E+308 or with magnitude Ratio keep the earlier value.
                         Multipliers(Phase) = (UnperturbedResidual - CurrentResidual) / DifferenceStep
@@ -83,9 +83,9 @@ NextIteration:
 
             ' ProcessRow overwrote this row's value, so put back the unperturbed one.
             CurrentResidual = UnperturbedResidual
-            RawValues(CurrentIndex) = UnperturbedResidual
+            RowResiduals(CurrentIndex) = UnperturbedResidual
 
-            If Math.Abs(RawValues(CurrentIndex)) <> Ratio Then
+            If Math.Abs(RowResiduals(CurrentIndex)) <> Ratio Then
                 For CharCode = 1 To GroupCount
                     Residuals(CharCode) = Residuals(CharCode) - Multipliers(CharCode) * CurrentResidual
                     ' Row CharCode of the packed lower triangle starts after

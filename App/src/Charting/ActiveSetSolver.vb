@@ -170,7 +170,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Xs As Double()
     Private PredictedValues As Double()
     Private Zs As Double()
-    Private RawValues As Double()
+    Private RowResiduals As Double()
     Private PlotMaker As PlotData.ScatPlotMakeType
     Private Entries As PlotData.VariableInfo()
     Private Panel As BRAVATRO.PanelFrm
@@ -282,7 +282,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ' SortOrder and ValidValues are sized LastIndex and filled from index 1. When LastIndex is
         ' 0 the loop does not run and no plot is shown.
         ReDim SortOrder(LastIndex)
-        RankUtilities.SortIndices2(LastIndex, RawValues, SortOrder)
+        RankUtilities.SortIndices2(LastIndex, RowResiduals, SortOrder)
 
         'Get the data that will be used in the calculations
         '  for this procedure. Remove the missing values.
@@ -291,9 +291,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' The values are filtered after ordering, so ValidValues keeps the order given by
             ' SortOrder with the missing ones dropped. For example, LastIndex = 4 with one missing
             ' value gives ValidCount = 3.
-            If RawValues(SortOrder(CurrentIndex)) <> -1.7E+308 Then
+            If RowResiduals(SortOrder(CurrentIndex)) <> -1.7E+308 Then
                 ValidCount = ValidCount + 1
-                ValidValues(ValidCount) = RawValues(SortOrder(CurrentIndex))
+                ValidValues(ValidCount) = RowResiduals(SortOrder(CurrentIndex))
             End If
         Next CurrentIndex
 
@@ -325,7 +325,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ' the value arrays stay unsized. CheckTrailingSentinels is a check of the evaluation
         ' stack, not a step.
         LoadVariables()
-        If Message <> "" Or RawValues Is Nothing Then Exit Sub
+        If Message <> "" Or RowResiduals Is Nothing Then Exit Sub
         UpdateBounds()
         Solve()
         If Message <> "" Then Exit Sub
