@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         If GroupCount > 0 Then
             For PosX = 1 To GroupCount
                 Residuals(PosX) = 0
-                ' A zero here skips the derivative, so it contributes 0 to Gap.
+                ' A zero here skips the derivative, so it contributes 0 to VarianceFactor.
                 If Baselines(PosX) <> 0 Then
                     ComputeSeriesResult()
                     CenterValue = PredictedValue
@@ -146,19 +146,19 @@ Partial Friend NotInheritable Class ActiveSetSolver
                 End If
             Next PosX
 
-            ' Gap = 1 + r'Gr over the derivative vector r and matrix Grid. PredictionSE is then ResidualSD scaled
-            ' by its square root, e.g. Gap 1.44 gives PredictionSE = 1.2 * ResidualSD.
-            Gap = 1
+            ' VarianceFactor = 1 + r'Gr over the derivative vector r and matrix Grid. PredictionSE is then ResidualSD scaled
+            ' by its square root, e.g. VarianceFactor 1.44 gives PredictionSE = 1.2 * ResidualSD.
+            VarianceFactor = 1
             For Repeat = 1 To GroupCount
                 For PosX = 1 To GroupCount
-                    Gap = Gap + _
+                    VarianceFactor = VarianceFactor + _
                         Residuals(PosX) * _
                         Residuals(Repeat) * _
                         Grid(Repeat, PosX)
                 Next PosX
             Next Repeat
 
-            PredictionSE = ResidualSD * Math.Sqrt(Gap)
+            PredictionSE = ResidualSD * Math.Sqrt(VarianceFactor)
         Else
             ComputeSeriesResult()
             If PredictedValue <> -1.7E+308 Then

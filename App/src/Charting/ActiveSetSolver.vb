@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private PredictionSE As Double
     Private ResidualSD As Double
     Private Repeat As Integer
-    Private Gap As Double
+    Private VarianceFactor As Double
     Private Ratio As Double
     Private DifferenceStep As Double
     Private RelativeStep As Double
