@@ -126,12 +126,12 @@ Partial Friend NotInheritable Class ActiveSetSolver
                 If Baselines(PosX) <> 0 Then
                     ComputeSeriesResult()
                     CenterValue = PredictedValue
-                    Delta = ParameterValues(PosX)
+                    UnperturbedValue = ParameterValues(PosX)
                     If CenterValue <> -1.7E+308 Then
                         ' Forward-difference step scaled to the size of the value, e.g. RelativeStep
-                        ' 0.001 and Delta 2 give DifferenceStep 0.001 * 2.001 = 0.002001. Adding RelativeStep
-                        ' inside keeps the step non-zero when Delta is 0.
-                        DifferenceStep = RelativeStep * (Math.Abs(Delta) + RelativeStep)
+                        ' 0.001 and UnperturbedValue 2 give DifferenceStep 0.001 * 2.001 = 0.002001. Adding RelativeStep
+                        ' inside keeps the step non-zero when UnperturbedValue is 0.
+                        DifferenceStep = RelativeStep * (Math.Abs(UnperturbedValue) + RelativeStep)
                         ParameterValues(PosX) = ParameterValues(PosX) + DifferenceStep
                         ComputeSeriesResult()
                         If PredictedValue <> -1.7E+308 Then
@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                     End If
                     ' Restore the original value so the next derivative is taken around the
                     ' unperturbed point.
-                    ParameterValues(PosX) = Delta
+                    ParameterValues(PosX) = UnperturbedValue
                 End If
             Next PosX
 

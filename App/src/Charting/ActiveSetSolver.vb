@@ -75,7 +75,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Ratio As Double
     Private DifferenceStep As Double
     Private RelativeStep As Double
-    Private Delta As Double
+    Private UnperturbedValue As Double
     Private CenterValue As Double
     Private PredictedValue As Double
     Private PosX As Integer
