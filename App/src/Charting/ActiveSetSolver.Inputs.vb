@@ -232,21 +232,21 @@ Partial Friend NotInheritable Class ActiveSetSolver
         Next ColumnIndex
 
         Ordinals = New Integer(VariableCount) {}
-        Border = 0
-        ' Builds the distinct entries of VariableColumns in first-seen order. Border ends as their count,
+        DistinctVariableCount = 0
+        ' Builds the distinct entries of VariableColumns in first-seen order. DistinctVariableCount ends as their count,
         ' and duplicates are dropped.
         For ColumnIndex = 1 To VariableCount
             Alignment = VariableColumns(ColumnIndex)
             Lines = 0
-            For CharCode = 1 To Border
+            For CharCode = 1 To DistinctVariableCount
                 If Ordinals(CharCode) = Alignment Then
                     Lines = 1
                     Exit For
                 End If
             Next CharCode
             If Lines = 0 Then
-                Border = Border + 1
-                Ordinals(Border) = Alignment  ' Num of Uniqe X's
+                DistinctVariableCount = DistinctVariableCount + 1
+                Ordinals(DistinctVariableCount) = Alignment  ' Num of Uniqe X's
             End If
         Next ColumnIndex
 

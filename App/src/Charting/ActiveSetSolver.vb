@@ -82,7 +82,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private RowMissing As Integer
     Private Anchor As Integer
     Private Alignment As Integer
-    Private Border As Integer
+    Private DistinctVariableCount As Integer
     Private Padding As Integer
     Private Spacing As Integer
     Private HeaderRows As Integer
