@@ -231,7 +231,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             End If
         Next ColumnIndex
 
-        Ordinals = New Integer(VariableCount) {}
+        DistinctVariables = New Integer(VariableCount) {}
         DistinctVariableCount = 0
         ' Builds the distinct entries of VariableColumns in first-seen order. DistinctVariableCount ends as their count,
         ' and duplicates are dropped.
@@ -239,14 +239,14 @@ Partial Friend NotInheritable Class ActiveSetSolver
             Alignment = VariableColumns(ColumnIndex)
             Lines = 0
             For CharCode = 1 To DistinctVariableCount
-                If Ordinals(CharCode) = Alignment Then
+                If DistinctVariables(CharCode) = Alignment Then
                     Lines = 1
                     Exit For
                 End If
             Next CharCode
             If Lines = 0 Then
                 DistinctVariableCount = DistinctVariableCount + 1
-                Ordinals(DistinctVariableCount) = Alignment  ' Num of Uniqe X's
+                DistinctVariables(DistinctVariableCount) = Alignment  ' Num of Uniqe X's
             End If
         Next ColumnIndex
 

@@ -197,7 +197,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Multipliers As Double()
     Private Offsets As Double()
     Private Indexes As Integer()
-    Private Ordinals As Integer()
+    Private DistinctVariables As Integer()
     Private Labels2 As String()
     Private Precedences As Integer()
     Private Descriptions As String()
