@@ -236,17 +236,17 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ' Builds the distinct entries of VariableColumns in first-seen order. DistinctVariableCount ends as their count,
         ' and duplicates are dropped.
         For ColumnIndex = 1 To VariableCount
-            Alignment = VariableColumns(ColumnIndex)
+            VariableColumn = VariableColumns(ColumnIndex)
             Lines = 0
             For CharCode = 1 To DistinctVariableCount
-                If DistinctVariables(CharCode) = Alignment Then
+                If DistinctVariables(CharCode) = VariableColumn Then
                     Lines = 1
                     Exit For
                 End If
             Next CharCode
             If Lines = 0 Then
                 DistinctVariableCount = DistinctVariableCount + 1
-                DistinctVariables(DistinctVariableCount) = Alignment  ' Num of Uniqe X's
+                DistinctVariables(DistinctVariableCount) = VariableColumn  ' Num of Uniqe X's
             End If
         Next ColumnIndex
 

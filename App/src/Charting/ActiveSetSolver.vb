@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private PosX As Integer
     Private RowMissing As Integer
     Private Anchor As Integer
-    Private Alignment As Integer
+    Private VariableColumn As Integer
     Private DistinctVariableCount As Integer
     Private Padding As Integer
     Private Spacing As Integer
