@@ -237,14 +237,14 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ' and duplicates are dropped.
         For ColumnIndex = 1 To VariableCount
             VariableColumn = VariableColumns(ColumnIndex)
-            Lines = 0
+            AlreadyListed = 0
             For CharCode = 1 To DistinctVariableCount
                 If DistinctVariables(CharCode) = VariableColumn Then
-                    Lines = 1
+                    AlreadyListed = 1
                     Exit For
                 End If
             Next CharCode
-            If Lines = 0 Then
+            If AlreadyListed = 0 Then
                 DistinctVariableCount = DistinctVariableCount + 1
                 DistinctVariables(DistinctVariableCount) = VariableColumn  ' Num of Uniqe X's
             End If

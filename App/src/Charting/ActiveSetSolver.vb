@@ -108,7 +108,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private LastIndex As Integer
     Private Caption2 As String
     Private ModelText As String
-    Private Lines As Integer
+    Private AlreadyListed As Integer
     Private Print As Integer
     Private Cursor As Integer
     Private Group As Integer
