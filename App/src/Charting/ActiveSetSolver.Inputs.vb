@@ -219,15 +219,15 @@ Partial Friend NotInheritable Class ActiveSetSolver
         RowIndexes(ArgIndex) = ColumnIndex2
         ArgumentArray(ArgIndex).VarNo = ColumnIndex2
         HeaderRows = ExportHelpers.GetLastDataRow()
-        ' Spacing becomes the largest last filled row over the input variable and every model
+        ' LastRow becomes the largest last filled row over the input variable and every model
         ' variable.
-        Spacing = ExportHelpers.FindLastFilledRow(ColumnIndex2, HeaderRows)
+        LastRow = ExportHelpers.FindLastFilledRow(ColumnIndex2, HeaderRows)
         For ColumnIndex = 1 To VariableCount
             ArgumentArray(ColumnIndex).VarNo = VariableColumns(ColumnIndex)
             RowIndexes(ColumnIndex) = VariableColumns(ColumnIndex)
             Padding = ExportHelpers.FindLastFilledRow(RowIndexes(ColumnIndex), HeaderRows)
-            If Padding > Spacing Then
-                Spacing = Padding
+            If Padding > LastRow Then
+                LastRow = Padding
             End If
         Next ColumnIndex
 
@@ -250,7 +250,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             End If
         Next ColumnIndex
 
-        LastIndex = Spacing
+        LastIndex = LastRow
         ' At least two data rows are required. With fewer, the value arrays are not allocated and
         ' Message is set.
         If LastIndex >= 2 Then

@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private VariableColumn As Integer
     Private DistinctVariableCount As Integer
     Private Padding As Integer
-    Private Spacing As Integer
+    Private LastRow As Integer
     Private HeaderRows As Integer
     Private ErrorCount As Integer
     Private ParameterTokenCount As Integer
