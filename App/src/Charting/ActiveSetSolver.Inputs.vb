@@ -225,9 +225,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
         For ColumnIndex = 1 To VariableCount
             ArgumentArray(ColumnIndex).VarNo = VariableColumns(ColumnIndex)
             RowIndexes(ColumnIndex) = VariableColumns(ColumnIndex)
-            Padding = ExportHelpers.FindLastFilledRow(RowIndexes(ColumnIndex), HeaderRows)
-            If Padding > LastRow Then
-                LastRow = Padding
+            VariableLastRow = ExportHelpers.FindLastFilledRow(RowIndexes(ColumnIndex), HeaderRows)
+            If VariableLastRow > LastRow Then
+                LastRow = VariableLastRow
             End If
         Next ColumnIndex
 

@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Anchor As Integer
     Private VariableColumn As Integer
     Private DistinctVariableCount As Integer
-    Private Padding As Integer
+    Private VariableLastRow As Integer
     Private LastRow As Integer
     Private HeaderRows As Integer
     Private ErrorCount As Integer
