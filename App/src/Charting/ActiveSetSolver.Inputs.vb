@@ -218,14 +218,14 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ArgumentArray = New ValueModule.ValueType(ArgIndex) {}
         RowIndexes(ArgIndex) = ColumnIndex2
         ArgumentArray(ArgIndex).VarNo = ColumnIndex2
-        HeaderRows = ExportHelpers.GetLastDataRow()
+        LastDataRow = ExportHelpers.GetLastDataRow()
         ' LastRow becomes the largest last filled row over the input variable and every model
         ' variable.
-        LastRow = ExportHelpers.FindLastFilledRow(ColumnIndex2, HeaderRows)
+        LastRow = ExportHelpers.FindLastFilledRow(ColumnIndex2, LastDataRow)
         For ColumnIndex = 1 To VariableCount
             ArgumentArray(ColumnIndex).VarNo = VariableColumns(ColumnIndex)
             RowIndexes(ColumnIndex) = VariableColumns(ColumnIndex)
-            VariableLastRow = ExportHelpers.FindLastFilledRow(RowIndexes(ColumnIndex), HeaderRows)
+            VariableLastRow = ExportHelpers.FindLastFilledRow(RowIndexes(ColumnIndex), LastDataRow)
             If VariableLastRow > LastRow Then
                 LastRow = VariableLastRow
             End If

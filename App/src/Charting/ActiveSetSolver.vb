@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private DistinctVariableCount As Integer
     Private VariableLastRow As Integer
     Private LastRow As Integer
-    Private HeaderRows As Integer
+    Private LastDataRow As Integer
     Private ErrorCount As Integer
     Private ParameterTokenCount As Integer
     Private PostfixLength As Integer
