@@ -197,14 +197,14 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			If Baselines(CharCode) <> 0 Then
 				Baselines(CharCode) = 1
 				Mode = Mode - 1
-				If ParameterValues(CharCode) <= Samples(CharCode) Then
+				If ParameterValues(CharCode) <= LowerBounds(CharCode) Then
 					If Mode2 = 1 Then
 						If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
 							WriteSummaryTable()
 						End If
-						ReportPrinter.WriteCell(Items(CharCode) + StringTable2.GetText(824062) + CStr(CSng(ParameterValues(CharCode))) + StringTable2.GetText(819697) + CStr(CSng(Samples(CharCode))), 0, HeData)
+						ReportPrinter.WriteCell(Items(CharCode) + StringTable2.GetText(824062) + CStr(CSng(ParameterValues(CharCode))) + StringTable2.GetText(819697) + CStr(CSng(LowerBounds(CharCode))), 0, HeData)
 					End If
-					ParameterValues(CharCode) = Samples(CharCode)
+					ParameterValues(CharCode) = LowerBounds(CharCode)
 					Baselines(CharCode) = -2
 				End If
 				If ParameterValues(CharCode) >= Offsets(CharCode) Then

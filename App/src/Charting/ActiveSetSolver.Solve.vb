@@ -194,7 +194,7 @@ RebuildMatrix:
                 ' would reach, so ParameterValues never leaves its limits.
                 For CharCode = 1 To GroupCount
                     If Targets(CharCode) < 0.0 Then
-                        BoundStepFraction = (Samples(CharCode) - StepStartValues(CharCode)) / Targets(CharCode) 'dist from UB
+                        BoundStepFraction = (LowerBounds(CharCode) - StepStartValues(CharCode)) / Targets(CharCode) 'dist from UB
                     ElseIf Targets(CharCode) > 0.0 Then
                         BoundStepFraction = (Offsets(CharCode) - StepStartValues(CharCode)) / Targets(CharCode) 'dist from LB
                     End If
@@ -267,7 +267,7 @@ RebuildMatrix:
                 If ResidualSS < PreviousResidualSS Then
                     For CharCode = 1 To GroupCount
                         If Baselines(CharCode) > 0.0 Then
-                            If ParameterValues(CharCode) - Samples(CharCode) <= Radius * (Math.Abs(Samples(CharCode)) + Radius) Then
+                            If ParameterValues(CharCode) - LowerBounds(CharCode) <= Radius * (Math.Abs(LowerBounds(CharCode)) + Radius) Then
                                 If Mode2 = 1 Then
                                     If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                                         WriteSummaryTable()

@@ -185,7 +185,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Grid As Double(,)
     Private Titles As String()
     Private Items As String()
-    Private Samples As Double()
+    Private LowerBounds As Double()
     Private Captions As String()
     Private ParameterValues As Double()
     Private StepStartValues As Double()
