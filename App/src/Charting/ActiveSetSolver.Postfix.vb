@@ -207,17 +207,17 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					ParameterValues(CharCode) = LowerBounds(CharCode)
 					Baselines(CharCode) = -2
 				End If
-				If ParameterValues(CharCode) >= Offsets(CharCode) Then
+				If ParameterValues(CharCode) >= UpperBounds(CharCode) Then
 					If Mode2 = 1 Then
 						If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
 							WriteSummaryTable()
 						End If
-						ReportPrinter.WriteCell(Items(CharCode) + StringTable2.GetText(824062) + CStr(CSng(ParameterValues(CharCode))) + StringTable2.GetText(819697) + CStr(CSng(Offsets(CharCode))), 0, HeData)
+						ReportPrinter.WriteCell(Items(CharCode) + StringTable2.GetText(824062) + CStr(CSng(ParameterValues(CharCode))) + StringTable2.GetText(819697) + CStr(CSng(UpperBounds(CharCode))), 0, HeData)
 					End If
 					' -2 means the lower bound was already hit. Reaching the upper bound as well
 					' fixes the parameter at flag 0.
 					If Baselines(CharCode) > -2 Then
-						ParameterValues(CharCode) = Offsets(CharCode)
+						ParameterValues(CharCode) = UpperBounds(CharCode)
 						Baselines(CharCode) = -1
 					Else
 						Baselines(CharCode) = 0
@@ -226,7 +226,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 							If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
 								WriteSummaryTable()
 							End If
-							ReportPrinter.WriteCell(StringTable2.GetText(824087) + Items(CharCode) + StringTable2.GetText(824120) + CStr(CSng(Offsets(CharCode))), 0, HeData)
+							ReportPrinter.WriteCell(StringTable2.GetText(824087) + Items(CharCode) + StringTable2.GetText(824120) + CStr(CSng(UpperBounds(CharCode))), 0, HeData)
 						End If
 					End If
 				End If

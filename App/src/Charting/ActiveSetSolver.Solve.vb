@@ -196,7 +196,7 @@ RebuildMatrix:
                     If Targets(CharCode) < 0.0 Then
                         BoundStepFraction = (LowerBounds(CharCode) - StepStartValues(CharCode)) / Targets(CharCode) 'dist from UB
                     ElseIf Targets(CharCode) > 0.0 Then
-                        BoundStepFraction = (Offsets(CharCode) - StepStartValues(CharCode)) / Targets(CharCode) 'dist from LB
+                        BoundStepFraction = (UpperBounds(CharCode) - StepStartValues(CharCode)) / Targets(CharCode) 'dist from LB
                     End If
                     If Targets(CharCode) <> 0.0 AndAlso StepFraction >= BoundStepFraction Then 'We WANT >= to safely force elimination
                         StepFraction = BoundStepFraction
@@ -277,7 +277,7 @@ RebuildMatrix:
                                 End If
                                 Baselines(CharCode) = -2.0
                             End If
-                            If Offsets(CharCode) - ParameterValues(CharCode) <= Radius * (Math.Abs(Offsets(CharCode)) + Radius) Then
+                            If UpperBounds(CharCode) - ParameterValues(CharCode) <= Radius * (Math.Abs(UpperBounds(CharCode)) + Radius) Then
                                 If Mode2 = 1 Then
                                     If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                                         WriteSummaryTable()

@@ -195,7 +195,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Targets As Double()
     Private Residuals As Double()
     Private Multipliers As Double()
-    Private Offsets As Double()
+    Private UpperBounds As Double()
     Private Indexes As Integer()
     Private DistinctVariables As Integer()
     Private Labels2 As String()
