@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             For PosX = 1 To GroupCount
                 Residuals(PosX) = 0
                 ' A zero here skips the derivative, so it contributes 0 to VarianceFactor.
-                If Baselines(PosX) <> 0 Then
+                If ParameterStatus(PosX) <> 0 Then
                     ComputeSeriesResult()
                     CenterValue = PredictedValue
                     UnperturbedValue = ParameterValues(PosX)

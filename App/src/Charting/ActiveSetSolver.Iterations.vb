@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             Call CurveFitMath.CholeskyDecompose(GroupCount, _
                                                 DecompositionFailed, _
                                                 Height, _
-                                                Baselines, _
+                                                ParameterStatus, _
                                                 Errors)
             ' ReDim leaves Matrix all zeros, which is what the failed-decomposition branch
             ' reports.
@@ -69,7 +69,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                     Call CurveFitMath.CholeskySolve(GroupCount, _
                                                     PackedSize, _
                                                     Height, _
-                                                    Baselines, _
+                                                    ParameterStatus, _
                                                     Errors, _
                                                     Targets)
                     ' The diagonal entry of the solved column, scaled by the variance, gives this

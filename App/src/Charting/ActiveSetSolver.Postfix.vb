@@ -194,8 +194,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		Mode = GroupCount
 
 		For CharCode = 1 To GroupCount
-			If Baselines(CharCode) <> 0 Then
-				Baselines(CharCode) = 1
+			If ParameterStatus(CharCode) <> 0 Then
+				ParameterStatus(CharCode) = 1
 				Mode = Mode - 1
 				If ParameterValues(CharCode) <= LowerBounds(CharCode) Then
 					If Mode2 = 1 Then
@@ -205,7 +205,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 						ReportPrinter.WriteCell(Items(CharCode) + StringTable2.GetText(824062) + CStr(CSng(ParameterValues(CharCode))) + StringTable2.GetText(819697) + CStr(CSng(LowerBounds(CharCode))), 0, HeData)
 					End If
 					ParameterValues(CharCode) = LowerBounds(CharCode)
-					Baselines(CharCode) = -2
+					ParameterStatus(CharCode) = -2
 				End If
 				If ParameterValues(CharCode) >= UpperBounds(CharCode) Then
 					If Mode2 = 1 Then
@@ -216,11 +216,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					End If
 					' -2 means the lower bound was already hit. Reaching the upper bound as well
 					' fixes the parameter at flag 0.
-					If Baselines(CharCode) > -2 Then
+					If ParameterStatus(CharCode) > -2 Then
 						ParameterValues(CharCode) = UpperBounds(CharCode)
-						Baselines(CharCode) = -1
+						ParameterStatus(CharCode) = -1
 					Else
-						Baselines(CharCode) = 0
+						ParameterStatus(CharCode) = 0
 						Mode = Mode + 1
 						If Mode2 = 1 Then
 							If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then

@@ -59,7 +59,7 @@ NextIteration:
             UnperturbedResidual = RowResiduals(CurrentIndex)
 
             For Phase = 1 To GroupCount
-                If Baselines(Phase) <> 0.0 Then
+                If ParameterStatus(Phase) <> 0.0 Then
                     UnperturbedParameter = ParameterValues(Phase)
 
                     ' The step grows with the parameter's size: RelativeStep 0.001 and UnperturbedParameter 2 give
@@ -119,12 +119,12 @@ NextIteration:
         Next
 
         For CharCode = 1 To GroupCount
-            ' A negative Baselines marks a parameter held at a bound (-2 upper, -1 lower). With
+            ' A negative ParameterStatus marks a parameter held at a bound (-2 upper, -1 lower). With
             ' the +1.5 offset, -2 releases it when Residuals is negative and -1 when it is
             ' positive; otherwise its Residuals entry is zeroed so it stays put.
-            If Baselines(CharCode) < 0.0 Then
-                If (Baselines(CharCode) + 1.5) * Residuals(CharCode) > 0.0 Then
-                    Baselines(CharCode) = 1.0
+            If ParameterStatus(CharCode) < 0.0 Then
+                If (ParameterStatus(CharCode) + 1.5) * Residuals(CharCode) > 0.0 Then
+                    ParameterStatus(CharCode) = 1.0
                     If Mode2 = 1 Then
                         If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                             WriteSummaryTable()
@@ -160,7 +160,7 @@ RebuildMatrix:
         Next
 
         DecompositionFailed = 0
-        CurveFitMath.CholeskyDecompose(GroupCount, DecompositionFailed, Height, Baselines, Errors)
+        CurveFitMath.CholeskyDecompose(GroupCount, DecompositionFailed, Height, ParameterStatus, Errors)
 
         AppHelpers.Tick()
 
@@ -173,13 +173,13 @@ RebuildMatrix:
                 ReportPrinter.WriteCell(Labels(48), 0, HeData)
             End If
         Else
-            CurveFitMath.CholeskySolve(GroupCount, PackedSize, Height, Baselines, Errors, Targets)
+            CurveFitMath.CholeskySolve(GroupCount, PackedSize, Height, ParameterStatus, Errors, Targets)
             AppHelpers.Tick()
 
             GradientProjection = 0.0
             For CharCode = 1 To GroupCount
-                ' Only free parameters (Baselines = 1) take a step.
-                If Baselines(CharCode) <> 1 Then
+                ' Only free parameters (ParameterStatus = 1) take a step.
+                If ParameterStatus(CharCode) <> 1 Then
                     Targets(CharCode) = 0.0
                 End If
                 GradientProjection += Residuals(CharCode) * Targets(CharCode) 'projection onto gradient vector
@@ -215,7 +215,7 @@ RebuildMatrix:
 
                 UnmovedCount = 0
                 For CharCode = 1 To GroupCount
-                    If Baselines(CharCode) <> 0.0 Then
+                    If ParameterStatus(CharCode) <> 0.0 Then
                         ParameterValues(CharCode) = StepStartValues(CharCode) + StepFraction * Targets(CharCode)
                         ' Comparing in single precision after adding ThirdCode treats a move too
                         ' small to show at that size as no move; such a parameter is reset to its
@@ -266,7 +266,7 @@ RebuildMatrix:
                 ' new outer iteration.
                 If ResidualSS < PreviousResidualSS Then
                     For CharCode = 1 To GroupCount
-                        If Baselines(CharCode) > 0.0 Then
+                        If ParameterStatus(CharCode) > 0.0 Then
                             If ParameterValues(CharCode) - LowerBounds(CharCode) <= Radius * (Math.Abs(LowerBounds(CharCode)) + Radius) Then
                                 If Mode2 = 1 Then
                                     If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
@@ -275,7 +275,7 @@ RebuildMatrix:
 
                                     ReportPrinter.WriteCell(Labels(24) & StringTable2.GetText(50052) & Items(CharCode), 0, HeData)
                                 End If
-                                Baselines(CharCode) = -2.0
+                                ParameterStatus(CharCode) = -2.0
                             End If
                             If UpperBounds(CharCode) - ParameterValues(CharCode) <= Radius * (Math.Abs(UpperBounds(CharCode)) + Radius) Then
                                 If Mode2 = 1 Then
@@ -285,7 +285,7 @@ RebuildMatrix:
 
                                     ReportPrinter.WriteCell(Labels(25) & StringTable2.GetText(50052) & Items(CharCode), 0, HeData)
                                 End If
-                                Baselines(CharCode) = -1.0
+                                ParameterStatus(CharCode) = -1.0
                             End If
                         End If
                     Next

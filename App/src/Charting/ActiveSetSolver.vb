@@ -189,7 +189,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Captions As String()
     Private ParameterValues As Double()
     Private StepStartValues As Double()
-    Private Baselines As Double()
+    Private ParameterStatus As Double()
     Private Errors As Double()
     Private Forecasts As Double()
     Private Targets As Double()
