@@ -29,17 +29,17 @@ Partial Friend NotInheritable Class ActiveSetSolver
         Next CharCode
         ' With too few rows for the parameters, ResidualVariance = -1 and every multiplier is set to -9999
         ' to mark it as not estimated.
-        If LastIndex <= GroupCount - Mode Then
+        If LastIndex <= GroupCount - FixedParameterCount Then
             '  Singular.  No estimation
             ResidualVariance = -1
             For CharCode = 1 To GroupCount
                 Multipliers(CharCode) = -9999
             Next CharCode
         Else
-            ' This is a residual variance. For UsedRowCount = 20, GroupCount = 3 and Mode = 1 the
+            ' This is a residual variance. For UsedRowCount = 20, GroupCount = 3 and FixedParameterCount = 1 the
             ' divisor is 18. A zero or negative divisor gives 0 instead of a division error.
-            If UsedRowCount - GroupCount + Mode > 0 Then
-                ResidualVariance = PreviousResidualSS / (UsedRowCount - GroupCount + Mode)
+            If UsedRowCount - GroupCount + FixedParameterCount > 0 Then
+                ResidualVariance = PreviousResidualSS / (UsedRowCount - GroupCount + FixedParameterCount)
             Else
                 ResidualVariance = 0
             End If
@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         End If
         ' Abs keeps this defined when ResidualVariance is the -1 singular marker; in that case ResidualSD = 1.
         ResidualSD = System.Math.Sqrt(System.Math.Abs(ResidualVariance))
-        ResidualDF = UsedRowCount - GroupCount + Mode
+        ResidualDF = UsedRowCount - GroupCount + FixedParameterCount
 
         ' With no degrees of freedom the margin is 0, so both limits equal the center value.
         If ResidualDF > 0 Then

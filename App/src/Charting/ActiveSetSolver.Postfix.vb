@@ -190,13 +190,13 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	End Sub
 
 	Private Sub UpdateBounds()
-		' After the pass, Mode counts parameters whose flag is 0.
-		Mode = GroupCount
+		' After the pass, FixedParameterCount counts parameters whose flag is 0.
+		FixedParameterCount = GroupCount
 
 		For CharCode = 1 To GroupCount
 			If ParameterStatus(CharCode) <> 0 Then
 				ParameterStatus(CharCode) = 1
-				Mode = Mode - 1
+				FixedParameterCount = FixedParameterCount - 1
 				If ParameterValues(CharCode) <= LowerBounds(CharCode) Then
 					If Mode2 = 1 Then
 						If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
@@ -221,7 +221,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 						ParameterStatus(CharCode) = -1
 					Else
 						ParameterStatus(CharCode) = 0
-						Mode = Mode + 1
+						FixedParameterCount = FixedParameterCount + 1
 						If Mode2 = 1 Then
 							If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
 								WriteSummaryTable()

@@ -228,7 +228,7 @@ RebuildMatrix:
                 Next
 
                 ' Enough parameters stopped moving, so the fit has converged.
-                If UnmovedCount = GroupCount - Mode Then
+                If UnmovedCount = GroupCount - FixedParameterCount Then
                     If Mode2 = 1 Then
                         If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount - 1 Then
                             WriteSummaryTable()

@@ -44,7 +44,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private UsedRowCount As Integer
     Private PackedSize As Integer
     Private ThirdCode As Integer
-    Private Mode As Integer
+    Private FixedParameterCount As Integer
     Private Flags As Integer
     Private NextChar As String
     Private Pass As Integer
