@@ -119,8 +119,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
             End If
         Next ErrorCount
 
-        If GroupCount > 0 Then
-            For PosX = 1 To GroupCount
+        If ParameterCount > 0 Then
+            For PosX = 1 To ParameterCount
                 Residuals(PosX) = 0
                 ' A zero here skips the derivative, so it contributes 0 to VarianceFactor.
                 If ParameterStatus(PosX) <> 0 Then
@@ -149,8 +149,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' VarianceFactor = 1 + r'Gr over the derivative vector r and matrix Grid. PredictionSE is then ResidualSD scaled
             ' by its square root, e.g. VarianceFactor 1.44 gives PredictionSE = 1.2 * ResidualSD.
             VarianceFactor = 1
-            For Repeat = 1 To GroupCount
-                For PosX = 1 To GroupCount
+            For Repeat = 1 To ParameterCount
+                For PosX = 1 To ParameterCount
                     VarianceFactor = VarianceFactor + _
                         Residuals(PosX) * _
                         Residuals(Repeat) * _

@@ -3,15 +3,15 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 #Region " Sub - Build System Matrix "
     ''' <summary>
-    ''' Forecasts holds the upper triangle packed column by column. For GroupCount = 3 that is
+    ''' Forecasts holds the upper triangle packed column by column. For ParameterCount = 3 that is
     ''' (1,1),(1,2),(2,2),(1,3),(2,3),(3,3), so at least 6 entries are needed.
     ''' </summary>
     Private Sub BuildSystemMatrix()
 
-        ReDim Grid(GroupCount, GroupCount)
+        ReDim Grid(ParameterCount, ParameterCount)
 
         PageNumber = 0
-        For CharCode = 1 To GroupCount
+        For CharCode = 1 To ParameterCount
             For ColumnIndex = 1 To CharCode
                 PageNumber = PageNumber + 1
                 Grid(ColumnIndex, CharCode) = Forecasts(PageNumber)
@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         Next CharCode
 
         ' The parentheses pass Ceiling by value, so the call cannot change the field.
-        Call MatrixPrinter.InvertGaussJordan(Grid, GroupCount, Scale, (Ceiling))
+        Call MatrixPrinter.InvertGaussJordan(Grid, ParameterCount, Scale, (Ceiling))
 
         ' Only the first PackedSize packed entries are copied, so Forecasts itself is never handed
         ' to the Cholesky routines.
@@ -29,44 +29,44 @@ Partial Friend NotInheritable Class ActiveSetSolver
         Next CharCode
         ' With too few rows for the parameters, ResidualVariance = -1 and every multiplier is set to -9999
         ' to mark it as not estimated.
-        If LastIndex <= GroupCount - FixedParameterCount Then
+        If LastIndex <= ParameterCount - FixedParameterCount Then
             '  Singular.  No estimation
             ResidualVariance = -1
-            For CharCode = 1 To GroupCount
+            For CharCode = 1 To ParameterCount
                 Multipliers(CharCode) = -9999
             Next CharCode
         Else
-            ' This is a residual variance. For UsedRowCount = 20, GroupCount = 3 and FixedParameterCount = 1 the
+            ' This is a residual variance. For UsedRowCount = 20, ParameterCount = 3 and FixedParameterCount = 1 the
             ' divisor is 18. A zero or negative divisor gives 0 instead of a division error.
-            If UsedRowCount - GroupCount + FixedParameterCount > 0 Then
-                ResidualVariance = PreviousResidualSS / (UsedRowCount - GroupCount + FixedParameterCount)
+            If UsedRowCount - ParameterCount + FixedParameterCount > 0 Then
+                ResidualVariance = PreviousResidualSS / (UsedRowCount - ParameterCount + FixedParameterCount)
             Else
                 ResidualVariance = 0
             End If
             ' This must be reset before the call; a nonzero value afterwards takes the all-zero
             ' branch below.
             DecompositionFailed = 0
-            Call CurveFitMath.CholeskyDecompose(GroupCount, _
+            Call CurveFitMath.CholeskyDecompose(ParameterCount, _
                                                 DecompositionFailed, _
                                                 Height, _
                                                 ParameterStatus, _
                                                 Errors)
             ' ReDim leaves Matrix all zeros, which is what the failed-decomposition branch
             ' reports.
-            ReDim Matrix(GroupCount, GroupCount)
+            ReDim Matrix(ParameterCount, ParameterCount)
             If DecompositionFailed <> 0 Then
-                For CharCode = 1 To GroupCount
+                For CharCode = 1 To ParameterCount
                     Multipliers(CharCode) = 0
                 Next CharCode
             Else
-                For ColumnCount = 1 To GroupCount
-                    For CharCode = 1 To GroupCount
+                For ColumnCount = 1 To ParameterCount
+                    For CharCode = 1 To ParameterCount
                         ' Targets carries the solution out of the previous solve, so it is cleared
                         ' before the next unit vector is set.
                         Targets(CharCode) = 0
                     Next CharCode
                     Targets(ColumnCount) = 1
-                    Call CurveFitMath.CholeskySolve(GroupCount, _
+                    Call CurveFitMath.CholeskySolve(ParameterCount, _
                                                     PackedSize, _
                                                     Height, _
                                                     ParameterStatus, _
@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         End If
         ' Abs keeps this defined when ResidualVariance is the -1 singular marker; in that case ResidualSD = 1.
         ResidualSD = System.Math.Sqrt(System.Math.Abs(ResidualVariance))
-        ResidualDF = UsedRowCount - GroupCount + FixedParameterCount
+        ResidualDF = UsedRowCount - ParameterCount + FixedParameterCount
 
         ' With no degrees of freedom the margin is 0, so both limits equal the center value.
         If ResidualDF > 0 Then
@@ -193,11 +193,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReportPrinter.SetPosition(HeData, 1, 1)
         ReportPrinter.WriteTitle(Labels(13), 0, HeData)
         ReportPrinter.Commit(HeData)
-        ' Index 0 is unused. Only the first four items are shown; slots beyond GroupCount stay
+        ' Index 0 is unused. Only the first four items are shown; slots beyond ParameterCount stay
         ' Nothing and print as empty cells.
         ReDim HeaderItems(4)
         For ColumnIndex = 1 To 4
-            If ColumnIndex <= GroupCount Then
+            If ColumnIndex <= ParameterCount Then
                 HeaderItems(ColumnIndex) = Items(ColumnIndex)
             End If
         Next ColumnIndex
@@ -217,7 +217,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         End If
 
         ReDim Extras(4)
-        For CharCode = 1 To GroupCount
+        For CharCode = 1 To ParameterCount
             If CharCode <= 4 Then
                 Extras(CharCode) = ParameterValues(CharCode)
             End If

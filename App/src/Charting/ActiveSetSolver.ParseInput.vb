@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			
 			' Items are checked at every length up to MaxLength, and column labels only up to
 			' LongestItem.
-			For ColumnIndex = 1 To GroupCount
+			For ColumnIndex = 1 To ParameterCount
 				If Len(Items(ColumnIndex)) = CurrentLength Then
 					If InStr(ModelText, Items(ColumnIndex)) > 0 Then
 						CellLabel = StringTable2.GetText(512915) & Trim(CStr(ColumnIndex))

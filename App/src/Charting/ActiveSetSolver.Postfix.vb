@@ -191,9 +191,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 	Private Sub UpdateBounds()
 		' After the pass, FixedParameterCount counts parameters whose flag is 0.
-		FixedParameterCount = GroupCount
+		FixedParameterCount = ParameterCount
 
-		For CharCode = 1 To GroupCount
+		For CharCode = 1 To ParameterCount
 			If ParameterStatus(CharCode) <> 0 Then
 				ParameterStatus(CharCode) = 1
 				FixedParameterCount = FixedParameterCount - 1

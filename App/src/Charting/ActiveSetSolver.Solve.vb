@@ -5,19 +5,19 @@ Partial Friend NotInheritable Class ActiveSetSolver
         'create space and assign constants
         ThirdCode = 10
 
-        ' Size of a packed symmetric matrix; GroupCount 3 gives 6. Arrays are used from index 1.
-        PackedSize = CInt(GroupCount * (GroupCount + 1) / 2)
+        ' Size of a packed symmetric matrix; ParameterCount 3 gives 6. Arrays are used from index 1.
+        PackedSize = CInt(ParameterCount * (ParameterCount + 1) / 2)
 
         Errors = New Double(PackedSize) {}
         Forecasts = New Double(PackedSize) {}
 
-        Targets = New Double(GroupCount) {}
-        Residuals = New Double(GroupCount) {}
-        Multipliers = New Double(GroupCount) {}
+        Targets = New Double(ParameterCount) {}
+        Residuals = New Double(ParameterCount) {}
+        Multipliers = New Double(ParameterCount) {}
 
         ComputeSummary()
 
-        If UsedRowCount < GroupCount Then
+        If UsedRowCount < ParameterCount Then
             Message = ReportSettings.Messages(588)
             Return
         End If
@@ -33,7 +33,7 @@ NextIteration:
 
         WriteResultTable()
 
-        Residuals = New Double(GroupCount) {}
+        Residuals = New Double(ParameterCount) {}
 
         Errors = New Double(PackedSize) {}
 
@@ -58,7 +58,7 @@ NextIteration:
             End If
             UnperturbedResidual = RowResiduals(CurrentIndex)
 
-            For Phase = 1 To GroupCount
+            For Phase = 1 To ParameterCount
                 If ParameterStatus(Phase) <> 0.0 Then
                     UnperturbedParameter = ParameterValues(Phase)
 
@@ -86,7 +86,7 @@ NextIteration:
             RowResiduals(CurrentIndex) = UnperturbedResidual
 
             If Math.Abs(RowResiduals(CurrentIndex)) <> Ratio Then
-                For CharCode = 1 To GroupCount
+                For CharCode = 1 To ParameterCount
                     Residuals(CharCode) = Residuals(CharCode) - Multipliers(CharCode) * CurrentResidual
                     ' Row CharCode of the packed lower triangle starts after
                     ' CharCode(CharCode-1)/2 entries; for CharCode 3 it fills entries 4 to 6.
@@ -114,11 +114,11 @@ NextIteration:
             Forecasts(CharCode) = Errors(CharCode)
         Next
 
-        For CharCode = 1 To GroupCount
+        For CharCode = 1 To ParameterCount
             StepStartValues(CharCode) = ParameterValues(CharCode)
         Next
 
-        For CharCode = 1 To GroupCount
+        For CharCode = 1 To ParameterCount
             ' A negative ParameterStatus marks a parameter held at a bound (-2 upper, -1 lower). With
             ' the +1.5 offset, -2 releases it when Residuals is negative and -1 when it is
             ' positive; otherwise its Residuals entry is zeroed so it stays put.
@@ -141,7 +141,7 @@ NextIteration:
 RebuildMatrix:
         AppHelpers.Tick()
 
-        For CharCode = 1 To GroupCount
+        For CharCode = 1 To ParameterCount
             ' Diagonal position in the packed layout; CharCode 3 gives 6.
             SampleCount = CInt(CharCode * (CharCode + 1) / 2)
             ' Damp only the diagonal: for example Forecasts 4, MarquardtLambda 0.5, Smoothing 1 gives
@@ -160,7 +160,7 @@ RebuildMatrix:
         Next
 
         DecompositionFailed = 0
-        CurveFitMath.CholeskyDecompose(GroupCount, DecompositionFailed, Height, ParameterStatus, Errors)
+        CurveFitMath.CholeskyDecompose(ParameterCount, DecompositionFailed, Height, ParameterStatus, Errors)
 
         AppHelpers.Tick()
 
@@ -173,11 +173,11 @@ RebuildMatrix:
                 ReportPrinter.WriteCell(Labels(48), 0, HeData)
             End If
         Else
-            CurveFitMath.CholeskySolve(GroupCount, PackedSize, Height, ParameterStatus, Errors, Targets)
+            CurveFitMath.CholeskySolve(ParameterCount, PackedSize, Height, ParameterStatus, Errors, Targets)
             AppHelpers.Tick()
 
             GradientProjection = 0.0
-            For CharCode = 1 To GroupCount
+            For CharCode = 1 To ParameterCount
                 ' Only free parameters (ParameterStatus = 1) take a step.
                 If ParameterStatus(CharCode) <> 1 Then
                     Targets(CharCode) = 0.0
@@ -192,7 +192,7 @@ RebuildMatrix:
 
                 ' Shrink the step fraction StepFraction to the nearest bound any moving parameter
                 ' would reach, so ParameterValues never leaves its limits.
-                For CharCode = 1 To GroupCount
+                For CharCode = 1 To ParameterCount
                     If Targets(CharCode) < 0.0 Then
                         BoundStepFraction = (LowerBounds(CharCode) - StepStartValues(CharCode)) / Targets(CharCode) 'dist from UB
                     ElseIf Targets(CharCode) > 0.0 Then
@@ -214,7 +214,7 @@ RebuildMatrix:
                 End If
 
                 UnmovedCount = 0
-                For CharCode = 1 To GroupCount
+                For CharCode = 1 To ParameterCount
                     If ParameterStatus(CharCode) <> 0.0 Then
                         ParameterValues(CharCode) = StepStartValues(CharCode) + StepFraction * Targets(CharCode)
                         ' Comparing in single precision after adding ThirdCode treats a move too
@@ -228,7 +228,7 @@ RebuildMatrix:
                 Next
 
                 ' Enough parameters stopped moving, so the fit has converged.
-                If UnmovedCount = GroupCount - FixedParameterCount Then
+                If UnmovedCount = ParameterCount - FixedParameterCount Then
                     If Mode2 = 1 Then
                         If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount - 1 Then
                             WriteSummaryTable()
@@ -265,7 +265,7 @@ RebuildMatrix:
                 ' The objective improved: pin parameters now within Radius of a limit and start a
                 ' new outer iteration.
                 If ResidualSS < PreviousResidualSS Then
-                    For CharCode = 1 To GroupCount
+                    For CharCode = 1 To ParameterCount
                         If ParameterStatus(CharCode) > 0.0 Then
                             If ParameterValues(CharCode) - LowerBounds(CharCode) <= Radius * (Math.Abs(LowerBounds(CharCode)) + Radius) Then
                                 If Mode2 = 1 Then

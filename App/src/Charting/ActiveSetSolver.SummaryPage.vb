@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         If Mode2 = 1 Then
             ReportPrinter.Commit(HeData)
         End If
-        ReportSettings.LayoutSettings.ReportStyle = 12 + GroupCount
+        ReportSettings.LayoutSettings.ReportStyle = 12 + ParameterCount
         HeData.TitleRuler = Rulers(1)
         ReportPrinter.PrintReport(HeData)
         ReportPrinter.ApplyTabsToSelection(Rulers(1), HeData)
@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReportPrinter.SetPosition(HeData, 0, 0)
         ReportPrinter.AddSection(144, 4, RowCount, SectionList)
 
-        ' Items(0) holds the trimmed column label. Items(1) to Items(GroupCount) hold the group
+        ' Items(0) holds the trimmed column label. Items(1) to Items(ParameterCount) hold the group
         ' labels used below.
         Items(0) = ReportSettings.ColumnLabels(ColumnIndex2)
         Items(0) = Trim(Items(0))
@@ -28,7 +28,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReportPrinter.WriteCell(Labels(12), 0, Labels(9), 0, Labels(11), 0, Strings.Format(100 * (1 - Alpha), "") & StringTable2.GetText(812047), 0, Strings.Format(100 * (1 - Alpha), "") & StringTable2.GetText(812047), 0, HeData)
 
         ReportPrinter.SetPosition(HeData, 0, 0)
-        For CharCode = 1 To GroupCount
+        For CharCode = 1 To ParameterCount
             ' Re-dimensioning on every pass clears both limits, so when ResidualDF is not
             ' positive the limit cells are empty rather than carrying over the previous group's
             ' values.
@@ -58,9 +58,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReportPrinter.WriteCell(Caption2, 0, HeData)
         ReportPrinter.Commit(HeData)
 
-        ' The variance table is written only when UsedRowCount exceeds GroupCount, which keeps its
+        ' The variance table is written only when UsedRowCount exceeds ParameterCount, which keeps its
         ' residual degrees of freedom positive.
-        If UsedRowCount - GroupCount > 0 Then
+        If UsedRowCount - ParameterCount > 0 Then
             ReportPrinter.ApplyTabsToSelection(Rulers(3), HeData)
             ReportPrinter.Commit(HeData)
             ReportPrinter.SetPosition(HeData, 1, 1)
@@ -73,11 +73,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ReportPrinter.WriteCell(Labels(39), 0, 1, Alignment2, MeanSS, Alignment2, MeanSS, Alignment2, HeData)
             ' Each mean square is the sum of squares divided by the degrees of freedom in the same
             ' row.
-            ReportPrinter.WriteCell(Labels(43), 0, GroupCount, Alignment2, SumOfSquares - ResidualSS, Alignment2, (SumOfSquares - ResidualSS) / GroupCount, Alignment2, HeData)
+            ReportPrinter.WriteCell(Labels(43), 0, ParameterCount, Alignment2, SumOfSquares - ResidualSS, Alignment2, (SumOfSquares - ResidualSS) / ParameterCount, Alignment2, HeData)
             ' This row is skipped for a single group so that its mean square never divides by
             ' zero.
-            If GroupCount - 1 > 0 Then ReportPrinter.WriteCell(Labels(46), 0, GroupCount - 1, Alignment2, CorrectedModelSS, Alignment2, CorrectedModelSS / (GroupCount - 1), Alignment2, HeData)
-            If UsedRowCount - GroupCount > 0 Then ReportPrinter.WriteCell(Labels(45), 0, UsedRowCount - GroupCount, Alignment2, ResidualSS, Alignment2, ResidualSS / (UsedRowCount - GroupCount), Alignment2, HeData)
+            If ParameterCount - 1 > 0 Then ReportPrinter.WriteCell(Labels(46), 0, ParameterCount - 1, Alignment2, CorrectedModelSS, Alignment2, CorrectedModelSS / (ParameterCount - 1), Alignment2, HeData)
+            If UsedRowCount - ParameterCount > 0 Then ReportPrinter.WriteCell(Labels(45), 0, UsedRowCount - ParameterCount, Alignment2, ResidualSS, Alignment2, ResidualSS / (UsedRowCount - ParameterCount), Alignment2, HeData)
             ReportPrinter.WriteCell(Labels(47), 0, UsedRowCount - 1, Alignment2, CorrectedTotalSS, Alignment2, HeData)
             ReportPrinter.WriteCell(Labels(44), 0, UsedRowCount, Alignment2, SumOfSquares, Alignment2, HeData)
             ReportPrinter.Commit(HeData)
@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Sub WriteMatrixTable()
         If Sequence = 0 Then Exit Sub
         Call ReportPrinter.AddSection(156, 14, RowCount, SectionList)
-        ReportSettings.LayoutSettings.ReportStyle = 4 + GroupCount
+        ReportSettings.LayoutSettings.ReportStyle = 4 + ParameterCount
         Call MatrixPrinter.InitPrinter(MatPrint)
         MatPrint.Page = HeData.PageTitle
         MatPrint.SectionTitle = Labels(14)
@@ -102,10 +102,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
         MatPrint.BoldHeaders = True
         MatPrint.UnderlineHeaders = True
         MatPrint.MatFormat = 1
-        ' The matrix is square, GroupCount by GroupCount, and Items labels both its rows and its
+        ' The matrix is square, ParameterCount by ParameterCount, and Items labels both its rows and its
         ' columns.
-        MatPrint.NumRows = GroupCount
-        MatPrint.NumColumns = GroupCount
+        MatPrint.NumRows = ParameterCount
+        MatPrint.NumColumns = ParameterCount
         MatPrint.MaxRows = ReportSettings.LayoutSettings.MaxCount
         MatPrint.MaxColumns = 6
         MatPrint.LabelRuler = Rulers(5)

@@ -118,7 +118,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Source As String
     Private CharCode As Integer
     Private Batch As Integer
-    Private GroupCount As Integer
+    Private ParameterCount As Integer
     Private MinWidth As Integer
     Private Channel As Integer
     Private Stride As Integer
@@ -249,10 +249,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
     ''' <summary>
     ''' Replaces each wrapped row label in Caption2 with its mean, wrapped by the same two texts.
-    ''' Arrays are read from index 1 to GroupCount. When GroupCount is 0, Caption2 is unchanged.
+    ''' Arrays are read from index 1 to ParameterCount. When ParameterCount is 0, Caption2 is unchanged.
     ''' </summary>
     Private Sub BuildLabelRows()
-        For ColumnIndex = 1 To GroupCount
+        For ColumnIndex = 1 To ParameterCount
             CellLabel = StringTable2.GetText(37187) & RowLabels(ColumnIndex) & StringTable2.GetText(36886)
             ' With Alignment2 = 2 the mean is cut to single precision before it is turned into
             ' text, so 1/3 appears as 0.3333333 rather than 0.333333333333333.
@@ -266,7 +266,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' earlier row is searched again by later labels.
             Caption2 = FormatHelpers.ReplaceAllOccurrences(0, Caption2, CellLabel, CellText)
         Next ColumnIndex
-        ' ColumnIndex keeps its end value of GroupCount + 1 after the loop, because it is a field
+        ' ColumnIndex keeps its end value of ParameterCount + 1 after the loop, because it is a field
         ' and not a local.
         CellText = ""
         CellLabel = ""
