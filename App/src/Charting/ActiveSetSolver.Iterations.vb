@@ -166,7 +166,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                 LowerLimit = -1.7E+308
             End If
 
-            ReportPrinter.WriteCell(CurrentIndex, 0, Minimums(CurrentIndex), Alignment2, CenterValue, Alignment2, LowerLimit, Alignment2, UpperLimit, Alignment2, RowResiduals(CurrentIndex), Alignment2, HeData)
+            ReportPrinter.WriteCell(CurrentIndex, 0, ObservedValues(CurrentIndex), Alignment2, CenterValue, Alignment2, LowerLimit, Alignment2, UpperLimit, Alignment2, RowResiduals(CurrentIndex), Alignment2, HeData)
             ' When the page is full, the next row starts a new page with its header.
             If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                 RowIndex = 0

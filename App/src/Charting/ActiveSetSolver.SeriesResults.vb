@@ -79,25 +79,25 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			ExportHelpers.ApplyRowValues(CurrentIndex, ArgIndex, ArgumentArray, Cells, Anchor)
 			' Y is stored before the checks and is overwritten with the missing marker on any row
 			' that is rejected.
-			Minimums(CurrentIndex) = CDbl(Cells(ColumnIndex2))
+			ObservedValues(CurrentIndex) = CDbl(Cells(ColumnIndex2))
 			If Anchor > 0 Then
 				If ArgumentArray(ArgIndex).IsMissing Then
 					' With Anchor = 1 the row is flagged 2 but does not exit, so the prediction
-					' and residual computed below replace these markers. Minimums stays missing.
+					' and residual computed below replace these markers. ObservedValues stays missing.
 					If Anchor = 1 Then
 						RowState = 2
 						PreviousValue = -1.7E+308
 						PredictedValue = -1.7E+308
 						CurrentResidual = -1.7E+308
 						RowResiduals(CurrentIndex) = -1.7E+308
-						Minimums(CurrentIndex) = -1.7E+308
+						ObservedValues(CurrentIndex) = -1.7E+308
 					Else
 						RowState = 1
 						PredictedValue = -1.7E+308
 						PreviousValue = -1.7E+308
 						CurrentResidual = -1.7E+308
 						RowResiduals(CurrentIndex) = -1.7E+308
-						Minimums(CurrentIndex) = -1.7E+308
+						ObservedValues(CurrentIndex) = -1.7E+308
 						If IsCollecting <> 1 Then Exit Sub
 						PredictedValues(CurrentIndex) = -1.7E+308
 						Exit Sub
@@ -112,7 +112,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					PredictedValue = -1.7E+308
 					CurrentResidual = -1.7E+308
 					RowResiduals(CurrentIndex) = -1.7E+308
-					Minimums(CurrentIndex) = -1.7E+308
+					ObservedValues(CurrentIndex) = -1.7E+308
 					Exit Sub
 				End If
 			End If
@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			PreviousValue = -1.7E+308
 			CurrentResidual = -1.7E+308
 			RowResiduals(CurrentIndex) = -1.7E+308
-			Minimums(CurrentIndex) = -1.7E+308
+			ObservedValues(CurrentIndex) = -1.7E+308
 			Exit Sub
 
 		End If

@@ -211,7 +211,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private VariableColumns As Integer()
     Private RowLabels As String()
     Private ColumnLabels As String()
-    Private Minimums As Double()
+    Private ObservedValues As Double()
     Private ValidValues As Double()
 
 #Region " Private Subroutines "
