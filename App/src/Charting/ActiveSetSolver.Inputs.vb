@@ -207,7 +207,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             End If
         Next ErrorCount
 
-        If ColumnIndex2 < 1 Then
+        If YColumn < 1 Then
             Message = ReportSettings.Messages(584)
             Exit Sub
         End If
@@ -216,12 +216,12 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ArgIndex = VariableCount + 1
         RowIndexes = New Integer(ArgIndex) {}
         ArgumentArray = New ValueModule.ValueType(ArgIndex) {}
-        RowIndexes(ArgIndex) = ColumnIndex2
-        ArgumentArray(ArgIndex).VarNo = ColumnIndex2
+        RowIndexes(ArgIndex) = YColumn
+        ArgumentArray(ArgIndex).VarNo = YColumn
         LastDataRow = ExportHelpers.GetLastDataRow()
         ' LastRow becomes the largest last filled row over the input variable and every model
         ' variable.
-        LastRow = ExportHelpers.FindLastFilledRow(ColumnIndex2, LastDataRow)
+        LastRow = ExportHelpers.FindLastFilledRow(YColumn, LastDataRow)
         For ColumnIndex = 1 To VariableCount
             ArgumentArray(ColumnIndex).VarNo = VariableColumns(ColumnIndex)
             RowIndexes(ColumnIndex) = VariableColumns(ColumnIndex)

@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReportPrinter.ApplyTabsToSelection(Rulers(2), HeData)
         ReportPrinter.SetPosition(HeData, 1, 1)
         ReportPrinter.WriteCell(Labels(27), 0, Labels(53), 0, Labels(19), 0, Labels(29), 0, Labels(35), 0, HeData)
-        ReportPrinter.WriteCell(Labels(28), 0, ReportSettings.ColumnLabels(ColumnIndex2), 0, ReportSettings.ColumnLabels(ColumnIndex2), 0, Heading, 0, Heading, 0, Labels(33), 0, HeData)
+        ReportPrinter.WriteCell(Labels(28), 0, ReportSettings.ColumnLabels(YColumn), 0, ReportSettings.ColumnLabels(YColumn), 0, Heading, 0, Heading, 0, Labels(33), 0, HeData)
         ReportPrinter.SetPosition(HeData, 0, 0)
 
     End Sub

@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			ExportHelpers.ApplyRowValues(CurrentIndex, ArgIndex, ArgumentArray, Cells, Anchor)
 			' Y is stored before the checks and is overwritten with the missing marker on any row
 			' that is rejected.
-			ObservedValues(CurrentIndex) = CDbl(Cells(ColumnIndex2))
+			ObservedValues(CurrentIndex) = CDbl(Cells(YColumn))
 			If Anchor > 0 Then
 				If ArgumentArray(ArgIndex).IsMissing Then
 					' With Anchor = 1 the row is flagged 2 but does not exit, so the prediction
@@ -178,9 +178,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		PredictedValue = ResultSeries(Level - 1)
 
 		'Calculate the residual.
-		If Cells(ColumnIndex2) <> -1.7E+308 Then
+		If Cells(YColumn) <> -1.7E+308 Then
 			' For example, Y = 10 and a prediction of 7.5 give a residual of 2.5.
-			CurrentResidual = CDbl(Cells(ColumnIndex2) - PredictedValue)
+			CurrentResidual = CDbl(Cells(YColumn) - PredictedValue)
 			PreviousValue = PredictedValue
 			RowResiduals(CurrentIndex) = CurrentResidual
 		Else
@@ -296,10 +296,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 				ResidualSS = ResidualSS + CurrentResidual * CurrentResidual
 
-				SumY = CDbl(SumY + Cells(ColumnIndex2))
+				SumY = CDbl(SumY + Cells(YColumn))
 
 
-				SumOfSquares = CDbl(SumOfSquares + Cells(ColumnIndex2) * Cells(ColumnIndex2))
+				SumOfSquares = CDbl(SumOfSquares + Cells(YColumn) * Cells(YColumn))
 
 			End If
 		Next CurrentIndex

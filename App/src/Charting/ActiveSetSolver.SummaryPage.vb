@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
         ' Items(0) holds the trimmed column label. Items(1) to Items(ParameterCount) hold the group
         ' labels used below.
-        Items(0) = ReportSettings.ColumnLabels(ColumnIndex2)
+        Items(0) = ReportSettings.ColumnLabels(YColumn)
         Items(0) = Trim(Items(0))
         ReportPrinter.ApplyTabsToSelection(Rulers(7), HeData)
         ReportPrinter.SetPosition(HeData, 1, 1)

@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private MarquardtLambda As Double
     Private Suffix2 As String
     Private OutputPrefix As String
-    Private ColumnIndex2 As Integer
+    Private YColumn As Integer
     Private Ceiling As Double
     Private Alignment2 As Integer
     Private ColumnSpan As Integer
