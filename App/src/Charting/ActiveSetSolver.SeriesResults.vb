@@ -219,7 +219,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 				' ComputePredictionSE runs only when a band column is written, so UpperLimit and
 				' LowerLimit are stale otherwise.
-				If Stride > 0 Or LowerWindowCount > 0 Then
+				If UpperLimitColumn > 0 Or LowerWindowCount > 0 Then
 					'We need the forecast, lower and upper values to calculate.
 					ComputePredictionSE()
 					If CenterValue <> -1.7E+308 Then
@@ -233,8 +233,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					End If
 				End If
 
-				If Stride > 0 Then
-					ExportHelpers.SetCellValue(UpperLimit, CurrentIndex, Stride)
+				If UpperLimitColumn > 0 Then
+					ExportHelpers.SetCellValue(UpperLimit, CurrentIndex, UpperLimitColumn)
 				End If
 
 				If LowerWindowCount > 0 Then

@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private ParameterCount As Integer
     Private MinWidth As Integer
     Private Channel As Integer
-    Private Stride As Integer
+    Private UpperLimitColumn As Integer
     Private LowerWindowCount As Integer
     Private BandCount As Integer
     Private Cycle As Integer
