@@ -219,7 +219,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 				' ComputePredictionSE runs only when a band column is written, so UpperLimit and
 				' LowerLimit are stale otherwise.
-				If UpperLimitColumn > 0 Or LowerWindowCount > 0 Then
+				If UpperLimitColumn > 0 Or LowerLimitColumn > 0 Then
 					'We need the forecast, lower and upper values to calculate.
 					ComputePredictionSE()
 					If CenterValue <> -1.7E+308 Then
@@ -237,8 +237,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					ExportHelpers.SetCellValue(UpperLimit, CurrentIndex, UpperLimitColumn)
 				End If
 
-				If LowerWindowCount > 0 Then
-					ExportHelpers.SetCellValue(LowerLimit, CurrentIndex, LowerWindowCount)
+				If LowerLimitColumn > 0 Then
+					ExportHelpers.SetCellValue(LowerLimit, CurrentIndex, LowerLimitColumn)
 				End If
 
 				If BandCount > 0 Then

@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private MinWidth As Integer
     Private Channel As Integer
     Private UpperLimitColumn As Integer
-    Private LowerWindowCount As Integer
+    Private LowerLimitColumn As Integer
     Private BandCount As Integer
     Private Cycle As Integer
     Private Heading As String
