@@ -146,7 +146,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                 End If
             Next PosX
 
-            ' VarianceFactor = 1 + r'Gr over the derivative vector r and matrix Grid. PredictionSE is then ResidualSD scaled
+            ' VarianceFactor = 1 + r'Gr over the derivative vector r and matrix InverseNormalMatrix. PredictionSE is then ResidualSD scaled
             ' by its square root, e.g. VarianceFactor 1.44 gives PredictionSE = 1.2 * ResidualSD.
             VarianceFactor = 1
             For Repeat = 1 To ParameterCount
@@ -154,7 +154,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                     VarianceFactor = VarianceFactor + _
                         Residuals(PosX) * _
                         Residuals(Repeat) * _
-                        Grid(Repeat, PosX)
+                        InverseNormalMatrix(Repeat, PosX)
                 Next PosX
             Next Repeat
 

@@ -8,19 +8,19 @@ Partial Friend NotInheritable Class ActiveSetSolver
     ''' </summary>
     Private Sub BuildSystemMatrix()
 
-        ReDim Grid(ParameterCount, ParameterCount)
+        ReDim InverseNormalMatrix(ParameterCount, ParameterCount)
 
         PageNumber = 0
         For CharCode = 1 To ParameterCount
             For ColumnIndex = 1 To CharCode
                 PageNumber = PageNumber + 1
-                Grid(ColumnIndex, CharCode) = Forecasts(PageNumber)
-                Grid(CharCode, ColumnIndex) = Forecasts(PageNumber)
+                InverseNormalMatrix(ColumnIndex, CharCode) = Forecasts(PageNumber)
+                InverseNormalMatrix(CharCode, ColumnIndex) = Forecasts(PageNumber)
             Next ColumnIndex
         Next CharCode
 
         ' The parentheses pass Ceiling by value, so the call cannot change the field.
-        Call MatrixPrinter.InvertGaussJordan(Grid, ParameterCount, Scale, (Ceiling))
+        Call MatrixPrinter.InvertGaussJordan(InverseNormalMatrix, ParameterCount, Scale, (Ceiling))
 
         ' Only the first PackedSize packed entries are copied, so Forecasts itself is never handed
         ' to the Cholesky routines.

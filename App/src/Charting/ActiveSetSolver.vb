@@ -182,7 +182,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Extras As Object()
     Private ConfidenceLimits As Object()
     Private Matrix As Double(,)
-    Private Grid As Double(,)
+    Private InverseNormalMatrix As Double(,)
     Private Titles As String()
     Private Items As String()
     Private LowerBounds As Double()
