@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 #Region " Sub - Build System Matrix "
     ''' <summary>
-    ''' Forecasts holds the upper triangle packed column by column. For ParameterCount = 3 that is
+    ''' NormalMatrix holds the upper triangle packed column by column. For ParameterCount = 3 that is
     ''' (1,1),(1,2),(2,2),(1,3),(2,3),(3,3), so at least 6 entries are needed.
     ''' </summary>
     Private Sub BuildSystemMatrix()
@@ -14,18 +14,18 @@ Partial Friend NotInheritable Class ActiveSetSolver
         For CharCode = 1 To ParameterCount
             For ColumnIndex = 1 To CharCode
                 PageNumber = PageNumber + 1
-                InverseNormalMatrix(ColumnIndex, CharCode) = Forecasts(PageNumber)
-                InverseNormalMatrix(CharCode, ColumnIndex) = Forecasts(PageNumber)
+                InverseNormalMatrix(ColumnIndex, CharCode) = NormalMatrix(PageNumber)
+                InverseNormalMatrix(CharCode, ColumnIndex) = NormalMatrix(PageNumber)
             Next ColumnIndex
         Next CharCode
 
         ' The parentheses pass Ceiling by value, so the call cannot change the field.
         Call MatrixPrinter.InvertGaussJordan(InverseNormalMatrix, ParameterCount, Scale, (Ceiling))
 
-        ' Only the first PackedSize packed entries are copied, so Forecasts itself is never handed
+        ' Only the first PackedSize packed entries are copied, so NormalMatrix itself is never handed
         ' to the Cholesky routines.
         For CharCode = 1 To PackedSize
-            Errors(CharCode) = Forecasts(CharCode)
+            Errors(CharCode) = NormalMatrix(CharCode)
         Next CharCode
         ' With too few rows for the parameters, ResidualVariance = -1 and every multiplier is set to -9999
         ' to mark it as not estimated.

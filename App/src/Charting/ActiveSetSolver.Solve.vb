@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         PackedSize = CInt(ParameterCount * (ParameterCount + 1) / 2)
 
         Errors = New Double(PackedSize) {}
-        Forecasts = New Double(PackedSize) {}
+        NormalMatrix = New Double(PackedSize) {}
 
         Targets = New Double(ParameterCount) {}
         Residuals = New Double(ParameterCount) {}
@@ -111,7 +111,7 @@ NextIteration:
         For CharCode = 1 To PackedSize
             ' Keep an undamped copy so a failed trial can rebuild with a larger MarquardtLambda without
             ' repeating the row passes.
-            Forecasts(CharCode) = Errors(CharCode)
+            NormalMatrix(CharCode) = Errors(CharCode)
         Next
 
         For CharCode = 1 To ParameterCount
@@ -144,17 +144,17 @@ RebuildMatrix:
         For CharCode = 1 To ParameterCount
             ' Diagonal position in the packed layout; CharCode 3 gives 6.
             SampleCount = CInt(CharCode * (CharCode + 1) / 2)
-            ' Damp only the diagonal: for example Forecasts 4, MarquardtLambda 0.5, Smoothing 1 gives
+            ' Damp only the diagonal: for example NormalMatrix 4, MarquardtLambda 0.5, Smoothing 1 gives
             ' 4*1.5+0.5=6.5.
-            Errors(SampleCount) = Forecasts(SampleCount) * (1 + MarquardtLambda) + Smoothing * MarquardtLambda
+            Errors(SampleCount) = NormalMatrix(SampleCount) * (1 + MarquardtLambda) + Smoothing * MarquardtLambda
             Targets(CharCode) = -Residuals(CharCode)
 
             If CharCode > 1 Then
                 Rows = CharCode - 1
                 For ColumnIndex = 1 To Rows
                     ' Off-diagonal terms are copied undamped, so each retry starts from the same
-                    ' Forecasts.
-                    Errors(SampleCount - ColumnIndex) = Forecasts(SampleCount - ColumnIndex)
+                    ' NormalMatrix.
+                    Errors(SampleCount - ColumnIndex) = NormalMatrix(SampleCount - ColumnIndex)
                 Next
             End If
         Next

@@ -191,7 +191,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private StepStartValues As Double()
     Private ParameterStatus As Double()
     Private Errors As Double()
-    Private Forecasts As Double()
+    Private NormalMatrix As Double()
     Private Targets As Double()
     Private Residuals As Double()
     Private Multipliers As Double()
