@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ' Only the first PackedSize packed entries are copied, so NormalMatrix itself is never handed
         ' to the Cholesky routines.
         For CharCode = 1 To PackedSize
-            Errors(CharCode) = NormalMatrix(CharCode)
+            WorkMatrix(CharCode) = NormalMatrix(CharCode)
         Next CharCode
         ' With too few rows for the parameters, ResidualVariance = -1 and every multiplier is set to -9999
         ' to mark it as not estimated.
@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                                                 DecompositionFailed, _
                                                 Height, _
                                                 ParameterStatus, _
-                                                Errors)
+                                                WorkMatrix)
             ' ReDim leaves Matrix all zeros, which is what the failed-decomposition branch
             ' reports.
             ReDim Matrix(ParameterCount, ParameterCount)
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                                                     PackedSize, _
                                                     Height, _
                                                     ParameterStatus, _
-                                                    Errors, _
+                                                    WorkMatrix, _
                                                     Targets)
                     ' The diagonal entry of the solved column, scaled by the variance, gives this
                     ' parameter's standard error.

@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ' Size of a packed symmetric matrix; ParameterCount 3 gives 6. Arrays are used from index 1.
         PackedSize = CInt(ParameterCount * (ParameterCount + 1) / 2)
 
-        Errors = New Double(PackedSize) {}
+        WorkMatrix = New Double(PackedSize) {}
         NormalMatrix = New Double(PackedSize) {}
 
         Targets = New Double(ParameterCount) {}
@@ -35,7 +35,7 @@ NextIteration:
 
         Residuals = New Double(ParameterCount) {}
 
-        Errors = New Double(PackedSize) {}
+        WorkMatrix = New Double(PackedSize) {}
 
         ParseLabels()
 
@@ -93,7 +93,7 @@ NextIteration:
                     SampleCount = CInt(CharCode * (CharCode - 1) / 2)
 
                     For Version = 1 To CharCode
-                        Errors(SampleCount + Version) = Errors(SampleCount + Version) + Multipliers(CharCode) * Multipliers(Version)
+                        WorkMatrix(SampleCount + Version) = WorkMatrix(SampleCount + Version) + Multipliers(CharCode) * Multipliers(Version)
                     Next
                 Next
             End If
@@ -111,7 +111,7 @@ NextIteration:
         For CharCode = 1 To PackedSize
             ' Keep an undamped copy so a failed trial can rebuild with a larger MarquardtLambda without
             ' repeating the row passes.
-            NormalMatrix(CharCode) = Errors(CharCode)
+            NormalMatrix(CharCode) = WorkMatrix(CharCode)
         Next
 
         For CharCode = 1 To ParameterCount
@@ -146,7 +146,7 @@ RebuildMatrix:
             SampleCount = CInt(CharCode * (CharCode + 1) / 2)
             ' Damp only the diagonal: for example NormalMatrix 4, MarquardtLambda 0.5, Smoothing 1 gives
             ' 4*1.5+0.5=6.5.
-            Errors(SampleCount) = NormalMatrix(SampleCount) * (1 + MarquardtLambda) + Smoothing * MarquardtLambda
+            WorkMatrix(SampleCount) = NormalMatrix(SampleCount) * (1 + MarquardtLambda) + Smoothing * MarquardtLambda
             Targets(CharCode) = -Residuals(CharCode)
 
             If CharCode > 1 Then
@@ -154,13 +154,13 @@ RebuildMatrix:
                 For ColumnIndex = 1 To Rows
                     ' Off-diagonal terms are copied undamped, so each retry starts from the same
                     ' NormalMatrix.
-                    Errors(SampleCount - ColumnIndex) = NormalMatrix(SampleCount - ColumnIndex)
+                    WorkMatrix(SampleCount - ColumnIndex) = NormalMatrix(SampleCount - ColumnIndex)
                 Next
             End If
         Next
 
         DecompositionFailed = 0
-        CurveFitMath.CholeskyDecompose(ParameterCount, DecompositionFailed, Height, ParameterStatus, Errors)
+        CurveFitMath.CholeskyDecompose(ParameterCount, DecompositionFailed, Height, ParameterStatus, WorkMatrix)
 
         AppHelpers.Tick()
 
@@ -173,7 +173,7 @@ RebuildMatrix:
                 ReportPrinter.WriteCell(Labels(48), 0, HeData)
             End If
         Else
-            CurveFitMath.CholeskySolve(ParameterCount, PackedSize, Height, ParameterStatus, Errors, Targets)
+            CurveFitMath.CholeskySolve(ParameterCount, PackedSize, Height, ParameterStatus, WorkMatrix, Targets)
             AppHelpers.Tick()
 
             GradientProjection = 0.0

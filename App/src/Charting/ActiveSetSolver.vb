@@ -190,7 +190,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private ParameterValues As Double()
     Private StepStartValues As Double()
     Private ParameterStatus As Double()
-    Private Errors As Double()
+    Private WorkMatrix As Double()
     Private NormalMatrix As Double()
     Private Targets As Double()
     Private Residuals As Double()
