@@ -10,12 +10,12 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
         ReDim InverseNormalMatrix(ParameterCount, ParameterCount)
 
-        PageNumber = 0
+        PackedIndex = 0
         For CharCode = 1 To ParameterCount
             For ColumnIndex = 1 To CharCode
-                PageNumber = PageNumber + 1
-                InverseNormalMatrix(ColumnIndex, CharCode) = NormalMatrix(PageNumber)
-                InverseNormalMatrix(CharCode, ColumnIndex) = NormalMatrix(PageNumber)
+                PackedIndex = PackedIndex + 1
+                InverseNormalMatrix(ColumnIndex, CharCode) = NormalMatrix(PackedIndex)
+                InverseNormalMatrix(CharCode, ColumnIndex) = NormalMatrix(PackedIndex)
             Next ColumnIndex
         Next CharCode
 

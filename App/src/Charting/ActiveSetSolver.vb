@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private ColumnCount As Integer
     Private ResidualVariance As Double
     Private Scale As Double
-    Private PageNumber As Integer
+    Private PackedIndex As Integer
     Private CorrectedTotalSS As Double
     Private SumY As Double
     Private SumOfSquares As Double
