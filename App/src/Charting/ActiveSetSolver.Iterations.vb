@@ -51,9 +51,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
                                                 Height, _
                                                 ParameterStatus, _
                                                 WorkMatrix)
-            ' ReDim leaves Matrix all zeros, which is what the failed-decomposition branch
+            ' ReDim leaves CorrelationMatrix all zeros, which is what the failed-decomposition branch
             ' reports.
-            ReDim Matrix(ParameterCount, ParameterCount)
+            ReDim CorrelationMatrix(ParameterCount, ParameterCount)
             If DecompositionFailed <> 0 Then
                 For CharCode = 1 To ParameterCount
                     Multipliers(CharCode) = 0
@@ -84,8 +84,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
                         If StdDev = 0 Then
                             StdDev = 1
                         End If
-                        Matrix(ColumnCount, CharCode) = System.Math.Abs(ResidualVariance) * Targets(CharCode) / StdDev
-                        Matrix(CharCode, ColumnCount) = Matrix(ColumnCount, CharCode)
+                        CorrelationMatrix(ColumnCount, CharCode) = System.Math.Abs(ResidualVariance) * Targets(CharCode) / StdDev
+                        CorrelationMatrix(CharCode, ColumnCount) = CorrelationMatrix(ColumnCount, CharCode)
                     Next CharCode
                 Next ColumnCount
             End If

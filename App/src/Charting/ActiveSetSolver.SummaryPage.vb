@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         MatPrint.MaxColumns = 6
         MatPrint.LabelRuler = Rulers(5)
         MatPrint.DataRuler = Rulers(6)
-        Call MatrixPrinter.PrintMatrixTable(0, MatPrint, Matrix, Items, Items, Items, HeData)
+        Call MatrixPrinter.PrintMatrixTable(0, MatPrint, CorrelationMatrix, Items, Items, Items, HeData)
         Call ReportPrinter.Commit(HeData)
 
     End Sub

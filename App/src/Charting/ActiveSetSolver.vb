@@ -181,7 +181,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private HeaderItems As Object()
     Private Extras As Object()
     Private ConfidenceLimits As Object()
-    Private Matrix As Double(,)
+    Private CorrelationMatrix As Double(,)
     Private InverseNormalMatrix As Double(,)
     Private Titles As String()
     Private Items As String()
