@@ -79,12 +79,12 @@ Partial Friend NotInheritable Class ActiveSetSolver
                     ' Only the first ColumnCount entries are read here, and the result is
                     ' mirrored. This fills the symmetric matrix once the outer loop ends.
                     For CharCode = 1 To ColumnCount
-                        StdDev = Multipliers(ColumnCount) * Multipliers(CharCode)
+                        SEProduct = Multipliers(ColumnCount) * Multipliers(CharCode)
                         ' A zero product would divide by zero, so 1 is used instead.
-                        If StdDev = 0 Then
-                            StdDev = 1
+                        If SEProduct = 0 Then
+                            SEProduct = 1
                         End If
-                        CorrelationMatrix(ColumnCount, CharCode) = System.Math.Abs(ResidualVariance) * Targets(CharCode) / StdDev
+                        CorrelationMatrix(ColumnCount, CharCode) = System.Math.Abs(ResidualVariance) * Targets(CharCode) / SEProduct
                         CorrelationMatrix(CharCode, ColumnCount) = CorrelationMatrix(ColumnCount, CharCode)
                     Next CharCode
                 Next ColumnCount

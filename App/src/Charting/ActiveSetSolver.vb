@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private ItemCount2 As Integer
     Private RowIndex As Integer
     Private ResidualDF As Double
-    Private StdDev As Double
+    Private SEProduct As Double
     Private ColumnCount As Integer
     Private ResidualVariance As Double
     Private Scale As Double
