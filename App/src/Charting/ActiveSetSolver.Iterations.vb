@@ -61,20 +61,20 @@ Partial Friend NotInheritable Class ActiveSetSolver
             Else
                 For ColumnCount = 1 To ParameterCount
                     For CharCode = 1 To ParameterCount
-                        ' Targets carries the solution out of the previous solve, so it is cleared
+                        ' SolveVector carries the solution out of the previous solve, so it is cleared
                         ' before the next unit vector is set.
-                        Targets(CharCode) = 0
+                        SolveVector(CharCode) = 0
                     Next CharCode
-                    Targets(ColumnCount) = 1
+                    SolveVector(ColumnCount) = 1
                     Call CurveFitMath.CholeskySolve(ParameterCount, _
                                                     PackedSize, _
                                                     Height, _
                                                     ParameterStatus, _
                                                     WorkMatrix, _
-                                                    Targets)
+                                                    SolveVector)
                     ' The diagonal entry of the solved column, scaled by the variance, gives this
                     ' parameter's standard error.
-                    Multipliers(ColumnCount) = System.Math.Sqrt(Targets(ColumnCount) * System.Math.Abs(ResidualVariance))
+                    Multipliers(ColumnCount) = System.Math.Sqrt(SolveVector(ColumnCount) * System.Math.Abs(ResidualVariance))
 
                     ' Only the first ColumnCount entries are read here, and the result is
                     ' mirrored. This fills the symmetric matrix once the outer loop ends.
@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                         If SEProduct = 0 Then
                             SEProduct = 1
                         End If
-                        CorrelationMatrix(ColumnCount, CharCode) = System.Math.Abs(ResidualVariance) * Targets(CharCode) / SEProduct
+                        CorrelationMatrix(ColumnCount, CharCode) = System.Math.Abs(ResidualVariance) * SolveVector(CharCode) / SEProduct
                         CorrelationMatrix(CharCode, ColumnCount) = CorrelationMatrix(ColumnCount, CharCode)
                     Next CharCode
                 Next ColumnCount

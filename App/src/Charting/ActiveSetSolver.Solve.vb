@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         WorkMatrix = New Double(PackedSize) {}
         NormalMatrix = New Double(PackedSize) {}
 
-        Targets = New Double(ParameterCount) {}
+        SolveVector = New Double(ParameterCount) {}
         Residuals = New Double(ParameterCount) {}
         Multipliers = New Double(ParameterCount) {}
 
@@ -147,7 +147,7 @@ RebuildMatrix:
             ' Damp only the diagonal: for example NormalMatrix 4, MarquardtLambda 0.5, Smoothing 1 gives
             ' 4*1.5+0.5=6.5.
             WorkMatrix(SampleCount) = NormalMatrix(SampleCount) * (1 + MarquardtLambda) + Smoothing * MarquardtLambda
-            Targets(CharCode) = -Residuals(CharCode)
+            SolveVector(CharCode) = -Residuals(CharCode)
 
             If CharCode > 1 Then
                 Rows = CharCode - 1
@@ -173,16 +173,16 @@ RebuildMatrix:
                 ReportPrinter.WriteCell(Labels(48), 0, HeData)
             End If
         Else
-            CurveFitMath.CholeskySolve(ParameterCount, PackedSize, Height, ParameterStatus, WorkMatrix, Targets)
+            CurveFitMath.CholeskySolve(ParameterCount, PackedSize, Height, ParameterStatus, WorkMatrix, SolveVector)
             AppHelpers.Tick()
 
             GradientProjection = 0.0
             For CharCode = 1 To ParameterCount
                 ' Only free parameters (ParameterStatus = 1) take a step.
                 If ParameterStatus(CharCode) <> 1 Then
-                    Targets(CharCode) = 0.0
+                    SolveVector(CharCode) = 0.0
                 End If
-                GradientProjection += Residuals(CharCode) * Targets(CharCode) 'projection onto gradient vector
+                GradientProjection += Residuals(CharCode) * SolveVector(CharCode) 'projection onto gradient vector
             Next
 
             ' A positive projection skips the step and goes on to raise MarquardtLambda.
@@ -193,12 +193,12 @@ RebuildMatrix:
                 ' Shrink the step fraction StepFraction to the nearest bound any moving parameter
                 ' would reach, so ParameterValues never leaves its limits.
                 For CharCode = 1 To ParameterCount
-                    If Targets(CharCode) < 0.0 Then
-                        BoundStepFraction = (LowerBounds(CharCode) - StepStartValues(CharCode)) / Targets(CharCode) 'dist from UB
-                    ElseIf Targets(CharCode) > 0.0 Then
-                        BoundStepFraction = (UpperBounds(CharCode) - StepStartValues(CharCode)) / Targets(CharCode) 'dist from LB
+                    If SolveVector(CharCode) < 0.0 Then
+                        BoundStepFraction = (LowerBounds(CharCode) - StepStartValues(CharCode)) / SolveVector(CharCode) 'dist from UB
+                    ElseIf SolveVector(CharCode) > 0.0 Then
+                        BoundStepFraction = (UpperBounds(CharCode) - StepStartValues(CharCode)) / SolveVector(CharCode) 'dist from LB
                     End If
-                    If Targets(CharCode) <> 0.0 AndAlso StepFraction >= BoundStepFraction Then 'We WANT >= to safely force elimination
+                    If SolveVector(CharCode) <> 0.0 AndAlso StepFraction >= BoundStepFraction Then 'We WANT >= to safely force elimination
                         StepFraction = BoundStepFraction
                     End If
                 Next
@@ -216,7 +216,7 @@ RebuildMatrix:
                 UnmovedCount = 0
                 For CharCode = 1 To ParameterCount
                     If ParameterStatus(CharCode) <> 0.0 Then
-                        ParameterValues(CharCode) = StepStartValues(CharCode) + StepFraction * Targets(CharCode)
+                        ParameterValues(CharCode) = StepStartValues(CharCode) + StepFraction * SolveVector(CharCode)
                         ' Comparing in single precision after adding ThirdCode treats a move too
                         ' small to show at that size as no move; such a parameter is reset to its
                         ' base value and counted.

@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private ParameterStatus As Double()
     Private WorkMatrix As Double()
     Private NormalMatrix As Double()
-    Private Targets As Double()
+    Private SolveVector As Double()
     Private Residuals As Double()
     Private Multipliers As Double()
     Private UpperBounds As Double()
