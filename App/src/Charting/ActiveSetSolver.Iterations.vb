@@ -108,7 +108,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 #Region " Sub - Write Report Header "
     Private Sub WriteReportHeader()
 
-        ' Marks the header as printed; RunIterations reprints it only after this returns to 0.
+        ' Marks the header as printed; WritePredictedValues reprints it only after this returns to 0.
         RowIndex = 1
         ReportSettings.LayoutSettings.ReportStyle = 12 + LastIndex
         HeData.TitleRuler = Rulers(1)
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 
 #Region " Sub - Run Iterations "
-    Private Sub RunIterations()
+    Private Sub WritePredictedValues()
 
 
         If Reference = 0 Then

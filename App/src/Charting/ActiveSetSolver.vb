@@ -333,7 +333,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         BuildLabelRows()
         WriteSummaryPage()
         WriteMatrixTable()
-        RunIterations()
+        WritePredictedValues()
         ApplyBands()
         BuildPlotParameters()
         CollectValidValues()
