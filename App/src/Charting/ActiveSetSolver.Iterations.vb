@@ -183,7 +183,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
     Private Sub WriteSummaryTable()
 
-        If Mode2 <> 1 Then
+        If ShowIterations <> 1 Then
             Exit Sub
         End If
         ReportSettings.LayoutSettings.ReportStyle = 20
@@ -212,7 +212,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
     Private Sub WriteResultTable()
 
-        If Mode2 <> 1 Then
+        If ShowIterations <> 1 Then
             Exit Sub
         End If
 

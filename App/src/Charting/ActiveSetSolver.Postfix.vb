@@ -198,7 +198,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				ParameterStatus(CharCode) = 1
 				FixedParameterCount = FixedParameterCount - 1
 				If ParameterValues(CharCode) <= LowerBounds(CharCode) Then
-					If Mode2 = 1 Then
+					If ShowIterations = 1 Then
 						If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
 							WriteSummaryTable()
 						End If
@@ -208,7 +208,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					ParameterStatus(CharCode) = -2
 				End If
 				If ParameterValues(CharCode) >= UpperBounds(CharCode) Then
-					If Mode2 = 1 Then
+					If ShowIterations = 1 Then
 						If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
 							WriteSummaryTable()
 						End If
@@ -222,7 +222,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					Else
 						ParameterStatus(CharCode) = 0
 						FixedParameterCount = FixedParameterCount + 1
-						If Mode2 = 1 Then
+						If ShowIterations = 1 Then
 							If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
 								WriteSummaryTable()
 							End If

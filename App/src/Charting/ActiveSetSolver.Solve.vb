@@ -125,7 +125,7 @@ NextIteration:
             If ParameterStatus(CharCode) < 0.0 Then
                 If (ParameterStatus(CharCode) + 1.5) * Residuals(CharCode) > 0.0 Then
                     ParameterStatus(CharCode) = 1.0
-                    If Mode2 = 1 Then
+                    If ShowIterations = 1 Then
                         If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                             WriteSummaryTable()
                         End If
@@ -166,7 +166,7 @@ RebuildMatrix:
 
         ' A failed decomposition falls through to a larger MarquardtLambda and another try.
         If DecompositionFailed <> 0 Then
-            If Mode2 = 1 Then
+            If ShowIterations = 1 Then
                 If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                     WriteSummaryTable()
                 End If
@@ -204,7 +204,7 @@ RebuildMatrix:
                 Next
 
                 If StepFraction < FullStep Then
-                    If Mode2 = 1 Then
+                    If ShowIterations = 1 Then
                         If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                             WriteSummaryTable()
                         End If
@@ -229,7 +229,7 @@ RebuildMatrix:
 
                 ' Enough parameters stopped moving, so the fit has converged.
                 If UnmovedCount = ParameterCount - FixedParameterCount Then
-                    If Mode2 = 1 Then
+                    If ShowIterations = 1 Then
                         If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount - 1 Then
                             WriteSummaryTable()
                         End If
@@ -244,7 +244,7 @@ RebuildMatrix:
                 ' Stop once the iteration count passes MaxIterations.
                 If IterationCount > MaxIterations Then
                     IterationCount -= 1
-                    If Mode2 <> 1 Then
+                    If ShowIterations <> 1 Then
                         Return
                     End If
                     If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount - 1 Then
@@ -268,7 +268,7 @@ RebuildMatrix:
                     For CharCode = 1 To ParameterCount
                         If ParameterStatus(CharCode) > 0.0 Then
                             If ParameterValues(CharCode) - LowerBounds(CharCode) <= Radius * (Math.Abs(LowerBounds(CharCode)) + Radius) Then
-                                If Mode2 = 1 Then
+                                If ShowIterations = 1 Then
                                     If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                                         WriteSummaryTable()
                                     End If
@@ -278,7 +278,7 @@ RebuildMatrix:
                                 ParameterStatus(CharCode) = -2.0
                             End If
                             If UpperBounds(CharCode) - ParameterValues(CharCode) <= Radius * (Math.Abs(UpperBounds(CharCode)) + Radius) Then
-                                If Mode2 = 1 Then
+                                If ShowIterations = 1 Then
                                     If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                                         WriteSummaryTable()
                                     End If

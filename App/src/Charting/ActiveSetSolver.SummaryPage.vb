@@ -2,7 +2,7 @@ Namespace Charting
 Partial Friend NotInheritable Class ActiveSetSolver
 
     Private Sub WriteSummaryPage()
-        If Mode2 = 1 Then
+        If ShowIterations = 1 Then
             ReportPrinter.Commit(HeData)
         End If
         ReportSettings.LayoutSettings.ReportStyle = 12 + ParameterCount

@@ -133,7 +133,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Pivot As Integer
     Private Reference As Integer
     Private Sequence As Integer
-    Private Mode2 As Integer
+    Private ShowIterations As Integer
     Private MaxIterations As Integer
     Private Message As String
     Private Smoothing As Double
