@@ -216,10 +216,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
             Exit Sub
         End If
 
-        ReDim Extras(4)
+        ReDim IterationValues(4)
         For CharCode = 1 To ParameterCount
             If CharCode <= 4 Then
-                Extras(CharCode) = ParameterValues(CharCode)
+                IterationValues(CharCode) = ParameterValues(CharCode)
             End If
         Next CharCode
 
@@ -228,7 +228,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             WriteSummaryTable()
         End If
 
-        ReportPrinter.WriteCell(IterationCount, Alignment2, PreviousResidualSS, Alignment2, MarquardtLambda, Alignment2, Extras(1), Alignment2, Extras(2), Alignment2, Extras(3), Alignment2, Extras(4), Alignment2, HeData)
+        ReportPrinter.WriteCell(IterationCount, Alignment2, PreviousResidualSS, Alignment2, MarquardtLambda, Alignment2, IterationValues(1), Alignment2, IterationValues(2), Alignment2, IterationValues(3), Alignment2, IterationValues(4), Alignment2, HeData)
 
     End Sub
 #End Region

@@ -179,7 +179,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private LowerLimit As Double
     Private UpperLimit As Double
     Private HeaderItems As Object()
-    Private Extras As Object()
+    Private IterationValues As Object()
     Private ConfidenceLimits As Object()
     Private CorrelationMatrix As Double(,)
     Private InverseNormalMatrix As Double(,)
