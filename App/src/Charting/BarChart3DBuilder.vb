@@ -1475,7 +1475,7 @@ Namespace Charting
                             .Frm.InString = NotesString
                             .Frm.XYData = CType(BoxPlot1.XYData.Clone, PlotArrayType())
                             .Frm.YMinMax = BoxPlot1.YMinMax.Clone
-                            Dim Dialog1Result As DialogResult = .ShowDialog
+                            .ShowDialog()
 
                             If Not .Cancelled Then
                                 NotesString = .Frm.InString

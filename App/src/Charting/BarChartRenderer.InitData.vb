@@ -227,7 +227,7 @@ Partial Module BarChartRenderer
                         .InString = inString
                         .XYData = plotIn.XYData.Clone
                         .YMinMax = plotIn.YMinMax.Clone
-                        Dim result As DialogResult = AppContext.ChartFormFactory.GetBarChartForm().ShowDialog()
+                        AppContext.ChartFormFactory.GetBarChartForm().ShowDialog()
                         ' Only InString is taken back from the editor, and only when the user did
                         ' not cancel; every other edit to the copy is dropped.
                         If Not AppContext.ChartFormFactory.GetBarChartForm().Cancelled Then inString = .InString

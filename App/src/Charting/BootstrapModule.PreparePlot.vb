@@ -364,7 +364,7 @@ Partial Module BootstrapModule
                     .InString = FmName
                     .XYData = XY.Clone
 
-                    Dim res As DialogResult = CFPlotFrm.ShowDialog
+                    CFPlotFrm.ShowDialog()
                     If CFPlotFrm.OK_Button = False Then
                         FmName = .InString
                     End If

@@ -10,7 +10,6 @@ Partial Module BoxPlotModule
 	Public Sub ProcessBoxPlotInput(ByRef SPInParms As PlotData.VariableInfo, ByRef SPInStruc As BoxPlotInStructure, ByRef OutNumGraphs As Integer, ByRef OutMetaFiles() As String, ByRef SP As Object)
 		' Procedure to make a BoxPlot
 
-		Dim Avg As DialogResult
 		Dim Frm As BoxPlotFrm
         Dim BoxPlotThread As BackgroundWorker
         Dim BPD As BoxPlotStructure
@@ -38,7 +37,7 @@ Partial Module BoxPlotModule
                 Frm.BPStructureIn.SPL = SPInStruc.SPL.Clone
 				Frm.BPStructureIn.InString = SPInParms.InString(0)
 				Frm.BPStructureIn.XYData = SPInStruc.XYData.Clone
-				Avg = BoxPlotFrm.ShowDialog
+				BoxPlotFrm.ShowDialog()
 
 				' On cancel, the caller's InString is kept and the plot is still drawn with it.
 				If Not BoxPlotFrm.Cancelled Then
