@@ -209,7 +209,7 @@ Partial Module AxisBuilder
 
                         ' The symbol size is scaled by the SymbolSize percentage. For example, a
                         ' size of 10 with SymbolSize 150 gives 15, in parent-percentage units.
-                        Ser.Size = New NLength(CSng(CDbl(Ser.Size.Value * (Lg.GLab(0).SymbolSize / 100))), NRelativeUnit.ParentPercentage)
+                        Ser.Size = New NLength(CSng(Ser.Size.Value * (Lg.GLab(0).SymbolSize / 100)), NRelativeUnit.ParentPercentage)
 
                         If (Lg.GLabSymDisplayType = LegendSymbolDisplayType.Symbol) Then
 

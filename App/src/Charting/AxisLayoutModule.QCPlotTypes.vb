@@ -504,13 +504,13 @@ Partial Friend Module AxisLayoutModule
             YAxisSet = CInt(ColorConversion.ToDouble2(s(I)))
             I += 1
             ' Grid-line indexes are stored as entry 1 of both arrays first, then entry 0 of both.
-            iGridLine1(1) = CInt(CDbl(ColorConversion.ToDouble2(s(I))))
+            iGridLine1(1) = CInt(ColorConversion.ToDouble2(s(I)))
             I += 1
-            iGridLine2(1) = CInt(CDbl(ColorConversion.ToDouble2(s(I))))
+            iGridLine2(1) = CInt(ColorConversion.ToDouble2(s(I)))
             I += 1
-            iGridLine1(0) = CInt(CDbl(ColorConversion.ToDouble2(s(I))))
+            iGridLine1(0) = CInt(ColorConversion.ToDouble2(s(I)))
             I += 1
-            iGridLine2(0) = CInt(CDbl(ColorConversion.ToDouble2(s(I))))
+            iGridLine2(0) = CInt(ColorConversion.ToDouble2(s(I)))
             I += 1
             NumGroups = CInt(ColorConversion.ToDouble2(s(I)))
             I += 1
