@@ -175,11 +175,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		Dim prefixChars As String = ReportSettings.Separator & StringTable2.GetText(958266)
 		CurrentPrefix = Strings.Left(CurrentToken, 1)
 		If CurrentPrefix = StringTable2.GetText(498776) Then
-			Caption = StringTable2.GetText(413405)
+			TokenClass = StringTable2.GetText(413405)
 		ElseIf InStr(prefixChars, CurrentPrefix) > 0 Then
-			Caption = StringTable2.GetText(513502)
+			TokenClass = StringTable2.GetText(513502)
 		Else
-			Caption = StringTable2.GetText(498253)
+			TokenClass = StringTable2.GetText(498253)
 		End If
 		
 	End Sub

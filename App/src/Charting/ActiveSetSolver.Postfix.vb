@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			ClassifyPrefix()
 			' Tokens whose classified prefix matches either text are operands and go straight to
 			' the output in PostfixTokens.
-			If Caption = StringTable2.GetText(513502) Or Caption = StringTable2.GetText(413405) Then
+			If TokenClass = StringTable2.GetText(513502) Or TokenClass = StringTable2.GetText(413405) Then
 				PostfixTokens(Category) = CurrentToken
 				Category = Category + 1
 			ElseIf CurrentToken = StringTable2.GetText(37187) Then

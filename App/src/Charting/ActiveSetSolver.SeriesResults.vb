@@ -37,7 +37,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			CurrentPrefix = Strings.Left(CurrentToken, 1)
 			If CurrentPrefix = ResourceStrings.GetString(498776) Then
 				'This is a simple variable.
-				Caption = ResourceStrings.GetString(413405)
+				TokenClass = ResourceStrings.GetString(413405)
 				LineCount = LineCount + 1
 				' Simple variables take VariableValues values strictly in order, so their order in PostfixTokens
 				' must match the order of VariableColumns.
@@ -48,12 +48,12 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				If InStr(transformCodes, CurrentPrefix) > 0 Then
 					'It is a transformation variable. Set it to the
 					'transformation variable code.
-					Caption = ResourceStrings.GetString(513502)
+					TokenClass = ResourceStrings.GetString(513502)
 					ResultSeries(Level) = MathHelper.ParseLeadingNumber(CurrentToken)
 					Level = Level + 1
 				Else
 					'Otherwise, check for group variables.
-					Caption = ResourceStrings.GetString(498253)
+					TokenClass = ResourceStrings.GetString(498253)
 					'Can it be found in the grouping variables?
 					EndIndex = InStr(OperatorChars, Strings.Left(PostfixTokens(ErrorCount), 1))
 					Evaluate()
@@ -152,7 +152,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			CurrentPrefix = Strings.Left(CurrentToken, 1)
 			If CurrentPrefix = ResourceStrings.GetString(498776) Then
 				'This is a simple variable.
-				Caption = ResourceStrings.GetString(413405)
+				TokenClass = ResourceStrings.GetString(413405)
 				LineCount = LineCount + 1
 				ResultSeries(Level) = VariableValues(LineCount)
 				Level = Level + 1
@@ -161,12 +161,12 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				If InStr(transformCodes, CurrentPrefix) > 0 Then
 					'It is a transformation variable. Set it to the
 					'transformation variable code.
-					Caption = ResourceStrings.GetString(513502)
+					TokenClass = ResourceStrings.GetString(513502)
 					ResultSeries(Level) = MathHelper.ParseLeadingNumber(CurrentToken)
 					Level = Level + 1
 				Else
 					'Otherwise, check for group variables.
-					Caption = ResourceStrings.GetString(498253)
+					TokenClass = ResourceStrings.GetString(498253)
 					'Can it be found in the grouping variables?
 					EndIndex = InStr(OperatorChars, Strings.Left(PostfixTokens(ErrorCount), 1))
 					Evaluate()

@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Level As Integer
     Private Index As Integer
     Private Category As Integer
-    Private Caption As String
+    Private TokenClass As String
     Private CurrentPrefix As String
     Private CurrentToken As String
     Private TokenCount As Integer
