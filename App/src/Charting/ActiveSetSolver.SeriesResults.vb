@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		ErrorCount = 1
 		transformCodes = Tolerances.Separator & ResourceStrings.GetString(524767)
 		' PostfixTokens is read as a stack program: simple variables and transformation codes push onto
-		' ResultSeries at Level, and the remaining codes go to Evaluate, so the final value sits
+		' ValueStack at Level, and the remaining codes go to Evaluate, so the final value sits
 		' at Level - 1.
 		Do While ErrorCount <= PostfixLength
 			CurrentToken = PostfixTokens(ErrorCount)
@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				LineCount = LineCount + 1
 				' Simple variables take VariableValues values strictly in order, so their order in PostfixTokens
 				' must match the order of VariableColumns.
-				ResultSeries(Level) = VariableValues(LineCount)
+				ValueStack(Level) = VariableValues(LineCount)
 				Level = Level + 1
 			Else
 				'Is it a transformation variable?
@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					'It is a transformation variable. Set it to the
 					'transformation variable code.
 					TokenClass = ResourceStrings.GetString(513502)
-					ResultSeries(Level) = MathHelper.ParseLeadingNumber(CurrentToken)
+					ValueStack(Level) = MathHelper.ParseLeadingNumber(CurrentToken)
 					Level = Level + 1
 				Else
 					'Otherwise, check for group variables.
@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			ErrorCount = ErrorCount + 1
 		Loop
 
-		PredictedValue = ResultSeries(Level - 1)
+		PredictedValue = ValueStack(Level - 1)
 
 
 	End Sub
@@ -154,7 +154,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				'This is a simple variable.
 				TokenClass = ResourceStrings.GetString(413405)
 				LineCount = LineCount + 1
-				ResultSeries(Level) = VariableValues(LineCount)
+				ValueStack(Level) = VariableValues(LineCount)
 				Level = Level + 1
 			Else
 				'Is it a transformation variable?
@@ -162,7 +162,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					'It is a transformation variable. Set it to the
 					'transformation variable code.
 					TokenClass = ResourceStrings.GetString(513502)
-					ResultSeries(Level) = MathHelper.ParseLeadingNumber(CurrentToken)
+					ValueStack(Level) = MathHelper.ParseLeadingNumber(CurrentToken)
 					Level = Level + 1
 				Else
 					'Otherwise, check for group variables.
@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			ErrorCount = ErrorCount + 1
 		Loop
 
-		PredictedValue = ResultSeries(Level - 1)
+		PredictedValue = ValueStack(Level - 1)
 
 		'Calculate the residual.
 		If Cells(YColumn) <> -1.7E+308 Then

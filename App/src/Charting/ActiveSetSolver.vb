@@ -202,7 +202,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Precedences As Integer()
     Private Descriptions As String()
     Private Aliases As String()
-    Private ResultSeries As Double()
+    Private ValueStack As Double()
     Private OperatorStack As String()
     Private PostfixTokens As String()
     Private InfixTokens As String()
@@ -217,7 +217,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 #Region " Private Subroutines "
 
     ''' <summary>
-    ''' Checks the last two entries of ResultSeries for the missing-value marker -1.7E+308. If Level
+    ''' Checks the last two entries of ValueStack for the missing-value marker -1.7E+308. If Level
     ''' is below 2, only Message is set and Level, SentinelFlag and NullMarker are left unchanged.
     ''' </summary>
     Private Sub CheckTrailingSentinels()
@@ -227,9 +227,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
             Exit Sub
         Else
             ' The entries read are at indexes Level - 1 and Level - 2, so with Level = 5 they are
-            ' ResultSeries(4) and ResultSeries(3).
-            Last = ResultSeries(Level - 1)
-            SecondLast = ResultSeries(Level - 2)
+            ' ValueStack(4) and ValueStack(3).
+            Last = ValueStack(Level - 1)
+            SecondLast = ValueStack(Level - 2)
             ' SentinelFlag is 1 when either entry is missing, not only when both are.
             If (Last = -1.7E+308 Or SecondLast = -1.7E+308) Then
                 SentinelFlag = 1
