@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Sub WritePredictedValues()
 
 
-        If Reference = 0 Then
+        If ShowPredictedValues = 0 Then
             Exit Sub
         End If
         RowIndex = 0

@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Upper As Integer
     Private Direction As Integer
     Private Pivot As Integer
-    Private Reference As Integer
+    Private ShowPredictedValues As Integer
     Private Sequence As Integer
     Private ShowIterations As Integer
     Private MaxIterations As Integer
