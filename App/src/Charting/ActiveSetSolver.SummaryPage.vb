@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 
     Private Sub WriteMatrixTable()
-        If Sequence = 0 Then Exit Sub
+        If ShowCorrelationMatrix = 0 Then Exit Sub
         Call ReportPrinter.AddSection(156, 14, RowCount, SectionList)
         ReportSettings.LayoutSettings.ReportStyle = 4 + ParameterCount
         Call MatrixPrinter.InitPrinter(MatPrint)

@@ -132,7 +132,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Direction As Integer
     Private Pivot As Integer
     Private ShowPredictedValues As Integer
-    Private Sequence As Integer
+    Private ShowCorrelationMatrix As Integer
     Private ShowIterations As Integer
     Private MaxIterations As Integer
     Private Message As String
