@@ -90,10 +90,10 @@ NextIteration:
                     Residuals(CharCode) = Residuals(CharCode) - Multipliers(CharCode) * CurrentResidual
                     ' Row CharCode of the packed lower triangle starts after
                     ' CharCode(CharCode-1)/2 entries; for CharCode 3 it fills entries 4 to 6.
-                    SampleCount = CInt(CharCode * (CharCode - 1) / 2)
+                    PackedOffset = CInt(CharCode * (CharCode - 1) / 2)
 
                     For Version = 1 To CharCode
-                        WorkMatrix(SampleCount + Version) = WorkMatrix(SampleCount + Version) + Multipliers(CharCode) * Multipliers(Version)
+                        WorkMatrix(PackedOffset + Version) = WorkMatrix(PackedOffset + Version) + Multipliers(CharCode) * Multipliers(Version)
                     Next
                 Next
             End If
@@ -143,10 +143,10 @@ RebuildMatrix:
 
         For CharCode = 1 To ParameterCount
             ' Diagonal position in the packed layout; CharCode 3 gives 6.
-            SampleCount = CInt(CharCode * (CharCode + 1) / 2)
+            PackedOffset = CInt(CharCode * (CharCode + 1) / 2)
             ' Damp only the diagonal: for example NormalMatrix 4, MarquardtLambda 0.5, Smoothing 1 gives
             ' 4*1.5+0.5=6.5.
-            WorkMatrix(SampleCount) = NormalMatrix(SampleCount) * (1 + MarquardtLambda) + Smoothing * MarquardtLambda
+            WorkMatrix(PackedOffset) = NormalMatrix(PackedOffset) * (1 + MarquardtLambda) + Smoothing * MarquardtLambda
             SolveVector(CharCode) = -Residuals(CharCode)
 
             If CharCode > 1 Then
@@ -154,7 +154,7 @@ RebuildMatrix:
                 For ColumnIndex = 1 To Rows
                     ' Off-diagonal terms are copied undamped, so each retry starts from the same
                     ' NormalMatrix.
-                    WorkMatrix(SampleCount - ColumnIndex) = NormalMatrix(SampleCount - ColumnIndex)
+                    WorkMatrix(PackedOffset - ColumnIndex) = NormalMatrix(PackedOffset - ColumnIndex)
                 Next
             End If
         Next

@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Height As Double
     Private DecompositionFailed As Integer
     Private Rows As Integer
-    Private SampleCount As Integer
+    Private PackedOffset As Integer
     Private CurrentResidual As Double
     Private UnperturbedParameter As Double
     Private Phase As Integer
