@@ -114,7 +114,7 @@ Partial Friend Module BarChartRenderer
     ''' Rebuilds the settings from a line made by ToSerializedString. Fields are consumed strictly
     ''' in writer order by a running index.
     ''' </summary>
-    Friend Sub ParseFields(ByVal Job As Integer, ByVal Data As String)
+    Friend Sub ParseFields(ByVal FormCode As Integer, ByVal Data As String)
 
         Dim DataString() As String
         Dim I, N As Integer
@@ -123,14 +123,14 @@ Partial Friend Module BarChartRenderer
         DataString = New String() {StringTable2.GetText(2624)}
         N = LineParser.ParseFields(Data, ReportSettings.FieldSeparator, DataString)
         Select Case N
-            ' A line of 10 fields or fewer is not parsed. Job decides the defaults instead: 52
+            ' A line of 10 fields or fewer is not parsed. FormCode decides the defaults instead: 52
             ' goes through SetDefaults, and any other value goes through Initialize.
             Case Is <= 10
-                I = Job
+                I = FormCode
                 If I = 52 Then
-                    SetDefaults(CType(Job, _FormType))
+                    SetDefaults(CType(FormCode, _FormType))
                 Else
-                    Initialize(CType(Job, _FormType))
+                    Initialize(CType(FormCode, _FormType))
                 End If
 
 
