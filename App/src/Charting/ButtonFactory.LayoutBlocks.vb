@@ -270,7 +270,7 @@ Partial Module ButtonFactory
         End Sub
 
         ' Controls placed between these two keep one top, as between BeginRow and EndRow.
-        Sub setPhysicians()
+        Sub HoldTop()
             IsComplete = True
         End Sub
         Sub setNotBaseline()

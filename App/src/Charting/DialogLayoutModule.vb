@@ -84,7 +84,7 @@ Namespace Charting
                 VarHelps(243) = z.BuildList(_ButtonType.List_1, StringTable2.GetText(594736), 0, 1371, 199, probcol, 0, format5, fixed_alloc_prob_faClist, 0, 0, 0)
 
                 'Physicians
-                z.setPhysicians()
+                z.HoldTop()
                 '----------------------------------------
                 'VarHelps 244
                 VarHelps(244) = z.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(594749), StringTable2.GetText(20294), 1373, 1523, 50, z.Position + format5 + probcol + 110, 220, "", 0, 0, 0)
@@ -98,8 +98,8 @@ Namespace Charting
                     VarHelps(33) = z.FormatActionCommand(StringTable2.GetText(28138), 409, 567, 0, 60, 0, 0)
                 End If
 
-                ' Closes the setPhysicians section opened before combo 244. In this routine each
-                ' setPhysicians call is followed by setNotBaseline before the next heading, so
+                ' Closes the HoldTop section opened before combo 244. In this routine each
+                ' HoldTop call is followed by setNotBaseline before the next heading, so
                 ' keep the two calls in pairs when moving controls.
                 z.setNotBaseline()
 
@@ -114,7 +114,7 @@ Namespace Charting
 
                 'Balancing stuff
 
-                z.setPhysicians()
+                z.HoldTop()
 
                 'Balancing Index Var
                 VarHelps(246) = z.FormatActionCommand(StringTable2.GetText(599015), 198, 392, 0, 0, 0, 0)
@@ -154,7 +154,7 @@ Namespace Charting
 
 
                 'Make Dup Spaces
-                z.setPhysicians()
+                z.HoldTop()
 
                 'VarHelps 29
                 VarHelps(29) = z.BuildLabel(StringTable2.GetText(29083), z.Position + tcol + sccol + 2, 0, 0, 0)
@@ -330,7 +330,7 @@ Namespace Charting
 
 
                 'Make Dup Spaces
-                z.setPhysicians()
+                z.HoldTop()
 
                 'VarHelps 31
                 VarHelps(31) = z.BuildLabel(StringTable2.GetText(29083), 480, 0, 0, 0)
