@@ -273,7 +273,7 @@ Partial Module ButtonFactory
         Sub HoldTop()
             IsComplete = True
         End Sub
-        Sub setNotBaseline()
+        Sub ReleaseTop()
             IsComplete = False
         End Sub
 

@@ -99,9 +99,9 @@ Namespace Charting
                 End If
 
                 ' Closes the HoldTop section opened before combo 244. In this routine each
-                ' HoldTop call is followed by setNotBaseline before the next heading, so
+                ' HoldTop call is followed by ReleaseTop before the next heading, so
                 ' keep the two calls in pairs when moving controls.
-                z.setNotBaseline()
+                z.ReleaseTop()
 
                 'TextBoxScroll 1
                 VarHelps(245) = z.BuildScrollBox(_ButtonType.TextBoxScroll_33, StringTable2.GetText(89021), "", 1498, 10, 530, z.Position, format5, "", 0, 0, 0, 1)
@@ -119,7 +119,7 @@ Namespace Charting
                 'Balancing Index Var
                 VarHelps(246) = z.FormatActionCommand(StringTable2.GetText(599015), 198, 392, 0, 0, 0, 0)
 
-                z.setNotBaseline()
+                z.ReleaseTop()
 
                 Dim balstr As String = StringTable2.GetText(599090)
                 'Balance Index output
@@ -159,7 +159,7 @@ Namespace Charting
                 'VarHelps 29
                 VarHelps(29) = z.BuildLabel(StringTable2.GetText(29083), z.Position + tcol + sccol + 2, 0, 0, 0)
 
-                z.setNotBaseline()
+                z.ReleaseTop()
 
                 'Num Covariate
 
@@ -335,7 +335,7 @@ Namespace Charting
                 'VarHelps 31
                 VarHelps(31) = z.BuildLabel(StringTable2.GetText(29083), 480, 0, 0, 0)
 
-                z.setNotBaseline()
+                z.ReleaseTop()
 
                 z.initializeCorner()
 
