@@ -271,10 +271,10 @@ Partial Module ButtonFactory
 
         ' Controls placed between these two keep one top, as between BeginRow and EndRow.
         Sub HoldTop()
-            IsComplete = True
+            TopHeld = True
         End Sub
         Sub ReleaseTop()
-            IsComplete = False
+            TopHeld = False
         End Sub
 
         Sub SavePosition()

@@ -166,7 +166,7 @@ Partial Module ButtonFactory
             Dim size As Integer = ComputeSize(_ButtonType.HeadingPanel_36, 0, level, 0, False)
             Position = 25
             Adjustment = BaseIndent
-            IsComplete = False
+            TopHeld = False
 
             Counters(Index).UseCount += 1
             fieldCount = 10
@@ -203,7 +203,7 @@ Partial Module ButtonFactory
                     Position += If(Not IsNumeric, 3, -7)
             End Select
             Adjustment = BaseIndent
-            IsComplete = False
+            TopHeld = False
 
 
             Counters(Index).UseCount += 1
@@ -238,7 +238,7 @@ Partial Module ButtonFactory
             Dim fieldCount As Integer, fields() As String, size As Integer = ComputeSize(buttonType, level, sizeHint, height, False)
             ' The first control after a heading is moved down 10. After a sub-heading it is moved
             ' down 7 and outdented by 10.
-            If IsComplete = False Then
+            If TopHeld = False Then
                 Select Case Mode
                     Case ButtonMode.HeadingPanel
                         Position += 10
@@ -380,11 +380,11 @@ Partial Module ButtonFactory
         ' cursor by the level's spacing; BeginGroup ... EndGroup marks the controls between as
         ' highlighted, so each of them takes over the layout mode.
         Sub BeginRow()
-            IsComplete = True
+            TopHeld = True
         End Sub
 
         Sub EndRow()
-            IsComplete = False
+            TopHeld = False
         End Sub
 
         Sub NextColumn()

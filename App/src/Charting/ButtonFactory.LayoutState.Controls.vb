@@ -4,10 +4,10 @@ Partial Module ButtonFactory
     Partial Public Structure LayoutState
         Function BuildCheckBox(ByVal text As String, ByVal value As Integer, ByVal helpTopic As Integer, Optional ByVal top As Integer = 0, Optional ByVal j As String = "", Optional ByVal level As Integer = 0, Optional ByVal sizeHint As Integer = 0) As String
             Dim size As Integer = ComputeSize(_ButtonType.CheckBox_2, level, sizeHint, 0, False)
-            ' Position advances only while IsComplete is False: by 10 in HeadingPanel mode, or by
+            ' Position advances only while TopHeld is False: by 10 in HeadingPanel mode, or by
             ' 7 in Medium mode, where Adjustment also drops by 10. Any other mode leaves both
             ' unchanged.
-            If Not (Me.IsComplete) Then
+            If Not (Me.TopHeld) Then
                 Select Case Me.Mode
                     Case Is = ButtonMode.HeadingPanel
                         Me.Position += 10
@@ -53,10 +53,10 @@ Partial Module ButtonFactory
             Dim size As Integer = ComputeSize(_ButtonType.CheckBoxButton_29, level, sizeHint, 0, False)
             Select Case Me.Mode
                 Case Is = ButtonMode.HeadingPanel
-                    If Not (Me.IsComplete) Then Me.Position += 10
+                    If Not (Me.TopHeld) Then Me.Position += 10
                     defaultTop = Me.Position
                 Case Is = ButtonMode.Medium
-                    If Not (Me.IsComplete) Then
+                    If Not (Me.TopHeld) Then
                         Me.Position += 7
                         Me.Adjustment -= 10
                     End If
@@ -91,7 +91,7 @@ Partial Module ButtonFactory
         End Function
         Function BuildRadioButton(ByVal text As String, ByVal value As Integer, ByVal helpTopic As Integer, Optional ByVal top As Integer = 0, Optional ByVal j As String = "", Optional ByVal level As Integer = 0, Optional ByVal sizeHint As Integer = 0) As String
             Dim size As Integer = ComputeSize(_ButtonType.RadioButton_25, level, sizeHint, 0, False)
-            If Not (Me.IsComplete) Then
+            If Not (Me.TopHeld) Then
                 Select Case Me.Mode
                     Case Is = ButtonMode.HeadingPanel
                         Me.Position += 10
@@ -123,7 +123,7 @@ Partial Module ButtonFactory
         End Function
         Function BuildLabel(ByVal text As String, Optional ByVal top As Integer = 0, Optional ByVal level As Integer = 0, Optional ByVal sizeHint As Integer = 0, Optional ByVal j As Integer = 0) As String
             Dim size As Integer = ComputeSize(_ButtonType.Label_6, level, sizeHint, 0, False)
-            If Not (Me.IsComplete) Then
+            If Not (Me.TopHeld) Then
                 Select Case Me.Mode
                     Case Is = ButtonMode.HeadingPanel
                         Me.Position += 10
@@ -161,7 +161,7 @@ Partial Module ButtonFactory
         End Function
         Function BuildLabelTitle(ByVal text As String, Optional ByVal top As Integer = 0, Optional ByVal level As Integer = 0, Optional ByVal sizeHint As Integer = 0, Optional ByVal j As Integer = 0) As String
             Dim size As Integer = ComputeSize(_ButtonType.LabelTitle_27, level, sizeHint, 0, False)
-            If Not (Me.IsComplete) Then
+            If Not (Me.TopHeld) Then
                 Select Case Me.Mode
                     Case Is = ButtonMode.HeadingPanel
                         Me.Position += 10

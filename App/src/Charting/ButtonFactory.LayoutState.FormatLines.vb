@@ -44,8 +44,8 @@ Partial Module ButtonFactory
 
 			Select Case Mode
 				Case ButtonMode.HeadingPanel
-					' HeadingPanel moves Position on every call here, even when IsComplete is set,
-					' because this method never checks IsComplete.
+					' HeadingPanel moves Position on every call here, even when TopHeld is set,
+					' because this method never checks TopHeld.
 					Position += 10
 					StoredProcParam6 = Position + 3
 				Case ButtonMode.Label3, _
@@ -221,7 +221,7 @@ Partial Module ButtonFactory
 			)
 
 			' Alter Position and Adjustment for the current mode.
-			If (Not IsComplete) Then
+			If (Not TopHeld) Then
 				Select Case Mode
 					Case ButtonMode.HeadingPanel
 						Position += 10
@@ -308,7 +308,7 @@ Partial Module ButtonFactory
 			)
 
 			' Alter Position and Adjustment for the current mode.
-			If (Not IsComplete) Then
+			If (Not TopHeld) Then
 				Select Case Mode
 					Case ButtonMode.HeadingPanel
 						Position += 10
@@ -418,7 +418,7 @@ Partial Module ButtonFactory
 			)
 
 			' Alter Position and Adjustment for the current mode.
-			If (Not IsComplete) Then
+			If (Not TopHeld) Then
 				Select Case Mode
 					Case ButtonMode.HeadingPanel
 						Position += 10
@@ -567,7 +567,7 @@ Partial Module ButtonFactory
 				MouseoverFlagIdParam, MenuButtonState, 0, False)
 
 
-			If (Not IsComplete) Then
+			If (Not TopHeld) Then
 				Select Case Mode
 					Case ButtonMode.HeadingPanel
 						Position += 10

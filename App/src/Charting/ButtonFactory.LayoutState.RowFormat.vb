@@ -11,7 +11,7 @@ Partial Public Structure LayoutState
     Public DefaultSpacing As Int32
     Public Highlight As Boolean
     Public Dirty As Boolean
-    Public IsComplete As Boolean
+    Public TopHeld As Boolean
 
     ''' <summary>
     ''' Builds an 11-field row joined by the GetText(76844) separator, with none after the last
@@ -22,7 +22,7 @@ Partial Public Structure LayoutState
         Dim k As Int32, parts() As String, computedSize As Int32 = ComputeSize(_ButtonType.Spreadsheet_101, level, extent, size, False)
         ' The mode shifts Position and Adjustment before the row is built, so this row already
         ' carries the shift and later rows keep it.
-        If Not IsComplete Then
+        If Not TopHeld Then
             Select Case Mode
                 Case Is = ButtonMode.HeadingPanel
                     Position += 10

@@ -182,7 +182,7 @@ Partial Module ButtonFactory
 
             BaseIndent = levelPosition
             Dirty = False
-            IsComplete = False
+            TopHeld = False
             ResetState()
             SetStartId(levelPosition)
             SetLineId(linePosition)
