@@ -304,7 +304,7 @@ Friend NotInheritable Class BoxCoxAnalysis
         End With
     End Sub
 
-    Private Function BXrawa(ByVal BoxCox1 As StatisticalTypes.BoxCoxType,
+    Private Function FindOptimalLambda(ByVal BoxCox1 As StatisticalTypes.BoxCoxType,
                                     ByVal M As Integer, ByVal Delta As Double,
                                     ByVal A As Double, ByVal C As Double, ByRef Nstart As Integer) _
                                     As StatisticalTypes.BoxCoxType
@@ -586,7 +586,7 @@ After:
                 BoxCox(I).Lambda = BnStart + (I - 1) * (BnEnd - BnStart) / (NumStepsLambda - 1)
                 BCTransform(Y2, BoxCox(I))
             Next I
-            BoxCox(NumStepsLambda + 1) = BXrawa(BoxCox(0), NumLambdas, StepLambda, BnStart, BnEnd, NumIdent)
+            BoxCox(NumStepsLambda + 1) = FindOptimalLambda(BoxCox(0), NumLambdas, StepLambda, BnStart, BnEnd, NumIdent)
             BoxCox(NumStepsLambda + 2) = BXrawb(0, NumLambdas, StepLambda, K1, BoxCox(NumStepsLambda + 1))
             BoxCox(NumStepsLambda + 3) = BXrawb(1, NumLambdas, StepLambda, K1, BoxCox(NumStepsLambda + 1))
         End If
