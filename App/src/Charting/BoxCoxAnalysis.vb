@@ -394,7 +394,7 @@ Friend NotInheritable Class BoxCoxAnalysis
         Return Trial([Next])
     End Function
 
-    Private Function BXrawb(ByVal BCTyp As Integer, ByVal M As Integer, ByVal Badj As Double, ByVal Bend As Double,
+    Private Function FindLambdaBound(ByVal BCTyp As Integer, ByVal M As Integer, ByVal Badj As Double, ByVal Bend As Double,
                             ByVal BoxCoxLambda2 As StatisticalTypes.BoxCoxType) As StatisticalTypes.BoxCoxType
         'Confidence bound for lambda
         'BCTyp = 0 for the lower bound, otherwise the upper bound
@@ -587,8 +587,8 @@ After:
                 BCTransform(Y2, BoxCox(I))
             Next I
             BoxCox(NumStepsLambda + 1) = FindOptimalLambda(BoxCox(0), NumLambdas, StepLambda, BnStart, BnEnd, NumIdent)
-            BoxCox(NumStepsLambda + 2) = BXrawb(0, NumLambdas, StepLambda, K1, BoxCox(NumStepsLambda + 1))
-            BoxCox(NumStepsLambda + 3) = BXrawb(1, NumLambdas, StepLambda, K1, BoxCox(NumStepsLambda + 1))
+            BoxCox(NumStepsLambda + 2) = FindLambdaBound(0, NumLambdas, StepLambda, K1, BoxCox(NumStepsLambda + 1))
+            BoxCox(NumStepsLambda + 3) = FindLambdaBound(1, NumLambdas, StepLambda, K1, BoxCox(NumStepsLambda + 1))
         End If
         BCScatterPlot()
     End Sub
