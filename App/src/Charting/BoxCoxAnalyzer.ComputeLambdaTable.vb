@@ -32,7 +32,7 @@ Namespace Charting
                 ComputeGroupMeanSD(VarXSorted, FreqByGroup, BoxCoxVal(CurrentStep))
             Next
 
-            BoxCoxVal(JBC + 1) = MakeBoxCoxgd(BoxCoxVal(0), NumIterations, ToleranceBC, LambdaLow, LambdaHigh, CurrentStep)
+            BoxCoxVal(JBC + 1) = FindOptimalLambda(BoxCoxVal(0), NumIterations, ToleranceBC, LambdaLow, LambdaHigh, CurrentStep)
             BoxCoxVal(JBC + 2) = MakeBoxCoxml(0, NumIterations, ToleranceBC, DeltaPercent, BoxCoxVal(JBC + 1))
             BoxCoxVal(JBC + 3) = MakeBoxCoxml(1, NumIterations, ToleranceBC, DeltaPercent, BoxCoxVal(JBC + 1))
 

@@ -624,7 +624,7 @@ Step_160:
 
 #End Region
 
-        Private Function MakeBoxCoxgd(ByVal BC1 As StatisticalTypes.BoxCoxType, ByVal IY As Integer, ByVal Tol As Double,
+        Private Function FindOptimalLambda(ByVal BC1 As StatisticalTypes.BoxCoxType, ByVal IY As Integer, ByVal Tol As Double,
                                       ByVal xlow As Double, ByVal xhigh As Double, ByRef OldNumRejects As Integer) _
             As StatisticalTypes.BoxCoxType
 
