@@ -33,8 +33,8 @@ Namespace Charting
             Next
 
             BoxCoxVal(JBC + 1) = FindOptimalLambda(BoxCoxVal(0), NumIterations, ToleranceBC, LambdaLow, LambdaHigh, CurrentStep)
-            BoxCoxVal(JBC + 2) = MakeBoxCoxml(0, NumIterations, ToleranceBC, DeltaPercent, BoxCoxVal(JBC + 1))
-            BoxCoxVal(JBC + 3) = MakeBoxCoxml(1, NumIterations, ToleranceBC, DeltaPercent, BoxCoxVal(JBC + 1))
+            BoxCoxVal(JBC + 2) = FindLambdaBound(0, NumIterations, ToleranceBC, DeltaPercent, BoxCoxVal(JBC + 1))
+            BoxCoxVal(JBC + 3) = FindLambdaBound(1, NumIterations, ToleranceBC, DeltaPercent, BoxCoxVal(JBC + 1))
 
         End Sub
 

@@ -755,7 +755,7 @@ Step_160:
 
         End Function 'End Golden Function
 
-        Private Function MakeBoxCoxml(ByVal hb As Integer, ByVal IY As Integer, ByVal Tol As Double,
+        Private Function FindLambdaBound(ByVal hb As Integer, ByVal IY As Integer, ByVal Tol As Double,
                                       ByVal Delt_percent As Double, ByVal BC1 As StatisticalTypes.BoxCoxType) _
             As StatisticalTypes.BoxCoxType
 
