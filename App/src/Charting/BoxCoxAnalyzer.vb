@@ -761,7 +761,7 @@ Step_160:
 
             Dim LU As Double
             Dim zeta As Double, bo As Double, qo As Double, SSO As Double
-            Dim bumm As Integer
+            Dim trialIndex As Integer
             Dim k1 As Integer, i20 As Integer
             Dim BC() As StatisticalTypes.BoxCoxType
 
@@ -784,7 +784,7 @@ Step_160:
             LU = Math.Exp(zeta)
             SSO = BC1.SumOfSquares * LU
             ' Size arrays
-            bumm = -1
+            trialIndex = -1
             ReDim BC(IY + 10)
             lambda_low = BC1.Lambda
             lambda_high = BC1.Lambda
@@ -794,21 +794,21 @@ Step_160:
             ' step and the optimum then bracket the crossing.
             For k1 = 1 To 10
 
-                bumm += 1
+                trialIndex += 1
 
-                BC(bumm) = CType(BC1.Clone(), StatisticalTypes.BoxCoxType)
+                BC(trialIndex) = CType(BC1.Clone(), StatisticalTypes.BoxCoxType)
                 If (hb = 0) Then
                     lambda_low -= 1.0#
-                    BC(bumm).Lambda = lambda_low
+                    BC(trialIndex).Lambda = lambda_low
                 Else
                     lambda_high += 1.0#
-                    BC(bumm).Lambda = lambda_high
+                    BC(trialIndex).Lambda = lambda_high
                 End If
-                BC(bumm).NumGroups = JIndex(1)
+                BC(trialIndex).NumGroups = JIndex(1)
 
-                ComputeGroupMeanSD(VarXSorted, FreqByGroup, BC(bumm))
+                ComputeGroupMeanSD(VarXSorted, FreqByGroup, BC(trialIndex))
 
-                If (BC(bumm).SumOfSquares > SSO) Then
+                If (BC(trialIndex).SumOfSquares > SSO) Then
 
                     Exit For
                 End If
@@ -818,32 +818,32 @@ Step_160:
             'Through the secant method
             For i20 = 1 To IY
 
-                bumm += 1
+                trialIndex += 1
 
-                BC(bumm) = CType(BC1.Clone(), StatisticalTypes.BoxCoxType)
-                BC(bumm).Lambda = (lambda_low + lambda_high) / 2.0#
-                BC(bumm).NumGroups = JIndex(1)
+                BC(trialIndex) = CType(BC1.Clone(), StatisticalTypes.BoxCoxType)
+                BC(trialIndex).Lambda = (lambda_low + lambda_high) / 2.0#
+                BC(trialIndex).NumGroups = JIndex(1)
 
-                ComputeGroupMeanSD(VarXSorted, FreqByGroup, BC(bumm))
+                ComputeGroupMeanSD(VarXSorted, FreqByGroup, BC(trialIndex))
 
                 ' For the lower limit (hb = 0), a point above SSO lies outside the interval, so
                 ' lambda_low moves in to it; a point below SSO moves lambda_high down to it. Any
                 ' other hb mirrors this. An exact hit closes both ends.
-                If (BC(bumm).SumOfSquares > SSO) Then
+                If (BC(trialIndex).SumOfSquares > SSO) Then
                     If (hb = 0) Then
-                        lambda_low = BC(bumm).Lambda
+                        lambda_low = BC(trialIndex).Lambda
                     Else
-                        lambda_high = BC(bumm).Lambda
+                        lambda_high = BC(trialIndex).Lambda
                     End If
-                ElseIf (BC(bumm).SumOfSquares < SSO) Then
+                ElseIf (BC(trialIndex).SumOfSquares < SSO) Then
                     If (hb = 0) Then
-                        lambda_high = BC(bumm).Lambda
+                        lambda_high = BC(trialIndex).Lambda
                     Else
-                        lambda_low = BC(bumm).Lambda
+                        lambda_low = BC(trialIndex).Lambda
                     End If
                 Else
-                    lambda_low = BC(bumm).Lambda
-                    lambda_high = BC(bumm).Lambda
+                    lambda_low = BC(trialIndex).Lambda
+                    lambda_high = BC(trialIndex).Lambda
                 End If
 
                 ' Test if we have reached desired tolerance in lambda values
@@ -857,7 +857,7 @@ Step_160:
 
             ' The result is the last midpoint evaluated, within Tol of the crossing when the loop
             ' converged.
-            Return BC(bumm)
+            Return BC(trialIndex)
 
         End Function
 
