@@ -120,42 +120,42 @@ Partial Friend NotInheritable Class ActiveSetSolver
         Next ErrorCount
 
         If ParameterCount > 0 Then
-            For PosX = 1 To ParameterCount
-                Residuals(PosX) = 0
+            For ParamIndex = 1 To ParameterCount
+                Residuals(ParamIndex) = 0
                 ' A zero here skips the derivative, so it contributes 0 to VarianceFactor.
-                If ParameterStatus(PosX) <> 0 Then
+                If ParameterStatus(ParamIndex) <> 0 Then
                     ComputeSeriesResult()
                     CenterValue = PredictedValue
-                    UnperturbedValue = ParameterValues(PosX)
+                    UnperturbedValue = ParameterValues(ParamIndex)
                     If CenterValue <> -1.7E+308 Then
                         ' Forward-difference step scaled to the size of the value, e.g. RelativeStep
                         ' 0.001 and UnperturbedValue 2 give DifferenceStep 0.001 * 2.001 = 0.002001. Adding RelativeStep
                         ' inside keeps the step non-zero when UnperturbedValue is 0.
                         DifferenceStep = RelativeStep * (Math.Abs(UnperturbedValue) + RelativeStep)
-                        ParameterValues(PosX) = ParameterValues(PosX) + DifferenceStep
+                        ParameterValues(ParamIndex) = ParameterValues(ParamIndex) + DifferenceStep
                         ComputeSeriesResult()
                         If PredictedValue <> -1.7E+308 Then
                             ' Derivative of the result with respect to this value. It stays 0 when
                             ' either evaluation returns the missing sentinel.
-                            Residuals(PosX) = (PredictedValue - CenterValue) / DifferenceStep
+                            Residuals(ParamIndex) = (PredictedValue - CenterValue) / DifferenceStep
                         End If
                     End If
                     ' Restore the original value so the next derivative is taken around the
                     ' unperturbed point.
-                    ParameterValues(PosX) = UnperturbedValue
+                    ParameterValues(ParamIndex) = UnperturbedValue
                 End If
-            Next PosX
+            Next ParamIndex
 
             ' VarianceFactor = 1 + r'Gr over the derivative vector r and matrix InverseNormalMatrix. PredictionSE is then ResidualSD scaled
             ' by its square root, e.g. VarianceFactor 1.44 gives PredictionSE = 1.2 * ResidualSD.
             VarianceFactor = 1
             For Repeat = 1 To ParameterCount
-                For PosX = 1 To ParameterCount
+                For ParamIndex = 1 To ParameterCount
                     VarianceFactor = VarianceFactor + _
-                        Residuals(PosX) * _
+                        Residuals(ParamIndex) * _
                         Residuals(Repeat) * _
-                        InverseNormalMatrix(Repeat, PosX)
-                Next PosX
+                        InverseNormalMatrix(Repeat, ParamIndex)
+                Next ParamIndex
             Next Repeat
 
             PredictionSE = ResidualSD * Math.Sqrt(VarianceFactor)

@@ -78,7 +78,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private UnperturbedValue As Double
     Private CenterValue As Double
     Private PredictedValue As Double
-    Private PosX As Integer
+    Private ParamIndex As Integer
     Private RowMissing As Integer
     Private Anchor As Integer
     Private VariableColumn As Integer
