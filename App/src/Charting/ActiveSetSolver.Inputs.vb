@@ -149,14 +149,14 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' VarianceFactor = 1 + r'Gr over the derivative vector r and matrix InverseNormalMatrix. PredictionSE is then ResidualSD scaled
             ' by its square root, e.g. VarianceFactor 1.44 gives PredictionSE = 1.2 * ResidualSD.
             VarianceFactor = 1
-            For Repeat = 1 To ParameterCount
+            For OtherParamIndex = 1 To ParameterCount
                 For ParamIndex = 1 To ParameterCount
                     VarianceFactor = VarianceFactor + _
                         Residuals(ParamIndex) * _
-                        Residuals(Repeat) * _
-                        InverseNormalMatrix(Repeat, ParamIndex)
+                        Residuals(OtherParamIndex) * _
+                        InverseNormalMatrix(OtherParamIndex, ParamIndex)
                 Next ParamIndex
-            Next Repeat
+            Next OtherParamIndex
 
             PredictionSE = ResidualSD * Math.Sqrt(VarianceFactor)
         Else

@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Suffix As String
     Private PredictionSE As Double
     Private ResidualSD As Double
-    Private Repeat As Integer
+    Private OtherParamIndex As Integer
     Private VarianceFactor As Double
     Private Ratio As Double
     Private DifferenceStep As Double
