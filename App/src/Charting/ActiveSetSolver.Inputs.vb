@@ -192,16 +192,16 @@ Partial Friend NotInheritable Class ActiveSetSolver
             Exit Sub
         End If
 
-        ReDim Captions(PostfixLength)
+        ReDim PostfixTemplate(PostfixLength)
         ReDim Labels2(PostfixLength)
         ReDim Indexes(PostfixLength)
         ParameterTokenCount = 0
         For ErrorCount = 1 To PostfixLength
             Labels2(ErrorCount) = PostfixTokens(ErrorCount)
-            Captions(ErrorCount) = PostfixTokens(ErrorCount)
+            PostfixTemplate(ErrorCount) = PostfixTokens(ErrorCount)
             ' Indexes collects the positions of codes containing this text, and ParameterTokenCount counts
             ' them.
-            If InStr(Captions(ErrorCount), StringTable2.GetText(512915)) > 0 Then
+            If InStr(PostfixTemplate(ErrorCount), StringTable2.GetText(512915)) > 0 Then
                 ParameterTokenCount = ParameterTokenCount + 1
                 Indexes(ParameterTokenCount) = ErrorCount
             End If

@@ -12,11 +12,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		End If
 
 		For ErrorCount = 1 To ParameterTokenCount
-			LengthValue = Len(Captions(Indexes(ErrorCount)))
+			LengthValue = Len(PostfixTemplate(Indexes(ErrorCount)))
 			' The first character of the caption is dropped and the leading number of the rest
 			' picks the ParameterValues entry, so every caption needs at least one character before that
 			' number.
-			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(Captions(Indexes(ErrorCount)), LengthValue - 1)))
+			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(PostfixTemplate(Indexes(ErrorCount)), LengthValue - 1)))
 			Labels2(Indexes(ErrorCount)) = Trim(ParameterValues(LengthValue))
 		Next ErrorCount
 
@@ -258,8 +258,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	Private Sub ParseLabels()
 
 		For ErrorCount = 1 To ParameterTokenCount
-			LengthValue = Len(Captions(Indexes(ErrorCount)))
-			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(Captions(Indexes(ErrorCount)), LengthValue - 1)))
+			LengthValue = Len(PostfixTemplate(Indexes(ErrorCount)))
+			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(PostfixTemplate(Indexes(ErrorCount)), LengthValue - 1)))
 			Labels2(Indexes(ErrorCount)) = Trim(ParameterValues(LengthValue))
 
 		Next ErrorCount

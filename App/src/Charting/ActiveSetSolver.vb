@@ -186,7 +186,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Titles As String()
     Private Items As String()
     Private LowerBounds As Double()
-    Private Captions As String()
+    Private PostfixTemplate As String()
     Private ParameterValues As Double()
     Private StepStartValues As Double()
     Private ParameterStatus As Double()
