@@ -193,11 +193,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
         End If
 
         ReDim PostfixTemplate(PostfixLength)
-        ReDim Labels2(PostfixLength)
+        ReDim SubstitutedTokens(PostfixLength)
         ReDim Indexes(PostfixLength)
         ParameterTokenCount = 0
         For ErrorCount = 1 To PostfixLength
-            Labels2(ErrorCount) = PostfixTokens(ErrorCount)
+            SubstitutedTokens(ErrorCount) = PostfixTokens(ErrorCount)
             PostfixTemplate(ErrorCount) = PostfixTokens(ErrorCount)
             ' Indexes collects the positions of codes containing this text, and ParameterTokenCount counts
             ' them.

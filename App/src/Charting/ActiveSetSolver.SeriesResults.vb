@@ -17,11 +17,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			' picks the ParameterValues entry, so every caption needs at least one character before that
 			' number.
 			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(PostfixTemplate(Indexes(ErrorCount)), LengthValue - 1)))
-			Labels2(Indexes(ErrorCount)) = Trim(ParameterValues(LengthValue))
+			SubstitutedTokens(Indexes(ErrorCount)) = Trim(ParameterValues(LengthValue))
 		Next ErrorCount
 
 		For ErrorCount = 1 To PostfixLength
-			PostfixTokens(ErrorCount) = Labels2(ErrorCount)
+			PostfixTokens(ErrorCount) = SubstitutedTokens(ErrorCount)
 		Next ErrorCount
 
 		Category = 1
@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 		' PostfixTokens is reloaded every row so each row starts from the same formula.
 		For ErrorCount = 1 To PostfixLength
-			PostfixTokens(ErrorCount) = Labels2(ErrorCount)
+			PostfixTokens(ErrorCount) = SubstitutedTokens(ErrorCount)
 		Next ErrorCount
 
 		Category = 1
@@ -260,7 +260,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		For ErrorCount = 1 To ParameterTokenCount
 			LengthValue = Len(PostfixTemplate(Indexes(ErrorCount)))
 			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(PostfixTemplate(Indexes(ErrorCount)), LengthValue - 1)))
-			Labels2(Indexes(ErrorCount)) = Trim(ParameterValues(LengthValue))
+			SubstitutedTokens(Indexes(ErrorCount)) = Trim(ParameterValues(LengthValue))
 
 		Next ErrorCount
 

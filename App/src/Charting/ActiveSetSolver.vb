@@ -198,7 +198,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private UpperBounds As Double()
     Private Indexes As Integer()
     Private DistinctVariables As Integer()
-    Private Labels2 As String()
+    Private SubstitutedTokens As String()
     Private Precedences As Integer()
     Private Descriptions As String()
     Private Aliases As String()
