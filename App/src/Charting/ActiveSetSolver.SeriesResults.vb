@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 		Category = 1
 		Level = 1
-		LineCount = 0
+		VariableCursor = 0
 		ErrorCount = 1
 		transformCodes = Tolerances.Separator & ResourceStrings.GetString(524767)
 		' PostfixTokens is read as a stack program: simple variables and transformation codes push onto
@@ -38,10 +38,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			If CurrentPrefix = ResourceStrings.GetString(498776) Then
 				'This is a simple variable.
 				TokenClass = ResourceStrings.GetString(413405)
-				LineCount = LineCount + 1
+				VariableCursor = VariableCursor + 1
 				' Simple variables take VariableValues values strictly in order, so their order in PostfixTokens
 				' must match the order of VariableColumns.
-				ValueStack(Level) = VariableValues(LineCount)
+				ValueStack(Level) = VariableValues(VariableCursor)
 				Level = Level + 1
 			Else
 				'Is it a transformation variable?
@@ -133,7 +133,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		'Simple variables are read directly from the row. Other variables are formulas.
 
 		For ErrorCount = 1 To VariableCount
-			' VariableValues must be filled before the formula loop, which consumes it through LineCount.
+			' VariableValues must be filled before the formula loop, which consumes it through VariableCursor.
 			VariableValues(ErrorCount) = CDbl(Cells(VariableColumns(ErrorCount)))
 		Next ErrorCount
 
@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 		Category = 1
 		Level = 1
-		LineCount = 0
+		VariableCursor = 0
 		ErrorCount = 1
 		transformCodes = Tolerances.Separator & ResourceStrings.GetString(524767)
 		Do While ErrorCount <= PostfixLength
@@ -153,8 +153,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			If CurrentPrefix = ResourceStrings.GetString(498776) Then
 				'This is a simple variable.
 				TokenClass = ResourceStrings.GetString(413405)
-				LineCount = LineCount + 1
-				ValueStack(Level) = VariableValues(LineCount)
+				VariableCursor = VariableCursor + 1
+				ValueStack(Level) = VariableValues(VariableCursor)
 				Level = Level + 1
 			Else
 				'Is it a transformation variable?

@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private PreviousValue As Double
     Private RowState As Integer
     Private EndIndex As Integer
-    Private LineCount As Integer
+    Private VariableCursor As Integer
     Private UnmovedCount As Integer
     Private BoundStepFraction As Double
     Private StepFraction As Double
