@@ -194,16 +194,16 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
         ReDim PostfixTemplate(PostfixLength)
         ReDim SubstitutedTokens(PostfixLength)
-        ReDim Indexes(PostfixLength)
+        ReDim ParameterTokenPositions(PostfixLength)
         ParameterTokenCount = 0
         For ErrorCount = 1 To PostfixLength
             SubstitutedTokens(ErrorCount) = PostfixTokens(ErrorCount)
             PostfixTemplate(ErrorCount) = PostfixTokens(ErrorCount)
-            ' Indexes collects the positions of codes containing this text, and ParameterTokenCount counts
+            ' ParameterTokenPositions collects the positions of codes containing this text, and ParameterTokenCount counts
             ' them.
             If InStr(PostfixTemplate(ErrorCount), StringTable2.GetText(512915)) > 0 Then
                 ParameterTokenCount = ParameterTokenCount + 1
-                Indexes(ParameterTokenCount) = ErrorCount
+                ParameterTokenPositions(ParameterTokenCount) = ErrorCount
             End If
         Next ErrorCount
 

@@ -12,12 +12,12 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		End If
 
 		For ErrorCount = 1 To ParameterTokenCount
-			LengthValue = Len(PostfixTemplate(Indexes(ErrorCount)))
+			LengthValue = Len(PostfixTemplate(ParameterTokenPositions(ErrorCount)))
 			' The first character of the caption is dropped and the leading number of the rest
 			' picks the ParameterValues entry, so every caption needs at least one character before that
 			' number.
-			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(PostfixTemplate(Indexes(ErrorCount)), LengthValue - 1)))
-			SubstitutedTokens(Indexes(ErrorCount)) = Trim(ParameterValues(LengthValue))
+			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(PostfixTemplate(ParameterTokenPositions(ErrorCount)), LengthValue - 1)))
+			SubstitutedTokens(ParameterTokenPositions(ErrorCount)) = Trim(ParameterValues(LengthValue))
 		Next ErrorCount
 
 		For ErrorCount = 1 To PostfixLength
@@ -258,9 +258,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	Private Sub ParseLabels()
 
 		For ErrorCount = 1 To ParameterTokenCount
-			LengthValue = Len(PostfixTemplate(Indexes(ErrorCount)))
-			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(PostfixTemplate(Indexes(ErrorCount)), LengthValue - 1)))
-			SubstitutedTokens(Indexes(ErrorCount)) = Trim(ParameterValues(LengthValue))
+			LengthValue = Len(PostfixTemplate(ParameterTokenPositions(ErrorCount)))
+			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(PostfixTemplate(ParameterTokenPositions(ErrorCount)), LengthValue - 1)))
+			SubstitutedTokens(ParameterTokenPositions(ErrorCount)) = Trim(ParameterValues(LengthValue))
 
 		Next ErrorCount
 

@@ -196,7 +196,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Residuals As Double()
     Private Multipliers As Double()
     Private UpperBounds As Double()
-    Private Indexes As Integer()
+    Private ParameterTokenPositions As Integer()
     Private DistinctVariables As Integer()
     Private SubstitutedTokens As String()
     Private Precedences As Integer()
