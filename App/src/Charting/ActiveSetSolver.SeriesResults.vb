@@ -241,8 +241,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					ExportHelpers.SetCellValue(LowerLimit, CurrentIndex, LowerLimitColumn)
 				End If
 
-				If BandCount > 0 Then
-					ExportHelpers.SetCellValue(RowResiduals(CurrentIndex), CurrentIndex, BandCount)
+				If ResidualColumn > 0 Then
+					ExportHelpers.SetCellValue(RowResiduals(CurrentIndex), CurrentIndex, ResidualColumn)
 				End If
 
 				If Cycle > 0 Then

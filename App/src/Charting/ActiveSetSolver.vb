@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Channel As Integer
     Private UpperLimitColumn As Integer
     Private LowerLimitColumn As Integer
-    Private BandCount As Integer
+    Private ResidualColumn As Integer
     Private Cycle As Integer
     Private Heading As String
     Private Alpha As Double
