@@ -245,8 +245,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					ExportHelpers.SetCellValue(RowResiduals(CurrentIndex), CurrentIndex, ResidualColumn)
 				End If
 
-				If Cycle > 0 Then
-					ExportHelpers.SetCellValue(PredictedValues(CurrentIndex), CurrentIndex, Cycle)
+				If PredictedColumn > 0 Then
+					ExportHelpers.SetCellValue(PredictedValues(CurrentIndex), CurrentIndex, PredictedColumn)
 				End If
 
 			Next CurrentIndex

@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private UpperLimitColumn As Integer
     Private LowerLimitColumn As Integer
     Private ResidualColumn As Integer
-    Private Cycle As Integer
+    Private PredictedColumn As Integer
     Private Heading As String
     Private Alpha As Double
     Private Lower As Integer
