@@ -58,15 +58,15 @@ NextIteration:
             End If
             UnperturbedResidual = RowResiduals(CurrentIndex)
 
-            For Phase = 1 To ParameterCount
-                If ParameterStatus(Phase) <> 0.0 Then
-                    UnperturbedParameter = ParameterValues(Phase)
+            For PerturbedIndex = 1 To ParameterCount
+                If ParameterStatus(PerturbedIndex) <> 0.0 Then
+                    UnperturbedParameter = ParameterValues(PerturbedIndex)
 
                     ' The step grows with the parameter's size: RelativeStep 0.001 and UnperturbedParameter 2 give
                     ' 0.001*2.001=0.002001.
                     DifferenceStep = RelativeStep * (Math.Abs(UnperturbedParameter) + RelativeStep)
 
-                    ParameterValues(Phase) = ParameterValues(Phase) + DifferenceStep
+                    ParameterValues(PerturbedIndex) = ParameterValues(PerturbedIndex) + DifferenceStep
 
                     ParseLabels()
                     ProcessRow()
@@ -74,10 +74,10 @@ NextIteration:
                     If RowResiduals(CurrentIndex) <> -1.7E+308 And Math.Abs(UnperturbedResidual) <> Ratio Then
                         ' Forward-difference slope of this row with respect to the parameter; rows
                         ' marked -1.7E+308 or with magnitude Ratio keep the earlier value.
-                        Multipliers(Phase) = (UnperturbedResidual - CurrentResidual) / DifferenceStep
+                        Multipliers(PerturbedIndex) = (UnperturbedResidual - CurrentResidual) / DifferenceStep
                     End If
                     ' Restore the parameter before the next one is perturbed.
-                    ParameterValues(Phase) = UnperturbedParameter
+                    ParameterValues(PerturbedIndex) = UnperturbedParameter
                 End If
             Next
 

@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private PackedOffset As Integer
     Private CurrentResidual As Double
     Private UnperturbedParameter As Double
-    Private Phase As Integer
+    Private PerturbedIndex As Integer
     Private UnperturbedResidual As Double
     Private IsCollecting As Integer
     Private PreviousResidualSS As Double
