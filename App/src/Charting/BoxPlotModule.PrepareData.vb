@@ -13,11 +13,9 @@ Partial Module BoxPlotModule
 		Dim Frm As BoxPlotFrm
         Dim BoxPlotThread As BackgroundWorker
         Dim BPD As BoxPlotStructure
-		Dim tempobject As Object
 
-		tempobject = SP
         ' This call is late-bound: the note goes to the panel's notes box, as every other note.
-        RichTextHelper.AppendNote(tempobject.RichTextBox_Notes, SPInStruc.SPL.OutMsg)
+        RichTextHelper.AppendNote(SP.RichTextBox_Notes, SPInStruc.SPL.OutMsg)
 
 		' With no rows, no graph is counted, no file name is reserved and nothing is drawn.
 		If SPInStruc.SPL.NumRows > 0 Then
