@@ -308,7 +308,7 @@ Namespace Charting
                                 ' Other modes start at the first extension line only when
                                 ' CustomExtendLine is set.
                                 If (BarS.NumExtensionLines > 0) Then
-                                    If (BarS.CustomExtendLine <> 0) Then
+                                    If (BarS.CustomExtendLine <> BRAVATRO.Enums._YesNo.No) Then
                                         LineY3 = AxisRangeCalculator.TransformValue(BarS.ExtensionLines(1).Value, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId)
                                         LineY2 = CInt(BarS.Meta.AxisLoc(BarS.Meta.LoGrp) - ((LineY3 - BarS.BarS.YMin) * YScaleFact) * BarBase)
                                         LineY1 = BarS.ExtensionLines(1).Value
