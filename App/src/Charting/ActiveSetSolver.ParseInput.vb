@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		End If
 		
 		For ColumnIndex = 1 To ItemCount
-			Suffix = Descriptions(ColumnIndex) & StringTable2.GetText(37187)
+			Suffix = FunctionNames(ColumnIndex) & StringTable2.GetText(37187)
 			If InStr(ModelText, Suffix) > 0 Then
 				Prefix = StringTable2.GetText(521985) & Suffix
 				ModelText = FormatHelpers.ReplaceAllOccurrences(0, ModelText, Suffix, Prefix)

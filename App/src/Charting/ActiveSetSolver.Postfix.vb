@@ -173,7 +173,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		CharPosition = CharPosition + 4
 
 		For ColumnIndex = 1 To ItemCount
-			If Descriptions(ColumnIndex) = CurrentChar Then
+			If FunctionNames(ColumnIndex) = CurrentChar Then
 				CurrentChar = Aliases(ColumnIndex)
 				' This sentinel ends the loop. With ItemCount 5, a miss leaves ColumnIndex at 6
 				' and a hit leaves 16.

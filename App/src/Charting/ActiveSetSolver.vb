@@ -200,7 +200,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private DistinctVariables As Integer()
     Private SubstitutedTokens As String()
     Private Precedences As Integer()
-    Private Descriptions As String()
+    Private FunctionNames As String()
     Private Aliases As String()
     Private ValueStack As Double()
     Private OperatorStack As String()
