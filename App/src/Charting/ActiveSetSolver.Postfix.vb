@@ -174,7 +174,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 		For ColumnIndex = 1 To ItemCount
 			If FunctionNames(ColumnIndex) = CurrentChar Then
-				CurrentChar = Aliases(ColumnIndex)
+				CurrentChar = FunctionCodes(ColumnIndex)
 				' This sentinel ends the loop. With ItemCount 5, a miss leaves ColumnIndex at 6
 				' and a hit leaves 16.
 				ColumnIndex = ItemCount + 10

@@ -201,7 +201,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private SubstitutedTokens As String()
     Private Precedences As Integer()
     Private FunctionNames As String()
-    Private Aliases As String()
+    Private FunctionCodes As String()
     Private ValueStack As Double()
     Private OperatorStack As String()
     Private PostfixTokens As String()
