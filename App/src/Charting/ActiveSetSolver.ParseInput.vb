@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			Exit Sub
 		End If
 		
-		For ColumnIndex = 1 To ItemCount
+		For ColumnIndex = 1 To FunctionCount
 			Suffix = FunctionNames(ColumnIndex) & StringTable2.GetText(37187)
 			If InStr(ModelText, Suffix) > 0 Then
 				Prefix = StringTable2.GetText(521985) & Suffix

@@ -172,16 +172,16 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		' This skips the three-character name and one character after it.
 		CharPosition = CharPosition + 4
 
-		For ColumnIndex = 1 To ItemCount
+		For ColumnIndex = 1 To FunctionCount
 			If FunctionNames(ColumnIndex) = CurrentChar Then
 				CurrentChar = FunctionCodes(ColumnIndex)
-				' This sentinel ends the loop. With ItemCount 5, a miss leaves ColumnIndex at 6
+				' This sentinel ends the loop. With FunctionCount 5, a miss leaves ColumnIndex at 6
 				' and a hit leaves 16.
-				ColumnIndex = ItemCount + 10
+				ColumnIndex = FunctionCount + 10
 			End If
 		Next
 
-		If ColumnIndex < ItemCount + 6 Then
+		If ColumnIndex < FunctionCount + 6 Then
 			Message = StringTable2.GetText(1067681) + CurrentChar + StringTable2.GetText(1067700)
 			Exit Sub
 		End If

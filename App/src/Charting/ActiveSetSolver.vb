@@ -146,7 +146,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Ceiling As Double
     Private Alignment2 As Integer
     Private ColumnSpan As Integer
-    Private ItemCount As Integer
+    Private FunctionCount As Integer
     Private Dataset As String
     Private ColumnIndex As Integer
     Private ColumnCursor As Integer
