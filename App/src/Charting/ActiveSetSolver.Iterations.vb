@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Sub WriteReportHeader()
 
         ' Marks the header as printed; WritePredictedValues reprints it only after this returns to 0.
-        RowIndex = 1
+        HeaderPrinted = 1
         ReportSettings.LayoutSettings.ReportStyle = 12 + LastIndex
         HeData.TitleRuler = Rulers(1)
         ReportPrinter.PrintReport(HeData)
@@ -137,8 +137,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
         If ShowPredictedValues = 0 Then
             Exit Sub
         End If
-        RowIndex = 0
-        ' RowIndex = 0 forces a header before the first row.
+        HeaderPrinted = 0
+        ' HeaderPrinted = 0 forces a header before the first row.
         Call ReportPrinter.AddSection(144, 15, RowCount, SectionList)
 
         ItemCount2 = 0
@@ -150,7 +150,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                 RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CurrentIndex)
             End If
 
-            If RowIndex = 0 Then
+            If HeaderPrinted = 0 Then
                 Call WriteReportHeader()
             End If
 
@@ -169,7 +169,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ReportPrinter.WriteCell(CurrentIndex, 0, ObservedValues(CurrentIndex), Alignment2, CenterValue, Alignment2, LowerLimit, Alignment2, UpperLimit, Alignment2, RowResiduals(CurrentIndex), Alignment2, HeData)
             ' When the page is full, the next row starts a new page with its header.
             If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
-                RowIndex = 0
+                HeaderPrinted = 0
             End If
         Next CurrentIndex
 

@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private CorrectedModelSS As Double
     Private MeanSS As Double
     Private ItemCount2 As Integer
-    Private RowIndex As Integer
+    Private HeaderPrinted As Integer
     Private ResidualDF As Double
     Private SEProduct As Double
     Private ColumnCount As Integer
