@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
         ReportPrinter.WriteCell(Labels(7), 0, IterationCount, 0, HeData)
         ReportPrinter.WriteCell(StringTable2.GetText(824292), 0, HeData)
-        ReportPrinter.WriteCell(Caption2, 0, HeData)
+        ReportPrinter.WriteCell(FittedModelText, 0, HeData)
         ReportPrinter.Commit(HeData)
 
         ' The variance table is written only when UsedRowCount exceeds ParameterCount, which keeps its

@@ -106,7 +106,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private FullStep As Double
     Private IterationCount As Integer
     Private LastIndex As Integer
-    Private Caption2 As String
+    Private FittedModelText As String
     Private ModelText As String
     Private AlreadyListed As Integer
     Private Print As Integer
@@ -248,8 +248,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
     End Sub
 
     ''' <summary>
-    ''' Replaces each wrapped row label in Caption2 with its mean, wrapped by the same two texts.
-    ''' Arrays are read from index 1 to ParameterCount. When ParameterCount is 0, Caption2 is unchanged.
+    ''' Replaces each wrapped row label in FittedModelText with its mean, wrapped by the same two texts.
+    ''' Arrays are read from index 1 to ParameterCount. When ParameterCount is 0, FittedModelText is unchanged.
     ''' </summary>
     Private Sub BuildLabelRows()
         For ColumnIndex = 1 To ParameterCount
@@ -264,7 +264,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             CellText = StringTable2.GetText(37187) & CellText & StringTable2.GetText(36886)
             ' The replacements run one after another on the updated caption, so text put in for an
             ' earlier row is searched again by later labels.
-            Caption2 = FormatHelpers.ReplaceAllOccurrences(0, Caption2, CellLabel, CellText)
+            FittedModelText = FormatHelpers.ReplaceAllOccurrences(0, FittedModelText, CellLabel, CellText)
         Next ColumnIndex
         ' ColumnIndex keeps its end value of ParameterCount + 1 after the loop, because it is a field
         ' and not a local.
