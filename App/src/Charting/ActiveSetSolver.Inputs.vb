@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         D.Labels.XVarDataType = ValueModule.DataKind.Ascending2
         D.Labels.YVarDataType = ValueModule.DataKind.Ascending2
 
-        Select Case Section
+        Select Case ResidualPlotKind
             Case 2
                 Plot_Index = 155
                 WChk = 156
@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
                     .W = 1
                     .F = 1
                     .Group = 1
-                    Select Case Section
+                    Select Case ResidualPlotKind
                         Case 2
                             Plot(PointCount).Y = RowResiduals(Version)
                             ' This plot uses the case number itself as X.

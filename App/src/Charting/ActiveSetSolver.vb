@@ -102,7 +102,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private CellLabel As String
     Private RowCount As Integer
     Private Dimension As Integer
-    Private Section As Integer
+    Private ResidualPlotKind As Integer
     Private FullStep As Double
     Private IterationCount As Integer
     Private LastIndex As Integer
