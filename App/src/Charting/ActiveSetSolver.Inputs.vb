@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         D.Labels.XVarDataType = ValueModule.DataKind.Ascending2
         D.Labels.YVarDataType = ValueModule.DataKind.Ascending2
 
-        Select Case Section
+        Select Case ResidualPlotKind
             Case 2
                 Plot_Index = 155
                 WChk = 156
@@ -62,113 +62,113 @@ Partial Friend NotInheritable Class ActiveSetSolver
         D.ShowAlpha = Entries(Plot_Index).XY_ShowAlpha
         D.ShowNoInt = Entries(Plot_Index).XY_ShowNoInt
 
-        Revision = 0
+        PointCount = 0
         D.NumRows = LastIndex
         ReDim Plot(D.NumRows)
         For Version = 1 To LastIndex
-            ' Cases whose value is missing are skipped. Revision counts only the points kept, so
+            ' Cases whose value is missing are skipped. PointCount counts only the points kept, so
             ' Plot is filled densely from 1.
-            If RawValues(Version) <> -1.7E+308 Then
-                Revision = Revision + 1
-                With Plot(Revision)
+            If RowResiduals(Version) <> -1.7E+308 Then
+                PointCount = PointCount + 1
+                With Plot(PointCount)
                     ' The point label is the case number, not the position in Plot.
                     .Text = Version.ToString
                     .W = 1
                     .F = 1
                     .Group = 1
-                    Select Case Section
+                    Select Case ResidualPlotKind
                         Case 2
-                            Plot(Revision).Y = RawValues(Version)
+                            Plot(PointCount).Y = RowResiduals(Version)
                             ' This plot uses the case number itself as X.
-                            Plot(Revision).X = Version
+                            Plot(PointCount).X = Version
                         Case 4
-                            Plot(Revision).Y = RawValues(Version)
-                            Plot(Revision).X = MarkerArray(Version)
+                            Plot(PointCount).Y = RowResiduals(Version)
+                            Plot(PointCount).X = PredictedValues(Version)
                         Case 5
                             ' Row must be set before GetRowValue, which reads the value at that
                             ' row.
                             ArgumentArray(ColumnIndex).Row = Version
-                            Plot(Revision).Y = RawValues(Version)
-                            Plot(Revision).X = ExportHelpers.GetRowValue(ArgumentArray(ColumnIndex))
+                            Plot(PointCount).Y = RowResiduals(Version)
+                            Plot(PointCount).X = ExportHelpers.GetRowValue(ArgumentArray(ColumnIndex))
                     End Select
                 End With
             End If
         Next Version
         AppHelpers.Tick()
-        If Revision > 0 Then
+        If PointCount > 0 Then
             ' Plot was sized for every row. NumRows is cut to the points actually filled, and
             ' nothing is shown when every case is missing.
-            D.NumRows = Revision
+            D.NumRows = PointCount
             ChartHelpers.ShowScatterPlot(D, Plot, Dimension, Headers, Entries(Plot_Index).List(0), Panel)
         End If
     End Sub
 
-    Private Sub ComputeCorrelation()
+    Private Sub ComputePredictionSE()
         ExportHelpers.ApplyRowValues(CurrentIndex, ArgIndex, ArgumentArray, Cells, Anchor)
-        ModeFlag = 0
+        RowMissing = 0
 
-        For ErrorCount = 1 To Mode3
-            ' The value is copied before the check, so Buffer can hold the sentinel at the slot
+        For ErrorCount = 1 To VariableCount
+            ' The value is copied before the check, so VariableValues can hold the sentinel at the slot
             ' that stops the loop.
-            Buffer(ErrorCount) = CDbl(Cells(Lengths(ErrorCount)))
-            ' -1.7E+308 marks a missing value. ModeFlag 1 flags the case and later variables are
+            VariableValues(ErrorCount) = CDbl(Cells(VariableColumns(ErrorCount)))
+            ' -1.7E+308 marks a missing value. RowMissing 1 flags the case and later variables are
             ' not read.
-            If Cells(Lengths(ErrorCount)) = -1.7E+308 Then
-                ModeFlag = 1
+            If Cells(VariableColumns(ErrorCount)) = -1.7E+308 Then
+                RowMissing = 1
                 Exit For
             End If
         Next ErrorCount
 
-        If GroupCount > 0 Then
-            For PosX = 1 To GroupCount
-                Residuals(PosX) = 0
-                ' A zero here skips the derivative, so it contributes 0 to Gap.
-                If Baselines(PosX) <> 0 Then
+        If ParameterCount > 0 Then
+            For ParamIndex = 1 To ParameterCount
+                Residuals(ParamIndex) = 0
+                ' A zero here skips the derivative, so it contributes 0 to VarianceFactor.
+                If ParameterStatus(ParamIndex) <> 0 Then
                     ComputeSeriesResult()
-                    CenterValue = Extent
-                    Delta = Means(PosX)
+                    CenterValue = PredictedValue
+                    UnperturbedValue = ParameterValues(ParamIndex)
                     If CenterValue <> -1.7E+308 Then
-                        ' Forward-difference step scaled to the size of the value, e.g. Threshold
-                        ' 0.001 and Delta 2 give Bias 0.001 * 2.001 = 0.002001. Adding Threshold
-                        ' inside keeps the step non-zero when Delta is 0.
-                        Bias = Threshold * (Math.Abs(Delta) + Threshold)
-                        Means(PosX) = Means(PosX) + Bias
+                        ' Forward-difference step scaled to the size of the value, e.g. RelativeStep
+                        ' 0.001 and UnperturbedValue 2 give DifferenceStep 0.001 * 2.001 = 0.002001. Adding RelativeStep
+                        ' inside keeps the step non-zero when UnperturbedValue is 0.
+                        DifferenceStep = RelativeStep * (Math.Abs(UnperturbedValue) + RelativeStep)
+                        ParameterValues(ParamIndex) = ParameterValues(ParamIndex) + DifferenceStep
                         ComputeSeriesResult()
-                        If Extent <> -1.7E+308 Then
+                        If PredictedValue <> -1.7E+308 Then
                             ' Derivative of the result with respect to this value. It stays 0 when
                             ' either evaluation returns the missing sentinel.
-                            Residuals(PosX) = (Extent - CenterValue) / Bias
+                            Residuals(ParamIndex) = (PredictedValue - CenterValue) / DifferenceStep
                         End If
                     End If
                     ' Restore the original value so the next derivative is taken around the
                     ' unperturbed point.
-                    Means(PosX) = Delta
+                    ParameterValues(ParamIndex) = UnperturbedValue
                 End If
-            Next PosX
+            Next ParamIndex
 
-            ' Gap = 1 + r'Gr over the derivative vector r and matrix Grid. Left is then Top scaled
-            ' by its square root, e.g. Gap 1.44 gives Left = 1.2 * Top.
-            Gap = 1
-            For Repeat = 1 To GroupCount
-                For PosX = 1 To GroupCount
-                    Gap = Gap + _
-                        Residuals(PosX) * _
-                        Residuals(Repeat) * _
-                        Grid(Repeat, PosX)
-                Next PosX
-            Next Repeat
+            ' VarianceFactor = 1 + r'Gr over the derivative vector r and matrix InverseNormalMatrix. PredictionSE is then ResidualSD scaled
+            ' by its square root, e.g. VarianceFactor 1.44 gives PredictionSE = 1.2 * ResidualSD.
+            VarianceFactor = 1
+            For OtherParamIndex = 1 To ParameterCount
+                For ParamIndex = 1 To ParameterCount
+                    VarianceFactor = VarianceFactor + _
+                        Residuals(ParamIndex) * _
+                        Residuals(OtherParamIndex) * _
+                        InverseNormalMatrix(OtherParamIndex, ParamIndex)
+                Next ParamIndex
+            Next OtherParamIndex
 
-            Left = Top * Math.Sqrt(Gap)
+            PredictionSE = ResidualSD * Math.Sqrt(VarianceFactor)
         Else
             ComputeSeriesResult()
-            If Extent <> -1.7E+308 Then
-                CenterValue = Extent
+            If PredictedValue <> -1.7E+308 Then
+                CenterValue = PredictedValue
                 ' With no independent variables there are no derivatives, so the scale factor is
                 ' 1.
-                Left = Top
+                PredictionSE = ResidualSD
             Else
                 ' A missing result gives a zero standard error instead of a sentinel.
-                Left = 0
+                PredictionSE = 0
             End If
         End If
     End Sub
@@ -176,7 +176,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 #End Region
 
     Private Sub LoadVariables()
-        If HeaderText <= StringTable2.GetText(50052) Then
+        If ModelText <= StringTable2.GetText(50052) Then
             Exit Sub
         End If
         ParseInput()
@@ -192,70 +192,70 @@ Partial Friend NotInheritable Class ActiveSetSolver
             Exit Sub
         End If
 
-        ReDim Captions(Dpi)
-        ReDim Labels2(Dpi)
-        ReDim Indexes(Dpi)
-        FontSize = 0
-        For ErrorCount = 1 To Dpi
-            Labels2(ErrorCount) = Codes(ErrorCount)
-            Captions(ErrorCount) = Codes(ErrorCount)
-            ' Indexes collects the positions of codes containing this text, and FontSize counts
+        ReDim PostfixTemplate(PostfixLength)
+        ReDim SubstitutedTokens(PostfixLength)
+        ReDim ParameterTokenPositions(PostfixLength)
+        ParameterTokenCount = 0
+        For ErrorCount = 1 To PostfixLength
+            SubstitutedTokens(ErrorCount) = PostfixTokens(ErrorCount)
+            PostfixTemplate(ErrorCount) = PostfixTokens(ErrorCount)
+            ' ParameterTokenPositions collects the positions of codes containing this text, and ParameterTokenCount counts
             ' them.
-            If InStr(Captions(ErrorCount), StringTable2.GetText(512915)) > 0 Then
-                FontSize = FontSize + 1
-                Indexes(FontSize) = ErrorCount
+            If InStr(PostfixTemplate(ErrorCount), StringTable2.GetText(512915)) > 0 Then
+                ParameterTokenCount = ParameterTokenCount + 1
+                ParameterTokenPositions(ParameterTokenCount) = ErrorCount
             End If
         Next ErrorCount
 
-        If ColumnIndex2 < 1 Then
+        If YColumn < 1 Then
             Message = ReportSettings.Messages(584)
             Exit Sub
         End If
 
-        ' One slot past the model variables holds input variable 1, so ArgIndex = Mode3 + 1.
-        ArgIndex = Mode3 + 1
+        ' One slot past the model variables holds input variable 1, so ArgIndex = VariableCount + 1.
+        ArgIndex = VariableCount + 1
         RowIndexes = New Integer(ArgIndex) {}
         ArgumentArray = New ValueModule.ValueType(ArgIndex) {}
-        RowIndexes(ArgIndex) = ColumnIndex2
-        ArgumentArray(ArgIndex).VarNo = ColumnIndex2
-        HeaderRows = ExportHelpers.GetLastDataRow()
-        ' Spacing becomes the largest last filled row over the input variable and every model
+        RowIndexes(ArgIndex) = YColumn
+        ArgumentArray(ArgIndex).VarNo = YColumn
+        LastDataRow = ExportHelpers.GetLastDataRow()
+        ' LastRow becomes the largest last filled row over the input variable and every model
         ' variable.
-        Spacing = ExportHelpers.FindLastFilledRow(ColumnIndex2, HeaderRows)
-        For ColumnIndex = 1 To Mode3
-            ArgumentArray(ColumnIndex).VarNo = Lengths(ColumnIndex)
-            RowIndexes(ColumnIndex) = Lengths(ColumnIndex)
-            Padding = ExportHelpers.FindLastFilledRow(RowIndexes(ColumnIndex), HeaderRows)
-            If Padding > Spacing Then
-                Spacing = Padding
+        LastRow = ExportHelpers.FindLastFilledRow(YColumn, LastDataRow)
+        For ColumnIndex = 1 To VariableCount
+            ArgumentArray(ColumnIndex).VarNo = VariableColumns(ColumnIndex)
+            RowIndexes(ColumnIndex) = VariableColumns(ColumnIndex)
+            VariableLastRow = ExportHelpers.FindLastFilledRow(RowIndexes(ColumnIndex), LastDataRow)
+            If VariableLastRow > LastRow Then
+                LastRow = VariableLastRow
             End If
         Next ColumnIndex
 
-        Ordinals = New Integer(Mode3) {}
-        Border = 0
-        ' Builds the distinct entries of Lengths in first-seen order. Border ends as their count,
+        DistinctVariables = New Integer(VariableCount) {}
+        DistinctVariableCount = 0
+        ' Builds the distinct entries of VariableColumns in first-seen order. DistinctVariableCount ends as their count,
         ' and duplicates are dropped.
-        For ColumnIndex = 1 To Mode3
-            Alignment = Lengths(ColumnIndex)
-            Lines = 0
-            For CharCode = 1 To Border
-                If Ordinals(CharCode) = Alignment Then
-                    Lines = 1
+        For ColumnIndex = 1 To VariableCount
+            VariableColumn = VariableColumns(ColumnIndex)
+            AlreadyListed = 0
+            For CharCode = 1 To DistinctVariableCount
+                If DistinctVariables(CharCode) = VariableColumn Then
+                    AlreadyListed = 1
                     Exit For
                 End If
             Next CharCode
-            If Lines = 0 Then
-                Border = Border + 1
-                Ordinals(Border) = Alignment  ' Num of Uniqe X's
+            If AlreadyListed = 0 Then
+                DistinctVariableCount = DistinctVariableCount + 1
+                DistinctVariables(DistinctVariableCount) = VariableColumn  ' Num of Uniqe X's
             End If
         Next ColumnIndex
 
-        LastIndex = Spacing
+        LastIndex = LastRow
         ' At least two data rows are required. With fewer, the value arrays are not allocated and
         ' Message is set.
         If LastIndex >= 2 Then
-            ReDim RawValues(LastIndex)
-            ReDim MarkerArray(LastIndex)
+            ReDim RowResiduals(LastIndex)
+            ReDim PredictedValues(LastIndex)
         Else
             Message = ReportSettings.Messages(585)
         End If

@@ -3,102 +3,102 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 #Region " Sub - Build System Matrix "
     ''' <summary>
-    ''' Forecasts holds the upper triangle packed column by column. For GroupCount = 3 that is
+    ''' NormalMatrix holds the upper triangle packed column by column. For ParameterCount = 3 that is
     ''' (1,1),(1,2),(2,2),(1,3),(2,3),(3,3), so at least 6 entries are needed.
     ''' </summary>
     Private Sub BuildSystemMatrix()
 
-        ReDim Grid(GroupCount, GroupCount)
+        ReDim InverseNormalMatrix(ParameterCount, ParameterCount)
 
-        PageNumber = 0
-        For CharCode = 1 To GroupCount
+        PackedIndex = 0
+        For CharCode = 1 To ParameterCount
             For ColumnIndex = 1 To CharCode
-                PageNumber = PageNumber + 1
-                Grid(ColumnIndex, CharCode) = Forecasts(PageNumber)
-                Grid(CharCode, ColumnIndex) = Forecasts(PageNumber)
+                PackedIndex = PackedIndex + 1
+                InverseNormalMatrix(ColumnIndex, CharCode) = NormalMatrix(PackedIndex)
+                InverseNormalMatrix(CharCode, ColumnIndex) = NormalMatrix(PackedIndex)
             Next ColumnIndex
         Next CharCode
 
         ' The parentheses pass Ceiling by value, so the call cannot change the field.
-        Call MatrixPrinter.InvertGaussJordan(Grid, GroupCount, Scale, (Ceiling))
+        Call MatrixPrinter.InvertGaussJordan(InverseNormalMatrix, ParameterCount, Scale, (Ceiling))
 
-        ' Only the first SecondCode packed entries are copied, so Forecasts itself is never handed
+        ' Only the first PackedSize packed entries are copied, so NormalMatrix itself is never handed
         ' to the Cholesky routines.
-        For CharCode = 1 To SecondCode
-            Errors(CharCode) = Forecasts(CharCode)
+        For CharCode = 1 To PackedSize
+            WorkMatrix(CharCode) = NormalMatrix(CharCode)
         Next CharCode
-        ' With too few rows for the parameters, Offset = -1 and every multiplier is set to -9999
+        ' With too few rows for the parameters, ResidualVariance = -1 and every multiplier is set to -9999
         ' to mark it as not estimated.
-        If LastIndex <= GroupCount - Mode Then
+        If LastIndex <= ParameterCount - FixedParameterCount Then
             '  Singular.  No estimation
-            Offset = -1
-            For CharCode = 1 To GroupCount
+            ResidualVariance = -1
+            For CharCode = 1 To ParameterCount
                 Multipliers(CharCode) = -9999
             Next CharCode
         Else
-            ' This is a residual variance. For FirstCode = 20, GroupCount = 3 and Mode = 1 the
+            ' This is a residual variance. For UsedRowCount = 20, ParameterCount = 3 and FixedParameterCount = 1 the
             ' divisor is 18. A zero or negative divisor gives 0 instead of a division error.
-            If FirstCode - GroupCount + Mode > 0 Then
-                Offset = RangeStart / (FirstCode - GroupCount + Mode)
+            If UsedRowCount - ParameterCount + FixedParameterCount > 0 Then
+                ResidualVariance = PreviousResidualSS / (UsedRowCount - ParameterCount + FixedParameterCount)
             Else
-                Offset = 0
+                ResidualVariance = 0
             End If
             ' This must be reset before the call; a nonzero value afterwards takes the all-zero
             ' branch below.
-            Columns = 0
-            Call CurveFitMath.CholeskyDecompose(GroupCount, _
-                                                Columns, _
+            DecompositionFailed = 0
+            Call CurveFitMath.CholeskyDecompose(ParameterCount, _
+                                                DecompositionFailed, _
                                                 Height, _
-                                                Baselines, _
-                                                Errors)
-            ' ReDim leaves Matrix all zeros, which is what the failed-decomposition branch
+                                                ParameterStatus, _
+                                                WorkMatrix)
+            ' ReDim leaves CorrelationMatrix all zeros, which is what the failed-decomposition branch
             ' reports.
-            ReDim Matrix(GroupCount, GroupCount)
-            If Columns <> 0 Then
-                For CharCode = 1 To GroupCount
+            ReDim CorrelationMatrix(ParameterCount, ParameterCount)
+            If DecompositionFailed <> 0 Then
+                For CharCode = 1 To ParameterCount
                     Multipliers(CharCode) = 0
                 Next CharCode
             Else
-                For ColumnCount = 1 To GroupCount
-                    For CharCode = 1 To GroupCount
-                        ' Targets carries the solution out of the previous solve, so it is cleared
+                For ColumnCount = 1 To ParameterCount
+                    For CharCode = 1 To ParameterCount
+                        ' SolveVector carries the solution out of the previous solve, so it is cleared
                         ' before the next unit vector is set.
-                        Targets(CharCode) = 0
+                        SolveVector(CharCode) = 0
                     Next CharCode
-                    Targets(ColumnCount) = 1
-                    Call CurveFitMath.CholeskySolve(GroupCount, _
-                                                    SecondCode, _
+                    SolveVector(ColumnCount) = 1
+                    Call CurveFitMath.CholeskySolve(ParameterCount, _
+                                                    PackedSize, _
                                                     Height, _
-                                                    Baselines, _
-                                                    Errors, _
-                                                    Targets)
+                                                    ParameterStatus, _
+                                                    WorkMatrix, _
+                                                    SolveVector)
                     ' The diagonal entry of the solved column, scaled by the variance, gives this
                     ' parameter's standard error.
-                    Multipliers(ColumnCount) = System.Math.Sqrt(Targets(ColumnCount) * System.Math.Abs(Offset))
+                    Multipliers(ColumnCount) = System.Math.Sqrt(SolveVector(ColumnCount) * System.Math.Abs(ResidualVariance))
 
                     ' Only the first ColumnCount entries are read here, and the result is
                     ' mirrored. This fills the symmetric matrix once the outer loop ends.
                     For CharCode = 1 To ColumnCount
-                        StdDev = Multipliers(ColumnCount) * Multipliers(CharCode)
+                        SEProduct = Multipliers(ColumnCount) * Multipliers(CharCode)
                         ' A zero product would divide by zero, so 1 is used instead.
-                        If StdDev = 0 Then
-                            StdDev = 1
+                        If SEProduct = 0 Then
+                            SEProduct = 1
                         End If
-                        Matrix(ColumnCount, CharCode) = System.Math.Abs(Offset) * Targets(CharCode) / StdDev
-                        Matrix(CharCode, ColumnCount) = Matrix(ColumnCount, CharCode)
+                        CorrelationMatrix(ColumnCount, CharCode) = System.Math.Abs(ResidualVariance) * SolveVector(CharCode) / SEProduct
+                        CorrelationMatrix(CharCode, ColumnCount) = CorrelationMatrix(ColumnCount, CharCode)
                     Next CharCode
                 Next ColumnCount
             End If
         End If
-        ' Abs keeps this defined when Offset is the -1 singular marker; in that case Top = 1.
-        Top = System.Math.Sqrt(System.Math.Abs(Offset))
-        ShowInterval = FirstCode - GroupCount + Mode
+        ' Abs keeps this defined when ResidualVariance is the -1 singular marker; in that case ResidualSD = 1.
+        ResidualSD = System.Math.Sqrt(System.Math.Abs(ResidualVariance))
+        ResidualDF = UsedRowCount - ParameterCount + FixedParameterCount
 
         ' With no degrees of freedom the margin is 0, so both limits equal the center value.
-        If ShowInterval > 0 Then
-            BottomMargin = System.Math.Abs(MathHelper2.InverseT(Coefficient / 2, ShowInterval))
+        If ResidualDF > 0 Then
+            CriticalT = System.Math.Abs(MathHelper2.InverseT(Alpha / 2, ResidualDF))
         Else
-            BottomMargin = 0
+            CriticalT = 0
         End If
 
     End Sub
@@ -108,8 +108,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
 #Region " Sub - Write Report Header "
     Private Sub WriteReportHeader()
 
-        ' Marks the header as printed; RunIterations reprints it only after this returns to 0.
-        RowIndex = 1
+        ' Marks the header as printed; WritePredictedValues reprints it only after this returns to 0.
+        HeaderPrinted = 1
         ReportSettings.LayoutSettings.ReportStyle = 12 + LastIndex
         HeData.TitleRuler = Rulers(1)
         ReportPrinter.PrintReport(HeData)
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReportPrinter.ApplyTabsToSelection(Rulers(2), HeData)
         ReportPrinter.SetPosition(HeData, 1, 1)
         ReportPrinter.WriteCell(Labels(27), 0, Labels(53), 0, Labels(19), 0, Labels(29), 0, Labels(35), 0, HeData)
-        ReportPrinter.WriteCell(Labels(28), 0, ReportSettings.ColumnLabels(ColumnIndex2), 0, ReportSettings.ColumnLabels(ColumnIndex2), 0, Heading, 0, Heading, 0, Labels(33), 0, HeData)
+        ReportPrinter.WriteCell(Labels(28), 0, ReportSettings.ColumnLabels(YColumn), 0, ReportSettings.ColumnLabels(YColumn), 0, Heading, 0, Heading, 0, Labels(33), 0, HeData)
         ReportPrinter.SetPosition(HeData, 0, 0)
 
     End Sub
@@ -131,14 +131,14 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 
 #Region " Sub - Run Iterations "
-    Private Sub RunIterations()
+    Private Sub WritePredictedValues()
 
 
-        If Reference = 0 Then
+        If ShowPredictedValues = 0 Then
             Exit Sub
         End If
-        RowIndex = 0
-        ' RowIndex = 0 forces a header before the first row.
+        HeaderPrinted = 0
+        ' HeaderPrinted = 0 forces a header before the first row.
         Call ReportPrinter.AddSection(144, 15, RowCount, SectionList)
 
         ItemCount2 = 0
@@ -150,26 +150,26 @@ Partial Friend NotInheritable Class ActiveSetSolver
                 RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CurrentIndex)
             End If
 
-            If RowIndex = 0 Then
+            If HeaderPrinted = 0 Then
                 Call WriteReportHeader()
             End If
 
-            Call ComputeCorrelation()
+            Call ComputePredictionSE()
 
             ' -1.7E+308 marks a missing value. It is passed on to both limits and never used in
             ' arithmetic.
             If CenterValue <> -1.7E+308 Then
-                Perimeter = CenterValue + BottomMargin * Left
-                Area = CenterValue - BottomMargin * Left
+                UpperLimit = CenterValue + CriticalT * PredictionSE
+                LowerLimit = CenterValue - CriticalT * PredictionSE
             Else
-                Perimeter = -1.7E+308
-                Area = -1.7E+308
+                UpperLimit = -1.7E+308
+                LowerLimit = -1.7E+308
             End If
 
-            ReportPrinter.WriteCell(CurrentIndex, 0, Minimums(CurrentIndex), Alignment2, CenterValue, Alignment2, Area, Alignment2, Perimeter, Alignment2, RawValues(CurrentIndex), Alignment2, HeData)
+            ReportPrinter.WriteCell(CurrentIndex, 0, ObservedValues(CurrentIndex), Alignment2, CenterValue, Alignment2, LowerLimit, Alignment2, UpperLimit, Alignment2, RowResiduals(CurrentIndex), Alignment2, HeData)
             ' When the page is full, the next row starts a new page with its header.
             If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
-                RowIndex = 0
+                HeaderPrinted = 0
             End If
         Next CurrentIndex
 
@@ -183,7 +183,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
     Private Sub WriteSummaryTable()
 
-        If Mode2 <> 1 Then
+        If ShowIterations <> 1 Then
             Exit Sub
         End If
         ReportSettings.LayoutSettings.ReportStyle = 20
@@ -193,18 +193,18 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ReportPrinter.SetPosition(HeData, 1, 1)
         ReportPrinter.WriteTitle(Labels(13), 0, HeData)
         ReportPrinter.Commit(HeData)
-        ' Index 0 is unused. Only the first four items are shown; slots beyond GroupCount stay
+        ' Index 0 is unused. Only the first four items are shown; slots beyond ParameterCount stay
         ' Nothing and print as empty cells.
-        ReDim Payload(4)
+        ReDim HeaderItems(4)
         For ColumnIndex = 1 To 4
-            If ColumnIndex <= GroupCount Then
-                Payload(ColumnIndex) = Items(ColumnIndex)
+            If ColumnIndex <= ParameterCount Then
+                HeaderItems(ColumnIndex) = Items(ColumnIndex)
             End If
         Next ColumnIndex
 
         ReportPrinter.ApplyTabsToSelection(Rulers(4), HeData)
         ReportPrinter.WriteCell(StringTable2.GetText(807781), 0, Labels(30), 0, "", 0, HeData)
-        ReportPrinter.WriteCell(Labels(28), 0, Labels(32), 0, Labels(32), 0, Payload(1), 0, Payload(2), 0, Payload(3), 0, Payload(4), 0, HeData)
+        ReportPrinter.WriteCell(Labels(28), 0, Labels(32), 0, Labels(32), 0, HeaderItems(1), 0, HeaderItems(2), 0, HeaderItems(3), 0, HeaderItems(4), 0, HeData)
         ReportPrinter.SetPosition(HeData, 0, 0)
         ReportPrinter.AddSection(144, 13, RowCount, SectionList)
 
@@ -212,14 +212,14 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
     Private Sub WriteResultTable()
 
-        If Mode2 <> 1 Then
+        If ShowIterations <> 1 Then
             Exit Sub
         End If
 
-        ReDim Extras(4)
-        For CharCode = 1 To GroupCount
+        ReDim IterationValues(4)
+        For CharCode = 1 To ParameterCount
             If CharCode <= 4 Then
-                Extras(CharCode) = Means(CharCode)
+                IterationValues(CharCode) = ParameterValues(CharCode)
             End If
         Next CharCode
 
@@ -228,7 +228,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
             WriteSummaryTable()
         End If
 
-        ReportPrinter.WriteCell(ColorIndex, Alignment2, RangeStart, Alignment2, Gain, Alignment2, Extras(1), Alignment2, Extras(2), Alignment2, Extras(3), Alignment2, Extras(4), Alignment2, HeData)
+        ReportPrinter.WriteCell(IterationCount, Alignment2, PreviousResidualSS, Alignment2, MarquardtLambda, Alignment2, IterationValues(1), Alignment2, IterationValues(2), Alignment2, IterationValues(3), Alignment2, IterationValues(4), Alignment2, HeData)
 
     End Sub
 #End Region

@@ -6,28 +6,28 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		Category = 1
 		Index = 1
 		Level = 1
-		Do While ErrorCount <= [Option]
-			CurrentToken = Ids(ErrorCount)
+		Do While ErrorCount <= TokenCount
+			CurrentToken = InfixTokens(ErrorCount)
 			ClassifyPrefix()
 			' Tokens whose classified prefix matches either text are operands and go straight to
-			' the output in Codes.
-			If Caption = StringTable2.GetText(513502) Or Caption = StringTable2.GetText(413405) Then
-				Codes(Category) = CurrentToken
+			' the output in PostfixTokens.
+			If TokenClass = StringTable2.GetText(513502) Or TokenClass = StringTable2.GetText(413405) Then
+				PostfixTokens(Category) = CurrentToken
 				Category = Category + 1
 			ElseIf CurrentToken = StringTable2.GetText(37187) Then
-				Keys(Index) = CurrentToken
+				OperatorStack(Index) = CurrentToken
 				Index = Index + 1
 			ElseIf CurrentToken = StringTable2.GetText(36886) Then
 				Index = Index - 1
 				If Index < 0 Then
-					' Index is the next free slot in Keys, so after the decrement Keys(Index) is
+					' Index is the next free slot in OperatorStack, so after the decrement OperatorStack(Index) is
 					' the top of the stack.
 					Error 244
 				End If
-				' The matching opener is left at Keys(Index) and is overwritten by the next push,
+				' The matching opener is left at OperatorStack(Index) and is overwritten by the next push,
 				' so it never reaches the output.
-				Do While Keys(Index) <> StringTable2.GetText(37187) And Keys(Index) <> ValueModule.DefaultCode
-					Codes(Category) = Keys(Index)
+				Do While OperatorStack(Index) <> StringTable2.GetText(37187) And OperatorStack(Index) <> ValueModule.DefaultCode
+					PostfixTokens(Category) = OperatorStack(Index)
 					Category = Category + 1
 					Index = Index - 1
 					If Index < 0 Then
@@ -35,70 +35,70 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					End If
 				Loop
 			Else
-				Kind = Index - 1
-				If Kind < 1 Then
-					Kind = 1
+				StackTop = Index - 1
+				If StackTop < 1 Then
+					StackTop = 1
 				End If
-				Footer = Keys(Kind)
-				' A first character missing from Extension makes InStr return 0, so Counts(0)
+				TopOperator = OperatorStack(StackTop)
+				' A first character missing from OperatorChars makes InStr return 0, so Precedences(0)
 				' gives its precedence.
-				Status = Counts(InStr(Extension, Strings.Left(CurrentToken, 1)))
+				TokenPrecedence = Precedences(InStr(OperatorChars, Strings.Left(CurrentToken, 1)))
 				' Operators of equal or higher precedence are popped first, so equal-precedence
 				' operators group left to right. Index > 1 stops the loop on an empty stack.
-				Do While Counts(InStr(Extension, Strings.Left(Footer, 1))) >= Status And Index > 1 _
-					And Footer <> StringTable2.GetText(36886) And Footer <> StringTable2.GetText(37187) And Footer <> ValueModule.DefaultCode
-					Codes(Category) = Footer
+				Do While Precedences(InStr(OperatorChars, Strings.Left(TopOperator, 1))) >= TokenPrecedence And Index > 1 _
+					And TopOperator <> StringTable2.GetText(36886) And TopOperator <> StringTable2.GetText(37187) And TopOperator <> ValueModule.DefaultCode
+					PostfixTokens(Category) = TopOperator
 					Category = Category + 1
 					Index = Index - 1
 					If Index < 0 Then
 						Error 244
 					End If
-					Footer = Keys(Index)
-					Kind = Index - 1
-					If Kind < 1 Then
-						Kind = 1
+					TopOperator = OperatorStack(Index)
+					StackTop = Index - 1
+					If StackTop < 1 Then
+						StackTop = 1
 					End If
-					Footer = Keys(Kind)
+					TopOperator = OperatorStack(StackTop)
 				Loop
-				Keys(Index) = CurrentToken
+				OperatorStack(Index) = CurrentToken
 				Index = Index + 1
 			End If
 		ErrorCount = ErrorCount + 1
 		Loop
 
-		' Draining goes down to Keys(0), which no push in this routine writes.
+		' Draining goes down to OperatorStack(0), which no push in this routine writes.
 		Do While Index > 0
 			Index = Index - 1
-			Codes(Category) = Keys(Index)
+			PostfixTokens(Category) = OperatorStack(Index)
 			Category = Category + 1
 		Loop
 
-		' For "a + b", Codes holds a, b, +, then the Keys(0) copy. Category ends at 5, so Dpi is 3
+		' For "a + b", PostfixTokens holds a, b, +, then the OperatorStack(0) copy. Category ends at 5, so PostfixLength is 3
 		' and leaves out that last entry.
-		Dpi = Category - 2
+		PostfixLength = Category - 2
 	End Sub
 
 	Private Sub ReadQuotedToken()
-		Pass = Len(HeaderText)
-		Title = Mid(HeaderText, Depth + 1, 1)
-		Do While InStr(StringTable2.GetText(171998) + ReportSettings.Separator + StringTable2.GetText(826397), Title) > 0 And Pass >= Depth
-			CurrentChar = CurrentChar + Title
-			Depth = Depth + 1
+		Pass = Len(ModelText)
+		NextChar = Mid(ModelText, CharPosition + 1, 1)
+		Do While InStr(StringTable2.GetText(171998) + ReportSettings.Separator + StringTable2.GetText(826397), NextChar) > 0 And Pass >= CharPosition
+			CurrentChar = CurrentChar + NextChar
+			CharPosition = CharPosition + 1
 			' This character escapes the next one, which is taken as it stands even if it is
 			' outside the allowed set.
-			If Title = StringTable2.GetText(276859) Then
-				CurrentChar = CurrentChar + Mid(HeaderText, Depth + 1, 1)
-				Depth = Depth + 1
+			If NextChar = StringTable2.GetText(276859) Then
+				CurrentChar = CurrentChar + Mid(ModelText, CharPosition + 1, 1)
+				CharPosition = CharPosition + 1
 			End If
-			Title = Mid(HeaderText, Depth + 1, 1)
+			NextChar = Mid(ModelText, CharPosition + 1, 1)
 		Loop
 
-		Depth = Depth + 1
+		CharPosition = CharPosition + 1
 		ErrorCount = ErrorCount + 1
-		Ids(ErrorCount) = CurrentChar
+		InfixTokens(ErrorCount) = CurrentChar
 		' A token made only of the separator is stored as the lowest Double in text form.
-		If Ids(ErrorCount) = ReportSettings.Separator Then
-			Ids(ErrorCount) = Trim(CStr(-1.7E+308))
+		If InfixTokens(ErrorCount) = ReportSettings.Separator Then
+			InfixTokens(ErrorCount) = Trim(CStr(-1.7E+308))
 		End If
 
 		FormatHelpers.CountOccurrences(CurrentChar, StringTable2.GetText(512915), Flags)
@@ -111,17 +111,17 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	Private Sub ReadLogicalOperator()
 
 		If CurrentChar <> StringTable2.GetText(36886) Then
-			Title = Mid(HeaderText, Depth + 1, 1)
+			NextChar = Mid(ModelText, CharPosition + 1, 1)
 
-			Do While Title = StringTable2.GetText(180058) Or Title = StringTable2.GetText(180519) Or Title = StringTable2.GetText(180016)
+			Do While NextChar = StringTable2.GetText(180058) Or NextChar = StringTable2.GetText(180519) Or NextChar = StringTable2.GetText(180016)
 				' A character is rejected when it directly follows the same single character.
-				If CurrentChar = Title Then
-					Message = StringTable2.GetText(826650) + Title + StringTable2.GetText(523263)
+				If CurrentChar = NextChar Then
+					Message = StringTable2.GetText(826650) + NextChar + StringTable2.GetText(523263)
 					Exit Sub
 				End If
-				CurrentChar = CurrentChar + Title
-				Depth = Depth + 1
-				Title = Mid(HeaderText, Depth + 1, 1)
+				CurrentChar = CurrentChar + NextChar
+				CharPosition = CharPosition + 1
+				NextChar = Mid(ModelText, CharPosition + 1, 1)
 			Loop
 
 			' Each two-character spelling is normalized to one form; any other multi-character run
@@ -138,101 +138,101 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			End If
 		End If
 
-		Depth = Depth + 1
+		CharPosition = CharPosition + 1
 		ErrorCount = ErrorCount + 1
-		Ids(ErrorCount) = CurrentChar
+		InfixTokens(ErrorCount) = CurrentChar
 	End Sub
 
 	Private Sub ReadLiteral()
-		Title = Mid(HeaderText, Depth + 1, 1)
+		NextChar = Mid(ModelText, CharPosition + 1, 1)
 
-		Do While InStr(StringTable2.GetText(826422), Title) > 0 And Depth <= InputLength
-			Depth = Depth + 1
-			CurrentChar = CurrentChar + Title
-			Title = Mid(HeaderText, Depth + 1, 1)
+		Do While InStr(StringTable2.GetText(826422), NextChar) > 0 And CharPosition <= InputLength
+			CharPosition = CharPosition + 1
+			CurrentChar = CurrentChar + NextChar
+			NextChar = Mid(ModelText, CharPosition + 1, 1)
 		Loop
-		Mode3 = Mode3 + 1
+		VariableCount = VariableCount + 1
 
-		Depth = Depth + 1
+		CharPosition = CharPosition + 1
 		ErrorCount = ErrorCount + 1
-		Ids(ErrorCount) = CurrentChar
+		InfixTokens(ErrorCount) = CurrentChar
 		FormatHelpers.StripChars(CurrentChar, StringTable2.GetText(498776))
-		' Ids keeps the raw text; only the stripped copy is range-checked, from 1 to
+		' InfixTokens keeps the raw text; only the stripped copy is range-checked, from 1 to
 		' SortColumnIndex.
-		Lengths(Mode3) = CInt(MathHelper.ParseIntegerPart(CurrentChar))
+		VariableColumns(VariableCount) = CInt(MathHelper.ParseIntegerPart(CurrentChar))
 
-		If Lengths(Mode3) < 1 Or Lengths(Mode3) > ReportSettings.SortColumnIndex Then
-			Message = StringTable2.GetText(724760) + CStr(Lengths(Mode3)) + StringTable2.GetText(1067652)
+		If VariableColumns(VariableCount) < 1 Or VariableColumns(VariableCount) > ReportSettings.SortColumnIndex Then
+			Message = StringTable2.GetText(724760) + CStr(VariableColumns(VariableCount)) + StringTable2.GetText(1067652)
 			Exit Sub
 		End If
 	End Sub
 
 	Private Sub ReadFunctionName()
-		CurrentChar = Mid(HeaderText, Depth + 1, 3)
+		CurrentChar = Mid(ModelText, CharPosition + 1, 3)
 		' This skips the three-character name and one character after it.
-		Depth = Depth + 4
+		CharPosition = CharPosition + 4
 
-		For ColumnIndex = 1 To ItemCount
-			If Descriptions(ColumnIndex) = CurrentChar Then
-				CurrentChar = Aliases(ColumnIndex)
-				' This sentinel ends the loop. With ItemCount 5, a miss leaves ColumnIndex at 6
+		For ColumnIndex = 1 To FunctionCount
+			If FunctionNames(ColumnIndex) = CurrentChar Then
+				CurrentChar = FunctionCodes(ColumnIndex)
+				' This sentinel ends the loop. With FunctionCount 5, a miss leaves ColumnIndex at 6
 				' and a hit leaves 16.
-				ColumnIndex = ItemCount + 10
+				ColumnIndex = FunctionCount + 10
 			End If
 		Next
 
-		If ColumnIndex < ItemCount + 6 Then
+		If ColumnIndex < FunctionCount + 6 Then
 			Message = StringTable2.GetText(1067681) + CurrentChar + StringTable2.GetText(1067700)
 			Exit Sub
 		End If
 		ErrorCount = ErrorCount + 1
-		Ids(ErrorCount) = CurrentChar
+		InfixTokens(ErrorCount) = CurrentChar
 	End Sub
 
 	Private Sub UpdateBounds()
-		' After the pass, Mode counts parameters whose flag is 0.
-		Mode = GroupCount
+		' After the pass, FixedParameterCount counts parameters whose flag is 0.
+		FixedParameterCount = ParameterCount
 
-		For CharCode = 1 To GroupCount
-			If Baselines(CharCode) <> 0 Then
-				Baselines(CharCode) = 1
-				Mode = Mode - 1
-				If Means(CharCode) <= Samples(CharCode) Then
-					If Mode2 = 1 Then
+		For CharCode = 1 To ParameterCount
+			If ParameterStatus(CharCode) <> 0 Then
+				ParameterStatus(CharCode) = 1
+				FixedParameterCount = FixedParameterCount - 1
+				If ParameterValues(CharCode) <= LowerBounds(CharCode) Then
+					If ShowIterations = 1 Then
 						If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
 							WriteSummaryTable()
 						End If
-						ReportPrinter.WriteCell(Items(CharCode) + StringTable2.GetText(824062) + CStr(CSng(Means(CharCode))) + StringTable2.GetText(819697) + CStr(CSng(Samples(CharCode))), 0, HeData)
+						ReportPrinter.WriteCell(Items(CharCode) + StringTable2.GetText(824062) + CStr(CSng(ParameterValues(CharCode))) + StringTable2.GetText(819697) + CStr(CSng(LowerBounds(CharCode))), 0, HeData)
 					End If
-					Means(CharCode) = Samples(CharCode)
-					Baselines(CharCode) = -2
+					ParameterValues(CharCode) = LowerBounds(CharCode)
+					ParameterStatus(CharCode) = -2
 				End If
-				If Means(CharCode) >= Offsets(CharCode) Then
-					If Mode2 = 1 Then
+				If ParameterValues(CharCode) >= UpperBounds(CharCode) Then
+					If ShowIterations = 1 Then
 						If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
 							WriteSummaryTable()
 						End If
-						ReportPrinter.WriteCell(Items(CharCode) + StringTable2.GetText(824062) + CStr(CSng(Means(CharCode))) + StringTable2.GetText(819697) + CStr(CSng(Offsets(CharCode))), 0, HeData)
+						ReportPrinter.WriteCell(Items(CharCode) + StringTable2.GetText(824062) + CStr(CSng(ParameterValues(CharCode))) + StringTable2.GetText(819697) + CStr(CSng(UpperBounds(CharCode))), 0, HeData)
 					End If
 					' -2 means the lower bound was already hit. Reaching the upper bound as well
 					' fixes the parameter at flag 0.
-					If Baselines(CharCode) > -2 Then
-						Means(CharCode) = Offsets(CharCode)
-						Baselines(CharCode) = -1
+					If ParameterStatus(CharCode) > -2 Then
+						ParameterValues(CharCode) = UpperBounds(CharCode)
+						ParameterStatus(CharCode) = -1
 					Else
-						Baselines(CharCode) = 0
-						Mode = Mode + 1
-						If Mode2 = 1 Then
+						ParameterStatus(CharCode) = 0
+						FixedParameterCount = FixedParameterCount + 1
+						If ShowIterations = 1 Then
 							If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
 								WriteSummaryTable()
 							End If
-							ReportPrinter.WriteCell(StringTable2.GetText(824087) + Items(CharCode) + StringTable2.GetText(824120) + CStr(CSng(Offsets(CharCode))), 0, HeData)
+							ReportPrinter.WriteCell(StringTable2.GetText(824087) + Items(CharCode) + StringTable2.GetText(824120) + CStr(CSng(UpperBounds(CharCode))), 0, HeData)
 						End If
 					End If
 				End If
 			End If
 
-			Weights(CharCode) = Means(CharCode)
+			StepStartValues(CharCode) = ParameterValues(CharCode)
 		Next
 	End Sub
 End Class

@@ -4,65 +4,65 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Sub ComputeSeriesResult()
 		Dim transformCodes As String
 
-		' With ModeFlag = 1 no formula is evaluated and the predicted value is marked missing with
+		' With RowMissing = 1 no formula is evaluated and the predicted value is marked missing with
 		' -1.7E+308.
-		If ModeFlag = 1 Then
-			Extent = -1.7E+308
+		If RowMissing = 1 Then
+			PredictedValue = -1.7E+308
 			Exit Sub
 		End If
 
-		For ErrorCount = 1 To FontSize
-			LengthValue = Len(Captions(Indexes(ErrorCount)))
+		For ErrorCount = 1 To ParameterTokenCount
+			LengthValue = Len(PostfixTemplate(ParameterTokenPositions(ErrorCount)))
 			' The first character of the caption is dropped and the leading number of the rest
-			' picks the Means entry, so every caption needs at least one character before that
+			' picks the ParameterValues entry, so every caption needs at least one character before that
 			' number.
-			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(Captions(Indexes(ErrorCount)), LengthValue - 1)))
-			Labels2(Indexes(ErrorCount)) = Trim(Means(LengthValue))
+			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(PostfixTemplate(ParameterTokenPositions(ErrorCount)), LengthValue - 1)))
+			SubstitutedTokens(ParameterTokenPositions(ErrorCount)) = Trim(ParameterValues(LengthValue))
 		Next ErrorCount
 
-		For ErrorCount = 1 To Dpi
-			Codes(ErrorCount) = Labels2(ErrorCount)
+		For ErrorCount = 1 To PostfixLength
+			PostfixTokens(ErrorCount) = SubstitutedTokens(ErrorCount)
 		Next ErrorCount
 
 		Category = 1
 		Level = 1
-		LineCount = 0
+		VariableCursor = 0
 		ErrorCount = 1
 		transformCodes = Tolerances.Separator & ResourceStrings.GetString(524767)
-		' Codes is read as a stack program: simple variables and transformation codes push onto
-		' ResultSeries at Level, and the remaining codes go to Evaluate, so the final value sits
+		' PostfixTokens is read as a stack program: simple variables and transformation codes push onto
+		' ValueStack at Level, and the remaining codes go to Evaluate, so the final value sits
 		' at Level - 1.
-		Do While ErrorCount <= Dpi
-			CurrentToken = Codes(ErrorCount)
+		Do While ErrorCount <= PostfixLength
+			CurrentToken = PostfixTokens(ErrorCount)
 			CurrentPrefix = Strings.Left(CurrentToken, 1)
 			If CurrentPrefix = ResourceStrings.GetString(498776) Then
 				'This is a simple variable.
-				Caption = ResourceStrings.GetString(413405)
-				LineCount = LineCount + 1
-				' Simple variables take Buffer values strictly in order, so their order in Codes
-				' must match the order of Lengths.
-				ResultSeries(Level) = Buffer(LineCount)
+				TokenClass = ResourceStrings.GetString(413405)
+				VariableCursor = VariableCursor + 1
+				' Simple variables take VariableValues values strictly in order, so their order in PostfixTokens
+				' must match the order of VariableColumns.
+				ValueStack(Level) = VariableValues(VariableCursor)
 				Level = Level + 1
 			Else
 				'Is it a transformation variable?
 				If InStr(transformCodes, CurrentPrefix) > 0 Then
 					'It is a transformation variable. Set it to the
 					'transformation variable code.
-					Caption = ResourceStrings.GetString(513502)
-					ResultSeries(Level) = MathHelper.ParseLeadingNumber(CurrentToken)
+					TokenClass = ResourceStrings.GetString(513502)
+					ValueStack(Level) = MathHelper.ParseLeadingNumber(CurrentToken)
 					Level = Level + 1
 				Else
 					'Otherwise, check for group variables.
-					Caption = ResourceStrings.GetString(498253)
+					TokenClass = ResourceStrings.GetString(498253)
 					'Can it be found in the grouping variables?
-					EndIndex = InStr(Extension, Strings.Left(Codes(ErrorCount), 1))
+					EndIndex = InStr(OperatorChars, Strings.Left(PostfixTokens(ErrorCount), 1))
 					Evaluate()
 				End If
 			End If
 			ErrorCount = ErrorCount + 1
 		Loop
 
-		Extent = ResultSeries(Level - 1)
+		PredictedValue = ValueStack(Level - 1)
 
 
 	End Sub
@@ -79,40 +79,40 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			ExportHelpers.ApplyRowValues(CurrentIndex, ArgIndex, ArgumentArray, Cells, Anchor)
 			' Y is stored before the checks and is overwritten with the missing marker on any row
 			' that is rejected.
-			Minimums(CurrentIndex) = CDbl(Cells(ColumnIndex2))
+			ObservedValues(CurrentIndex) = CDbl(Cells(YColumn))
 			If Anchor > 0 Then
 				If ArgumentArray(ArgIndex).IsMissing Then
 					' With Anchor = 1 the row is flagged 2 but does not exit, so the prediction
-					' and residual computed below replace these markers. Minimums stays missing.
+					' and residual computed below replace these markers. ObservedValues stays missing.
 					If Anchor = 1 Then
 						RowState = 2
 						PreviousValue = -1.7E+308
-						Extent = -1.7E+308
+						PredictedValue = -1.7E+308
 						CurrentResidual = -1.7E+308
-						RawValues(CurrentIndex) = -1.7E+308
-						Minimums(CurrentIndex) = -1.7E+308
+						RowResiduals(CurrentIndex) = -1.7E+308
+						ObservedValues(CurrentIndex) = -1.7E+308
 					Else
 						RowState = 1
-						Extent = -1.7E+308
+						PredictedValue = -1.7E+308
 						PreviousValue = -1.7E+308
 						CurrentResidual = -1.7E+308
-						RawValues(CurrentIndex) = -1.7E+308
-						Minimums(CurrentIndex) = -1.7E+308
+						RowResiduals(CurrentIndex) = -1.7E+308
+						ObservedValues(CurrentIndex) = -1.7E+308
 						If IsCollecting <> 1 Then Exit Sub
-						MarkerArray(CurrentIndex) = -1.7E+308
+						PredictedValues(CurrentIndex) = -1.7E+308
 						Exit Sub
 					End If
 				Else
 					' When Anchor > 0, a row whose argument is present is excluded.
 					If IsCollecting = 1 Then
-						MarkerArray(CurrentIndex) = -1.7E+308
+						PredictedValues(CurrentIndex) = -1.7E+308
 					End If
 					RowState = 1
 					PreviousValue = -1.7E+308
-					Extent = -1.7E+308
+					PredictedValue = -1.7E+308
 					CurrentResidual = -1.7E+308
-					RawValues(CurrentIndex) = -1.7E+308
-					Minimums(CurrentIndex) = -1.7E+308
+					RowResiduals(CurrentIndex) = -1.7E+308
+					ObservedValues(CurrentIndex) = -1.7E+308
 					Exit Sub
 				End If
 			End If
@@ -121,78 +121,78 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 			'Excluded duplicate record.
 			RowState = 1
-			Extent = -1.7E+308
+			PredictedValue = -1.7E+308
 			PreviousValue = -1.7E+308
 			CurrentResidual = -1.7E+308
-			RawValues(CurrentIndex) = -1.7E+308
-			Minimums(CurrentIndex) = -1.7E+308
+			RowResiduals(CurrentIndex) = -1.7E+308
+			ObservedValues(CurrentIndex) = -1.7E+308
 			Exit Sub
 
 		End If
 
 		'Simple variables are read directly from the row. Other variables are formulas.
 
-		For ErrorCount = 1 To Mode3
-			' Buffer must be filled before the formula loop, which consumes it through LineCount.
-			Buffer(ErrorCount) = CDbl(Cells(Lengths(ErrorCount)))
+		For ErrorCount = 1 To VariableCount
+			' VariableValues must be filled before the formula loop, which consumes it through VariableCursor.
+			VariableValues(ErrorCount) = CDbl(Cells(VariableColumns(ErrorCount)))
 		Next ErrorCount
 
-		' Codes is reloaded every row so each row starts from the same formula.
-		For ErrorCount = 1 To Dpi
-			Codes(ErrorCount) = Labels2(ErrorCount)
+		' PostfixTokens is reloaded every row so each row starts from the same formula.
+		For ErrorCount = 1 To PostfixLength
+			PostfixTokens(ErrorCount) = SubstitutedTokens(ErrorCount)
 		Next ErrorCount
 
 		Category = 1
 		Level = 1
-		LineCount = 0
+		VariableCursor = 0
 		ErrorCount = 1
 		transformCodes = Tolerances.Separator & ResourceStrings.GetString(524767)
-		Do While ErrorCount <= Dpi
-			CurrentToken = Codes(ErrorCount)
+		Do While ErrorCount <= PostfixLength
+			CurrentToken = PostfixTokens(ErrorCount)
 			CurrentPrefix = Strings.Left(CurrentToken, 1)
 			If CurrentPrefix = ResourceStrings.GetString(498776) Then
 				'This is a simple variable.
-				Caption = ResourceStrings.GetString(413405)
-				LineCount = LineCount + 1
-				ResultSeries(Level) = Buffer(LineCount)
+				TokenClass = ResourceStrings.GetString(413405)
+				VariableCursor = VariableCursor + 1
+				ValueStack(Level) = VariableValues(VariableCursor)
 				Level = Level + 1
 			Else
 				'Is it a transformation variable?
 				If InStr(transformCodes, CurrentPrefix) > 0 Then
 					'It is a transformation variable. Set it to the
 					'transformation variable code.
-					Caption = ResourceStrings.GetString(513502)
-					ResultSeries(Level) = MathHelper.ParseLeadingNumber(CurrentToken)
+					TokenClass = ResourceStrings.GetString(513502)
+					ValueStack(Level) = MathHelper.ParseLeadingNumber(CurrentToken)
 					Level = Level + 1
 				Else
 					'Otherwise, check for group variables.
-					Caption = ResourceStrings.GetString(498253)
+					TokenClass = ResourceStrings.GetString(498253)
 					'Can it be found in the grouping variables?
-					EndIndex = InStr(Extension, Strings.Left(Codes(ErrorCount), 1))
+					EndIndex = InStr(OperatorChars, Strings.Left(PostfixTokens(ErrorCount), 1))
 					Evaluate()
 				End If
 			End If
 			ErrorCount = ErrorCount + 1
 		Loop
 
-		Extent = ResultSeries(Level - 1)
+		PredictedValue = ValueStack(Level - 1)
 
 		'Calculate the residual.
-		If Cells(ColumnIndex2) <> -1.7E+308 Then
+		If Cells(YColumn) <> -1.7E+308 Then
 			' For example, Y = 10 and a prediction of 7.5 give a residual of 2.5.
-			CurrentResidual = CDbl(Cells(ColumnIndex2) - Extent)
-			PreviousValue = Extent
-			RawValues(CurrentIndex) = CurrentResidual
+			CurrentResidual = CDbl(Cells(YColumn) - PredictedValue)
+			PreviousValue = PredictedValue
+			RowResiduals(CurrentIndex) = CurrentResidual
 		Else
 			'Missing Y
 			CurrentResidual = -1.7E+308
 			PreviousValue = -1.7E+308
-			RawValues(CurrentIndex) = -1.7E+308
+			RowResiduals(CurrentIndex) = -1.7E+308
 		End If
 
 		' The prediction is recorded even when Y is missing.
 		If IsCollecting = 1 Then
-			MarkerArray(CurrentIndex) = Extent
+			PredictedValues(CurrentIndex) = PredictedValue
 		End If
 
 	End Sub
@@ -217,36 +217,36 @@ Partial Friend NotInheritable Class ActiveSetSolver
 					AppHelpers.Tick()
 				End If
 
-				' ComputeCorrelation runs only when a band column is written, so Perimeter and
-				' Area are stale otherwise.
-				If Stride > 0 Or LowerWindowCount > 0 Then
+				' ComputePredictionSE runs only when a band column is written, so UpperLimit and
+				' LowerLimit are stale otherwise.
+				If UpperLimitColumn > 0 Or LowerLimitColumn > 0 Then
 					'We need the forecast, lower and upper values to calculate.
-					ComputeCorrelation()
+					ComputePredictionSE()
 					If CenterValue <> -1.7E+308 Then
-						' For example, a center of 10, BottomMargin 2 and Left 1.5 give an upper
+						' For example, a center of 10, CriticalT 2 and PredictionSE 1.5 give an upper
 						' band of 13 and a lower band of 7.
-						Perimeter = CenterValue + BottomMargin * Left
-						Area = CenterValue - BottomMargin * Left
+						UpperLimit = CenterValue + CriticalT * PredictionSE
+						LowerLimit = CenterValue - CriticalT * PredictionSE
 					Else
-						Perimeter = -1.7E+308
-						Area = -1.7E+308
+						UpperLimit = -1.7E+308
+						LowerLimit = -1.7E+308
 					End If
 				End If
 
-				If Stride > 0 Then
-					ExportHelpers.SetCellValue(Perimeter, CurrentIndex, Stride)
+				If UpperLimitColumn > 0 Then
+					ExportHelpers.SetCellValue(UpperLimit, CurrentIndex, UpperLimitColumn)
 				End If
 
-				If LowerWindowCount > 0 Then
-					ExportHelpers.SetCellValue(Area, CurrentIndex, LowerWindowCount)
+				If LowerLimitColumn > 0 Then
+					ExportHelpers.SetCellValue(LowerLimit, CurrentIndex, LowerLimitColumn)
 				End If
 
-				If BandCount > 0 Then
-					ExportHelpers.SetCellValue(RawValues(CurrentIndex), CurrentIndex, BandCount)
+				If ResidualColumn > 0 Then
+					ExportHelpers.SetCellValue(RowResiduals(CurrentIndex), CurrentIndex, ResidualColumn)
 				End If
 
-				If Cycle > 0 Then
-					ExportHelpers.SetCellValue(MarkerArray(CurrentIndex), CurrentIndex, Cycle)
+				If PredictedColumn > 0 Then
+					ExportHelpers.SetCellValue(PredictedValues(CurrentIndex), CurrentIndex, PredictedColumn)
 				End If
 
 			Next CurrentIndex
@@ -257,10 +257,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 	Private Sub ParseLabels()
 
-		For ErrorCount = 1 To FontSize
-			LengthValue = Len(Captions(Indexes(ErrorCount)))
-			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(Captions(Indexes(ErrorCount)), LengthValue - 1)))
-			Labels2(Indexes(ErrorCount)) = Trim(Means(LengthValue))
+		For ErrorCount = 1 To ParameterTokenCount
+			LengthValue = Len(PostfixTemplate(ParameterTokenPositions(ErrorCount)))
+			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(PostfixTemplate(ParameterTokenPositions(ErrorCount)), LengthValue - 1)))
+			SubstitutedTokens(ParameterTokenPositions(ErrorCount)) = Trim(ParameterValues(LengthValue))
 
 		Next ErrorCount
 
@@ -269,14 +269,14 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	Private Sub ComputeSummary()
 
 
-		RangeEnd = 0.0
-		Columns = 0
+		ResidualSS = 0.0
+		DecompositionFailed = 0
 		ParseLabels()
 
-		FirstCode = 0
+		UsedRowCount = 0
 		SumOfSquares = 0.0#
-		RightMargin = 0.0#
-		' This setting makes ProcessRow fill MarkerArray during this pass. It is cleared
+		SumY = 0.0#
+		' This setting makes ProcessRow fill PredictedValues during this pass. It is cleared
 		' afterwards.
 		IsCollecting = 1
 
@@ -292,14 +292,14 @@ Partial Friend NotInheritable Class ActiveSetSolver
 			'If everything is OK, add the residual and the Y value to the sums.
 			If RowState = 0 And Math.Abs(CurrentResidual) <> Ratio Then
 
-				FirstCode = FirstCode + 1
+				UsedRowCount = UsedRowCount + 1
 
-				RangeEnd = RangeEnd + CurrentResidual * CurrentResidual
+				ResidualSS = ResidualSS + CurrentResidual * CurrentResidual
 
-				RightMargin = CDbl(RightMargin + Cells(ColumnIndex2))
+				SumY = CDbl(SumY + Cells(YColumn))
 
 
-				SumOfSquares = CDbl(SumOfSquares + Cells(ColumnIndex2) * Cells(ColumnIndex2))
+				SumOfSquares = CDbl(SumOfSquares + Cells(YColumn) * Cells(YColumn))
 
 			End If
 		Next CurrentIndex
@@ -307,11 +307,11 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 		IsCollecting = 0
 		' This is the corrected sum of squares, Σy² − (Σy)²/n. For y = 1, 2, 3 it gives 14 − 36/3
-		' = 2. With no valid rows, BaseCount keeps its previous value and no division by zero
+		' = 2. With no valid rows, CorrectedTotalSS keeps its previous value and no division by zero
 		' happens.
-		If FirstCode > 0 Then
+		If UsedRowCount > 0 Then
 			'Corrected sum of squares.
-			BaseCount = SumOfSquares - RightMargin * RightMargin / FirstCode
+			CorrectedTotalSS = SumOfSquares - SumY * SumY / UsedRowCount
 
 
 		End If

@@ -5,37 +5,37 @@ Partial Friend NotInheritable Class ActiveSetSolver
         'create space and assign constants
         ThirdCode = 10
 
-        ' Size of a packed symmetric matrix; GroupCount 3 gives 6. Arrays are used from index 1.
-        SecondCode = CInt(GroupCount * (GroupCount + 1) / 2)
+        ' Size of a packed symmetric matrix; ParameterCount 3 gives 6. Arrays are used from index 1.
+        PackedSize = CInt(ParameterCount * (ParameterCount + 1) / 2)
 
-        Errors = New Double(SecondCode) {}
-        Forecasts = New Double(SecondCode) {}
+        WorkMatrix = New Double(PackedSize) {}
+        NormalMatrix = New Double(PackedSize) {}
 
-        Targets = New Double(GroupCount) {}
-        Residuals = New Double(GroupCount) {}
-        Multipliers = New Double(GroupCount) {}
+        SolveVector = New Double(ParameterCount) {}
+        Residuals = New Double(ParameterCount) {}
+        Multipliers = New Double(ParameterCount) {}
 
         ComputeSummary()
 
-        If FirstCode < GroupCount Then
+        If UsedRowCount < ParameterCount Then
             Message = ReportSettings.Messages(588)
             Return
         End If
 
 NextIteration:
 
-        Gain = Decay * Gain / Damping
+        MarquardtLambda = Decay * MarquardtLambda / Damping
 
         AppHelpers.Tick()
 
         ' Keep the last objective so the trial point can be compared with it.
-        RangeStart = RangeEnd
+        PreviousResidualSS = ResidualSS
 
         WriteResultTable()
 
-        Residuals = New Double(GroupCount) {}
+        Residuals = New Double(ParameterCount) {}
 
-        Errors = New Double(SecondCode) {}
+        WorkMatrix = New Double(PackedSize) {}
 
         ParseLabels()
 
@@ -50,50 +50,50 @@ NextIteration:
             ProcessRow()
         Next
 
-        Threshold = ThirdCode * Math.Sqrt(Radius)
+        RelativeStep = ThirdCode * Math.Sqrt(Radius)
         For CurrentIndex = 1 To LastIndex
             If CurrentIndex Mod 1000 = 0 Then
                 AppHelpers.Tick()
                 RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentIndex))
             End If
-            Intercept = RawValues(CurrentIndex)
+            UnperturbedResidual = RowResiduals(CurrentIndex)
 
-            For Phase = 1 To GroupCount
-                If Baselines(Phase) <> 0.0 Then
-                    Slope = Means(Phase)
+            For PerturbedIndex = 1 To ParameterCount
+                If ParameterStatus(PerturbedIndex) <> 0.0 Then
+                    UnperturbedParameter = ParameterValues(PerturbedIndex)
 
-                    ' The step grows with the parameter's size: Threshold 0.001 and Slope 2 give
+                    ' The step grows with the parameter's size: RelativeStep 0.001 and UnperturbedParameter 2 give
                     ' 0.001*2.001=0.002001.
-                    Bias = Threshold * (Math.Abs(Slope) + Threshold)
+                    DifferenceStep = RelativeStep * (Math.Abs(UnperturbedParameter) + RelativeStep)
 
-                    Means(Phase) = Means(Phase) + Bias
+                    ParameterValues(PerturbedIndex) = ParameterValues(PerturbedIndex) + DifferenceStep
 
                     ParseLabels()
                     ProcessRow()
 
-                    If RawValues(CurrentIndex) <> -1.7E+308 And Math.Abs(Intercept) <> Ratio Then
+                    If RowResiduals(CurrentIndex) <> -1.7E+308 And Math.Abs(UnperturbedResidual) <> Ratio Then
                         ' Forward-difference slope of this row with respect to the parameter; rows
                         ' marked -1.7E+308 or with magnitude Ratio keep the earlier value.
-                        Multipliers(Phase) = (Intercept - CurrentResidual) / Bias
+                        Multipliers(PerturbedIndex) = (UnperturbedResidual - CurrentResidual) / DifferenceStep
                     End If
                     ' Restore the parameter before the next one is perturbed.
-                    Means(Phase) = Slope
+                    ParameterValues(PerturbedIndex) = UnperturbedParameter
                 End If
             Next
 
             ' ProcessRow overwrote this row's value, so put back the unperturbed one.
-            CurrentResidual = Intercept
-            RawValues(CurrentIndex) = Intercept
+            CurrentResidual = UnperturbedResidual
+            RowResiduals(CurrentIndex) = UnperturbedResidual
 
-            If Math.Abs(RawValues(CurrentIndex)) <> Ratio Then
-                For CharCode = 1 To GroupCount
+            If Math.Abs(RowResiduals(CurrentIndex)) <> Ratio Then
+                For CharCode = 1 To ParameterCount
                     Residuals(CharCode) = Residuals(CharCode) - Multipliers(CharCode) * CurrentResidual
                     ' Row CharCode of the packed lower triangle starts after
                     ' CharCode(CharCode-1)/2 entries; for CharCode 3 it fills entries 4 to 6.
-                    SampleCount = CInt(CharCode * (CharCode - 1) / 2)
+                    PackedOffset = CInt(CharCode * (CharCode - 1) / 2)
 
                     For Version = 1 To CharCode
-                        Errors(SampleCount + Version) = Errors(SampleCount + Version) + Multipliers(CharCode) * Multipliers(Version)
+                        WorkMatrix(PackedOffset + Version) = WorkMatrix(PackedOffset + Version) + Multipliers(CharCode) * Multipliers(Version)
                     Next
                 Next
             End If
@@ -101,31 +101,31 @@ NextIteration:
 
         AppHelpers.Tick()
 
-        ColorIndex += 1
+        IterationCount += 1
 
-        RichTextHelper.AppendNote(Panel.RichTextBox_Notes, ReportSettings.Messages(589) & StringTable2.GetText(50052) & CStr(ColorIndex))
+        RichTextHelper.AppendNote(Panel.RichTextBox_Notes, ReportSettings.Messages(589) & StringTable2.GetText(50052) & CStr(IterationCount))
 
         AppHelpers.Tick()
 
         'set up the variables
-        For CharCode = 1 To SecondCode
-            ' Keep an undamped copy so a failed trial can rebuild with a larger Gain without
+        For CharCode = 1 To PackedSize
+            ' Keep an undamped copy so a failed trial can rebuild with a larger MarquardtLambda without
             ' repeating the row passes.
-            Forecasts(CharCode) = Errors(CharCode)
+            NormalMatrix(CharCode) = WorkMatrix(CharCode)
         Next
 
-        For CharCode = 1 To GroupCount
-            Weights(CharCode) = Means(CharCode)
+        For CharCode = 1 To ParameterCount
+            StepStartValues(CharCode) = ParameterValues(CharCode)
         Next
 
-        For CharCode = 1 To GroupCount
-            ' A negative Baselines marks a parameter held at a bound (-2 upper, -1 lower). With
+        For CharCode = 1 To ParameterCount
+            ' A negative ParameterStatus marks a parameter held at a bound (-2 upper, -1 lower). With
             ' the +1.5 offset, -2 releases it when Residuals is negative and -1 when it is
             ' positive; otherwise its Residuals entry is zeroed so it stays put.
-            If Baselines(CharCode) < 0.0 Then
-                If (Baselines(CharCode) + 1.5) * Residuals(CharCode) > 0.0 Then
-                    Baselines(CharCode) = 1.0
-                    If Mode2 = 1 Then
+            If ParameterStatus(CharCode) < 0.0 Then
+                If (ParameterStatus(CharCode) + 1.5) * Residuals(CharCode) > 0.0 Then
+                    ParameterStatus(CharCode) = 1.0
+                    If ShowIterations = 1 Then
                         If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                             WriteSummaryTable()
                         End If
@@ -141,95 +141,95 @@ NextIteration:
 RebuildMatrix:
         AppHelpers.Tick()
 
-        For CharCode = 1 To GroupCount
+        For CharCode = 1 To ParameterCount
             ' Diagonal position in the packed layout; CharCode 3 gives 6.
-            SampleCount = CInt(CharCode * (CharCode + 1) / 2)
-            ' Damp only the diagonal: for example Forecasts 4, Gain 0.5, Smoothing 1 gives
+            PackedOffset = CInt(CharCode * (CharCode + 1) / 2)
+            ' Damp only the diagonal: for example NormalMatrix 4, MarquardtLambda 0.5, Smoothing 1 gives
             ' 4*1.5+0.5=6.5.
-            Errors(SampleCount) = Forecasts(SampleCount) * (1 + Gain) + Smoothing * Gain
-            Targets(CharCode) = -Residuals(CharCode)
+            WorkMatrix(PackedOffset) = NormalMatrix(PackedOffset) * (1 + MarquardtLambda) + Smoothing * MarquardtLambda
+            SolveVector(CharCode) = -Residuals(CharCode)
 
             If CharCode > 1 Then
                 Rows = CharCode - 1
                 For ColumnIndex = 1 To Rows
                     ' Off-diagonal terms are copied undamped, so each retry starts from the same
-                    ' Forecasts.
-                    Errors(SampleCount - ColumnIndex) = Forecasts(SampleCount - ColumnIndex)
+                    ' NormalMatrix.
+                    WorkMatrix(PackedOffset - ColumnIndex) = NormalMatrix(PackedOffset - ColumnIndex)
                 Next
             End If
         Next
 
-        Columns = 0
-        CurveFitMath.CholeskyDecompose(GroupCount, Columns, Height, Baselines, Errors)
+        DecompositionFailed = 0
+        CurveFitMath.CholeskyDecompose(ParameterCount, DecompositionFailed, Height, ParameterStatus, WorkMatrix)
 
         AppHelpers.Tick()
 
-        ' A failed decomposition falls through to a larger Gain and another try.
-        If Columns <> 0 Then
-            If Mode2 = 1 Then
+        ' A failed decomposition falls through to a larger MarquardtLambda and another try.
+        If DecompositionFailed <> 0 Then
+            If ShowIterations = 1 Then
                 If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                     WriteSummaryTable()
                 End If
                 ReportPrinter.WriteCell(Labels(48), 0, HeData)
             End If
         Else
-            CurveFitMath.CholeskySolve(GroupCount, SecondCode, Height, Baselines, Errors, Targets)
+            CurveFitMath.CholeskySolve(ParameterCount, PackedSize, Height, ParameterStatus, WorkMatrix, SolveVector)
             AppHelpers.Tick()
 
-            Width = 0.0
-            For CharCode = 1 To GroupCount
-                ' Only free parameters (Baselines = 1) take a step.
-                If Baselines(CharCode) <> 1 Then
-                    Targets(CharCode) = 0.0
+            GradientProjection = 0.0
+            For CharCode = 1 To ParameterCount
+                ' Only free parameters (ParameterStatus = 1) take a step.
+                If ParameterStatus(CharCode) <> 1 Then
+                    SolveVector(CharCode) = 0.0
                 End If
-                Width += Residuals(CharCode) * Targets(CharCode) 'projection onto gradient vector
+                GradientProjection += Residuals(CharCode) * SolveVector(CharCode) 'projection onto gradient vector
             Next
 
-            ' A positive projection skips the step and goes on to raise Gain.
-            If Width <= 0.0 Then
-                Ordinate = 1.0
-                YPosition = Ordinate
+            ' A positive projection skips the step and goes on to raise MarquardtLambda.
+            If GradientProjection <= 0.0 Then
+                FullStep = 1.0
+                StepFraction = FullStep
 
-                ' Shrink the step fraction YPosition to the nearest bound any moving parameter
-                ' would reach, so Means never leaves its limits.
-                For CharCode = 1 To GroupCount
-                    If Targets(CharCode) < 0.0 Then
-                        XPosition = (Samples(CharCode) - Weights(CharCode)) / Targets(CharCode) 'dist from UB
-                    ElseIf Targets(CharCode) > 0.0 Then
-                        XPosition = (Offsets(CharCode) - Weights(CharCode)) / Targets(CharCode) 'dist from LB
+                ' Shrink the step fraction StepFraction to the nearest bound any moving parameter
+                ' would reach, so ParameterValues never leaves its limits.
+                For CharCode = 1 To ParameterCount
+                    If SolveVector(CharCode) < 0.0 Then
+                        BoundStepFraction = (LowerBounds(CharCode) - StepStartValues(CharCode)) / SolveVector(CharCode) 'dist from UB
+                    ElseIf SolveVector(CharCode) > 0.0 Then
+                        BoundStepFraction = (UpperBounds(CharCode) - StepStartValues(CharCode)) / SolveVector(CharCode) 'dist from LB
                     End If
-                    If Targets(CharCode) <> 0.0 AndAlso YPosition >= XPosition Then 'We WANT >= to safely force elimination
-                        YPosition = XPosition
+                    If SolveVector(CharCode) <> 0.0 AndAlso StepFraction >= BoundStepFraction Then 'We WANT >= to safely force elimination
+                        StepFraction = BoundStepFraction
                     End If
                 Next
 
-                If YPosition < Ordinate Then
-                    If Mode2 = 1 Then
+                If StepFraction < FullStep Then
+                    If ShowIterations = 1 Then
                         If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                             WriteSummaryTable()
                         End If
 
-                        ReportPrinter.WriteCell(StringTable2.GetText(824190) & CStr(CSng(YPosition)) & StringTable2.GetText(824231), 0, HeData)
+                        ReportPrinter.WriteCell(StringTable2.GetText(824190) & CStr(CSng(StepFraction)) & StringTable2.GetText(824231), 0, HeData)
                     End If
                 End If
 
-                SectionIndex = 0
-                For CharCode = 1 To GroupCount
-                    If Baselines(CharCode) <> 0.0 Then
-                        Means(CharCode) = Weights(CharCode) + YPosition * Targets(CharCode)
+                UnmovedCount = 0
+                For CharCode = 1 To ParameterCount
+                    If ParameterStatus(CharCode) <> 0.0 Then
+                        ParameterValues(CharCode) = StepStartValues(CharCode) + StepFraction * SolveVector(CharCode)
                         ' Comparing in single precision after adding ThirdCode treats a move too
                         ' small to show at that size as no move; such a parameter is reset to its
                         ' base value and counted.
-                        If CSng(Means(CharCode)) + ThirdCode = CSng(Weights(CharCode)) + ThirdCode Then
-                            Means(CharCode) = Weights(CharCode)
-                            SectionIndex += 1
+                        If CSng(ParameterValues(CharCode)) + ThirdCode = CSng(StepStartValues(CharCode)) + ThirdCode Then
+                            ParameterValues(CharCode) = StepStartValues(CharCode)
+                            UnmovedCount += 1
                         End If
                     End If
                 Next
 
                 ' Enough parameters stopped moving, so the fit has converged.
-                If SectionIndex = GroupCount - Mode Then
-                    If Mode2 = 1 Then
+                If UnmovedCount = ParameterCount - FixedParameterCount Then
+                    If ShowIterations = 1 Then
                         If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount - 1 Then
                             WriteSummaryTable()
                         End If
@@ -237,14 +237,14 @@ RebuildMatrix:
                         ReportPrinter.WriteCell(Labels(22), 0, HeData)
                         ReportPrinter.Commit(HeData)
                     End If
-                    ColorIndex -= 1
+                    IterationCount -= 1
                     Return
                 End If
 
-                ' Stop once the iteration count passes Marker.
-                If ColorIndex > Marker Then
-                    ColorIndex -= 1
-                    If Mode2 <> 1 Then
+                ' Stop once the iteration count passes MaxIterations.
+                If IterationCount > MaxIterations Then
+                    IterationCount -= 1
+                    If ShowIterations <> 1 Then
                         Return
                     End If
                     If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount - 1 Then
@@ -257,35 +257,35 @@ RebuildMatrix:
 
                 ComputeSummary()
 
-                If Columns <> 0 Then
+                If DecompositionFailed <> 0 Then
                     Message = ReportSettings.Messages(590)
                     Return
                 End If
 
                 ' The objective improved: pin parameters now within Radius of a limit and start a
                 ' new outer iteration.
-                If RangeEnd < RangeStart Then
-                    For CharCode = 1 To GroupCount
-                        If Baselines(CharCode) > 0.0 Then
-                            If Means(CharCode) - Samples(CharCode) <= Radius * (Math.Abs(Samples(CharCode)) + Radius) Then
-                                If Mode2 = 1 Then
+                If ResidualSS < PreviousResidualSS Then
+                    For CharCode = 1 To ParameterCount
+                        If ParameterStatus(CharCode) > 0.0 Then
+                            If ParameterValues(CharCode) - LowerBounds(CharCode) <= Radius * (Math.Abs(LowerBounds(CharCode)) + Radius) Then
+                                If ShowIterations = 1 Then
                                     If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                                         WriteSummaryTable()
                                     End If
 
                                     ReportPrinter.WriteCell(Labels(24) & StringTable2.GetText(50052) & Items(CharCode), 0, HeData)
                                 End If
-                                Baselines(CharCode) = -2.0
+                                ParameterStatus(CharCode) = -2.0
                             End If
-                            If Offsets(CharCode) - Means(CharCode) <= Radius * (Math.Abs(Offsets(CharCode)) + Radius) Then
-                                If Mode2 = 1 Then
+                            If UpperBounds(CharCode) - ParameterValues(CharCode) <= Radius * (Math.Abs(UpperBounds(CharCode)) + Radius) Then
+                                If ShowIterations = 1 Then
                                     If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
                                         WriteSummaryTable()
                                     End If
 
                                     ReportPrinter.WriteCell(Labels(25) & StringTable2.GetText(50052) & Items(CharCode), 0, HeData)
                                 End If
-                                Baselines(CharCode) = -1.0
+                                ParameterStatus(CharCode) = -1.0
                             End If
                         End If
                     Next
@@ -295,11 +295,11 @@ RebuildMatrix:
             End If
         End If
 
-        Gain *= Damping
+        MarquardtLambda *= Damping
 
-        ' A Gain of zero could never grow by multiplying, so restart it at Radius.
-        If Gain <= 0.0 Then
-            Gain = Radius
+        ' A MarquardtLambda of zero could never grow by multiplying, so restart it at Radius.
+        If MarquardtLambda <= 0.0 Then
+            MarquardtLambda = Radius
         End If
 
         GoTo RebuildMatrix

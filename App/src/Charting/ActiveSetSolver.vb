@@ -6,92 +6,92 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private NullMarker As Double
     Private SecondLast As Double
     Private Last As Double
-    Private Minimum As Double
-    Private Maximum As Double
-    Private Average As Double
+    Private RSquared As Double
+    Private CorrectedModelSS As Double
+    Private MeanSS As Double
     Private ItemCount2 As Integer
-    Private RowIndex As Integer
-    Private ShowInterval As Double
-    Private StdDev As Double
+    Private HeaderPrinted As Integer
+    Private ResidualDF As Double
+    Private SEProduct As Double
     Private ColumnCount As Integer
-    Private Offset As Double
+    Private ResidualVariance As Double
     Private Scale As Double
-    Private PageNumber As Integer
-    Private BaseCount As Double
-    Private RightMargin As Double
+    Private PackedIndex As Integer
+    Private CorrectedTotalSS As Double
+    Private SumY As Double
     Private SumOfSquares As Double
-    Private BottomMargin As Double
+    Private CriticalT As Double
     Private GroupIndex As Integer
     Private PreviousValue As Double
     Private RowState As Integer
     Private EndIndex As Integer
-    Private LineCount As Integer
-    Private SectionIndex As Integer
-    Private XPosition As Double
-    Private YPosition As Double
-    Private Width As Double
+    Private VariableCursor As Integer
+    Private UnmovedCount As Integer
+    Private BoundStepFraction As Double
+    Private StepFraction As Double
+    Private GradientProjection As Double
     Private Height As Double
-    Private Columns As Integer
+    Private DecompositionFailed As Integer
     Private Rows As Integer
-    Private SampleCount As Integer
+    Private PackedOffset As Integer
     Private CurrentResidual As Double
-    Private Slope As Double
-    Private Phase As Integer
-    Private Intercept As Double
+    Private UnperturbedParameter As Double
+    Private PerturbedIndex As Integer
+    Private UnperturbedResidual As Double
     Private IsCollecting As Integer
-    Private RangeStart As Double
-    Private RangeEnd As Double
-    Private FirstCode As Integer
-    Private SecondCode As Integer
+    Private PreviousResidualSS As Double
+    Private ResidualSS As Double
+    Private UsedRowCount As Integer
+    Private PackedSize As Integer
     Private ThirdCode As Integer
-    Private Mode As Integer
+    Private FixedParameterCount As Integer
     Private Flags As Integer
-    Private Title As String
+    Private NextChar As String
     Private Pass As Integer
-    Private Status As Integer
-    Private Footer As String
-    Private Kind As Integer
+    Private TokenPrecedence As Integer
+    Private TopOperator As String
+    Private StackTop As Integer
     Private Level As Integer
     Private Index As Integer
     Private Category As Integer
-    Private Caption As String
+    Private TokenClass As String
     Private CurrentPrefix As String
     Private CurrentToken As String
-    Private [Option] As Integer
+    Private TokenCount As Integer
     Private Format As String
     Private CurrentLength As Integer
     Private MaxLength As Integer
     Private ItemLength As Integer
     Private LongestItem As Integer
     Private CurrentChar As String
-    Private Depth As Integer
+    Private CharPosition As Integer
     Private InputLength As Integer
     Private Prefix As String
     Private Suffix As String
-    Private Left As Double
-    Private Top As Double
-    Private Repeat As Integer
-    Private Gap As Double
+    Private PredictionSE As Double
+    Private ResidualSD As Double
+    Private OtherParamIndex As Integer
+    Private VarianceFactor As Double
     Private Ratio As Double
-    Private Bias As Double
-    Private Threshold As Double
-    Private Delta As Double
+    Private DifferenceStep As Double
+    Private RelativeStep As Double
+    Private UnperturbedValue As Double
     Private CenterValue As Double
-    Private Extent As Double
-    Private PosX As Integer
-    Private ModeFlag As Integer
+    Private PredictedValue As Double
+    Private ParamIndex As Integer
+    Private RowMissing As Integer
     Private Anchor As Integer
-    Private Alignment As Integer
-    Private Border As Integer
-    Private Padding As Integer
-    Private Spacing As Integer
-    Private HeaderRows As Integer
+    Private VariableColumn As Integer
+    Private DistinctVariableCount As Integer
+    Private VariableLastRow As Integer
+    Private LastRow As Integer
+    Private LastDataRow As Integer
     Private ErrorCount As Integer
-    Private FontSize As Integer
-    Private Dpi As Integer
+    Private ParameterTokenCount As Integer
+    Private PostfixLength As Integer
     Private DateText As String
     Private Version As Integer
-    Private Revision As Integer
+    Private PointCount As Integer
     Private Author As String
     Private Company As String
     Private ArgIndex As Integer
@@ -102,13 +102,13 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private CellLabel As String
     Private RowCount As Integer
     Private Dimension As Integer
-    Private Section As Integer
-    Private Ordinate As Double
-    Private ColorIndex As Integer
+    Private ResidualPlotKind As Integer
+    Private FullStep As Double
+    Private IterationCount As Integer
     Private LastIndex As Integer
-    Private Caption2 As String
-    Private HeaderText As String
-    Private Lines As Integer
+    Private FittedModelText As String
+    Private ModelText As String
+    Private AlreadyListed As Integer
     Private Print As Integer
     Private Cursor As Integer
     Private Group As Integer
@@ -118,42 +118,42 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Source As String
     Private CharCode As Integer
     Private Batch As Integer
-    Private GroupCount As Integer
+    Private ParameterCount As Integer
     Private MinWidth As Integer
     Private Channel As Integer
-    Private Stride As Integer
-    Private LowerWindowCount As Integer
-    Private BandCount As Integer
-    Private Cycle As Integer
+    Private UpperLimitColumn As Integer
+    Private LowerLimitColumn As Integer
+    Private ResidualColumn As Integer
+    Private PredictedColumn As Integer
     Private Heading As String
-    Private Coefficient As Double
+    Private Alpha As Double
     Private Lower As Integer
     Private Upper As Integer
     Private Direction As Integer
     Private Pivot As Integer
-    Private Reference As Integer
-    Private Sequence As Integer
-    Private Mode2 As Integer
-    Private Marker As Integer
+    Private ShowPredictedValues As Integer
+    Private ShowCorrelationMatrix As Integer
+    Private ShowIterations As Integer
+    Private MaxIterations As Integer
     Private Message As String
     Private Smoothing As Double
     Private Decay As Double
     Private Damping As Double
-    Private Gain As Double
+    Private MarquardtLambda As Double
     Private Suffix2 As String
     Private OutputPrefix As String
-    Private ColumnIndex2 As Integer
+    Private YColumn As Integer
     Private Ceiling As Double
     Private Alignment2 As Integer
     Private ColumnSpan As Integer
-    Private ItemCount As Integer
+    Private FunctionCount As Integer
     Private Dataset As String
     Private ColumnIndex As Integer
     Private ColumnCursor As Integer
     Private Path As String
-    Private Extension As String
+    Private OperatorChars As String
     Private Precedence As Integer
-    Private Mode3 As Integer
+    Private VariableCount As Integer
     Private Opacity As Integer
     Private Radius As Double
     Private HeData As PlotData.HeType
@@ -168,56 +168,56 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Private Labels As String()
     Private Cells As Object()
     Private Xs As Double()
-    Private MarkerArray As Double()
+    Private PredictedValues As Double()
     Private Zs As Double()
-    Private RawValues As Double()
+    Private RowResiduals As Double()
     Private PlotMaker As PlotData.ScatPlotMakeType
     Private Entries As PlotData.VariableInfo()
     Private Panel As BRAVATRO.PanelFrm
     Private SortOrder As Integer()
     Private Headers As String()
-    Private Area As Double
-    Private Perimeter As Double
-    Private Payload As Object()
-    Private Extras As Object()
-    Private Sheets As Object()
-    Private Matrix As Double(,)
-    Private Grid As Double(,)
+    Private LowerLimit As Double
+    Private UpperLimit As Double
+    Private HeaderItems As Object()
+    Private IterationValues As Object()
+    Private ConfidenceLimits As Object()
+    Private CorrelationMatrix As Double(,)
+    Private InverseNormalMatrix As Double(,)
     Private Titles As String()
     Private Items As String()
-    Private Samples As Double()
-    Private Captions As String()
-    Private Means As Double()
-    Private Weights As Double()
-    Private Baselines As Double()
-    Private Errors As Double()
-    Private Forecasts As Double()
-    Private Targets As Double()
+    Private LowerBounds As Double()
+    Private PostfixTemplate As String()
+    Private ParameterValues As Double()
+    Private StepStartValues As Double()
+    Private ParameterStatus As Double()
+    Private WorkMatrix As Double()
+    Private NormalMatrix As Double()
+    Private SolveVector As Double()
     Private Residuals As Double()
     Private Multipliers As Double()
-    Private Offsets As Double()
-    Private Indexes As Integer()
-    Private Ordinals As Integer()
-    Private Labels2 As String()
-    Private Counts As Integer()
-    Private Descriptions As String()
-    Private Aliases As String()
-    Private ResultSeries As Double()
-    Private Keys As String()
-    Private Codes As String()
-    Private Ids As String()
-    Private Buffer As Double()
+    Private UpperBounds As Double()
+    Private ParameterTokenPositions As Integer()
+    Private DistinctVariables As Integer()
+    Private SubstitutedTokens As String()
+    Private Precedences As Integer()
+    Private FunctionNames As String()
+    Private FunctionCodes As String()
+    Private ValueStack As Double()
+    Private OperatorStack As String()
+    Private PostfixTokens As String()
+    Private InfixTokens As String()
+    Private VariableValues As Double()
     Private Positions As Integer()
-    Private Lengths As Integer()
+    Private VariableColumns As Integer()
     Private RowLabels As String()
     Private ColumnLabels As String()
-    Private Minimums As Double()
+    Private ObservedValues As Double()
     Private ValidValues As Double()
 
 #Region " Private Subroutines "
 
     ''' <summary>
-    ''' Checks the last two entries of ResultSeries for the missing-value marker -1.7E+308. If Level
+    ''' Checks the last two entries of ValueStack for the missing-value marker -1.7E+308. If Level
     ''' is below 2, only Message is set and Level, SentinelFlag and NullMarker are left unchanged.
     ''' </summary>
     Private Sub CheckTrailingSentinels()
@@ -227,9 +227,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
             Exit Sub
         Else
             ' The entries read are at indexes Level - 1 and Level - 2, so with Level = 5 they are
-            ' ResultSeries(4) and ResultSeries(3).
-            Last = ResultSeries(Level - 1)
-            SecondLast = ResultSeries(Level - 2)
+            ' ValueStack(4) and ValueStack(3).
+            Last = ValueStack(Level - 1)
+            SecondLast = ValueStack(Level - 2)
             ' SentinelFlag is 1 when either entry is missing, not only when both are.
             If (Last = -1.7E+308 Or SecondLast = -1.7E+308) Then
                 SentinelFlag = 1
@@ -248,25 +248,25 @@ Partial Friend NotInheritable Class ActiveSetSolver
     End Sub
 
     ''' <summary>
-    ''' Replaces each wrapped row label in Caption2 with its mean, wrapped by the same two texts.
-    ''' Arrays are read from index 1 to GroupCount. When GroupCount is 0, Caption2 is unchanged.
+    ''' Replaces each wrapped row label in FittedModelText with its mean, wrapped by the same two texts.
+    ''' Arrays are read from index 1 to ParameterCount. When ParameterCount is 0, FittedModelText is unchanged.
     ''' </summary>
     Private Sub BuildLabelRows()
-        For ColumnIndex = 1 To GroupCount
+        For ColumnIndex = 1 To ParameterCount
             CellLabel = StringTable2.GetText(37187) & RowLabels(ColumnIndex) & StringTable2.GetText(36886)
             ' With Alignment2 = 2 the mean is cut to single precision before it is turned into
             ' text, so 1/3 appears as 0.3333333 rather than 0.333333333333333.
             If Alignment2 = 2 Then
-                CellText = Trim(CStr(CSng(Means(ColumnIndex))))
+                CellText = Trim(CStr(CSng(ParameterValues(ColumnIndex))))
             Else
-                CellText = Trim(CStr(Means(ColumnIndex)))
+                CellText = Trim(CStr(ParameterValues(ColumnIndex)))
             End If
             CellText = StringTable2.GetText(37187) & CellText & StringTable2.GetText(36886)
             ' The replacements run one after another on the updated caption, so text put in for an
             ' earlier row is searched again by later labels.
-            Caption2 = FormatHelpers.ReplaceAllOccurrences(0, Caption2, CellLabel, CellText)
+            FittedModelText = FormatHelpers.ReplaceAllOccurrences(0, FittedModelText, CellLabel, CellText)
         Next ColumnIndex
-        ' ColumnIndex keeps its end value of GroupCount + 1 after the loop, because it is a field
+        ' ColumnIndex keeps its end value of ParameterCount + 1 after the loop, because it is a field
         ' and not a local.
         CellText = ""
         CellLabel = ""
@@ -282,7 +282,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ' SortOrder and ValidValues are sized LastIndex and filled from index 1. When LastIndex is
         ' 0 the loop does not run and no plot is shown.
         ReDim SortOrder(LastIndex)
-        RankUtilities.SortIndices2(LastIndex, RawValues, SortOrder)
+        RankUtilities.SortIndices2(LastIndex, RowResiduals, SortOrder)
 
         'Get the data that will be used in the calculations
         '  for this procedure. Remove the missing values.
@@ -291,9 +291,9 @@ Partial Friend NotInheritable Class ActiveSetSolver
             ' The values are filtered after ordering, so ValidValues keeps the order given by
             ' SortOrder with the missing ones dropped. For example, LastIndex = 4 with one missing
             ' value gives ValidCount = 3.
-            If RawValues(SortOrder(CurrentIndex)) <> -1.7E+308 Then
+            If RowResiduals(SortOrder(CurrentIndex)) <> -1.7E+308 Then
                 ValidCount = ValidCount + 1
-                ValidValues(ValidCount) = RawValues(SortOrder(CurrentIndex))
+                ValidValues(ValidCount) = RowResiduals(SortOrder(CurrentIndex))
             End If
         Next CurrentIndex
 
@@ -325,7 +325,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ' the value arrays stay unsized. CheckTrailingSentinels is a check of the evaluation
         ' stack, not a step.
         LoadVariables()
-        If Message <> "" Or RawValues Is Nothing Then Exit Sub
+        If Message <> "" Or RowResiduals Is Nothing Then Exit Sub
         UpdateBounds()
         Solve()
         If Message <> "" Then Exit Sub
@@ -333,7 +333,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         BuildLabelRows()
         WriteSummaryPage()
         WriteMatrixTable()
-        RunIterations()
+        WritePredictedValues()
         ApplyBands()
         BuildPlotParameters()
         CollectValidValues()

@@ -10,15 +10,12 @@ Partial Module BoxPlotModule
 	Public Sub ProcessBoxPlotInput(ByRef SPInParms As PlotData.VariableInfo, ByRef SPInStruc As BoxPlotInStructure, ByRef OutNumGraphs As Integer, ByRef OutMetaFiles() As String, ByRef SP As Object)
 		' Procedure to make a BoxPlot
 
-		Dim Avg As DialogResult
 		Dim Frm As BoxPlotFrm
         Dim BoxPlotThread As BackgroundWorker
         Dim BPD As BoxPlotStructure
-		Dim tempobject As Object
 
-		tempobject = SP
         ' This call is late-bound: the note goes to the panel's notes box, as every other note.
-        RichTextHelper.AppendNote(tempobject.RichTextBox_Notes, SPInStruc.SPL.OutMsg)
+        RichTextHelper.AppendNote(SP.RichTextBox_Notes, SPInStruc.SPL.OutMsg)
 
 		' With no rows, no graph is counted, no file name is reserved and nothing is drawn.
 		If SPInStruc.SPL.NumRows > 0 Then
@@ -38,7 +35,7 @@ Partial Module BoxPlotModule
                 Frm.BPStructureIn.SPL = SPInStruc.SPL.Clone
 				Frm.BPStructureIn.InString = SPInParms.InString(0)
 				Frm.BPStructureIn.XYData = SPInStruc.XYData.Clone
-				Avg = BoxPlotFrm.ShowDialog
+				BoxPlotFrm.ShowDialog()
 
 				' On cancel, the caller's InString is kept and the plot is still drawn with it.
 				If Not BoxPlotFrm.Cancelled Then

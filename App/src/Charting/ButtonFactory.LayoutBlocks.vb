@@ -270,11 +270,11 @@ Partial Module ButtonFactory
         End Sub
 
         ' Controls placed between these two keep one top, as between BeginRow and EndRow.
-        Sub setPhysicians()
-            IsComplete = True
+        Sub HoldTop()
+            TopHeld = True
         End Sub
-        Sub setNotBaseline()
-            IsComplete = False
+        Sub ReleaseTop()
+            TopHeld = False
         End Sub
 
         Sub SavePosition()

@@ -4,20 +4,20 @@ Namespace Charting
 ''' holds the counts n11, n12, n21, n22 (Proportions.Proportion1 to 4) of the pairs; the two
 ''' proportions are P1 = (n11 + n12) / n and P2 = (n11 + n21) / n.
 ''' </summary>
-Partial Module BL
+Partial Module PairedProportions
 
     Private Const Missing As Double = -1.7E+308
 
     ''' <summary>
     ''' Fills every estimate, interval and test of the report from the counts and the settings that
-    ''' Props2corr2014 read in: the difference D0 (SamplingRate.Value), the ratio R0
+    ''' Props2corr2014 read in: the difference D0 (NullDifference.Value), the ratio R0
     ''' (SecondRate.Value), the equivalence bounds (FirstRange, SecondRange), alpha and the critical
     ''' values. Differences: score (Tango 1998), hybrid score (Newcombe 1998), Wald and Wald with
     ''' continuity correction; tests of D0: score (McNemar's test when D0 = 0), score with continuity
     ''' correction, exact binomial (D0 = 0 only) and Wald. Ratios: score (Tang, Tang and Chan 2003)
     ''' and the Wald interval of the log ratio. Equivalence: two one-sided score tests.
     ''' </summary>
-    Public Sub GetTextOverstrikeFlag(ByRef co As Context.ColumnOptionsType)
+    Public Sub ComputePairedProportionStatistics(ByRef co As Context.ColumnOptionsType)
         Dim a As Double = co.Proportions.Proportion1, b As Double = co.Proportions.Proportion2
         Dim c As Double = co.Proportions.Proportion3, d As Double = co.Proportions.Proportion4
         Dim n As Double = a + b + c + d
@@ -46,7 +46,7 @@ Partial Module BL
         co.RatioInterval = RatioScoreInterval(a, b, c, n, co.AbsoluteAlpha)
 
         ' Tests of the difference D0: two-sided (method 0), upper tail (the one-sided sections).
-        Dim d0 As Double = co.SamplingRate.Value
+        Dim d0 As Double = co.NullDifference.Value
         Dim zs As Double = DifferenceScoreZ(b, c, n, d0)
         co.SeventhSample = TestResult(d0, zs, TwoSided(zs), alpha)
         Dim zcc As Double = Missing
