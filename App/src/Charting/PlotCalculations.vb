@@ -1556,41 +1556,41 @@ Namespace Charting
 				listMenu = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(255236))
 				rowReportItem = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398141), ImageResources.Video_Small)
 				AddHandler rowReportItem.Click, AddressOf NewReport_Click ' new report
-				Dim rowReportIndex As Integer = listMenu.DropDownItems.Add(rowReportItem)
+				listMenu.DropDownItems.Add(rowReportItem)
 				firstSeparator = New System.Windows.Forms.ToolStripSeparator
-				Dim firstSeparatorIndex As Integer = listMenu.DropDownItems.Add(firstSeparator)
+				listMenu.DropDownItems.Add(firstSeparator)
 
 				listOption1Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398275), ImageResources.Video_Small)
 				AddHandler listOption1Item.Click, AddressOf ListOption1_Click
-				Dim option1Index As Integer = listMenu.DropDownItems.Add(listOption1Item)
+				listMenu.DropDownItems.Add(listOption1Item)
 
 				listOption2Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398413), ImageResources.Video_Small)
 				AddHandler listOption2Item.Click, AddressOf ListOption2_Click
-				Dim option2Index As Integer = listMenu.DropDownItems.Add(listOption2Item)
+				listMenu.DropDownItems.Add(listOption2Item)
 
 				listOption3Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398533), ImageResources.Video_Small)
 				AddHandler listOption3Item.Click, AddressOf ListOption3_Click
-				Dim option3Index As Integer = listMenu.DropDownItems.Add(listOption3Item)
+				listMenu.DropDownItems.Add(listOption3Item)
 
 				listOption4Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398639), ImageResources.Video_Small)
 				AddHandler listOption4Item.Click, AddressOf ListOption4_Click
-				Dim option4Index As Integer = listMenu.DropDownItems.Add(listOption4Item)
+				listMenu.DropDownItems.Add(listOption4Item)
 
 				rangeBinsItem = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398733), ImageResources.Video_Small)
 				AddHandler rangeBinsItem.Click, AddressOf RangeBins_Click
-				Dim rangeBinsIndex As Integer = listMenu.DropDownItems.Add(rangeBinsItem)
+				listMenu.DropDownItems.Add(rangeBinsItem)
 
 				secondSeparator = New System.Windows.Forms.ToolStripSeparator
-				Dim secondSeparatorIndex As Integer = listMenu.DropDownItems.Add(secondSeparator)
+				listMenu.DropDownItems.Add(secondSeparator)
 
 				listOption5Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(256190), ImageResources.Video_Small)
 				AddHandler listOption5Item.Click, AddressOf ListOption5_Click
-				Dim option5Index As Integer = listMenu.DropDownItems.Add(listOption5Item)
+				listMenu.DropDownItems.Add(listOption5Item)
 
 				menuSeparator = New System.Windows.Forms.ToolStripSeparator
-				Dim parentSeparatorIndex As Integer = parentMenu.DropDownItems.Add(menuSeparator)
+				parentMenu.DropDownItems.Add(menuSeparator)
 				' listMenu is attached only after all its items are in place.
-				Dim listMenuIndex As Integer = parentMenu.DropDownItems.Add(listMenu)
+				parentMenu.DropDownItems.Add(listMenu)
 
 			Catch menuError
 			End Try
