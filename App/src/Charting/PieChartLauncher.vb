@@ -86,7 +86,7 @@ Namespace Charting
                             .PieInput.InString = CType(variables(stringIndex).Values(0), String)
                             Dim clonedArray As Object = pieArray.Clone()
                             .PieInput.XYData = DirectCast(clonedArray, ChartStructures.PieArrayType())
-                            Dim result As System.Windows.Forms.DialogResult = AppContext.ChartFormFactory.GetPieChartForm().ShowDialog
+                            AppContext.ChartFormFactory.GetPieChartForm().ShowDialog
                             If AppContext.ChartFormFactory.GetPieChartForm().Cancelled = False Then
                                 'only output graph is the thin dialogbox has not been canceled
                                 variables(stringIndex).Values(0) = .PieInput.InString

@@ -41,7 +41,7 @@ Module PlotDialogs
                 f.Frm.SPL.GraphicsInitType = 2
                 f.Frm.InString = InString
                 f.Frm.XYData = CType(XYData.Clone(), ChartStructures.PlotArrayType())
-                Dim result As System.Windows.Forms.DialogResult = AppContext.ChartFormFactory.HistogramForm().ShowDialog()
+                AppContext.ChartFormFactory.HistogramForm().ShowDialog()
                 ' The edited settings string is copied back only when the form does not update the
                 ' working plot.
                 If Not AppContext.ChartFormFactory.HistogramForm().UpdateWorkingPlot Then

@@ -116,7 +116,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
 						.BPStructureIn.SPL = CType(boxPlotIn.SPL.Clone, ChartStructures.SpInParmsType)
 						.BPStructureIn.InString = dataRecords(recordIndex).Formula(0)
 						.BPStructureIn.XYData = CType(boxPlotIn.XYData.Clone, ChartStructures.PlotArrayType())
-						Dim answer As System.Windows.Forms.DialogResult = AppContext.ChartFormFactory.GetBoxPlotForm().ShowDialog
+						AppContext.ChartFormFactory.GetBoxPlotForm().ShowDialog
 						'Transfer parameters BACK from dialog
 						If Not AppContext.ChartFormFactory.GetBoxPlotForm().Cancelled Then
 							dataRecords(recordIndex).Formula(0) = .BPStructureIn.InString 'Copy back the formula

@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class ReportBuilder2
             ' If so stop with error (so Order value will only be assigned once)
 
             If _innerIndex = 1 Then
-                Dim xAns As MsgBoxResult = MsgBox(Labels(5) & StringTable2.GetText(50052) & _
+                MsgBox(Labels(5) & StringTable2.GetText(50052) & _
                       CStr(_currentVarNo) & StringTable2.GetText(50052) & _
                       Labels(14))
                 ' -1 tells the caller that validation failed; it stays 0 only when every check
@@ -69,7 +69,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 
             If ColumnOrder(LoopIndex) = 0 Then
 
-                Dim xAns As MsgBoxResult = MsgBox(Labels(5) & StringTable2.GetText(50052) & _
+                MsgBox(Labels(5) & StringTable2.GetText(50052) & _
                       CStr(_currentVarNo) & StringTable2.GetText(50052) & _
                       Labels(14))
                 _resultCode = -1
@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class ReportBuilder2
             ' the tolerance the variable is treated as constant and the routine stops. This relies
             ' on CorrelationMatrix already holding the accumulated sums.
             If CorrelationMatrix(SampleIndex, ColumnNumber) < ReportSettings.Tolerance Then
-                Dim xAns As MsgBoxResult = MsgBox(Labels(5) & StringTable2.GetText(50052) & _
+                MsgBox(Labels(5) & StringTable2.GetText(50052) & _
                       CStr(_factors(LoopIndex).Var.VarNo) & StringTable2.GetText(50052) & _
                       Labels(8))
                 _resultCode = -1

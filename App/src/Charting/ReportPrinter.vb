@@ -21,7 +21,7 @@ Partial Module ReportPrinter
             End If
         Next
         If g Then
-            Dim k = MsgBox(StringTable2.GetText(508371), MsgBoxStyle.Exclamation, StringTable2.GetText(508607))
+            MsgBox(StringTable2.GetText(508371), MsgBoxStyle.Exclamation, StringTable2.GetText(508607))
             ' Exit Function leaves the Integer result at 0.
             Exit Function
         End If
