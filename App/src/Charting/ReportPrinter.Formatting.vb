@@ -96,7 +96,7 @@ Partial Module ReportPrinter
 
             ' The bookmark goes under the last top-level node, so the tree must already hold at
             ' least one root node.
-            Dim ind As Integer = ReportSettings.EditorHost.GetBookmarksTree.Nodes(ReportSettings.EditorHost.GetBookmarksTree.Nodes.Count - 1).Nodes.Add(node)
+            ReportSettings.EditorHost.GetBookmarksTree.Nodes(ReportSettings.EditorHost.GetBookmarksTree.Nodes.Count - 1).Nodes.Add(node)
 
             If ReportSettings.EditorHost.GetBookmarksTree.Nodes(ReportSettings.EditorHost.GetBookmarksTree.Nodes.Count - 1).IsExpanded = True Then
             Else

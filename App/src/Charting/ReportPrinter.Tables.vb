@@ -193,11 +193,11 @@ Partial Module ReportPrinter
 
 		With ReportSettings.EditorHost.textControl1
 
-			Dim discard As Boolean = .Tables.Add(MatPrint.NumRows + 3, MatPrint.NumColumns + 3, NumTbls)
+			.Tables.Add(MatPrint.NumRows + 3, MatPrint.NumColumns + 3, NumTbls)
 			.Tables.GridLines = False
 			' Only the table with ID 10 adds the page header, date, title and page number field.
 			If NumTbls = 10 Then
-				Dim discard1 As Boolean = .HeadersAndFooters.Add(TXTextControl.HeaderFooterType.Header)
+				.HeadersAndFooters.Add(TXTextControl.HeaderFooterType.Header)
 				Dim PageNumberField As New TXTextControl.PageNumberField
 				PageNumberField.NumberFormat = TXTextControl.NumberFormat.ArabicNumbers
 				PageNumberField.StartNumber = 1
@@ -205,7 +205,7 @@ Partial Module ReportPrinter
 				.HeadersAndFooters.GetItem(TXTextControl.HeaderFooterType.Header).Selection.ParagraphFormat.Alignment = TXTextControl.HorizontalAlignment.Right
 				.HeadersAndFooters.GetItem(TXTextControl.HeaderFooterType.Header).Selection.Text = ResourceStrings.GetString(509337)
 				.HeadersAndFooters.GetItem(TXTextControl.HeaderFooterType.Header).Selection.ParagraphFormat.Alignment = TXTextControl.HorizontalAlignment.Center
-				Dim discard2 As Boolean = .HeadersAndFooters.GetItem(TXTextControl.HeaderFooterType.Header).PageNumberFields.Add(PageNumberField)
+				.HeadersAndFooters.GetItem(TXTextControl.HeaderFooterType.Header).PageNumberFields.Add(PageNumberField)
 				.HeadersAndFooters.GetItem(TXTextControl.HeaderFooterType.Header).Paragraphs.GetItem(1).Format.Alignment = TXTextControl.HorizontalAlignment.Center
 			End If
 		End With
@@ -253,7 +253,7 @@ Partial Module ReportPrinter
 			.Selection.Length = tbl.Cells.GetItem(1, 2).Length + MatPrint.NumColumns + 1
 			.Selection.ParagraphFormat.Alignment = TXTextControl.HorizontalAlignment.Center
 			.Selection.Bold = True
-			Dim discard2 As Boolean = tbl.MergeCells()
+			tbl.MergeCells()
 			' Row headers for first two rows
 			tbl.Rows.GetItem(2).IsHeader = True
 			tbl.Rows.GetItem(2).MinimumHeight = 400
@@ -298,7 +298,7 @@ Partial Module ReportPrinter
 			.Selection.Start = tbl.Cells.GetItem(MatPrint.NumRows + 3, 1).Start - 1
 			.Selection.Length = 0
 
-			Dim discard4 As Boolean = tbl.Split(TXTextControl.TableAddPosition.After)
+			tbl.Split(TXTextControl.TableAddPosition.After)
 
 			.Selection.Bold = False
 			Tolerances.LastBold = 0
