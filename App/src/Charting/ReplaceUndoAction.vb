@@ -203,7 +203,7 @@ Friend NotInheritable Class ReplaceUndoAction
                                     ' is rewritten with the new name and stored through
                                     ' ApplyCellChange.
                                     text = CStr(ExportHelpers.GetCellValue(AppContext.ChartFormFactory.ActiveForm().DataSheet, 7, .TransformTable.Items(row).VarCount))
-                                    Dim replaced As Boolean = ConditionChecker.ReplaceWholeWordReference(mvarOldVarName, mvarNewVarName, text)
+                                    ConditionChecker.ReplaceWholeWordReference(mvarOldVarName, mvarNewVarName, text)
                                     ExportHelpers.ApplyCellChange(text, ImportSettings.VariableField.Header2, .TransformTable.Items(row).VarCount)
                                     AppContext.ChartFormFactory.ActiveForm().DataSheet.Models.Selection.AddSelection(6, .TransformTable.Items(row).VarCount - 1, 1, 1)
                                     ' Only the first matching value in a column triggers the

@@ -85,7 +85,7 @@ Partial Module ReportPrinter
             ' just written, and the input position is then put back so later text follows the
             ' heading.
             ReportSettings.EditorHost.textControl1.InputPosition = New TXTextControl.InputPosition(ip - 1)
-            Dim added As Boolean = ReportSettings.EditorHost.textControl1.DocumentTargets.Add(targetField)
+            ReportSettings.EditorHost.textControl1.DocumentTargets.Add(targetField)
 
             ReportSettings.EditorHost.textControl1.InputPosition = New TXTextControl.InputPosition(ip)
 

@@ -269,7 +269,7 @@ Partial Module ReportPrinter
             ProcedureForm.ProcNotRunning = True
             .textControl1.ResumeLayout()
             .textControl1.BringToFront()
-            Dim h = .textControl1.Focus()
+            .textControl1.Focus()
             ' Only a non-append run moves the caret to the top.
             If SelectionCache.AppendMode = 0 Then .textControl1.InputPosition = New InputPosition(0)
             .PageLabel().Text = StringTable2.GetText(389649) & .textControl1.InputPosition.Page & StringTable2.GetText(268544) & .textControl1.Pages

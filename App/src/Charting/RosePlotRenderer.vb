@@ -831,7 +831,7 @@ Partial Module RosePlotRenderer
                 centerY = 50.0F
                 pixelX = AxisGeometry.ToPixel(centerX, centerX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
                 pixelY = AxisGeometry.ToPixel(centerY, centerY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-                Dim wedgeResult As Single = ComputeWedgePosition(offsetX, offsetY, CSng(yValue), rawRadius, jitterValue, angleMin, angleMax, plot.Direction, plot.ReferenceAngle)
+                ComputeWedgePosition(offsetX, offsetY, CSng(yValue), rawRadius, jitterValue, angleMin, angleMax, plot.Direction, plot.ReferenceAngle)
                 pixelX = pixelX + offsetX
                 pixelY = pixelY + offsetY
                 roundedX = CInt(pixelX)
@@ -1005,7 +1005,7 @@ Partial Module RosePlotRenderer
                     symbolSourceY = 50.0F
                     symbolX = AxisGeometry.ToPixel(symbolSourceX, symbolSourceX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
                     symbolY = AxisGeometry.ToPixel(symbolSourceY, symbolSourceY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-                    Dim symbolResult As Single = ComputeWedgePosition(offsetX, offsetY, CSng(meanAngles(symbolIndex)), symbolRadius, jitterValue, angleMin, angleMax, plot.Direction, plot.ReferenceAngle)
+                    ComputeWedgePosition(offsetX, offsetY, CSng(meanAngles(symbolIndex)), symbolRadius, jitterValue, angleMin, angleMax, plot.Direction, plot.ReferenceAngle)
                     symbolX = symbolX + offsetX
                     symbolY = symbolY + offsetY
                     If plot.ShowMeanSymbols = 1 Then
@@ -1034,11 +1034,11 @@ Partial Module RosePlotRenderer
                     ' In histogram mode the mean line starts on the base circle, so it does not
                     ' run through the empty centre. Otherwise it starts at the centre.
                     If plot.InteriorObjects = 2 Then
-                        Dim histogramResult As Single = ComputeHistogramPosition(plot, offsetX, offsetY, baseOffsetX, baseOffsetY, CSng(meanAngles(lineIndex)), lineRadius, jitterValue, angleMin, angleMax, plot.Direction, plot.ReferenceAngle)
+                        ComputeHistogramPosition(plot, offsetX, offsetY, baseOffsetX, baseOffsetY, CSng(meanAngles(lineIndex)), lineRadius, jitterValue, angleMin, angleMax, plot.Direction, plot.ReferenceAngle)
                         lineStartX = linePixelX + baseOffsetX
                         lineStartY = linePixelY + baseOffsetY
                     Else
-                        Dim wedgeResult As Single = ComputeWedgePosition(offsetX, offsetY, CSng(meanAngles(lineIndex)), lineRadius, jitterValue, angleMin, angleMax, plot.Direction, plot.ReferenceAngle)
+                        ComputeWedgePosition(offsetX, offsetY, CSng(meanAngles(lineIndex)), lineRadius, jitterValue, angleMin, angleMax, plot.Direction, plot.ReferenceAngle)
                         lineStartX = linePixelX
                         lineStartY = linePixelY
                     End If
