@@ -14,7 +14,6 @@ Public Structure MxM_ViiDetailType ': ICloneable
         Dim VDOut As New MxM_ViiDetailType
         VDOut.Formula = Me.Formula
         Dim I, NumP As Integer
-        Dim TParm As New MxM_DerivViiType
         If Me.Parm IsNot Nothing Then
             ' GetUpperBound returns the last index, so ReDim gives the same length. For an empty
             ' array it is -1, the new array is empty and the loop does not run.
@@ -66,7 +65,6 @@ Public Structure NonZeroData ': ICloneable
         GnzOut.MaxNZ = Me.MaxNZ
         GnzOut.NumNonZero = Me.NumNonZero
         Dim I, NumNZ As Integer
-        Dim TGnz As New MxM_GElementType
         ' All entries up to the upper bound are copied, not only the first NumNonZero, so the copy
         ' keeps the same capacity.
         If Me.NonZero IsNot Nothing Then

@@ -299,7 +299,6 @@ Namespace Charting
             Dim ScatterIn As ChartStructures.ScatterPlotInType
             Dim Count As Integer
             Dim NLvl() As Integer
-            Dim MxMSData(0) As MixedModelTypes.MxM_SDataType
 
             If (State.ScatterPlots = 0) Then Exit Sub
 

@@ -301,8 +301,6 @@ Module PlotDialogs
         Call ListParser.ParsePlotSettings(1, GPL, ScatPlotIn, PH, GraphParameters)
         Call ListParser.ParsePlotSettings(1, GPL, ScatPlotIn, PH, GraphParameters)
 
-        Dim sy As Double = 0
-        Dim ey As Double = -MaxX
         Dim sx As Double = ClusterPL.XStart - 1
         Dim ex As Double = ClusterPL.XStop + 1
 

@@ -537,7 +537,6 @@ Module PlotPageBuilder
                 theButtons(145) = tempVar.BuildHeading(StringTable2.GetText(649443), 0, 0, 0)
                 ' space (5) feeds the three spacers in slots 101, 102 and 103.
                 Dim space As Integer = 5
-                Dim title As Integer = 23
                 theButtons(64) = tempVar.BuildCheckBox(StringTable2.GetText(612820), 1, 2242, 0, tempVar.FormatRange(StringTable2.GetText(649498), ""), 0, 0)
                 ' column2 reads tempVar.Position once, right after slot 64 is built, and keeps
                 ' that value. For example, a Position of 100 makes column2 127. Moving this line
@@ -619,7 +618,6 @@ Module PlotPageBuilder
                 ReDim theButtons(numberOfButtons)
 
                 tempVar.Push(175, 200, True)
-                Dim ListPrompt As String = ""
                 ' wid (474) and hgt (110) are read by the label title in slot 149 and by both
                 ' lists in slots 2 and 4. They must be set before those calls.
                 Dim wid As Integer = 474
@@ -781,7 +779,6 @@ Module PlotPageBuilder
                 ReDim theButtons(numberOfButtons)
 
                 Dim row1 As Integer = 60
-                Dim row2 As Integer = row1 + 15
                 Dim column1 As Integer = 145
                 tempVar.Push(116, 200, True)
                 Dim rowLimit As String = StringTable2.GetText(650530)

@@ -99,7 +99,6 @@ Partial Module ReportWriter3
                 If rowType = 45 OrElse rowType = 46 OrElse rowType = 47 OrElse rowType = 48 OrElse rowType = 73 OrElse rowType = 74 OrElse rowType = 75 OrElse rowType = 76 OrElse rowType = 77 OrElse rowType = 78 OrElse rowType = 79 OrElse rowType = 80 OrElse rowType = 87 OrElse rowType = 88 OrElse rowType = 89 OrElse rowType = 90 Then
                     decisionText = ""
                     Dim mainStatText As String = ""
-                    Dim extraText As String = ""
                     Dim stat1Text As String = ""
                     Dim stat2Text As String = ""
                     Dim prob1Text As String = ""

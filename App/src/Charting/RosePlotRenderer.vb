@@ -1634,7 +1634,6 @@ Partial Module RosePlotRenderer
         Dim markerSize, lineSize, doubleSize As Single
         Dim fillBrush As Brush
         Dim scale As Single
-        Dim sides As Integer = 5
         minSize = 18
         maxSize = 54
         scaleFactor = 0.012F
@@ -1653,9 +1652,7 @@ Partial Module RosePlotRenderer
         End If
         doubleSize = markerSize + markerSize
         Dim diameter As Single
-        Dim innerLeft As Single = centerX - markerSize
         Dim gradientLeft, boundsLeft, gradientRight, gradientBottom As Single
-        Dim innerTop As Single = centerY - markerSize
         diameter = doubleSize * 30.0F
         boundsLeft = centerX - diameter / 2.0F
         Dim boundsTop As Single = centerY - diameter / 2.0F

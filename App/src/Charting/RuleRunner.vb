@@ -178,7 +178,6 @@ Partial Module RuleRunner
         Dim words() As String
         Dim wrd As String
         Dim condcnt As Integer
-        Dim llist As New DataFile
         Dim vpos, wrdpos, sts As Integer
         Dim istr, prt1 As String
         Dim andor, ct, wrdcnt As Integer
