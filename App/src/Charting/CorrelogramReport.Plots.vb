@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                     ' Worked example: Bias 0.36 and Gain 1 give Limit 0.36, square root 0.6, so
                     ' Scale is 2 * (1 - 0.6) = 0.8.
                     Limit = Bias / Gain
-                    Scale = 2 * (1 - MathHelper2.SquareRoot(Abs(Limit)))
+                    Scale = 2 * (1 - MathHelper2.StandardNormalCdf(Abs(Limit)))
                 Else
                     Limit = 0
                     Scale = 0
@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             If Ratio > 0 Then
 
                 Length = Ceiling / Ratio
-                Offset = 2 * (1 - MathHelper2.SquareRoot(Abs(Length)))
+                Offset = 2 * (1 - MathHelper2.StandardNormalCdf(Abs(Length)))
 
             Else
                 Length = 0

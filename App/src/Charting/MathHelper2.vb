@@ -650,7 +650,7 @@ Namespace Charting
         End Function
 
         ''' <summary>Standard normal lower tail (same as NormalCdf); callers double the upper tail of |z|.</summary>
-        Public Function SquareRoot(ByVal z As Double) As Double
+        Public Function StandardNormalCdf(ByVal z As Double) As Double
             Return NormalCdf(z)
         End Function
 
