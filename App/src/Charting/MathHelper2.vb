@@ -762,7 +762,7 @@ Namespace Charting
         End Function
 
         ''' <summary>The modified Bessel function I_order(x) for order 0 or 1 (power series).</summary>
-        Public Function CondProb(ByVal order As Integer, ByVal x As Double) As Double
+        Public Function BesselI(ByVal order As Integer, ByVal x As Double) As Double
             Dim half As Double = x / 2
             Dim term As Double = If(order = 0, 1.0, half)
             Dim sum As Double = term

@@ -678,10 +678,10 @@ Partial Module RoseStatistics
                     .Conc.Value = -1.7E+308
                     .Conc.Prob = -1.7E+308
 
-                    ratio = MathHelper2.CondProb(0, .KappaHat)
+                    ratio = MathHelper2.BesselI(0, .KappaHat)
 
                     If ratio <> 0 Then
-                        ratio = MathHelper2.CondProb(1, .KappaHat) / ratio
+                        ratio = MathHelper2.BesselI(1, .KappaHat) / ratio
                         If ratio <> 0 Then
                             .Conc.Value = .validRowsCount * .KappaHat / ratio * .Sin0 * .Sin0
                             .Conc.Prob = 1 - MathHelper2.Evaluate(.Conc.Value, 1)
@@ -969,15 +969,15 @@ Partial Module RoseStatistics
                     End If
                 Next
 
-                i0 = MathHelper2.CondProb(0, kappa)
+                i0 = MathHelper2.BesselI(0, kappa)
 
                 If i0 <> 0 Then
-                    ' a_p is CondProb(p, kappa) / CondProb(0, kappa) for p = 1..4. Each divisor is
+                    ' a_p is BesselI(p, kappa) / BesselI(0, kappa) for p = 1..4. Each divisor is
                     ' checked for zero before use.
-                    a1 = MathHelper2.CondProb(1, kappa) / i0
-                    a2 = MathHelper2.CondProb(2, kappa) / i0
-                    a3 = MathHelper2.CondProb(3, kappa) / i0
-                    a4 = MathHelper2.CondProb(4, kappa) / i0
+                    a1 = MathHelper2.BesselI(1, kappa) / i0
+                    a2 = MathHelper2.BesselI(2, kappa) / i0
+                    a3 = MathHelper2.BesselI(3, kappa) / i0
+                    a4 = MathHelper2.BesselI(4, kappa) / i0
 
                     covar = (a3 + a1) / 2 - a1 * a2
                     varCos = (a2 + 1) / 2 - a1 * a1
