@@ -779,7 +779,7 @@ Namespace Charting
         ''' angles: kappa solves I1(kappa)/I0(kappa) = rbar (Best and Fisher's approximation), and
         ''' kappaHat is its small-sample correction.
         ''' </summary>
-        Public Sub SumProd(ByVal n As Double, ByVal rbar As Double, ByRef kappa As Double, ByRef kappaHat As Double)
+        Public Sub EstimateVonMisesKappa(ByVal n As Double, ByVal rbar As Double, ByRef kappa As Double, ByRef kappaHat As Double)
             If rbar < 0.53 Then
                 kappa = 2 * rbar + rbar ^ 3 + 5 * rbar ^ 5 / 6
             ElseIf rbar < 0.85 Then

@@ -176,7 +176,7 @@ Partial Module RoseStatistics
         rbar = resultant / total
 
         ' kappa feeds the F-test correction. When it comes back 0, the F test is skipped.
-        MathHelper2.SumProd(CDbl(total), rbar, kappa, kappaHat)
+        MathHelper2.EstimateVonMisesKappa(CDbl(total), rbar, kappa, kappaHat)
 
         sumR = 0
         logSum = 0
@@ -636,7 +636,7 @@ Partial Module RoseStatistics
                     End If
 
                     'Concentration estimates
-                    MathHelper2.SumProd(.validRowsCount, .Rbar, .Kappa, .KappaHat)
+                    MathHelper2.EstimateVonMisesKappa(.validRowsCount, .Rbar, .Kappa, .KappaHat)
                     .KappaCI.Value = .KappaHat
 
                     ' The kappa interval is computed only when KappaHat exceeds 2. Otherwise it is
