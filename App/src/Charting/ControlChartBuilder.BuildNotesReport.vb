@@ -116,12 +116,12 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 ReDim Cells(9)
                 If Bucket = 2 Then  'First row.
                     BinBoundary = -2.5 * _parameters.Sigma(Phase) + _parameters.Mean(Phase)
-                    Kurtosis = MathHelper2.Fmtzlong(-2.5)
+                    Kurtosis = MathHelper2.NormalLowerTail(-2.5)
                     Cells(2) = BinBoundary
 
                 ElseIf Bucket = 8 Then 'Last row.
                     BinBoundary = 2.5 * _parameters.Sigma(Phase) + _parameters.Mean(Phase)
-                    Kurtosis = 1 - MathHelper2.Fmtzlong(2.5)
+                    Kurtosis = 1 - MathHelper2.NormalLowerTail(2.5)
                     Cells(1) = BinBoundary
 
                 Else 'Middle rows
@@ -129,8 +129,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     ' Harmonics(Bucket - 1) to Harmonics(Bucket).
                     Omega = Harmonics(Bucket - 1)
                     Kappa = Harmonics(Bucket)
-                    Eccentricity = MathHelper2.Fmtzlong(Omega)
-                    Centroid = MathHelper2.Fmtzlong(Kappa)
+                    Eccentricity = MathHelper2.NormalLowerTail(Omega)
+                    Centroid = MathHelper2.NormalLowerTail(Kappa)
                     Kurtosis = Centroid - Eccentricity
                     BinBoundary = Omega * _parameters.Sigma(Phase) + _parameters.Mean(Phase)
                     BinUpperBoundary = Kappa * _parameters.Sigma(Phase) + _parameters.Mean(Phase)

@@ -645,7 +645,7 @@ Namespace Charting
         End Function
 
         ''' <summary>Standard normal lower tail (same as NormalCdf).</summary>
-        Public Function Fmtzlong(ByVal z As Double) As Double
+        Public Function NormalLowerTail(ByVal z As Double) As Double
             Return NormalCdf(z)
         End Function
 
