@@ -6,7 +6,7 @@ Public Class MathHelperDistributionTests
         Assert.Equal(0.9750021, MathHelper2.NormalCdf(1.96), 6)
         Assert.Equal(0.1586553, MathHelper2.NormalCdf(-1.0), 6)
         Assert.Equal(0.0000317, MathHelper2.NormalCdf(-4.0), 7)
-        Assert.Equal(-1.959964, MathHelper2.ToAbsoluteValue(0.025), 5)
+        Assert.Equal(-1.959964, MathHelper2.NormalQuantile(0.025), 5)
         Assert.Equal(2.326348, MathHelper2.InverseNormal(0.99), 5)
     End Sub
 

@@ -95,7 +95,7 @@ Partial Public NotInheritable Class ARIMA11
 
 		' For example, WeightSum 0.05 gives 0.975 before conversion.
 		BackcastValue = 1 - WeightSum / 2
-		DeltaValue = Charting.MathHelper2.ToAbsoluteValue(BackcastValue)
+		DeltaValue = Charting.MathHelper2.NormalQuantile(BackcastValue)
 		ReDim InputSeries(DataLength)
 		MeanAccumulator = 0
 		For OutlierCount = 1 To LastPlotIndex

@@ -273,7 +273,7 @@ Partial Public NotInheritable Class Props2corr2014
         ColumnOptions.ConfidenceLevel = 1 - MathHelper.ReadDouble(CellGrid(5).Con(0)) / 100
         ' The level is passed in halved, so 0.05 becomes 0.025. Math.Abs keeps the stored value
         ' non-negative whatever sign the helper returns.
-        ColumnOptions.CriticalValue = Math.Abs(MathHelper2.ToAbsoluteValue(ColumnOptions.ConfidenceLevel / 2))
+        ColumnOptions.CriticalValue = Math.Abs(MathHelper2.NormalQuantile(ColumnOptions.ConfidenceLevel / 2))
         ' Both report texts are built before the confidence and alpha checks below, so they are
         ' already set when one of those checks fails.
         ColumnOptions.ConfidenceText = StringTable2.GetText(50052) & FormatHelpers.FormatNumber(100 * (1 - ColumnOptions.ConfidenceLevel), ColumnOptions.PercentFormat) & StringTable2.GetText(29083)
@@ -301,7 +301,7 @@ Partial Public NotInheritable Class Props2corr2014
         If ColumnOptions.AdjustedAlpha > 1 / 2 Then ColumnOptions.AdjustedAlpha = 0.45
         ColumnOptions.AdjustedConfidenceText = StringTable2.GetText(50052) & FormatHelpers.FormatNumber(100 * (1 - ColumnOptions.AdjustedAlpha), ColumnOptions.PercentFormat) & StringTable2.GetText(29083)
 
-        ColumnOptions.AbsoluteAlpha = Math.Abs(MathHelper2.ToAbsoluteValue(ColumnOptions.Alpha2))
+        ColumnOptions.AbsoluteAlpha = Math.Abs(MathHelper2.NormalQuantile(ColumnOptions.Alpha2))
         ColumnOptions.FirstRange.Alpha = ColumnOptions.Alpha2
         ColumnOptions.SecondRange.Alpha = ColumnOptions.Alpha2
 

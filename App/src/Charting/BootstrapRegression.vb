@@ -335,7 +335,7 @@ Partial Module BootstrapRegression
         ' For r = 0.5, Zr is about 0.5493. With n = 28, SE = 1/sqrt(25) = 0.2.
         Zr = Math.Log((1 + r) / (1 - r)) / 2
         SE = Math.Sqrt(1 / (n - 3))
-        ZAlpha = Math.Abs(MathHelper2.ToAbsoluteValue(HalfAlpha))
+        ZAlpha = Math.Abs(MathHelper2.NormalQuantile(HalfAlpha))
         ZLower = Zr - ZAlpha * SE
         ZUpper = Zr + ZAlpha * SE
         FisherLower = MathHelper.TransformValue(3, ZLower)
@@ -420,7 +420,7 @@ Partial Module BootstrapRegression
         ' This SE is widened by r. For r = 0.5 and n = 28, (1 + 0.125)/25 = 0.045, so SE is about
         ' 0.212 instead of 0.2.
         SE = Math.Sqrt((1 + r * r / 2) / (n - 3))
-        Dim ZAlpha As Double = Math.Abs(MathHelper2.ToAbsoluteValue(HalfAlpha))
+        Dim ZAlpha As Double = Math.Abs(MathHelper2.NormalQuantile(HalfAlpha))
         Dim ZLower As Double = Zr - ZAlpha * SE
         Dim ZUpper As Double = Zr + ZAlpha * SE
         Lower = MathHelper.TransformValue(3, ZLower)
@@ -456,7 +456,7 @@ Partial Module BootstrapRegression
         Dim Zr As Double = Math.Log((1 + r) / (1 - r)) / 2
         ' For n = 28, 0.437/24 is about 0.0182, so SE is about 0.135.
         SE = Math.Sqrt(0.437 / (n - 4))
-        Dim ZAlpha As Double = Math.Abs(MathHelper2.ToAbsoluteValue(HalfAlpha))
+        Dim ZAlpha As Double = Math.Abs(MathHelper2.NormalQuantile(HalfAlpha))
         Dim ZLower As Double = Zr - ZAlpha * SE
         Dim ZUpper As Double = Zr + ZAlpha * SE
         Lower = MathHelper.TransformValue(3, ZLower)

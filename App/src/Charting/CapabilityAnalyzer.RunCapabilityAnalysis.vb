@@ -244,7 +244,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 						' keeps the square root defined.
 						_cpkVariance = ((_chartParams.cpk(_segmentIndex) * _chartParams.cpk(_segmentIndex)) / (2 * (_degreesOfFreedom - 2))) * (1 + (6 / _degreesOfFreedom))
 						_cpkVariance = _cpkVariance + _degreesOfFreedom / (9 * (_degreesOfFreedom - 2)) / _chartParams.capcount(_segmentIndex)
-						_sigmaValue = MathHelper2.ToAbsoluteValue(_alpha / 2)
+						_sigmaValue = MathHelper2.NormalQuantile(_alpha / 2)
 						_cpkVariance = _sigmaValue * System.Math.Sqrt(System.Math.Abs(_cpkVariance))
 						_chartParams.cpkLower(_segmentIndex) = _chartParams.cpk(_segmentIndex) + _cpkVariance
 						_chartParams.cpkUpper(_segmentIndex) = _chartParams.cpk(_segmentIndex) - _cpkVariance

@@ -186,7 +186,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                         DegreesOfFreedom = _parameters.capcount(Phase) - 1
                         CpkSpread = CDbl(((_parameters.cpk(Phase) * _parameters.cpk(Phase)) / (2 * (DegreesOfFreedom - 2))) * (1 + (6 / DegreesOfFreedom)))
                         CpkSpread = CpkSpread + DegreesOfFreedom / (9 * (DegreesOfFreedom - 2)) / _parameters.capcount(Phase)
-                        StepSize = MathHelper2.ToAbsoluteValue(Alpha / 2)
+                        StepSize = MathHelper2.NormalQuantile(Alpha / 2)
                         ' Math.Abs keeps the square root defined when DegreesOfFreedom - 2 is
                         ' negative, which happens when capcount is 2.
                         CpkSpread = StepSize * Math.Sqrt(Math.Abs(CpkSpread))

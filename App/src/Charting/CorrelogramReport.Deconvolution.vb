@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         Next
 
         Force = 1.0# - Beta / 2.0#
-        Angle = MathHelper2.ToAbsoluteValue(Force)
+        Angle = MathHelper2.NormalQuantile(Force)
         Abscissas2 = New Double(SeriesLength) {}
         Mean = 0.0#
 

@@ -550,7 +550,7 @@ Partial Module CurveFitMath
 			Case 36
 				top = stack(topIndex)
 				If (top <> -1.7E+308) Then
-					stack(topIndex) = MathHelper2.ToAbsoluteValue(top)
+					stack(topIndex) = MathHelper2.NormalQuantile(top)
 				Else
 					stack(topIndex) = -1.7E+308
 				End If

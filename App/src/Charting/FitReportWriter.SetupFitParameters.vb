@@ -213,14 +213,14 @@ Partial Friend NotInheritable Class FitReportWriter
         For c = 1 To d.NumPercentiles
             ' The percentile is turned into a fraction first, so 97.5 becomes 0.975; FPTs keeps an
             ' identical copy.
-            d.FPT.Z(c) = MathHelper2.ToAbsoluteValue(d.Percentile(c) / 100.0#)
+            d.FPT.Z(c) = MathHelper2.NormalQuantile(d.Percentile(c) / 100.0#)
             d.FPTs.Z(c) = d.FPT.Z(c)
         Next
         ' Percentages become fractions, so 2.5 becomes 0.025.
         d.FPT.AlphaL = MathHelper.ReadDouble(Cells(35).Values(0)) / 100.0#
         d.FPT.AlphaU = MathHelper.ReadDouble(Cells(36).Values(0)) / 100.0#
-        d.FPT.Zlo = MathHelper2.ToAbsoluteValue(d.FPT.AlphaL) ' Lower Z value.
-        d.FPT.Zup = MathHelper2.ToAbsoluteValue(d.FPT.AlphaU) ' Upper Z value.
+        d.FPT.Zlo = MathHelper2.NormalQuantile(d.FPT.AlphaL) ' Lower Z value.
+        d.FPT.Zup = MathHelper2.NormalQuantile(d.FPT.AlphaU) ' Upper Z value.
         d.FPTs.Zlo = d.FPT.Zlo
         d.FPTs.Zup = d.FPT.Zup
     End Sub

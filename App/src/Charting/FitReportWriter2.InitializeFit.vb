@@ -147,13 +147,13 @@ Namespace Charting
             ' 100 before conversion, for example 95 becomes 0.95.
             d.NumPercentiles = LineParser.FU_ReadArrayFromString(1, _settingCells(66).Values(0), d.Percentile, 1.0E-14, 99.999999999999)
             ReDim d.FPT.Z(d.NumPercentiles) : ReDim d.FPTs.Z(d.NumPercentiles)
-            For Px As Integer = 1 To d.NumPercentiles : d.FPT.Z(Px) = MathHelper2.ToAbsoluteValue(d.Percentile(Px) / 100.0#) : d.FPTs.Z(Px) = d.FPT.Z(Px) : Next
+            For Px As Integer = 1 To d.NumPercentiles : d.FPT.Z(Px) = MathHelper2.NormalQuantile(d.Percentile(Px) / 100.0#) : d.FPTs.Z(Px) = d.FPT.Z(Px) : Next
 
             ' Entered as percentages, for example 2.5 becomes 0.025.
             d.FPT.AlphaL = MathHelper.ReadDouble(_settingCells(35).Values(0)) / 100.0#
             d.FPT.AlphaU = MathHelper.ReadDouble(_settingCells(36).Values(0)) / 100.0#
-            d.FPT.Zlo = MathHelper2.ToAbsoluteValue(d.FPT.AlphaL)
-            d.FPT.Zup = MathHelper2.ToAbsoluteValue(d.FPT.AlphaU)
+            d.FPT.Zlo = MathHelper2.NormalQuantile(d.FPT.AlphaL)
+            d.FPT.Zup = MathHelper2.NormalQuantile(d.FPT.AlphaU)
             ' FPTs gets the same limits and percentiles so both structures agree.
             d.FPTs.Zlo = d.FPT.Zlo : d.FPTs.Zup = d.FPT.Zup
 

@@ -74,7 +74,7 @@ Namespace Charting
                             Case 33 : If rhs >= 0.0# Then result = MathHelper.AngularTransform(rhs)
                             Case 34 : result = MathHelper2.GammaFunction(rhs)
                             Case 35 : result = MathHelper2.LogNormalFunction(rhs)
-                            Case 36 : result = MathHelper2.ToAbsoluteValue(rhs)
+                            Case 36 : result = MathHelper2.NormalQuantile(rhs)
                             Case 37 : result = MathHelper2.LogNormalDensity(rhs)
                             Case 38 : If rhs > 0.0# Then result = MathHelper2.LogGamma(rhs)
                             Case 39 : result = MathHelper.NormalFunction(1, rhs)

@@ -255,7 +255,7 @@ Namespace Charting
         End Function
 
         ''' <summary>Normal quantile (same as InverseNormal); callers take Math.Abs for a critical value.</summary>
-        Public Function ToAbsoluteValue(ByVal p As Double) As Double
+        Public Function NormalQuantile(ByVal p As Double) As Double
             Return InverseNormal(p)
         End Function
 

@@ -3,7 +3,7 @@ Partial Module ReportWriter3
 
 	Public Sub ComputeTableStatistics(ByRef d As Statistics.AnalysisInput)
 
-		d.ZAlpha = Math.Abs(MathHelper2.ToAbsoluteValue(1 - d.Options.Alpha / 2))
+		d.ZAlpha = Math.Abs(MathHelper2.NormalQuantile(1 - d.Options.Alpha / 2))
 
 		d.Total1 = d.A1 + d.A2
 		d.Total2 = d.B1 + d.B2

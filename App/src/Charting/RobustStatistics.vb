@@ -93,7 +93,7 @@ Partial Module RobustStatistics
             Exit Sub
         End If
         If spec.StdDev < 0.0# Then Exit Sub
-        zValue = MathHelper2.ToAbsoluteValue(spec.Proportion)
+        zValue = MathHelper2.NormalQuantile(spec.Proportion)
         rootN = Math.Sqrt(spec.validRowsCount)
         ' zValue 1.5 with n = 16 gives 1.5 × 4 = 6.
         noncentrality = zValue * rootN
@@ -129,7 +129,7 @@ Partial Module RobustStatistics
                     chiValue = MathHelper2.InverseChiSquare( _
                         spec.Alpha, degreesOfFreedom)
                     ' √(1 + 1/n) is about 1.049 for n = 10.
-                    zScaled = Math.Abs(MathHelper2.ToAbsoluteValue( _
+                    zScaled = Math.Abs(MathHelper2.NormalQuantile( _
                         (1.0# + spec.Proportion) / 2.0#)) * _
                         Math.Sqrt(1.0# + 1.0# / spec.validRowsCount)
                     ratio = Math.Sqrt(degreesOfFreedom / chiValue)

@@ -589,8 +589,8 @@ Partial Module RoseStatistics
                     .InitialStep = (1 - .Rbar2) / (2 * .Rbar * .Rbar)
                     .MeanCI.SE = Math.Sqrt(Math.Abs(.InitialStep / .validRowsCount))
 
-                    zValue = Math.Abs(MathHelper2.ToAbsoluteValue((1 - RoseInfo.CAlpha) / 2))
-                    chiValue = Math.Abs(MathHelper2.ToAbsoluteValue(RoseInfo.CAlpha)) ^ 2
+                    zValue = Math.Abs(MathHelper2.NormalQuantile((1 - RoseInfo.CAlpha) / 2))
+                    chiValue = Math.Abs(MathHelper2.NormalQuantile(RoseInfo.CAlpha)) ^ 2
 
                     degree2theta(.MeanAngle + .MeanAngle, RoseInfo.ClockWise, RoseInfo.Offset, tempSin, tempCos, tempSinOff, tempCosOff)
                     tempSum = tempCos * .Cos2 + tempSin * .Sin2

@@ -709,7 +709,7 @@ Namespace Charting
                             Case 5, 8
                                 .X = MathHelper2.Normal_Inverse(Diff)
                             Case 1, 2, 3
-                                .X = MathHelper2.ToAbsoluteValue(Diff)
+                                .X = MathHelper2.NormalQuantile(Diff)
                             Case 6, 7
                                 .X = MathHelper2.InverseExtremeValue(Diff)
                             Case 4

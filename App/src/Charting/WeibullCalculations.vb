@@ -140,7 +140,7 @@ L5059:
 		End With
 		With settings.Groups(Algorithm).wMLE
 			M4 = settings.EndAngle / 2
-			zValue = System.Math.Abs(MathHelper2.ToAbsoluteValue(M4))
+			zValue = System.Math.Abs(MathHelper2.NormalQuantile(M4))
 			.P.Lower = .P.Value - zValue * .P.SE
 			.P.Upper = .P.Value + zValue * .P.SE
 			.Q.Lower = .Q.Value - zValue * .Q.SE

@@ -641,7 +641,7 @@ Partial Module WeibullFunctions
 		'--Convert from the two-tail significance level to the one-tail
 		Z = 1 - G1.EndAngle / 2
 		' EndAngle is the two-sided significance level; 0.05 gives 0.975.
-		ThresholdVar = MathHelper2.ToAbsoluteValue(Z) ' ThresholdVar is now value of the standardized normal variable
+		ThresholdVar = MathHelper2.NormalQuantile(Z) ' ThresholdVar is now value of the standardized normal variable
 		Eta = G1.Groups(G1.ShowSymbols).wMLE.Scale.Value
 		Beta = G1.Groups(G1.ShowSymbols).wMLE.Shape.Value
 		Threshold = G1.Groups(G1.ShowSymbols).wMLE.Threshold.Value
@@ -982,7 +982,7 @@ Partial Module WeibullFunctions
 		CumHazard = 0
 		HL = 0
 		ZArg = 1 - Weib.EndAngle / 2
-		ZValue = MathHelper2.ToAbsoluteValue(ZArg)
+		ZValue = MathHelper2.NormalQuantile(ZArg)
 		For M = 1 To N
 			With Group(M)
 				.ReverseRank = Count - .Rank
