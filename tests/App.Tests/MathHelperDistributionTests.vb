@@ -24,7 +24,7 @@ Public Class MathHelperDistributionTests
         Assert.Equal(18.307038, MathHelper2.InverseChiSquare(0.95, 10), 4)
         Assert.Equal(0.95, MathHelper2.FProb(3.708265, 3, 10), 6)
         ' The quantile used for standardized-ratio limits: an F quantile (F(0.95; 3, 10) = 3.708).
-        Assert.Equal(3.708265, MathHelper2.BinomialQuantile(0.95, 3, 10), 4)
+        Assert.Equal(3.708265, MathHelper2.FQuantile(0.95, 3, 10), 4)
     End Sub
 
     <Fact>

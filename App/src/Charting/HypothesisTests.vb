@@ -70,7 +70,7 @@ Namespace Charting
                     End If
                 Case 2, 3, 4
                     For i = 1 To M
-                        S(i) = MathHelper2.BinomialQuantile(Diff, N(i), 10000.0#)
+                        S(i) = MathHelper2.FQuantile(Diff, N(i), 10000.0#)
                         If S(i) > 0.0# Then
                             ' The quantiles are turned into relative half-widths. For example, a
                             ' quantile of 1.25 gives S = 1 - 1 / 1.25 = 0.2, and 0.8 gives R = 1 /
@@ -79,7 +79,7 @@ Namespace Charting
                         Else
                             S(i) = 0.0#
                         End If
-                        R(i) = MathHelper2.BinomialQuantile(1.0# - Diff, N(i), 10000.0#)
+                        R(i) = MathHelper2.FQuantile(1.0# - Diff, N(i), 10000.0#)
                         If R(i) > 0.0# Then
                             R(i) = (1.0# / R(i)) - 1.0#
                         Else
@@ -97,24 +97,24 @@ Namespace Charting
                     rUpper = Ratio + System.Math.Sqrt(rUpper)
                 Case -2
                     For i = 1 To M
-                        S(i) = MathHelper2.BinomialQuantile(Diff, N(i), 10000.0#)
+                        S(i) = MathHelper2.FQuantile(Diff, N(i), 10000.0#)
                         If S(i) > 0.0# Then
                             S(i) = 1.0# - (1.0# / S(i))
                         Else
                             S(i) = 0.0#
                         End If
-                        R(i) = MathHelper2.BinomialQuantile(1.0# - Diff, N(i), 10000.0#)
+                        R(i) = MathHelper2.FQuantile(1.0# - Diff, N(i), 10000.0#)
                         If R(i) > 0.0# Then
                             R(i) = (1.0# / R(i)) - 1.0#
                         Else
                             R(i) = 0.0#
                         End If
                     Next i
-                    ' The cross-term factors divide by the quantile, so BinomialQuantile must not
+                    ' The cross-term factors divide by the quantile, so FQuantile must not
                     ' return 0 here.
-                    G12 = MathHelper2.BinomialQuantile(Diff, N(1), N(2))
+                    G12 = MathHelper2.FQuantile(Diff, N(1), N(2))
                     G12 = (((G12 - 1.0#) ^ 2.0#) - ((S(1) * G12) ^ 2.0#) - (R(2) * R(2))) / G12
-                    H12 = MathHelper2.BinomialQuantile(1.0# - Diff, N(1), N(2))
+                    H12 = MathHelper2.FQuantile(1.0# - Diff, N(1), N(2))
                     H12 = (((1.0# - H12) ^ 2.0#) - ((R(1) * H12) ^ 2.0#) - (S(2) * S(2))) / H12
                     rLower = ((S(1) * PI(1) * Coeff(1)) ^ 2.0#) + ((R(2) * PI(2) * Coeff(2)) ^ 2.0#) + (G12 * PI(1) * System.Math.Abs(PI(2)) * Coeff(1) * Coeff(2))
                     rUpper = ((R(1) * PI(1) * Coeff(1)) ^ 2.0#) + ((S(2) * PI(2) * Coeff(2)) ^ 2.0#) + (H12 * PI(1) * System.Math.Abs(PI(2)) * Coeff(1) * Coeff(2))
@@ -128,31 +128,31 @@ Namespace Charting
                     If (rUpper < 0.0#) Then rUpper = 0.0#
                 Case -3
                     For i = 1 To M
-                        S(i) = MathHelper2.BinomialQuantile(Diff, N(i), 10000.0#)
+                        S(i) = MathHelper2.FQuantile(Diff, N(i), 10000.0#)
                         If S(i) > 0.0# Then
                             S(i) = 1.0# - (1.0# / S(i))
                         Else
                             S(i) = 0.0#
                         End If
-                        R(i) = MathHelper2.BinomialQuantile(1.0# - Diff, N(i), 10000.0#)
+                        R(i) = MathHelper2.FQuantile(1.0# - Diff, N(i), 10000.0#)
                         If R(i) > 0.0# Then
                             R(i) = (1.0# / R(i)) - 1.0#
                         Else
                             R(i) = 0.0#
                         End If
                     Next i
-                    G13 = MathHelper2.BinomialQuantile(Diff, N(1), N(3))
+                    G13 = MathHelper2.FQuantile(Diff, N(1), N(3))
                     G13 = (((G13 - 1.0#) ^ 2.0#) - ((S(1) * G13) ^ 2.0#) - (R(3) * R(3))) / G13
-                    G23 = MathHelper2.BinomialQuantile(Diff, N(2), N(3))
+                    G23 = MathHelper2.FQuantile(Diff, N(2), N(3))
                     G23 = (((G23 - 1.0#) ^ 2.0#) - ((S(2) * G23) ^ 2.0#) - (R(3) * R(3))) / G23
-                    G12 = MathHelper2.BinomialQuantile(Diff, N(1) + N(2), 10000.0#)
+                    G12 = MathHelper2.FQuantile(Diff, N(1) + N(2), 10000.0#)
                     ' This path uses the pooled size N(1) + N(2) for the 1-2 cross term, unlike
                     ' the 1-3 and 2-3 terms.
                     G12 = ((1.0# - (1.0# / G12)) ^ 2.0#) * ((N(1) + N(2)) ^ 2.0#) / N(1) / N(2)
                     G12 = G12 - (S(1) * S(1) * N(1) / N(2)) - (S(2) * S(2) * N(2) / N(1))
-                    H13 = MathHelper2.BinomialQuantile(1.0# - Diff, N(1), N(3))
+                    H13 = MathHelper2.FQuantile(1.0# - Diff, N(1), N(3))
                     H13 = (((1.0# - H13) ^ 2.0#) - ((R(1) * H13) ^ 2.0#) - (S(3) * S(3))) / H13
-                    H23 = MathHelper2.BinomialQuantile(1.0# - Diff, N(2), N(3))
+                    H23 = MathHelper2.FQuantile(1.0# - Diff, N(2), N(3))
                     H23 = (((1.0# - H23) ^ 2.0#) - ((R(2) * H23) ^ 2.0#) - (S(3) * S(3))) / H23
                     rLower = ((S(1) * PI(1) * Coeff(1)) ^ 2.0#) + ((S(2) * PI(2) * Coeff(2)) ^ 2.0#)
                     rLower = rLower + ((R(3) * PI(3) * Coeff(3)) ^ 2.0#)
@@ -170,30 +170,30 @@ Namespace Charting
                     If (rUpper < 0.0#) Then rUpper = 0.0#
                 Case -4
                     For i = 1 To M
-                        S(i) = MathHelper2.BinomialQuantile(Diff, N(i), 10000.0#)
+                        S(i) = MathHelper2.FQuantile(Diff, N(i), 10000.0#)
                         If S(i) > 0.0# Then
                             S(i) = 1.0# - (1.0# / S(i))
                         Else
                             S(i) = 0.0#
                         End If
-                        R(i) = MathHelper2.BinomialQuantile(1.0# - Diff, N(i), 10000.0#)
+                        R(i) = MathHelper2.FQuantile(1.0# - Diff, N(i), 10000.0#)
                         If R(i) > 0.0# Then
                             R(i) = (1.0# / R(i)) - 1.0#
                         Else
                             R(i) = 0.0#
                         End If
                     Next i
-                    G12 = MathHelper2.BinomialQuantile(Diff, N(1), N(2))
+                    G12 = MathHelper2.FQuantile(Diff, N(1), N(2))
                     G12 = (((G12 - 1.0#) ^ 2.0#) - ((S(1) * G12) ^ 2.0#) - (R(2) * R(2))) / G12
-                    G13 = MathHelper2.BinomialQuantile(Diff, N(1), N(3))
+                    G13 = MathHelper2.FQuantile(Diff, N(1), N(3))
                     G13 = (((G13 - 1.0#) ^ 2.0#) - ((S(1) * G13) ^ 2.0#) - (R(3) * R(3))) / G13
-                    G14 = MathHelper2.BinomialQuantile(Diff, N(1), N(4))
+                    G14 = MathHelper2.FQuantile(Diff, N(1), N(4))
                     G14 = (((G14 - 1.0#) ^ 2.0#) - ((S(1) * G14) ^ 2.0#) - (R(4) * R(4))) / G14
-                    H12 = MathHelper2.BinomialQuantile(1.0# - Diff, N(1), N(2))
+                    H12 = MathHelper2.FQuantile(1.0# - Diff, N(1), N(2))
                     H12 = (((1.0# - H12) ^ 2.0#) - ((R(1) * H12) ^ 2.0#) - (S(2) * S(2))) / H12
-                    H13 = MathHelper2.BinomialQuantile(1.0# - Diff, N(1), N(3))
+                    H13 = MathHelper2.FQuantile(1.0# - Diff, N(1), N(3))
                     H13 = (((1.0# - H13) ^ 2.0#) - ((R(1) * H13) ^ 2.0#) - (S(3) * S(3))) / H13
-                    H14 = MathHelper2.BinomialQuantile(1.0# - Diff, N(1), N(4))
+                    H14 = MathHelper2.FQuantile(1.0# - Diff, N(1), N(4))
                     H14 = (((1.0# - H14) ^ 2.0#) - ((R(1) * H14) ^ 2.0#) - (S(4) * S(4))) / H14
 
                     Denom234 = ((1.0# - (S(2) * S(2))) * Coeff(2) * Coeff(2)) + (((PI(1) - 1.0#) ^ 2.0#) * (1.0# - (S(3) * S(3))) * Coeff(3) * Coeff(3))

@@ -391,7 +391,7 @@ Namespace Charting
         ''' F quantile (same as FInverse). The confidence limits of a standardized ratio call it
         ''' with a very large second df, where it gives a chi-square quantile divided by df1.
         ''' </summary>
-        Public Function BinomialQuantile(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+        Public Function FQuantile(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
             Return FInverse(p, df1, df2)
         End Function
 
