@@ -116,7 +116,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                     If _xbarRecords(_pointIndex).Count = _chartParams.MaxCount Then
                         Maximum = _chartParams.FirstMeanConstant
                     Else
-                        StepX = MathHelper2.cdf_chisq(_xbarRecords(_pointIndex).Count)
+                        StepX = MathHelper2.SubgroupC4(_xbarRecords(_pointIndex).Count)
                         Maximum = MathHelper2.cdf_chisqinv(_xbarRecords(_pointIndex).Count, StepX)
                     End If
 

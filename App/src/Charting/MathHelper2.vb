@@ -1197,7 +1197,7 @@ Namespace Charting
         End Function
 
         ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
-        Public Function cdf_chisq(ByVal n As Double) As Double
+        Public Function SubgroupC4(ByVal n As Double) As Double
             Return C4Constant(n)
         End Function
 
