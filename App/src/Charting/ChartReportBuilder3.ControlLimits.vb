@@ -117,7 +117,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                         Maximum = _chartParams.FirstMeanConstant
                     Else
                         StepX = MathHelper2.SubgroupC4(_xbarRecords(_pointIndex).Count)
-                        Maximum = MathHelper2.cdf_chisqinv(_xbarRecords(_pointIndex).Count, StepX)
+                        Maximum = MathHelper2.SubgroupSdOfStdDev(_xbarRecords(_pointIndex).Count, StepX)
                     End If
 
                     ' As with ranges, Mean(_currentIndex) now holds the standard-deviation centre
