@@ -117,11 +117,11 @@ Friend NotInheritable Partial Class ChartBuilder
                     _extraScale = _d3Value * Sigmas(Index, ColumnIndex)
                 Else
                     ' At MaxCount the stored constant is used. Other sizes derive the factor from
-                    ' their degrees of freedom.
+                    ' their own count.
                     If RuleFlags(_pointIndex).Count = _chartParams.MaxCount Then
                         CombinedSigma = _chartParams.FirstMeanConstant
                     Else
-                        Spread = MathHelper2.DegreesOfFreedom(RuleFlags(_pointIndex).Count)
+                        Spread = MathHelper2.SubgroupSizeC4(RuleFlags(_pointIndex).Count)
                         CombinedSigma = MathHelper2.F1Rout(RuleFlags(_pointIndex).Count, Spread)
                     End If
                     _chartParams.Mean(Index) = Means(Index, ColumnIndex)

@@ -1222,7 +1222,7 @@ Namespace Charting
         End Function
 
         ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
-        Public Function DegreesOfFreedom(ByVal n As Double) As Double
+        Public Function SubgroupSizeC4(ByVal n As Double) As Double
             Return C4Constant(n)
         End Function
 
