@@ -494,12 +494,12 @@ Partial Friend NotInheritable Class ChartBuilder
 			If _chartParams.MaxCount > 1 Then
 				Bound = MathHelper2.A2Factor(_chartParams.MaxCount, RangeFactors)
 				_d3Value = MathHelper2.D3Factor(_chartParams.MaxCount, CountFactors)
-				Spread = MathHelper2.D2Factor(_chartParams.MaxCount)
+				Spread = MathHelper2.C4OfCount(_chartParams.MaxCount)
 				_chartParams.FirstMeanConstant = MathHelper2.F1Factor(_chartParams.MaxCount, Spread)
 			Else
 				Bound = MathHelper2.A2Factor(2, RangeFactors)
 				_d3Value = MathHelper2.D3Factor(2, CountFactors)
-				Spread = MathHelper2.D2Factor(2)
+				Spread = MathHelper2.C4OfCount(2)
 				_chartParams.FirstMeanConstant = MathHelper2.F1Factor(2, Spread)
 			End If
 
@@ -574,7 +574,7 @@ Partial Friend NotInheritable Class ChartBuilder
 						_transformMatrix(Index, 1) = (_bufferY(Index) - _bufferZ(Index) * _bufferZ(Index) * _bufferX(Index)) / (_bufferX(Index) - 1)
 						If _transformMatrix(Index, 1) < 0 Then _transformMatrix(Index, 1) = 0
 						_transformMatrix(Index, 1) = Sqrt(_transformMatrix(Index, 1))
-						_lowerBound = MathHelper2.D2Factor(_bufferX(Index))
+						_lowerBound = MathHelper2.C4OfCount(_bufferX(Index))
 						_rightMatrix(Index, 1) = _transformMatrix(Index, 1) / _lowerBound
 					End If
 				End If
