@@ -162,7 +162,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     If _points(_pointIndex).Count = _parameters.MaxCount Then
                         MaxValue = _parameters.FirstMeanConstant
                     Else
-                        OriginX = MathHelper2.GetRangeFactor(_points(_pointIndex).Count)
+                        OriginX = MathHelper2.GetC4OfCount(_points(_pointIndex).Count)
                         MaxValue = MathHelper2.GetF1(_points(_pointIndex).Count, OriginX)
                     End If
                     _parameters.Mean(Phase) = Heatmap(Phase, Mode)

@@ -1232,7 +1232,7 @@ Namespace Charting
         End Function
 
         ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
-        Public Function GetRangeFactor(ByVal n As Double) As Double
+        Public Function GetC4OfCount(ByVal n As Double) As Double
             Return C4Constant(n)
         End Function
 
