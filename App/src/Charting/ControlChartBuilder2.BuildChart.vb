@@ -610,12 +610,12 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				
 				_combinedSigma = MathHelper2.CalculateMeanFactor(_barParams.MaxCount, _sampleSums)
 				_d3Value = MathHelper2.CalculateD3Factor(_barParams.MaxCount, _sampleMeans)
-				_axisOffset = MathHelper2.CalculateD2Factor(_barParams.MaxCount)
+				_axisOffset = MathHelper2.CalculateC4Factor(_barParams.MaxCount)
 				_barParams.FirstMeanConstant = MathHelper2.CalculateF1Factor(_barParams.MaxCount, _axisOffset)
 			Else
 				_combinedSigma = MathHelper2.CalculateMeanFactor(2, _sampleSums)
 				_d3Value = MathHelper2.CalculateD3Factor(2, _sampleMeans)
-				_axisOffset = MathHelper2.CalculateD2Factor(2)
+				_axisOffset = MathHelper2.CalculateC4Factor(2)
 				_barParams.FirstMeanConstant = MathHelper2.CalculateF1Factor(2, _axisOffset)
 				
 			End If
@@ -714,7 +714,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 						_normalMatrix(_chartIndex, 1) = System.Math.Sqrt(_normalMatrix(_chartIndex, 1))
 						' The spread is divided by the factor returned for the number of
 						' individual values.
-						_yMin = MathHelper2.CalculateD2Factor(_xValues(_chartIndex))
+						_yMin = MathHelper2.CalculateC4Factor(_xValues(_chartIndex))
 						
 						_tableB(_chartIndex, 1) = _normalMatrix(_chartIndex, 1) / _yMin
 					End If

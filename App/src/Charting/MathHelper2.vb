@@ -1092,7 +1092,7 @@ Namespace Charting
         End Function
 
         ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
-        Public Function CalculateD2Factor(ByVal n As Double) As Double
+        Public Function CalculateC4Factor(ByVal n As Double) As Double
             Return C4Constant(n)
         End Function
 
