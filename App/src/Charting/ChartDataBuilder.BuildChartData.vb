@@ -682,7 +682,7 @@ Namespace Charting
                     ' matches a moving range of two consecutive points.
                     CombinedFactor = MathHelper2.LookupDivisor(_parameters.MaxCount, DivisorTable)
                     _d3Constant = MathHelper2.LookupCoefficient(_parameters.MaxCount, CoefficientTable)
-                    CenterSigmaTerm = MathHelper2.D2Constant(_parameters.MaxCount)
+                    CenterSigmaTerm = MathHelper2.C4OfSize(_parameters.MaxCount)
 
                     _parameters.FirstMeanConstant = MathHelper2.MeanConstant(_parameters.MaxCount, CenterSigmaTerm)
                 Else
@@ -693,7 +693,7 @@ Namespace Charting
                     CombinedFactor = MathHelper2.LookupDivisor(2, DivisorTable)
                     _d3Constant = MathHelper2.LookupCoefficient(2, CoefficientTable)
 
-                    CenterSigmaTerm = MathHelper2.D2Constant(2)
+                    CenterSigmaTerm = MathHelper2.C4OfSize(2)
 
                     _parameters.FirstMeanConstant = MathHelper2.MeanConstant(2, CenterSigmaTerm)
                 End If
@@ -807,7 +807,7 @@ Namespace Charting
 
                             _blendMatrix(Index, 1) = Math.Sqrt(_blendMatrix(Index, 1))
 
-                            _lowerLimit = MathHelper2.D2Constant(_sectionMeans(Index))
+                            _lowerLimit = MathHelper2.C4OfSize(_sectionMeans(Index))
 
                             _gridOffsets(Index, 1) = _blendMatrix(Index, 1) / _lowerLimit
                         End If
