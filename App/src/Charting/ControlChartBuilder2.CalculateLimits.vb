@@ -117,7 +117,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 						_f1Value = _barParams.FirstMeanConstant
 					Else
 						_axisOffset = MathHelper2.ComputeOffset(_points(_currentRow).Count)
-						_f1Value = MathHelper2.GetA3(_points(_currentRow).Count, _axisOffset)
+						_f1Value = MathHelper2.GetSdOfStdDevFactor(_points(_currentRow).Count, _axisOffset)
 					End If
 					
 					_barParams.Mean(_chartIndex) = _altCenterTable(_chartIndex, _columnIndex)
