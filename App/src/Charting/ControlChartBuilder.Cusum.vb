@@ -155,7 +155,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     If _points(_pointIndex).Count = _parameters.MaxCount Then
                         Weight = _parameters.ThirdMeanConstant
                     Else
-                        Weight = MathHelper2.GetC2(_points(_pointIndex).Count, ResidualValues)
+                        Weight = MathHelper2.GetD3OfCount(_points(_pointIndex).Count, ResidualValues)
                     End If
                     StatisticSigma = Weight * CorrelationMatrix(Phase, Mode)
                 Else
