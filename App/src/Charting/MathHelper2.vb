@@ -1052,7 +1052,7 @@ Namespace Charting
         End Function
 
         ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
-        Public Function d4(ByVal n As Double, ByRef table() As Double) As Double
+        Public Function D3OfCount(ByVal n As Double, ByRef table() As Double) As Double
             Return RangeConstant(n, table, True)
         End Function
 
