@@ -166,8 +166,8 @@ Namespace Charting
 
          result.Df1 = order
          result.Df2 = count - 1.0
-         ' Upper tail: one minus the value from MathHelper2.PValue.
-         result.PValue = 1.0 - MathHelper2.PValue(result.T2Value, order, result.Df2)
+         ' Upper tail: one minus the value from MathHelper2.HotellingT2Cdf.
+         result.PValue = 1.0 - MathHelper2.HotellingT2Cdf(result.T2Value, order, result.Df2)
 
       End Sub
 

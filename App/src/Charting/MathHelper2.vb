@@ -698,7 +698,7 @@ Namespace Charting
         ''' Lower tail of Hotelling's T² for p variables and df error degrees of freedom, through
         ''' F = (df - p + 1) T² / (p df) on p and df - p + 1 degrees of freedom.
         ''' </summary>
-        Public Function PValue(ByVal t2 As Double, ByVal p As Double, ByVal df As Double) As Double
+        Public Function HotellingT2Cdf(ByVal t2 As Double, ByVal p As Double, ByVal df As Double) As Double
             If df - p + 1 <= 0 OrElse p <= 0 Then Return 0
             Return FProb((df - p + 1) * t2 / (p * df), p, df - p + 1)
         End Function
