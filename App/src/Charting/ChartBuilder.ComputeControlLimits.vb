@@ -492,12 +492,12 @@ Partial Friend NotInheritable Class ChartBuilder
 			' Subgroup constants use the largest subgroup size. With single values they use 2, the
 			' span of a moving range.
 			If _chartParams.MaxCount > 1 Then
-				Bound = MathHelper2.A2Factor(_chartParams.MaxCount, RangeFactors)
+				Bound = MathHelper2.D2OfCount(_chartParams.MaxCount, RangeFactors)
 				_d3Value = MathHelper2.D3Factor(_chartParams.MaxCount, CountFactors)
 				Spread = MathHelper2.C4OfCount(_chartParams.MaxCount)
 				_chartParams.FirstMeanConstant = MathHelper2.F1Factor(_chartParams.MaxCount, Spread)
 			Else
-				Bound = MathHelper2.A2Factor(2, RangeFactors)
+				Bound = MathHelper2.D2OfCount(2, RangeFactors)
 				_d3Value = MathHelper2.D3Factor(2, CountFactors)
 				Spread = MathHelper2.C4OfCount(2)
 				_chartParams.FirstMeanConstant = MathHelper2.F1Factor(2, Spread)

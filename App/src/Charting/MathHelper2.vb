@@ -887,7 +887,7 @@ Namespace Charting
         End Function
 
         ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
-        Public Function A2Factor(ByVal n As Double, ByRef table() As Double) As Double
+        Public Function D2OfCount(ByVal n As Double, ByRef table() As Double) As Double
             Return RangeConstant(n, table, False)
         End Function
 
