@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class ChartData
                 _d3Constant = _parameters.ThirdMeanConstant
                 _dispersion = _fixedMean
                 _lowerBound = MathHelper2.D3OfCount(_parameters.mincount(_chartIndex2), _countFactors)
-                _kurtosis = MathHelper2.d25(_parameters.mincount(_chartIndex2), _dataValues)
+                _kurtosis = MathHelper2.D2ForMinCount(_parameters.mincount(_chartIndex2), _dataValues)
                 _pooledSigma = MathHelper.Larger(_dispersion, _kurtosis)
                 _center = _controlLimits(_chartIndex2, _chartType)
                 _ppValue = _d3Constant * _crossTabulation(_chartIndex2, _chartType)

@@ -962,7 +962,7 @@ Namespace Charting
         End Function
 
         ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
-        Public Function d25(ByVal n As Double, ByRef table() As Double) As Double
+        Public Function D2ForMinCount(ByVal n As Double, ByRef table() As Double) As Double
             Return RangeConstant(n, table, False)
         End Function
 
