@@ -1167,7 +1167,7 @@ Namespace Charting
         End Function
 
         ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
-        Public Function d5(ByVal n As Double) As Double
+        Public Function C4ForMinCount(ByVal n As Double) As Double
             Return C4Constant(n)
         End Function
 
