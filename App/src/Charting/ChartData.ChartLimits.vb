@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class ChartData
                 _previousCenter = _lastCenter
                 _cpkValue = _parameters.FirstMeanConstant
                 _rangeStdDev = MathHelper2.C4ForMinCount(_parameters.mincount(_chartIndex2))
-                _cpValue = MathHelper2.d39(_parameters.mincount(_chartIndex2), _rangeStdDev)
+                _cpValue = MathHelper2.SdOfStdDevFactor(_parameters.mincount(_chartIndex2), _rangeStdDev)
                 _averageCount = MathHelper.Larger(_previousCenter, _rangeStdDev)
                 _combinedSigmaR = MathHelper.Larger(_cpkValue, _cpValue)
                 _center = _altCenterMatrix(_chartIndex2, _chartType)
