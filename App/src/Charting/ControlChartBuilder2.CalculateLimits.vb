@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					If _points(_currentRow).Count = _barParams.MaxCount Then
 						_d3Value = _barParams.ThirdMeanConstant
 					Else
-						_d3Value = MathHelper2.Getb2(_points(_currentRow).Count, _sampleMeans)
+						_d3Value = MathHelper2.GetD3ForCount(_points(_currentRow).Count, _sampleMeans)
 					End If
 					_ratio = _d3Value * _sampleSizes(_chartIndex, _columnIndex)
 				Else 'Sigma chart

@@ -1032,7 +1032,7 @@ Namespace Charting
         End Function
 
         ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
-        Public Function Getb2(ByVal n As Double, ByRef table() As Double) As Double
+        Public Function GetD3ForCount(ByVal n As Double, ByRef table() As Double) As Double
             Return RangeConstant(n, table, True)
         End Function
 
