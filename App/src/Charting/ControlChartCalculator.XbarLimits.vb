@@ -10,7 +10,7 @@ Namespace Charting
                 If _chartParams.RangeChart = 0 Then '//// Xbar chart
                     Alpha = _chartParams.ThirdMeanConstant
                     NominalCenter = InitialCenter
-                    Beta = CDbl(MathHelper2.BetaFactor(_chartParams.mincount(SegmentIndex), Residuals))
+                    Beta = CDbl(MathHelper2.D3ForMinCount(_chartParams.mincount(SegmentIndex), Residuals))
                     Intercept = CDbl(MathHelper2.InterceptFactor(_chartParams.mincount(SegmentIndex), SubgroupWeights))
                     CombinedError = MathHelper.Larger(NominalCenter, Intercept)
 

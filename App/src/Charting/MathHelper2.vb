@@ -987,7 +987,7 @@ Namespace Charting
         End Function
 
         ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
-        Public Function BetaFactor(ByVal n As Double, ByRef table() As Double) As Double
+        Public Function D3ForMinCount(ByVal n As Double, ByRef table() As Double) As Double
             Return RangeConstant(n, table, True)
         End Function
 
