@@ -31,7 +31,7 @@ Namespace Charting
                     _lowerControlLimit = _centerLine
                     _lastMean = Parameters.FirstMeanConstant
                     _groupSigma = MathHelper2.ComputeGroupSigma(Parameters.mincount(GroupIndex))
-                    _averageLength = MathHelper2.ComputeAverageLength(Parameters.mincount(GroupIndex), _groupSigma)
+                    _averageLength = MathHelper2.SdOfStdDevForGroup(Parameters.mincount(GroupIndex), _groupSigma)
                     CountSigma = MathHelper.Larger(_lowerControlLimit, _groupSigma)
                     F1Factor = MathHelper.Larger(_lastMean, _averageLength)
                     _centerValue = AltMeanTable(GroupIndex, ColumnIndex)

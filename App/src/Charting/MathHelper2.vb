@@ -1357,7 +1357,7 @@ Namespace Charting
         End Function
 
         ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
-        Public Function ComputeAverageLength(ByVal n As Double, ByVal c4 As Double) As Double
+        Public Function SdOfStdDevForGroup(ByVal n As Double, ByVal c4 As Double) As Double
             Return SdOfStdDev(c4)
         End Function
 
