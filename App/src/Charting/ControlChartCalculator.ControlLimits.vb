@@ -102,7 +102,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     If _subgroups(SubgroupIndex).Count = _chartParams.MaxCount Then
                         SecondaryCombinedSpread = _chartParams.FirstMeanConstant
                     Else
-                        CombinedSpread = MathHelper2.f1mu(_subgroups(SubgroupIndex).Count)
+                        CombinedSpread = MathHelper2.C4ForSubgroup(_subgroups(SubgroupIndex).Count)
                         SecondaryCombinedSpread = MathHelper2.f1(_subgroups(SubgroupIndex).Count, CombinedSpread)
                     End If
                     _chartParams.Mean(SegmentIndex) = SecondaryCoefficients(SegmentIndex, ColumnIndex)

@@ -1177,7 +1177,7 @@ Namespace Charting
         End Function
 
         ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
-        Public Function f1mu(ByVal n As Double) As Double
+        Public Function C4ForSubgroup(ByVal n As Double) As Double
             Return C4Constant(n)
         End Function
 
