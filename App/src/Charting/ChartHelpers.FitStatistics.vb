@@ -273,8 +273,8 @@ Partial Friend Module ChartHelpers
                             h = 1 - ConfL
                             ' This is the simultaneous band over the whole line. The 2 passed with
                             ' DF matches the two fitted parameters, and F becomes sqrt(2 ·
-                            ' DfTInv(...)).
-                            F = Math.Sqrt(Math.Abs(MathHelper2.DfTInv(h, 2, Fit.DF) * 2))
+                            ' BandFQuantile(...)).
+                            F = Math.Sqrt(Math.Abs(MathHelper2.BandFQuantile(h, 2, Fit.DF) * 2))
                             Ui(0, 0) = V(1, 1) / Cd
                             Ui(0, 1) = -V(0, 1) / Cd
                             Ui(1, 0) = -V(1, 0) / Cd

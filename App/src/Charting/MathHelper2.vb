@@ -1386,7 +1386,7 @@ Namespace Charting
         End Function
 
         ''' <summary>F quantile (same as FInverse).</summary>
-        Public Function DfTInv(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+        Public Function BandFQuantile(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
             Return FInverse(p, df1, df2)
         End Function
 
