@@ -181,7 +181,7 @@ Partial Friend Module ChartHelpers
                 'Calculate the (t/2)[df]
                 If Fit.Count > 2 Then
                     h = ConfL / 2
-                    F = MathHelper2.FractP(h, Fit.DF)
+                    F = MathHelper2.BandTQuantile(h, Fit.DF)
                     F = Math.Abs(F)
                 Else
                     ' With Count ≤ 2 there is no DF, so F = 0 and both bounds equal the fit line.
@@ -223,7 +223,7 @@ Partial Friend Module ChartHelpers
                 'Calculate the (t/2)[df]
                 If Fit.Count > 2 Then
                     h = ConfL / 2
-                    F = MathHelper2.FractP(h, Fit.DF)
+                    F = MathHelper2.BandTQuantile(h, Fit.DF)
                     F = Math.Abs(F)
                 Else
                     F = 0
@@ -301,7 +301,7 @@ Partial Friend Module ChartHelpers
                         If Fit.Count > 2 Then
                             h = 1 - ConfL / 2
 
-                            F = Math.Abs(MathHelper2.FractP(h, Fit.DF))
+                            F = Math.Abs(MathHelper2.BandTQuantile(h, Fit.DF))
                             ' Through the origin the half-width is |x|·sqrt(MSE/SumX2)·F, so the
                             ' band pinches to zero at x = 0.
                             F = Math.Sqrt(Math.Abs(Fit.MSE) / Fit.SumX2) * F

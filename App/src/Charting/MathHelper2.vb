@@ -1381,7 +1381,7 @@ Namespace Charting
 #Region "t and F under the names of the equivalence and band code"
 
         ''' <summary>t quantile (same as InverseT).</summary>
-        Public Function FractP(ByVal p As Double, ByVal df As Double) As Double
+        Public Function BandTQuantile(ByVal p As Double, ByVal df As Double) As Double
             Return InverseT(p, df)
         End Function
 
