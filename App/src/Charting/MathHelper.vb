@@ -288,7 +288,7 @@ Namespace Charting
         End Function
 
         ''' <summary>The smaller of two values.</summary>
-        Public Function cJJMinNumber(ByVal a As Double, ByVal b As Double) As Double
+        Public Function SmallerNumber(ByVal a As Double, ByVal b As Double) As Double
             Return Min(a, b)
         End Function
 
