@@ -89,7 +89,7 @@ Namespace Charting
         End Sub
 
         ''' <summary>Widens [low, high] to take in value (same as UpdateRange).</summary>
-        Public Sub ClampToRange(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+        Public Sub WidenRange(ByVal value As Double, ByRef low As Double, ByRef high As Double)
             UpdateRange(value, low, high)
         End Sub
 
