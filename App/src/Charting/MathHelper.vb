@@ -253,7 +253,7 @@ Namespace Charting
         End Function
 
         ''' <summary>The larger of two values.</summary>
-        Public Function ScaleValueUp(ByVal a As Double, ByVal b As Double) As Double
+        Public Function LargerValue(ByVal a As Double, ByVal b As Double) As Double
             Return Larger(a, b)
         End Function
 
