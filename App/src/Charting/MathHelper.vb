@@ -530,7 +530,7 @@ Namespace Charting
         End Function
 
         ''' <summary>Transforms by kind: 4 is the inverse hyperbolic sine, used to stabilize a mean resultant length.</summary>
-        Public Function Phi(ByVal kind As Integer, ByVal x As Double) As Double
+        Public Function StabilizingTransform(ByVal kind As Integer, ByVal x As Double) As Double
             Select Case kind
                 Case 4
                     Return Math.Log(x + Math.Sqrt(x * x + 1))

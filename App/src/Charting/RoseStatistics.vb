@@ -210,7 +210,7 @@ Partial Module RoseStatistics
                             weightedSq += weight * transformed * transformed
                         ElseIf rbar <= 0.7 Then
                             weight = (.validRowsCount - 3) / 0.797449
-                            transformed = MathHelper.Phi(4, (.Rbar - 1.089) / 0.258)
+                            transformed = MathHelper.StabilizingTransform(4, (.Rbar - 1.089) / 0.258)
                             weightSum += weight
                             weightedSum += weight * transformed
                             weightedSq += weight * transformed * transformed
