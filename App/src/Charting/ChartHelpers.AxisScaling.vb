@@ -504,8 +504,8 @@ Partial Module ChartHelpers
                         ' Maximum 1000 with L 10 gives 1.
                         If InAxis.Ref.Minimum <= 0 Then InAxis.Ref.Minimum = InAxis.Ref.Maximum / (L ^ 3)
 
-                        LogX1 = MathHelper.cLOGs(InAxis.Ref.Maximum, L)
-                        LogX2 = MathHelper.cLOGs(InAxis.Ref.Minimum, L)
+                        LogX1 = MathHelper.LogToBase(InAxis.Ref.Maximum, L)
+                        LogX2 = MathHelper.LogToBase(InAxis.Ref.Minimum, L)
 
                         If LogX2 < 0 Then
                             ' Int rounds toward minus infinity, so the minimum exponent is rounded

@@ -464,7 +464,7 @@ Namespace Charting
         End Function
 
         ''' <summary>Log of a positive x to the given base (same as Lgb).</summary>
-        Public Function cLOGs(ByVal x As Double, ByVal logBase As Double) As Double
+        Public Function LogToBase(ByVal x As Double, ByVal logBase As Double) As Double
             Return Lgb(x, logBase)
         End Function
 
