@@ -509,7 +509,7 @@ Namespace Charting
         End Sub
 
         ''' <summary>Widens [low, high] to take in value (same as UpdateRange).</summary>
-        Public Sub CompareLess(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+        Public Sub WidenToInclude(ByVal value As Double, ByRef low As Double, ByRef high As Double)
             UpdateRange(value, low, high)
         End Sub
 
