@@ -408,7 +408,7 @@ Namespace Charting
         End Sub
 
         ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
-        Public Sub GetLimits(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+        Public Sub WidenToSpec(ByVal value As Double, ByRef low As Double, ByRef high As Double)
             UpdateRange(value, low, high)
         End Sub
 
