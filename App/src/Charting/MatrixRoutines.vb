@@ -307,7 +307,7 @@ End Sub
 ''' by their reciprocals; the others are kept as they are. det is the product of the resulting
 ''' values. Example: eigenvalues 4 and 0.5 give 0.25 and 2, so det = 0.5.
 ''' </summary>
-Public Sub ComputeCovarianceMatrix(ByRef a As Double(,), ByRef n As Integer, ByRef det As Double, ByRef tol As Double)
+Public Sub InvertByEigenvalues(ByRef a As Double(,), ByRef n As Integer, ByRef det As Double, ByRef tol As Double)
     Dim vals(n) As Double
     Dim vecs(n, n) As Double
     Dim k, r, c, x As Integer
