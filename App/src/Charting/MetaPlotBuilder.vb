@@ -276,7 +276,7 @@ Partial Module MetaPlotBuilder
     ''' <summary>
     ''' Contrast 1 here is the difference of two means, with a pooled-variance t interval.
     ''' </summary>
-    Sub ComputeLogOddsLimits(ByRef settings As MetaStudy.AnalysisSettings, ByRef records() As MetaStudy.StudyRecord)
+    Sub ComputeMeanDifferenceLimits(ByRef settings As MetaStudy.AnalysisSettings, ByRef records() As MetaStudy.StudyRecord)
         Dim studyIndex As Integer
         For studyIndex = 1 To settings.NumStudies
             records(studyIndex).RowType = 1
