@@ -7,7 +7,7 @@ Namespace Charting
         ''' kept row (0 for complete rows), and rot_order the kept rows sorted by pattern key.
         ''' error_return is 1 when fewer rows are kept than there are columns.
         ''' </summary>
-        Public Sub BuildBootstrapSample(ByRef CA As TestResultTypes.AnalysisState, ByRef error_return As Integer, ByRef rot_order() As Integer, ByRef rot_series() As Integer, ByRef rot_series_order() As Context.DataRecord, ByRef rowOrderByLabel() As Object, ByRef rowvars() As ValueModule.ValueType, ByRef FMain As BRAVATRO.PanelFrm)
+        Public Sub GroupRowsByMissingPattern(ByRef CA As TestResultTypes.AnalysisState, ByRef error_return As Integer, ByRef rot_order() As Integer, ByRef rot_series() As Integer, ByRef rot_series_order() As Context.DataRecord, ByRef rowOrderByLabel() As Object, ByRef rowvars() As ValueModule.ValueType, ByRef FMain As BRAVATRO.PanelFrm)
             error_return = 0
             ' Set before returning so the first pass of ProcessIterationStep walks this kept list
             ' instead of rescanning the database.
@@ -718,7 +718,7 @@ Namespace Charting
             ReDim records(CA.n_data_rows_use_in_order)
 
             If CA.n_iterations > 0 Then
-                BuildBootstrapSample(CA, error_return, sortOrder, seriesIds, records, rowData, rowvars, FMain)
+                GroupRowsByMissingPattern(CA, error_return, sortOrder, seriesIds, records, rowData, rowvars, FMain)
                 If error_return <> 0 Then
                     Exit Sub
                 End If
