@@ -108,7 +108,7 @@ Namespace Charting
         ''' missing value, keyed by its database row number. A zero in counts(2) or counts(1) writes
         ''' nothing.
         ''' </summary>
-        Public Sub UpdateWeightedMatrix(ByRef CA As TestResultTypes.AnalysisState, ByRef mode As Integer, ByRef loadings(,) As Double, ByRef counts() As Integer, ByRef positions(,) As Integer, ByRef records() As Context.DataRecord, ByRef means() As Double, ByRef stddevs() As Double, ByRef scoreCoefs(,) As Double, ByRef xrow() As Double, ByRef rowData() As Object, ByRef rowvars() As ValueModule.ValueType)
+        Public Sub StoreLoadingsOrScores(ByRef CA As TestResultTypes.AnalysisState, ByRef mode As Integer, ByRef loadings(,) As Double, ByRef counts() As Integer, ByRef positions(,) As Integer, ByRef records() As Context.DataRecord, ByRef means() As Double, ByRef stddevs() As Double, ByRef scoreCoefs(,) As Double, ByRef xrow() As Double, ByRef rowData() As Object, ByRef rowvars() As ValueModule.ValueType)
             Dim col, row, limit, k As Integer
             Dim score As Double
             Dim value As Double
