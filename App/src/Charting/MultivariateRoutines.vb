@@ -550,7 +550,7 @@ Namespace Charting
                     Else
                         loadings(i, j) *= Math.Sqrt(eigenvalues(j)) / stddevs(i)
                     End If
-                    ' unrotated keeps the pre-rotation loadings for ComputeGeneralizedInverse.
+                    ' unrotated keeps the pre-rotation loadings for ComputeScoreCoefficients.
                     unrotated(i, j) = loadings(i, j)
                 Next j
             Next i
@@ -634,7 +634,7 @@ Namespace Charting
         ''' inverse is built in work, and the coefficients become loadings × that inverse. work ends
         ''' holding the matching loadings.
         ''' </summary>
-        Public Sub ComputeGeneralizedInverse(ByRef CA As TestResultTypes.AnalysisState, ByRef eigenvalues() As Double, ByRef eigenvectors(,) As Double, ByRef work(,) As Double, ByRef loadings(,) As Double, ByRef scoreCoefs(,) As Double, ByRef unrotated(,) As Double, ByRef rotated(,) As Double)
+        Public Sub ComputeScoreCoefficients(ByRef CA As TestResultTypes.AnalysisState, ByRef eigenvalues() As Double, ByRef eigenvectors(,) As Double, ByRef work(,) As Double, ByRef loadings(,) As Double, ByRef scoreCoefs(,) As Double, ByRef unrotated(,) As Double, ByRef rotated(,) As Double)
             AppHelpers.Tick()
             Dim det, pivot, factor As Double
             Dim i, j, k As Integer
