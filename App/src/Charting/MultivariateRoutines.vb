@@ -789,7 +789,7 @@ Namespace Charting
         ''' divided by two of them, and is reset to 1 at the end; a variance at or below tolerance
         ''' returns its index. Otherwise corr copies the covariance.
         ''' </summary>
-        Public Sub ComputeCholeskyFactor(ByRef CA As TestResultTypes.AnalysisState, ByRef error_return As Integer, ByRef cov(,) As Double, ByRef corr(,) As Double, ByRef corrCopy(,) As Double)
+        Public Sub BuildMatrixToFactor(ByRef CA As TestResultTypes.AnalysisState, ByRef error_return As Integer, ByRef cov(,) As Double, ByRef corr(,) As Double, ByRef corrCopy(,) As Double)
             error_return = 0
             Dim value, denom As Double
             Dim upper As Integer
