@@ -18,7 +18,7 @@ Public Class RunsTestProbabilityTests
     Public Sub TwoGroupExactProbabilitiesOfTwoAndTwo()
         ' AABB, ABBA, ABAB, BBAA, BAAB, BABA: 2, 3 and 4 runs each have probability 1/3.
         Dim s As New ProbabilityCalculator.DistributionState With {.TotalCount = 4, .Counts = New Double() {0, 2, 2}, .Runs = 2, .MeanRuns = 3, .MinRuns = 2, .MaxRuns = 4}
-        ProbabilityCalculator.ComputeIntervalProbability(s)
+        ProbabilityCalculator.ComputeExactRunsProbabilities(s)
         Assert.Equal(1 / 3.0, s.ProbLower, 9)
         ' The other tail as far from the mean (4 runs) is added.
         Assert.Equal(2 / 3.0, s.ProbTwoSided, 9)

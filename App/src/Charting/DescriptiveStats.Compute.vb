@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class DescriptiveStats
 								' The exact probability is computed only up to _maxValue rows.
 								' Above that, this node keeps no new probability.
 								If _items(phase).TotalCount <= _maxValue Then
-									ProbabilityCalculator.ComputeIntervalProbability(_items(1))
+									ProbabilityCalculator.ComputeExactRunsProbabilities(_items(1))
 								End If
 							Case ProbabilityCalculator.NodePhase.PrimaryApproximate
 								ProbabilityCalculator.ComputeCorrectedStatistic(_items(2), False)

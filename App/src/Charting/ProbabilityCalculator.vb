@@ -5,7 +5,7 @@ Partial Module ProbabilityCalculator
    ''' found by summing the exact distribution over the tail that holds the
    ''' observed value and over the tail that is as far from the mean.
    '''</summary>
-   Public Sub ComputeIntervalProbability(ByRef state As DistributionState)
+   Public Sub ComputeExactRunsProbabilities(ByRef state As DistributionState)
       If state.Runs >= state.MinRuns And state.Runs <= state.MaxRuns Then
          Dim distance As Double = Math.Abs(state.Runs - state.MeanRuns)
          state.ProbEqual = MathHelper2.RunsProbability(state.TotalCount, state.Counts(1), state.Counts(2), state.Runs)
