@@ -6,10 +6,10 @@ Public Class RunsTestProbabilityTests
     Public Sub TwoGroupNormalApproximationGivesTheHandZ()
         ' Groups of 5 and 5, 3 runs: mean 2*5*5/10 + 1 = 6, variance 2*25*(50 - 10)/(100*9) = 20/9.
         Dim s As New ProbabilityCalculator.DistributionState With {.TotalCount = 10, .Counts = New Double() {0, 5, 5}, .Runs = 3, .MeanRuns = 6, .MinRuns = 2, .MaxRuns = 10}
-        ProbabilityCalculator.ComputeCorrectedStatistic(s, False)
+        ProbabilityCalculator.ComputeRunsNormalApproximation(s, False)
         Assert.Equal(-3 / Math.Sqrt(20 / 9.0), s.Z, 9)
         ' With the continuity correction the distance shrinks by a half run.
-        ProbabilityCalculator.ComputeCorrectedStatistic(s, True)
+        ProbabilityCalculator.ComputeRunsNormalApproximation(s, True)
         Assert.Equal(-2.5 / Math.Sqrt(20 / 9.0), s.Z, 9)
         Assert.Equal(2 * s.ProbLower, s.ProbTwoSided, 12)
     End Sub

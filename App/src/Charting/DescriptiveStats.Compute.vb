@@ -114,9 +114,9 @@ Partial Friend NotInheritable Class DescriptiveStats
 									ProbabilityCalculator.ComputeExactRunsProbabilities(_items(1))
 								End If
 							Case ProbabilityCalculator.NodePhase.PrimaryApproximate
-								ProbabilityCalculator.ComputeCorrectedStatistic(_items(2), False)
+								ProbabilityCalculator.ComputeRunsNormalApproximation(_items(2), False)
 							Case ProbabilityCalculator.NodePhase.PrimaryCorrected
-								ProbabilityCalculator.ComputeCorrectedStatistic(_items(3), True)
+								ProbabilityCalculator.ComputeRunsNormalApproximation(_items(3), True)
 						End Select
 						' Two-category modes are finished here. The ratio-only statistics below
 						' must not run for them.

@@ -60,7 +60,7 @@ Partial Module ProbabilityCalculator
    '''<summary>
    ''' Normal approximation for the number of runs in a sequence of two groups.
    '''</summary>
-   Public Sub ComputeCorrectedStatistic(ByRef state As DistributionState, ByVal continuityCorrection As Boolean)
+   Public Sub ComputeRunsNormalApproximation(ByRef state As DistributionState, ByVal continuityCorrection As Boolean)
       If state.Runs >= state.MinRuns And state.Runs <= state.MaxRuns Then
          ' For 5 and 5 values this is 2*5*5*(50-10) / (100*9) = 2.22. It is zero when one group is
          ' empty, which leaves StdDev at 0.
