@@ -130,9 +130,9 @@ Partial Friend NotInheritable Class DescriptiveStats
 
 				Select Case phase
 					Case ProbabilityCalculator.NodePhase.PrimaryApproximate
-						ProbabilityCalculator.ComputeMomentStatistic(_items(2), False)
+						ProbabilityCalculator.ComputeMultiGroupRunsApproximation(_items(2), False)
 					Case ProbabilityCalculator.NodePhase.PrimaryCorrected
-						ProbabilityCalculator.ComputeMomentStatistic(_items(3), True)
+						ProbabilityCalculator.ComputeMultiGroupRunsApproximation(_items(3), True)
 					Case Else
 						' The exact phase gets no computation in Ratios mode.
 						Continue For

@@ -101,7 +101,7 @@ Partial Module ProbabilityCalculator
    '''<summary>
    ''' Normal approximation for the number of runs in a sequence of several groups.
    '''</summary>
-   Public Sub ComputeMomentStatistic(ByRef state As DistributionState, ByVal continuityCorrection As Boolean)
+   Public Sub ComputeMultiGroupRunsApproximation(ByRef state As DistributionState, ByVal continuityCorrection As Boolean)
       Dim sumSquares, sumCubes As Double
       For j As Integer = 1 To state.GroupCount
          sumSquares += state.Counts(j) ^ 2
