@@ -152,7 +152,7 @@ Partial Friend NotInheritable Class DescriptiveStats
 				Select Case secondaryPhase
 					Case ProbabilityCalculator.NodePhase.SecondaryExact
 						If _items(secondaryPhase).TotalCount <= _maxValue Then
-							ProbabilityCalculator.ComputeRangeProbability(_items(4))
+							ProbabilityCalculator.ComputeExactRunsUpDownProbabilities(_items(4))
 						End If
 					Case ProbabilityCalculator.NodePhase.SecondaryApproximate
 						ProbabilityCalculator.ComputeApproximateStatistic(_items(5), False)

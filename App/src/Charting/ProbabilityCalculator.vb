@@ -144,7 +144,7 @@ Partial Module ProbabilityCalculator
    '''<summary>
    ''' Exact probabilities for the number of runs up and down, for 2 to 25 values.
    '''</summary>
-   Public Sub ComputeRangeProbability(ByRef state As DistributionState)
+   Public Sub ComputeExactRunsUpDownProbabilities(ByRef state As DistributionState)
       If state.Runs >= state.MinRuns And state.Runs <= state.MaxRuns And state.TotalCount >= 2 And state.TotalCount <= 25 Then
          Dim distance As Double = Math.Abs(state.Runs - state.MeanRuns)
          ' For more than 2 values the point probability is the CDF step at Runs. With exactly 2
