@@ -155,9 +155,9 @@ Partial Friend NotInheritable Class DescriptiveStats
 							ProbabilityCalculator.ComputeExactRunsUpDownProbabilities(_items(4))
 						End If
 					Case ProbabilityCalculator.NodePhase.SecondaryApproximate
-						ProbabilityCalculator.ComputeApproximateStatistic(_items(5), False)
+						ProbabilityCalculator.ComputeRunsUpDownApproximation(_items(5), False)
 					Case ProbabilityCalculator.NodePhase.SecondaryCorrected
-						ProbabilityCalculator.ComputeApproximateStatistic(_items(6), True)
+						ProbabilityCalculator.ComputeRunsUpDownApproximation(_items(6), True)
 					Case Else
 						Continue For
 				End Select

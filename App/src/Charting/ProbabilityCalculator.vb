@@ -177,7 +177,7 @@ Partial Module ProbabilityCalculator
    '''<summary>
    ''' Normal approximation for the number of runs up and down.
    '''</summary>
-   Public Sub ComputeApproximateStatistic(ByRef state As DistributionState, ByVal continuityCorrection As Boolean)
+   Public Sub ComputeRunsUpDownApproximation(ByRef state As DistributionState, ByVal continuityCorrection As Boolean)
       If state.Runs >= state.MinRuns And state.Runs <= state.MaxRuns And state.TotalCount >= 2 Then
          ' For 20 values this is (320 - 29) / 90 = 3.23. With at least 2 values it stays positive.
          state.Variance = (16 * state.TotalCount - 29) / 90
