@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 
 		' The subset search runs on demand; any error text stops before a chart is built.
 		If CompletedFlag = 0 Then
-			RunSubsetSearch()
+			ComputeCanonicalScores()
 			If Len(ErrorMessage) > 0 Then
 				Exit Sub
 			End If
@@ -90,7 +90,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 
 		If (_yStart + _zStart) > 0 Then
 			If CompletedFlag = 0 Then
-				RunSubsetSearch()
+				ComputeCanonicalScores()
 				If Len(ErrorMessage) > 0 Then
 					Exit Sub
 				End If

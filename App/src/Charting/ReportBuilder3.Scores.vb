@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     ''' HalfColumnCount the second set's (weights CrossMatrix), each over the variables
     ''' standardized with MeanRow and ScaleVector. ModelFlags marks the rows scored.
     ''' </summary>
-    Private Sub RunSubsetSearch()
+    Private Sub ComputeCanonicalScores()
         Dim z As Double
         ReDim ResultMatrix(ModelCount, 2 * HalfColumnCount)
         ReDim ModelFlags(ModelCount)

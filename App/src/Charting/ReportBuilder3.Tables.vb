@@ -158,7 +158,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 	Private Sub BuildBlocks()
 		
 		If CompletedFlag = 0 Then
-			RunSubsetSearch()
+			ComputeCanonicalScores()
 			' A non-empty ErrorMessage stops here, before any headers are built or blocks written.
 			If Len(ErrorMessage) > 0 Then Exit Sub
 		End If
