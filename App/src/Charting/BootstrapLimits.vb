@@ -199,7 +199,7 @@ Partial Module BootstrapLimits
             Next j1
         Next Ztr
         AppHelpers.Tick()
-        RunTester.ComputeCovariance(context.VarCount, context.Groups, context.Results)
+        RunTester.ComputeTwoSampleT2(context.VarCount, context.Groups, context.Results)
         RunTester.ComputeInverse(context.VarCount, context.Groups, context.Results)
         RunTester.ComputeProbabilities(context.VarCount, context.Groups, context.Results, context.Options)
         RunTester.ReportResults(context, GVal, panel)

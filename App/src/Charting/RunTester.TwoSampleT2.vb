@@ -30,7 +30,7 @@ Partial Module RunTester
     End Function
 
     ''' <summary>The overall two-sample T², its degrees of freedom and upper-tail probability.</summary>
-    Public Sub ComputeCovariance(ByRef order As Integer, ByRef groups() As StatTypes.T2GroupType, ByRef results As StatTypes.ItemRecord)
+    Public Sub ComputeTwoSampleT2(ByRef order As Integer, ByRef groups() As StatTypes.T2GroupType, ByRef results As StatTypes.ItemRecord)
         Dim g As StatTypes.T2GroupType = DifferenceGroup(order, groups)
         HotellingT2Analysis.ComputeGroupT2(order, g, results)
     End Sub
@@ -110,7 +110,7 @@ Partial Module RunTester
                 Next j
             Next i
             drawn = New StatTypes.ItemRecord
-            ComputeCovariance(context.VarCount, groups, drawn)
+            ComputeTwoSampleT2(context.VarCount, groups, drawn)
             If drawn.T2Value <> -1.7E+308 Then
                 context.Results.PermTotals(0) += 1.0
                 If context.Results.T2Value <= drawn.T2Value Then context.Results.PermPValues(0) += 1.0
