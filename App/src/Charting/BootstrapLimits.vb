@@ -200,7 +200,7 @@ Partial Module BootstrapLimits
         Next Ztr
         AppHelpers.Tick()
         RunTester.ComputeTwoSampleT2(context.VarCount, context.Groups, context.Results)
-        RunTester.ComputeInverse(context.VarCount, context.Groups, context.Results)
+        RunTester.ComputeNeighbourDifferenceT2(context.VarCount, context.Groups, context.Results)
         RunTester.ComputeProbabilities(context.VarCount, context.Groups, context.Results, context.Options)
         RunTester.ReportResults(context, GVal, panel)
     End Sub

@@ -36,7 +36,7 @@ Partial Module RunTester
     End Sub
 
     ''' <summary>The T² of the neighbouring differences of the mean-difference vector.</summary>
-    Public Sub ComputeInverse(ByRef order As Integer, ByRef groups() As StatTypes.T2GroupType, ByRef results As StatTypes.ItemRecord)
+    Public Sub ComputeNeighbourDifferenceT2(ByRef order As Integer, ByRef groups() As StatTypes.T2GroupType, ByRef results As StatTypes.ItemRecord)
         Dim g As StatTypes.T2GroupType = DifferenceGroup(order, groups)
         HotellingT2Analysis.ComputeDifferenceT2(order, g, results)
     End Sub
