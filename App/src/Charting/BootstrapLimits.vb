@@ -202,7 +202,7 @@ Partial Module BootstrapLimits
         RunTester.ComputeTwoSampleT2(context.VarCount, context.Groups, context.Results)
         RunTester.ComputeNeighbourDifferenceT2(context.VarCount, context.Groups, context.Results)
         RunTester.ComputeProbabilities(context.VarCount, context.Groups, context.Results, context.Options)
-        RunTester.ReportResults(context, GVal, panel)
+        RunTester.ComputePermutationProbability(context, GVal, panel)
     End Sub
 
     Public Sub ClassifyValues(ByRef value As Object, ByRef prob As Object, ByRef valueText As Object, ByRef probText As Object, ByRef alpha As Double, ByRef status As Integer)

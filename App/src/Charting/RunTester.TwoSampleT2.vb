@@ -56,7 +56,7 @@ Partial Module RunTester
     ''' group labels of the entries are shuffled and the T² recomputed; the observed data count as
     ''' one draw. Results.PermPValues(0) is the share of draws with a T² at least the observed one.
     ''' </summary>
-    Public Sub ReportResults(ByRef context As StatTypes.AnalysisContext, ByRef entries() As StatTypes.GroupEntry, ByRef panel As BRAVATRO.PanelFrm)
+    Public Sub ComputePermutationProbability(ByRef context As StatTypes.AnalysisContext, ByRef entries() As StatTypes.GroupEntry, ByRef panel As BRAVATRO.PanelFrm)
         Dim i, j, k, draw, tmp As Integer
         Dim labels() As Integer
         Dim groups() As StatTypes.T2GroupType
