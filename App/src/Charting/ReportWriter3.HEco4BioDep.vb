@@ -7,7 +7,7 @@ Partial Friend Module ReportWriter3
     ''' settings whose largest sample size WriteMaxNNotes reports, so the same notes follow them
     ''' (nothing when MaxNFlag is 0).
     ''' </summary>
-    Public Sub HEco4BioDep(ByRef input As Statistics.AnalysisInput, ByRef he As PlotData.HeType)
+    Public Sub WriteExactTestNotes(ByRef input As Statistics.AnalysisInput, ByRef he As PlotData.HeType)
         WriteMaxNNotes(input, he)
     End Sub
 

@@ -307,17 +307,17 @@ Namespace Charting
                 Case 22
                     BuildStatusReport(0, 2, dat, B, He)
                     Call FormatRow(StringTable2.GetText(670210), 21, 0, dat, He)
-                    ' HEco4BioDep follows FormatRow in every option whose title is 670210,
+                    ' WriteExactTestNotes follows FormatRow in every option whose title is 670210,
                     ' 1096663, 1096698 or 669392, and in no other. Options added with one of these
                     ' titles keep that pairing.
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
                 Case 80
                     BuildStatusReport(1, 2, dat, B, He)
                     Call FormatRow(StringTable2.GetText(668072), 1, 1, dat, He)
                 Case 81
                     BuildStatusReport(1, 2, dat, B, He)
                     Call FormatRow(StringTable2.GetText(670210), 21, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 82
                     BuildStatusReport(2, 2, dat, B, He)
@@ -358,7 +358,7 @@ Namespace Charting
                 Case 29
                     BuildStatusReport(0, 0, dat, B, He)
                     Call FormatRow(StringTable2.GetText(670210), 22, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                     'By slabs
                 Case 85
@@ -368,7 +368,7 @@ Namespace Charting
                 Case 86
                     BuildStatusReport(1, 0, dat, B, He)
                     Call FormatRow(StringTable2.GetText(670210), 22, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 87
                     BuildStatusReport(2, 0, dat, B, He)
@@ -406,7 +406,7 @@ Namespace Charting
                 Case 36
                     BuildStatusReport(0, 1, dat, B, He)
                     Call FormatRow(StringTable2.GetText(670210), 23, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
 
                     'Bio by periods
@@ -416,7 +416,7 @@ Namespace Charting
                 Case 91
                     BuildStatusReport(1, 1, dat, B, He)
                     Call FormatRow(StringTable2.GetText(670210), 23, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
 
                 Case 92
@@ -449,17 +449,17 @@ Namespace Charting
                 Case 150
                     BuildStatusReport(0, 4, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 139, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 151
                     BuildStatusReport(0, 4, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 165, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 152
                     BuildStatusReport(0, 4, dat, B, He)
                     Call FormatRow(StringTable2.GetText(669392), 166, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                     'heart difmeans by biolog
                 Case 153
@@ -474,17 +474,17 @@ Namespace Charting
                 Case 156
                     BuildStatusReport(1, 6, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 167, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 157
                     BuildStatusReport(1, 6, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 140, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 158
                     BuildStatusReport(1, 6, dat, B, He)
                     Call FormatRow(StringTable2.GetText(669392), 168, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
 
                 Case 159
@@ -498,12 +498,12 @@ Namespace Charting
                 Case 161
                     BuildStatusReport(2, 8, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 193, 2, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 162
                     BuildStatusReport(2, 8, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 194, 2, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
 
                     'heart difmeans by periods
@@ -523,17 +523,17 @@ Namespace Charting
                 Case 166
                     BuildStatusReport(0, 5, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 135, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 167
                     BuildStatusReport(0, 5, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 161, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 168
                     BuildStatusReport(0, 5, dat, B, He)
                     Call FormatRow(StringTable2.GetText(669392), 162, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                     'heart difmeans by periods
                 Case 169
@@ -548,17 +548,17 @@ Namespace Charting
                 Case 172
                     BuildStatusReport(1, 7, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 163, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 173
                     BuildStatusReport(1, 7, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 136, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 174
                     BuildStatusReport(1, 7, dat, B, He)
                     Call FormatRow(StringTable2.GetText(669392), 164, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
 
                     'heart difmeans by periods
@@ -571,12 +571,12 @@ Namespace Charting
                 Case 177
                     BuildStatusReport(2, 9, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 195, 2, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 178
                     BuildStatusReport(2, 9, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 196, 2, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                     ' difference + slope in a period
 
@@ -593,17 +593,17 @@ Namespace Charting
                 Case 118
                     BuildStatusReport(0, 10, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 39, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 119
                     BuildStatusReport(0, 10, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 65, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 120
                     BuildStatusReport(0, 10, dat, B, He)
                     Call FormatRow(StringTable2.GetText(669392), 66, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
 
                 Case 121
@@ -618,16 +618,16 @@ Namespace Charting
                 Case 124
                     BuildStatusReport(1, 12, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 67, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
                 Case 125
                     BuildStatusReport(1, 12, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 40, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 126
                     BuildStatusReport(1, 12, dat, B, He)
                     Call FormatRow(StringTable2.GetText(669392), 68, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
 
                 Case 127
@@ -640,12 +640,12 @@ Namespace Charting
                 Case 129
                     BuildStatusReport(2, 14, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 93, 2, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 130
                     BuildStatusReport(2, 14, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 94, 2, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
 
                 Case 131
@@ -662,17 +662,17 @@ Namespace Charting
                 Case 134
                     BuildStatusReport(0, 11, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 35, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 135
                     BuildStatusReport(0, 11, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 61, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 136
                     BuildStatusReport(0, 11, dat, B, He)
                     Call FormatRow(StringTable2.GetText(669392), 62, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
 
                 Case 137
@@ -687,17 +687,17 @@ Namespace Charting
                 Case 140
                     BuildStatusReport(1, 13, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 63, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 141
                     BuildStatusReport(1, 13, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 36, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 142
                     BuildStatusReport(1, 13, dat, B, He)
                     Call FormatRow(StringTable2.GetText(669392), 64, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
 
                 Case 143
@@ -709,12 +709,12 @@ Namespace Charting
                 Case 145
                     BuildStatusReport(2, 15, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 95, 2, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 146
                     BuildStatusReport(2, 15, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 96, 2, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
 
                 Case 37
@@ -731,17 +731,17 @@ Namespace Charting
                 Case 40
                     BuildStatusReport(0, 16, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 43, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 41
                     BuildStatusReport(0, 16, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 69, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 42
                     BuildStatusReport(0, 16, dat, B, He)
                     Call FormatRow(StringTable2.GetText(669392), 70, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 105
                     BuildStatusReport(1, 17, dat, B, He)
@@ -755,17 +755,17 @@ Namespace Charting
                 Case 108
                     BuildStatusReport(1, 17, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 71, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 109
                     BuildStatusReport(1, 17, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 44, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 110
                     BuildStatusReport(1, 17, dat, B, He)
                     Call FormatRow(StringTable2.GetText(669392), 72, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
 
                 Case 111
@@ -777,12 +777,12 @@ Namespace Charting
                 Case 113
                     BuildStatusReport(2, 18, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 91, 2, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 114
                     BuildStatusReport(2, 18, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 92, 2, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
 
                 Case 55
@@ -799,17 +799,17 @@ Namespace Charting
                 Case 58
                     BuildStatusReport(0, 19, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 47, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 59
                     BuildStatusReport(0, 19, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 75, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 60
                     BuildStatusReport(0, 19, dat, B, He)
                     Call FormatRow(StringTable2.GetText(669392), 76, 0, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 95
                     BuildStatusReport(1, 20, dat, B, He)
@@ -823,17 +823,17 @@ Namespace Charting
                 Case 98
                     BuildStatusReport(1, 20, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 79, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 99
                     BuildStatusReport(1, 20, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 48, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 100
                     BuildStatusReport(1, 20, dat, B, He)
                     Call FormatRow(StringTable2.GetText(669392), 80, 1, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 101
                     BuildStatusReport(2, 21, dat, B, He)
@@ -844,12 +844,12 @@ Namespace Charting
                 Case 103
                     BuildStatusReport(2, 21, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096663), 89, 2, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
                 Case 104
                     BuildStatusReport(2, 21, dat, B, He)
                     Call FormatRow(StringTable2.GetText(1096698), 90, 2, dat, He)
-                    Call HEco4BioDep(dat, He)
+                    Call WriteExactTestNotes(dat, He)
 
             End Select
         End Sub
