@@ -48,8 +48,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 						Call ParseTerm(Cube01(_rowIndex, IntOption53, IntOption46), IntOption45, IntOption44)
 						If IntOption45 >= 1 And IntOption44 >= 1 Then
 							TextOption17 = Chr(48 + _rowIndex) & StringTable2.GetText(28068) & Chr(48 + IntOption53) & StringTable2.GetText(28068)
-							' A label is kept only when checkminm leaves IntOption43 at 0.
-							Call checkminm()
+							' A label is kept only when CheckLabelListed leaves IntOption43 at 0.
+							Call CheckLabelListed()
 							If IntOption43 = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
@@ -75,7 +75,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 							Else   '//i>j
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(20294) & Chr(48 + _rowIndex) & StringTable2.GetText(28068)
 							End If
-							Call checkminm()
+							Call CheckLabelListed()
 							If IntOption43 = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 								'//i>j
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(28068) & Chr(48 + _rowIndex) & StringTable2.GetText(20294)
 							End If
-							Call checkminm()
+							Call CheckLabelListed()
 							If IntOption43 = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
@@ -108,7 +108,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 						Call ParseTerm(Cube01(_rowIndex, IntOption53, IntOption46), IntOption45, IntOption44)
 						If IntOption45 >= 2 And IntOption44 >= 2 Then
 							TextOption17 = Chr(48 + _rowIndex) & StringTable2.GetText(20294) & Chr(48 + IntOption53) & StringTable2.GetText(20294)
-							Call checkminm()
+							Call CheckLabelListed()
 							If IntOption43 = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
@@ -132,7 +132,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 							Else
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(20300) & Chr(48 + _rowIndex) & StringTable2.GetText(28068)
 							End If
-							Call checkminm()
+							Call CheckLabelListed()
 							If IntOption43 = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 							Else
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(28068) & Chr(48 + _rowIndex) & StringTable2.GetText(20300)
 							End If
-							Call checkminm()
+							Call CheckLabelListed()
 							If IntOption43 = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 							Else
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(20300) & Chr(48 + _rowIndex) & StringTable2.GetText(20294)
 							End If
-							Call checkminm()
+							Call CheckLabelListed()
 							If IntOption43 = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
@@ -180,7 +180,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 							Else
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(20294) & Chr(48 + _rowIndex) & StringTable2.GetText(20300)
 							End If
-							Call checkminm()
+							Call CheckLabelListed()
 							If IntOption43 = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
@@ -199,7 +199,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 						Call ParseTerm(Cube01(_rowIndex, IntOption53, IntOption46), IntOption45, IntOption44)
 						If IntOption45 >= 3 And IntOption44 >= 3 Then
 							TextOption17 = Chr(48 + _rowIndex) & StringTable2.GetText(20300) & Chr(48 + IntOption53) & StringTable2.GetText(20300)
-							Call checkminm()
+							Call CheckLabelListed()
 							If IntOption43 = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17

@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     End Sub
 
     ''' <summary>IntOption43 is 1 when the label TextOption17 is already among Labels(1 .. IntOption47), else 0.</summary>
-    Private Sub checkminm()
+    Private Sub CheckLabelListed()
         Dim i As Integer
         IntOption43 = 0
         For i = 1 To IntOption47
