@@ -48,9 +48,9 @@ Partial Friend NotInheritable Class ReportBuilder12
 						Call ParseTerm(Cube01(_rowIndex, IntOption53, IntOption46), IntOption45, IntOption44)
 						If IntOption45 >= 1 And IntOption44 >= 1 Then
 							TextOption17 = Chr(48 + _rowIndex) & StringTable2.GetText(28068) & Chr(48 + IntOption53) & StringTable2.GetText(28068)
-							' A label is kept only when CheckLabelListed leaves IntOption43 at 0.
+							' A label is kept only when CheckLabelListed leaves LabelListed at 0.
 							Call CheckLabelListed()
-							If IntOption43 = 0 Then
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(20294) & Chr(48 + _rowIndex) & StringTable2.GetText(28068)
 							End If
 							Call CheckLabelListed()
-							If IntOption43 = 0 Then
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -90,7 +90,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(28068) & Chr(48 + _rowIndex) & StringTable2.GetText(20294)
 							End If
 							Call CheckLabelListed()
-							If IntOption43 = 0 Then
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 						If IntOption45 >= 2 And IntOption44 >= 2 Then
 							TextOption17 = Chr(48 + _rowIndex) & StringTable2.GetText(20294) & Chr(48 + IntOption53) & StringTable2.GetText(20294)
 							Call CheckLabelListed()
-							If IntOption43 = 0 Then
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -133,7 +133,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(20300) & Chr(48 + _rowIndex) & StringTable2.GetText(28068)
 							End If
 							Call CheckLabelListed()
-							If IntOption43 = 0 Then
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(28068) & Chr(48 + _rowIndex) & StringTable2.GetText(20300)
 							End If
 							Call CheckLabelListed()
-							If IntOption43 = 0 Then
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -169,7 +169,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(20300) & Chr(48 + _rowIndex) & StringTable2.GetText(20294)
 							End If
 							Call CheckLabelListed()
-							If IntOption43 = 0 Then
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -181,7 +181,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(20294) & Chr(48 + _rowIndex) & StringTable2.GetText(20300)
 							End If
 							Call CheckLabelListed()
-							If IntOption43 = 0 Then
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -200,7 +200,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 						If IntOption45 >= 3 And IntOption44 >= 3 Then
 							TextOption17 = Chr(48 + _rowIndex) & StringTable2.GetText(20300) & Chr(48 + IntOption53) & StringTable2.GetText(20300)
 							Call CheckLabelListed()
-							If IntOption43 = 0 Then
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If

@@ -18,13 +18,13 @@ Partial Friend NotInheritable Class ReportBuilder12
         End If
     End Sub
 
-    ''' <summary>IntOption43 is 1 when the label TextOption17 is already among Labels(1 .. IntOption47), else 0.</summary>
+    ''' <summary>LabelListed is 1 when the label TextOption17 is already among Labels(1 .. IntOption47), else 0.</summary>
     Private Sub CheckLabelListed()
         Dim i As Integer
-        IntOption43 = 0
+        LabelListed = 0
         For i = 1 To IntOption47
             If Labels(i) = TextOption17 Then
-                IntOption43 = 1
+                LabelListed = 1
                 Exit For
             End If
         Next i

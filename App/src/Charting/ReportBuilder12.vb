@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim TextOption15 As String
     Dim TextOption16 As String
     Dim IntOption42 As Integer
-    Dim IntOption43 As Integer
+    Dim LabelListed As Integer
     Dim TextOption17 As String
     Dim IntOption44 As Integer
     Dim IntOption45 As Integer
