@@ -84,8 +84,7 @@ Namespace Charting
                             .PieInput.SPL = pieParms.Clone
                             .PieInput.SPL.GraphicsInitType = 2   'put in spreadsheet
                             .PieInput.InString = CType(variables(stringIndex).Values(0), String)
-                            Dim clonedArray As Object = pieArray.Clone()
-                            .PieInput.XYData = DirectCast(clonedArray, ChartStructures.PieArrayType())
+                            .PieInput.XYData = DirectCast(pieArray.Clone(), ChartStructures.PieArrayType())
                             AppContext.ChartFormFactory.GetPieChartForm().ShowDialog
                             If AppContext.ChartFormFactory.GetPieChartForm().Cancelled = False Then
                                 'only output graph is the thin dialogbox has not been canceled
