@@ -13,7 +13,7 @@ Public Class ReportBuilder12Tests
         ReportSettings.EditorHost = frm
         Dim rb As New ReportBuilder12()
         SetField(rb, "_messageTexts", Texts(99))
-        SetField(rb, "HeatTypeValue", New PlotData.HeType With {.FirstSectionTitle = 1})
+        SetField(rb, "ReportBlock", New PlotData.HeType With {.FirstSectionTitle = 1})
         SetField(rb, "IntOption91", 2)
         SetField(rb, "RealOption47", 12.0)
         SetField(rb, "RealOption37", 2.0)
@@ -23,7 +23,7 @@ Public Class ReportBuilder12Tests
         SetField(rb, "_residualSS", 12.0)
         SetField(rb, "_errorDf", 6.0)
         RunStep(rb, "WriteDetailFields")
-        ReportPrinter.Commit(CType(GetField(rb, "HeatTypeValue"), PlotData.HeType))
+        ReportPrinter.Commit(CType(GetField(rb, "ReportBlock"), PlotData.HeType))
         Dim text As String = frm.textControl1.Text
         Assert.Contains("m52" & vbTab & "2" & vbTab & "12" & vbTab & "6" & vbTab & "3" & vbTab & "0.125" & vbTab & "0.5", text)
         Assert.Contains("m61" & vbTab & "6" & vbTab & "12" & vbTab & "2" & vbTab & vbTab & vbTab & "0.5", text)

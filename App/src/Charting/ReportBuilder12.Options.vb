@@ -180,7 +180,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 			Exit Sub
 		End If
 
-		ReportPrinter.ResetOutputForm(HeatTypeValue)
+		ReportPrinter.ResetOutputForm(ReportBlock)
 		InitializeRulers()
 
 	End Sub

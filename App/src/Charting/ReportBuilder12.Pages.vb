@@ -16,35 +16,35 @@ Partial Friend NotInheritable Class ReportBuilder12
         PD = 74
         ReportPrinter.AddSection(PI, PD, IntOption110, SectionListArray)
         ReportSettings.LayoutSettings.ReportStyle = 7 + _size
-        HeatTypeValue.TitleRuler = _rulers(6)
-        ReportPrinter.PrintReport(HeatTypeValue)
-        ReportPrinter.ApplyTabsToSelection(_rulers(1), HeatTypeValue)
-        ReportPrinter.SetPosition(HeatTypeValue, 1, 1)
-        HeatTypeValue.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle(_messageTexts(74), 0, HeatTypeValue)
+        ReportBlock.TitleRuler = _rulers(6)
+        ReportPrinter.PrintReport(ReportBlock)
+        ReportPrinter.ApplyTabsToSelection(_rulers(1), ReportBlock)
+        ReportPrinter.SetPosition(ReportBlock, 1, 1)
+        ReportBlock.FirstSectionTitle = 1
+        ReportPrinter.WriteTitle(_messageTexts(74), 0, ReportBlock)
 
-        ReportPrinter.ApplyTabsToSelection(_rulers(11), HeatTypeValue)
-        ReportPrinter.SetPosition(HeatTypeValue, 1, 0)
-        ReportPrinter.WriteCell("", 0, _messageTexts(3), 0, _messageTexts(93), 0, HeatTypeValue)
-        ReportPrinter.SetPosition(HeatTypeValue, 1, 1)
-        ReportPrinter.WriteCell(_messageTexts(77), 0, _messageTexts(76), 0, _messageTexts(78), 0, HeatTypeValue)
-        ReportPrinter.SetPosition(HeatTypeValue, 0, 0)
+        ReportPrinter.ApplyTabsToSelection(_rulers(11), ReportBlock)
+        ReportPrinter.SetPosition(ReportBlock, 1, 0)
+        ReportPrinter.WriteCell("", 0, _messageTexts(3), 0, _messageTexts(93), 0, ReportBlock)
+        ReportPrinter.SetPosition(ReportBlock, 1, 1)
+        ReportPrinter.WriteCell(_messageTexts(77), 0, _messageTexts(76), 0, _messageTexts(78), 0, ReportBlock)
+        ReportPrinter.SetPosition(ReportBlock, 0, 0)
 
         For IntOption38 = 1 To _size
             ' Counts of one or less are written as text with a suffix appended. Larger counts go
             ' out as the plain number.
             If IntArray17(IntOption38) <= 1 Then
-                ReportPrinter.WriteCell(TextArray10(IntArray12(IntOption38)), 0, Format(IntArray17(IntOption38), "") & StringTable2.GetText(50052) & _messageTexts(13), 0, SeriesArray12(IntOption38), IntOption91, HeatTypeValue)
+                ReportPrinter.WriteCell(TextArray10(IntArray12(IntOption38)), 0, Format(IntArray17(IntOption38), "") & StringTable2.GetText(50052) & _messageTexts(13), 0, SeriesArray12(IntOption38), IntOption91, ReportBlock)
             Else
-                ReportPrinter.WriteCell(TextArray10(IntArray12(IntOption38)), 0, IntArray17(IntOption38), 0, SeriesArray12(IntOption38), IntOption91, HeatTypeValue)
+                ReportPrinter.WriteCell(TextArray10(IntArray12(IntOption38)), 0, IntArray17(IntOption38), 0, SeriesArray12(IntOption38), IntOption91, ReportBlock)
             End If
         Next
-        ReportPrinter.Commit(HeatTypeValue)
-        ReportPrinter.ApplyTabsToSelection(_rulers(12), HeatTypeValue)
-        ReportPrinter.WriteCell(_messageTexts(79), 0, RealOption13, IntOption91, HeatTypeValue)
-        ReportPrinter.WriteCell(_messageTexts(80), 0, RealOption17, IntOption91, HeatTypeValue)
-        ReportPrinter.WriteCell(_messageTexts(81), 0, RealOption75, IntOption91, HeatTypeValue)
-        ReportPrinter.Commit(HeatTypeValue)
+        ReportPrinter.Commit(ReportBlock)
+        ReportPrinter.ApplyTabsToSelection(_rulers(12), ReportBlock)
+        ReportPrinter.WriteCell(_messageTexts(79), 0, RealOption13, IntOption91, ReportBlock)
+        ReportPrinter.WriteCell(_messageTexts(80), 0, RealOption17, IntOption91, ReportBlock)
+        ReportPrinter.WriteCell(_messageTexts(81), 0, RealOption75, IntOption91, ReportBlock)
+        ReportPrinter.Commit(ReportBlock)
 
     End Sub
 
@@ -58,43 +58,43 @@ Partial Friend NotInheritable Class ReportBuilder12
         BuildLookupTable()
 
         ReportSettings.LayoutSettings.ReportStyle = 23
-        HeatTypeValue.TitleRuler = _rulers(6)
-        ReportPrinter.PrintReport(HeatTypeValue)
-        ReportPrinter.ApplyTabsToSelection(_rulers(1), HeatTypeValue)
-        ReportPrinter.SetPosition(HeatTypeValue, 1, 1)
-        HeatTypeValue.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle(_messageTexts(31), 0, HeatTypeValue)
+        ReportBlock.TitleRuler = _rulers(6)
+        ReportPrinter.PrintReport(ReportBlock)
+        ReportPrinter.ApplyTabsToSelection(_rulers(1), ReportBlock)
+        ReportPrinter.SetPosition(ReportBlock, 1, 1)
+        ReportBlock.FirstSectionTitle = 1
+        ReportPrinter.WriteTitle(_messageTexts(31), 0, ReportBlock)
         ReportPrinter.AddSection(94, 31, IntOption110, SectionListArray)
-        ReportPrinter.SetPosition(HeatTypeValue, 0, 0)
-        ReportPrinter.ApplyTabsToSelection(_rulers(3), HeatTypeValue)
+        ReportPrinter.SetPosition(ReportBlock, 0, 0)
+        ReportPrinter.ApplyTabsToSelection(_rulers(3), ReportBlock)
 
-        ReportPrinter.WriteCell(_messageTexts(32), 0, CStr(Me.IntOption72 - _keptTermCount), IntOption91, HeatTypeValue)
-        ReportPrinter.WriteCell(_messageTexts(33), 0, CStr(_keptTermCount), IntOption91, HeatTypeValue)
-        ReportPrinter.WriteCell(_messageTexts(34), 0, FormatHelpers.FormatNumber(Me.RealOption74, StringTable2.GetText(802534)), IntOption91, HeatTypeValue)
-        ReportPrinter.WriteCell(_messageTexts(35), 0, FormatHelpers.FormatNumber(Me._rSquared, StringTable2.GetText(802534)), IntOption91, HeatTypeValue)
-        ReportPrinter.Commit(HeatTypeValue)
-        ReportPrinter.ApplyTabsToSelection(_rulers(4), HeatTypeValue)
-        ReportPrinter.SetPosition(HeatTypeValue, 1, 1)
-        HeatTypeValue.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle(_messageTexts(36), 0, HeatTypeValue)
+        ReportPrinter.WriteCell(_messageTexts(32), 0, CStr(Me.IntOption72 - _keptTermCount), IntOption91, ReportBlock)
+        ReportPrinter.WriteCell(_messageTexts(33), 0, CStr(_keptTermCount), IntOption91, ReportBlock)
+        ReportPrinter.WriteCell(_messageTexts(34), 0, FormatHelpers.FormatNumber(Me.RealOption74, StringTable2.GetText(802534)), IntOption91, ReportBlock)
+        ReportPrinter.WriteCell(_messageTexts(35), 0, FormatHelpers.FormatNumber(Me._rSquared, StringTable2.GetText(802534)), IntOption91, ReportBlock)
+        ReportPrinter.Commit(ReportBlock)
+        ReportPrinter.ApplyTabsToSelection(_rulers(4), ReportBlock)
+        ReportPrinter.SetPosition(ReportBlock, 1, 1)
+        ReportBlock.FirstSectionTitle = 1
+        ReportPrinter.WriteTitle(_messageTexts(36), 0, ReportBlock)
 
         ' The headings follow _size up to six. Any other value, including zero or below, falls to
         ' Case Else and writes all six.
         Select Case _size
             Case 1
-                ReportPrinter.WriteCell("", 0, StringTable2.GetText(2624), 0, HeatTypeValue)
+                ReportPrinter.WriteCell("", 0, StringTable2.GetText(2624), 0, ReportBlock)
             Case 2
-                ReportPrinter.WriteCell("", 0, StringTable2.GetText(2624), 0, StringTable2.GetText(2604), 0, HeatTypeValue)
+                ReportPrinter.WriteCell("", 0, StringTable2.GetText(2624), 0, StringTable2.GetText(2604), 0, ReportBlock)
             Case 3
-                ReportPrinter.WriteCell("", 0, StringTable2.GetText(2624), 0, StringTable2.GetText(2604), 0, StringTable2.GetText(2584), 0, HeatTypeValue)
+                ReportPrinter.WriteCell("", 0, StringTable2.GetText(2624), 0, StringTable2.GetText(2604), 0, StringTable2.GetText(2584), 0, ReportBlock)
             Case 4
-                ReportPrinter.WriteCell("", 0, StringTable2.GetText(2624), 0, StringTable2.GetText(2604), 0, StringTable2.GetText(2584), 0, StringTable2.GetText(2547), 0, HeatTypeValue)
+                ReportPrinter.WriteCell("", 0, StringTable2.GetText(2624), 0, StringTable2.GetText(2604), 0, StringTable2.GetText(2584), 0, StringTable2.GetText(2547), 0, ReportBlock)
             Case 5
-                ReportPrinter.WriteCell("", 0, StringTable2.GetText(2624), 0, StringTable2.GetText(2604), 0, StringTable2.GetText(2584), 0, StringTable2.GetText(2547), 0, StringTable2.GetText(276859), 0, HeatTypeValue)
+                ReportPrinter.WriteCell("", 0, StringTable2.GetText(2624), 0, StringTable2.GetText(2604), 0, StringTable2.GetText(2584), 0, StringTable2.GetText(2547), 0, StringTable2.GetText(276859), 0, ReportBlock)
             Case Else
-                ReportPrinter.WriteCell("", 0, StringTable2.GetText(2624), 0, StringTable2.GetText(2604), 0, StringTable2.GetText(2584), 0, StringTable2.GetText(2547), 0, StringTable2.GetText(276859), 0, StringTable2.GetText(171800), 0, HeatTypeValue)
+                ReportPrinter.WriteCell("", 0, StringTable2.GetText(2624), 0, StringTable2.GetText(2604), 0, StringTable2.GetText(2584), 0, StringTable2.GetText(2547), 0, StringTable2.GetText(276859), 0, StringTable2.GetText(171800), 0, ReportBlock)
         End Select
-        ReportPrinter.SetPosition(HeatTypeValue, 0, 0)
+        ReportPrinter.SetPosition(ReportBlock, 0, 0)
 
         ' This reset makes chunk reading start at the first three characters each time the sheet
         ' is written.
@@ -135,19 +135,19 @@ Partial Friend NotInheritable Class ReportBuilder12
                     ObjectArray03(IntOption53 + 1) = ""
                 End If
             Next
-            ReportPrinter.WriteCell(ObjectArray03(1), 0, ObjectArray03(2), 0, ObjectArray03(3), 0, ObjectArray03(4), 0, ObjectArray03(5), 0, ObjectArray03(6), 0, ObjectArray03(7), 0, HeatTypeValue)
+            ReportPrinter.WriteCell(ObjectArray03(1), 0, ObjectArray03(2), 0, ObjectArray03(3), 0, ObjectArray03(4), 0, ObjectArray03(5), 0, ObjectArray03(6), 0, ObjectArray03(7), 0, ReportBlock)
         Next
 
-        ReportPrinter.ApplyTabsToSelection(_rulers(5), HeatTypeValue)
-        ReportPrinter.Commit(HeatTypeValue)
+        ReportPrinter.ApplyTabsToSelection(_rulers(5), ReportBlock)
+        ReportPrinter.Commit(ReportBlock)
 
-        ReportPrinter.WriteCell(_messageTexts(37), 0, HeatTypeValue)
-        ReportPrinter.WriteCell(StringTable2.GetText(271949) & _messageTexts(38), 0, HeatTypeValue)
-        ReportPrinter.WriteCell(StringTable2.GetText(508675) & _messageTexts(39) & _messageTexts(40), 0, HeatTypeValue)
-        ReportPrinter.WriteCell(StringTable2.GetText(271949) & _messageTexts(41), 0, HeatTypeValue)
-        ReportPrinter.WriteCell(StringTable2.GetText(508675) & _messageTexts(42), 0, HeatTypeValue)
-        ReportPrinter.WriteCell(StringTable2.GetText(271949) & _messageTexts(43), 0, HeatTypeValue)
-        ReportPrinter.Commit(HeatTypeValue)
+        ReportPrinter.WriteCell(_messageTexts(37), 0, ReportBlock)
+        ReportPrinter.WriteCell(StringTable2.GetText(271949) & _messageTexts(38), 0, ReportBlock)
+        ReportPrinter.WriteCell(StringTable2.GetText(508675) & _messageTexts(39) & _messageTexts(40), 0, ReportBlock)
+        ReportPrinter.WriteCell(StringTable2.GetText(271949) & _messageTexts(41), 0, ReportBlock)
+        ReportPrinter.WriteCell(StringTable2.GetText(508675) & _messageTexts(42), 0, ReportBlock)
+        ReportPrinter.WriteCell(StringTable2.GetText(271949) & _messageTexts(43), 0, ReportBlock)
+        ReportPrinter.Commit(ReportBlock)
 
     End Sub
 
@@ -165,18 +165,18 @@ Partial Friend NotInheritable Class ReportBuilder12
         PD = 6
         ReportPrinter.AddSection(PI, PD, IntOption110, SectionListArray)
         Me.IntOption18 = 0
-        HeatTypeValue.FirstSectionTitle = 1
+        ReportBlock.FirstSectionTitle = 1
         For IntOption103 = 1 To _slotCount
             ' IntOption18 starts at zero, so the first row always gets headers.
             If Me.IntOption18 = 0 Then Call WriteColumnHeaders()
             Me.IntOption18 = Me.IntOption18 + 1
-            ReportPrinter.WriteCell(TextArray07(IntOption103), 0, RealOption27, IntOption91, _slotMeans(IntOption103), IntOption91, _slotMinimums(IntOption103), IntOption91, _slotMaximums(IntOption103), IntOption91, HeatTypeValue)
+            ReportPrinter.WriteCell(TextArray07(IntOption103), 0, RealOption27, IntOption91, _slotMeans(IntOption103), IntOption91, _slotMinimums(IntOption103), IntOption91, _slotMaximums(IntOption103), IntOption91, ReportBlock)
             ' Resetting the counter makes the next pass write fresh column headers. With MaxCount
             ' 40 and 100 rows, headers come before rows 1, 41 and 81. The last row never resets
             ' it, so no header block follows the final row.
             If IntOption103 < _slotCount And IntOption18 >= ReportSettings.LayoutSettings.MaxCount Then IntOption18 = 0
         Next
-        ReportPrinter.Commit(HeatTypeValue)
+        ReportPrinter.Commit(ReportBlock)
 
 
     End Sub
@@ -190,15 +190,15 @@ Partial Friend NotInheritable Class ReportBuilder12
         ReportSettings.LayoutSettings.ReportStyle = 4 + _slotCount
         AppHelpers.Tick()
 
-        HeatTypeValue.TitleRuler = _rulers(6)
-        ReportPrinter.PrintReport(HeatTypeValue)
-        ReportPrinter.ApplyTabsToSelection(_rulers(1), HeatTypeValue)
-        ReportPrinter.SetPosition(HeatTypeValue, 1, 1)
-        ReportPrinter.WriteTitle(_messageTexts(6), 0, HeatTypeValue)
-        ReportPrinter.ApplyTabsToSelection(_rulers(6), HeatTypeValue)
+        ReportBlock.TitleRuler = _rulers(6)
+        ReportPrinter.PrintReport(ReportBlock)
+        ReportPrinter.ApplyTabsToSelection(_rulers(1), ReportBlock)
+        ReportPrinter.SetPosition(ReportBlock, 1, 1)
+        ReportPrinter.WriteTitle(_messageTexts(6), 0, ReportBlock)
+        ReportPrinter.ApplyTabsToSelection(_rulers(6), ReportBlock)
 
-        ReportPrinter.WriteCell(_messageTexts(7), 0, _messageTexts(5), 0, _messageTexts(4), 0, _messageTexts(2), 0, _messageTexts(3), 0, HeatTypeValue)
-        ReportPrinter.SetPosition(HeatTypeValue, 0, 0)
+        ReportPrinter.WriteCell(_messageTexts(7), 0, _messageTexts(5), 0, _messageTexts(4), 0, _messageTexts(2), 0, _messageTexts(3), 0, ReportBlock)
+        ReportPrinter.SetPosition(ReportBlock, 0, 0)
 
     End Sub
 

@@ -77,26 +77,26 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         ' The title ruler is set before PrintReport. Ruler 1 is used for the title, ruler 7 for
         ' the header rows, and ruler 8 is left active for the body rows that follow.
-        HeatTypeValue.TitleRuler = _rulers(6)
-        ReportPrinter.PrintReport(HeatTypeValue)
-        ReportPrinter.ApplyTabsToSelection(_rulers(1), HeatTypeValue)
-        ReportPrinter.SetPosition(HeatTypeValue, 1, 1)
+        ReportBlock.TitleRuler = _rulers(6)
+        ReportPrinter.PrintReport(ReportBlock)
+        ReportPrinter.ApplyTabsToSelection(_rulers(1), ReportBlock)
+        ReportPrinter.SetPosition(ReportBlock, 1, 1)
         If IntOption04 = 1 Then
-            ReportPrinter.WriteTitle(_messageTexts(73), 0, HeatTypeValue)
+            ReportPrinter.WriteTitle(_messageTexts(73), 0, ReportBlock)
         Else
-            ReportPrinter.WriteTitle(_messageTexts(73) & StringTable2.GetText(50052) & _messageTexts(10), 0, HeatTypeValue)
+            ReportPrinter.WriteTitle(_messageTexts(73) & StringTable2.GetText(50052) & _messageTexts(10), 0, ReportBlock)
         End If
-        ReportPrinter.ApplyTabsToSelection(_rulers(7), HeatTypeValue)
-        HeatTypeValue.Underline = True
-        ReportPrinter.SetPosition(HeatTypeValue, 1, 0)
+        ReportPrinter.ApplyTabsToSelection(_rulers(7), ReportBlock)
+        ReportBlock.Underline = True
+        ReportPrinter.SetPosition(ReportBlock, 1, 0)
 
         ' Empty cells keep the first header row aligned with the columns of the second.
-        ReportPrinter.WriteCell("", 0, "", 0, _messageTexts(51), 0, _messageTexts(69), 0, "", 0, _messageTexts(49), 0, _messageTexts(11), 0, HeatTypeValue)
+        ReportPrinter.WriteCell("", 0, "", 0, _messageTexts(51), 0, _messageTexts(69), 0, "", 0, _messageTexts(49), 0, _messageTexts(11), 0, ReportBlock)
 
-        ReportPrinter.SetPosition(HeatTypeValue, 1, 1)
-        ReportPrinter.WriteCell(_messageTexts(77), 0, _messageTexts(46), 0, _messageTexts(95), 0, _messageTexts(70), 0, _messageTexts(71), 0, _messageTexts(72), 0, _messageTexts(17), 0, HeatTypeValue)
-        ReportPrinter.SetPosition(HeatTypeValue, 0, 0)
-        ReportPrinter.ApplyTabsToSelection(_rulers(8), HeatTypeValue)
+        ReportPrinter.SetPosition(ReportBlock, 1, 1)
+        ReportPrinter.WriteCell(_messageTexts(77), 0, _messageTexts(46), 0, _messageTexts(95), 0, _messageTexts(70), 0, _messageTexts(71), 0, _messageTexts(72), 0, _messageTexts(17), 0, ReportBlock)
+        ReportPrinter.SetPosition(ReportBlock, 0, 0)
+        ReportPrinter.ApplyTabsToSelection(_rulers(8), ReportBlock)
 
     End Sub
 
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         IntOption18 = 0
 
         TextOption01 = ""
-        HeatTypeValue.FirstSectionTitle = 1
+        ReportBlock.FirstSectionTitle = 1
         For IntOption103 = 1 To IntOption72
             If Assignments(IntOption103) > -1 Then
 
@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
                     ' Passing -1 for both ratio arguments marks the index 0 row, which has no
                     ' ratio values.
-                    CalculateSqrtResults(_messageTexts(12), SeriesArray16(0), _termSS(0), -1, -1, _totalSS, TextOption26, HeatTypeValue, IntOption91)
+                    CalculateSqrtResults(_messageTexts(12), SeriesArray16(0), _termSS(0), -1, -1, _totalSS, TextOption26, ReportBlock, IntOption91)
                     IntOption03 = 0
                 End If
 
@@ -181,23 +181,23 @@ Partial Friend NotInheritable Class ReportBuilder12
                 If IntOption04 = 1 Then
                     CalculateSqrtResults(TextOption05, _
                                          SeriesArray16(IntOption103), _termSS(IntOption103), _errorMS, _
-                                         _errorDf, _totalSS, TextOption26, HeatTypeValue, IntOption91)
+                                         _errorDf, _totalSS, TextOption26, ReportBlock, IntOption91)
                 Else
                     CalculateSqrtResults(TextOption05, _
                                          SeriesArray16(IntOption103), _termSS(IntOption103), _pureErrorMS, _
-                                         _pureErrorDf, _totalSS, TextOption26, HeatTypeValue, IntOption91)
+                                         _pureErrorDf, _totalSS, TextOption26, ReportBlock, IntOption91)
                 End If
                 If IntOption18 = ReportSettings.LayoutSettings.MaxCount Or IntOption103 = IntOption72 Then IntOption18 = 0
             End If
         Next IntOption103
 
         ' The table is committed first, so the equation line follows it as a separate block.
-        ReportPrinter.Commit(HeatTypeValue)
+        ReportPrinter.Commit(ReportBlock)
 
         If IntOption106 <> 0 Then
-            ReportPrinter.WriteCell(StringTable2.GetText(527420), 0, HeatTypeValue)
-            ReportPrinter.WriteCell(TextOption01, 0, HeatTypeValue)
-            ReportPrinter.Commit(HeatTypeValue)
+            ReportPrinter.WriteCell(StringTable2.GetText(527420), 0, ReportBlock)
+            ReportPrinter.WriteCell(TextOption01, 0, ReportBlock)
+            ReportPrinter.Commit(ReportBlock)
             TextOption01 = ""
         End If
 
@@ -205,27 +205,27 @@ Partial Friend NotInheritable Class ReportBuilder12
 
     Private Sub WriteSummaryBlock()
 
-        HeatTypeValue.TitleRuler = _rulers(6)
-        ReportPrinter.PrintReport(HeatTypeValue)
-        ReportPrinter.ApplyTabsToSelection(_rulers(1), HeatTypeValue)
-        ReportPrinter.SetPosition(HeatTypeValue, 1, 1)
+        ReportBlock.TitleRuler = _rulers(6)
+        ReportPrinter.PrintReport(ReportBlock)
+        ReportPrinter.ApplyTabsToSelection(_rulers(1), ReportBlock)
+        ReportPrinter.SetPosition(ReportBlock, 1, 1)
 
-        HeatTypeValue.FirstSectionTitle = 1
+        ReportBlock.FirstSectionTitle = 1
         If IntOption05 = 1 Then
-            ReportPrinter.WriteTitle(_messageTexts(65), 0, HeatTypeValue)
+            ReportPrinter.WriteTitle(_messageTexts(65), 0, ReportBlock)
         Else
-            ReportPrinter.WriteTitle(_messageTexts(91), 0, HeatTypeValue)
+            ReportPrinter.WriteTitle(_messageTexts(91), 0, ReportBlock)
         End If
-        ReportPrinter.ApplyTabsToSelection(_rulers(7), HeatTypeValue)
+        ReportPrinter.ApplyTabsToSelection(_rulers(7), ReportBlock)
         ' Only the second header row is underlined.
-        HeatTypeValue.Underline = False
+        ReportBlock.Underline = False
 
-        ReportPrinter.WriteCell("", 0, "", 0, _messageTexts(67), 0, _messageTexts(4), 0, "", 0, _messageTexts(49), 0, _messageTexts(68), 0, HeatTypeValue)
-        HeatTypeValue.Underline = True
+        ReportPrinter.WriteCell("", 0, "", 0, _messageTexts(67), 0, _messageTexts(4), 0, "", 0, _messageTexts(49), 0, _messageTexts(68), 0, ReportBlock)
+        ReportBlock.Underline = True
 
-        ReportPrinter.WriteCell(_messageTexts(66), 0, _messageTexts(46), 0, _messageTexts(45), 0, _messageTexts(47), 0, _messageTexts(48), 0, _messageTexts(72), 0, _messageTexts(17), 0, HeatTypeValue)
-        ReportPrinter.SetPosition(HeatTypeValue, 0, 0)
-        ReportPrinter.ApplyTabsToSelection(_rulers(8), HeatTypeValue)
+        ReportPrinter.WriteCell(_messageTexts(66), 0, _messageTexts(46), 0, _messageTexts(45), 0, _messageTexts(47), 0, _messageTexts(48), 0, _messageTexts(72), 0, _messageTexts(17), 0, ReportBlock)
+        ReportPrinter.SetPosition(ReportBlock, 0, 0)
+        ReportPrinter.ApplyTabsToSelection(_rulers(8), ReportBlock)
 
     End Sub
 

@@ -161,22 +161,22 @@ Partial Friend NotInheritable Class ReportBuilder12
 
     Private Sub WriteTitleRows()
 
-        HeatTypeValue.TitleRuler = _rulers(6)
-        ReportPrinter.PrintReport(HeatTypeValue)
-        ReportPrinter.ApplyTabsToSelection(_rulers(1), HeatTypeValue)
+        ReportBlock.TitleRuler = _rulers(6)
+        ReportPrinter.PrintReport(ReportBlock)
+        ReportPrinter.ApplyTabsToSelection(_rulers(1), ReportBlock)
         AppHelpers.Tick()
-        ReportPrinter.SetPosition(HeatTypeValue, 1, 1)
+        ReportPrinter.SetPosition(ReportBlock, 1, 1)
 
-        ReportPrinter.WriteCell(_messageTexts(82), 0, HeatTypeValue)
+        ReportPrinter.WriteCell(_messageTexts(82), 0, ReportBlock)
 
         ReportPrinter.SetTabStops(_rulers(13), 4, 0.5, 2, 3.4, 4.8, 6, 0, 0, 1, 1, 1, 1, 1, 1, 1)
-        ReportPrinter.ApplyTabsToSelection(_rulers(13), HeatTypeValue)
+        ReportPrinter.ApplyTabsToSelection(_rulers(13), ReportBlock)
 
-        ReportPrinter.WriteCell(_messageTexts(83), 0, TextArray10(_dependentVar), 0, _messageTexts(84), 0, _messageTexts(85), 0, HeatTypeValue)
+        ReportPrinter.WriteCell(_messageTexts(83), 0, TextArray10(_dependentVar), 0, _messageTexts(84), 0, _messageTexts(85), 0, ReportBlock)
 
         ' The position is reset after the headings so data rows are not written at the heading's
         ' position.
-        ReportPrinter.SetPosition(HeatTypeValue, 0, 0)
+        ReportPrinter.SetPosition(ReportBlock, 0, 0)
 
     End Sub
 
@@ -221,7 +221,7 @@ Partial Friend NotInheritable Class ReportBuilder12
             If SeriesArray08(IntOption75) <> -1.7E+308 Then ObjectArray03(3) = FormatHelpers.FormatNumber(SeriesArray08(IntOption75), TextOption27)
             If SeriesArray09(IntOption75) <> -1.7E+308 Then ObjectArray03(4) = FormatHelpers.FormatNumber(SeriesArray09(IntOption75), TextOption27)
 
-            ReportPrinter.WriteCell(ObjectArray03(1), 0, ObjectArray03(2), IntOption91, ObjectArray03(3), IntOption91, ObjectArray03(4), IntOption91, HeatTypeValue)
+            ReportPrinter.WriteCell(ObjectArray03(1), 0, ObjectArray03(2), IntOption91, ObjectArray03(3), IntOption91, ObjectArray03(4), IntOption91, ReportBlock)
 
             ' Resetting the counter here makes the next row write the title rows again.
             If IntOption18 >= ReportSettings.LayoutSettings.MaxCount Then
@@ -229,7 +229,7 @@ Partial Friend NotInheritable Class ReportBuilder12
             End If
 
         Next IntOption75
-        ReportPrinter.Commit(HeatTypeValue)
+        ReportPrinter.Commit(ReportBlock)
 
 
     End Sub

@@ -8,8 +8,8 @@ Partial Friend NotInheritable Class ReportBuilder12
     ''' the last of the variables read (_slotVarNumbers(_slotCount) is the dependent).
     ''' </summary>
     Private Sub WriteSummary()
-        HeatTypeValue.PageTitle.Title = _messageTexts(1)
-        HeatTypeValue.PageTitle.Line1b = TextArray07(_slotCount)
+        ReportBlock.PageTitle.Title = _messageTexts(1)
+        ReportBlock.PageTitle.Line1b = TextArray07(_slotCount)
     End Sub
 
 End Class

@@ -246,7 +246,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim ObjectArray01 As Object()
     Dim PlotArrayA As Global.Charting.ChartStructures.PlotArrayType
     Dim PlotArrayB As Global.Charting.ChartStructures.PlotArrayType
-    Dim HeatTypeValue As Global.Charting.PlotData.HeType
+    Dim ReportBlock As Global.Charting.PlotData.HeType
     Dim ScatterInputA As Global.Charting.PlotData.ScatPlotInType
     Dim ScatterPlotArray As Global.Charting.ChartStructures.ScatterPlotType()
     Dim ScatterInputB As Global.Charting.PlotData.ScatPlotInType
