@@ -31,7 +31,7 @@ Namespace Charting
                 End If
                 _chartParams.cl4lower(_segmentNumber) = _chartParams.Mean(_segmentNumber) - 4 * _chartParams.Sigma(_segmentNumber)
                 _chartParams.cl4upper(_segmentNumber) = _chartParams.Mean(_segmentNumber) + 4 * _chartParams.Sigma(_segmentNumber)
-                _scaleX2 = _chartParams.Mean(_segmentNumber) - 5 * _chartParams.Sigma(_segmentNumber)
+                _lowerFiveSigma = _chartParams.Mean(_segmentNumber) - 5 * _chartParams.Sigma(_segmentNumber)
                 _scaleY2 = _chartParams.Mean(_segmentNumber) + 5 * _chartParams.Sigma(_segmentNumber)
                 _shearValue = _chartParams.Mean(_segmentNumber) - 6 * _chartParams.Sigma(_segmentNumber)
                 _warpValue = _chartParams.Mean(_segmentNumber) + 6 * _chartParams.Sigma(_segmentNumber)

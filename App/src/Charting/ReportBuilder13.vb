@@ -385,7 +385,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _sortOrders() As Integer
     Private _cpm As Double
     Private _cpkm As Double
-    Private _scaleX2 As Double
+    Private _lowerFiveSigma As Double
     Private _scaleY2 As Double
     Private _shearValue As Double
     Private _warpValue As Double
