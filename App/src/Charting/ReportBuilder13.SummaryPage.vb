@@ -365,7 +365,7 @@ Namespace Charting
             _rawParams(4) = _chartParams.cl4lower(_segmentNumber)
             _rawParams(5) = _chartParams.cl4upper(_segmentNumber)
             _rawParams(6) = _lowerFiveSigma
-            _rawParams(7) = _scaleY2
+            _rawParams(7) = _upperFiveSigma
             _rawParams(8) = _shearValue
             _rawParams(9) = _warpValue
 
