@@ -33,7 +33,7 @@ Namespace Charting
                 _chartParams.cl4upper(_segmentNumber) = _chartParams.Mean(_segmentNumber) + 4 * _chartParams.Sigma(_segmentNumber)
                 _lowerFiveSigma = _chartParams.Mean(_segmentNumber) - 5 * _chartParams.Sigma(_segmentNumber)
                 _upperFiveSigma = _chartParams.Mean(_segmentNumber) + 5 * _chartParams.Sigma(_segmentNumber)
-                _shearValue = _chartParams.Mean(_segmentNumber) - 6 * _chartParams.Sigma(_segmentNumber)
+                _lowerSixSigma = _chartParams.Mean(_segmentNumber) - 6 * _chartParams.Sigma(_segmentNumber)
                 _warpValue = _chartParams.Mean(_segmentNumber) + 6 * _chartParams.Sigma(_segmentNumber)
                 _chartParams.capcount(_segmentNumber) = 0
                 For _observationIndex = 1 To _chartParams.obscount

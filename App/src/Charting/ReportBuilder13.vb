@@ -387,7 +387,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _cpkm As Double
     Private _lowerFiveSigma As Double
     Private _upperFiveSigma As Double
-    Private _shearValue As Double
+    Private _lowerSixSigma As Double
     Private _warpValue As Double
     Private _lastIndex As Integer
 
