@@ -34,7 +34,7 @@ Namespace Charting
                 _lowerFiveSigma = _chartParams.Mean(_segmentNumber) - 5 * _chartParams.Sigma(_segmentNumber)
                 _upperFiveSigma = _chartParams.Mean(_segmentNumber) + 5 * _chartParams.Sigma(_segmentNumber)
                 _lowerSixSigma = _chartParams.Mean(_segmentNumber) - 6 * _chartParams.Sigma(_segmentNumber)
-                _warpValue = _chartParams.Mean(_segmentNumber) + 6 * _chartParams.Sigma(_segmentNumber)
+                _upperSixSigma = _chartParams.Mean(_segmentNumber) + 6 * _chartParams.Sigma(_segmentNumber)
                 _chartParams.capcount(_segmentNumber) = 0
                 For _observationIndex = 1 To _chartParams.obscount
                     ' Every 1000 observations, progress is written to the notes and the UI gets a

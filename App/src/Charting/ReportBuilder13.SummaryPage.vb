@@ -367,7 +367,7 @@ Namespace Charting
             _rawParams(6) = _lowerFiveSigma
             _rawParams(7) = _upperFiveSigma
             _rawParams(8) = _lowerSixSigma
-            _rawParams(9) = _warpValue
+            _rawParams(9) = _upperSixSigma
 
             ReportPrinter.WriteCell(ResourceStrings.GetString(434693), 0, _rawParams(1), _decimalPlaces2, _rawParams(2), _decimalPlaces2, _rawParams(3), _decimalPlaces2, Report)
             ReportPrinter.WriteCell(ResourceStrings.GetString(789634), 0, _rawParams(1), _decimalPlaces2, _rawParams(4), _decimalPlaces2, _rawParams(5), _decimalPlaces2, Report)

@@ -388,7 +388,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _lowerFiveSigma As Double
     Private _upperFiveSigma As Double
     Private _lowerSixSigma As Double
-    Private _warpValue As Double
+    Private _upperSixSigma As Double
     Private _lastIndex As Integer
 
 #End Region
