@@ -28,7 +28,7 @@ Public Class PlotFamiliesEntryTests
         SetField(builder, "WQ", "T")
         SetField(builder, "validRowsCount", 6)
         SetField(builder, "Who", BRAVATRO.Enums._FormType.BarChartFrm1)
-        SetField(builder, "Lyn", BarChartRenderer.PlotKind.Standard)
+        SetField(builder, "_plotKind", BarChartRenderer.PlotKind.Standard)
         ' The chart's settings (record 6): the bars' base line at 0 (the default one is hidden string 5584).
         Dim chart As BarChartRenderer.BarChartStructure
         chart.PlotType = BarChartRenderer.PlotKind.Standard

@@ -34,7 +34,7 @@ Friend NotInheritable Class PlotDataBuilder2
     Private dataRecords() As PlotData.VariableInfo
     Private panel As BRAVATRO.PanelFrm
     Private Who As BRAVATRO.Enums._FormType
-    Private Lyn As BarChartRenderer.PlotKind
+    Private _plotKind As BarChartRenderer.PlotKind
     Private WQ As String
 
 #Region "Side-by-Side Plot"
@@ -62,7 +62,7 @@ Friend NotInheritable Class PlotDataBuilder2
                         Y(J1) = X(I1, J1)
                     Next J1
                     BarChartRenderer.InitSingleFactorData(NLV1, Y, LVL1T, StringTable2.GetText(403011), LVL2T(I1), WQ + StringTable2.GetText(268544) + LVL2T(I1), "", I4PLOT)
-                    BarChartRenderer.ConfigurePlotAndShowDialog(Who, Lyn, validRowsCount, I4PLOT, ret1, labelsExtra, dataRecords(FWho).F70_RunBy(0), CInt(dataRecords(F1ListBox).F70_RunBy(0)), panel, True)
+                    BarChartRenderer.ConfigurePlotAndShowDialog(Who, _plotKind, validRowsCount, I4PLOT, ret1, labelsExtra, dataRecords(FWho).F70_RunBy(0), CInt(dataRecords(F1ListBox).F70_RunBy(0)), panel, True)
                 Next I1
             Else
                 For J1 = 1 To NLV1
@@ -71,7 +71,7 @@ Friend NotInheritable Class PlotDataBuilder2
                         Y(I1) = X(I1, J1)
                     Next I1
                     BarChartRenderer.InitSingleFactorData(NLV2, Y, LVL2T, If(BYF > 0, BYT, StringTable2.GetText(505454)), LVL1T(J1), WQ + StringTable2.GetText(268544) + LVL1T(J1), "", I4PLOT)
-                    BarChartRenderer.ConfigurePlotAndShowDialog(Who, Lyn, validRowsCount, I4PLOT, ret1, labelsExtra, dataRecords(FWho).F70_RunBy(0), CInt(dataRecords(F1ListBox).F70_RunBy(0)), panel, True)
+                    BarChartRenderer.ConfigurePlotAndShowDialog(Who, _plotKind, validRowsCount, I4PLOT, ret1, labelsExtra, dataRecords(FWho).F70_RunBy(0), CInt(dataRecords(F1ListBox).F70_RunBy(0)), panel, True)
                 Next J1
             End If
 
@@ -127,7 +127,7 @@ Friend NotInheritable Class PlotDataBuilder2
                 I4PLOT.SPL.Labels.Y = StringTable2.GetText(318728)
                 I4PLOT.SPL.Labels.T = WQ
                 If BYF > 0 Then I4PLOT.SPL.Labels.G = BYT Else I4PLOT.SPL.Labels.G = StringTable2.GetText(505454)
-                BarChartRenderer.ConfigurePlotAndShowDialog(Who, Lyn, validRowsCount, I4PLOT, ret1, labelsExtra, dataRecords(FWho).F70_RunBy(0), CInt(dataRecords(F1ListBox).F70_RunBy(0)), panel, True)
+                BarChartRenderer.ConfigurePlotAndShowDialog(Who, _plotKind, validRowsCount, I4PLOT, ret1, labelsExtra, dataRecords(FWho).F70_RunBy(0), CInt(dataRecords(F1ListBox).F70_RunBy(0)), panel, True)
             Else
                 I4PLOT.SPL.NumGroups = NLV2 * NLV1
                 I4PLOT.SPL.NumGrp1s = NLV2
@@ -159,7 +159,7 @@ Friend NotInheritable Class PlotDataBuilder2
                 I4PLOT.SPL.Labels.Y = StringTable2.GetText(318728)
                 I4PLOT.SPL.Labels.T = WQ
                 I4PLOT.SPL.Labels.G = StringTable2.GetText(403011)
-                BarChartRenderer.ConfigurePlotAndShowDialog(Who, Lyn, validRowsCount, I4PLOT, ret1, labelsExtra, dataRecords(FWho).F70_RunBy(0), CInt(dataRecords(F1ListBox).F70_RunBy(0)), panel, True)
+                BarChartRenderer.ConfigurePlotAndShowDialog(Who, _plotKind, validRowsCount, I4PLOT, ret1, labelsExtra, dataRecords(FWho).F70_RunBy(0), CInt(dataRecords(F1ListBox).F70_RunBy(0)), panel, True)
             End If
         Catch E As Exception
             errorMessage = StringTable2.GetText(811557) + WQ
