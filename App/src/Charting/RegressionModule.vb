@@ -1,10 +1,11 @@
 Namespace Charting
 Partial Module RegressionModule
     ''' <summary>
-    ''' Asks only when the block of Mi_Le entries from Yes ends past ReportSettings.SortColumnIndex
-    ''' (Yes = 5, Mi_Le = 3 ends at 7). No is left unchanged when nothing is asked.
+    ''' Asks only when the block of columnCount entries from firstColumn ends past
+    ''' ReportSettings.SortColumnIndex (firstColumn = 5, columnCount = 3 ends at 7). declined is left
+    ''' unchanged when nothing is asked.
     ''' </summary>
-    Public Sub ConfirmContinue(ByRef Yes As Int32, ByRef Mi_Le As Int32, ByRef No As Int32)
+    Public Sub ConfirmContinue(ByRef firstColumn As Int32, ByRef columnCount As Int32, ByRef declined As Int32)
         Dim mb As Microsoft.VisualBasic.MsgBoxResult
         Dim Msg As String
 
@@ -14,12 +15,12 @@ Partial Module RegressionModule
         Msg = Msg + StringTable2.GetText(1020450)
         Msg = Msg + StringTable2.GetText(1020573)
         Msg = Msg + StringTable2.GetText(1020656)
-        If Yes + Mi_Le - 1 > ReportSettings.SortColumnIndex Then
+        If firstColumn + columnCount - 1 > ReportSettings.SortColumnIndex Then
             mb = MsgBox(Msg, MsgBoxStyle.YesNo)
             If mb = vbNo Then
-                No = 1
+                declined = 1
             Else
-                No = 0
+                declined = 0
             End If
         End If
     End Sub
