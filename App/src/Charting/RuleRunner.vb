@@ -11,8 +11,8 @@ Partial Module RuleRunner
         '      This subroutine determines if logic conditions exist for a question
         '       to be displayed.
 
-        Dim [cstr] As String
-        Dim [csng] As Double
+        Dim answerText As String
+        Dim answerValue As Double
         Dim crcnt, cc, sts As Integer
 
         ' Start at true so an entry whose first condition is missing or not a begin condition
@@ -31,12 +31,12 @@ Partial Module RuleRunner
                     If copyBack(0) Then
                         Crdat(.VarIndex).Answers(0) = lateArgs(0)
                     End If
-                    [cstr] = CStr(result)
-                    Call FormatHelpers.RemoveText([cstr], StringTable2.GetText(50052))
+                    answerText = CStr(result)
+                    Call FormatHelpers.RemoveText(answerText, StringTable2.GetText(50052))
                 Else
-                    ' Every VarType other than 1 is parsed as a number (or date) into csng. sts is
+                    ' Every VarType other than 1 is parsed as a number (or date) into answerValue. sts is
                     ' not checked here.
-                    Call MathHelper.ReadNumberAndStatus(Crdat(.VarIndex).Answers(0), [csng], sts)
+                    Call MathHelper.ReadNumberAndStatus(Crdat(.VarIndex).Answers(0), answerValue, sts)
                 End If
 
                 'compare value of answer with recorded condition
@@ -47,7 +47,7 @@ Partial Module RuleRunner
                     Case 1      '      =
 
                         If .VarType = 0 Then
-                            If [csng] = .CompareValue Then
+                            If answerValue = .CompareValue Then
                                 cc = 1
                             Else
                                 cc = 0
@@ -55,7 +55,7 @@ Partial Module RuleRunner
                         Else          'var type=1  compare strings
                             ' String comparisons follow the module's Option Compare setting.
                             ' ParseRules stores CompareText in upper case.
-                            If [cstr] = .CompareText Then
+                            If answerText = .CompareText Then
                                 cc = 1
                             Else
                                 cc = 0
@@ -65,13 +65,13 @@ Partial Module RuleRunner
 
                     Case 2
                         If .VarType = 0 Then        'less than
-                            If [csng] < .CompareValue Then
+                            If answerValue < .CompareValue Then
                                 cc = 1
                             Else
                                 cc = 0
                             End If
                         Else          'var type=1  compare strings
-                            If [cstr] < .CompareText Then
+                            If answerText < .CompareText Then
                                 cc = 1
                             Else
                                 cc = 0
@@ -83,13 +83,13 @@ Partial Module RuleRunner
 
 
                         If .VarType = 0 Then        'greater than
-                            If [csng] > .CompareValue Then
+                            If answerValue > .CompareValue Then
                                 cc = 1
                             Else
                                 cc = 0
                             End If
                         Else          'var type=1  compare strings
-                            If [cstr] > .CompareText Then
+                            If answerText > .CompareText Then
                                 cc = 1
                             Else
                                 cc = 0
@@ -99,13 +99,13 @@ Partial Module RuleRunner
 
                     Case 4
                         If .VarType = 0 Then        'less than or equal
-                            If [csng] <= .CompareValue Then
+                            If answerValue <= .CompareValue Then
                                 cc = 1
                             Else
                                 cc = 0
                             End If
                         Else          'var type=1  compare strings
-                            If [cstr] <= .CompareText Then
+                            If answerText <= .CompareText Then
                                 cc = 1
                             Else
                                 cc = 0
@@ -115,13 +115,13 @@ Partial Module RuleRunner
 
                     Case 5
                         If .VarType = 0 Then        'greater than or equal
-                            If [csng] >= .CompareValue Then
+                            If answerValue >= .CompareValue Then
                                 cc = 1
                             Else
                                 cc = 0
                             End If
                         Else          'var type=1  compare strings
-                            If [cstr] >= .CompareText Then
+                            If answerText >= .CompareText Then
                                 cc = 1
                             Else
                                 cc = 0
@@ -131,13 +131,13 @@ Partial Module RuleRunner
 
                     Case Else
                         If .VarType = 0 Then        'not equal to
-                            If [csng] <> .CompareValue Then
+                            If answerValue <> .CompareValue Then
                                 cc = 1
                             Else
                                 cc = 0
                             End If
                         Else          'var type=1  compare strings
-                            If [cstr] <> .CompareText Then
+                            If answerText <> .CompareText Then
                                 cc = 1
                             Else
                                 cc = 0
