@@ -499,64 +499,64 @@ Partial Module RuleRunner
     End Sub
 
     ''' <summary>
-    ''' Brings the tab holding variable gqnum to the front, then focuses that variable's control.
+    ''' Brings the tab holding variables(variableIndex) to the front, then focuses its control.
     ''' TabNumber is zero-based and the tab buttons are one-based. For example, TabNumber 2 uses
     ''' TabButton1(3) and counts as already shown when ActiveTabIndex is 3.
     ''' </summary>
-    Public Sub FocusControl(ByRef gqnum As Integer, ByRef Gar() As PlotData.VariableInfo, ByRef gprtim As BRAVATRO.PanelFrm)
+    Public Sub FocusControl(ByRef variableIndex As Integer, ByRef variables() As PlotData.VariableInfo, ByRef panel As BRAVATRO.PanelFrm)
 
-        With gprtim
+        With panel
 
-            If Gar(gqnum).TabNumber <> .ActiveTabIndex - 1 Then
+            If variables(variableIndex).TabNumber <> .ActiveTabIndex - 1 Then
                 ' The tab is switched through the same mouse-down handler a user's left click
                 ' would run, and before Focus, because Windows Forms does not focus a control that
                 ' is not visible.
-                Call .TabButton_MouseDown(.TabButton1(Gar(gqnum).TabNumber + 1), New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))
+                Call .TabButton_MouseDown(.TabButton1(variables(variableIndex).TabNumber + 1), New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))
             End If
 
             ' The ItemType picks which control array holds the variable. Types 6, 27, 17 and 22,
             ' and any type not listed, get no focus.
-            Select Case Gar(gqnum).ItemType
+            Select Case variables(variableIndex).ItemType
                 Case 0, 30, 99
-                    .Textbox1(gqnum).Focus()
+                    .Textbox1(variableIndex).Focus()
                 Case 102
-                    .CheckedListbox1(gqnum).Focus()
+                    .CheckedListbox1(variableIndex).Focus()
                 Case 1, 42, 100
-                    .Combobox1(gqnum).Focus()
+                    .Combobox1(variableIndex).Focus()
                 Case 2, 29
-                    .Checkbox1(gqnum).Focus()
+                    .Checkbox1(variableIndex).Focus()
                 Case 25
-                    .RadioButton1(gqnum).Focus()
+                    .RadioButton1(variableIndex).Focus()
                 Case 3, 32, 33
-                    .Textbox1(gqnum).Focus()
+                    .Textbox1(variableIndex).Focus()
                 Case 101
-                    .Spreadsheet(gqnum).Focus()
+                    .Spreadsheet(variableIndex).Focus()
 
                 Case 4, 43, 44, 45
-                    .Combobox1(gqnum).Focus()
+                    .Combobox1(variableIndex).Focus()
                 Case 5, 13, 31
-                    .Textbox1(gqnum).Focus()
+                    .Textbox1(variableIndex).Focus()
                 Case 6, 27
                 Case 7
-                    .Textbox1(gqnum).Focus()
+                    .Textbox1(variableIndex).Focus()
                 Case 8, 9, 10, 11, 12
-                    .Textbox1(gqnum).Focus()
+                    .Textbox1(variableIndex).Focus()
                 Case 14, 21
-                    .Checkbox1(gqnum).Focus()
+                    .Checkbox1(variableIndex).Focus()
                 Case 15
-                    .Picturebox1(gqnum).Focus()
+                    .Picturebox1(variableIndex).Focus()
                 Case 16
-                    .Picturebox1(gqnum).Focus()
+                    .Picturebox1(variableIndex).Focus()
                 Case 17
                 Case 18
-                    .Picturebox1(gqnum).Focus()
+                    .Picturebox1(variableIndex).Focus()
                 Case 19
-                    .Picturebox1(gqnum).Focus()
+                    .Picturebox1(variableIndex).Focus()
                 Case 20
-                    .Picturebox1(gqnum).Focus()
+                    .Picturebox1(variableIndex).Focus()
                 Case 22
                 Case 23
-                    .Picturebox1(gqnum).Focus()
+                    .Picturebox1(variableIndex).Focus()
             End Select
 
         End With
