@@ -7,7 +7,7 @@ Module PlotButtonLayouts
     ''' Fills strProgramName, intScripts and strScript for one plot-dialog code; codes not listed
     ''' here leave all arguments unchanged.
     ''' </summary>
-    Public Sub BuildLayoutForCode(ByRef intProgram As Int32, ByRef strProgramName As String, ByRef intScripts As Int32, ByRef strScript() As String, ByRef VB6PRJ As ButtonFactory.LayoutState)
+    Public Sub BuildLayoutForCode(ByRef intProgram As Int32, ByRef strProgramName As String, ByRef intScripts As Int32, ByRef strScript() As String, ByRef layout As ButtonFactory.LayoutState)
 
         Select Case intProgram
             ' Code 72 matches here and builds nothing, so the caller gets back the arguments it
@@ -17,7 +17,7 @@ Module PlotButtonLayouts
 
                 ' Box, dot and percentile plots share one layout, chosen inside BuildPlotButtons
                 ' by the code passed on.
-                Call BuildPlotButtons(intProgram, strProgramName, intScripts, strScript, VB6PRJ)
+                Call BuildPlotButtons(intProgram, strProgramName, intScripts, strScript, layout)
 
             Case Is = 75
                 strProgramName = StringTable2.GetText(527551)
@@ -27,21 +27,21 @@ Module PlotButtonLayouts
                 intScripts = 9
                 ReDim strScript(intScripts)
 
-                VB6PRJ.Push(110, 200)
-                strScript(8) = VB6PRJ.BuildHeading(StringTable2.GetText(527551), 0, 0, 0)
+                layout.Push(110, 200)
+                strScript(8) = layout.BuildHeading(StringTable2.GetText(527551), 0, 0, 0)
                 ' Slot numbers do not follow call order; each result lands in the slot named, and
                 ' unfilled slots stay Nothing.
-                strScript(1) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(562308), StringTable2.GetText(539774), 1286, 0, 0, 0, "", 0, 0, 0)
-                strScript(2) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(562285), StringTable2.GetText(539774), 1287, 0, 0, 0, "", 0, 0, 0)
-                strScript(3) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(574002), StringTable2.GetText(539774), 1288, 0, 0, 0, "", 0, 0, 0)
-                strScript(5) = VB6PRJ.FormatVertSpacer(10)
-                strScript(4) = VB6PRJ.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544291), 0, 5, 278, 110, 0, 0, "", 0, 0, 0)
-                strScript(9) = VB6PRJ.BuildHeading(StringTable2.GetText(139230), 0, 0, 0)
-                strScript(6) = VB6PRJ.BuildContourPlot(Enums._ContourSubType.Plot, 7, strScript, 0)
+                strScript(1) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(562308), StringTable2.GetText(539774), 1286, 0, 0, 0, "", 0, 0, 0)
+                strScript(2) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(562285), StringTable2.GetText(539774), 1287, 0, 0, 0, "", 0, 0, 0)
+                strScript(3) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(574002), StringTable2.GetText(539774), 1288, 0, 0, 0, "", 0, 0, 0)
+                strScript(5) = layout.FormatVertSpacer(10)
+                strScript(4) = layout.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544291), 0, 5, 278, 110, 0, 0, "", 0, 0, 0)
+                strScript(9) = layout.BuildHeading(StringTable2.GetText(139230), 0, 0, 0)
+                strScript(6) = layout.BuildContourPlot(Enums._ContourSubType.Plot, 7, strScript, 0)
 
             Case Is = 76
 
-                Call BuildPlotButtons(intProgram, strProgramName, intScripts, strScript, VB6PRJ)
+                Call BuildPlotButtons(intProgram, strProgramName, intScripts, strScript, layout)
 
             Case Is = 78
 
@@ -51,20 +51,20 @@ Module PlotButtonLayouts
                 intScripts = 12
                 ReDim strScript(intScripts)
 
-                VB6PRJ.Push(125, 110)
-                strScript(8) = VB6PRJ.BuildHeading(StringTable2.GetText(527551), 0, 0, 0)
-                strScript(1) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable2.GetText(574025), StringTable2.GetText(539593), 1166, 3, 420, 0, 0, "", 0, 0)
-                strScript(2) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(574060), StringTable2.GetText(539869), 797, 200, 0, 0, "", 0, 0, 0)
-                strScript(3) = VB6PRJ.BuildCheckBox(StringTable2.GetText(574097), 0, 796, 0, "", 0, 0)
-                strScript(9) = VB6PRJ.BuildHeading(StringTable2.GetText(545639), 0, 0, 0)
-                strScript(4) = VB6PRJ.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544291), 0, 5, 278, 0, 0, 0, "", 0, 0, 0)
-                strScript(11) = VB6PRJ.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(541443), 0, 4, 285, 0, 0, 0, "", 0, 0, 0)
-                strScript(12) = VB6PRJ.BuildHeading(StringTable2.GetText(338204), 0, 0, 0)
-                strScript(10) = VB6PRJ.BuildHistogram(Enums._HistoPlotSubType.Regular, 7, strScript, 0)
+                layout.Push(125, 110)
+                strScript(8) = layout.BuildHeading(StringTable2.GetText(527551), 0, 0, 0)
+                strScript(1) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable2.GetText(574025), StringTable2.GetText(539593), 1166, 3, 420, 0, 0, "", 0, 0)
+                strScript(2) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(574060), StringTable2.GetText(539869), 797, 200, 0, 0, "", 0, 0, 0)
+                strScript(3) = layout.BuildCheckBox(StringTable2.GetText(574097), 0, 796, 0, "", 0, 0)
+                strScript(9) = layout.BuildHeading(StringTable2.GetText(545639), 0, 0, 0)
+                strScript(4) = layout.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544291), 0, 5, 278, 0, 0, 0, "", 0, 0, 0)
+                strScript(11) = layout.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(541443), 0, 4, 285, 0, 0, 0, "", 0, 0, 0)
+                strScript(12) = layout.BuildHeading(StringTable2.GetText(338204), 0, 0, 0)
+                strScript(10) = layout.BuildHistogram(Enums._HistoPlotSubType.Regular, 7, strScript, 0)
 
             Case Is = 79
 
-                Call BuildPlotButtons(intProgram, strProgramName, intScripts, strScript, VB6PRJ)
+                Call BuildPlotButtons(intProgram, strProgramName, intScripts, strScript, layout)
 
         End Select
 
@@ -74,7 +74,7 @@ Module PlotButtonLayouts
     ''' intProgram is passed ByVal, unlike in BuildLayoutForCode, so this routine cannot change the
     ''' caller's code.
     ''' </summary>
-    Friend Sub BuildPlotButtons(ByVal intProgram As Int32, ByRef strProgramName As String, ByRef intScripts As Int32, ByRef strScript() As String, ByRef VB6PRJ As ButtonFactory.LayoutState)
+    Friend Sub BuildPlotButtons(ByVal intProgram As Int32, ByRef strProgramName As String, ByRef intScripts As Int32, ByRef strScript() As String, ByRef layout As ButtonFactory.LayoutState)
 
         ' blnOneVar picks the single-variable layout, bHasX adds the X field and blnHasY adds the
         ' Y field.
@@ -166,50 +166,50 @@ Module PlotButtonLayouts
         ' here.
         If blnOneVar Then
             ' The third argument to Push is passed only in the single-variable layout.
-            VB6PRJ.Push(180, 200, True)
-            strScript(30) = VB6PRJ.BuildHeading((StringTable2.GetText(527551)), 0, 0, 0)
-            strScript(1) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574176)), (StringTable2.GetText(539774)), 2324, 0, 0, 0, "", 0, 0, 0)
+            layout.Push(180, 200, True)
+            strScript(30) = layout.BuildHeading((StringTable2.GetText(527551)), 0, 0, 0)
+            strScript(1) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574176)), (StringTable2.GetText(539774)), 2324, 0, 0, 0, "", 0, 0, 0)
             ' Slots 25 to 29 are filled only in this branch, and slots 4 and 6 only in the other.
-            strScript(25) = VB6PRJ.BuildList(Enums._ButtonType.List_1, (StringTable2.GetText(574205)), 1, 1537, 2325, 330, 0, 0, (StringTable2.GetText(574240)), 0, 0, 0)
-            strScript(26) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574295)), (StringTable2.GetText(539869)), 2326, 0, 0, 0, "", 0, 0, 0)
-            strScript(27) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574334)), (StringTable2.GetText(539869)), 2328, 0, 0, 0, "", 0, 0, 0)
-            strScript(28) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574389)), (StringTable2.GetText(539869)), 2327, 0, 0, 0, "", 0, 0, 0)
-            strScript(29) = VB6PRJ.FormatVertSpacer(10)
-            strScript(2) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574444)), (StringTable2.GetText(539869)), 1161, 0, 0, 0, "", 0, 0, 0)
+            strScript(25) = layout.BuildList(Enums._ButtonType.List_1, (StringTable2.GetText(574205)), 1, 1537, 2325, 330, 0, 0, (StringTable2.GetText(574240)), 0, 0, 0)
+            strScript(26) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574295)), (StringTable2.GetText(539869)), 2326, 0, 0, 0, "", 0, 0, 0)
+            strScript(27) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574334)), (StringTable2.GetText(539869)), 2328, 0, 0, 0, "", 0, 0, 0)
+            strScript(28) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574389)), (StringTable2.GetText(539869)), 2327, 0, 0, 0, "", 0, 0, 0)
+            strScript(29) = layout.FormatVertSpacer(10)
+            strScript(2) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574444)), (StringTable2.GetText(539869)), 1161, 0, 0, 0, "", 0, 0, 0)
             ' Slot 3 stays Nothing unless the code is one of the paired X variants.
             If bHasX Then
-                strScript(3) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574501)), (StringTable2.GetText(539869)), 1285, 0, 0, 0, "", 0, 0, 0)
+                strScript(3) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574501)), (StringTable2.GetText(539869)), 1285, 0, 0, 0, "", 0, 0, 0)
             End If
         Else
-            VB6PRJ.Push(180, 200)
-            strScript(30) = VB6PRJ.BuildHeading((StringTable2.GetText(527551)), 0, 0, 0)
-            strScript(1) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxVarsMultiLine_0, (StringTable2.GetText(574025)), (StringTable2.GetText(539593)), 1164, 3, 390, 0, 0, "", 0, 0)
-            strScript(2) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574444)), (StringTable2.GetText(539869)), 1161, 0, 0, 0, "", 0, 0, 0)
+            layout.Push(180, 200)
+            strScript(30) = layout.BuildHeading((StringTable2.GetText(527551)), 0, 0, 0)
+            strScript(1) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxVarsMultiLine_0, (StringTable2.GetText(574025)), (StringTable2.GetText(539593)), 1164, 3, 390, 0, 0, "", 0, 0)
+            strScript(2) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574444)), (StringTable2.GetText(539869)), 1161, 0, 0, 0, "", 0, 0, 0)
             If bHasX Then
-                strScript(3) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574501)), (StringTable2.GetText(539869)), 1285, 0, 0, 0, "", 0, 0, 0)
+                strScript(3) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574501)), (StringTable2.GetText(539869)), 1285, 0, 0, 0, "", 0, 0, 0)
             End If
-            strScript(4) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(542257)), (StringTable2.GetText(539869)), 140, 0, 0, 0, "", 0, 0, 0)
+            strScript(4) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(542257)), (StringTable2.GetText(539869)), 140, 0, 0, 0, "", 0, 0, 0)
             ' Only 74, 110, 116 and 117 set blnHasY, so slot 6 is Nothing for every other code.
             If blnHasY Then
-                strScript(6) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(553843)), (StringTable2.GetText(539869)), 1154, 0, 0, 0, "", 0, 0, 0)
+                strScript(6) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(553843)), (StringTable2.GetText(539869)), 1154, 0, 0, 0, "", 0, 0, 0)
             End If
         End If
-        strScript(31) = VB6PRJ.BuildSubHeading((StringTable2.GetText(574556)), 0, 0, 0, 0)
+        strScript(31) = layout.BuildSubHeading((StringTable2.GetText(574556)), 0, 0, 0, 0)
         ' Slots 7 to 11 all pass 139 and differ only in their label text.
-        strScript(7) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574627)), (StringTable2.GetText(539869)), 139, 0, 0, 0, "", 0, 0, 0)
-        strScript(8) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574662)), (StringTable2.GetText(539869)), 139, 0, 0, 0, "", 0, 0, 0)
-        strScript(9) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574697)), (StringTable2.GetText(539869)), 139, 0, 0, 0, "", 0, 0, 0)
-        strScript(10) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574732)), (StringTable2.GetText(539869)), 139, 0, 0, 0, "", 0, 0, 0)
-        strScript(11) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574767)), (StringTable2.GetText(539869)), 139, 0, 0, 0, "", 0, 0, 0)
-        strScript(32) = VB6PRJ.BuildHeading((StringTable2.GetText(545639)), 0, 0, 0)
-        Call VB6PRJ.SetIndent(110, 110)
-        strScript(15) = VB6PRJ.BuildList(Enums._ButtonType.List_1, (StringTable2.GetText(544291)), 0, 5, 278, 0, 0, 0, "", 0, 0, 0)
-        strScript(16) = VB6PRJ.BuildList(Enums._ButtonType.List_1, (StringTable2.GetText(541443)), 0, 4, 285, 0, 0, 0, "", 0, 0, 0)
+        strScript(7) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574627)), (StringTable2.GetText(539869)), 139, 0, 0, 0, "", 0, 0, 0)
+        strScript(8) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574662)), (StringTable2.GetText(539869)), 139, 0, 0, 0, "", 0, 0, 0)
+        strScript(9) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574697)), (StringTable2.GetText(539869)), 139, 0, 0, 0, "", 0, 0, 0)
+        strScript(10) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574732)), (StringTable2.GetText(539869)), 139, 0, 0, 0, "", 0, 0, 0)
+        strScript(11) = layout.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574767)), (StringTable2.GetText(539869)), 139, 0, 0, 0, "", 0, 0, 0)
+        strScript(32) = layout.BuildHeading((StringTable2.GetText(545639)), 0, 0, 0)
+        Call layout.SetIndent(110, 110)
+        strScript(15) = layout.BuildList(Enums._ButtonType.List_1, (StringTable2.GetText(544291)), 0, 5, 278, 0, 0, 0, "", 0, 0, 0)
+        strScript(16) = layout.BuildList(Enums._ButtonType.List_1, (StringTable2.GetText(541443)), 0, 4, 285, 0, 0, 0, "", 0, 0, 0)
         ' The heading joins the plot's help text with a shared suffix, so the help shown follows
         ' the chosen plot.
-        strScript(33) = VB6PRJ.BuildHeading((strHelpFile & StringTable2.GetText(54768)), 0, 0, 0)
+        strScript(33) = layout.BuildHeading((strHelpFile & StringTable2.GetText(54768)), 0, 0, 0)
         ' The button type set in the Select Case above decides which plot this button draws.
-        strScript(21) = VB6PRJ.FormatButtonLine(_ButtonType, 22, strScript, 0, 0, 0, 1, 1, 0, 0, 0)
+        strScript(21) = layout.FormatButtonLine(_ButtonType, 22, strScript, 0, 0, 0, 1, 1, 0, 0, 0)
 
     End Sub
 
