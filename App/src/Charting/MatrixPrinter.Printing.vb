@@ -877,8 +877,8 @@ RestartLayout:
 	''' <summary>Starts a print description: every setting cleared, empty rulers and room for the column formats and headings.</summary>
 	Public Sub InitPrinter(ByRef printInfo As MatPrintType)
 		printInfo = New MatPrintType
-		ReportPrinter.set_ruler_zero(printInfo.DataRuler)
-		ReportPrinter.set_ruler_zero(printInfo.LabelRuler)
+		ReportPrinter.ClearRuler(printInfo.DataRuler)
+		ReportPrinter.ClearRuler(printInfo.LabelRuler)
 		ReDim printInfo.ColFormat(20)
 		ReDim printInfo.ColHead(20)
 		printInfo.RowsPerCell = 1

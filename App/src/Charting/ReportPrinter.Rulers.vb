@@ -14,7 +14,7 @@ Partial Module ReportPrinter
     End Enum
 
     ''' <summary>Empties a ruler: no tab stops.</summary>
-    Public Sub set_ruler_zero(ByRef ruler As PlotData.RulerType)
+    Public Sub ClearRuler(ByRef ruler As PlotData.RulerType)
         ruler.NumItems = 0
         ruler.TB = New Integer(20) {}
         ruler.Style = New Integer(20) {}

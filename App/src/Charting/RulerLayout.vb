@@ -12,8 +12,8 @@ Module RulerLayout
         Dim intdd, i, intcnt As Integer
 
         'resets the ruler
-        ReportPrinter.set_ruler_zero(rulerauto)
-        ReportPrinter.set_ruler_zero(rulerset)
+        ReportPrinter.ClearRuler(rulerauto)
+        ReportPrinter.ClearRuler(rulerset)
 
         Dim intervals(13) As Object
 
@@ -224,8 +224,8 @@ Module RulerLayout
         Dim intdd, i, intcnt As Integer
 
         'resets the ruler
-        ReportPrinter.set_ruler_zero(rulerauto)
-        ReportPrinter.set_ruler_zero(rulerset)
+        ReportPrinter.ClearRuler(rulerauto)
+        ReportPrinter.ClearRuler(rulerset)
 
         Dim intervals(13) As Object
 
