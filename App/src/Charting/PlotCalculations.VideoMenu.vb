@@ -1,7 +1,7 @@
 Namespace Charting
 Partial Module PlotCalculations
 
-    ' The click handlers of the video button and menu that BuildPlotMenu adds. The button and every
+    ' The click handlers of the video button and menu that BuildHelpVideoMenu adds. The button and every
     ' item carry the video picture; each item opens the help video its own text names (the button,
     ' like the first item, the first one), as the windows' help items open the topic of their text.
 

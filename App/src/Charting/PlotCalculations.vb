@@ -1521,7 +1521,7 @@ Namespace Charting
 		''' separator. Exceptions are swallowed, so a failure partway leaves whatever was already
 		''' added. The button and the first menu item share NewReport_Click.
 		''' </summary>
-		Friend Sub BuildPlotMenu(ByRef buttonPanel As System.Windows.Forms.Panel,
+		Friend Sub BuildHelpVideoMenu(ByRef buttonPanel As System.Windows.Forms.Panel,
 								 ByRef templateButton As RENLEVO1.ButtonOrange, ByRef parentMenu As System.Windows.Forms.ToolStripMenuItem)
 			Dim menuSeparator As System.Windows.Forms.ToolStripSeparator
 			Dim listMenu As System.Windows.Forms.ToolStripMenuItem
