@@ -5,31 +5,31 @@ Partial Module PlotCalculations
     ' item carry the video picture; each item opens the help video its own text names (the button,
     ' like the first item, the first one), as the windows' help items open the topic of their text.
 
-    Friend Sub NewReport_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Friend Sub HelpVideo1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Commands.DoHelpSystem(StringTable2.GetText(398141), 0)
     End Sub
 
-    Friend Sub ListOption1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Friend Sub HelpVideo2_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Commands.DoHelpSystem(StringTable2.GetText(398275), 0)
     End Sub
 
-    Friend Sub ListOption2_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Friend Sub HelpVideo3_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Commands.DoHelpSystem(StringTable2.GetText(398413), 0)
     End Sub
 
-    Friend Sub ListOption3_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Friend Sub HelpVideo4_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Commands.DoHelpSystem(StringTable2.GetText(398533), 0)
     End Sub
 
-    Friend Sub ListOption4_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Friend Sub HelpVideo5_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Commands.DoHelpSystem(StringTable2.GetText(398639), 0)
     End Sub
 
-    Friend Sub RangeBins_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Friend Sub HelpVideo6_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Commands.DoHelpSystem(StringTable2.GetText(398733), 0)
     End Sub
 
-    Friend Sub ListOption5_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Friend Sub HelpVideo7_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Commands.DoHelpSystem(StringTable2.GetText(256190), 0)
     End Sub
 

@@ -1519,7 +1519,7 @@ Namespace Charting
 		''' <summary>
 		''' Adds a button to buttonPanel and a submenu at the end of parentMenu, preceded by a
 		''' separator. Exceptions are swallowed, so a failure partway leaves whatever was already
-		''' added. The button and the first menu item share NewReport_Click.
+		''' added. The button and the first menu item share HelpVideo1_Click.
 		''' </summary>
 		Friend Sub BuildHelpVideoMenu(ByRef buttonPanel As System.Windows.Forms.Panel,
 								 ByRef templateButton As RENLEVO1.ButtonOrange, ByRef parentMenu As System.Windows.Forms.ToolStripMenuItem)
@@ -1550,41 +1550,41 @@ Namespace Charting
 					' BringToFront after Add changes where this docked button sits among the
 					' panel's other docked controls.
 					.BringToFront()
-					AddHandler .Click, AddressOf NewReport_Click
+					AddHandler .Click, AddressOf HelpVideo1_Click
 				End With
 
 				listMenu = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(255236))
 				rowReportItem = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398141), ImageResources.Video_Small)
-				AddHandler rowReportItem.Click, AddressOf NewReport_Click ' new report
+				AddHandler rowReportItem.Click, AddressOf HelpVideo1_Click ' new report
 				listMenu.DropDownItems.Add(rowReportItem)
 				firstSeparator = New System.Windows.Forms.ToolStripSeparator
 				listMenu.DropDownItems.Add(firstSeparator)
 
 				listOption1Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398275), ImageResources.Video_Small)
-				AddHandler listOption1Item.Click, AddressOf ListOption1_Click
+				AddHandler listOption1Item.Click, AddressOf HelpVideo2_Click
 				listMenu.DropDownItems.Add(listOption1Item)
 
 				listOption2Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398413), ImageResources.Video_Small)
-				AddHandler listOption2Item.Click, AddressOf ListOption2_Click
+				AddHandler listOption2Item.Click, AddressOf HelpVideo3_Click
 				listMenu.DropDownItems.Add(listOption2Item)
 
 				listOption3Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398533), ImageResources.Video_Small)
-				AddHandler listOption3Item.Click, AddressOf ListOption3_Click
+				AddHandler listOption3Item.Click, AddressOf HelpVideo4_Click
 				listMenu.DropDownItems.Add(listOption3Item)
 
 				listOption4Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398639), ImageResources.Video_Small)
-				AddHandler listOption4Item.Click, AddressOf ListOption4_Click
+				AddHandler listOption4Item.Click, AddressOf HelpVideo5_Click
 				listMenu.DropDownItems.Add(listOption4Item)
 
 				rangeBinsItem = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398733), ImageResources.Video_Small)
-				AddHandler rangeBinsItem.Click, AddressOf RangeBins_Click
+				AddHandler rangeBinsItem.Click, AddressOf HelpVideo6_Click
 				listMenu.DropDownItems.Add(rangeBinsItem)
 
 				secondSeparator = New System.Windows.Forms.ToolStripSeparator
 				listMenu.DropDownItems.Add(secondSeparator)
 
 				listOption5Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(256190), ImageResources.Video_Small)
-				AddHandler listOption5Item.Click, AddressOf ListOption5_Click
+				AddHandler listOption5Item.Click, AddressOf HelpVideo7_Click
 				listMenu.DropDownItems.Add(listOption5Item)
 
 				menuSeparator = New System.Windows.Forms.ToolStripSeparator
