@@ -1524,27 +1524,27 @@ Namespace Charting
 		Friend Sub BuildHelpVideoMenu(ByRef buttonPanel As System.Windows.Forms.Panel,
 								 ByRef templateButton As RENLEVO1.ButtonOrange, ByRef parentMenu As System.Windows.Forms.ToolStripMenuItem)
 			Dim menuSeparator As System.Windows.Forms.ToolStripSeparator
-			Dim listMenu As System.Windows.Forms.ToolStripMenuItem
-			Dim listOption5Item As System.Windows.Forms.ToolStripMenuItem
-			Dim rowReportItem As System.Windows.Forms.ToolStripMenuItem
-			Dim listOption2Item As System.Windows.Forms.ToolStripMenuItem
-			Dim listOption1Item As System.Windows.Forms.ToolStripMenuItem
-			Dim listOption3Item As System.Windows.Forms.ToolStripMenuItem
-			Dim listOption4Item As System.Windows.Forms.ToolStripMenuItem
-			Dim rangeBinsItem As System.Windows.Forms.ToolStripMenuItem
+			Dim helpVideoMenu As System.Windows.Forms.ToolStripMenuItem
+			Dim videoItem7 As System.Windows.Forms.ToolStripMenuItem
+			Dim videoItem1 As System.Windows.Forms.ToolStripMenuItem
+			Dim videoItem3 As System.Windows.Forms.ToolStripMenuItem
+			Dim videoItem2 As System.Windows.Forms.ToolStripMenuItem
+			Dim videoItem4 As System.Windows.Forms.ToolStripMenuItem
+			Dim videoItem5 As System.Windows.Forms.ToolStripMenuItem
+			Dim videoItem6 As System.Windows.Forms.ToolStripMenuItem
 
 			Dim firstSeparator As System.Windows.Forms.ToolStripSeparator
 			Dim secondSeparator As System.Windows.Forms.ToolStripSeparator
-			Dim plotButton As RENLEVO1.ButtonOrange
+			Dim helpVideoButton As RENLEVO1.ButtonOrange
 			Dim menuError As System.Exception
 			Try
-				plotButton = New RENLEVO1.ButtonOrange()
-				With plotButton
+				helpVideoButton = New RENLEVO1.ButtonOrange()
+				With helpVideoButton
 					.Image = ImageResources.Video_Small
 					.Dock = templateButton.Dock
 					.Width = templateButton.Width
 					.TabStop = False
-					buttonPanel.Controls.Add(plotButton)
+					buttonPanel.Controls.Add(helpVideoButton)
 					buttonPanel.AutoSize = True
 					buttonPanel.AutoSizeMode = AutoSizeMode.GrowAndShrink
 					' BringToFront after Add changes where this docked button sits among the
@@ -1553,44 +1553,44 @@ Namespace Charting
 					AddHandler .Click, AddressOf HelpVideo1_Click
 				End With
 
-				listMenu = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(255236))
-				rowReportItem = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398141), ImageResources.Video_Small)
-				AddHandler rowReportItem.Click, AddressOf HelpVideo1_Click ' new report
-				listMenu.DropDownItems.Add(rowReportItem)
+				helpVideoMenu = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(255236))
+				videoItem1 = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398141), ImageResources.Video_Small)
+				AddHandler videoItem1.Click, AddressOf HelpVideo1_Click
+				helpVideoMenu.DropDownItems.Add(videoItem1)
 				firstSeparator = New System.Windows.Forms.ToolStripSeparator
-				listMenu.DropDownItems.Add(firstSeparator)
+				helpVideoMenu.DropDownItems.Add(firstSeparator)
 
-				listOption1Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398275), ImageResources.Video_Small)
-				AddHandler listOption1Item.Click, AddressOf HelpVideo2_Click
-				listMenu.DropDownItems.Add(listOption1Item)
+				videoItem2 = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398275), ImageResources.Video_Small)
+				AddHandler videoItem2.Click, AddressOf HelpVideo2_Click
+				helpVideoMenu.DropDownItems.Add(videoItem2)
 
-				listOption2Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398413), ImageResources.Video_Small)
-				AddHandler listOption2Item.Click, AddressOf HelpVideo3_Click
-				listMenu.DropDownItems.Add(listOption2Item)
+				videoItem3 = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398413), ImageResources.Video_Small)
+				AddHandler videoItem3.Click, AddressOf HelpVideo3_Click
+				helpVideoMenu.DropDownItems.Add(videoItem3)
 
-				listOption3Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398533), ImageResources.Video_Small)
-				AddHandler listOption3Item.Click, AddressOf HelpVideo4_Click
-				listMenu.DropDownItems.Add(listOption3Item)
+				videoItem4 = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398533), ImageResources.Video_Small)
+				AddHandler videoItem4.Click, AddressOf HelpVideo4_Click
+				helpVideoMenu.DropDownItems.Add(videoItem4)
 
-				listOption4Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398639), ImageResources.Video_Small)
-				AddHandler listOption4Item.Click, AddressOf HelpVideo5_Click
-				listMenu.DropDownItems.Add(listOption4Item)
+				videoItem5 = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398639), ImageResources.Video_Small)
+				AddHandler videoItem5.Click, AddressOf HelpVideo5_Click
+				helpVideoMenu.DropDownItems.Add(videoItem5)
 
-				rangeBinsItem = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398733), ImageResources.Video_Small)
-				AddHandler rangeBinsItem.Click, AddressOf HelpVideo6_Click
-				listMenu.DropDownItems.Add(rangeBinsItem)
+				videoItem6 = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(398733), ImageResources.Video_Small)
+				AddHandler videoItem6.Click, AddressOf HelpVideo6_Click
+				helpVideoMenu.DropDownItems.Add(videoItem6)
 
 				secondSeparator = New System.Windows.Forms.ToolStripSeparator
-				listMenu.DropDownItems.Add(secondSeparator)
+				helpVideoMenu.DropDownItems.Add(secondSeparator)
 
-				listOption5Item = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(256190), ImageResources.Video_Small)
-				AddHandler listOption5Item.Click, AddressOf HelpVideo7_Click
-				listMenu.DropDownItems.Add(listOption5Item)
+				videoItem7 = New System.Windows.Forms.ToolStripMenuItem(StringTable2.GetText(256190), ImageResources.Video_Small)
+				AddHandler videoItem7.Click, AddressOf HelpVideo7_Click
+				helpVideoMenu.DropDownItems.Add(videoItem7)
 
 				menuSeparator = New System.Windows.Forms.ToolStripSeparator
 				parentMenu.DropDownItems.Add(menuSeparator)
-				' listMenu is attached only after all its items are in place.
-				parentMenu.DropDownItems.Add(listMenu)
+				' helpVideoMenu is attached only after all its items are in place.
+				parentMenu.DropDownItems.Add(helpVideoMenu)
 
 			Catch menuError
 			End Try
