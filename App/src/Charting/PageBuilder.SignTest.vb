@@ -39,13 +39,13 @@ Partial Friend NotInheritable Class PageBuilder
             '____________________________________
 
             'Resize the vectors.
-            ReDim Preserve PlotYValues( CInt( FirstSample.N ) ), _
+            ReDim Preserve FirstValues( CInt( FirstSample.N ) ), _
                 PlotRowLabels( CInt( FirstSample.N ) ), _
                     PlotGroupLabels( CInt( FirstSample.N ) )
 
 
             'Fill the data (X) vector
-            RankUtilities.SortValues2( CInt( FirstSample.N ), PlotYValues )
+            RankUtilities.SortValues2( CInt( FirstSample.N ), FirstValues )
 
 
             'Title 2
@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class PageBuilder
         'Data Analysis
 
         'Get Moments
-        BootstrapLimits.ComputeSeriesTerms( FirstSample.N, PlotYValues, FirstSample.Mean, FirstNormalityTest.MaxMoments, FirstSums, FirstMoments, Panel )
+        BootstrapLimits.ComputeSeriesTerms( FirstSample.N, FirstValues, FirstSample.Mean, FirstNormalityTest.MaxMoments, FirstSums, FirstMoments, Panel )
         BootstrapLimits.ComputeSeriesTerms( SecondSample.N, SecondResiduals, SecondSample.Mean, SecondNormalityTest.MaxMoments, SecondSums, SecondMoments, Panel )
         BootstrapLimits.ComputeSeriesTerms( CombinedSample.N, ValuesA, CombinedSample.Mean, ThirdNormalityTest.MaxMoments, ThirdSums, ThirdMoments, Panel )
         ' Element 2 of each sums array becomes SumSquares, so ComputeSeriesTerms must run before

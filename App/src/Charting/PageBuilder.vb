@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class PageBuilder
    Private _labelsB() As String
    Private RankTest As PassMarkovModule.WilcoxonType
    Private _deltaValue As Double
-   Private PlotYValues() As Double
+   Private FirstValues() As Double
    Private PlotRowLabels() As Object
    Private SecondResiduals() As Double
    Private PlotGroupLabels() As Object
@@ -173,7 +173,7 @@ Partial Friend NotInheritable Class PageBuilder
 
       ' Slot 0 of these arrays is never used, because N is raised before each store. They hold up
       ' to _rowCount accepted pairs at indexes 1 to _rowCount.
-      ReDim PlotYValues(_rowCount)
+      ReDim FirstValues(_rowCount)
       ReDim SecondResiduals(_rowCount)
       ReDim PlotRowLabels(_rowCount)
       ReDim PlotGroupLabels(_rowCount)
@@ -202,7 +202,7 @@ Partial Friend NotInheritable Class PageBuilder
             ' array and keeps X and Y aligned.
             If Not XVariable.IsMissing And Not YVariable.IsMissing Then
                FirstSample.N = FirstSample.N + 1
-               PlotYValues(FirstSample.N) = _currentLeft
+               FirstValues(FirstSample.N) = _currentLeft
                SecondResiduals(FirstSample.N) = _currentRightObject
                PlotRowLabels(FirstSample.N) = _currentLeft
                PlotGroupLabels(FirstSample.N) = _currentRightObject
@@ -210,7 +210,7 @@ Partial Friend NotInheritable Class PageBuilder
                FirstSample.Mean = FirstSample.Mean + _currentLeft
                SecondSample.Mean = SecondSample.Mean + _currentRightObject
                ' This stores X minus Y for the row. For example, X = 5 and Y = 3 gives 2.
-               ValuesA(FirstSample.N) = MathHelper.AddValues(PlotYValues(FirstSample.N), -SecondResiduals(FirstSample.N))
+               ValuesA(FirstSample.N) = MathHelper.AddValues(FirstValues(FirstSample.N), -SecondResiduals(FirstSample.N))
                CombinedSample.Mean = CombinedSample.Mean + ValuesA(FirstSample.N)
             End If
          End If
