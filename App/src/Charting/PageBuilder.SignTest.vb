@@ -52,14 +52,14 @@ Partial Friend NotInheritable Class PageBuilder
             '____________________________________
 
             'Resize the vectors.
-            ReDim Preserve SecondResiduals( CInt( SecondSample.N ) )
+            ReDim Preserve SecondValues( CInt( SecondSample.N ) )
 
 
             'Fill the data (X) vector
             AppHelpers.Tick(  )
             ' Each sample is sorted before its moments are taken, and the differences are sorted
             ' before the symmetry pairs are read by rank.
-            RankUtilities.SortValues2( CInt( SecondSample.N ), SecondResiduals )
+            RankUtilities.SortValues2( CInt( SecondSample.N ), SecondValues )
             AppHelpers.Tick(  )
 
 
@@ -126,7 +126,7 @@ Partial Friend NotInheritable Class PageBuilder
 
         'Get Moments
         BootstrapLimits.ComputeSeriesTerms( FirstSample.N, FirstValues, FirstSample.Mean, FirstNormalityTest.MaxMoments, FirstSums, FirstMoments, Panel )
-        BootstrapLimits.ComputeSeriesTerms( SecondSample.N, SecondResiduals, SecondSample.Mean, SecondNormalityTest.MaxMoments, SecondSums, SecondMoments, Panel )
+        BootstrapLimits.ComputeSeriesTerms( SecondSample.N, SecondValues, SecondSample.Mean, SecondNormalityTest.MaxMoments, SecondSums, SecondMoments, Panel )
         BootstrapLimits.ComputeSeriesTerms( CombinedSample.N, ValuesA, CombinedSample.Mean, ThirdNormalityTest.MaxMoments, ThirdSums, ThirdMoments, Panel )
         ' Element 2 of each sums array becomes SumSquares, so ComputeSeriesTerms must run before
         ' these assignments.

@@ -147,7 +147,7 @@ Partial Friend NotInheritable Class PageBuilder
    Private _deltaValue As Double
    Private FirstValues() As Double
    Private PlotRowLabels() As Object
-   Private SecondResiduals() As Double
+   Private SecondValues() As Double
    Private PlotGroupLabels() As Object
    Private _currentLeft As Object
    Private _currentRight As Double
@@ -174,7 +174,7 @@ Partial Friend NotInheritable Class PageBuilder
       ' Slot 0 of these arrays is never used, because N is raised before each store. They hold up
       ' to _rowCount accepted pairs at indexes 1 to _rowCount.
       ReDim FirstValues(_rowCount)
-      ReDim SecondResiduals(_rowCount)
+      ReDim SecondValues(_rowCount)
       ReDim PlotRowLabels(_rowCount)
       ReDim PlotGroupLabels(_rowCount)
       ReDim ValuesA(_rowCount)
@@ -203,14 +203,14 @@ Partial Friend NotInheritable Class PageBuilder
             If Not XVariable.IsMissing And Not YVariable.IsMissing Then
                FirstSample.N = FirstSample.N + 1
                FirstValues(FirstSample.N) = _currentLeft
-               SecondResiduals(FirstSample.N) = _currentRightObject
+               SecondValues(FirstSample.N) = _currentRightObject
                PlotRowLabels(FirstSample.N) = _currentLeft
                PlotGroupLabels(FirstSample.N) = _currentRightObject
                ' The Mean fields hold running sums until they are divided after the loop.
                FirstSample.Mean = FirstSample.Mean + _currentLeft
                SecondSample.Mean = SecondSample.Mean + _currentRightObject
                ' This stores X minus Y for the row. For example, X = 5 and Y = 3 gives 2.
-               ValuesA(FirstSample.N) = MathHelper.AddValues(FirstValues(FirstSample.N), -SecondResiduals(FirstSample.N))
+               ValuesA(FirstSample.N) = MathHelper.AddValues(FirstValues(FirstSample.N), -SecondValues(FirstSample.N))
                CombinedSample.Mean = CombinedSample.Mean + ValuesA(FirstSample.N)
             End If
          End If
