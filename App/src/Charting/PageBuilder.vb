@@ -146,7 +146,7 @@ Partial Friend NotInheritable Class PageBuilder
    Private RankTest As PassMarkovModule.WilcoxonType
    Private _deltaValue As Double
    Private FirstValues() As Double
-   Private PlotRowLabels() As Object
+   Private PairXValues() As Object
    Private SecondValues() As Double
    Private PlotGroupLabels() As Object
    Private _currentLeft As Object
@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class PageBuilder
       ' to _rowCount accepted pairs at indexes 1 to _rowCount.
       ReDim FirstValues(_rowCount)
       ReDim SecondValues(_rowCount)
-      ReDim PlotRowLabels(_rowCount)
+      ReDim PairXValues(_rowCount)
       ReDim PlotGroupLabels(_rowCount)
       ReDim ValuesA(_rowCount)
 
@@ -204,7 +204,7 @@ Partial Friend NotInheritable Class PageBuilder
                FirstSample.N = FirstSample.N + 1
                FirstValues(FirstSample.N) = _currentLeft
                SecondValues(FirstSample.N) = _currentRightObject
-               PlotRowLabels(FirstSample.N) = _currentLeft
+               PairXValues(FirstSample.N) = _currentLeft
                PlotGroupLabels(FirstSample.N) = _currentRightObject
                ' The Mean fields hold running sums until they are divided after the loop.
                FirstSample.Mean = FirstSample.Mean + _currentLeft
@@ -231,7 +231,7 @@ Partial Friend NotInheritable Class PageBuilder
          ' For example, pairs (1,2) and (3,6) give means 2 and 4 and deviations (-1,-2) and (1,2).
          ' CrossProduct is then 2 + 2 = 4.
          For LoopIndex = 1 To CInt(FirstSample.N)
-            _deltaValue = PlotRowLabels(LoopIndex) - FirstSample.Mean
+            _deltaValue = PairXValues(LoopIndex) - FirstSample.Mean
             _currentRight = PlotGroupLabels(LoopIndex) - SecondSample.Mean
             CrossProduct += _deltaValue * _currentRight
          Next
