@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class PageBuilder
             'Resize the vectors.
             ReDim Preserve FirstValues( CInt( FirstSample.N ) ), _
                 PairXValues( CInt( FirstSample.N ) ), _
-                    PlotGroupLabels( CInt( FirstSample.N ) )
+                    PairYValues( CInt( FirstSample.N ) )
 
 
             'Fill the data (X) vector
@@ -213,7 +213,7 @@ Partial Friend NotInheritable Class PageBuilder
         'Make Scatter Plot -- Y vs row indicator variable
         If RunThirdTestFlag Then
             Dim yvarno As Integer = PlotVariables( 36 ).Values( 0 )
-            PlotCalculations.BuildScatterPlotInput( ScatterPlotSettings, RowCount, GroupNames, PlotVariables( 35 ), yvarno, PairXValues, PlotGroupLabels, ValuesA, ColumnIndexes, ColumnNames, CategoryLabel, SubtitleLabel, "", RowLabels, Panel )
+            PlotCalculations.BuildScatterPlotInput( ScatterPlotSettings, RowCount, GroupNames, PlotVariables( 35 ), yvarno, PairXValues, PairYValues, ValuesA, ColumnIndexes, ColumnNames, CategoryLabel, SubtitleLabel, "", RowLabels, Panel )
             AppHelpers.Tick(  )
         End If
 

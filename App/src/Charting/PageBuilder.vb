@@ -148,7 +148,7 @@ Partial Friend NotInheritable Class PageBuilder
    Private FirstValues() As Double
    Private PairXValues() As Object
    Private SecondValues() As Double
-   Private PlotGroupLabels() As Object
+   Private PairYValues() As Object
    Private _currentLeft As Object
    Private _currentRight As Double
    Private _currentRightObject As Object
@@ -176,7 +176,7 @@ Partial Friend NotInheritable Class PageBuilder
       ReDim FirstValues(_rowCount)
       ReDim SecondValues(_rowCount)
       ReDim PairXValues(_rowCount)
-      ReDim PlotGroupLabels(_rowCount)
+      ReDim PairYValues(_rowCount)
       ReDim ValuesA(_rowCount)
 
       BootstrapLimits.ResetMean(FirstSample)
@@ -205,7 +205,7 @@ Partial Friend NotInheritable Class PageBuilder
                FirstValues(FirstSample.N) = _currentLeft
                SecondValues(FirstSample.N) = _currentRightObject
                PairXValues(FirstSample.N) = _currentLeft
-               PlotGroupLabels(FirstSample.N) = _currentRightObject
+               PairYValues(FirstSample.N) = _currentRightObject
                ' The Mean fields hold running sums until they are divided after the loop.
                FirstSample.Mean = FirstSample.Mean + _currentLeft
                SecondSample.Mean = SecondSample.Mean + _currentRightObject
@@ -232,7 +232,7 @@ Partial Friend NotInheritable Class PageBuilder
          ' CrossProduct is then 2 + 2 = 4.
          For LoopIndex = 1 To CInt(FirstSample.N)
             _deltaValue = PairXValues(LoopIndex) - FirstSample.Mean
-            _currentRight = PlotGroupLabels(LoopIndex) - SecondSample.Mean
+            _currentRight = PairYValues(LoopIndex) - SecondSample.Mean
             CrossProduct += _deltaValue * _currentRight
          Next
       End If
