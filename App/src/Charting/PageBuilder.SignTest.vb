@@ -71,11 +71,11 @@ Partial Friend NotInheritable Class PageBuilder
 
 
             'Resize the vectors.
-            ReDim Preserve ValuesA( CInt( CombinedSample.N ) )
+            ReDim Preserve PairDifferences( CInt( CombinedSample.N ) )
 
 
             'Fill the data (X) vector
-            RankUtilities.SortValues2( CInt( CombinedSample.N ), ValuesA )
+            RankUtilities.SortValues2( CInt( CombinedSample.N ), PairDifferences )
             AppHelpers.Tick(  )
 
         End If
@@ -114,7 +114,7 @@ Partial Friend NotInheritable Class PageBuilder
         If RunOverlayFlag Then
             ' This runs before the FirstSample.N guard below, so it is called even when no data
             ' was loaded.
-            HotellingT2Analysis.ComputeAnalysis( RegressionResult, CombinedSample.N, ConfidenceOptions.SecondaryAlpha, ValuesA, Panel )
+            HotellingT2Analysis.ComputeAnalysis( RegressionResult, CombinedSample.N, ConfidenceOptions.SecondaryAlpha, PairDifferences, Panel )
         End If
 
 
@@ -127,7 +127,7 @@ Partial Friend NotInheritable Class PageBuilder
         'Get Moments
         BootstrapLimits.ComputeSeriesTerms( FirstSample.N, FirstValues, FirstSample.Mean, FirstNormalityTest.MaxMoments, FirstSums, FirstMoments, Panel )
         BootstrapLimits.ComputeSeriesTerms( SecondSample.N, SecondValues, SecondSample.Mean, SecondNormalityTest.MaxMoments, SecondSums, SecondMoments, Panel )
-        BootstrapLimits.ComputeSeriesTerms( CombinedSample.N, ValuesA, CombinedSample.Mean, ThirdNormalityTest.MaxMoments, ThirdSums, ThirdMoments, Panel )
+        BootstrapLimits.ComputeSeriesTerms( CombinedSample.N, PairDifferences, CombinedSample.Mean, ThirdNormalityTest.MaxMoments, ThirdSums, ThirdMoments, Panel )
         ' Element 2 of each sums array becomes SumSquares, so ComputeSeriesTerms must run before
         ' these assignments.
         FirstSample.SumSquares = FirstSums( 2 )
@@ -156,12 +156,12 @@ Partial Friend NotInheritable Class PageBuilder
         'Get Norm-Test
         If PlotSeriesList( 0 ).Bootstrap.Active Then
             ' The bootstrap works on the differences: their statistics and a 1-based copy of
-            ' ValuesA, with slot 0 left unused.
+            ' PairDifferences, with slot 0 left unused.
             PlotSeriesList( 0 ).Descriptive_1 = CombinedSample
             With PlotSeriesList( 0 )
                 ReDim .Observations1( CInt( FirstSample.N ) )
                 For LoopIndex = CInt( 1 ) To CInt( FirstSample.N )
-                    PlotSeriesList( 0 ).Observations1( LoopIndex ) = ValuesA( LoopIndex )
+                    PlotSeriesList( 0 ).Observations1( LoopIndex ) = PairDifferences( LoopIndex )
                 Next LoopIndex
             End With
             ' Must come after the copy above, which fills Observations1 for this series.
@@ -170,7 +170,7 @@ Partial Friend NotInheritable Class PageBuilder
 
         ' The sign test runs on the sorted differences and uses SecondaryAlpha, not
         ' SignificanceLevel.
-        RunTester.RunSignTest( CInt( CombinedSample.N ), ValuesA, SecondaryAlpha, RankTest, Panel )
+        RunTester.RunSignTest( CInt( CombinedSample.N ), PairDifferences, SecondaryAlpha, RankTest, Panel )
 
 
         'Make Scatter Plot
@@ -178,7 +178,7 @@ Partial Friend NotInheritable Class PageBuilder
         ResultText = ""
 
         ' The row count comes from the first sample, while the plotted values are the differences
-        ' in ValuesA.
+        ' in PairDifferences.
         ScatterPlotSettings.NumRows = CInt( FirstSample.N )
         ScatterPlotSettings.NumGroups = 1
 
@@ -195,7 +195,7 @@ Partial Friend NotInheritable Class PageBuilder
 
         'Make Histogram Plot
         If RunFirstTestFlag Then
-            PlotDialogs.ShowHistogram( "", PlotVariables( 24 ).Values( 0 ), PlotVariables( 25 ).Values( 0 ), PlotVariables( 24 ).PlotSubType, RowCount, GroupNames, CInt( CombinedSample.N ), ValuesA, _
+            PlotDialogs.ShowHistogram( "", PlotVariables( 24 ).Values( 0 ), PlotVariables( 25 ).Values( 0 ), PlotVariables( 24 ).PlotSubType, RowCount, GroupNames, CInt( CombinedSample.N ), PairDifferences, _
                 StringTable2.GetText( 39110 ), StringTable2.GetText( 729507 ), Panel )
             AppHelpers.Tick(  )
         End If
@@ -205,7 +205,7 @@ Partial Friend NotInheritable Class PageBuilder
         If RunSecondTestFlag Then
             ' Keeps the X variable as it was before the probability plot is drawn.
             PreviousXVariable = XVariable
-            PlotDialogs.ShowProbabilityPlot( PlotVariables( 28 ), PlotVariables( 29 ), VariableLabelFlag, RowCount, GroupNames, CombinedSample.N, ValuesA, StringTable2.GetText( 729507 ), Panel, 1, 0.0# )
+            PlotDialogs.ShowProbabilityPlot( PlotVariables( 28 ), PlotVariables( 29 ), VariableLabelFlag, RowCount, GroupNames, CombinedSample.N, PairDifferences, StringTable2.GetText( 729507 ), Panel, 1, 0.0# )
             AppHelpers.Tick(  )
         End If
 
@@ -213,7 +213,7 @@ Partial Friend NotInheritable Class PageBuilder
         'Make Scatter Plot -- Y vs row indicator variable
         If RunThirdTestFlag Then
             Dim yvarno As Integer = PlotVariables( 36 ).Values( 0 )
-            PlotCalculations.BuildScatterPlotInput( ScatterPlotSettings, RowCount, GroupNames, PlotVariables( 35 ), yvarno, PairXValues, PairYValues, ValuesA, ColumnIndexes, ColumnNames, CategoryLabel, SubtitleLabel, "", RowLabels, Panel )
+            PlotCalculations.BuildScatterPlotInput( ScatterPlotSettings, RowCount, GroupNames, PlotVariables( 35 ), yvarno, PairXValues, PairYValues, PairDifferences, ColumnIndexes, ColumnNames, CategoryLabel, SubtitleLabel, "", RowLabels, Panel )
             AppHelpers.Tick(  )
         End If
 
@@ -294,7 +294,7 @@ Partial Friend NotInheritable Class PageBuilder
 
         spin.NumRows = cuttoff
         ' The array runs 0..cuttoff and only slots 1..cuttoff are filled, matching the 1-based
-        ' ValuesA.
+        ' PairDifferences.
         Dim y( cuttoff ) As ChartStructures.PlotArrayType
 
         Dim i As Integer = 0
@@ -309,8 +309,8 @@ Partial Friend NotInheritable Class PageBuilder
                 ' Pairs the LoopIndex-th smallest with the LoopIndex-th largest sorted difference.
                 ' X is their spread and Y their midpoint, so a symmetric sample gives a flat band
                 ' of points. With rows = 7, the pairs are (7,1), (6,2) and (5,3).
-                .X = ValuesA( z ) - ValuesA( LoopIndex )
-                .Y = ( ValuesA( z ) + ValuesA( LoopIndex ) ) / 2.0#
+                .X = PairDifferences( z ) - PairDifferences( LoopIndex )
+                .Y = ( PairDifferences( z ) + PairDifferences( LoopIndex ) ) / 2.0#
                 .Group = 1
 
             End With

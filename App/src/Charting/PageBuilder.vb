@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class PageBuilder
    Private ScratchCounter As Integer
    Private _dataFileName As String
    Private ScaledRatio As Object
-   Private ValuesA() As Double
+   Private PairDifferences() As Double
    Private _pageCount As Integer
    Private _outputPath As String
    Private _headerText2 As String
@@ -177,7 +177,7 @@ Partial Friend NotInheritable Class PageBuilder
       ReDim SecondValues(_rowCount)
       ReDim PairXValues(_rowCount)
       ReDim PairYValues(_rowCount)
-      ReDim ValuesA(_rowCount)
+      ReDim PairDifferences(_rowCount)
 
       BootstrapLimits.ResetMean(FirstSample)
       BootstrapLimits.ResetMean(SecondSample)
@@ -210,8 +210,8 @@ Partial Friend NotInheritable Class PageBuilder
                FirstSample.Mean = FirstSample.Mean + _currentLeft
                SecondSample.Mean = SecondSample.Mean + _currentRightObject
                ' This stores X minus Y for the row. For example, X = 5 and Y = 3 gives 2.
-               ValuesA(FirstSample.N) = MathHelper.AddValues(FirstValues(FirstSample.N), -SecondValues(FirstSample.N))
-               CombinedSample.Mean = CombinedSample.Mean + ValuesA(FirstSample.N)
+               PairDifferences(FirstSample.N) = MathHelper.AddValues(FirstValues(FirstSample.N), -SecondValues(FirstSample.N))
+               CombinedSample.Mean = CombinedSample.Mean + PairDifferences(FirstSample.N)
             End If
          End If
       Next
