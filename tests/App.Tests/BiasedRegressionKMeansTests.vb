@@ -24,7 +24,7 @@ Public Class BiasedRegressionKMeansTests
         SetField(ridge, "ColumnCount", 2)
         SetField(ridge, "ColumnCount2", 1)
         SetField(ridge, "Basis", basis)
-        SetField(ridge, "ColumnNorms", New Double() {0, 1})
+        SetField(ridge, "Eigenvalues", New Double() {0, 1})
         SetField(ridge, "DesignMatrix", design)
         SetField(ridge, "SampleCount", 3)
         SetField(ridge, "RowNorms", New Double() {0, 2, 2})

@@ -21,8 +21,8 @@ Partial Friend NotInheritable Class ReportBuilder2
         For LoopIndex = 1 To ColumnCount2
             ' A column whose norm is at or below tolerance keeps a zero gradient and so drops out
             ' of the fit.
-            If ColumnNorms(LoopIndex) > ReportSettings.Tolerance Then
-                Cells(0).Gradient(LoopIndex) = Product(LoopIndex) / ColumnNorms(LoopIndex)
+            If Eigenvalues(LoopIndex) > ReportSettings.Tolerance Then
+                Cells(0).Gradient(LoopIndex) = Product(LoopIndex) / Eigenvalues(LoopIndex)
             End If
         Next
 
@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 
             For LoopIndex = 1 To ColumnCount2
                 Gradient(LoopIndex) = Cells(0).Gradient(LoopIndex)
-                If ColumnNorms(LoopIndex) > 0 Then MeanInverseWeight = MeanInverseWeight + (1 / ColumnNorms(LoopIndex))
+                If Eigenvalues(LoopIndex) > 0 Then MeanInverseWeight = MeanInverseWeight + (1 / Eigenvalues(LoopIndex))
             Next LoopIndex
 
             ' The average runs over all columns, including those skipped for a zero norm.
@@ -58,9 +58,9 @@ Partial Friend NotInheritable Class ReportBuilder2
                 Iteration = Iteration + 1
 
                 For LoopIndex = 1 To ColumnCount2
-                    If ColumnNorms(LoopIndex) + Damping > ReportSettings.Tolerance Then
+                    If Eigenvalues(LoopIndex) + Damping > ReportSettings.Tolerance Then
                         Gradient(LoopIndex) = Cells(0).Gradient(LoopIndex) * _
-                        ColumnNorms(LoopIndex) / (ColumnNorms(LoopIndex) + Damping)
+                        Eigenvalues(LoopIndex) / (Eigenvalues(LoopIndex) + Damping)
                     End If
                 Next LoopIndex
 
@@ -129,10 +129,10 @@ Partial Friend NotInheritable Class ReportBuilder2
             ReDim Cells(GroupIndex).Gradient(ColumnCount2)
 
             For LoopIndex = 1 To ColumnCount2
-                If ColumnNorms(LoopIndex) + Cells(GroupIndex).CellValue > ReportSettings.Tolerance Then
+                If Eigenvalues(LoopIndex) + Cells(GroupIndex).CellValue > ReportSettings.Tolerance Then
                     ' The shrink factor is norm/(norm + k). For example, norm 4 and k 1 give 0.8.
                     Cells(GroupIndex).Gradient(LoopIndex) = Cells(0).Gradient(LoopIndex) * _
-                  ColumnNorms(LoopIndex) / (ColumnNorms(LoopIndex) + Cells(GroupIndex).CellValue)
+                  Eigenvalues(LoopIndex) / (Eigenvalues(LoopIndex) + Cells(GroupIndex).CellValue)
                 End If
             Next LoopIndex
 
@@ -153,10 +153,10 @@ Partial Friend NotInheritable Class ReportBuilder2
         ReDim Cells(GroupIndex).VarianceFactors(ColumnCount2)
 
         For LoopIndex = 1 To ColumnCount2
-            Weight = (ColumnNorms(LoopIndex) + Cells(GroupIndex).CellValue) ^ 2
+            Weight = (Eigenvalues(LoopIndex) + Cells(GroupIndex).CellValue) ^ 2
             ' The weight is norm/(norm + k)². For example, norm 4 and k 0.5 give 4/20.25 ≈ 0.198.
             ' A zero denominator leaves the weight at 0.
-            If Weight > 0 Then Weight = ColumnNorms(LoopIndex) / Weight
+            If Weight > 0 Then Weight = Eigenvalues(LoopIndex) / Weight
             For RowIndex = 1 To ColumnCount2
                 Cells(GroupIndex).VarianceFactors(RowIndex) = Cells(GroupIndex).VarianceFactors(RowIndex) + Basis(RowIndex, LoopIndex) ^ 2 * Weight
             Next RowIndex

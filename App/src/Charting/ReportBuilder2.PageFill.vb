@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 		
 		Call MatrixPrinter.InitPrinter(MatPrinter)
 		
-		' ColumnNorms and Basis must cover indexes 1 to ColumnCount2 in every dimension.
+		' Eigenvalues and Basis must cover indexes 1 to ColumnCount2 in every dimension.
 		RowCount = ColumnCount2
 		MatPrinter.SectionTitle = Labels(79)
 		
@@ -189,9 +189,9 @@ Partial Friend NotInheritable Class ReportBuilder2
 				RowTitles(RowIndex2) = GroupLabels(RowIndex2)
 			End If
 			RowKeys(RowIndex2) = Format(RowIndex2, "")
-			ReportMatrix(RowIndex2, 1) = ColumnNorms(RowIndex2)
+			ReportMatrix(RowIndex2, 1) = Eigenvalues(RowIndex2)
 			For ColumnIndex = 1 To RowCount
-				If ColumnNorms(ColumnIndex) > 0.0# Then
+				If Eigenvalues(ColumnIndex) > 0.0# Then
 					' This write is transposed: Basis(r, c) goes to row c, column r + 1. For
 					' example, Basis(2, 3) lands at (3, 3). Entries whose column norm is not
 					' positive stay 0.0.

@@ -179,14 +179,14 @@ Partial Friend NotInheritable Class ReportBuilder2
 			Next
 		Next
 		AppHelpers.Tick()
-		ReDim ColumnNorms(ColumnCount2)
+		ReDim Eigenvalues(ColumnCount2)
 		ReDim Basis(ColumnCount2, ColumnCount2)
-		MatrixPrinter.EigenDecompose(ColumnCount2, 1, DesignMatrix, ColumnNorms, Basis)
+		MatrixPrinter.EigenDecompose(ColumnCount2, 1, DesignMatrix, Eigenvalues, Basis)
 		' Negative eigenvalues are clamped to zero. SignFlipped is set here but never cleared, so
 		' it stays 1 once any clamp happens.
 		For LoopIndex = 1 To ColumnCount2
-			If ColumnNorms(LoopIndex) < 0 Then
-				ColumnNorms(LoopIndex) = 0
+			If Eigenvalues(LoopIndex) < 0 Then
+				Eigenvalues(LoopIndex) = 0
 				SignFlipped = 1
 			End If
 		Next

@@ -2,7 +2,7 @@ Namespace Charting
 Partial Friend NotInheritable Class ReportBuilder2
 
     ''' <summary>
-    ''' Prints a four-column table from ColumnNorms(1..RowCount): the count, its percent of the
+    ''' Prints a four-column table from Eigenvalues(1..RowCount): the count, its percent of the
     ''' total, the running percent, and the first count divided by this count. For counts 4, 2, 2
     ''' the total is 8, the percents are 50, 25, 25, the running percents are 50, 75, 100 and the
     ''' ratios are 1, 2, 2.
@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class ReportBuilder2
         ReportSettings.LayoutSettings.ReportStyle = 4 + ColumnCount
         MatrixPrinter.InitPrinter(MatPrinter)
         MatPrinter.Page = Header.PageTitle
-        ' RowCount comes from ColumnCount2, so ColumnNorms must hold that many entries starting at
+        ' RowCount comes from ColumnCount2, so Eigenvalues must hold that many entries starting at
         ' index 1.
         RowCount = ColumnCount2
         MatPrinter.SectionTitle = Labels(73)
@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class ReportBuilder2
         _totalSum = 0.0#
 
         For LoopIndex = 1 To RowCount
-            _totalSum = _totalSum + ColumnNorms(LoopIndex)
+            _totalSum = _totalSum + Eigenvalues(LoopIndex)
         Next LoopIndex
 
         _cumulativePercent = 0.0#
@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 
         For LoopIndex = 1 To RowCount
             RowKeys(LoopIndex) = Format(LoopIndex, "")
-            ReportMatrix(LoopIndex, 1) = ColumnNorms(LoopIndex)
+            ReportMatrix(LoopIndex, 1) = Eigenvalues(LoopIndex)
 
             ' If the total is zero or less, columns 2 and 3 keep the zero left by ReDim.
             If _totalSum > 0 Then

@@ -224,7 +224,7 @@ Partial Friend NotInheritable Class ReportBuilder2
     Private Means() As Double
     Private Cells() As StatTypes.ChartSeries
     Private DesignMatrix(,) As Double
-    Private ColumnNorms() As Double
+    Private Eigenvalues() As Double
     Private Basis(,) As Double
     Private _plotYValues() As Double
     Private _workValues() As Double
