@@ -25,7 +25,7 @@ Public Class BiasedRegressionKMeansTests
         SetField(ridge, "ColumnCount2", 1)
         SetField(ridge, "Basis", basis)
         SetField(ridge, "Eigenvalues", New Double() {0, 1})
-        SetField(ridge, "DesignMatrix", design)
+        SetField(ridge, "Correlations", design)
         SetField(ridge, "SampleCount", 3)
         SetField(ridge, "RowNorms", New Double() {0, 2, 2})
         SetField(ridge, "Means", New Double() {0, 2, 2})

@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class ReportBuilder2
         ReDim Leverage(ColumnCount2)
 
         For LoopIndex = 1 To ColumnCount2
-            Leverage(LoopIndex) = DesignMatrix(LoopIndex, ColumnCount)
+            Leverage(LoopIndex) = Correlations(LoopIndex, ColumnCount)
         Next LoopIndex
 
         ReDim Product(ColumnCount2)
@@ -164,7 +164,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 
         Cells(GroupIndex).Projection = 0
         For LoopIndex = 1 To ColumnCount2
-            Cells(GroupIndex).Projection = Cells(GroupIndex).Projection + Cells(GroupIndex).Deviations(LoopIndex) * DesignMatrix(LoopIndex, ColumnCount)
+            Cells(GroupIndex).Projection = Cells(GroupIndex).Projection + Cells(GroupIndex).Deviations(LoopIndex) * Correlations(LoopIndex, ColumnCount)
         Next LoopIndex
 
         DegreesOfFreedom = SampleCount - 1

@@ -130,9 +130,9 @@ Partial Friend NotInheritable Class ReportBuilder2
 		MatPrinter.LabelRuler = _rulers(2)
 		MatPrinter.DataRuler = _rulers(2)
 		
-		' The square table uses GroupLabels for row keys, titles and headers, so DesignMatrix must
+		' The square table uses GroupLabels for row keys, titles and headers, so Correlations must
 		' be at least ColumnCount by ColumnCount.
-		Call MatrixPrinter.PrintMatrixTable(0, MatPrinter, DesignMatrix, GroupLabels, GroupLabels, GroupLabels, Header)
+		Call MatrixPrinter.PrintMatrixTable(0, MatPrinter, Correlations, GroupLabels, GroupLabels, GroupLabels, Header)
 		
 		Call ReportPrinter.Commit(Header)
 		

@@ -130,7 +130,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 	End Sub
 
 	Private Sub ComputeEigenSystem()
-		ReDim DesignMatrix(ColumnCount, ColumnCount)
+		ReDim Correlations(ColumnCount, ColumnCount)
 		ReDim RowNorms(ColumnCount)
 		RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, Labels(16))
 		For OuterIndex = 1 To ColumnCount
@@ -143,7 +143,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 				MatrixValue = 0
 			End If
 			RowNorms(OuterIndex) = MatrixValue
-			' Only the upper triangle is computed and then mirrored, so DesignMatrix stays
+			' Only the upper triangle is computed and then mirrored, so Correlations stays
 			' symmetric.
 			For InnerIndex = OuterIndex To ColumnCount
 				MatrixPrinter.ComputeBlockPosition(OuterIndex, InnerIndex, RowIndexB, ColIndexA)
@@ -173,15 +173,15 @@ Partial Friend NotInheritable Class ReportBuilder2
 				' variable's row and column stay zero, diagonal included.
 				If Denominator > 0 Then
 					' Scales to a correlation. For example, 2 over Sqrt(4 * 9) gives 0.333.
-					DesignMatrix(OuterIndex, InnerIndex) = Numerator / Denominator
-					DesignMatrix(InnerIndex, OuterIndex) = DesignMatrix(OuterIndex, InnerIndex)
+					Correlations(OuterIndex, InnerIndex) = Numerator / Denominator
+					Correlations(InnerIndex, OuterIndex) = Correlations(OuterIndex, InnerIndex)
 				End If
 			Next
 		Next
 		AppHelpers.Tick()
 		ReDim Eigenvalues(ColumnCount2)
 		ReDim Basis(ColumnCount2, ColumnCount2)
-		MatrixPrinter.EigenDecompose(ColumnCount2, 1, DesignMatrix, Eigenvalues, Basis)
+		MatrixPrinter.EigenDecompose(ColumnCount2, 1, Correlations, Eigenvalues, Basis)
 		' Negative eigenvalues are clamped to zero. SignFlipped is set here but never cleared, so
 		' it stays 1 once any clamp happens.
 		For LoopIndex = 1 To ColumnCount2

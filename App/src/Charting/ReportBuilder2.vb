@@ -218,12 +218,12 @@ Partial Friend NotInheritable Class ReportBuilder2
     ''' <summary>
     ''' ReDim Preserve on a two-dimensional array can change only the last dimension. Growing the
     ''' row count while keeping the contents needs a new array and a copy. The same applies to
-    ''' DesignMatrix, Basis, Report, ReportMatrix and _indexTable.
+    ''' Correlations, Basis, Report, ReportMatrix and _indexTable.
     ''' </summary>
     Private CorrelationMatrix(,) As Double
     Private Means() As Double
     Private Cells() As StatTypes.ChartSeries
-    Private DesignMatrix(,) As Double
+    Private Correlations(,) As Double
     Private Eigenvalues() As Double
     Private Basis(,) As Double
     Private _plotYValues() As Double
