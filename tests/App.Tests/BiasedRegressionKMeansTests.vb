@@ -27,7 +27,7 @@ Public Class BiasedRegressionKMeansTests
         SetField(ridge, "Eigenvalues", New Double() {0, 1})
         SetField(ridge, "Correlations", design)
         SetField(ridge, "SampleCount", 3)
-        SetField(ridge, "RowNorms", New Double() {0, 2, 2})
+        SetField(ridge, "SumsOfSquares", New Double() {0, 2, 2})
         SetField(ridge, "Means", New Double() {0, 2, 2})
         RunStep(ridge, "UpdateGroupStatistics")
         Dim fit = CType(GetField(ridge, "Cells"), StatTypes.ChartSeries())(1)

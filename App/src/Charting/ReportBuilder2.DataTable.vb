@@ -131,8 +131,8 @@ Namespace Charting
             ReportPrinter.WriteCell(Labels(32), 0, 1, IsDouble, _interceptSumSquares, IsDouble, _interceptSumSquares, IsDouble, Header)
 
             ' Model and error sums of squares
-            Projection = RowNorms(ColumnCount) * Cells(GroupIndex).RSquared
-            ResidualSpread = RowNorms(ColumnCount) - Projection
+            Projection = SumsOfSquares(ColumnCount) * Cells(GroupIndex).RSquared
+            ResidualSpread = SumsOfSquares(ColumnCount) - Projection
             _modelDf = ColumnCount2
             ' Example: 20 samples with ColumnCount 3 gives 17.
             _errorDf = SampleCount - ColumnCount
@@ -157,7 +157,7 @@ Namespace Charting
             ReportPrinter.WriteCell(Labels(19), 0, ColumnCount2, IsDouble, Projection, IsDouble, _meanSquareModel, IsDouble, FormatHelpers.FormatNumber(_fRatio, StringTable2.GetText(804723)), IsDouble, FormatHelpers.FormatNumber(_probability, StringTable2.GetText(802534)), IsDouble, Header)
             ReportPrinter.WriteCell(Labels(24), 0, _errorDf, IsDouble, ResidualSpread, IsDouble, _meanSquareError, IsDouble, Header)
             ' Total row uses n-1 df and shows the total divided by n-1.
-            ReportPrinter.WriteCell(Labels(37), 0, SampleCount - 1, IsDouble, RowNorms(ColumnCount), IsDouble, RowNorms(ColumnCount) / (SampleCount - 1), IsDouble, Header)
+            ReportPrinter.WriteCell(Labels(37), 0, SampleCount - 1, IsDouble, SumsOfSquares(ColumnCount), IsDouble, SumsOfSquares(ColumnCount) / (SampleCount - 1), IsDouble, Header)
             ReportPrinter.Commit(Header)
 
             ReportPrinter.ApplyTabsToSelection(_rulers(5), Header)

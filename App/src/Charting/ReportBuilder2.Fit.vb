@@ -173,7 +173,7 @@ Partial Friend NotInheritable Class ReportBuilder2
         Cells(GroupIndex).Projection = (Cells(GroupIndex).Projection * DegreesOfFreedom)
         Cells(GroupIndex).ErrorSum = DegreesOfFreedom - Cells(GroupIndex).Projection
         Cells(GroupIndex).RSquared = Cells(GroupIndex).Projection / DegreesOfFreedom
-        Cells(GroupIndex).ResidualSpread = Math.Sqrt(Math.Abs(RowNorms(ColumnCount) * (1 - Cells(GroupIndex).RSquared) / (SampleCount - ColumnCount)))
+        Cells(GroupIndex).ResidualSpread = Math.Sqrt(Math.Abs(SumsOfSquares(ColumnCount) * (1 - Cells(GroupIndex).RSquared) / (SampleCount - ColumnCount)))
 
         ReDim Cells(GroupIndex).Coefficients(ColumnCount2)
         ReDim Cells(GroupIndex).StandardErrors(ColumnCount2)
@@ -185,13 +185,13 @@ Partial Friend NotInheritable Class ReportBuilder2
                 ' This rescales from standardized units. For example, 0.3 with response norm 100
                 ' and predictor norm 25 gives 0.3 × 2 = 0.6.
                 Cells(GroupIndex).Coefficients(LoopIndex) = Cells(GroupIndex).Deviations(LoopIndex) _
-                    * Math.Sqrt(Math.Abs(RowNorms(ColumnCount) / RowNorms(LoopIndex)))
+                    * Math.Sqrt(Math.Abs(SumsOfSquares(ColumnCount) / SumsOfSquares(LoopIndex)))
 
                 ' The intercept ends as the response mean minus each coefficient times its
                 ' predictor mean.
                 Cells(GroupIndex).Coefficients(0) = Cells(GroupIndex).Coefficients(0) - Cells(GroupIndex).Coefficients(LoopIndex) * Means(LoopIndex)
 
-                Cells(GroupIndex).StandardErrors(LoopIndex) = Math.Sqrt(Cells(GroupIndex).VarianceFactors(LoopIndex) / RowNorms(LoopIndex)) * Cells(GroupIndex).ResidualSpread
+                Cells(GroupIndex).StandardErrors(LoopIndex) = Math.Sqrt(Cells(GroupIndex).VarianceFactors(LoopIndex) / SumsOfSquares(LoopIndex)) * Cells(GroupIndex).ResidualSpread
             End If
         Next LoopIndex
 

@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 
 	Private Sub ComputeEigenSystem()
 		ReDim Correlations(ColumnCount, ColumnCount)
-		ReDim RowNorms(ColumnCount)
+		ReDim SumsOfSquares(ColumnCount)
 		RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, Labels(16))
 		For OuterIndex = 1 To ColumnCount
 			MatrixPrinter.ComputeBlockPosition(OuterIndex, OuterIndex, PivotColumn, PivotRow)
@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 			If MatrixValue < ReportSettings.Tolerance Then
 				MatrixValue = 0
 			End If
-			RowNorms(OuterIndex) = MatrixValue
+			SumsOfSquares(OuterIndex) = MatrixValue
 			' Only the upper triangle is computed and then mirrored, so Correlations stays
 			' symmetric.
 			For InnerIndex = OuterIndex To ColumnCount

@@ -210,7 +210,7 @@ Partial Friend NotInheritable Class ReportBuilder2
     Private _objectsA() As Object
     Private _objectsB() As Object
     Private Labels() As String
-    Private RowNorms() As Double
+    Private SumsOfSquares() As Double
     Private ColumnOrder() As Integer
     Private _rowOrder() As Integer
     Private _varNumbers() As Integer
