@@ -23,7 +23,7 @@ Public Class BiasedRegressionKMeansTests
         SetField(ridge, "GroupIndex", 1)
         SetField(ridge, "ColumnCount", 2)
         SetField(ridge, "ColumnCount2", 1)
-        SetField(ridge, "Basis", basis)
+        SetField(ridge, "Eigenvectors", basis)
         SetField(ridge, "Eigenvalues", New Double() {0, 1})
         SetField(ridge, "Correlations", design)
         SetField(ridge, "SampleCount", 3)

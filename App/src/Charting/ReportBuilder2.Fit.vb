@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class ReportBuilder2
         Next LoopIndex
 
         ReDim Product(ColumnCount2)
-        MatrixRoutines.MultiplyByMode(1, ColumnCount2, ColumnCount2, Basis, Leverage, Product)
+        MatrixRoutines.MultiplyByMode(1, ColumnCount2, ColumnCount2, Eigenvectors, Leverage, Product)
 
         For LoopIndex = 1 To ColumnCount2
             ' A column whose norm is at or below tolerance keeps a zero gradient and so drops out
@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class ReportBuilder2
                     End If
                 Next LoopIndex
 
-                MatrixRoutines.MultiplyByMode(0, ColumnCount2, ColumnCount2, Basis, Gradient, Deviations)
+                MatrixRoutines.MultiplyByMode(0, ColumnCount2, ColumnCount2, Eigenvectors, Gradient, Deviations)
 
                 NormSquared = 0
                 For LoopIndex = 1 To ColumnCount2
@@ -148,7 +148,7 @@ Partial Friend NotInheritable Class ReportBuilder2
     End Sub
 
     Private Sub UpdateGroupStatistics()
-        MatrixRoutines.MultiplyByMode(0, ColumnCount2, ColumnCount2, Basis, Cells(GroupIndex).Gradient, Cells(GroupIndex).Deviations)
+        MatrixRoutines.MultiplyByMode(0, ColumnCount2, ColumnCount2, Eigenvectors, Cells(GroupIndex).Gradient, Cells(GroupIndex).Deviations)
 
         ReDim Cells(GroupIndex).VarianceFactors(ColumnCount2)
 
@@ -158,7 +158,7 @@ Partial Friend NotInheritable Class ReportBuilder2
             ' A zero denominator leaves the weight at 0.
             If Weight > 0 Then Weight = Eigenvalues(LoopIndex) / Weight
             For RowIndex = 1 To ColumnCount2
-                Cells(GroupIndex).VarianceFactors(RowIndex) = Cells(GroupIndex).VarianceFactors(RowIndex) + Basis(RowIndex, LoopIndex) ^ 2 * Weight
+                Cells(GroupIndex).VarianceFactors(RowIndex) = Cells(GroupIndex).VarianceFactors(RowIndex) + Eigenvectors(RowIndex, LoopIndex) ^ 2 * Weight
             Next RowIndex
         Next LoopIndex
 

@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 		
 		Call MatrixPrinter.InitPrinter(MatPrinter)
 		
-		' Eigenvalues and Basis must cover indexes 1 to ColumnCount2 in every dimension.
+		' Eigenvalues and Eigenvectors must cover indexes 1 to ColumnCount2 in every dimension.
 		RowCount = ColumnCount2
 		MatPrinter.SectionTitle = Labels(79)
 		
@@ -192,10 +192,10 @@ Partial Friend NotInheritable Class ReportBuilder2
 			ReportMatrix(RowIndex2, 1) = Eigenvalues(RowIndex2)
 			For ColumnIndex = 1 To RowCount
 				If Eigenvalues(ColumnIndex) > 0.0# Then
-					' This write is transposed: Basis(r, c) goes to row c, column r + 1. For
-					' example, Basis(2, 3) lands at (3, 3). Entries whose column norm is not
+					' This write is transposed: Eigenvectors(r, c) goes to row c, column r + 1. For
+					' example, Eigenvectors(2, 3) lands at (3, 3). Entries whose column norm is not
 					' positive stay 0.0.
-					ReportMatrix(ColumnIndex, RowIndex2 + MatPrinter.FixedColumn) = Basis(RowIndex2, ColumnIndex)
+					ReportMatrix(ColumnIndex, RowIndex2 + MatPrinter.FixedColumn) = Eigenvectors(RowIndex2, ColumnIndex)
 				End If
 			Next 
 		Next 

@@ -180,8 +180,8 @@ Partial Friend NotInheritable Class ReportBuilder2
 		Next
 		AppHelpers.Tick()
 		ReDim Eigenvalues(ColumnCount2)
-		ReDim Basis(ColumnCount2, ColumnCount2)
-		MatrixPrinter.EigenDecompose(ColumnCount2, 1, Correlations, Eigenvalues, Basis)
+		ReDim Eigenvectors(ColumnCount2, ColumnCount2)
+		MatrixPrinter.EigenDecompose(ColumnCount2, 1, Correlations, Eigenvalues, Eigenvectors)
 		' Negative eigenvalues are clamped to zero. SignFlipped is set here but never cleared, so
 		' it stays 1 once any clamp happens.
 		For LoopIndex = 1 To ColumnCount2

@@ -218,14 +218,14 @@ Partial Friend NotInheritable Class ReportBuilder2
     ''' <summary>
     ''' ReDim Preserve on a two-dimensional array can change only the last dimension. Growing the
     ''' row count while keeping the contents needs a new array and a copy. The same applies to
-    ''' Correlations, Basis, Report, ReportMatrix and _indexTable.
+    ''' Correlations, Eigenvectors, Report, ReportMatrix and _indexTable.
     ''' </summary>
     Private CorrelationMatrix(,) As Double
     Private Means() As Double
     Private Cells() As StatTypes.ChartSeries
     Private Correlations(,) As Double
     Private Eigenvalues() As Double
-    Private Basis(,) As Double
+    Private Eigenvectors(,) As Double
     Private _plotYValues() As Double
     Private _workValues() As Double
     Private _plotXValues() As Object
