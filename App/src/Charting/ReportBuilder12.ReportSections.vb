@@ -180,7 +180,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     ''' <summary>
     ''' Writes the report sections in a fixed order, each only when its switch is nonzero.
     ''' </summary>
-    Private Sub WriteReport2()
+    Private Sub WriteReportSections()
 
         '*********************************************************************
         '   Write out the reports

@@ -371,7 +371,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         ' WriteNotes sorts the residuals RunAnalysis computes, so it follows it.
         WriteNotes()
         If IntArray15(2) Then ConfigureContourPlot()
-        WriteReport2()
+        WriteReportSections()
     End Sub
 End Class
 End Namespace
