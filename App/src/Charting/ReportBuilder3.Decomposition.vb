@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class ReportBuilder3
         _variableTotal = OffsetRow + SecondBlockSize
         ReDim _coefficientGrid(_variableTotal, _variableTotal)        'Working variables
         ReDim Coefficients(_largerBlockSize)
-        ReDim _barHeights(_largerBlockSize)
+        ReDim _eigenvalues(_largerBlockSize)
         ReDim _dataValues(_largerBlockSize)                                'Square roots of eigenvalues
         ReDim _rotationMatrix(_largerBlockSize, _largerBlockSize)
         ReDim FirstMatrix(_largerBlockSize, _largerBlockSize)
@@ -94,7 +94,7 @@ Partial Friend NotInheritable Class ReportBuilder3
         Next ColumnCounter
 
 
-        MatrixKernels.ApplyScaledTransform(FirstMatrix, SecondBlockSize, _rotationMatrix, CrossMatrix, _barHeights, SecondBlockSize, Epsilon, _seriesCount)
+        MatrixKernels.ApplyScaledTransform(FirstMatrix, SecondBlockSize, _rotationMatrix, CrossMatrix, _eigenvalues, SecondBlockSize, Epsilon, _seriesCount)
 
 
         For ColumnCounter = 1 To SecondBlockSize
@@ -123,8 +123,8 @@ Partial Friend NotInheritable Class ReportBuilder3
         AppHelpers.Tick()
 
         For ColumnCounter = 1 To SecondBlockSize
-            If _barHeights(ColumnCounter) >= 0.0# Then
-                _dataValues(ColumnCounter) = Math.Sqrt(_barHeights(ColumnCounter))
+            If _eigenvalues(ColumnCounter) >= 0.0# Then
+                _dataValues(ColumnCounter) = Math.Sqrt(_eigenvalues(ColumnCounter))
             Else
                 ' The eigenvalue is not stopped on here. Its root is set to zero and the loop
                 ' carries on.
@@ -207,7 +207,7 @@ Partial Friend NotInheritable Class ReportBuilder3
             ' Dividing by the first block size gives the mean squared loading for each root.
             ' Multiplying by the eigenvalue gives the share explained across blocks.
             Quantities(ColumnCounter) = Quantities(ColumnCounter) / _plotHeight
-            Amounts(ColumnCounter) = Quantities(ColumnCounter) * _barHeights(ColumnCounter)
+            Amounts(ColumnCounter) = Quantities(ColumnCounter) * _eigenvalues(ColumnCounter)
         Next ColumnCounter
 
 
@@ -250,7 +250,7 @@ Partial Friend NotInheritable Class ReportBuilder3
             ' The same mean is taken over the second block's variables.
             Rates(ColumnCounter) = Rates(ColumnCounter) / _offsetX
             _fitted(ColumnCounter) = Rates(ColumnCounter)
-            Values(ColumnCounter) = Rates(ColumnCounter) * _barHeights(ColumnCounter)
+            Values(ColumnCounter) = Rates(ColumnCounter) * _eigenvalues(ColumnCounter)
         Next ColumnCounter
 
         ' Slot SecondBlockSize + 1 seeds the product, which is why these arrays are sized one past
@@ -260,7 +260,7 @@ Partial Friend NotInheritable Class ReportBuilder3
             ' Running product of (1 - eigenvalue) from this root to the last, so each entry is
             ' what remains once the earlier roots are removed. For eigenvalues 0.5 and 0.2: entry
             ' 3 = 1, entry 2 = 0.8, entry 1 = 0.4.
-            _fitted(ColumnCounter) = _fitted(ColumnCounter + 1) * (1.0# - _barHeights(ColumnCounter))
+            _fitted(ColumnCounter) = _fitted(ColumnCounter + 1) * (1.0# - _eigenvalues(ColumnCounter))
         Next ColumnCounter
 
         ' HalfColumnCount cannot exceed the number of root pairs.

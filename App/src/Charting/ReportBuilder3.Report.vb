@@ -216,7 +216,7 @@ Partial Friend NotInheritable Class ReportBuilder3
             Cells(1) = ColumnCounter
 
             Cells(2) = FormatHelpers.FormatNumber(_dataValues(ColumnCounter), ResourceStrings.GetString(802553))
-            Cells(3) = FormatHelpers.FormatNumber(_barHeights(ColumnCounter), ResourceStrings.GetString(802553))
+            Cells(3) = FormatHelpers.FormatNumber(_eigenvalues(ColumnCounter), ResourceStrings.GetString(802553))
             Cells(4) = FormatHelpers.FormatNumber(_raoF, ResourceStrings.GetString(804256))
             Cells(5) = FormatHelpers.FormatNumber(_df1, ResourceStrings.GetString(819470))
             Cells(6) = FormatHelpers.FormatNumber(_df2, ResourceStrings.GetString(819470))
