@@ -202,11 +202,11 @@ Partial Friend NotInheritable Class ReportBuilder3
             Next ModelIndex
         Next ColumnCounter
 
-        _plotHeight = OffsetRow
+        _firstSetSize = OffsetRow
         For ColumnCounter = 1 To SecondBlockSize
             ' Dividing by the first block size gives the mean squared loading for each root.
             ' Multiplying by the eigenvalue gives the share explained across blocks.
-            Quantities(ColumnCounter) = Quantities(ColumnCounter) / _plotHeight
+            Quantities(ColumnCounter) = Quantities(ColumnCounter) / _firstSetSize
             Amounts(ColumnCounter) = Quantities(ColumnCounter) * _eigenvalues(ColumnCounter)
         Next ColumnCounter
 

@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     Dim _tickValues() As Double
     Dim _plotWidth As Double
     Dim _eigenvalues() As Double
-    Dim _plotHeight As Double
+    Dim _firstSetSize As Double
     Dim _offsetX As Double
     Dim _seriesCount As Integer
 
