@@ -236,7 +236,7 @@ Partial Friend NotInheritable Class ReportBuilder3
             Next ModelIndex
         Next ColumnCounter
 
-        _offsetX = SecondBlockSize
+        _secondSetSize = SecondBlockSize
         For ColumnCounter = 1 To SecondBlockSize
             Rates(ColumnCounter) = 0.0#
             For ModelIndex = 1 To SecondBlockSize
@@ -248,7 +248,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 
         For ColumnCounter = 1 To SecondBlockSize
             ' The same mean is taken over the second block's variables.
-            Rates(ColumnCounter) = Rates(ColumnCounter) / _offsetX
+            Rates(ColumnCounter) = Rates(ColumnCounter) / _secondSetSize
             _fitted(ColumnCounter) = Rates(ColumnCounter)
             Values(ColumnCounter) = Rates(ColumnCounter) * _eigenvalues(ColumnCounter)
         Next ColumnCounter

@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     Dim _plotWidth As Double
     Dim _eigenvalues() As Double
     Dim _firstSetSize As Double
-    Dim _offsetX As Double
+    Dim _secondSetSize As Double
     Dim _seriesCount As Integer
 
     '**************************************************************
