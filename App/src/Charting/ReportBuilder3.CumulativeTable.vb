@@ -61,7 +61,7 @@ Namespace Charting
 
                     ' The source arrays are read from index 1 to HalfColumnCount, so each needs at
                     ' least HalfColumnCount + 1 elements.
-                    Quantity = Me.Quantities(ColumnCounter)
+                    Quantity = Me.FirstVarianceExtracted(ColumnCounter)
                     Amount = Me.Amounts(ColumnCounter)
 
                     ' A zero or negative quantity would break the division, so the ratio falls

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ReportBuilder3
         ReDim _rotationMatrix(_largerBlockSize, _largerBlockSize)
         ReDim FirstMatrix(_largerBlockSize, _largerBlockSize)
         ReDim CrossMatrix(_largerBlockSize, _largerBlockSize)
-        ReDim Quantities(_largerBlockSize + 1)
+        ReDim FirstVarianceExtracted(_largerBlockSize + 1)
         ReDim _fitted(_largerBlockSize + 1)
         ReDim Amounts(_largerBlockSize + 1)
         ReDim Values(_largerBlockSize + 1)
@@ -196,9 +196,9 @@ Partial Friend NotInheritable Class ReportBuilder3
         AppHelpers.Tick()
 
         For ColumnCounter = 1 To SecondBlockSize
-            Quantities(ColumnCounter) = 0.0#
+            FirstVarianceExtracted(ColumnCounter) = 0.0#
             For ModelIndex = 1 To OffsetRow
-                Quantities(ColumnCounter) = Quantities(ColumnCounter) + _rotationMatrix(ModelIndex, ColumnCounter) * _rotationMatrix(ModelIndex, ColumnCounter)
+                FirstVarianceExtracted(ColumnCounter) = FirstVarianceExtracted(ColumnCounter) + _rotationMatrix(ModelIndex, ColumnCounter) * _rotationMatrix(ModelIndex, ColumnCounter)
             Next ModelIndex
         Next ColumnCounter
 
@@ -206,8 +206,8 @@ Partial Friend NotInheritable Class ReportBuilder3
         For ColumnCounter = 1 To SecondBlockSize
             ' Dividing by the first block size gives the mean squared loading for each root.
             ' Multiplying by the eigenvalue gives the share explained across blocks.
-            Quantities(ColumnCounter) = Quantities(ColumnCounter) / _firstSetSize
-            Amounts(ColumnCounter) = Quantities(ColumnCounter) * _eigenvalues(ColumnCounter)
+            FirstVarianceExtracted(ColumnCounter) = FirstVarianceExtracted(ColumnCounter) / _firstSetSize
+            Amounts(ColumnCounter) = FirstVarianceExtracted(ColumnCounter) * _eigenvalues(ColumnCounter)
         Next ColumnCounter
 
 

@@ -280,7 +280,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     '****************************************************
     '** Any other variables that need to be global
     '****************************************************
-    Dim Quantities() As Double
+    Dim FirstVarianceExtracted() As Double
     Dim _fitted() As Double
     Dim Rates() As Double
 
