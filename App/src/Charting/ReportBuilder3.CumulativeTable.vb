@@ -62,7 +62,7 @@ Namespace Charting
                     ' The source arrays are read from index 1 to HalfColumnCount, so each needs at
                     ' least HalfColumnCount + 1 elements.
                     Quantity = Me.FirstVarianceExtracted(ColumnCounter)
-                    Amount = Me.Amounts(ColumnCounter)
+                    Amount = Me.FirstRedundancy(ColumnCounter)
 
                     ' A zero or negative quantity would break the division, so the ratio falls
                     ' back to 1. For example, Amount 0.2 and Quantity 0.5 give 0.4.

@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class ReportBuilder3
         ReDim CrossMatrix(_largerBlockSize, _largerBlockSize)
         ReDim FirstVarianceExtracted(_largerBlockSize + 1)
         ReDim _fitted(_largerBlockSize + 1)
-        ReDim Amounts(_largerBlockSize + 1)
+        ReDim FirstRedundancy(_largerBlockSize + 1)
         ReDim Values(_largerBlockSize + 1)
         ReDim SourceMatrix(_variableTotal, _variableTotal)
         ReDim Rates(_largerBlockSize + 1)
@@ -207,7 +207,7 @@ Partial Friend NotInheritable Class ReportBuilder3
             ' Dividing by the first block size gives the mean squared loading for each root.
             ' Multiplying by the eigenvalue gives the share explained across blocks.
             FirstVarianceExtracted(ColumnCounter) = FirstVarianceExtracted(ColumnCounter) / _firstSetSize
-            Amounts(ColumnCounter) = FirstVarianceExtracted(ColumnCounter) * _eigenvalues(ColumnCounter)
+            FirstRedundancy(ColumnCounter) = FirstVarianceExtracted(ColumnCounter) * _eigenvalues(ColumnCounter)
         Next ColumnCounter
 
 

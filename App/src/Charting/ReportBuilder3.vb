@@ -288,7 +288,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     Dim _groupLabels() As String
 
     Dim Amount As Double
-    Dim Amounts() As Double
+    Dim FirstRedundancy() As Double
 
     Dim ColumnDifference As Double
     Dim Values() As Double
