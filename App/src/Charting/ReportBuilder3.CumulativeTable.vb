@@ -72,7 +72,7 @@ Namespace Charting
                         Scale = 1.0#
                     End If
 
-                    Rate = Me.Rates(ColumnCounter)
+                    Rate = Me.SecondVarianceExtracted(ColumnCounter)
                     ColumnDifference = Me.Values(ColumnCounter)
 
                     ' All four totals are accumulated in every block, but only the one matching

@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class ReportBuilder3
         ReDim FirstRedundancy(_largerBlockSize + 1)
         ReDim Values(_largerBlockSize + 1)
         ReDim SourceMatrix(_variableTotal, _variableTotal)
-        ReDim Rates(_largerBlockSize + 1)
+        ReDim SecondVarianceExtracted(_largerBlockSize + 1)
 
         ' The inversion works on this copy, so Basis keeps its values.
         For ColumnCounter = 1 To _variableTotal
@@ -238,9 +238,9 @@ Partial Friend NotInheritable Class ReportBuilder3
 
         _secondSetSize = SecondBlockSize
         For ColumnCounter = 1 To SecondBlockSize
-            Rates(ColumnCounter) = 0.0#
+            SecondVarianceExtracted(ColumnCounter) = 0.0#
             For ModelIndex = 1 To SecondBlockSize
-                Rates(ColumnCounter) = Rates(ColumnCounter) + _rotationMatrix(ModelIndex, ColumnCounter) * _rotationMatrix(ModelIndex, ColumnCounter)
+                SecondVarianceExtracted(ColumnCounter) = SecondVarianceExtracted(ColumnCounter) + _rotationMatrix(ModelIndex, ColumnCounter) * _rotationMatrix(ModelIndex, ColumnCounter)
             Next ModelIndex
         Next ColumnCounter
 
@@ -248,9 +248,9 @@ Partial Friend NotInheritable Class ReportBuilder3
 
         For ColumnCounter = 1 To SecondBlockSize
             ' The same mean is taken over the second block's variables.
-            Rates(ColumnCounter) = Rates(ColumnCounter) / _secondSetSize
-            _fitted(ColumnCounter) = Rates(ColumnCounter)
-            Values(ColumnCounter) = Rates(ColumnCounter) * _eigenvalues(ColumnCounter)
+            SecondVarianceExtracted(ColumnCounter) = SecondVarianceExtracted(ColumnCounter) / _secondSetSize
+            _fitted(ColumnCounter) = SecondVarianceExtracted(ColumnCounter)
+            Values(ColumnCounter) = SecondVarianceExtracted(ColumnCounter) * _eigenvalues(ColumnCounter)
         Next ColumnCounter
 
         ' Slot SecondBlockSize + 1 seeds the product, which is why these arrays are sized one past

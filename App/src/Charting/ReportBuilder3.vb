@@ -282,7 +282,7 @@ Partial Friend NotInheritable Class ReportBuilder3
     '****************************************************
     Dim FirstVarianceExtracted() As Double
     Dim _fitted() As Double
-    Dim Rates() As Double
+    Dim SecondVarianceExtracted() As Double
 
     Dim _wilksLambda As Double
     Dim _groupLabels() As String
