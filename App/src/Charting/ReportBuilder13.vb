@@ -279,7 +279,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _phi As Double
     Private _designMatrix(,) As Double
     Private _psi As Double
-    Private _omega As Double
+    Private _minSubgroupSd As Double
     Private _sigmaZ As Double
     Private _rho As Double
 
