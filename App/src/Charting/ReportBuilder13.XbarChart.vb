@@ -130,7 +130,7 @@ Namespace Charting
             _factorF = _minRange
             _factorE = _maxRange
             _minSubgroupSd = 1.7E+308
-            _psi = -1.7E+308
+            _maxSubgroupSd = -1.7E+308
 
             For _segmentNumber = 1 To _segmentCount
                 ' Each segment's minimum subgroup size starts at the full variable count, so any
@@ -338,7 +338,7 @@ Namespace Charting
                                 ' the pooled variance across subgroups.
                                 _sumVariances(_segmentNumber) += _bars(_observationIndex).StandardDeviation * _bars(_observationIndex).StandardDeviation * (_columnCount - 1)
                                 _sumSubgroupDf(_segmentNumber) += _columnCount - 1
-                                MathHelper.TrackMinMax(_bars(_observationIndex).StandardDeviation, _minSubgroupSd, _psi)
+                                MathHelper.TrackMinMax(_bars(_observationIndex).StandardDeviation, _minSubgroupSd, _maxSubgroupSd)
                                 If _segmentNumber > 0 Then _sdSum(_segmentNumber) += _bars(_observationIndex).StandardDeviation
                             End If
                         Else
@@ -522,7 +522,7 @@ Namespace Charting
 
                                         _sumVariances(_segmentNumber) += _bars(_observationIndex).StandardDeviation * _bars(_observationIndex).StandardDeviation * (_columnCount - 1)
                                         _sumSubgroupDf(_segmentNumber) += _columnCount - 1
-                                        MathHelper.TrackMinMax(_bars(_observationIndex).StandardDeviation, _minSubgroupSd, _psi)
+                                        MathHelper.TrackMinMax(_bars(_observationIndex).StandardDeviation, _minSubgroupSd, _maxSubgroupSd)
                                         If _segmentNumber > 0 Then _sdSum(_segmentNumber) += _bars(_observationIndex).StandardDeviation
                                     End If
                                 Else

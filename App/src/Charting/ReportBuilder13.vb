@@ -278,7 +278,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _sdWork(,) As Double
     Private _phi As Double
     Private _designMatrix(,) As Double
-    Private _psi As Double
+    Private _maxSubgroupSd As Double
     Private _minSubgroupSd As Double
     Private _sigmaZ As Double
     Private _rho As Double
