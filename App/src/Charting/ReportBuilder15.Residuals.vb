@@ -20,17 +20,17 @@ Partial Friend NotInheritable Class ReportBuilder15
             _minValues(_loopIndex) = 1.7E+308
             _maxValues(_loopIndex) = -1.7E+308
         Next _loopIndex
-        For _flag = 1 To _bottom
+        For _dataRow = 1 To _bottom
 
-            If _flag Mod 100 = 0 Then
+            If _dataRow Mod 100 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_flag))
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_dataRow))
             End If
 
-            If ConditionChecker.TryAdvance(_flag) = True Then
+            If ConditionChecker.TryAdvance(_dataRow) = True Then
                 _code = _code + 1
-                _indices(_code) = _flag
-                ExportHelpers.ApplyRowValues(_flag, _increment, _valueRows, _outcomes, _mode)
+                _indices(_code) = _dataRow
+                ExportHelpers.ApplyRowValues(_dataRow, _increment, _valueRows, _outcomes, _mode)
                 If _mode = 0 Then
                     _kind = _code
                     ' The weight comes from the column at _weightColumn when one is set. Otherwise each
@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class ReportBuilder15
                     End If
                 End If
             End If
-        Next _flag
+        Next _dataRow
         AppHelpers.Tick()
         _step = _observationCount
         ' With no observations or a zero total weight, _bound stays 0 and only the header message

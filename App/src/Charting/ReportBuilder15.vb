@@ -46,7 +46,7 @@ Namespace Charting
         Private _factor As Double
         Private _residualTemp As Double
         Private _mode As Integer
-        Private _flag As Integer
+        Private _dataRow As Integer
         Private _kind As Integer
         Private _code As Integer
         Private _totalWeight As Double
