@@ -242,7 +242,7 @@ Public Class Rep5EntryTests
         he.PageTitle.Title = "Components" : he.FirstTopTitle = 1
         Dim rb As New ReportBuilder15()
         SetField(rb, "_variable", 2) : SetField(rb, "_column", 2) : SetField(rb, "_dataCount", 1)
-        SetField(rb, "_pivot", 60) : SetField(rb, "_bottom", 3) : SetField(rb, "_increment", 2)
+        SetField(rb, "_pivot", 60) : SetField(rb, "_lastRow", 3) : SetField(rb, "_increment", 2)
         SetField(rb, "_valueRows", Columns(50, 51)) : SetField(rb, "_factors", factors)
         SetField(rb, "_split", 1) : SetField(rb, "_report", he)
         SetField(rb, "_rowLabels", New String() {"", "x", "y"})

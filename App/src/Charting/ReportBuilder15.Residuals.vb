@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class ReportBuilder15
         _observationCount = 0
         _totalWeight = 0
         ReDim _outcomes(_pivot)
-        ReDim _indices(_bottom)
+        ReDim _indices(_lastRow)
         _code = 0
         _kind = 0
         For _loopIndex = 1 To _variable
@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class ReportBuilder15
             _minValues(_loopIndex) = 1.7E+308
             _maxValues(_loopIndex) = -1.7E+308
         Next _loopIndex
-        For _dataRow = 1 To _bottom
+        For _dataRow = 1 To _lastRow
 
             If _dataRow Mod 100 = 0 Then
                 AppHelpers.Tick()

@@ -100,7 +100,7 @@ Namespace Charting
         Private _groupCounter As Integer
         Private _right As Integer
         Private _alignment As Integer
-        Private _bottom As Integer
+        Private _lastRow As Integer
         Private _front As Integer
         Private _back As Integer
         Private _zone As Integer
