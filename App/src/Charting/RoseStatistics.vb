@@ -423,9 +423,9 @@ Partial Module RoseStatistics
         Dim TempDeg As Double
         Dim TempValue As Double, X1 As Double, X2 As Double
         ' Bin width. FreqLow = 36 gives 10-degree bins centred on 5, 15, ... 355.
-        Dim tempIngMax As Double = 360 / FreqLow
+        Dim binWidth As Double = 360 / FreqLow
 
-        TempDeg = tempIngMax / 2
+        TempDeg = binWidth / 2
 
         GroupStart = (Radmax - Radmin) / 360
         DegToRad = 0.017453292519943278
@@ -434,7 +434,7 @@ Partial Module RoseStatistics
             If j = 1 Then
                 For k = 1 To FreqLow
                     With RoseData(j, k)
-                        .Degree = tempIngMax / 2 + (k - 1) * tempIngMax
+                        .Degree = binWidth / 2 + (k - 1) * binWidth
                         .Radian = .Degree * DegToRad
                         degree2theta(.Radian, RoseClockWise, RoseOffset, .Sin, .Cos, .SinOff, .CosOff)
                         ' Maps the bin centre linearly onto Radmin..Radmax. With 0..100, a centre
