@@ -12,14 +12,14 @@ Partial Module OutlineBuilder
         Dim d As Integer = 0
 
         Dim coutlinelevel As Integer
-        ' flevel is the number of chapters, and sections are filled at 1, 2 and 3 through d.
+        ' chapterCount is the number of chapters, and sections are filled at 1, 2 and 3 through d.
         ' Adding a chapter means raising this value and adding another block that advances d.
-        Dim flevel As Integer = 3
+        Dim chapterCount As Integer = 3
         Dim tp As Integer
 
         'Output Starting Structure
         'Analysis
-        outline.Resize(flevel)
+        outline.Resize(chapterCount)
 
 
         ' d is advanced before each chapter, so sections are indexed from 1 and the first chapter
