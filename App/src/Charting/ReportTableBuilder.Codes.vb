@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
             End If
          Next FirstRank
          If FirstRank < ItemCount + 10 Then
-            DataSetName = StringTable2.GetText(909661)
+            _errorMessage = StringTable2.GetText(909661)
             Exit Sub
          End If
       Next GeneratorIndex
@@ -275,18 +275,18 @@ Partial Friend NotInheritable Class ReportTableBuilder
       ' A ratio of 1 also leaves 0 and is rejected here. Each check sets only the first failing
       ' message and returns.
       If SolvedBaseFactorCount = 0 Then
-         DataSetName = StringTable2.GetText(909851)
+         _errorMessage = StringTable2.GetText(909851)
          Exit Sub
       End If
 
       If ItemHeight = 1 Then
-         DataSetName = StringTable2.GetText(909928)
+         _errorMessage = StringTable2.GetText(909928)
          Exit Sub
       End If
 
       If Horizon > 0 Then
          If LastVisible = 0 Then
-            DataSetName = StringTable2.GetText(910019)
+            _errorMessage = StringTable2.GetText(910019)
             Exit Sub
          End If
       End If

@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
         ' Ends entries stay zero.
         If Ends(LastRank) = 0 _
         Then
-          DataSetName = StringTable2.GetText(909612)
+          _errorMessage = StringTable2.GetText(909612)
           Exit Sub
         End If
       Next LastRank

@@ -240,7 +240,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
         Next _charIndex
 
         If Group <> 2 Then
-            DataSetName = StringTable2.GetText(909432) & Group
+            _errorMessage = StringTable2.GetText(909432) & Group
             Exit Sub
         End If
         ReDim SecondaryGrid(FactorCount, 2)

@@ -108,10 +108,10 @@ Partial Friend NotInheritable Class ReportTableBuilder
             AppHelpers.Tick()
             For Padding = 1 To ColorIndex
                 TermNumber = MathHelper.ParseIntegerPart(Names(Padding))
-                ' An out-of-range entry stops here with a message in DataSetName. The variance
+                ' An out-of-range entry stops here with a message in _errorMessage. The variance
                 ' step below is then skipped.
                 If (TermNumber < 1 Or TermNumber > ItemCount) Then
-                    DataSetName = StringTable2.GetText(910177) & Names(Padding) & StringTable2.GetText(910204)
+                    _errorMessage = StringTable2.GetText(910177) & Names(Padding) & StringTable2.GetText(910204)
                     Exit Sub
                 Else
                     DroppedCount = DroppedCount + 1

@@ -137,7 +137,7 @@ Namespace Charting
         Private EnteredErrorVariance As Double
         Private ExportName As String
         Private CurrentRank As Integer
-        Private DataSetName As String
+        Private _errorMessage As String
         Private LabelIndex As Integer
         Private Horizon As Integer
         Private Cursor As Integer
@@ -303,22 +303,22 @@ Namespace Charting
             LookupTables.RouteByCode(ProcIdNum, _labels)
             ' Each step reads what the steps before it leave (the signs, the blocks, the base factor
             ' count, the effect labels and generators, the effects, the error variance); a step that
-            ' fails leaves its message in DataSetName, which ends the run in the notes.
+            ' fails leaves its message in _errorMessage, which ends the run in the notes.
             LoadData()
             CheckSignPatterns()
-            If DataSetName = "" Then BuildLongestSequence()
-            If DataSetName = "" Then ValidateParameters()
-            If DataSetName = "" Then ComputeCodes()
-            If DataSetName <> "" Then
-                RichTextHelper.AppendNote(Panel.RichTextBox_Notes, DataSetName)
+            If _errorMessage = "" Then BuildLongestSequence()
+            If _errorMessage = "" Then ValidateParameters()
+            If _errorMessage = "" Then ComputeCodes()
+            If _errorMessage <> "" Then
+                RichTextHelper.AppendNote(Panel.RichTextBox_Notes, _errorMessage)
                 Exit Sub
             End If
             CollectUniqueCodes()
             BuildWrappedSection()
             ComputeStatistics()
             ComputeSection()
-            If DataSetName <> "" Then
-                RichTextHelper.AppendNote(Panel.RichTextBox_Notes, DataSetName)
+            If _errorMessage <> "" Then
+                RichTextHelper.AppendNote(Panel.RichTextBox_Notes, _errorMessage)
                 Exit Sub
             End If
             BuildStatisticsReport()
