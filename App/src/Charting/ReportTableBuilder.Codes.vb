@@ -279,7 +279,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
          Exit Sub
       End If
 
-      If ItemHeight = 1 Then
+      If _emptyCellFlag = 1 Then
          _errorMessage = StringTable2.GetText(909928)
          Exit Sub
       End If

@@ -42,45 +42,45 @@ Partial Friend NotInheritable Class ReportTableBuilder
                         CubeSums(FirstLevel, SecondLevel, ThirdLevel) = CubeSums(FirstLevel, SecondLevel, ThirdLevel) + Responses(LastRank)
                         CubeCounts(FirstLevel, SecondLevel, ThirdLevel) = CubeCounts(FirstLevel, SecondLevel, ThirdLevel) + 1
                     Next LastRank
-                    ' ItemHeight is reset per triple, because the table below is written only if
+                    ' _emptyCellFlag is reset per triple, because the table below is written only if
                     ' it is still 0 after all eight calls.
-                    ItemHeight = 0
+                    _emptyCellFlag = 0
                     clsn1 = 0
                     clsn2 = 0
                     clsn3 = 0
                     ' All three arguments are 0 here, so their order does not matter. The later
                     ' calls pass clsn3 first, and their step comments list the values in call
                     ' order.
-                    RotationEncoder.CubeCellMean(clsn1, clsn2, clsn3, CubeSums, CubeCounts, ItemHeight, Mean000)
+                    RotationEncoder.CubeCellMean(clsn1, clsn2, clsn3, CubeSums, CubeCounts, _emptyCellFlag, Mean000)
                     clsn3 = 1 ' Step 1,0,0
                     clsn2 = 0
                     clsn1 = 0
-                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean100)
+                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, _emptyCellFlag, Mean100)
                     clsn3 = 0 ' Step 0,1,0
                     clsn2 = 1
                     clsn1 = 0
-                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean010)
+                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, _emptyCellFlag, Mean010)
                     clsn3 = 1
                     clsn2 = 1
                     clsn1 = 0
-                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean110)
+                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, _emptyCellFlag, Mean110)
                     clsn3 = 0
                     clsn2 = 0
                     clsn1 = 1
-                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean001)
+                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, _emptyCellFlag, Mean001)
                     clsn3 = 1
                     clsn2 = 0
                     clsn1 = 1
-                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean101)
+                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, _emptyCellFlag, Mean101)
                     clsn3 = 0
                     clsn2 = 1
                     clsn1 = 1
-                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean011)
+                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, _emptyCellFlag, Mean011)
                     clsn3 = 1
                     clsn2 = 1
                     clsn1 = 1
-                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean111)
-                    If ItemHeight = 0 Then
+                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, _emptyCellFlag, Mean111)
+                    If _emptyCellFlag = 0 Then
                         ReportSettings.LayoutSettings.ReportStyle = 11
                         ReportPrinter.PrintReport(Report)
                         ReportPrinter.SetPosition(Report, 1, 1)

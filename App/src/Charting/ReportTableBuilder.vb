@@ -77,7 +77,7 @@ Namespace Charting
         Private GridRows As Integer
         Private GridColumns As Integer
         Private ColumnWidth As Integer
-        Private ItemHeight As Integer
+        Private _emptyCellFlag As Integer
         Private SearchIndex As Integer
         Private DuplicateFound As Integer
         Private ListIndex As Integer
