@@ -12,22 +12,22 @@ Namespace Charting
 
             ' Build the variable labels
             Phase = 3
-            Gap = 0
+            MaxVarNo = 0
             ' Readings 1 and 2 are the two period values and reading 3 is the group code.
             ReDim Labels(Phase)
             For SeriesCount = 1 To Phase
                 Labels(SeriesCount) = Trim(ExportHelpers.BuildLabel(0, 0, 0, Readings(SeriesCount).VarNo))
-                If Gap < Readings(SeriesCount).VarNo Then
-                    ' Gap ends up as the largest variable number, so Buffer can be indexed
+                If MaxVarNo < Readings(SeriesCount).VarNo Then
+                    ' MaxVarNo ends up as the largest variable number, so Buffer can be indexed
                     ' directly by any reading's VarNo.
-                    Gap = Readings(SeriesCount).VarNo
+                    MaxVarNo = Readings(SeriesCount).VarNo
                 End If
             Next
 
             DataSource = StorageHelper.GetVariableDisplayName(_factors(1), _variableLabels, 0) & StringTable2.GetText(37146)
             DataSource = DataSource & StorageHelper.GetVariableDisplayName(_factors(2), _variableLabels, 0)
 
-            ReDim Buffer(Gap)
+            ReDim Buffer(MaxVarNo)
             ' Order gains at most one per row, so it can never exceed Repeat.
             ReDim _dataPoints(Repeat)
 

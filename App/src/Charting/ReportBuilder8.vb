@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private RatioLower As Double
     Private Index As Integer
     Private LowerEquivalenceLimit As Double
-    Private Gap As Integer
+    Private MaxVarNo As Integer
     Private Shift As Integer
     Private Repeat As Integer
     Private Alpha As Double
