@@ -11,11 +11,11 @@ Namespace Charting
             PlotMakers(1).GrandMax = -1.0E+308
 
             ' Build the variable labels
-            Phase = 3
+            ReadingCount = 3
             MaxVarNo = 0
             ' Readings 1 and 2 are the two period values and reading 3 is the group code.
-            ReDim Labels(Phase)
-            For SeriesCount = 1 To Phase
+            ReDim Labels(ReadingCount)
+            For SeriesCount = 1 To ReadingCount
                 Labels(SeriesCount) = Trim(ExportHelpers.BuildLabel(0, 0, 0, Readings(SeriesCount).VarNo))
                 If MaxVarNo < Readings(SeriesCount).VarNo Then
                     ' MaxVarNo ends up as the largest variable number, so Buffer can be indexed
@@ -41,7 +41,7 @@ Namespace Charting
                 End If
 
                 If ConditionChecker.TryAdvance(Stride) Then
-                    ExportHelpers.ApplyRowValues(Stride, Phase, Readings, Buffer, Cycle)
+                    ExportHelpers.ApplyRowValues(Stride, ReadingCount, Readings, Buffer, Cycle)
                     If Cycle = 0 Then
                         If IsNumeric(Buffer(Readings(3).VarNo)) Then
                             If IsNumeric(Buffer(Readings(1).VarNo)) Then

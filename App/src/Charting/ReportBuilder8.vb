@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private [Step] As Integer
     Private Order As Integer
     Private Sequence As Integer
-    Private Phase As Integer
+    Private ReadingCount As Integer
     Private Cursor As Integer
     Private Tags() As PlotData.VariableInfo
     Private Version As Integer
