@@ -41,8 +41,8 @@ Namespace Charting
                 End If
 
                 If ConditionChecker.TryAdvance(Stride) Then
-                    ExportHelpers.ApplyRowValues(Stride, ReadingCount, Readings, Buffer, Cycle)
-                    If Cycle = 0 Then
+                    ExportHelpers.ApplyRowValues(Stride, ReadingCount, Readings, Buffer, MissingCount)
+                    If MissingCount = 0 Then
                         If IsNumeric(Buffer(Readings(3).VarNo)) Then
                             If IsNumeric(Buffer(Readings(1).VarNo)) Then
                                 If IsNumeric(Buffer(Readings(2).VarNo)) Then

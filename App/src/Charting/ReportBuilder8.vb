@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private Counts() As Integer
     Private Level As Integer
     Private Depth As Integer
-    Private Cycle As Integer
+    Private MissingCount As Integer
     ''' <summary>
     ''' Step is a Visual Basic keyword, so this field must stay bracketed wherever it is named
     ''' without a Me. qualifier.
