@@ -83,14 +83,14 @@ Partial Module ReportPrinter
 
 	End Sub
 
-	Public Sub WriteRowsInNamedColor(ByVal DataItem() As Object, ByVal Sfx As String, ByVal Attrib() As Integer, ByVal AttributeType As PlotData.HeType)
+	Public Sub WriteRowsInNamedColor(ByVal DataItem() As Object, ByVal Sfx As String, ByVal Attrib() As Integer, ByVal report As PlotData.HeType)
 		' Writes array of character values to output
 
 		Dim Attr As PlotData.Cell3
 		Dim NumRows, RowNum As Integer
 		Dim OutputLine As String
 
-		Attr.Font.Bold = AttributeType.Bold
+		Attr.Font.Bold = report.Bold
 		Attr.Font.FontName = Tolerances.DefaultFont.Font.FontName
 		Attr.Font.Size = Tolerances.DefaultFont.Font.Size
 		Attr.Color = System.Drawing.Color.FromName(TextColorName)
@@ -101,9 +101,9 @@ Partial Module ReportPrinter
 		OutputLine = OutputLine & FormatValue(DataItem(NumRows), Attrib(NumRows)) & vbCrLf
 		' With no suffix, the formatted text itself is passed in the suffix position.
 		If Sfx = "" Then
-			InsertSectionField(13, OutputLine, OutputLine, Attr, AttributeType)
+			InsertSectionField(13, OutputLine, OutputLine, Attr, report)
 		Else
-			InsertSectionField(13, OutputLine, Sfx, Attr, AttributeType)
+			InsertSectionField(13, OutputLine, Sfx, Attr, report)
 		End If
 	End Sub
 
