@@ -2,8 +2,8 @@ Namespace Charting
     Friend Module RandomizationTests
 
         Public Sub ComputeRandomizationProbabilities(ByRef km As ChartDataModule.KMType, ByRef rows() As ChartDataModule.KMRowType, ByRef panel As BRAVATRO.PanelFrm)
-            Dim tempKM As ChartDataModule.KMType
-            ReportTitleLayout.InitializePageLayout(tempKM.LPP)
+            Dim randomizedKm As ChartDataModule.KMType
+            ReportTitleLayout.InitializePageLayout(randomizedKm.LPP)
 
             'Determine if there are at least two groups
             If km.NumGroups <= 1 Then Exit Sub
@@ -11,18 +11,18 @@ Namespace Charting
             'Create a temporary KM structure
             Dim seed As Single
             RandomSource.InitializeSeed(seed)
-            tempKM = km.Clone()
+            randomizedKm = km.Clone()
 
             Dim groupCounts() As Integer = New Integer(km.NumGroups) {}
-            tempKM.N = 0
+            randomizedKm.N = 0
             Dim grp As Integer
             For grp = 1 To km.NumGroups
-                groupCounts(grp) = CInt(tempKM.KMGroups(grp).SumRowsCensor + tempKM.KMGroups(grp).SumRowsFail)
-                tempKM.N += groupCounts(grp)
+                groupCounts(grp) = CInt(randomizedKm.KMGroups(grp).SumRowsCensor + randomizedKm.KMGroups(grp).SumRowsFail)
+                randomizedKm.N += groupCounts(grp)
             Next grp
 
             'Load the group numbers.
-            Dim groupNums() As Integer = New Integer(tempKM.N) {}
+            Dim groupNums() As Integer = New Integer(randomizedKm.N) {}
             ' groupNums lists each subject's group in group order. For example, counts 3 and 2
             ' give 1,1,1,2,2. Shuffling the list keeps every group's size unchanged.
             Dim pos As Integer = 0
@@ -35,7 +35,7 @@ Namespace Charting
             Next grp
 
             'Create variables that will be needed for the randomizing process.
-            Dim total As Integer = tempKM.N
+            Dim total As Integer = randomizedKm.N
             Dim randomValues() As Double = New Double(total) {}
             Dim order() As Integer = New Integer(total) {}
 
@@ -61,8 +61,8 @@ Namespace Charting
                 End If
 
                 ' This is restored every run so PrepareGroups sees one row per subject, whatever
-                ' the previous run left in tempKM.
-                tempKM.N = total
+                ' the previous run left in randomizedKm.
+                randomizedKm.N = total
 
                 Dim idx As Integer
                 For idx = 1 To total
@@ -91,10 +91,10 @@ Namespace Charting
 
                 'Create and calculate the KM to be used for this randomized iteration. Add to RandProb if appropiate.
                 'The randomization probability is incremented for every SS Change statistic that exceeds the unadjusted SS Change statistic.
-                KaplanMeierAnalysis.PrepareGroups(tempKM, randRows, panel)
+                KaplanMeierAnalysis.PrepareGroups(randomizedKm, randRows, panel)
                 For k = 1 To km.NumTests
                     ' Ties count as at least as extreme as the observed statistic.
-                    If tempKM.CsValues(k) >= km.CsValues(k) Then km.RandProb(k) += 1
+                    If randomizedKm.CsValues(k) >= km.CsValues(k) Then km.RandProb(k) += 1
                 Next k
                 count += 1
             Next run
