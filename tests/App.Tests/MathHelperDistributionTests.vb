@@ -6,7 +6,7 @@ Public Class MathHelperDistributionTests
         Assert.Equal(0.9750021, MathHelper2.NormalCdf(1.96), 6)
         Assert.Equal(0.1586553, MathHelper2.NormalCdf(-1.0), 6)
         Assert.Equal(0.0000317, MathHelper2.NormalCdf(-4.0), 7)
-        Assert.Equal(-1.959964, MathHelper2.ToAbsoluteValue(0.025), 5)
+        Assert.Equal(-1.959964, MathHelper2.NormalQuantile(0.025), 5)
         Assert.Equal(2.326348, MathHelper2.InverseNormal(0.99), 5)
     End Sub
 
@@ -24,7 +24,7 @@ Public Class MathHelperDistributionTests
         Assert.Equal(18.307038, MathHelper2.InverseChiSquare(0.95, 10), 4)
         Assert.Equal(0.95, MathHelper2.FProb(3.708265, 3, 10), 6)
         ' The quantile used for standardized-ratio limits: an F quantile (F(0.95; 3, 10) = 3.708).
-        Assert.Equal(3.708265, MathHelper2.BinomialQuantile(0.95, 3, 10), 4)
+        Assert.Equal(3.708265, MathHelper2.FQuantile(0.95, 3, 10), 4)
     End Sub
 
     <Fact>

@@ -6,10 +6,10 @@ Public Class RunsTestProbabilityTests
     Public Sub TwoGroupNormalApproximationGivesTheHandZ()
         ' Groups of 5 and 5, 3 runs: mean 2*5*5/10 + 1 = 6, variance 2*25*(50 - 10)/(100*9) = 20/9.
         Dim s As New ProbabilityCalculator.DistributionState With {.TotalCount = 10, .Counts = New Double() {0, 5, 5}, .Runs = 3, .MeanRuns = 6, .MinRuns = 2, .MaxRuns = 10}
-        ProbabilityCalculator.ComputeCorrectedStatistic(s, False)
+        ProbabilityCalculator.ComputeRunsNormalApproximation(s, False)
         Assert.Equal(-3 / Math.Sqrt(20 / 9.0), s.Z, 9)
         ' With the continuity correction the distance shrinks by a half run.
-        ProbabilityCalculator.ComputeCorrectedStatistic(s, True)
+        ProbabilityCalculator.ComputeRunsNormalApproximation(s, True)
         Assert.Equal(-2.5 / Math.Sqrt(20 / 9.0), s.Z, 9)
         Assert.Equal(2 * s.ProbLower, s.ProbTwoSided, 12)
     End Sub
@@ -18,7 +18,7 @@ Public Class RunsTestProbabilityTests
     Public Sub TwoGroupExactProbabilitiesOfTwoAndTwo()
         ' AABB, ABBA, ABAB, BBAA, BAAB, BABA: 2, 3 and 4 runs each have probability 1/3.
         Dim s As New ProbabilityCalculator.DistributionState With {.TotalCount = 4, .Counts = New Double() {0, 2, 2}, .Runs = 2, .MeanRuns = 3, .MinRuns = 2, .MaxRuns = 4}
-        ProbabilityCalculator.ComputeIntervalProbability(s)
+        ProbabilityCalculator.ComputeExactRunsProbabilities(s)
         Assert.Equal(1 / 3.0, s.ProbLower, 9)
         ' The other tail as far from the mean (4 runs) is added.
         Assert.Equal(2 / 3.0, s.ProbTwoSided, 9)

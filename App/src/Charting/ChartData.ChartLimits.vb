@@ -21,8 +21,8 @@ Partial Friend NotInheritable Class ChartData
 
                 _d3Constant = _parameters.ThirdMeanConstant
                 _dispersion = _fixedMean
-                _lowerBound = MathHelper2.d4(_parameters.mincount(_chartIndex2), _countFactors)
-                _kurtosis = MathHelper2.d25(_parameters.mincount(_chartIndex2), _dataValues)
+                _lowerBound = MathHelper2.D3OfCount(_parameters.mincount(_chartIndex2), _countFactors)
+                _kurtosis = MathHelper2.D2ForMinCount(_parameters.mincount(_chartIndex2), _dataValues)
                 _pooledSigma = MathHelper.Larger(_dispersion, _kurtosis)
                 _center = _controlLimits(_chartIndex2, _chartType)
                 _ppValue = _d3Constant * _crossTabulation(_chartIndex2, _chartType)
@@ -35,8 +35,8 @@ Partial Friend NotInheritable Class ChartData
 
                 _previousCenter = _lastCenter
                 _cpkValue = _parameters.FirstMeanConstant
-                _rangeStdDev = MathHelper2.d5(_parameters.mincount(_chartIndex2))
-                _cpValue = MathHelper2.d39(_parameters.mincount(_chartIndex2), _rangeStdDev)
+                _rangeStdDev = MathHelper2.C4ForMinCount(_parameters.mincount(_chartIndex2))
+                _cpValue = MathHelper2.SdOfStdDevFactor(_parameters.mincount(_chartIndex2), _rangeStdDev)
                 _averageCount = MathHelper.Larger(_previousCenter, _rangeStdDev)
                 _combinedSigmaR = MathHelper.Larger(_cpkValue, _cpValue)
                 _center = _altCenterMatrix(_chartIndex2, _chartType)

@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         Next
 
         CriticalProbability = 1.0# - Beta / 2.0#
-        CriticalZ = MathHelper2.ToAbsoluteValue(CriticalProbability)
+        CriticalZ = MathHelper2.NormalQuantile(CriticalProbability)
         Residuals = New Double(SeriesLength) {}
         Mean = 0.0#
 

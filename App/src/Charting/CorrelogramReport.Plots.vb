@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                     ' Worked example: Estimate 0.36 and StandardError 1 give ArZRatio 0.36, square root 0.6, so
                     ' ArPValue is 2 * (1 - 0.6) = 0.8.
                     ArZRatio = Estimate / StandardError
-                    ArPValue = 2 * (1 - MathHelper2.SquareRoot(Abs(ArZRatio)))
+                    ArPValue = 2 * (1 - MathHelper2.StandardNormalCdf(Abs(ArZRatio)))
                 Else
                     ArZRatio = 0
                     ArPValue = 0
@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             If MaStandardError > 0 Then
 
                 MaZRatio = MaEstimate / MaStandardError
-                MaPValue = 2 * (1 - MathHelper2.SquareRoot(Abs(MaZRatio)))
+                MaPValue = 2 * (1 - MathHelper2.StandardNormalCdf(Abs(MaZRatio)))
 
             Else
                 MaZRatio = 0

@@ -111,12 +111,12 @@ Partial Friend NotInheritable Class DescriptiveStats
 								' The exact probability is computed only up to _maxValue rows.
 								' Above that, this node keeps no new probability.
 								If _items(phase).TotalCount <= _maxValue Then
-									ProbabilityCalculator.ComputeIntervalProbability(_items(1))
+									ProbabilityCalculator.ComputeExactRunsProbabilities(_items(1))
 								End If
 							Case ProbabilityCalculator.NodePhase.PrimaryApproximate
-								ProbabilityCalculator.ComputeCorrectedStatistic(_items(2), False)
+								ProbabilityCalculator.ComputeRunsNormalApproximation(_items(2), False)
 							Case ProbabilityCalculator.NodePhase.PrimaryCorrected
-								ProbabilityCalculator.ComputeCorrectedStatistic(_items(3), True)
+								ProbabilityCalculator.ComputeRunsNormalApproximation(_items(3), True)
 						End Select
 						' Two-category modes are finished here. The ratio-only statistics below
 						' must not run for them.
@@ -130,9 +130,9 @@ Partial Friend NotInheritable Class DescriptiveStats
 
 				Select Case phase
 					Case ProbabilityCalculator.NodePhase.PrimaryApproximate
-						ProbabilityCalculator.ComputeMomentStatistic(_items(2), False)
+						ProbabilityCalculator.ComputeMultiGroupRunsApproximation(_items(2), False)
 					Case ProbabilityCalculator.NodePhase.PrimaryCorrected
-						ProbabilityCalculator.ComputeMomentStatistic(_items(3), True)
+						ProbabilityCalculator.ComputeMultiGroupRunsApproximation(_items(3), True)
 					Case Else
 						' The exact phase gets no computation in Ratios mode.
 						Continue For
@@ -152,12 +152,12 @@ Partial Friend NotInheritable Class DescriptiveStats
 				Select Case secondaryPhase
 					Case ProbabilityCalculator.NodePhase.SecondaryExact
 						If _items(secondaryPhase).TotalCount <= _maxValue Then
-							ProbabilityCalculator.ComputeRangeProbability(_items(4))
+							ProbabilityCalculator.ComputeExactRunsUpDownProbabilities(_items(4))
 						End If
 					Case ProbabilityCalculator.NodePhase.SecondaryApproximate
-						ProbabilityCalculator.ComputeApproximateStatistic(_items(5), False)
+						ProbabilityCalculator.ComputeRunsUpDownApproximation(_items(5), False)
 					Case ProbabilityCalculator.NodePhase.SecondaryCorrected
-						ProbabilityCalculator.ComputeApproximateStatistic(_items(6), True)
+						ProbabilityCalculator.ComputeRunsUpDownApproximation(_items(6), True)
 					Case Else
 						Continue For
 				End Select

@@ -89,7 +89,7 @@ Namespace Charting
         End Sub
 
         ''' <summary>Widens [low, high] to take in value (same as UpdateRange).</summary>
-        Public Sub ClampToRange(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+        Public Sub WidenRange(ByVal value As Double, ByRef low As Double, ByRef high As Double)
             UpdateRange(value, low, high)
         End Sub
 
@@ -253,7 +253,7 @@ Namespace Charting
         End Function
 
         ''' <summary>The larger of two values.</summary>
-        Public Function ScaleValueUp(ByVal a As Double, ByVal b As Double) As Double
+        Public Function LargerValue(ByVal a As Double, ByVal b As Double) As Double
             Return Larger(a, b)
         End Function
 
@@ -288,7 +288,7 @@ Namespace Charting
         End Function
 
         ''' <summary>The smaller of two values.</summary>
-        Public Function cJJMinNumber(ByVal a As Double, ByVal b As Double) As Double
+        Public Function SmallerNumber(ByVal a As Double, ByVal b As Double) As Double
             Return Min(a, b)
         End Function
 
@@ -388,7 +388,7 @@ Namespace Charting
         End Sub
 
         ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
-        Public Sub ClampToLimits(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+        Public Sub WidenToLimits(ByVal value As Double, ByRef low As Double, ByRef high As Double)
             UpdateRange(value, low, high)
         End Sub
 
@@ -408,7 +408,7 @@ Namespace Charting
         End Sub
 
         ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
-        Public Sub GetLimits(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+        Public Sub WidenToSpec(ByVal value As Double, ByRef low As Double, ByRef high As Double)
             UpdateRange(value, low, high)
         End Sub
 
@@ -464,7 +464,7 @@ Namespace Charting
         End Function
 
         ''' <summary>Log of a positive x to the given base (same as Lgb).</summary>
-        Public Function cLOGs(ByVal x As Double, ByVal logBase As Double) As Double
+        Public Function LogToBase(ByVal x As Double, ByVal logBase As Double) As Double
             Return Lgb(x, logBase)
         End Function
 
@@ -509,7 +509,7 @@ Namespace Charting
         End Sub
 
         ''' <summary>Widens [low, high] to take in value (same as UpdateRange).</summary>
-        Public Sub CompareLess(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+        Public Sub WidenToInclude(ByVal value As Double, ByRef low As Double, ByRef high As Double)
             UpdateRange(value, low, high)
         End Sub
 
@@ -530,7 +530,7 @@ Namespace Charting
         End Function
 
         ''' <summary>Transforms by kind: 4 is the inverse hyperbolic sine, used to stabilize a mean resultant length.</summary>
-        Public Function Phi(ByVal kind As Integer, ByVal x As Double) As Double
+        Public Function StabilizingTransform(ByVal kind As Integer, ByVal x As Double) As Double
             Select Case kind
                 Case 4
                     Return Math.Log(x + Math.Sqrt(x * x + 1))

@@ -255,7 +255,7 @@ Namespace Charting
         End Function
 
         ''' <summary>Normal quantile (same as InverseNormal); callers take Math.Abs for a critical value.</summary>
-        Public Function ToAbsoluteValue(ByVal p As Double) As Double
+        Public Function NormalQuantile(ByVal p As Double) As Double
             Return InverseNormal(p)
         End Function
 
@@ -391,7 +391,7 @@ Namespace Charting
         ''' F quantile (same as FInverse). The confidence limits of a standardized ratio call it
         ''' with a very large second df, where it gives a chi-square quantile divided by df1.
         ''' </summary>
-        Public Function BinomialQuantile(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+        Public Function FQuantile(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
             Return FInverse(p, df1, df2)
         End Function
 
@@ -645,12 +645,12 @@ Namespace Charting
         End Function
 
         ''' <summary>Standard normal lower tail (same as NormalCdf).</summary>
-        Public Function Fmtzlong(ByVal z As Double) As Double
+        Public Function NormalLowerTail(ByVal z As Double) As Double
             Return NormalCdf(z)
         End Function
 
         ''' <summary>Standard normal lower tail (same as NormalCdf); callers double the upper tail of |z|.</summary>
-        Public Function SquareRoot(ByVal z As Double) As Double
+        Public Function StandardNormalCdf(ByVal z As Double) As Double
             Return NormalCdf(z)
         End Function
 
@@ -698,7 +698,7 @@ Namespace Charting
         ''' Lower tail of Hotelling's T² for p variables and df error degrees of freedom, through
         ''' F = (df - p + 1) T² / (p df) on p and df - p + 1 degrees of freedom.
         ''' </summary>
-        Public Function PValue(ByVal t2 As Double, ByVal p As Double, ByVal df As Double) As Double
+        Public Function HotellingT2Cdf(ByVal t2 As Double, ByVal p As Double, ByVal df As Double) As Double
             If df - p + 1 <= 0 OrElse p <= 0 Then Return 0
             Return FProb((df - p + 1) * t2 / (p * df), p, df - p + 1)
         End Function
@@ -762,7 +762,7 @@ Namespace Charting
         End Function
 
         ''' <summary>The modified Bessel function I_order(x) for order 0 or 1 (power series).</summary>
-        Public Function CondProb(ByVal order As Integer, ByVal x As Double) As Double
+        Public Function BesselI(ByVal order As Integer, ByVal x As Double) As Double
             Dim half As Double = x / 2
             Dim term As Double = If(order = 0, 1.0, half)
             Dim sum As Double = term
@@ -779,7 +779,7 @@ Namespace Charting
         ''' angles: kappa solves I1(kappa)/I0(kappa) = rbar (Best and Fisher's approximation), and
         ''' kappaHat is its small-sample correction.
         ''' </summary>
-        Public Sub SumProd(ByVal n As Double, ByVal rbar As Double, ByRef kappa As Double, ByRef kappaHat As Double)
+        Public Sub EstimateVonMisesKappa(ByVal n As Double, ByVal rbar As Double, ByRef kappa As Double, ByRef kappaHat As Double)
             If rbar < 0.53 Then
                 kappa = 2 * rbar + rbar ^ 3 + 5 * rbar ^ 5 / 6
             ElseIf rbar < 0.85 Then
@@ -887,7 +887,7 @@ Namespace Charting
         End Function
 
         ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
-        Public Function A2Factor(ByVal n As Double, ByRef table() As Double) As Double
+        Public Function D2OfCount(ByVal n As Double, ByRef table() As Double) As Double
             Return RangeConstant(n, table, False)
         End Function
 
@@ -962,7 +962,7 @@ Namespace Charting
         End Function
 
         ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
-        Public Function d25(ByVal n As Double, ByRef table() As Double) As Double
+        Public Function D2ForMinCount(ByVal n As Double, ByRef table() As Double) As Double
             Return RangeConstant(n, table, False)
         End Function
 
@@ -987,7 +987,7 @@ Namespace Charting
         End Function
 
         ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
-        Public Function BetaFactor(ByVal n As Double, ByRef table() As Double) As Double
+        Public Function D3ForMinCount(ByVal n As Double, ByRef table() As Double) As Double
             Return RangeConstant(n, table, True)
         End Function
 
@@ -1032,7 +1032,7 @@ Namespace Charting
         End Function
 
         ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
-        Public Function Getb2(ByVal n As Double, ByRef table() As Double) As Double
+        Public Function GetD3ForCount(ByVal n As Double, ByRef table() As Double) As Double
             Return RangeConstant(n, table, True)
         End Function
 
@@ -1052,7 +1052,7 @@ Namespace Charting
         End Function
 
         ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
-        Public Function d4(ByVal n As Double, ByRef table() As Double) As Double
+        Public Function D3OfCount(ByVal n As Double, ByRef table() As Double) As Double
             Return RangeConstant(n, table, True)
         End Function
 
@@ -1067,7 +1067,7 @@ Namespace Charting
         End Function
 
         ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
-        Public Function GetC2(ByVal n As Double, ByRef table() As Double) As Double
+        Public Function GetD3OfCount(ByVal n As Double, ByRef table() As Double) As Double
             Return RangeConstant(n, table, True)
         End Function
 
@@ -1092,7 +1092,7 @@ Namespace Charting
         End Function
 
         ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
-        Public Function CalculateD2Factor(ByVal n As Double) As Double
+        Public Function CalculateC4Factor(ByVal n As Double) As Double
             Return C4Constant(n)
         End Function
 
@@ -1107,7 +1107,7 @@ Namespace Charting
         End Function
 
         ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
-        Public Function D2Factor(ByVal n As Double) As Double
+        Public Function C4OfCount(ByVal n As Double) As Double
             Return C4Constant(n)
         End Function
 
@@ -1127,7 +1127,7 @@ Namespace Charting
         End Function
 
         ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
-        Public Function D2Constant(ByVal n As Double) As Double
+        Public Function C4OfSize(ByVal n As Double) As Double
             Return C4Constant(n)
         End Function
 
@@ -1167,7 +1167,7 @@ Namespace Charting
         End Function
 
         ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
-        Public Function d5(ByVal n As Double) As Double
+        Public Function C4ForMinCount(ByVal n As Double) As Double
             Return C4Constant(n)
         End Function
 
@@ -1177,7 +1177,7 @@ Namespace Charting
         End Function
 
         ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
-        Public Function f1mu(ByVal n As Double) As Double
+        Public Function C4ForSubgroup(ByVal n As Double) As Double
             Return C4Constant(n)
         End Function
 
@@ -1197,7 +1197,7 @@ Namespace Charting
         End Function
 
         ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
-        Public Function cdf_chisq(ByVal n As Double) As Double
+        Public Function SubgroupC4(ByVal n As Double) As Double
             Return C4Constant(n)
         End Function
 
@@ -1222,7 +1222,7 @@ Namespace Charting
         End Function
 
         ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
-        Public Function DegreesOfFreedom(ByVal n As Double) As Double
+        Public Function SubgroupSizeC4(ByVal n As Double) As Double
             Return C4Constant(n)
         End Function
 
@@ -1232,7 +1232,7 @@ Namespace Charting
         End Function
 
         ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
-        Public Function GetRangeFactor(ByVal n As Double) As Double
+        Public Function GetC4OfCount(ByVal n As Double) As Double
             Return C4Constant(n)
         End Function
 
@@ -1317,7 +1317,7 @@ Namespace Charting
         End Function
 
         ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
-        Public Function d39(ByVal n As Double, ByVal c4 As Double) As Double
+        Public Function SdOfStdDevFactor(ByVal n As Double, ByVal c4 As Double) As Double
             Return SdOfStdDev(c4)
         End Function
 
@@ -1337,7 +1337,7 @@ Namespace Charting
         End Function
 
         ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
-        Public Function GetA3(ByVal n As Double, ByVal c4 As Double) As Double
+        Public Function GetSdOfStdDevFactor(ByVal n As Double, ByVal c4 As Double) As Double
             Return SdOfStdDev(c4)
         End Function
 
@@ -1347,7 +1347,7 @@ Namespace Charting
         End Function
 
         ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
-        Public Function cdf_chisqinv(ByVal n As Double, ByVal c4 As Double) As Double
+        Public Function SubgroupSdOfStdDev(ByVal n As Double, ByVal c4 As Double) As Double
             Return SdOfStdDev(c4)
         End Function
 
@@ -1357,7 +1357,7 @@ Namespace Charting
         End Function
 
         ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
-        Public Function ComputeAverageLength(ByVal n As Double, ByVal c4 As Double) As Double
+        Public Function SdOfStdDevForGroup(ByVal n As Double, ByVal c4 As Double) As Double
             Return SdOfStdDev(c4)
         End Function
 
@@ -1381,12 +1381,12 @@ Namespace Charting
 #Region "t and F under the names of the equivalence and band code"
 
         ''' <summary>t quantile (same as InverseT).</summary>
-        Public Function FractP(ByVal p As Double, ByVal df As Double) As Double
+        Public Function BandTQuantile(ByVal p As Double, ByVal df As Double) As Double
             Return InverseT(p, df)
         End Function
 
         ''' <summary>F quantile (same as FInverse).</summary>
-        Public Function DfTInv(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+        Public Function BandFQuantile(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
             Return FInverse(p, df1, df2)
         End Function
 

@@ -7,7 +7,7 @@ Namespace Charting
         ''' kept row (0 for complete rows), and rot_order the kept rows sorted by pattern key.
         ''' error_return is 1 when fewer rows are kept than there are columns.
         ''' </summary>
-        Public Sub BuildBootstrapSample(ByRef CA As TestResultTypes.AnalysisState, ByRef error_return As Integer, ByRef rot_order() As Integer, ByRef rot_series() As Integer, ByRef rot_series_order() As Context.DataRecord, ByRef rowOrderByLabel() As Object, ByRef rowvars() As ValueModule.ValueType, ByRef FMain As BRAVATRO.PanelFrm)
+        Public Sub GroupRowsByMissingPattern(ByRef CA As TestResultTypes.AnalysisState, ByRef error_return As Integer, ByRef rot_order() As Integer, ByRef rot_series() As Integer, ByRef rot_series_order() As Context.DataRecord, ByRef rowOrderByLabel() As Object, ByRef rowvars() As ValueModule.ValueType, ByRef FMain As BRAVATRO.PanelFrm)
             error_return = 0
             ' Set before returning so the first pass of ProcessIterationStep walks this kept list
             ' instead of rescanning the database.
@@ -108,7 +108,7 @@ Namespace Charting
         ''' missing value, keyed by its database row number. A zero in counts(2) or counts(1) writes
         ''' nothing.
         ''' </summary>
-        Public Sub UpdateWeightedMatrix(ByRef CA As TestResultTypes.AnalysisState, ByRef mode As Integer, ByRef loadings(,) As Double, ByRef counts() As Integer, ByRef positions(,) As Integer, ByRef records() As Context.DataRecord, ByRef means() As Double, ByRef stddevs() As Double, ByRef scoreCoefs(,) As Double, ByRef xrow() As Double, ByRef rowData() As Object, ByRef rowvars() As ValueModule.ValueType)
+        Public Sub StoreLoadingsOrScores(ByRef CA As TestResultTypes.AnalysisState, ByRef mode As Integer, ByRef loadings(,) As Double, ByRef counts() As Integer, ByRef positions(,) As Integer, ByRef records() As Context.DataRecord, ByRef means() As Double, ByRef stddevs() As Double, ByRef scoreCoefs(,) As Double, ByRef xrow() As Double, ByRef rowData() As Object, ByRef rowvars() As ValueModule.ValueType)
             Dim col, row, limit, k As Integer
             Dim score As Double
             Dim value As Double
@@ -550,7 +550,7 @@ Namespace Charting
                     Else
                         loadings(i, j) *= Math.Sqrt(eigenvalues(j)) / stddevs(i)
                     End If
-                    ' unrotated keeps the pre-rotation loadings for ComputeGeneralizedInverse.
+                    ' unrotated keeps the pre-rotation loadings for ComputeScoreCoefficients.
                     unrotated(i, j) = loadings(i, j)
                 Next j
             Next i
@@ -634,7 +634,7 @@ Namespace Charting
         ''' inverse is built in work, and the coefficients become loadings × that inverse. work ends
         ''' holding the matching loadings.
         ''' </summary>
-        Public Sub ComputeGeneralizedInverse(ByRef CA As TestResultTypes.AnalysisState, ByRef eigenvalues() As Double, ByRef eigenvectors(,) As Double, ByRef work(,) As Double, ByRef loadings(,) As Double, ByRef scoreCoefs(,) As Double, ByRef unrotated(,) As Double, ByRef rotated(,) As Double)
+        Public Sub ComputeScoreCoefficients(ByRef CA As TestResultTypes.AnalysisState, ByRef eigenvalues() As Double, ByRef eigenvectors(,) As Double, ByRef work(,) As Double, ByRef loadings(,) As Double, ByRef scoreCoefs(,) As Double, ByRef unrotated(,) As Double, ByRef rotated(,) As Double)
             AppHelpers.Tick()
             Dim det, pivot, factor As Double
             Dim i, j, k As Integer
@@ -718,7 +718,7 @@ Namespace Charting
             ReDim records(CA.n_data_rows_use_in_order)
 
             If CA.n_iterations > 0 Then
-                BuildBootstrapSample(CA, error_return, sortOrder, seriesIds, records, rowData, rowvars, FMain)
+                GroupRowsByMissingPattern(CA, error_return, sortOrder, seriesIds, records, rowData, rowvars, FMain)
                 If error_return <> 0 Then
                     Exit Sub
                 End If
@@ -789,7 +789,7 @@ Namespace Charting
         ''' divided by two of them, and is reset to 1 at the end; a variance at or below tolerance
         ''' returns its index. Otherwise corr copies the covariance.
         ''' </summary>
-        Public Sub ComputeCholeskyFactor(ByRef CA As TestResultTypes.AnalysisState, ByRef error_return As Integer, ByRef cov(,) As Double, ByRef corr(,) As Double, ByRef corrCopy(,) As Double)
+        Public Sub BuildMatrixToFactor(ByRef CA As TestResultTypes.AnalysisState, ByRef error_return As Integer, ByRef cov(,) As Double, ByRef corr(,) As Double, ByRef corrCopy(,) As Double)
             error_return = 0
             Dim value, denom As Double
             Dim upper As Integer

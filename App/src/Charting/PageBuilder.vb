@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class PageBuilder
    Private ScratchCounter As Integer
    Private _dataFileName As String
    Private ScaledRatio As Object
-   Private ValuesA() As Double
+   Private PairDifferences() As Double
    Private _pageCount As Integer
    Private _outputPath As String
    Private _headerText2 As String
@@ -145,10 +145,10 @@ Partial Friend NotInheritable Class PageBuilder
    Private _labelsB() As String
    Private RankTest As PassMarkovModule.WilcoxonType
    Private _deltaValue As Double
-   Private PlotYValues() As Double
-   Private PlotRowLabels() As Object
-   Private SecondResiduals() As Double
-   Private PlotGroupLabels() As Object
+   Private FirstValues() As Double
+   Private PairXValues() As Object
+   Private SecondValues() As Double
+   Private PairYValues() As Object
    Private _currentLeft As Object
    Private _currentRight As Double
    Private _currentRightObject As Object
@@ -173,11 +173,11 @@ Partial Friend NotInheritable Class PageBuilder
 
       ' Slot 0 of these arrays is never used, because N is raised before each store. They hold up
       ' to _rowCount accepted pairs at indexes 1 to _rowCount.
-      ReDim PlotYValues(_rowCount)
-      ReDim SecondResiduals(_rowCount)
-      ReDim PlotRowLabels(_rowCount)
-      ReDim PlotGroupLabels(_rowCount)
-      ReDim ValuesA(_rowCount)
+      ReDim FirstValues(_rowCount)
+      ReDim SecondValues(_rowCount)
+      ReDim PairXValues(_rowCount)
+      ReDim PairYValues(_rowCount)
+      ReDim PairDifferences(_rowCount)
 
       BootstrapLimits.ResetMean(FirstSample)
       BootstrapLimits.ResetMean(SecondSample)
@@ -202,16 +202,16 @@ Partial Friend NotInheritable Class PageBuilder
             ' array and keeps X and Y aligned.
             If Not XVariable.IsMissing And Not YVariable.IsMissing Then
                FirstSample.N = FirstSample.N + 1
-               PlotYValues(FirstSample.N) = _currentLeft
-               SecondResiduals(FirstSample.N) = _currentRightObject
-               PlotRowLabels(FirstSample.N) = _currentLeft
-               PlotGroupLabels(FirstSample.N) = _currentRightObject
+               FirstValues(FirstSample.N) = _currentLeft
+               SecondValues(FirstSample.N) = _currentRightObject
+               PairXValues(FirstSample.N) = _currentLeft
+               PairYValues(FirstSample.N) = _currentRightObject
                ' The Mean fields hold running sums until they are divided after the loop.
                FirstSample.Mean = FirstSample.Mean + _currentLeft
                SecondSample.Mean = SecondSample.Mean + _currentRightObject
                ' This stores X minus Y for the row. For example, X = 5 and Y = 3 gives 2.
-               ValuesA(FirstSample.N) = MathHelper.AddValues(PlotYValues(FirstSample.N), -SecondResiduals(FirstSample.N))
-               CombinedSample.Mean = CombinedSample.Mean + ValuesA(FirstSample.N)
+               PairDifferences(FirstSample.N) = MathHelper.AddValues(FirstValues(FirstSample.N), -SecondValues(FirstSample.N))
+               CombinedSample.Mean = CombinedSample.Mean + PairDifferences(FirstSample.N)
             End If
          End If
       Next
@@ -231,8 +231,8 @@ Partial Friend NotInheritable Class PageBuilder
          ' For example, pairs (1,2) and (3,6) give means 2 and 4 and deviations (-1,-2) and (1,2).
          ' CrossProduct is then 2 + 2 = 4.
          For LoopIndex = 1 To CInt(FirstSample.N)
-            _deltaValue = PlotRowLabels(LoopIndex) - FirstSample.Mean
-            _currentRight = PlotGroupLabels(LoopIndex) - SecondSample.Mean
+            _deltaValue = PairXValues(LoopIndex) - FirstSample.Mean
+            _currentRight = PairYValues(LoopIndex) - SecondSample.Mean
             CrossProduct += _deltaValue * _currentRight
          Next
       End If

@@ -41,7 +41,7 @@ Module PlotDialogs
                 f.Frm.SPL.GraphicsInitType = 2
                 f.Frm.InString = InString
                 f.Frm.XYData = CType(XYData.Clone(), ChartStructures.PlotArrayType())
-                Dim result As System.Windows.Forms.DialogResult = AppContext.ChartFormFactory.HistogramForm().ShowDialog()
+                AppContext.ChartFormFactory.HistogramForm().ShowDialog()
                 ' The edited settings string is copied back only when the form does not update the
                 ' working plot.
                 If Not AppContext.ChartFormFactory.HistogramForm().UpdateWorkingPlot Then
@@ -301,8 +301,6 @@ Module PlotDialogs
         Call ListParser.ParsePlotSettings(1, GPL, ScatPlotIn, PH, GraphParameters)
         Call ListParser.ParsePlotSettings(1, GPL, ScatPlotIn, PH, GraphParameters)
 
-        Dim sy As Double = 0
-        Dim ey As Double = -MaxX
         Dim sx As Double = ClusterPL.XStart - 1
         Dim ex As Double = ClusterPL.XStop + 1
 

@@ -5,7 +5,7 @@ Partial Module ProbabilityCalculator
    ''' found by summing the exact distribution over the tail that holds the
    ''' observed value and over the tail that is as far from the mean.
    '''</summary>
-   Public Sub ComputeIntervalProbability(ByRef state As DistributionState)
+   Public Sub ComputeExactRunsProbabilities(ByRef state As DistributionState)
       If state.Runs >= state.MinRuns And state.Runs <= state.MaxRuns Then
          Dim distance As Double = Math.Abs(state.Runs - state.MeanRuns)
          state.ProbEqual = MathHelper2.RunsProbability(state.TotalCount, state.Counts(1), state.Counts(2), state.Runs)
@@ -60,7 +60,7 @@ Partial Module ProbabilityCalculator
    '''<summary>
    ''' Normal approximation for the number of runs in a sequence of two groups.
    '''</summary>
-   Public Sub ComputeCorrectedStatistic(ByRef state As DistributionState, ByVal continuityCorrection As Boolean)
+   Public Sub ComputeRunsNormalApproximation(ByRef state As DistributionState, ByVal continuityCorrection As Boolean)
       If state.Runs >= state.MinRuns And state.Runs <= state.MaxRuns Then
          ' For 5 and 5 values this is 2*5*5*(50-10) / (100*9) = 2.22. It is zero when one group is
          ' empty, which leaves StdDev at 0.
@@ -101,7 +101,7 @@ Partial Module ProbabilityCalculator
    '''<summary>
    ''' Normal approximation for the number of runs in a sequence of several groups.
    '''</summary>
-   Public Sub ComputeMomentStatistic(ByRef state As DistributionState, ByVal continuityCorrection As Boolean)
+   Public Sub ComputeMultiGroupRunsApproximation(ByRef state As DistributionState, ByVal continuityCorrection As Boolean)
       Dim sumSquares, sumCubes As Double
       For j As Integer = 1 To state.GroupCount
          sumSquares += state.Counts(j) ^ 2
@@ -144,7 +144,7 @@ Partial Module ProbabilityCalculator
    '''<summary>
    ''' Exact probabilities for the number of runs up and down, for 2 to 25 values.
    '''</summary>
-   Public Sub ComputeRangeProbability(ByRef state As DistributionState)
+   Public Sub ComputeExactRunsUpDownProbabilities(ByRef state As DistributionState)
       If state.Runs >= state.MinRuns And state.Runs <= state.MaxRuns And state.TotalCount >= 2 And state.TotalCount <= 25 Then
          Dim distance As Double = Math.Abs(state.Runs - state.MeanRuns)
          ' For more than 2 values the point probability is the CDF step at Runs. With exactly 2
@@ -177,7 +177,7 @@ Partial Module ProbabilityCalculator
    '''<summary>
    ''' Normal approximation for the number of runs up and down.
    '''</summary>
-   Public Sub ComputeApproximateStatistic(ByRef state As DistributionState, ByVal continuityCorrection As Boolean)
+   Public Sub ComputeRunsUpDownApproximation(ByRef state As DistributionState, ByVal continuityCorrection As Boolean)
       If state.Runs >= state.MinRuns And state.Runs <= state.MaxRuns And state.TotalCount >= 2 Then
          ' For 20 values this is (320 - 29) / 90 = 3.23. With at least 2 values it stays positive.
          state.Variance = (16 * state.TotalCount - 29) / 90

@@ -1,10 +1,11 @@
 Namespace Charting
 Partial Module RegressionModule
     ''' <summary>
-    ''' Asks only when the block of Mi_Le entries from Yes ends past ReportSettings.SortColumnIndex
-    ''' (Yes = 5, Mi_Le = 3 ends at 7). No is left unchanged when nothing is asked.
+    ''' Asks only when the block of columnCount entries from firstColumn ends past
+    ''' ReportSettings.SortColumnIndex (firstColumn = 5, columnCount = 3 ends at 7). declined is left
+    ''' unchanged when nothing is asked.
     ''' </summary>
-    Public Sub ConfirmContinue(ByRef Yes As Int32, ByRef Mi_Le As Int32, ByRef No As Int32)
+    Public Sub ConfirmContinue(ByRef firstColumn As Int32, ByRef columnCount As Int32, ByRef declined As Int32)
         Dim mb As Microsoft.VisualBasic.MsgBoxResult
         Dim Msg As String
 
@@ -14,36 +15,36 @@ Partial Module RegressionModule
         Msg = Msg + StringTable2.GetText(1020450)
         Msg = Msg + StringTable2.GetText(1020573)
         Msg = Msg + StringTable2.GetText(1020656)
-        If Yes + Mi_Le - 1 > ReportSettings.SortColumnIndex Then
+        If firstColumn + columnCount - 1 > ReportSettings.SortColumnIndex Then
             mb = MsgBox(Msg, MsgBoxStyle.YesNo)
             If mb = vbNo Then
-                No = 1
+                declined = 1
             Else
-                No = 0
+                declined = 0
             End If
         End If
     End Sub
-    Public Sub PromptOnMismatch(ByRef Yes As Int32, ByRef Mi_Le As Int32, ByRef Ei_Ge As Int32, ByRef No As Int32)
+    Public Sub PromptOnMismatch(ByRef lastRow As Int32, ByRef firstColumn As Int32, ByRef columnCount As Int32, ByRef declined As Int32)
         Dim mb As Microsoft.VisualBasic.MsgBoxResult
         Dim Msg As String
 
         Msg = StringTable2.GetText(1020767)
         Msg = Msg + StringTable2.GetText(1020858)
         Msg = Msg + StringTable2.GetText(1020949)
-        Dim Ei As Int32
+        Dim column As Int32
         ' Columns past SortColumnIndex are never checked. At most one question is asked, at the
-        ' first column with filled rows, and No stays unchanged if none has any.
-        For Ei = Mi_Le To MathHelper.Min(Mi_Le + Ei_Ge - 1, ReportSettings.SortColumnIndex)
-            If ExportHelpers.FindLastFilledRow(Ei, Yes) > 0 Then
+        ' first column with filled rows, and declined stays unchanged if none has any.
+        For column = firstColumn To MathHelper.Min(firstColumn + columnCount - 1, ReportSettings.SortColumnIndex)
+            If ExportHelpers.FindLastFilledRow(column, lastRow) > 0 Then
                 mb = MsgBox(Msg, MsgBoxStyle.YesNo)
                 If mb = vbNo Then
-                    No = 1
+                    declined = 1
                 Else
-                    No = 0
+                    declined = 0
                 End If
                 Exit Sub
             End If
-        Next Ei
+        Next column
     End Sub
 End Module
 End Namespace

@@ -48,9 +48,9 @@ Partial Friend NotInheritable Class ReportBuilder12
 						Call ParseTerm(Cube01(_rowIndex, IntOption53, IntOption46), IntOption45, IntOption44)
 						If IntOption45 >= 1 And IntOption44 >= 1 Then
 							TextOption17 = Chr(48 + _rowIndex) & StringTable2.GetText(28068) & Chr(48 + IntOption53) & StringTable2.GetText(28068)
-							' A label is kept only when checkminm leaves IntOption43 at 0.
-							Call checkminm()
-							If IntOption43 = 0 Then
+							' A label is kept only when CheckLabelListed leaves LabelListed at 0.
+							Call CheckLabelListed()
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -75,8 +75,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 							Else   '//i>j
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(20294) & Chr(48 + _rowIndex) & StringTable2.GetText(28068)
 							End If
-							Call checkminm()
-							If IntOption43 = 0 Then
+							Call CheckLabelListed()
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -89,8 +89,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 								'//i>j
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(28068) & Chr(48 + _rowIndex) & StringTable2.GetText(20294)
 							End If
-							Call checkminm()
-							If IntOption43 = 0 Then
+							Call CheckLabelListed()
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -108,8 +108,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 						Call ParseTerm(Cube01(_rowIndex, IntOption53, IntOption46), IntOption45, IntOption44)
 						If IntOption45 >= 2 And IntOption44 >= 2 Then
 							TextOption17 = Chr(48 + _rowIndex) & StringTable2.GetText(20294) & Chr(48 + IntOption53) & StringTable2.GetText(20294)
-							Call checkminm()
-							If IntOption43 = 0 Then
+							Call CheckLabelListed()
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -132,8 +132,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 							Else
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(20300) & Chr(48 + _rowIndex) & StringTable2.GetText(28068)
 							End If
-							Call checkminm()
-							If IntOption43 = 0 Then
+							Call CheckLabelListed()
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -144,8 +144,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 							Else
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(28068) & Chr(48 + _rowIndex) & StringTable2.GetText(20300)
 							End If
-							Call checkminm()
-							If IntOption43 = 0 Then
+							Call CheckLabelListed()
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -168,8 +168,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 							Else
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(20300) & Chr(48 + _rowIndex) & StringTable2.GetText(20294)
 							End If
-							Call checkminm()
-							If IntOption43 = 0 Then
+							Call CheckLabelListed()
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -180,8 +180,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 							Else
 								TextOption17 = Chr(48 + IntOption53) & StringTable2.GetText(20294) & Chr(48 + _rowIndex) & StringTable2.GetText(20300)
 							End If
-							Call checkminm()
-							If IntOption43 = 0 Then
+							Call CheckLabelListed()
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If
@@ -199,8 +199,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 						Call ParseTerm(Cube01(_rowIndex, IntOption53, IntOption46), IntOption45, IntOption44)
 						If IntOption45 >= 3 And IntOption44 >= 3 Then
 							TextOption17 = Chr(48 + _rowIndex) & StringTable2.GetText(20300) & Chr(48 + IntOption53) & StringTable2.GetText(20300)
-							Call checkminm()
-							If IntOption43 = 0 Then
+							Call CheckLabelListed()
+							If LabelListed = 0 Then
 								IntOption47 = IntOption47 + 1
 								Labels(IntOption47) = TextOption17
 							End If

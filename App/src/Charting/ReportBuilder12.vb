@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim TextOption15 As String
     Dim TextOption16 As String
     Dim IntOption42 As Integer
-    Dim IntOption43 As Integer
+    Dim LabelListed As Integer
     Dim TextOption17 As String
     Dim IntOption44 As Integer
     Dim IntOption45 As Integer
@@ -246,7 +246,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim ObjectArray01 As Object()
     Dim PlotArrayA As Global.Charting.ChartStructures.PlotArrayType
     Dim PlotArrayB As Global.Charting.ChartStructures.PlotArrayType
-    Dim HeatTypeValue As Global.Charting.PlotData.HeType
+    Dim ReportBlock As Global.Charting.PlotData.HeType
     Dim ScatterInputA As Global.Charting.PlotData.ScatPlotInType
     Dim ScatterPlotArray As Global.Charting.ChartStructures.ScatterPlotType()
     Dim ScatterInputB As Global.Charting.PlotData.ScatPlotInType
@@ -371,7 +371,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         ' WriteNotes sorts the residuals RunAnalysis computes, so it follows it.
         WriteNotes()
         If IntArray15(2) Then ConfigureContourPlot()
-        WriteReport2()
+        WriteReportSections()
     End Sub
 End Class
 End Namespace

@@ -31,10 +31,10 @@ Namespace Charting
                 End If
                 _chartParams.cl4lower(_segmentNumber) = _chartParams.Mean(_segmentNumber) - 4 * _chartParams.Sigma(_segmentNumber)
                 _chartParams.cl4upper(_segmentNumber) = _chartParams.Mean(_segmentNumber) + 4 * _chartParams.Sigma(_segmentNumber)
-                _scaleX2 = _chartParams.Mean(_segmentNumber) - 5 * _chartParams.Sigma(_segmentNumber)
-                _scaleY2 = _chartParams.Mean(_segmentNumber) + 5 * _chartParams.Sigma(_segmentNumber)
-                _shearValue = _chartParams.Mean(_segmentNumber) - 6 * _chartParams.Sigma(_segmentNumber)
-                _warpValue = _chartParams.Mean(_segmentNumber) + 6 * _chartParams.Sigma(_segmentNumber)
+                _lowerFiveSigma = _chartParams.Mean(_segmentNumber) - 5 * _chartParams.Sigma(_segmentNumber)
+                _upperFiveSigma = _chartParams.Mean(_segmentNumber) + 5 * _chartParams.Sigma(_segmentNumber)
+                _lowerSixSigma = _chartParams.Mean(_segmentNumber) - 6 * _chartParams.Sigma(_segmentNumber)
+                _upperSixSigma = _chartParams.Mean(_segmentNumber) + 6 * _chartParams.Sigma(_segmentNumber)
                 _chartParams.capcount(_segmentNumber) = 0
                 For _observationIndex = 1 To _chartParams.obscount
                     ' Every 1000 observations, progress is written to the notes and the UI gets a

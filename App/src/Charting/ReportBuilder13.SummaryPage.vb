@@ -364,10 +364,10 @@ Namespace Charting
             _rawParams(3) = _chartParams.cl3upper(_segmentNumber)
             _rawParams(4) = _chartParams.cl4lower(_segmentNumber)
             _rawParams(5) = _chartParams.cl4upper(_segmentNumber)
-            _rawParams(6) = _scaleX2
-            _rawParams(7) = _scaleY2
-            _rawParams(8) = _shearValue
-            _rawParams(9) = _warpValue
+            _rawParams(6) = _lowerFiveSigma
+            _rawParams(7) = _upperFiveSigma
+            _rawParams(8) = _lowerSixSigma
+            _rawParams(9) = _upperSixSigma
 
             ReportPrinter.WriteCell(ResourceStrings.GetString(434693), 0, _rawParams(1), _decimalPlaces2, _rawParams(2), _decimalPlaces2, _rawParams(3), _decimalPlaces2, Report)
             ReportPrinter.WriteCell(ResourceStrings.GetString(789634), 0, _rawParams(1), _decimalPlaces2, _rawParams(4), _decimalPlaces2, _rawParams(5), _decimalPlaces2, Report)

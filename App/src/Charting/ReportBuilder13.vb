@@ -278,8 +278,8 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _sdWork(,) As Double
     Private _phi As Double
     Private _designMatrix(,) As Double
-    Private _psi As Double
-    Private _omega As Double
+    Private _maxSubgroupSd As Double
+    Private _minSubgroupSd As Double
     Private _sigmaZ As Double
     Private _rho As Double
 
@@ -385,10 +385,10 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _sortOrders() As Integer
     Private _cpm As Double
     Private _cpkm As Double
-    Private _scaleX2 As Double
-    Private _scaleY2 As Double
-    Private _shearValue As Double
-    Private _warpValue As Double
+    Private _lowerFiveSigma As Double
+    Private _upperFiveSigma As Double
+    Private _lowerSixSigma As Double
+    Private _upperSixSigma As Double
     Private _lastIndex As Integer
 
 #End Region

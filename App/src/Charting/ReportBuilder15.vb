@@ -46,7 +46,7 @@ Namespace Charting
         Private _factor As Double
         Private _residualTemp As Double
         Private _mode As Integer
-        Private _flag As Integer
+        Private _dataRow As Integer
         Private _kind As Integer
         Private _code As Integer
         Private _totalWeight As Double
@@ -100,7 +100,7 @@ Namespace Charting
         Private _groupCounter As Integer
         Private _right As Integer
         Private _alignment As Integer
-        Private _bottom As Integer
+        Private _lastRow As Integer
         Private _front As Integer
         Private _back As Integer
         Private _zone As Integer

@@ -12,17 +12,17 @@ Partial Friend NotInheritable Class ReportBuilder2
         ReDim Leverage(ColumnCount2)
 
         For LoopIndex = 1 To ColumnCount2
-            Leverage(LoopIndex) = DesignMatrix(LoopIndex, ColumnCount)
+            Leverage(LoopIndex) = Correlations(LoopIndex, ColumnCount)
         Next LoopIndex
 
         ReDim Product(ColumnCount2)
-        MatrixRoutines.MultiplyByMode(1, ColumnCount2, ColumnCount2, Basis, Leverage, Product)
+        MatrixRoutines.MultiplyByMode(1, ColumnCount2, ColumnCount2, Eigenvectors, Leverage, Product)
 
         For LoopIndex = 1 To ColumnCount2
             ' A column whose norm is at or below tolerance keeps a zero gradient and so drops out
             ' of the fit.
-            If ColumnNorms(LoopIndex) > ReportSettings.Tolerance Then
-                Cells(0).Gradient(LoopIndex) = Product(LoopIndex) / ColumnNorms(LoopIndex)
+            If Eigenvalues(LoopIndex) > ReportSettings.Tolerance Then
+                Cells(0).Gradient(LoopIndex) = Product(LoopIndex) / Eigenvalues(LoopIndex)
             End If
         Next
 
@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 
             For LoopIndex = 1 To ColumnCount2
                 Gradient(LoopIndex) = Cells(0).Gradient(LoopIndex)
-                If ColumnNorms(LoopIndex) > 0 Then MeanInverseWeight = MeanInverseWeight + (1 / ColumnNorms(LoopIndex))
+                If Eigenvalues(LoopIndex) > 0 Then MeanInverseWeight = MeanInverseWeight + (1 / Eigenvalues(LoopIndex))
             Next LoopIndex
 
             ' The average runs over all columns, including those skipped for a zero norm.
@@ -58,13 +58,13 @@ Partial Friend NotInheritable Class ReportBuilder2
                 Iteration = Iteration + 1
 
                 For LoopIndex = 1 To ColumnCount2
-                    If ColumnNorms(LoopIndex) + Damping > ReportSettings.Tolerance Then
+                    If Eigenvalues(LoopIndex) + Damping > ReportSettings.Tolerance Then
                         Gradient(LoopIndex) = Cells(0).Gradient(LoopIndex) * _
-                        ColumnNorms(LoopIndex) / (ColumnNorms(LoopIndex) + Damping)
+                        Eigenvalues(LoopIndex) / (Eigenvalues(LoopIndex) + Damping)
                     End If
                 Next LoopIndex
 
-                MatrixRoutines.MultiplyByMode(0, ColumnCount2, ColumnCount2, Basis, Gradient, Deviations)
+                MatrixRoutines.MultiplyByMode(0, ColumnCount2, ColumnCount2, Eigenvectors, Gradient, Deviations)
 
                 NormSquared = 0
                 For LoopIndex = 1 To ColumnCount2
@@ -129,10 +129,10 @@ Partial Friend NotInheritable Class ReportBuilder2
             ReDim Cells(GroupIndex).Gradient(ColumnCount2)
 
             For LoopIndex = 1 To ColumnCount2
-                If ColumnNorms(LoopIndex) + Cells(GroupIndex).CellValue > ReportSettings.Tolerance Then
+                If Eigenvalues(LoopIndex) + Cells(GroupIndex).CellValue > ReportSettings.Tolerance Then
                     ' The shrink factor is norm/(norm + k). For example, norm 4 and k 1 give 0.8.
                     Cells(GroupIndex).Gradient(LoopIndex) = Cells(0).Gradient(LoopIndex) * _
-                  ColumnNorms(LoopIndex) / (ColumnNorms(LoopIndex) + Cells(GroupIndex).CellValue)
+                  Eigenvalues(LoopIndex) / (Eigenvalues(LoopIndex) + Cells(GroupIndex).CellValue)
                 End If
             Next LoopIndex
 
@@ -148,23 +148,23 @@ Partial Friend NotInheritable Class ReportBuilder2
     End Sub
 
     Private Sub UpdateGroupStatistics()
-        MatrixRoutines.MultiplyByMode(0, ColumnCount2, ColumnCount2, Basis, Cells(GroupIndex).Gradient, Cells(GroupIndex).Deviations)
+        MatrixRoutines.MultiplyByMode(0, ColumnCount2, ColumnCount2, Eigenvectors, Cells(GroupIndex).Gradient, Cells(GroupIndex).Deviations)
 
         ReDim Cells(GroupIndex).VarianceFactors(ColumnCount2)
 
         For LoopIndex = 1 To ColumnCount2
-            Weight = (ColumnNorms(LoopIndex) + Cells(GroupIndex).CellValue) ^ 2
+            Weight = (Eigenvalues(LoopIndex) + Cells(GroupIndex).CellValue) ^ 2
             ' The weight is norm/(norm + k)². For example, norm 4 and k 0.5 give 4/20.25 ≈ 0.198.
             ' A zero denominator leaves the weight at 0.
-            If Weight > 0 Then Weight = ColumnNorms(LoopIndex) / Weight
+            If Weight > 0 Then Weight = Eigenvalues(LoopIndex) / Weight
             For RowIndex = 1 To ColumnCount2
-                Cells(GroupIndex).VarianceFactors(RowIndex) = Cells(GroupIndex).VarianceFactors(RowIndex) + Basis(RowIndex, LoopIndex) ^ 2 * Weight
+                Cells(GroupIndex).VarianceFactors(RowIndex) = Cells(GroupIndex).VarianceFactors(RowIndex) + Eigenvectors(RowIndex, LoopIndex) ^ 2 * Weight
             Next RowIndex
         Next LoopIndex
 
         Cells(GroupIndex).Projection = 0
         For LoopIndex = 1 To ColumnCount2
-            Cells(GroupIndex).Projection = Cells(GroupIndex).Projection + Cells(GroupIndex).Deviations(LoopIndex) * DesignMatrix(LoopIndex, ColumnCount)
+            Cells(GroupIndex).Projection = Cells(GroupIndex).Projection + Cells(GroupIndex).Deviations(LoopIndex) * Correlations(LoopIndex, ColumnCount)
         Next LoopIndex
 
         DegreesOfFreedom = SampleCount - 1
@@ -173,7 +173,7 @@ Partial Friend NotInheritable Class ReportBuilder2
         Cells(GroupIndex).Projection = (Cells(GroupIndex).Projection * DegreesOfFreedom)
         Cells(GroupIndex).ErrorSum = DegreesOfFreedom - Cells(GroupIndex).Projection
         Cells(GroupIndex).RSquared = Cells(GroupIndex).Projection / DegreesOfFreedom
-        Cells(GroupIndex).ResidualSpread = Math.Sqrt(Math.Abs(RowNorms(ColumnCount) * (1 - Cells(GroupIndex).RSquared) / (SampleCount - ColumnCount)))
+        Cells(GroupIndex).ResidualSpread = Math.Sqrt(Math.Abs(SumsOfSquares(ColumnCount) * (1 - Cells(GroupIndex).RSquared) / (SampleCount - ColumnCount)))
 
         ReDim Cells(GroupIndex).Coefficients(ColumnCount2)
         ReDim Cells(GroupIndex).StandardErrors(ColumnCount2)
@@ -185,13 +185,13 @@ Partial Friend NotInheritable Class ReportBuilder2
                 ' This rescales from standardized units. For example, 0.3 with response norm 100
                 ' and predictor norm 25 gives 0.3 × 2 = 0.6.
                 Cells(GroupIndex).Coefficients(LoopIndex) = Cells(GroupIndex).Deviations(LoopIndex) _
-                    * Math.Sqrt(Math.Abs(RowNorms(ColumnCount) / RowNorms(LoopIndex)))
+                    * Math.Sqrt(Math.Abs(SumsOfSquares(ColumnCount) / SumsOfSquares(LoopIndex)))
 
                 ' The intercept ends as the response mean minus each coefficient times its
                 ' predictor mean.
                 Cells(GroupIndex).Coefficients(0) = Cells(GroupIndex).Coefficients(0) - Cells(GroupIndex).Coefficients(LoopIndex) * Means(LoopIndex)
 
-                Cells(GroupIndex).StandardErrors(LoopIndex) = Math.Sqrt(Cells(GroupIndex).VarianceFactors(LoopIndex) / RowNorms(LoopIndex)) * Cells(GroupIndex).ResidualSpread
+                Cells(GroupIndex).StandardErrors(LoopIndex) = Math.Sqrt(Cells(GroupIndex).VarianceFactors(LoopIndex) / SumsOfSquares(LoopIndex)) * Cells(GroupIndex).ResidualSpread
             End If
         Next LoopIndex
 

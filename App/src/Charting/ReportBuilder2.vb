@@ -210,7 +210,7 @@ Partial Friend NotInheritable Class ReportBuilder2
     Private _objectsA() As Object
     Private _objectsB() As Object
     Private Labels() As String
-    Private RowNorms() As Double
+    Private SumsOfSquares() As Double
     Private ColumnOrder() As Integer
     Private _rowOrder() As Integer
     Private _varNumbers() As Integer
@@ -218,14 +218,14 @@ Partial Friend NotInheritable Class ReportBuilder2
     ''' <summary>
     ''' ReDim Preserve on a two-dimensional array can change only the last dimension. Growing the
     ''' row count while keeping the contents needs a new array and a copy. The same applies to
-    ''' DesignMatrix, Basis, Report, ReportMatrix and _indexTable.
+    ''' Correlations, Eigenvectors, Report, ReportMatrix and _indexTable.
     ''' </summary>
     Private CorrelationMatrix(,) As Double
     Private Means() As Double
     Private Cells() As StatTypes.ChartSeries
-    Private DesignMatrix(,) As Double
-    Private ColumnNorms() As Double
-    Private Basis(,) As Double
+    Private Correlations(,) As Double
+    Private Eigenvalues() As Double
+    Private Eigenvectors(,) As Double
     Private _plotYValues() As Double
     Private _workValues() As Double
     Private _plotXValues() As Object

@@ -61,8 +61,8 @@ Namespace Charting
 
                     ' The source arrays are read from index 1 to HalfColumnCount, so each needs at
                     ' least HalfColumnCount + 1 elements.
-                    Quantity = Me.Quantities(ColumnCounter)
-                    Amount = Me.Amounts(ColumnCounter)
+                    Quantity = Me.FirstVarianceExtracted(ColumnCounter)
+                    Amount = Me.FirstRedundancy(ColumnCounter)
 
                     ' A zero or negative quantity would break the division, so the ratio falls
                     ' back to 1. For example, Amount 0.2 and Quantity 0.5 give 0.4.
@@ -72,7 +72,7 @@ Namespace Charting
                         Scale = 1.0#
                     End If
 
-                    Rate = Me.Rates(ColumnCounter)
+                    Rate = Me.SecondVarianceExtracted(ColumnCounter)
                     ColumnDifference = Me.Values(ColumnCounter)
 
                     ' All four totals are accumulated in every block, but only the one matching

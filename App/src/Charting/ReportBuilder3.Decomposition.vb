@@ -24,17 +24,17 @@ Partial Friend NotInheritable Class ReportBuilder3
         _variableTotal = OffsetRow + SecondBlockSize
         ReDim _coefficientGrid(_variableTotal, _variableTotal)        'Working variables
         ReDim Coefficients(_largerBlockSize)
-        ReDim _barHeights(_largerBlockSize)
+        ReDim _eigenvalues(_largerBlockSize)
         ReDim _dataValues(_largerBlockSize)                                'Square roots of eigenvalues
         ReDim _rotationMatrix(_largerBlockSize, _largerBlockSize)
         ReDim FirstMatrix(_largerBlockSize, _largerBlockSize)
         ReDim CrossMatrix(_largerBlockSize, _largerBlockSize)
-        ReDim Quantities(_largerBlockSize + 1)
+        ReDim FirstVarianceExtracted(_largerBlockSize + 1)
         ReDim _fitted(_largerBlockSize + 1)
-        ReDim Amounts(_largerBlockSize + 1)
+        ReDim FirstRedundancy(_largerBlockSize + 1)
         ReDim Values(_largerBlockSize + 1)
         ReDim SourceMatrix(_variableTotal, _variableTotal)
-        ReDim Rates(_largerBlockSize + 1)
+        ReDim SecondVarianceExtracted(_largerBlockSize + 1)
 
         ' The inversion works on this copy, so Basis keeps its values.
         For ColumnCounter = 1 To _variableTotal
@@ -94,7 +94,7 @@ Partial Friend NotInheritable Class ReportBuilder3
         Next ColumnCounter
 
 
-        MatrixKernels.ApplyScaledTransform(FirstMatrix, SecondBlockSize, _rotationMatrix, CrossMatrix, _barHeights, SecondBlockSize, Epsilon, _seriesCount)
+        MatrixKernels.ApplyScaledTransform(FirstMatrix, SecondBlockSize, _rotationMatrix, CrossMatrix, _eigenvalues, SecondBlockSize, Epsilon, _seriesCount)
 
 
         For ColumnCounter = 1 To SecondBlockSize
@@ -123,8 +123,8 @@ Partial Friend NotInheritable Class ReportBuilder3
         AppHelpers.Tick()
 
         For ColumnCounter = 1 To SecondBlockSize
-            If _barHeights(ColumnCounter) >= 0.0# Then
-                _dataValues(ColumnCounter) = Math.Sqrt(_barHeights(ColumnCounter))
+            If _eigenvalues(ColumnCounter) >= 0.0# Then
+                _dataValues(ColumnCounter) = Math.Sqrt(_eigenvalues(ColumnCounter))
             Else
                 ' The eigenvalue is not stopped on here. Its root is set to zero and the loop
                 ' carries on.
@@ -196,18 +196,18 @@ Partial Friend NotInheritable Class ReportBuilder3
         AppHelpers.Tick()
 
         For ColumnCounter = 1 To SecondBlockSize
-            Quantities(ColumnCounter) = 0.0#
+            FirstVarianceExtracted(ColumnCounter) = 0.0#
             For ModelIndex = 1 To OffsetRow
-                Quantities(ColumnCounter) = Quantities(ColumnCounter) + _rotationMatrix(ModelIndex, ColumnCounter) * _rotationMatrix(ModelIndex, ColumnCounter)
+                FirstVarianceExtracted(ColumnCounter) = FirstVarianceExtracted(ColumnCounter) + _rotationMatrix(ModelIndex, ColumnCounter) * _rotationMatrix(ModelIndex, ColumnCounter)
             Next ModelIndex
         Next ColumnCounter
 
-        _plotHeight = OffsetRow
+        _firstSetSize = OffsetRow
         For ColumnCounter = 1 To SecondBlockSize
             ' Dividing by the first block size gives the mean squared loading for each root.
             ' Multiplying by the eigenvalue gives the share explained across blocks.
-            Quantities(ColumnCounter) = Quantities(ColumnCounter) / _plotHeight
-            Amounts(ColumnCounter) = Quantities(ColumnCounter) * _barHeights(ColumnCounter)
+            FirstVarianceExtracted(ColumnCounter) = FirstVarianceExtracted(ColumnCounter) / _firstSetSize
+            FirstRedundancy(ColumnCounter) = FirstVarianceExtracted(ColumnCounter) * _eigenvalues(ColumnCounter)
         Next ColumnCounter
 
 
@@ -236,11 +236,11 @@ Partial Friend NotInheritable Class ReportBuilder3
             Next ModelIndex
         Next ColumnCounter
 
-        _offsetX = SecondBlockSize
+        _secondSetSize = SecondBlockSize
         For ColumnCounter = 1 To SecondBlockSize
-            Rates(ColumnCounter) = 0.0#
+            SecondVarianceExtracted(ColumnCounter) = 0.0#
             For ModelIndex = 1 To SecondBlockSize
-                Rates(ColumnCounter) = Rates(ColumnCounter) + _rotationMatrix(ModelIndex, ColumnCounter) * _rotationMatrix(ModelIndex, ColumnCounter)
+                SecondVarianceExtracted(ColumnCounter) = SecondVarianceExtracted(ColumnCounter) + _rotationMatrix(ModelIndex, ColumnCounter) * _rotationMatrix(ModelIndex, ColumnCounter)
             Next ModelIndex
         Next ColumnCounter
 
@@ -248,9 +248,9 @@ Partial Friend NotInheritable Class ReportBuilder3
 
         For ColumnCounter = 1 To SecondBlockSize
             ' The same mean is taken over the second block's variables.
-            Rates(ColumnCounter) = Rates(ColumnCounter) / _offsetX
-            _fitted(ColumnCounter) = Rates(ColumnCounter)
-            Values(ColumnCounter) = Rates(ColumnCounter) * _barHeights(ColumnCounter)
+            SecondVarianceExtracted(ColumnCounter) = SecondVarianceExtracted(ColumnCounter) / _secondSetSize
+            _fitted(ColumnCounter) = SecondVarianceExtracted(ColumnCounter)
+            Values(ColumnCounter) = SecondVarianceExtracted(ColumnCounter) * _eigenvalues(ColumnCounter)
         Next ColumnCounter
 
         ' Slot SecondBlockSize + 1 seeds the product, which is why these arrays are sized one past
@@ -260,7 +260,7 @@ Partial Friend NotInheritable Class ReportBuilder3
             ' Running product of (1 - eigenvalue) from this root to the last, so each entry is
             ' what remains once the earlier roots are removed. For eigenvalues 0.5 and 0.2: entry
             ' 3 = 1, entry 2 = 0.8, entry 1 = 0.4.
-            _fitted(ColumnCounter) = _fitted(ColumnCounter + 1) * (1.0# - _barHeights(ColumnCounter))
+            _fitted(ColumnCounter) = _fitted(ColumnCounter + 1) * (1.0# - _eigenvalues(ColumnCounter))
         Next ColumnCounter
 
         ' HalfColumnCount cannot exceed the number of root pairs.

@@ -63,9 +63,9 @@ Partial Friend NotInheritable Class ReportBuilder3
 
     Dim _tickValues() As Double
     Dim _plotWidth As Double
-    Dim _barHeights() As Double
-    Dim _plotHeight As Double
-    Dim _offsetX As Double
+    Dim _eigenvalues() As Double
+    Dim _firstSetSize As Double
+    Dim _secondSetSize As Double
     Dim _seriesCount As Integer
 
     '**************************************************************
@@ -280,15 +280,15 @@ Partial Friend NotInheritable Class ReportBuilder3
     '****************************************************
     '** Any other variables that need to be global
     '****************************************************
-    Dim Quantities() As Double
+    Dim FirstVarianceExtracted() As Double
     Dim _fitted() As Double
-    Dim Rates() As Double
+    Dim SecondVarianceExtracted() As Double
 
     Dim _wilksLambda As Double
     Dim _groupLabels() As String
 
     Dim Amount As Double
-    Dim Amounts() As Double
+    Dim FirstRedundancy() As Double
 
     Dim ColumnDifference As Double
     Dim Values() As Double

@@ -11,23 +11,23 @@ Namespace Charting
             PlotMakers(1).GrandMax = -1.0E+308
 
             ' Build the variable labels
-            Phase = 3
-            Gap = 0
+            ReadingCount = 3
+            MaxVarNo = 0
             ' Readings 1 and 2 are the two period values and reading 3 is the group code.
-            ReDim Labels(Phase)
-            For SeriesCount = 1 To Phase
+            ReDim Labels(ReadingCount)
+            For SeriesCount = 1 To ReadingCount
                 Labels(SeriesCount) = Trim(ExportHelpers.BuildLabel(0, 0, 0, Readings(SeriesCount).VarNo))
-                If Gap < Readings(SeriesCount).VarNo Then
-                    ' Gap ends up as the largest variable number, so Buffer can be indexed
+                If MaxVarNo < Readings(SeriesCount).VarNo Then
+                    ' MaxVarNo ends up as the largest variable number, so Buffer can be indexed
                     ' directly by any reading's VarNo.
-                    Gap = Readings(SeriesCount).VarNo
+                    MaxVarNo = Readings(SeriesCount).VarNo
                 End If
             Next
 
             DataSource = StorageHelper.GetVariableDisplayName(_factors(1), _variableLabels, 0) & StringTable2.GetText(37146)
             DataSource = DataSource & StorageHelper.GetVariableDisplayName(_factors(2), _variableLabels, 0)
 
-            ReDim Buffer(Gap)
+            ReDim Buffer(MaxVarNo)
             ' Order gains at most one per row, so it can never exceed Repeat.
             ReDim _dataPoints(Repeat)
 
@@ -41,8 +41,8 @@ Namespace Charting
                 End If
 
                 If ConditionChecker.TryAdvance(Stride) Then
-                    ExportHelpers.ApplyRowValues(Stride, Phase, Readings, Buffer, Cycle)
-                    If Cycle = 0 Then
+                    ExportHelpers.ApplyRowValues(Stride, ReadingCount, Readings, Buffer, MissingCount)
+                    If MissingCount = 0 Then
                         If IsNumeric(Buffer(Readings(3).VarNo)) Then
                             If IsNumeric(Buffer(Readings(1).VarNo)) Then
                                 If IsNumeric(Buffer(Readings(2).VarNo)) Then

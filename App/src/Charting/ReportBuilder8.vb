@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private RatioLower As Double
     Private Index As Integer
     Private LowerEquivalenceLimit As Double
-    Private Gap As Integer
+    Private MaxVarNo As Integer
     Private Shift As Integer
     Private Repeat As Integer
     Private Alpha As Double
@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private Counts() As Integer
     Private Level As Integer
     Private Depth As Integer
-    Private Cycle As Integer
+    Private MissingCount As Integer
     ''' <summary>
     ''' Step is a Visual Basic keyword, so this field must stay bracketed wherever it is named
     ''' without a Me. qualifier.
@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private [Step] As Integer
     Private Order As Integer
     Private Sequence As Integer
-    Private Phase As Integer
+    Private ReadingCount As Integer
     Private Cursor As Integer
     Private Tags() As PlotData.VariableInfo
     Private Version As Integer

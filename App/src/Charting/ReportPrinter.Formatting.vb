@@ -85,7 +85,7 @@ Partial Module ReportPrinter
             ' just written, and the input position is then put back so later text follows the
             ' heading.
             ReportSettings.EditorHost.textControl1.InputPosition = New TXTextControl.InputPosition(ip - 1)
-            Dim added As Boolean = ReportSettings.EditorHost.textControl1.DocumentTargets.Add(targetField)
+            ReportSettings.EditorHost.textControl1.DocumentTargets.Add(targetField)
 
             ReportSettings.EditorHost.textControl1.InputPosition = New TXTextControl.InputPosition(ip)
 
@@ -96,7 +96,7 @@ Partial Module ReportPrinter
 
             ' The bookmark goes under the last top-level node, so the tree must already hold at
             ' least one root node.
-            Dim ind As Integer = ReportSettings.EditorHost.GetBookmarksTree.Nodes(ReportSettings.EditorHost.GetBookmarksTree.Nodes.Count - 1).Nodes.Add(node)
+            ReportSettings.EditorHost.GetBookmarksTree.Nodes(ReportSettings.EditorHost.GetBookmarksTree.Nodes.Count - 1).Nodes.Add(node)
 
             If ReportSettings.EditorHost.GetBookmarksTree.Nodes(ReportSettings.EditorHost.GetBookmarksTree.Nodes.Count - 1).IsExpanded = True Then
             Else

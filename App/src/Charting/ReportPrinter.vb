@@ -21,7 +21,7 @@ Partial Module ReportPrinter
             End If
         Next
         If g Then
-            Dim k = MsgBox(StringTable2.GetText(508371), MsgBoxStyle.Exclamation, StringTable2.GetText(508607))
+            MsgBox(StringTable2.GetText(508371), MsgBoxStyle.Exclamation, StringTable2.GetText(508607))
             ' Exit Function leaves the Integer result at 0.
             Exit Function
         End If
@@ -269,7 +269,7 @@ Partial Module ReportPrinter
             ProcedureForm.ProcNotRunning = True
             .textControl1.ResumeLayout()
             .textControl1.BringToFront()
-            Dim h = .textControl1.Focus()
+            .textControl1.Focus()
             ' Only a non-append run moves the caret to the top.
             If SelectionCache.AppendMode = 0 Then .textControl1.InputPosition = New InputPosition(0)
             .PageLabel().Text = StringTable2.GetText(389649) & .textControl1.InputPosition.Page & StringTable2.GetText(268544) & .textControl1.Pages

@@ -176,7 +176,7 @@ Partial Module RoseStatistics
         rbar = resultant / total
 
         ' kappa feeds the F-test correction. When it comes back 0, the F test is skipped.
-        MathHelper2.SumProd(CDbl(total), rbar, kappa, kappaHat)
+        MathHelper2.EstimateVonMisesKappa(CDbl(total), rbar, kappa, kappaHat)
 
         sumR = 0
         logSum = 0
@@ -210,7 +210,7 @@ Partial Module RoseStatistics
                             weightedSq += weight * transformed * transformed
                         ElseIf rbar <= 0.7 Then
                             weight = (.validRowsCount - 3) / 0.797449
-                            transformed = MathHelper.Phi(4, (.Rbar - 1.089) / 0.258)
+                            transformed = MathHelper.StabilizingTransform(4, (.Rbar - 1.089) / 0.258)
                             weightSum += weight
                             weightedSum += weight * transformed
                             weightedSq += weight * transformed * transformed
@@ -423,9 +423,9 @@ Partial Module RoseStatistics
         Dim TempDeg As Double
         Dim TempValue As Double, X1 As Double, X2 As Double
         ' Bin width. FreqLow = 36 gives 10-degree bins centred on 5, 15, ... 355.
-        Dim tempIngMax As Double = 360 / FreqLow
+        Dim binWidth As Double = 360 / FreqLow
 
-        TempDeg = tempIngMax / 2
+        TempDeg = binWidth / 2
 
         GroupStart = (Radmax - Radmin) / 360
         DegToRad = 0.017453292519943278
@@ -434,7 +434,7 @@ Partial Module RoseStatistics
             If j = 1 Then
                 For k = 1 To FreqLow
                     With RoseData(j, k)
-                        .Degree = tempIngMax / 2 + (k - 1) * tempIngMax
+                        .Degree = binWidth / 2 + (k - 1) * binWidth
                         .Radian = .Degree * DegToRad
                         degree2theta(.Radian, RoseClockWise, RoseOffset, .Sin, .Cos, .SinOff, .CosOff)
                         ' Maps the bin centre linearly onto Radmin..Radmax. With 0..100, a centre
@@ -589,8 +589,8 @@ Partial Module RoseStatistics
                     .InitialStep = (1 - .Rbar2) / (2 * .Rbar * .Rbar)
                     .MeanCI.SE = Math.Sqrt(Math.Abs(.InitialStep / .validRowsCount))
 
-                    zValue = Math.Abs(MathHelper2.ToAbsoluteValue((1 - RoseInfo.CAlpha) / 2))
-                    chiValue = Math.Abs(MathHelper2.ToAbsoluteValue(RoseInfo.CAlpha)) ^ 2
+                    zValue = Math.Abs(MathHelper2.NormalQuantile((1 - RoseInfo.CAlpha) / 2))
+                    chiValue = Math.Abs(MathHelper2.NormalQuantile(RoseInfo.CAlpha)) ^ 2
 
                     degree2theta(.MeanAngle + .MeanAngle, RoseInfo.ClockWise, RoseInfo.Offset, tempSin, tempCos, tempSinOff, tempCosOff)
                     tempSum = tempCos * .Cos2 + tempSin * .Sin2
@@ -636,7 +636,7 @@ Partial Module RoseStatistics
                     End If
 
                     'Concentration estimates
-                    MathHelper2.SumProd(.validRowsCount, .Rbar, .Kappa, .KappaHat)
+                    MathHelper2.EstimateVonMisesKappa(.validRowsCount, .Rbar, .Kappa, .KappaHat)
                     .KappaCI.Value = .KappaHat
 
                     ' The kappa interval is computed only when KappaHat exceeds 2. Otherwise it is
@@ -678,10 +678,10 @@ Partial Module RoseStatistics
                     .Conc.Value = -1.7E+308
                     .Conc.Prob = -1.7E+308
 
-                    ratio = MathHelper2.CondProb(0, .KappaHat)
+                    ratio = MathHelper2.BesselI(0, .KappaHat)
 
                     If ratio <> 0 Then
-                        ratio = MathHelper2.CondProb(1, .KappaHat) / ratio
+                        ratio = MathHelper2.BesselI(1, .KappaHat) / ratio
                         If ratio <> 0 Then
                             .Conc.Value = .validRowsCount * .KappaHat / ratio * .Sin0 * .Sin0
                             .Conc.Prob = 1 - MathHelper2.Evaluate(.Conc.Value, 1)
@@ -969,15 +969,15 @@ Partial Module RoseStatistics
                     End If
                 Next
 
-                i0 = MathHelper2.CondProb(0, kappa)
+                i0 = MathHelper2.BesselI(0, kappa)
 
                 If i0 <> 0 Then
-                    ' a_p is CondProb(p, kappa) / CondProb(0, kappa) for p = 1..4. Each divisor is
+                    ' a_p is BesselI(p, kappa) / BesselI(0, kappa) for p = 1..4. Each divisor is
                     ' checked for zero before use.
-                    a1 = MathHelper2.CondProb(1, kappa) / i0
-                    a2 = MathHelper2.CondProb(2, kappa) / i0
-                    a3 = MathHelper2.CondProb(3, kappa) / i0
-                    a4 = MathHelper2.CondProb(4, kappa) / i0
+                    a1 = MathHelper2.BesselI(1, kappa) / i0
+                    a2 = MathHelper2.BesselI(2, kappa) / i0
+                    a3 = MathHelper2.BesselI(3, kappa) / i0
+                    a4 = MathHelper2.BesselI(4, kappa) / i0
 
                     covar = (a3 + a1) / 2 - a1 * a2
                     varCos = (a2 + 1) / 2 - a1 * a1

@@ -11,8 +11,8 @@ Partial Module RuleRunner
         '      This subroutine determines if logic conditions exist for a question
         '       to be displayed.
 
-        Dim [cstr] As String
-        Dim [csng] As Double
+        Dim answerText As String
+        Dim answerValue As Double
         Dim crcnt, cc, sts As Integer
 
         ' Start at true so an entry whose first condition is missing or not a begin condition
@@ -31,12 +31,12 @@ Partial Module RuleRunner
                     If copyBack(0) Then
                         Crdat(.VarIndex).Answers(0) = lateArgs(0)
                     End If
-                    [cstr] = CStr(result)
-                    Call FormatHelpers.RemoveText([cstr], StringTable2.GetText(50052))
+                    answerText = CStr(result)
+                    Call FormatHelpers.RemoveText(answerText, StringTable2.GetText(50052))
                 Else
-                    ' Every VarType other than 1 is parsed as a number (or date) into csng. sts is
+                    ' Every VarType other than 1 is parsed as a number (or date) into answerValue. sts is
                     ' not checked here.
-                    Call MathHelper.ReadNumberAndStatus(Crdat(.VarIndex).Answers(0), [csng], sts)
+                    Call MathHelper.ReadNumberAndStatus(Crdat(.VarIndex).Answers(0), answerValue, sts)
                 End If
 
                 'compare value of answer with recorded condition
@@ -47,7 +47,7 @@ Partial Module RuleRunner
                     Case 1      '      =
 
                         If .VarType = 0 Then
-                            If [csng] = .CompareValue Then
+                            If answerValue = .CompareValue Then
                                 cc = 1
                             Else
                                 cc = 0
@@ -55,7 +55,7 @@ Partial Module RuleRunner
                         Else          'var type=1  compare strings
                             ' String comparisons follow the module's Option Compare setting.
                             ' ParseRules stores CompareText in upper case.
-                            If [cstr] = .CompareText Then
+                            If answerText = .CompareText Then
                                 cc = 1
                             Else
                                 cc = 0
@@ -65,13 +65,13 @@ Partial Module RuleRunner
 
                     Case 2
                         If .VarType = 0 Then        'less than
-                            If [csng] < .CompareValue Then
+                            If answerValue < .CompareValue Then
                                 cc = 1
                             Else
                                 cc = 0
                             End If
                         Else          'var type=1  compare strings
-                            If [cstr] < .CompareText Then
+                            If answerText < .CompareText Then
                                 cc = 1
                             Else
                                 cc = 0
@@ -83,13 +83,13 @@ Partial Module RuleRunner
 
 
                         If .VarType = 0 Then        'greater than
-                            If [csng] > .CompareValue Then
+                            If answerValue > .CompareValue Then
                                 cc = 1
                             Else
                                 cc = 0
                             End If
                         Else          'var type=1  compare strings
-                            If [cstr] > .CompareText Then
+                            If answerText > .CompareText Then
                                 cc = 1
                             Else
                                 cc = 0
@@ -99,13 +99,13 @@ Partial Module RuleRunner
 
                     Case 4
                         If .VarType = 0 Then        'less than or equal
-                            If [csng] <= .CompareValue Then
+                            If answerValue <= .CompareValue Then
                                 cc = 1
                             Else
                                 cc = 0
                             End If
                         Else          'var type=1  compare strings
-                            If [cstr] <= .CompareText Then
+                            If answerText <= .CompareText Then
                                 cc = 1
                             Else
                                 cc = 0
@@ -115,13 +115,13 @@ Partial Module RuleRunner
 
                     Case 5
                         If .VarType = 0 Then        'greater than or equal
-                            If [csng] >= .CompareValue Then
+                            If answerValue >= .CompareValue Then
                                 cc = 1
                             Else
                                 cc = 0
                             End If
                         Else          'var type=1  compare strings
-                            If [cstr] >= .CompareText Then
+                            If answerText >= .CompareText Then
                                 cc = 1
                             Else
                                 cc = 0
@@ -131,13 +131,13 @@ Partial Module RuleRunner
 
                     Case Else
                         If .VarType = 0 Then        'not equal to
-                            If [csng] <> .CompareValue Then
+                            If answerValue <> .CompareValue Then
                                 cc = 1
                             Else
                                 cc = 0
                             End If
                         Else          'var type=1  compare strings
-                            If [cstr] <> .CompareText Then
+                            If answerText <> .CompareText Then
                                 cc = 1
                             Else
                                 cc = 0
@@ -178,7 +178,6 @@ Partial Module RuleRunner
         Dim words() As String
         Dim wrd As String
         Dim condcnt As Integer
-        Dim llist As New DataFile
         Dim vpos, wrdpos, sts As Integer
         Dim istr, prt1 As String
         Dim andor, ct, wrdcnt As Integer
@@ -500,64 +499,64 @@ Partial Module RuleRunner
     End Sub
 
     ''' <summary>
-    ''' Brings the tab holding variable gqnum to the front, then focuses that variable's control.
+    ''' Brings the tab holding variables(variableIndex) to the front, then focuses its control.
     ''' TabNumber is zero-based and the tab buttons are one-based. For example, TabNumber 2 uses
     ''' TabButton1(3) and counts as already shown when ActiveTabIndex is 3.
     ''' </summary>
-    Public Sub FocusControl(ByRef gqnum As Integer, ByRef Gar() As PlotData.VariableInfo, ByRef gprtim As BRAVATRO.PanelFrm)
+    Public Sub FocusControl(ByRef variableIndex As Integer, ByRef variables() As PlotData.VariableInfo, ByRef panel As BRAVATRO.PanelFrm)
 
-        With gprtim
+        With panel
 
-            If Gar(gqnum).TabNumber <> .ActiveTabIndex - 1 Then
+            If variables(variableIndex).TabNumber <> .ActiveTabIndex - 1 Then
                 ' The tab is switched through the same mouse-down handler a user's left click
                 ' would run, and before Focus, because Windows Forms does not focus a control that
                 ' is not visible.
-                Call .TabButton_MouseDown(.TabButton1(Gar(gqnum).TabNumber + 1), New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))
+                Call .TabButton_MouseDown(.TabButton1(variables(variableIndex).TabNumber + 1), New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))
             End If
 
             ' The ItemType picks which control array holds the variable. Types 6, 27, 17 and 22,
             ' and any type not listed, get no focus.
-            Select Case Gar(gqnum).ItemType
+            Select Case variables(variableIndex).ItemType
                 Case 0, 30, 99
-                    .Textbox1(gqnum).Focus()
+                    .Textbox1(variableIndex).Focus()
                 Case 102
-                    .CheckedListbox1(gqnum).Focus()
+                    .CheckedListbox1(variableIndex).Focus()
                 Case 1, 42, 100
-                    .Combobox1(gqnum).Focus()
+                    .Combobox1(variableIndex).Focus()
                 Case 2, 29
-                    .Checkbox1(gqnum).Focus()
+                    .Checkbox1(variableIndex).Focus()
                 Case 25
-                    .RadioButton1(gqnum).Focus()
+                    .RadioButton1(variableIndex).Focus()
                 Case 3, 32, 33
-                    .Textbox1(gqnum).Focus()
+                    .Textbox1(variableIndex).Focus()
                 Case 101
-                    .Spreadsheet(gqnum).Focus()
+                    .Spreadsheet(variableIndex).Focus()
 
                 Case 4, 43, 44, 45
-                    .Combobox1(gqnum).Focus()
+                    .Combobox1(variableIndex).Focus()
                 Case 5, 13, 31
-                    .Textbox1(gqnum).Focus()
+                    .Textbox1(variableIndex).Focus()
                 Case 6, 27
                 Case 7
-                    .Textbox1(gqnum).Focus()
+                    .Textbox1(variableIndex).Focus()
                 Case 8, 9, 10, 11, 12
-                    .Textbox1(gqnum).Focus()
+                    .Textbox1(variableIndex).Focus()
                 Case 14, 21
-                    .Checkbox1(gqnum).Focus()
+                    .Checkbox1(variableIndex).Focus()
                 Case 15
-                    .Picturebox1(gqnum).Focus()
+                    .Picturebox1(variableIndex).Focus()
                 Case 16
-                    .Picturebox1(gqnum).Focus()
+                    .Picturebox1(variableIndex).Focus()
                 Case 17
                 Case 18
-                    .Picturebox1(gqnum).Focus()
+                    .Picturebox1(variableIndex).Focus()
                 Case 19
-                    .Picturebox1(gqnum).Focus()
+                    .Picturebox1(variableIndex).Focus()
                 Case 20
-                    .Picturebox1(gqnum).Focus()
+                    .Picturebox1(variableIndex).Focus()
                 Case 22
                 Case 23
-                    .Picturebox1(gqnum).Focus()
+                    .Picturebox1(variableIndex).Focus()
             End Select
 
         End With

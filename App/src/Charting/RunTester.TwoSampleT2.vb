@@ -30,13 +30,13 @@ Partial Module RunTester
     End Function
 
     ''' <summary>The overall two-sample T², its degrees of freedom and upper-tail probability.</summary>
-    Public Sub ComputeCovariance(ByRef order As Integer, ByRef groups() As StatTypes.T2GroupType, ByRef results As StatTypes.ItemRecord)
+    Public Sub ComputeTwoSampleT2(ByRef order As Integer, ByRef groups() As StatTypes.T2GroupType, ByRef results As StatTypes.ItemRecord)
         Dim g As StatTypes.T2GroupType = DifferenceGroup(order, groups)
         HotellingT2Analysis.ComputeGroupT2(order, g, results)
     End Sub
 
     ''' <summary>The T² of the neighbouring differences of the mean-difference vector.</summary>
-    Public Sub ComputeInverse(ByRef order As Integer, ByRef groups() As StatTypes.T2GroupType, ByRef results As StatTypes.ItemRecord)
+    Public Sub ComputeNeighbourDifferenceT2(ByRef order As Integer, ByRef groups() As StatTypes.T2GroupType, ByRef results As StatTypes.ItemRecord)
         Dim g As StatTypes.T2GroupType = DifferenceGroup(order, groups)
         HotellingT2Analysis.ComputeDifferenceT2(order, g, results)
     End Sub
@@ -56,7 +56,7 @@ Partial Module RunTester
     ''' group labels of the entries are shuffled and the T² recomputed; the observed data count as
     ''' one draw. Results.PermPValues(0) is the share of draws with a T² at least the observed one.
     ''' </summary>
-    Public Sub ReportResults(ByRef context As StatTypes.AnalysisContext, ByRef entries() As StatTypes.GroupEntry, ByRef panel As BRAVATRO.PanelFrm)
+    Public Sub ComputePermutationProbability(ByRef context As StatTypes.AnalysisContext, ByRef entries() As StatTypes.GroupEntry, ByRef panel As BRAVATRO.PanelFrm)
         Dim i, j, k, draw, tmp As Integer
         Dim labels() As Integer
         Dim groups() As StatTypes.T2GroupType
@@ -110,7 +110,7 @@ Partial Module RunTester
                 Next j
             Next i
             drawn = New StatTypes.ItemRecord
-            ComputeCovariance(context.VarCount, groups, drawn)
+            ComputeTwoSampleT2(context.VarCount, groups, drawn)
             If drawn.T2Value <> -1.7E+308 Then
                 context.Results.PermTotals(0) += 1.0
                 If context.Results.T2Value <= drawn.T2Value Then context.Results.PermPValues(0) += 1.0
