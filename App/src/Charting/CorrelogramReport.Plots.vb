@@ -96,8 +96,8 @@ Partial Friend NotInheritable Class CorrelogramReport
 
             If StartIndex > 0 Then
                 If StandardError > 0 Then
-                    ' Worked example: Estimate 0.36 and StandardError 1 give ArZRatio 0.36, square root 0.6, so
-                    ' ArPValue is 2 * (1 - 0.6) = 0.8.
+                    ' Worked example: Estimate 0.36 and StandardError 1 give ArZRatio 0.36, normal CDF 0.641, so
+                    ' ArPValue is 2 * (1 - 0.641) = 0.719.
                     ArZRatio = Estimate / StandardError
                     ArPValue = 2 * (1 - MathHelper2.StandardNormalCdf(Abs(ArZRatio)))
                 Else
