@@ -103,11 +103,9 @@ Partial Public NotInheritable Class GridForm
             VarInfoSheetVertical.AddRows(FirstIndex, NumCols)
 
         Catch eOutOfMemory As System.OutOfMemoryException
-            Dim Ret As DialogResult
-            Ret = MessageBox.Show(StringTable2.GetText(268580))
+            MessageBox.Show(StringTable2.GetText(268580))
         Catch eException As System.Exception
-            Dim Ret As DialogResult
-            Ret = MessageBox.Show(eException.Message)
+            MessageBox.Show(eException.Message)
         End Try
 
 
@@ -166,11 +164,9 @@ Partial Public NotInheritable Class GridForm
             DataSheet.AddRows(FirstRow, NumRows)
 
         Catch eOutOfMemory As System.OutOfMemoryException
-            Dim Ret As DialogResult
-            Ret = MessageBox.Show(StringTable2.GetText(268753))
+            MessageBox.Show(StringTable2.GetText(268753))
         Catch eException As System.Exception
-            Dim Ret As DialogResult
-            Ret = MessageBox.Show(eException.Message)
+            MessageBox.Show(eException.Message)
         End Try
 
         ReportSettings.CurrNRow = ReportSettings.CurrNRow + NumRows

@@ -74,7 +74,6 @@ Partial Public NotInheritable Class GridForm
     Friend Function SaveFileAs(ByVal Section As ImportSettings.DataSection) As Short
 
         Dim FileName As String
-        Dim Response As DialogResult
 
         Try
 
@@ -174,7 +173,7 @@ Partial Public NotInheritable Class GridForm
                     Case ImportSettings.DataSection.Subset, ImportSettings.DataSection.SubsetExport
 
                         ExportHelpers.ShowStatus(StringTable2.GetText(270736), False, False)
-                        Response = MessageBox.Show(StringTable2.GetText(270791) & FormatHelpers.FileName2(_previousFileInfo.Name(0), False) & StringTable2.GetText(172067), StringTable2.GetText(270856), MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        MessageBox.Show(StringTable2.GetText(270791) & FormatHelpers.FileName2(_previousFileInfo.Name(0), False) & StringTable2.GetText(172067), StringTable2.GetText(270856), MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                     Case ImportSettings.DataSection.Menu
 
@@ -198,9 +197,9 @@ Partial Public NotInheritable Class GridForm
 
             Select Case Section
                 Case ImportSettings.DataSection.Standard, ImportSettings.DataSection.Menu
-                    Response = MessageBox.Show(StringTable2.GetText(270891), StringTable2.GetText(271023), MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                    MessageBox.Show(StringTable2.GetText(270891), StringTable2.GetText(271023), MessageBoxButtons.OK, MessageBoxIcon.Stop)
                 Case ImportSettings.DataSection.Subset, ImportSettings.DataSection.SubsetExport
-                    Response = MessageBox.Show(StringTable2.GetText(271062), StringTable2.GetText(271204), MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                    MessageBox.Show(StringTable2.GetText(271062), StringTable2.GetText(271204), MessageBoxButtons.OK, MessageBoxIcon.Stop)
             End Select
 
         End Try

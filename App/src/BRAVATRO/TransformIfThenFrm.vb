@@ -175,8 +175,7 @@ Public NotInheritable Class TransformIfThenFrm
 
             If UCase(Temp_ResultVarName) = UCase(Selected_Variable_Transformed) Then
                 Btn_OK.Enabled = False
-                Dim MsgRes As MsgBoxResult
-                MsgRes = MsgBox("Recode variable is the same as the result variable, " & vbCrLf & _
+                MsgBox("Recode variable is the same as the result variable, " & vbCrLf & _
                 "   double click the result variable text box to give a different name.", MsgBoxStyle.OkOnly, "Warning Message")
             Else
                 Btn_OK.Enabled = True
@@ -431,8 +430,7 @@ Public NotInheritable Class TransformIfThenFrm
             ' The warning is skipped when focus is moving to Cancel or Clear, so the user can
             ' still leave.
             If Not (Btn_Cancel.Focused) And Not (Btn_Clear.Focused) Then
-                Dim result As MsgBoxResult
-                result = MsgBox("Recode variable is the same as the result variable, " & _
+                MsgBox("Recode variable is the same as the result variable, " & _
                                     vbCrLf & _
                            "   double click the result variable text box to give a different name.", _
                              MsgBoxStyle.OkOnly, "Warning Message")

@@ -45,7 +45,7 @@ Partial Public NotInheritable Class ValueLabelFrm
                     Loop
                 End If
             Catch exn As Exception
-                Dim MyResponse As MsgBoxResult = MsgBox(StringTable2.GetText(175695) & FormatHelpers.AddQuotes(fName, False) & StringTable2.GetText(172067), MsgBoxStyle.OkOnly)
+                MsgBox(StringTable2.GetText(175695) & FormatHelpers.AddQuotes(fName, False) & StringTable2.GetText(172067), MsgBoxStyle.OkOnly)
             End Try
             ' Close runs whether or not the read failed or the dialog was cancelled.
             LabelFile.Close()
@@ -214,7 +214,7 @@ Partial Public NotInheritable Class ValueLabelFrm
                             Exit Do
                         End If
 
-                        MyResponse = MessageBox.Show(StringTable2.GetText(319379), StringTable2.GetText(319537), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show(StringTable2.GetText(319379), StringTable2.GetText(319537), MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Proceed = False
                     Else
                         Exit Do
@@ -282,7 +282,7 @@ Partial Public NotInheritable Class ValueLabelFrm
                 ApplyValueLabelInput(fName)
             End If
         Catch exn As Exception
-            Dim MyResponse As MsgBoxResult = MsgBox(StringTable2.GetText(175695) & FormatHelpers.AddQuotes(fName, False) & StringTable2.GetText(172067), MsgBoxStyle.OkOnly)
+            MsgBox(StringTable2.GetText(175695) & FormatHelpers.AddQuotes(fName, False) & StringTable2.GetText(172067), MsgBoxStyle.OkOnly)
         End Try
 
     End Sub

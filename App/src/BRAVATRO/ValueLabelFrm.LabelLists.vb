@@ -37,7 +37,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         Catch e As Exception
             ' Any failure while creating, looking up or starting a process ends here, so no
             ' exception leaves the click handler.
-            Dim Result As MsgBoxResult = MsgBox("Unable to put selected file on queue for printing", MsgBoxStyle.OkOnly)
+            MsgBox("Unable to put selected file on queue for printing", MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
