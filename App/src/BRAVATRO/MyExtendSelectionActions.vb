@@ -15,7 +15,7 @@ Public NotInheritable Class MyExtendSelectionDown : Inherits FarPoint.Win.Spread
 		' sender has to be a SpreadView; for anything else spread stays Nothing.
 		If TypeOf sender Is SpreadView Then spread = DirectCast(sender, SpreadView)
 		Dim view As SheetView = spread.GetSheetView()
-		Dim row As Integer, index As Integer, newAdjustRow As Integer, newAdjustColumn As Integer
+		Dim row As Integer, index As Integer, bottomRow As Integer, topRow As Integer
 		With view
 			' Only the last selection in the list is extended.
 			index = .SelectionCount - 1
@@ -37,12 +37,11 @@ Public NotInheritable Class MyExtendSelectionDown : Inherits FarPoint.Win.Spread
                 .Models.Selection.ExtendSelection(row, range.Column + range.ColumnCount - 1)
             End If
 
-            ' newAdjustRow holds the bottom visible row and newAdjustColumn the top one.
-            newAdjustRow = spread.GetViewportBottomRow(spread.GetActiveRowViewportIndex())
-            newAdjustColumn = spread.GetViewportTopRow(spread.GetActiveRowViewportIndex())
+            bottomRow = spread.GetViewportBottomRow(spread.GetActiveRowViewportIndex())
+            topRow = spread.GetViewportTopRow(spread.GetActiveRowViewportIndex())
 
             ' Scrolls only when the new edge row is off screen, and brings it to the bottom.
-            If (row < newAdjustColumn) Or (row > newAdjustRow) Then
+            If (row < topRow) Or (row > bottomRow) Then
                 If Not .ActiveRowIndex = 0 Then
                     spread.ShowRow(spread.GetActiveRowViewportIndex, row, VerticalPosition.Bottom)
                 Else
@@ -63,7 +62,7 @@ Public NotInheritable Class MyExtendSelectionUp : Inherits FarPoint.Win.Spread.A
 
 		If TypeOf sender Is SpreadView Then spread = DirectCast(sender, SpreadView)
 		Dim view As SheetView = spread.GetSheetView()
-		Dim row As Integer, index As Integer, newAdjustRow As Integer, newAdjustColumn As Integer
+		Dim row As Integer, index As Integer, bottomRow As Integer, topRow As Integer
 		With view
 			index = .SelectionCount - 1
             Dim range As CellRange = SpreadHelpers.GetSelectionRange(view, index)
@@ -80,10 +79,10 @@ Public NotInheritable Class MyExtendSelectionUp : Inherits FarPoint.Win.Spread.A
                 .Models.Selection.ExtendSelection(row, range.Column + range.ColumnCount - 1)
             End If
 
-            newAdjustRow = spread.GetViewportBottomRow(spread.GetActiveRowViewportIndex())
-            newAdjustColumn = spread.GetViewportTopRow(spread.GetActiveRowViewportIndex())
+            bottomRow = spread.GetViewportBottomRow(spread.GetActiveRowViewportIndex())
+            topRow = spread.GetViewportTopRow(spread.GetActiveRowViewportIndex())
 
-            If row < newAdjustColumn Or row > newAdjustRow Then
+            If row < topRow Or row > bottomRow Then
                 ' With the active cell in the last row, reaching row 0 does not scroll.
                 If Not .ActiveRowIndex = .RowCount - 1 Then
                     spread.ShowRow(spread.GetActiveRowViewportIndex, row, VerticalPosition.Top)
@@ -102,7 +101,7 @@ Public NotInheritable Class MyExtendSelectionLeft : Inherits FarPoint.Win.Spread
 
 		If TypeOf sender Is SpreadView Then spread = DirectCast(sender, SpreadView)
 		Dim view As SheetView = spread.GetSheetView()
-		Dim column As Integer, index As Integer, newAdjustRow As Integer, newAdjustColumn As Integer
+		Dim column As Integer, index As Integer, leftColumn As Integer, rightColumn As Integer
 		With view
 			index = .SelectionCount - 1
             Dim range As CellRange = SpreadHelpers.GetSelectionRange(view, index)
@@ -120,11 +119,10 @@ Public NotInheritable Class MyExtendSelectionLeft : Inherits FarPoint.Win.Spread
                 .Models.Selection.ExtendSelection(range.Row + range.RowCount - 1, column)
             End If
 
-            ' Here newAdjustRow holds the left visible column and newAdjustColumn the right one.
-            newAdjustRow = spread.GetViewportLeftColumn(spread.GetActiveColumnViewportIndex())
-            newAdjustColumn = spread.GetViewportRightColumn(spread.GetActiveColumnViewportIndex())
+            leftColumn = spread.GetViewportLeftColumn(spread.GetActiveColumnViewportIndex())
+            rightColumn = spread.GetViewportRightColumn(spread.GetActiveColumnViewportIndex())
 
-            If column < newAdjustRow Or column > newAdjustColumn Then
+            If column < leftColumn Or column > rightColumn Then
                 If Not .ActiveColumnIndex = .ColumnCount - 1 Then
                     spread.ShowColumn(spread.GetActiveColumnViewportIndex(), column, HorizontalPosition.Left)
                 Else
@@ -142,7 +140,7 @@ Public NotInheritable Class MyExtendSelectionRight : Inherits FarPoint.Win.Sprea
 
 		If TypeOf sender Is SpreadView Then spread = DirectCast(sender, SpreadView)
 		Dim view As SheetView = spread.GetSheetView()
-		Dim column As Integer, index As Integer, newAdjustRow As Integer, newAdjustColumn As Integer
+		Dim column As Integer, index As Integer, leftColumn As Integer, rightColumn As Integer
 		With view
 			index = .SelectionCount - 1
             Dim range As CellRange = SpreadHelpers.GetSelectionRange(view, index)
@@ -159,10 +157,10 @@ Public NotInheritable Class MyExtendSelectionRight : Inherits FarPoint.Win.Sprea
                 .Models.Selection.ExtendSelection(range.Row + range.RowCount - 1, column)
             End If
 
-            newAdjustRow = spread.GetViewportLeftColumn(spread.GetActiveColumnViewportIndex())
-            newAdjustColumn = spread.GetViewportRightColumn(spread.GetActiveColumnViewportIndex())
+            leftColumn = spread.GetViewportLeftColumn(spread.GetActiveColumnViewportIndex())
+            rightColumn = spread.GetViewportRightColumn(spread.GetActiveColumnViewportIndex())
 
-            If column < newAdjustRow Or column > newAdjustColumn Then
+            If column < leftColumn Or column > rightColumn Then
                 ' With the active cell in column 0, reaching the last column does not scroll.
                 If Not .ActiveColumnIndex = 0 Then
                     spread.ShowColumn(spread.GetActiveColumnViewportIndex(), column, HorizontalPosition.Right)
