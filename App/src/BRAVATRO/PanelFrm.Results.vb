@@ -24,20 +24,20 @@ Namespace BRAVATRO
                     Dim prop1, prop2, propDiff, propRatio, oddsRatio As Double
                     Dim prop1Text, prop2Text, propDiffText, propRatioText, oddsRatioText As String
                     Dim Hold As Integer
-                    Dim gl12 As Integer = 12
+                    Dim Decimals As Integer = 12
 
                     ' With Option Strict Off, i is compared to 0 and 1 by late binding. Any other
                     ' value leaves every label unchanged.
                     Dim i As Object = Records(108).Values(0)
                     If i = 0 Then
 
-                        Label1(109).Text = AppHelpers.FillZeros(Records(83).Values(0), gl12)
-                        Label1(111).Text = AppHelpers.FillZeros(Records(48).Values(0), gl12)
-                        Label1(118).Text = AppHelpers.FillZeros(Records(59).Values(0), gl12)
-                        Label1(124).Text = AppHelpers.FillZeros(Records(82).Values(0), gl12)
+                        Label1(109).Text = AppHelpers.FillZeros(Records(83).Values(0), Decimals)
+                        Label1(111).Text = AppHelpers.FillZeros(Records(48).Values(0), Decimals)
+                        Label1(118).Text = AppHelpers.FillZeros(Records(59).Values(0), Decimals)
+                        Label1(124).Text = AppHelpers.FillZeros(Records(82).Values(0), Decimals)
 
-                        Label1(113).Text = AppHelpers.FillZeros(Records(85).Values(0), gl12)
-                        Label1(132).Text = AppHelpers.FillZeros(Records(86).Values(0), gl12)
+                        Label1(113).Text = AppHelpers.FillZeros(Records(85).Values(0), Decimals)
+                        Label1(132).Text = AppHelpers.FillZeros(Records(86).Values(0), Decimals)
 
                         Hold = 0
 
@@ -184,13 +184,13 @@ Namespace BRAVATRO
 
                     ElseIf i = 1 Then
 
-                        Label1(14).Text = AppHelpers.FillZeros(Records(64).Values(0), gl12)
-                        Label1(16).Text = AppHelpers.FillZeros(Records(65).Values(0), gl12)
-                        Label1(10).Text = AppHelpers.FillZeros(Records(68).Values(0), gl12)
-                        Label1(11).Text = AppHelpers.FillZeros(Records(69).Values(0), gl12)
+                        Label1(14).Text = AppHelpers.FillZeros(Records(64).Values(0), Decimals)
+                        Label1(16).Text = AppHelpers.FillZeros(Records(65).Values(0), Decimals)
+                        Label1(10).Text = AppHelpers.FillZeros(Records(68).Values(0), Decimals)
+                        Label1(11).Text = AppHelpers.FillZeros(Records(69).Values(0), Decimals)
 
-                        Label1(8).Text = AppHelpers.FillZeros(Records(66).Values(0), gl12)
-                        Label1(9).Text = AppHelpers.FillZeros(Records(67).Values(0), gl12)
+                        Label1(8).Text = AppHelpers.FillZeros(Records(66).Values(0), Decimals)
+                        Label1(9).Text = AppHelpers.FillZeros(Records(67).Values(0), Decimals)
                         Hold = 0
 
                         ' In this layout each group is entered as events plus non-events. Totals
