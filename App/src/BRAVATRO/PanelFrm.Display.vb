@@ -11,55 +11,55 @@ Partial Public NotInheritable Class PanelFrm
         ' Does nothing until IsInitialized is set.
         If Not IsInitialized Then Return
 
-        Dim pv378 As ResultTypes.ReportOptions
+        Dim tableOptions As ResultTypes.ReportOptions
 
-        TableLayout.ResolveTableContents(CType(ProcIdNum, Enums.ParamKind), Records, pv378)
+        TableLayout.ResolveTableContents(CType(ProcIdNum, Enums.ParamKind), Records, tableOptions)
 
         ' Colour key used throughout: purple for data, green for stats, blue for the first group,
         ' dark orange for the second group, black for unused.
-        Dim pv64 As System.Drawing.Color
-        Dim pv65 As System.Drawing.Color
-        pv64 = Color.Purple
-        Dim pv30 As System.Drawing.Color
-        Dim pv63 As System.Drawing.Color
-        pv30 = Color.Green
-        pv65 = Color.Blue
-        pv63 = Color.DarkOrange
+        Dim dataColor As System.Drawing.Color
+        Dim group1Color As System.Drawing.Color
+        dataColor = Color.Purple
+        Dim statsColor As System.Drawing.Color
+        Dim group2Color As System.Drawing.Color
+        statsColor = Color.Green
+        group1Color = Color.Blue
+        group2Color = Color.DarkOrange
 
-        Label1(75).ForeColor = pv64
-        Label1(129).ForeColor = pv30
+        Label1(75).ForeColor = dataColor
+        Label1(129).ForeColor = statsColor
         ' Each checkbox takes its group colour only when that area is placed; NotUsed leaves it
         ' black.
-        Checkbox1(2).ForeColor = If(pv378.ValueLocation <> Enums._ItemLoc.NotUsed, pv65, Color.Black)
-        Checkbox1(7).ForeColor = If(pv378.NoteLocation <> Enums._ItemLoc.NotUsed, pv63, Color.Black)
+        Checkbox1(2).ForeColor = If(tableOptions.ValueLocation <> Enums._ItemLoc.NotUsed, group1Color, Color.Black)
+        Checkbox1(7).ForeColor = If(tableOptions.NoteLocation <> Enums._ItemLoc.NotUsed, group2Color, Color.Black)
 
-        Dim pv379 As System.Drawing.Color
-        Dim pv380() As String
-        Dim pv380TR As String
-        Dim pvDataRow() As String
-        Dim pv36 As String
-        Dim pv383() As String
-        Dim pv382 As String
-        Dim pv386() As String
-        Dim pv385 As String
-        Dim pv3TRTitlesNC() As String
-        Dim pv38 As String
-        Dim pvUL As String
-        Dim pv388TR As System.Drawing.Color
-        Dim pv389TR() As String
-        Dim pv390TR As String
-        Dim pvStatsCol() As String
-        Dim pv39 As String
-        Dim pv63TR As System.Drawing.Color
-        Dim pvDSL() As String
-        Dim pvDSC As String
-        Dim pv388SC As System.Drawing.Color
-        Dim pv3TR() As String
-        Dim pvLabelName As String
+        Dim labelColor As System.Drawing.Color
+        Dim labelItems() As String
+        Dim labelCaption As String
+        Dim dataItems() As String
+        Dim dataCaption As String
+        Dim group1Items() As String
+        Dim group1Caption As String
+        Dim group2Items() As String
+        Dim group2Caption As String
+        Dim emptyItems() As String
+        Dim unusedCaption As String
+        Dim emptyCaption As String
+        Dim titleColor As System.Drawing.Color
+        Dim titleItems() As String
+        Dim titleCaption As String
+        Dim statsItems() As String
+        Dim statsCaption As String
+        Dim valueColor As System.Drawing.Color
+        Dim valueItems() As String
+        Dim valueCaption As String
+        Dim noteColor As System.Drawing.Color
+        Dim noteItems() As String
+        Dim noteCaption As String
 
         ' Alignment 0 shows the full grid. Any other value hides it and shows header text only, so
         ' both branches must switch the same labels.
-        If pv378.Alignment = 0 Then
+        If tableOptions.Alignment = 0 Then
             Label1(117).Visible = True
             For X = 150 To 154
                 Label1(X).Visible = True
@@ -68,189 +68,189 @@ Partial Public NotInheritable Class PanelFrm
                 Label1(X).Visible = True
             Next
 
-            pv39 = StringTable2.GetText(402948)
-            If pv378.Indent = 1 Then
-                pvStatsCol = {StringTable2.GetText(402967), "", "", "", "", "", ""}
+            statsCaption = StringTable2.GetText(402948)
+            If tableOptions.Indent = 1 Then
+                statsItems = {StringTable2.GetText(402967), "", "", "", "", "", ""}
             Else
-                ReDim pvStatsCol(6)
+                ReDim statsItems(6)
                 ' Min caps the count at the seven slots. Indent = 3 gives three numbered entries
                 ' and leaves four as Nothing; a count below 1 leaves all seven as Nothing.
-                For X = 1 To MathHelper.Min(pv378.Indent, 7)
-                    pvStatsCol(X - 1) = StringTable2.GetText(402990) & X
+                For X = 1 To MathHelper.Min(tableOptions.Indent, 7)
+                    statsItems(X - 1) = StringTable2.GetText(402990) & X
                 Next
             End If
 
-            pv36 = StringTable2.GetText(403011)
+            dataCaption = StringTable2.GetText(403011)
 
-            If pv378.RowSpacing = 1 Then
-                pvDataRow = {StringTable2.GetText(403028), "", "", "", "", "", ""}
+            If tableOptions.RowSpacing = 1 Then
+                dataItems = {StringTable2.GetText(403028), "", "", "", "", "", ""}
             Else
-                ReDim pvDataRow(6)
+                ReDim dataItems(6)
                 ' Same sizing as the stats list, driven by RowSpacing.
-                For X = 1 To MathHelper.Min(pv378.RowSpacing, 7)
-                    pvDataRow(X - 1) = StringTable2.GetText(403059) & X
+                For X = 1 To MathHelper.Min(tableOptions.RowSpacing, 7)
+                    dataItems(X - 1) = StringTable2.GetText(403059) & X
                 Next
             End If
 
-            pv382 = StringTable2.GetText(403078)
+            group1Caption = StringTable2.GetText(403078)
 
-            pv383 = {StringTable2.GetText(118774), StringTable2.GetText(118789), StringTable2.GetText(118804), StringTable2.GetText(118819),
+            group1Items = {StringTable2.GetText(118774), StringTable2.GetText(118789), StringTable2.GetText(118804), StringTable2.GetText(118819),
                      StringTable2.GetText(403111), StringTable2.GetText(403126), StringTable2.GetText(403141)}
 
-            pv385 = StringTable2.GetText(403156)
+            group2Caption = StringTable2.GetText(403156)
 
-            pv386 = {StringTable2.GetText(403189), StringTable2.GetText(403204), StringTable2.GetText(403219), StringTable2.GetText(403234),
+            group2Items = {StringTable2.GetText(403189), StringTable2.GetText(403204), StringTable2.GetText(403219), StringTable2.GetText(403234),
                      StringTable2.GetText(403249), StringTable2.GetText(403264), StringTable2.GetText(403279)}
 
-            pv38 = StringTable2.GetText(403294)
+            unusedCaption = StringTable2.GetText(403294)
 
-            pvUL = ""
+            emptyCaption = ""
 
-            pv3TRTitlesNC = {"", "", "", "", "", "", ""}
+            emptyItems = {"", "", "", "", "", "", ""}
 
             ' Title, label and value contents each pick a caption, a seven-entry item list and a
             ' colour from the same key.
-            Select Case pv378.TitleContents
+            Select Case tableOptions.TitleContents
                 Case Enums._TableContents.Data
-                    pv390TR = pv36
-                    pv389TR = pvDataRow
-                    pv388TR = pv64
+                    titleCaption = dataCaption
+                    titleItems = dataItems
+                    titleColor = dataColor
                 Case Enums._TableContents.Stats
-                    pv390TR = pv39
-                    pv389TR = pvStatsCol
-                    pv388TR = pv30
+                    titleCaption = statsCaption
+                    titleItems = statsItems
+                    titleColor = statsColor
                 Case Enums._TableContents.Group1
-                    pv390TR = pv382
-                    pv389TR = pv383
-                    pv388TR = pv65
+                    titleCaption = group1Caption
+                    titleItems = group1Items
+                    titleColor = group1Color
                 Case Enums._TableContents.Group2
-                    pv390TR = pv385
-                    pv389TR = pv386
-                    pv388TR = pv63
+                    titleCaption = group2Caption
+                    titleItems = group2Items
+                    titleColor = group2Color
                 Case Enums._TableContents.NotSet
-                    pv390TR = pvUL
-                    pv389TR = pv3TRTitlesNC
-                    pv388TR = Color.Black
+                    titleCaption = emptyCaption
+                    titleItems = emptyItems
+                    titleColor = Color.Black
             End Select
-            Select Case pv378.LabelContents
+            Select Case tableOptions.LabelContents
                 Case Enums._TableContents.Data
-                    pv380TR = pv36
-                    pv380 = pvDataRow
-                    pv379 = pv64
+                    labelCaption = dataCaption
+                    labelItems = dataItems
+                    labelColor = dataColor
                 Case Enums._TableContents.Stats
-                    pv380TR = pv39
-                    pv380 = pvStatsCol
-                    pv379 = pv30
+                    labelCaption = statsCaption
+                    labelItems = statsItems
+                    labelColor = statsColor
                 Case Enums._TableContents.Group1
-                    pv380TR = pv382
-                    pv380 = pv383
-                    pv379 = pv65
+                    labelCaption = group1Caption
+                    labelItems = group1Items
+                    labelColor = group1Color
                 Case Enums._TableContents.Group2
-                    pv380TR = pv385
-                    pv380 = pv386
-                    pv379 = pv63
+                    labelCaption = group2Caption
+                    labelItems = group2Items
+                    labelColor = group2Color
                 Case Enums._TableContents.NotSet
-                    pv380TR = pvUL
-                    pv380 = pv3TRTitlesNC
-                    pv379 = Color.Black
+                    labelCaption = emptyCaption
+                    labelItems = emptyItems
+                    labelColor = Color.Black
             End Select
-            Select Case pv378.ValueContents
+            Select Case tableOptions.ValueContents
                 Case Enums._TableContents.Data
-                    pvDSC = StringTable2.GetText(403011)
-                    pvDSL = pvDataRow
-                    pv63TR = pv64
+                    valueCaption = StringTable2.GetText(403011)
+                    valueItems = dataItems
+                    valueColor = dataColor
                 Case Enums._TableContents.Stats
-                    pvDSC = pv39
-                    pvDSL = pvStatsCol
-                    pv63TR = pv30
+                    valueCaption = statsCaption
+                    valueItems = statsItems
+                    valueColor = statsColor
                 Case Enums._TableContents.Group1
-                    pvDSC = StringTable2.GetText(403321)
-                    pvDSL = pv383
-                    pv63TR = pv65
+                    valueCaption = StringTable2.GetText(403321)
+                    valueItems = group1Items
+                    valueColor = group1Color
                 Case Enums._TableContents.Group2
-                    pvDSC = StringTable2.GetText(403344)
-                    pvDSL = pv386
-                    pv63TR = pv63
+                    valueCaption = StringTable2.GetText(403344)
+                    valueItems = group2Items
+                    valueColor = group2Color
                 Case Enums._TableContents.NotSet
-                    pvDSC = pvUL
-                    pvDSL = pv3TRTitlesNC
-                    pv63TR = Color.Black
+                    valueCaption = emptyCaption
+                    valueItems = emptyItems
+                    valueColor = Color.Black
             End Select
-            Select Case pv378.NoteContents
+            Select Case tableOptions.NoteContents
                 Case Enums._TableContents.DataAndStats
-                    If pv378.RowSpacing = 1 And pv378.Indent = 1 Then
-                        pvLabelName = ""
-                    ElseIf pv378.RowSpacing = 1 Then
-                        pvLabelName = StringTable2.GetText(402948)
-                    ElseIf pv378.Indent = 1 Then
-                        pvLabelName = StringTable2.GetText(403367)
+                    If tableOptions.RowSpacing = 1 And tableOptions.Indent = 1 Then
+                        noteCaption = ""
+                    ElseIf tableOptions.RowSpacing = 1 Then
+                        noteCaption = StringTable2.GetText(402948)
+                    ElseIf tableOptions.Indent = 1 Then
+                        noteCaption = StringTable2.GetText(403367)
                     Else
-                        pvLabelName = StringTable2.GetText(403394)
+                        noteCaption = StringTable2.GetText(403394)
                     End If
-                    pv3TR = pvStatsCol
-                    pv388SC = pv64
+                    noteItems = statsItems
+                    noteColor = dataColor
                     ' When the note holds both data and stats, an unused title area takes the
                     ' stats colour. The label area is recoloured only when the title area is in
                     ' use.
-                    If pv378.TitleContents = Enums._TableContents.NotSet Then
-                        pv388TR = pv30
-                    ElseIf pv378.LabelContents = Enums._TableContents.NotSet Then
-                        pv379 = pv30
+                    If tableOptions.TitleContents = Enums._TableContents.NotSet Then
+                        titleColor = statsColor
+                    ElseIf tableOptions.LabelContents = Enums._TableContents.NotSet Then
+                        labelColor = statsColor
                     End If
                 Case Enums._TableContents.Data
-                    If pv378.RowSpacing = 1 Then
-                        pvLabelName = ""
+                    If tableOptions.RowSpacing = 1 Then
+                        noteCaption = ""
                     Else
-                        pvLabelName = StringTable2.GetText(403028)
+                        noteCaption = StringTable2.GetText(403028)
                     End If
-                    pv3TR = pvDataRow
-                    pv388SC = pv64
-                    If pv378.TitleContents = Enums._TableContents.NotSet Then
-                        pv388TR = pv64
-                    ElseIf pv378.LabelContents = Enums._TableContents.NotSet Then
-                        pv379 = pv64
+                    noteItems = dataItems
+                    noteColor = dataColor
+                    If tableOptions.TitleContents = Enums._TableContents.NotSet Then
+                        titleColor = dataColor
+                    ElseIf tableOptions.LabelContents = Enums._TableContents.NotSet Then
+                        labelColor = dataColor
                     End If
                 Case Enums._TableContents.Stats
-                    If pv378.Indent = 1 Then
-                        pvLabelName = ""
+                    If tableOptions.Indent = 1 Then
+                        noteCaption = ""
                     Else
-                        pvLabelName = StringTable2.GetText(402967)
+                        noteCaption = StringTable2.GetText(402967)
                     End If
-                    pv3TR = pvStatsCol
-                    pv388SC = pv30
-                    If pv378.TitleContents = Enums._TableContents.NotSet Then
-                        pv388TR = pv30
-                    ElseIf pv378.LabelContents = Enums._TableContents.NotSet Then
-                        pv379 = pv30
+                    noteItems = statsItems
+                    noteColor = statsColor
+                    If tableOptions.TitleContents = Enums._TableContents.NotSet Then
+                        titleColor = statsColor
+                    ElseIf tableOptions.LabelContents = Enums._TableContents.NotSet Then
+                        labelColor = statsColor
                     End If
                 Case Enums._TableContents.Group1
-                    pvLabelName = pv382
-                    pv3TR = pv383
-                    pv388SC = pv65
+                    noteCaption = group1Caption
+                    noteItems = group1Items
+                    noteColor = group1Color
                 Case Enums._TableContents.Group2
-                    pvLabelName = pv385
-                    pv3TR = pv386
-                    pv388SC = pv63
+                    noteCaption = group2Caption
+                    noteItems = group2Items
+                    noteColor = group2Color
                 Case Enums._TableContents.NotSet
-                    pvLabelName = pv38
-                    pv3TR = pv3TRTitlesNC
-                    pv388SC = Color.Black
+                    noteCaption = unusedCaption
+                    noteItems = emptyItems
+                    noteColor = Color.Black
             End Select
-            Dim pv41() As String
+            Dim noteParts() As String
 
-            ' A NotSet note keeps pv38 as its text. Other notes become a prefix, the first item of
-            ' the note list, and pvLabelName wrapped when not empty.
-            If pv378.NoteContents <> Enums._TableContents.NotSet Then
-                If pv378.NoteContents = Enums._TableContents.DataAndStats Then
+            ' A NotSet note keeps unusedCaption as its text. Other notes become a prefix, the first item of
+            ' the note list, and noteCaption wrapped when not empty.
+            If tableOptions.NoteContents <> Enums._TableContents.NotSet Then
+                If tableOptions.NoteContents = Enums._TableContents.DataAndStats Then
                     ' The note is built from five parts: a prefix only when either count is 1, the
-                    ' first stats entry, a separator, the first data entry, and pvLabelName
+                    ' first stats entry, a separator, the first data entry, and noteCaption
                     ' wrapped in two texts when it is not empty.
-                    pv41 = {If(pv378.RowSpacing = 1 Or pv378.Indent = 1, StringTable2.GetText(403473), ""),
-                            pvStatsCol(0), StringTable2.GetText(268544), pvDataRow(0),
-                            If(pvLabelName <> "", StringTable2.GetText(403508) & pvLabelName & StringTable2.GetText(36886), "")}
-                    pvLabelName = String.Concat(pv41)
+                    noteParts = {If(tableOptions.RowSpacing = 1 Or tableOptions.Indent = 1, StringTable2.GetText(403473), ""),
+                            statsItems(0), StringTable2.GetText(268544), dataItems(0),
+                            If(noteCaption <> "", StringTable2.GetText(403508) & noteCaption & StringTable2.GetText(36886), "")}
+                    noteCaption = String.Concat(noteParts)
                 Else
-                    pvLabelName = StringTable2.GetText(403473) & pv3TR(0) & If(pvLabelName <> "", StringTable2.GetText(403565) & pvLabelName & StringTable2.GetText(36886), "")
+                    noteCaption = StringTable2.GetText(403473) & noteItems(0) & If(noteCaption <> "", StringTable2.GetText(403565) & noteCaption & StringTable2.GetText(36886), "")
                 End If
             End If
             ' Any exception while filling the grid puts one fallback text on captions 150 to 154.
@@ -259,11 +259,11 @@ Partial Public NotInheritable Class PanelFrm
                 Label1(147).Text = ""
                 Label1(148).Text = ""
                 Label1(115).ForeColor = Color.Black
-                Label1(150).Text = pvLabelName
-                Label1(150).ForeColor = pv388SC
+                Label1(150).Text = noteCaption
+                Label1(150).ForeColor = noteColor
                 Label1(151).Text = ""
-                Label1(154).Text = pv390TR
-                Label1(154).ForeColor = pv388TR
+                Label1(154).Text = titleCaption
+                Label1(154).ForeColor = titleColor
 
                 ' 153 and 154 share the Font object built for 152, so all three are bold and
                 ' underlined.
@@ -279,14 +279,14 @@ Partial Public NotInheritable Class PanelFrm
                     ' so every placeholder keeps 196's current colour.
                     Label1(X).ForeColor = Label1(196).ForeColor
                 Next
-                If pv378.ValueContents = Enums._TableContents.NotSet Then
+                If tableOptions.ValueContents = Enums._TableContents.NotSet Then
                     ' Caption 152 is hidden while the grid is refilled and trimmed, then shown
                     ' again.
                     Label1(152).Visible = False
-                    Label1(152).Text = pv380TR
-                    Label1(152).ForeColor = pv379
+                    Label1(152).Text = labelCaption
+                    Label1(152).ForeColor = labelColor
                     Label1(153).Text = ""
-                    Select Case pv378.LabelContents
+                    Select Case tableOptions.LabelContents
                         Case Enums._TableContents.Group1, Enums._TableContents.Group2
                             ' Under Option Strict Off, the Double produced by / is converted back
                             ' to Integer by rounding half to even.
@@ -294,31 +294,31 @@ Partial Public NotInheritable Class PanelFrm
                         Case Else
                             Label1(152).Left = Label1(164).Left
                     End Select
-                    Dim pv40 As Integer = 0
+                    Dim itemIndex As Integer = 0
                     For Y = 162 To 166
-                        Label1(Y).Text = pv380(pv40)
-                        Label1(Y).ForeColor = pv379
-                        pv40 = pv40 + 1
+                        Label1(Y).Text = labelItems(itemIndex)
+                        Label1(Y).ForeColor = labelColor
+                        itemIndex = itemIndex + 1
                     Next
-                    pv40 = 0
+                    itemIndex = 0
                     For X = 167 To 191 Step 6
-                        Label1(X).Text = pv389TR(pv40)
-                        Label1(X).ForeColor = pv388TR
-                        pv40 = pv40 + 1
+                        Label1(X).Text = titleItems(itemIndex)
+                        Label1(X).ForeColor = titleColor
+                        itemIndex = itemIndex + 1
                     Next
 
                     ' The label area is trimmed by RowSpacing and the title area by Indent. A
                     ' location other than Row or Column leaves the grid as filled.
-                    HideDataStats1(pv378.LabelLocation, pv378.RowSpacing)
-                    HideDataStats1(pv378.TitleLocation, pv378.Indent)
+                    HideDataStats1(tableOptions.LabelLocation, tableOptions.RowSpacing)
+                    HideDataStats1(tableOptions.TitleLocation, tableOptions.Indent)
 
                     Label1(152).Visible = True
                 Else
                     Label1(153).Visible = False
                     Label1(152).Text = ""
-                    Label1(153).Text = pv380TR
-                    Label1(153).ForeColor = pv379
-                    Select Case pv378.LabelContents
+                    Label1(153).Text = labelCaption
+                    Label1(153).ForeColor = labelColor
+                    Select Case tableOptions.LabelContents
                         Case Enums._TableContents.Group1, Enums._TableContents.Group2
                             Label1(153).Left = Label1(164).Left + Label1(153).Width / 5
                         Case Enums._TableContents.Stats
@@ -326,57 +326,57 @@ Partial Public NotInheritable Class PanelFrm
                         Case Else
                             Label1(153).Left = Label1(164).Left
                     End Select
-                    Dim pv40 As Integer = 0
+                    Dim itemIndex As Integer = 0
 
-                    Label1(162).Text = pvDSC
-                    Label1(162).ForeColor = pv63TR
+                    Label1(162).Text = valueCaption
+                    Label1(162).ForeColor = valueColor
                     For X = 163 To 166
-                        Label1(X).Text = pv380(pv40)
-                        Label1(X).ForeColor = pv379
-                        pv40 = pv40 + 1
+                        Label1(X).Text = labelItems(itemIndex)
+                        Label1(X).ForeColor = labelColor
+                        itemIndex = itemIndex + 1
                     Next
-                    pv40 = 0
+                    itemIndex = 0
                     For X = 167 To 191 Step 6
                         ' Only rows 167 and 185 get a title entry (items 0 and 1). The rows
                         ' between stay blank, so each title spans a pair of value rows.
                         If X = 167 Or X = 185 Then
-                            Label1(X).Text = pv389TR(pv40)
-                            Label1(X).ForeColor = pv388TR
-                            pv40 = pv40 + 1
+                            Label1(X).Text = titleItems(itemIndex)
+                            Label1(X).ForeColor = titleColor
+                            itemIndex = itemIndex + 1
                         Else
                             Label1(X).Text = ""
                         End If
                     Next
-                    pv40 = 0
+                    itemIndex = 0
                     ' Fills column 168 down the five rows as item 0, item 1, blank, item 0, item
-                    ' 1. pv40 resets after two, so each title entry in 167 and 185 gets both value
+                    ' 1. itemIndex resets after two, so each title entry in 167 and 185 gets both value
                     ' items beside it.
                     For X = 168 To 192 Step 6
-                        If pv40 = 2 Then
+                        If itemIndex = 2 Then
 
                             Label1(X).Text = ""
-                            pv40 = 0
+                            itemIndex = 0
                         Else
 
-                            Label1(X).Text = pvDSL(pv40)
-                            Label1(X).ForeColor = pv63TR
-                            pv40 = pv40 + 1
+                            Label1(X).Text = valueItems(itemIndex)
+                            Label1(X).ForeColor = valueColor
+                            itemIndex = itemIndex + 1
                         End If
                     Next
                     For X = 181 To 184
                         Label1(X).Text = ""
                     Next
 
-                    HideDataStats2(pv378.LabelLocation, pv378.RowSpacing)
-                    HideDataStats2(pv378.TitleLocation, pv378.Indent)
+                    HideDataStats2(tableOptions.LabelLocation, tableOptions.RowSpacing)
+                    HideDataStats2(tableOptions.TitleLocation, tableOptions.Indent)
 
                     Label1(153).Visible = True
                 End If
-                If pv378.LabelContents = Enums._TableContents.NotSet Then
+                If tableOptions.LabelContents = Enums._TableContents.NotSet Then
 
-                    If pv378.ValueContents = Enums._TableContents.NotSet Then
-                        Label1(162).Text = pv3TR(0)
-                        Label1(162).ForeColor = pv379
+                    If tableOptions.ValueContents = Enums._TableContents.NotSet Then
+                        Label1(162).Text = noteItems(0)
+                        Label1(162).ForeColor = labelColor
 
                         For X = 0 To 4
                             Label1(169 + 6 * X).Text = ""
@@ -384,8 +384,8 @@ Partial Public NotInheritable Class PanelFrm
                     Else
                         ' When the first note item is empty, a fallback text is shown instead, so
                         ' this cell is never blank.
-                        Label1(163).Text = If(pv3TR(0) <> "", pv3TR(0), StringTable2.GetText(318728))
-                        Label1(163).ForeColor = pv379
+                        Label1(163).Text = If(noteItems(0) <> "", noteItems(0), StringTable2.GetText(318728))
+                        Label1(163).ForeColor = labelColor
                     End If
 
                     ' Clears columns 170 to 172 in all five rows when the label area is unused.
@@ -395,10 +395,10 @@ Partial Public NotInheritable Class PanelFrm
                         Next
                     Next
                 Else
-                    If pv378.TitleContents = Enums._TableContents.NotSet Then
+                    If tableOptions.TitleContents = Enums._TableContents.NotSet Then
                         Label1(154).Text = ""
-                        Label1(167).Text = pv3TR(0)
-                        Label1(167).ForeColor = pv388TR
+                        Label1(167).Text = noteItems(0)
+                        Label1(167).ForeColor = titleColor
                         ' With the title area unused, only the top row remains: every cell from
                         ' 173 to 196 is cleared.
                         For w = 173 To 191 Step 6
@@ -425,9 +425,9 @@ Partial Public NotInheritable Class PanelFrm
             For X = 161 To 196
                 Label1(X).Visible = False
             Next
-            Label1(147).Text = pv378.Headers(1)
+            Label1(147).Text = tableOptions.Headers(1)
             ' The second header appears only when Alignment is 2 or more.
-            Label1(148).Text = If(pv378.Alignment >= 2, StringTable2.GetText(403633) & pv378.Headers(2), "")
+            Label1(148).Text = If(tableOptions.Alignment >= 2, StringTable2.GetText(403633) & tableOptions.Headers(2), "")
             ' Label 115 turns red here and is reset to black in the grid branch.
             Label1(115).ForeColor = Color.Red
             Label1(117).Visible = False
