@@ -320,7 +320,7 @@ Namespace BRAVATRO
             AxisLabelText = StringTable2.GetText(891116)
 
             Dim cellIndex As Integer, valueIndex As Integer
-            Dim fm32 As Integer, go2 As Integer, a8 As Integer
+            Dim row As Integer, go2 As Integer, col As Integer
 
             If table.ColumnCount = 1 Then
                 'just 1 ftype
@@ -333,7 +333,7 @@ Namespace BRAVATRO
                     ReDim values(outRows, outCols)
                     cellIndex = 0
                     valueIndex = 0
-                    For fm32 = 1 To outRows
+                    For row = 1 To outRows
                         valueIndex = 0
                         For go2 = 1 To table.LayerCount
                             ' Same row-then-layer order as the multi-column case, read from column
@@ -342,10 +342,10 @@ Namespace BRAVATRO
                             cellIndex += 1
                             If Not (skipLastLayer And go2 = table.LayerCount) Then
                                 valueIndex += 1
-                                values(fm32, valueIndex) = CDbl(table.Cells(cellIndex, 1).Value)
+                                values(row, valueIndex) = CDbl(table.Cells(cellIndex, 1).Value)
                             End If
                         Next
-                    Next fm32
+                    Next row
                     ' This shares the table's own label arrays instead of copying them, and
                     ' replaces the arrays sized above.
                     rowNames = table.RowLabels
@@ -377,8 +377,8 @@ Namespace BRAVATRO
                     '2 col table
 
                     ReDim values(outRows, 1)
-                    For fm32 = 1 To outRows
-                        values(fm32, 1) = CDbl(table.Cells(fm32, 1).Value)
+                    For row = 1 To outRows
+                        values(row, 1) = CDbl(table.Cells(row, 1).Value)
                     Next
                     rowNames = table.RowLabels
                     colNames(1) = StringTable2.GetText(318728)
@@ -398,9 +398,9 @@ Namespace BRAVATRO
                     ReDim colNames(outCols)
 
                     ReDim values(outRows, 1)
-                    For fm32 = 1 To outRows
-                        values(fm32, 1) = CDbl(table.Cells(fm32, 1).Value)
-                    Next fm32
+                    For row = 1 To outRows
+                        values(row, 1) = CDbl(table.Cells(row, 1).Value)
+                    Next row
 
                     ' An empty subtitle marks a stats table here: its column labels name the rows
                     ' and XLabel becomes the subtitle.
@@ -437,10 +437,10 @@ Namespace BRAVATRO
                     ReDim values(outRows, outCols)
                     cellIndex = 0
                     valueIndex = 0
-                    For a8 = 1 To outCols
+                    For col = 1 To outCols
                         cellIndex = 0
                         valueIndex = 0
-                        For fm32 = 1 To numRows
+                        For row = 1 To numRows
                             For go2 = 1 To table.LayerCount
                                 ' Layered cells sit in column 1..n ordered by row, then layer, so
                                 ' cellIndex = (row - 1) * LayerCount + layer. With 2 rows and 3
@@ -452,21 +452,21 @@ Namespace BRAVATRO
                                 ' ends at numRows * (LayerCount - 1), which matches outRows.
                                 If Not (skipLastLayer And go2 = table.LayerCount) Then
                                     valueIndex += 1
-                                    values(valueIndex, a8) = CDbl(table.Cells(cellIndex, a8).Value)
+                                    values(valueIndex, col) = CDbl(table.Cells(cellIndex, col).Value)
                                 End If
                             Next
-                        Next fm32
+                        Next row
                     Next
                     cellIndex = 0
-                    For fm32 = 1 To numRows
+                    For row = 1 To numRows
                         For go2 = 1 To numLayers
                             cellIndex += 1
                             ' Each output row is a row and layer pair, in the same order as the
                             ' values above. For example, 2 rows by 3 layers gives 6 labels.
-                            rowNames(cellIndex) = table.RowLabels(fm32) + StringTable2.GetText(1741) + _
+                            rowNames(cellIndex) = table.RowLabels(row) + StringTable2.GetText(1741) + _
                                 table.LayerLabels(go2)
                         Next
-                    Next fm32
+                    Next row
                     colNames = table.ColumnLabels
 
                     SubtitleText = table.Subtitle + StringTable2.GetText(1741) + table.YLabel
@@ -498,9 +498,9 @@ Namespace BRAVATRO
 
                         ReDim values(outRows, 1)
 
-                        For fm32 = 1 To outRows
-                            values(fm32, 1) = CDbl(table.Cells(1, fm32).Value)
-                        Next fm32
+                        For row = 1 To outRows
+                            values(row, 1) = CDbl(table.Cells(1, row).Value)
+                        Next row
                         rowNames = table.ColumnLabels
                         colNames(1) = StringTable2.GetText(318728)
                         TitleText = If(table.Title <> "", table.Title, table.RowLabels(1))
@@ -521,11 +521,11 @@ Namespace BRAVATRO
                         ReDim colNames(outCols)
 
                         ReDim values(outRows, outCols)
-                        For fm32 = 1 To outRows
+                        For row = 1 To outRows
                             For go2 = 1 To outCols
-                                values(fm32, go2) = CDbl(table.Cells(fm32, go2).Value)
+                                values(row, go2) = CDbl(table.Cells(row, go2).Value)
                             Next go2
-                        Next fm32
+                        Next row
                         rowNames = table.RowLabels
                         colNames = table.ColumnLabels
                         SubtitleText = table.Subtitle
