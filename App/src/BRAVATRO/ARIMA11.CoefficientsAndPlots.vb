@@ -55,7 +55,7 @@ Partial Public NotInheritable Class ARIMA11
         Next
 
         For ColumnIndex = 1 To EndIndex
-            If ColumnIndex <= ConvergedFlag Then
+            If ColumnIndex <= MaOrder2 Then
                 MaOrder = ColumnIndex
                 ArOrder = 1
                 AicValue = CoefficientsB(ColumnIndex)
@@ -64,8 +64,8 @@ Partial Public NotInheritable Class ARIMA11
                 LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
                 LabelSecond = StringTable2.GetText(807634) & MaOrder & StringTable2.GetText(36886)
             Else
-                ' Indices past ConvergedFlag map into ErrorsB starting at 1.
-                MaOrder = ColumnIndex - ConvergedFlag
+                ' Indices past MaOrder2 map into ErrorsB starting at 1.
+                MaOrder = ColumnIndex - MaOrder2
                 ArOrder = ModelType
                 AicValue = ErrorsB(MaOrder)
                 LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
@@ -105,7 +105,7 @@ Partial Public NotInheritable Class ARIMA11
             DataTable(IterationCount + 1, ColumnIndex3 + 1) = ErrorsA(ColumnIndex)
         Next
 
-        For ColumnIndex = 1 To ConvergedFlag
+        For ColumnIndex = 1 To MaOrder2
             IterationCount = IterationCount + 1
             If IterationCount > 4 Then Exit For
             DataTable(IterationCount + 1, ColumnIndex3 + 1) = CoefficientsB(ColumnIndex)

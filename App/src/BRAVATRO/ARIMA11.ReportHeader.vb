@@ -17,7 +17,7 @@ Namespace BRAVATRO
             ReportPrinter.ApplyTabsToSelection(RulerList(9), Document)
 
             ' Sum of squared residuals and pseudo R-squared
-            MaximumValue = ForecastValue * (ObservationCount - ArOrder2 - ConvergedFlag - IterationCount2 - ArrayStart)
+            MaximumValue = ForecastValue * (ObservationCount - ArOrder2 - MaOrder2 - IterationCount2 - ArrayStart)
             ' MaximumValue is ForecastValue times the observations left after subtracting the five
             ' order counts. For example, 2.5 with 100 observations and orders summing to 4 gives
             ' 2.5 × 96 = 240.
@@ -29,7 +29,7 @@ Namespace BRAVATRO
             End If
 
             ' Model order text
-            FilePathText = StringTable2.GetText(37187) & ArOrder2 & StringTable2.GetText(37146) & Differences & StringTable2.GetText(37146) & ConvergedFlag & StringTable2.GetText(36886)
+            FilePathText = StringTable2.GetText(37187) & ArOrder2 & StringTable2.GetText(37146) & Differences & StringTable2.GetText(37146) & MaOrder2 & StringTable2.GetText(36886)
             FormatHelpers.StripText(FilePathText, StringTable2.GetText(50052))
             ' A ModelType of 0 uses fixed text. Any other value builds the second order triple and
             ' appends ModelType itself.
@@ -95,9 +95,9 @@ Namespace BRAVATRO
 
         Private Sub WriteReportSummary()
             ' EndIndex and FirstLoopLimit are shared fields and are overwritten on every call. For
-            ' example, ConvergedFlag 1, ArrayStart 1, ArOrder2 2 and IterationCount2 0 give a
+            ' example, MaOrder2 1, ArrayStart 1, ArOrder2 2 and IterationCount2 0 give a
             ' report style of 3 + 2 + 2 = 7.
-            EndIndex = ConvergedFlag + ArrayStart
+            EndIndex = MaOrder2 + ArrayStart
             FirstLoopLimit = ArOrder2 + IterationCount2
             ReportSettings.LayoutSettings.ReportStyle = 3 + EndIndex + FirstLoopLimit
             Document.TitleRuler = RulerList(6)

@@ -144,7 +144,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ArrayStart As Integer
     Dim ArrayEnd As Integer
     Dim IterationCount2 As Integer
-    Dim ConvergedFlag As Integer
+    Dim MaOrder2 As Integer
     Dim Differences As Integer
     Dim ArOrder2 As Integer
     Dim LogScaleFlag As Integer
