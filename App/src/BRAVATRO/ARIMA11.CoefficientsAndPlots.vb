@@ -99,7 +99,7 @@ Partial Public NotInheritable Class ARIMA11
             DataTable(IterationCount + 1, ColumnIndex3 + 1) = ArCoefficients2(ColumnIndex)
         Next
 
-        For ColumnIndex = 1 To IterationCount2
+        For ColumnIndex = 1 To SeasonalArOrder2
             IterationCount = IterationCount + 1
             If IterationCount > 4 Then Exit For
             DataTable(IterationCount + 1, ColumnIndex3 + 1) = ErrorsA(ColumnIndex)

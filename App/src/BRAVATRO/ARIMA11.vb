@@ -143,7 +143,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim DifferenceCounter As Integer
     Dim ArrayStart As Integer
     Dim ArrayEnd As Integer
-    Dim IterationCount2 As Integer
+    Dim SeasonalArOrder2 As Integer
     Dim MaOrder2 As Integer
     Dim Differences As Integer
     Dim ArOrder2 As Integer
