@@ -111,7 +111,7 @@ Partial Public NotInheritable Class ARIMA11
             DataTable(IterationCount + 1, ColumnIndex3 + 1) = CoefficientsB(ColumnIndex)
         Next
 
-        For ColumnIndex = 1 To ArrayStart
+        For ColumnIndex = 1 To SeasonalMaOrder2
             IterationCount = IterationCount + 1
             If IterationCount > 4 Then Exit For
             DataTable(IterationCount + 1, ColumnIndex3 + 1) = ErrorsB(ColumnIndex)

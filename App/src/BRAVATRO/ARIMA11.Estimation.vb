@@ -13,21 +13,21 @@ Partial Public NotInheritable Class ARIMA11
         ReDim ArCoefficients2(ArOrder2)
         ReDim CoefficientsB(MaOrder2)
         ReDim ErrorsA(SeasonalArOrder2)
-        ReDim ErrorsB(ArrayStart)
+        ReDim ErrorsB(SeasonalMaOrder2)
         For ColumnIndex = 1 To ArOrder2
             ArCoefficients2(ColumnIndex) = 0.1 : Next ColumnIndex
         For ColumnIndex = 1 To SeasonalArOrder2
             ErrorsA(ColumnIndex) = 0.1 : Next ColumnIndex
         For ColumnIndex = 1 To MaOrder2
             CoefficientsB(ColumnIndex) = 0.1 : Next ColumnIndex
-        For ColumnIndex = 1 To ArrayStart
+        For ColumnIndex = 1 To SeasonalMaOrder2
             ErrorsB(ColumnIndex) = 0.1 : Next ColumnIndex
         FlagIndex = ObservationCount
         '       compute number of parameters
-        If (SeasonalArOrder2 + ArrayStart) = 0 Then
+        If (SeasonalArOrder2 + SeasonalMaOrder2) = 0 Then
             NumberOfParameters = 4 * (ArOrder2 + MaOrder2)
         Else
-            NumberOfParameters = 2 * (ArOrder2 + MaOrder2) + (SeasonalArOrder2 * ModelType + ArrayStart * ModelType) + 1
+            NumberOfParameters = 2 * (ArOrder2 + MaOrder2) + (SeasonalArOrder2 * ModelType + SeasonalMaOrder2 * ModelType) + 1
         End If
         ' The working series has NumberOfParameters + 1 slots of padding on each side. With 5
         ' parameters and 100 observations it is 113 long, and the data fills 7..106.
@@ -39,7 +39,7 @@ Partial Public NotInheritable Class ARIMA11
             CoefficientVector(ColumnIndex) = CopiedSeries(OutlierCount)
         Next OutlierCount
         AppHelpers.Tick()
-        ForecastLength = ArOrder2 + SeasonalArOrder2 + MaOrder2 + ArrayStart
+        ForecastLength = ArOrder2 + SeasonalArOrder2 + MaOrder2 + SeasonalMaOrder2
         ReDim RawSeries(ForecastLength), HeaderLabels(ForecastLength)
         SeasonalPeriod = 0
         For ColumnIndex = 1 To ArOrder2
@@ -63,7 +63,7 @@ Partial Public NotInheritable Class ARIMA11
             HeaderLabels(SeasonalPeriod) = StringTable2.GetText(807634) & CStr(ColumnIndex) & StringTable2.GetText(36886)
         Next ColumnIndex
         AppHelpers.Tick()
-        For ColumnIndex = 1 To ArrayStart
+        For ColumnIndex = 1 To SeasonalMaOrder2
             SeasonalPeriod = SeasonalPeriod + 1
             RawSeries(SeasonalPeriod) = 4000 + ColumnIndex
             HeaderLabels(SeasonalPeriod) = StringTable2.GetText(807641) & CStr(ColumnIndex) & StringTable2.GetText(36886)
@@ -79,7 +79,7 @@ Partial Public NotInheritable Class ARIMA11
         End If
         ReDim DataTable(ColumnCount + 1, GridSize + 1)
         'get set here to start
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ModelType, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, ArrayStart, ConvergenceCode)
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ModelType, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
         If ConvergenceCode = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub
@@ -105,7 +105,7 @@ zap:
         End If
         Call ComputeScoreMatrix()
         If Len(ErrorMessage) > 0 Then Exit Sub
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ModelType, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, ArrayStart, ConvergenceCode)
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ModelType, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
         If ConvergenceCode = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub
@@ -130,7 +130,7 @@ zap:
         GoTo TIMEIT
 1:
         ' Residual variance is the sum over (observations minus estimated coefficients).
-        ForecastValue = ConvergenceCode / (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - ArrayStart)
+        ForecastValue = ConvergenceCode / (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - SeasonalMaOrder2)
         MatrixPrinter.InvertGaussJordan(CovarianceMatrix, ForecastLength, VarianceValue, MeanValue)
         AppHelpers.Tick()
         ReDim PartialAutocorrelation(ForecastLength)

@@ -6,13 +6,13 @@ Partial Public NotInheritable Class ARIMA11
 	Private Sub FitModel()
 		' For example, orders 1, 1, 1, 1 with ModelType 12 give 1 + 12 + 1 + 12 = 26.
 		DataCount = ArOrder2 + SeasonalArOrder2 * ModelType + Differences + ArrayEnd * ModelType
-		RegressorCount = MaOrder2 + ArrayStart * ModelType + Differences + ArrayEnd * ModelType
+		RegressorCount = MaOrder2 + SeasonalMaOrder2 * ModelType + Differences + ArrayEnd * ModelType
 		ReDim BackupVector(DataCount)
 		ReDim UpperLimits(RegressorCount)
 		Dim leadCount As Integer = Charting.MathHelper.Larger(PaddingLength, 1)
 		SeasonalDifferenceOrder = leadCount
 		ReDim ReserveVector(SeasonalDifferenceOrder)
-		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, ArrayEnd, ModelType, MaOrder2, ArrayStart, DataCount, RegressorCount, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ReserveVector, BackupVector, UpperLimits)
+		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, ArrayEnd, ModelType, MaOrder2, SeasonalMaOrder2, DataCount, RegressorCount, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ReserveVector, BackupVector, UpperLimits)
 		RemoveTrend()
 		FlagIndex = ForecastEnd
 		NumberOfParameters = DataCount + RegressorCount + 4
@@ -199,7 +199,7 @@ Partial Public NotInheritable Class ARIMA11
 	Private Sub DifferenceOnce()
 		' The count shrinks by the lag even when the length check then fails.
 		ObservationCount = ObservationCount - Iteration
-		If ObservationCount < ArOrder2 + MaOrder2 + SeasonalArOrder2 + ArrayStart Then
+		If ObservationCount < ArOrder2 + MaOrder2 + SeasonalArOrder2 + SeasonalMaOrder2 Then
 			ErrorMessage = Charting.StringTable2.GetText(807484)
 			Exit Sub
 		End If

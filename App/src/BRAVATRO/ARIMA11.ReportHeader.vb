@@ -17,7 +17,7 @@ Namespace BRAVATRO
             ReportPrinter.ApplyTabsToSelection(RulerList(9), Document)
 
             ' Sum of squared residuals and pseudo R-squared
-            MaximumValue = ForecastValue * (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - ArrayStart)
+            MaximumValue = ForecastValue * (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - SeasonalMaOrder2)
             ' MaximumValue is ForecastValue times the observations left after subtracting the five
             ' order counts. For example, 2.5 with 100 observations and orders summing to 4 gives
             ' 2.5 × 96 = 240.
@@ -36,7 +36,7 @@ Namespace BRAVATRO
             If ModelType = 0 Then
                 OutputFormat = StringTable2.GetText(808293)
             Else
-                OutputFormat = StringTable2.GetText(37187) & SeasonalArOrder2 & StringTable2.GetText(37146) & ArrayEnd & StringTable2.GetText(37146) & ArrayStart & StringTable2.GetText(808342) & ModelType
+                OutputFormat = StringTable2.GetText(37187) & SeasonalArOrder2 & StringTable2.GetText(37146) & ArrayEnd & StringTable2.GetText(37146) & SeasonalMaOrder2 & StringTable2.GetText(808342) & ModelType
             End If
             ReportPrinter.WriteCell(LabelTexts(48), 0, ModelLabel, 0, Document)
             ReportPrinter.WriteCell(LabelTexts(44), 0, LabelTexts(45) & FilePathText & StringTable2.GetText(529827) & LabelTexts(46) & OutputFormat, 0, Document)
@@ -95,9 +95,9 @@ Namespace BRAVATRO
 
         Private Sub WriteReportSummary()
             ' EndIndex and FirstLoopLimit are shared fields and are overwritten on every call. For
-            ' example, MaOrder2 1, ArrayStart 1, ArOrder2 2 and SeasonalArOrder2 0 give a
+            ' example, MaOrder2 1, SeasonalMaOrder2 1, ArOrder2 2 and SeasonalArOrder2 0 give a
             ' report style of 3 + 2 + 2 = 7.
-            EndIndex = MaOrder2 + ArrayStart
+            EndIndex = MaOrder2 + SeasonalMaOrder2
             FirstLoopLimit = ArOrder2 + SeasonalArOrder2
             ReportSettings.LayoutSettings.ReportStyle = 3 + EndIndex + FirstLoopLimit
             Document.TitleRuler = RulerList(6)

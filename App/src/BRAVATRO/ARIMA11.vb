@@ -141,7 +141,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim SeasonalPeriodLength As Integer
     Dim CountBuffer As Integer
     Dim DifferenceCounter As Integer
-    Dim ArrayStart As Integer
+    Dim SeasonalMaOrder2 As Integer
     Dim ArrayEnd As Integer
     Dim SeasonalArOrder2 As Integer
     Dim MaOrder2 As Integer
