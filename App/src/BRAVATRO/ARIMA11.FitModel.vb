@@ -5,14 +5,14 @@ Partial Public NotInheritable Class ARIMA11
 
 	Private Sub FitModel()
 		' For example, orders 1, 1, 1, 1 with ModelType 12 give 1 + 12 + 1 + 12 = 26.
-		DataCount = ArOrder2 + SeasonalArOrder2 * ModelType + Differences + ArrayEnd * ModelType
-		RegressorCount = MaOrder2 + SeasonalMaOrder2 * ModelType + Differences + ArrayEnd * ModelType
+		DataCount = ArOrder2 + SeasonalArOrder2 * ModelType + Differences + SeasonalDiffOrder * ModelType
+		RegressorCount = MaOrder2 + SeasonalMaOrder2 * ModelType + Differences + SeasonalDiffOrder * ModelType
 		ReDim BackupVector(DataCount)
 		ReDim UpperLimits(RegressorCount)
 		Dim leadCount As Integer = Charting.MathHelper.Larger(PaddingLength, 1)
 		SeasonalDifferenceOrder = leadCount
 		ReDim ReserveVector(SeasonalDifferenceOrder)
-		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, ArrayEnd, ModelType, MaOrder2, SeasonalMaOrder2, DataCount, RegressorCount, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ReserveVector, BackupVector, UpperLimits)
+		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, ModelType, MaOrder2, SeasonalMaOrder2, DataCount, RegressorCount, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ReserveVector, BackupVector, UpperLimits)
 		RemoveTrend()
 		FlagIndex = ForecastEnd
 		NumberOfParameters = DataCount + RegressorCount + 4
@@ -188,7 +188,7 @@ Partial Public NotInheritable Class ARIMA11
 		Charting.AppHelpers.Tick()
 		Iteration = ModelType
 		' Seasonal passes use lag ModelType after all lag-1 passes.
-		For TrendOrder = 1 To ArrayEnd
+		For TrendOrder = 1 To SeasonalDiffOrder
 			DifferenceOnce()
 			If Len(ErrorMessage) > 0 Then
 				Exit Sub

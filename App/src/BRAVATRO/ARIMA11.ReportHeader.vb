@@ -36,7 +36,7 @@ Namespace BRAVATRO
             If ModelType = 0 Then
                 OutputFormat = StringTable2.GetText(808293)
             Else
-                OutputFormat = StringTable2.GetText(37187) & SeasonalArOrder2 & StringTable2.GetText(37146) & ArrayEnd & StringTable2.GetText(37146) & SeasonalMaOrder2 & StringTable2.GetText(808342) & ModelType
+                OutputFormat = StringTable2.GetText(37187) & SeasonalArOrder2 & StringTable2.GetText(37146) & SeasonalDiffOrder & StringTable2.GetText(37146) & SeasonalMaOrder2 & StringTable2.GetText(808342) & ModelType
             End If
             ReportPrinter.WriteCell(LabelTexts(48), 0, ModelLabel, 0, Document)
             ReportPrinter.WriteCell(LabelTexts(44), 0, LabelTexts(45) & FilePathText & StringTable2.GetText(529827) & LabelTexts(46) & OutputFormat, 0, Document)

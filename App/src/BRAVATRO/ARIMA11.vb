@@ -142,7 +142,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim CountBuffer As Integer
     Dim DifferenceCounter As Integer
     Dim SeasonalMaOrder2 As Integer
-    Dim ArrayEnd As Integer
+    Dim SeasonalDiffOrder As Integer
     Dim SeasonalArOrder2 As Integer
     Dim MaOrder2 As Integer
     Dim Differences As Integer
