@@ -27,7 +27,7 @@ Partial Public NotInheritable Class ARIMA11
                 ' Indices past ArOrder2 are shifted into ErrorsA, e.g. ArOrder2 = 2 makes
                 ' ColumnIndex 3 read ErrorsA(1).
                 ForecastHorizon = ColumnIndex - ArOrder2
-                SampleSize = ModelType
+                SampleSize = SeasonLength
                 CoefficientFirst = ErrorsA(ForecastHorizon)
                 ' PartialAutocorrelation holds the first block's standard errors at indices
                 ' 1..FirstLoopLimit.
@@ -66,7 +66,7 @@ Partial Public NotInheritable Class ARIMA11
             Else
                 ' Indices past MaOrder2 map into ErrorsB starting at 1.
                 MaOrder = ColumnIndex - MaOrder2
-                ArOrder = ModelType
+                ArOrder = SeasonLength
                 AicValue = ErrorsB(MaOrder)
                 LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
                 LabelSecond = StringTable2.GetText(807641) & MaOrder & StringTable2.GetText(36886)

@@ -27,7 +27,7 @@ Partial Public NotInheritable Class ARIMA11
         If (SeasonalArOrder2 + SeasonalMaOrder2) = 0 Then
             NumberOfParameters = 4 * (ArOrder2 + MaOrder2)
         Else
-            NumberOfParameters = 2 * (ArOrder2 + MaOrder2) + (SeasonalArOrder2 * ModelType + SeasonalMaOrder2 * ModelType) + 1
+            NumberOfParameters = 2 * (ArOrder2 + MaOrder2) + (SeasonalArOrder2 * SeasonLength + SeasonalMaOrder2 * SeasonLength) + 1
         End If
         ' The working series has NumberOfParameters + 1 slots of padding on each side. With 5
         ' parameters and 100 observations it is 113 long, and the data fills 7..106.
@@ -79,7 +79,7 @@ Partial Public NotInheritable Class ARIMA11
         End If
         ReDim DataTable(ColumnCount + 1, GridSize + 1)
         'get set here to start
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ModelType, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
         If ConvergenceCode = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub
@@ -105,7 +105,7 @@ zap:
         End If
         Call ComputeScoreMatrix()
         If Len(ErrorMessage) > 0 Then Exit Sub
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ModelType, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
         If ConvergenceCode = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub

@@ -4,15 +4,15 @@ Namespace BRAVATRO
 Partial Public NotInheritable Class ARIMA11
 
 	Private Sub FitModel()
-		' For example, orders 1, 1, 1, 1 with ModelType 12 give 1 + 12 + 1 + 12 = 26.
-		DataCount = ArOrder2 + SeasonalArOrder2 * ModelType + Differences + SeasonalDiffOrder * ModelType
-		RegressorCount = MaOrder2 + SeasonalMaOrder2 * ModelType + Differences + SeasonalDiffOrder * ModelType
+		' For example, orders 1, 1, 1, 1 with SeasonLength 12 give 1 + 12 + 1 + 12 = 26.
+		DataCount = ArOrder2 + SeasonalArOrder2 * SeasonLength + Differences + SeasonalDiffOrder * SeasonLength
+		RegressorCount = MaOrder2 + SeasonalMaOrder2 * SeasonLength + Differences + SeasonalDiffOrder * SeasonLength
 		ReDim BackupVector(DataCount)
 		ReDim UpperLimits(RegressorCount)
 		Dim leadCount As Integer = Charting.MathHelper.Larger(PaddingLength, 1)
 		SeasonalDifferenceOrder = leadCount
 		ReDim ReserveVector(SeasonalDifferenceOrder)
-		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, ModelType, MaOrder2, SeasonalMaOrder2, DataCount, RegressorCount, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ReserveVector, BackupVector, UpperLimits)
+		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, DataCount, RegressorCount, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ReserveVector, BackupVector, UpperLimits)
 		RemoveTrend()
 		FlagIndex = ForecastEnd
 		NumberOfParameters = DataCount + RegressorCount + 4
@@ -186,8 +186,8 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 		Charting.AppHelpers.Tick()
-		Iteration = ModelType
-		' Seasonal passes use lag ModelType after all lag-1 passes.
+		Iteration = SeasonLength
+		' Seasonal passes use lag SeasonLength after all lag-1 passes.
 		For TrendOrder = 1 To SeasonalDiffOrder
 			DifferenceOnce()
 			If Len(ErrorMessage) > 0 Then

@@ -29,7 +29,7 @@ Partial Public NotInheritable Class ARIMA11
 			End Select
 			' Runs the model with only the current parameter moved by CenterValue. Its output
 			' lands in AutocorrelationVector.
-			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ModelType, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
+			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
 			AppHelpers.Tick()
 			' Exits without restoring the perturbed parameter or finishing DesignMatrix.
 			If ConvergenceCode = -100 Then HandleFitFailure() : Exit Sub

@@ -31,12 +31,12 @@ Namespace BRAVATRO
             ' Model order text
             FilePathText = StringTable2.GetText(37187) & ArOrder2 & StringTable2.GetText(37146) & Differences & StringTable2.GetText(37146) & MaOrder2 & StringTable2.GetText(36886)
             FormatHelpers.StripText(FilePathText, StringTable2.GetText(50052))
-            ' A ModelType of 0 uses fixed text. Any other value builds the second order triple and
-            ' appends ModelType itself.
-            If ModelType = 0 Then
+            ' A SeasonLength of 0 uses fixed text. Any other value builds the second order triple and
+            ' appends SeasonLength itself.
+            If SeasonLength = 0 Then
                 OutputFormat = StringTable2.GetText(808293)
             Else
-                OutputFormat = StringTable2.GetText(37187) & SeasonalArOrder2 & StringTable2.GetText(37146) & SeasonalDiffOrder & StringTable2.GetText(37146) & SeasonalMaOrder2 & StringTable2.GetText(808342) & ModelType
+                OutputFormat = StringTable2.GetText(37187) & SeasonalArOrder2 & StringTable2.GetText(37146) & SeasonalDiffOrder & StringTable2.GetText(37146) & SeasonalMaOrder2 & StringTable2.GetText(808342) & SeasonLength
             End If
             ReportPrinter.WriteCell(LabelTexts(48), 0, ModelLabel, 0, Document)
             ReportPrinter.WriteCell(LabelTexts(44), 0, LabelTexts(45) & FilePathText & StringTable2.GetText(529827) & LabelTexts(46) & OutputFormat, 0, Document)

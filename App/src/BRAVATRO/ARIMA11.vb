@@ -137,7 +137,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim PaddingLength As Integer
     Dim BaseLength As Integer
     Dim BlockLength As Integer
-    Dim ModelType As Integer
+    Dim SeasonLength As Integer
     Dim SeasonalPeriodLength As Integer
     Dim CountBuffer As Integer
     Dim DifferenceCounter As Integer
@@ -284,7 +284,7 @@ Partial Public NotInheritable Class ARIMA11
                 LogValues(ColumnIndex2) = Charting.MathHelper.SafeLog(LogValues(ColumnIndex2))
             Next
         End If
-        If ModelType > 0 Then
+        If SeasonLength > 0 Then
             PeriodPosition = BlockLength - 1
             SeasonIndexCounter = BaseLength
         Else
@@ -300,7 +300,7 @@ Partial Public NotInheritable Class ARIMA11
                     SeasonIndexCounter = SeasonIndexCounter + 1
                 End If
                 ' Each row advances one place within the period, and a new index starts after
-                ' SeasonalPeriodLength places. For ModelType > 0 with BaseLength 10, BlockLength 3
+                ' SeasonalPeriodLength places. For SeasonLength > 0 with BaseLength 10, BlockLength 3
                 ' and period 4, the rows read 10.5, 10.75, 11.0, 11.25.
                 SeasonPositions(ColumnIndex2) = SeasonIndexCounter + CDbl(PeriodPosition - 1) / SeasonalPeriodLength
             Else
