@@ -24,11 +24,11 @@ Partial Public NotInheritable Class ARIMA11
                 ScaleFactor = PartialAutocorrelation(ColumnIndex)
                 LabelFirst = StringTable2.GetText(807618) & ForecastHorizon & StringTable2.GetText(36886)
             Else
-                ' Indices past ArOrder2 are shifted into ErrorsA, e.g. ArOrder2 = 2 makes
-                ' ColumnIndex 3 read ErrorsA(1).
+                ' Indices past ArOrder2 are shifted into SeasonalArCoefficients, e.g. ArOrder2 = 2 makes
+                ' ColumnIndex 3 read SeasonalArCoefficients(1).
                 ForecastHorizon = ColumnIndex - ArOrder2
                 SampleSize = SeasonLength
-                CoefficientFirst = ErrorsA(ForecastHorizon)
+                CoefficientFirst = SeasonalArCoefficients(ForecastHorizon)
                 ' PartialAutocorrelation holds the first block's standard errors at indices
                 ' 1..FirstLoopLimit.
                 ScaleFactor = PartialAutocorrelation(ColumnIndex)
@@ -102,7 +102,7 @@ Partial Public NotInheritable Class ARIMA11
         For ColumnIndex = 1 To SeasonalArOrder2
             IterationCount = IterationCount + 1
             If IterationCount > 4 Then Exit For
-            DataTable(IterationCount + 1, ColumnIndex3 + 1) = ErrorsA(ColumnIndex)
+            DataTable(IterationCount + 1, ColumnIndex3 + 1) = SeasonalArCoefficients(ColumnIndex)
         Next
 
         For ColumnIndex = 1 To MaOrder2

@@ -12,12 +12,12 @@ Partial Public NotInheritable Class ARIMA11
         ' 0.1.
         ReDim ArCoefficients2(ArOrder2)
         ReDim CoefficientsB(MaOrder2)
-        ReDim ErrorsA(SeasonalArOrder2)
+        ReDim SeasonalArCoefficients(SeasonalArOrder2)
         ReDim ErrorsB(SeasonalMaOrder2)
         For ColumnIndex = 1 To ArOrder2
             ArCoefficients2(ColumnIndex) = 0.1 : Next ColumnIndex
         For ColumnIndex = 1 To SeasonalArOrder2
-            ErrorsA(ColumnIndex) = 0.1 : Next ColumnIndex
+            SeasonalArCoefficients(ColumnIndex) = 0.1 : Next ColumnIndex
         For ColumnIndex = 1 To MaOrder2
             CoefficientsB(ColumnIndex) = 0.1 : Next ColumnIndex
         For ColumnIndex = 1 To SeasonalMaOrder2
@@ -45,7 +45,7 @@ Partial Public NotInheritable Class ARIMA11
         For ColumnIndex = 1 To ArOrder2
             SeasonalPeriod = SeasonalPeriod + 1
             ' The code packs block and position as block*1000 + index, which ComputeScoreMatrix
-            ' decodes back; 2003 means ErrorsA(3). This holds only while every order stays below
+            ' decodes back; 2003 means SeasonalArCoefficients(3). This holds only while every order stays below
             ' 1000.
             RawSeries(SeasonalPeriod) = 1000 + ColumnIndex
             HeaderLabels(SeasonalPeriod) = StringTable2.GetText(807618) & CStr(ColumnIndex) & StringTable2.GetText(36886)
@@ -79,7 +79,7 @@ Partial Public NotInheritable Class ARIMA11
         End If
         ReDim DataTable(ColumnCount + 1, GridSize + 1)
         'get set here to start
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, ErrorsB, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
         If ConvergenceCode = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub
@@ -105,7 +105,7 @@ zap:
         End If
         Call ComputeScoreMatrix()
         If Len(ErrorMessage) > 0 Then Exit Sub
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, ErrorsB, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
         If ConvergenceCode = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub
@@ -192,7 +192,7 @@ zap:
                 Case 1
                     ArCoefficients2(ColumnIndex2) = ArCoefficients2(ColumnIndex2) + DeltaVector(ColumnIndex)
                 Case 2
-                    ErrorsA(ColumnIndex2) = ErrorsA(ColumnIndex2) + DeltaVector(ColumnIndex)
+                    SeasonalArCoefficients(ColumnIndex2) = SeasonalArCoefficients(ColumnIndex2) + DeltaVector(ColumnIndex)
                 Case 3
                     CoefficientsB(ColumnIndex2) = CoefficientsB(ColumnIndex2) + DeltaVector(ColumnIndex)
                 Case Else

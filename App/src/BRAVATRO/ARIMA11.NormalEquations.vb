@@ -10,7 +10,7 @@ Partial Public NotInheritable Class ARIMA11
 		ReDim DesignMatrix(ForecastLength, DifferenceMode)
 		For ColumnIndex = 1 To ForecastLength
 			' Each entry packs a block and a position as block*1000 + position, so 2003 means
-			' position 3 of ErrorsA. SubtractOffsets must decode it the same way.
+			' position 3 of SeasonalArCoefficients. SubtractOffsets must decode it the same way.
 			BlockIndex = Int(RawSeries(ColumnIndex) / 1000)
 			ColumnIndex2 = RawSeries(ColumnIndex) - (BlockIndex * 1000)
 			Select Case BlockIndex
@@ -18,8 +18,8 @@ Partial Public NotInheritable Class ARIMA11
 					PredictionValue = ArCoefficients2(ColumnIndex2)
 					ArCoefficients2(ColumnIndex2) = ArCoefficients2(ColumnIndex2) + CenterValue
 				Case 2
-					PredictionValue = ErrorsA(ColumnIndex2)
-					ErrorsA(ColumnIndex2) = ErrorsA(ColumnIndex2) + CenterValue
+					PredictionValue = SeasonalArCoefficients(ColumnIndex2)
+					SeasonalArCoefficients(ColumnIndex2) = SeasonalArCoefficients(ColumnIndex2) + CenterValue
 				Case 3
 					PredictionValue = CoefficientsB(ColumnIndex2)
 					CoefficientsB(ColumnIndex2) = CoefficientsB(ColumnIndex2) + CenterValue
@@ -29,7 +29,7 @@ Partial Public NotInheritable Class ARIMA11
 			End Select
 			' Runs the model with only the current parameter moved by CenterValue. Its output
 			' lands in AutocorrelationVector.
-			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
+			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, ErrorsB, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
 			AppHelpers.Tick()
 			' Exits without restoring the perturbed parameter or finishing DesignMatrix.
 			If ConvergenceCode = -100 Then HandleFitFailure() : Exit Sub
@@ -40,7 +40,7 @@ Partial Public NotInheritable Class ARIMA11
 				Case 1
 					ArCoefficients2(ColumnIndex2) = PredictionValue
 				Case 2
-					ErrorsA(ColumnIndex2) = PredictionValue
+					SeasonalArCoefficients(ColumnIndex2) = PredictionValue
 				Case 3
 					CoefficientsB(ColumnIndex2) = PredictionValue
 				Case Else
@@ -84,7 +84,7 @@ Partial Public NotInheritable Class ARIMA11
 					' ordering used to build DesignMatrix.
 					ArCoefficients2(ColumnIndex2) = ArCoefficients2(ColumnIndex2) - DeltaVector(ColumnIndex)
 				Case 2
-					ErrorsA(ColumnIndex2) = ErrorsA(ColumnIndex2) - DeltaVector(ColumnIndex)
+					SeasonalArCoefficients(ColumnIndex2) = SeasonalArCoefficients(ColumnIndex2) - DeltaVector(ColumnIndex)
 				Case 3
 					CoefficientsB(ColumnIndex2) = CoefficientsB(ColumnIndex2) - DeltaVector(ColumnIndex)
 				Case Else

@@ -177,7 +177,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim HeaderLabels() As String
     Dim ArCoefficients2() As Double
     Dim CoefficientsB() As Double
-    Dim ErrorsA() As Double
+    Dim SeasonalArCoefficients() As Double
     Dim ErrorsB() As Double
     Dim CovarianceMatrix(,) As Double
     Dim ScaleVector() As Double
