@@ -64,10 +64,10 @@ Partial Public NotInheritable Class ARIMA11
                 LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
                 LabelSecond = StringTable2.GetText(807634) & MaOrder & StringTable2.GetText(36886)
             Else
-                ' Indices past MaOrder2 map into ErrorsB starting at 1.
+                ' Indices past MaOrder2 map into SeasonalMaCoefficients starting at 1.
                 MaOrder = ColumnIndex - MaOrder2
                 ArOrder = SeasonLength
-                AicValue = ErrorsB(MaOrder)
+                AicValue = SeasonalMaCoefficients(MaOrder)
                 LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
                 LabelSecond = StringTable2.GetText(807641) & MaOrder & StringTable2.GetText(36886)
             End If
@@ -114,7 +114,7 @@ Partial Public NotInheritable Class ARIMA11
         For ColumnIndex = 1 To SeasonalMaOrder2
             IterationCount = IterationCount + 1
             If IterationCount > 4 Then Exit For
-            DataTable(IterationCount + 1, ColumnIndex3 + 1) = ErrorsB(ColumnIndex)
+            DataTable(IterationCount + 1, ColumnIndex3 + 1) = SeasonalMaCoefficients(ColumnIndex)
         Next
 
     End Sub

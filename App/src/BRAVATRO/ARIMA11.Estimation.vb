@@ -13,7 +13,7 @@ Partial Public NotInheritable Class ARIMA11
         ReDim ArCoefficients2(ArOrder2)
         ReDim CoefficientsB(MaOrder2)
         ReDim SeasonalArCoefficients(SeasonalArOrder2)
-        ReDim ErrorsB(SeasonalMaOrder2)
+        ReDim SeasonalMaCoefficients(SeasonalMaOrder2)
         For ColumnIndex = 1 To ArOrder2
             ArCoefficients2(ColumnIndex) = 0.1 : Next ColumnIndex
         For ColumnIndex = 1 To SeasonalArOrder2
@@ -21,7 +21,7 @@ Partial Public NotInheritable Class ARIMA11
         For ColumnIndex = 1 To MaOrder2
             CoefficientsB(ColumnIndex) = 0.1 : Next ColumnIndex
         For ColumnIndex = 1 To SeasonalMaOrder2
-            ErrorsB(ColumnIndex) = 0.1 : Next ColumnIndex
+            SeasonalMaCoefficients(ColumnIndex) = 0.1 : Next ColumnIndex
         FlagIndex = ObservationCount
         '       compute number of parameters
         If (SeasonalArOrder2 + SeasonalMaOrder2) = 0 Then
@@ -79,7 +79,7 @@ Partial Public NotInheritable Class ARIMA11
         End If
         ReDim DataTable(ColumnCount + 1, GridSize + 1)
         'get set here to start
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, ErrorsB, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, SeasonalMaCoefficients, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
         If ConvergenceCode = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub
@@ -105,7 +105,7 @@ zap:
         End If
         Call ComputeScoreMatrix()
         If Len(ErrorMessage) > 0 Then Exit Sub
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, ErrorsB, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, SeasonalMaCoefficients, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
         If ConvergenceCode = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub
@@ -196,7 +196,7 @@ zap:
                 Case 3
                     CoefficientsB(ColumnIndex2) = CoefficientsB(ColumnIndex2) + DeltaVector(ColumnIndex)
                 Case Else
-                    ErrorsB(ColumnIndex2) = ErrorsB(ColumnIndex2) + DeltaVector(ColumnIndex)
+                    SeasonalMaCoefficients(ColumnIndex2) = SeasonalMaCoefficients(ColumnIndex2) + DeltaVector(ColumnIndex)
             End Select
         Next ColumnIndex
     End Sub

@@ -12,7 +12,7 @@ Partial Public NotInheritable Class ARIMA11
 		Dim leadCount As Integer = Charting.MathHelper.Larger(PaddingLength, 1)
 		SeasonalDifferenceOrder = leadCount
 		ReDim ReserveVector(SeasonalDifferenceOrder)
-		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, DataCount, RegressorCount, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, ErrorsB, ReserveVector, BackupVector, UpperLimits)
+		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, DataCount, RegressorCount, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, SeasonalMaCoefficients, ReserveVector, BackupVector, UpperLimits)
 		RemoveTrend()
 		FlagIndex = ForecastEnd
 		NumberOfParameters = DataCount + RegressorCount + 4
@@ -36,7 +36,7 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 
-		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, ErrorsB, 1, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, DataCount, RegressorCount, 0, 0, ConvergenceCode)
+		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, DataCount, RegressorCount, 0, 0, ConvergenceCode)
 		' On failure MissingCount is left unchanged.
 		If ConvergenceCode = -100 Then
 			HandleFitFailure()

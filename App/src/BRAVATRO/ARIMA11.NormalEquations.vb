@@ -24,12 +24,12 @@ Partial Public NotInheritable Class ARIMA11
 					PredictionValue = CoefficientsB(ColumnIndex2)
 					CoefficientsB(ColumnIndex2) = CoefficientsB(ColumnIndex2) + CenterValue
 				Case Else
-					PredictionValue = ErrorsB(ColumnIndex2)
-					ErrorsB(ColumnIndex2) = ErrorsB(ColumnIndex2) + CenterValue
+					PredictionValue = SeasonalMaCoefficients(ColumnIndex2)
+					SeasonalMaCoefficients(ColumnIndex2) = SeasonalMaCoefficients(ColumnIndex2) + CenterValue
 			End Select
 			' Runs the model with only the current parameter moved by CenterValue. Its output
 			' lands in AutocorrelationVector.
-			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, ErrorsB, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
+			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, SeasonalMaCoefficients, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
 			AppHelpers.Tick()
 			' Exits without restoring the perturbed parameter or finishing DesignMatrix.
 			If ConvergenceCode = -100 Then HandleFitFailure() : Exit Sub
@@ -44,7 +44,7 @@ Partial Public NotInheritable Class ARIMA11
 				Case 3
 					CoefficientsB(ColumnIndex2) = PredictionValue
 				Case Else
-					ErrorsB(ColumnIndex2) = PredictionValue
+					SeasonalMaCoefficients(ColumnIndex2) = PredictionValue
 			End Select
 
 			For ColIndex = 1 To DifferenceMode
@@ -88,7 +88,7 @@ Partial Public NotInheritable Class ARIMA11
 				Case 3
 					CoefficientsB(ColumnIndex2) = CoefficientsB(ColumnIndex2) - DeltaVector(ColumnIndex)
 				Case Else
-					ErrorsB(ColumnIndex2) = ErrorsB(ColumnIndex2) - DeltaVector(ColumnIndex)
+					SeasonalMaCoefficients(ColumnIndex2) = SeasonalMaCoefficients(ColumnIndex2) - DeltaVector(ColumnIndex)
 			End Select
 		Next ColumnIndex
 	End Sub

@@ -178,7 +178,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ArCoefficients2() As Double
     Dim CoefficientsB() As Double
     Dim SeasonalArCoefficients() As Double
-    Dim ErrorsB() As Double
+    Dim SeasonalMaCoefficients() As Double
     Dim CovarianceMatrix(,) As Double
     Dim ScaleVector() As Double
     Dim DataTable(,) As Double
