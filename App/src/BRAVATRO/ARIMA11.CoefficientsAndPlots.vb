@@ -58,7 +58,7 @@ Partial Public NotInheritable Class ARIMA11
             If ColumnIndex <= MaOrder2 Then
                 MaOrder = ColumnIndex
                 ArOrder = 1
-                AicValue = CoefficientsB(ColumnIndex)
+                AicValue = MaCoefficients2(ColumnIndex)
                 ' The second block's standard errors follow the first block's in the same array,
                 ' hence the FirstLoopLimit offset.
                 LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
@@ -108,7 +108,7 @@ Partial Public NotInheritable Class ARIMA11
         For ColumnIndex = 1 To MaOrder2
             IterationCount = IterationCount + 1
             If IterationCount > 4 Then Exit For
-            DataTable(IterationCount + 1, ColumnIndex3 + 1) = CoefficientsB(ColumnIndex)
+            DataTable(IterationCount + 1, ColumnIndex3 + 1) = MaCoefficients2(ColumnIndex)
         Next
 
         For ColumnIndex = 1 To SeasonalMaOrder2

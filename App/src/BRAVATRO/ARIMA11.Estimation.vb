@@ -11,7 +11,7 @@ Partial Public NotInheritable Class ARIMA11
         ' All four coefficient arrays are 1-based, index 0 unused, and every coefficient starts at
         ' 0.1.
         ReDim ArCoefficients2(ArOrder2)
-        ReDim CoefficientsB(MaOrder2)
+        ReDim MaCoefficients2(MaOrder2)
         ReDim SeasonalArCoefficients(SeasonalArOrder2)
         ReDim SeasonalMaCoefficients(SeasonalMaOrder2)
         For ColumnIndex = 1 To ArOrder2
@@ -19,7 +19,7 @@ Partial Public NotInheritable Class ARIMA11
         For ColumnIndex = 1 To SeasonalArOrder2
             SeasonalArCoefficients(ColumnIndex) = 0.1 : Next ColumnIndex
         For ColumnIndex = 1 To MaOrder2
-            CoefficientsB(ColumnIndex) = 0.1 : Next ColumnIndex
+            MaCoefficients2(ColumnIndex) = 0.1 : Next ColumnIndex
         For ColumnIndex = 1 To SeasonalMaOrder2
             SeasonalMaCoefficients(ColumnIndex) = 0.1 : Next ColumnIndex
         FlagIndex = ObservationCount
@@ -79,7 +79,7 @@ Partial Public NotInheritable Class ARIMA11
         End If
         ReDim DataTable(ColumnCount + 1, GridSize + 1)
         'get set here to start
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, SeasonalMaCoefficients, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
         If ConvergenceCode = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub
@@ -105,7 +105,7 @@ zap:
         End If
         Call ComputeScoreMatrix()
         If Len(ErrorMessage) > 0 Then Exit Sub
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, SeasonalMaCoefficients, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
         If ConvergenceCode = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub
@@ -194,7 +194,7 @@ zap:
                 Case 2
                     SeasonalArCoefficients(ColumnIndex2) = SeasonalArCoefficients(ColumnIndex2) + DeltaVector(ColumnIndex)
                 Case 3
-                    CoefficientsB(ColumnIndex2) = CoefficientsB(ColumnIndex2) + DeltaVector(ColumnIndex)
+                    MaCoefficients2(ColumnIndex2) = MaCoefficients2(ColumnIndex2) + DeltaVector(ColumnIndex)
                 Case Else
                     SeasonalMaCoefficients(ColumnIndex2) = SeasonalMaCoefficients(ColumnIndex2) + DeltaVector(ColumnIndex)
             End Select

@@ -12,7 +12,7 @@ Partial Public NotInheritable Class ARIMA11
 		Dim leadCount As Integer = Charting.MathHelper.Larger(PaddingLength, 1)
 		SeasonalDifferenceOrder = leadCount
 		ReDim ReserveVector(SeasonalDifferenceOrder)
-		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, DataCount, RegressorCount, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, SeasonalMaCoefficients, ReserveVector, BackupVector, UpperLimits)
+		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, DataCount, RegressorCount, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, ReserveVector, BackupVector, UpperLimits)
 		RemoveTrend()
 		FlagIndex = ForecastEnd
 		NumberOfParameters = DataCount + RegressorCount + 4

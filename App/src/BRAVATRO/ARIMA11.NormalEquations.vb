@@ -21,15 +21,15 @@ Partial Public NotInheritable Class ARIMA11
 					PredictionValue = SeasonalArCoefficients(ColumnIndex2)
 					SeasonalArCoefficients(ColumnIndex2) = SeasonalArCoefficients(ColumnIndex2) + CenterValue
 				Case 3
-					PredictionValue = CoefficientsB(ColumnIndex2)
-					CoefficientsB(ColumnIndex2) = CoefficientsB(ColumnIndex2) + CenterValue
+					PredictionValue = MaCoefficients2(ColumnIndex2)
+					MaCoefficients2(ColumnIndex2) = MaCoefficients2(ColumnIndex2) + CenterValue
 				Case Else
 					PredictionValue = SeasonalMaCoefficients(ColumnIndex2)
 					SeasonalMaCoefficients(ColumnIndex2) = SeasonalMaCoefficients(ColumnIndex2) + CenterValue
 			End Select
 			' Runs the model with only the current parameter moved by CenterValue. Its output
 			' lands in AutocorrelationVector.
-			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, CoefficientsB, SeasonalMaCoefficients, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
+			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
 			AppHelpers.Tick()
 			' Exits without restoring the perturbed parameter or finishing DesignMatrix.
 			If ConvergenceCode = -100 Then HandleFitFailure() : Exit Sub
@@ -42,7 +42,7 @@ Partial Public NotInheritable Class ARIMA11
 				Case 2
 					SeasonalArCoefficients(ColumnIndex2) = PredictionValue
 				Case 3
-					CoefficientsB(ColumnIndex2) = PredictionValue
+					MaCoefficients2(ColumnIndex2) = PredictionValue
 				Case Else
 					SeasonalMaCoefficients(ColumnIndex2) = PredictionValue
 			End Select
@@ -86,7 +86,7 @@ Partial Public NotInheritable Class ARIMA11
 				Case 2
 					SeasonalArCoefficients(ColumnIndex2) = SeasonalArCoefficients(ColumnIndex2) - DeltaVector(ColumnIndex)
 				Case 3
-					CoefficientsB(ColumnIndex2) = CoefficientsB(ColumnIndex2) - DeltaVector(ColumnIndex)
+					MaCoefficients2(ColumnIndex2) = MaCoefficients2(ColumnIndex2) - DeltaVector(ColumnIndex)
 				Case Else
 					SeasonalMaCoefficients(ColumnIndex2) = SeasonalMaCoefficients(ColumnIndex2) - DeltaVector(ColumnIndex)
 			End Select

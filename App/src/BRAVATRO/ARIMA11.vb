@@ -176,7 +176,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim MaCoefficients() As Double
     Dim HeaderLabels() As String
     Dim ArCoefficients2() As Double
-    Dim CoefficientsB() As Double
+    Dim MaCoefficients2() As Double
     Dim SeasonalArCoefficients() As Double
     Dim SeasonalMaCoefficients() As Double
     Dim CovarianceMatrix(,) As Double
