@@ -87,9 +87,9 @@ Partial Public NotInheritable Class ARIMA11
     End Sub
 
     Private Sub FillValueMatrix()
-        ' Rows 0 and 1 of the column take BaseValueA and ConvergenceCode before any coefficients.
+        ' Rows 0 and 1 of the column take BaseValueA and ResidualSumOfSquares before any coefficients.
         DataTable(0, ColumnIndex3 + 1) = BaseValueA
-        DataTable(1, ColumnIndex3 + 1) = ConvergenceCode
+        DataTable(1, ColumnIndex3 + 1) = ResidualSumOfSquares
         ' IterationCount is shared by all four loops, so at most four coefficients fill rows 2 to
         ' 5 across all of them. Once it passes 4, every later loop exits on its first step.
         IterationCount = 0

@@ -79,14 +79,14 @@ Partial Public NotInheritable Class ARIMA11
         End If
         ReDim DataTable(ColumnCount + 1, GridSize + 1)
         'get set here to start
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
-        If ConvergenceCode = -100 Then 'messed it up somehow
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
+        If ResidualSumOfSquares = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub
         End If
         Call FillValueMatrix()
         ' ResidualSum always holds the residual sum at the last accepted parameters.
-        ResidualSum = ConvergenceCode
+        ResidualSum = ResidualSumOfSquares
         ReDim AutocorrelationVector(DifferenceMode)
         ColumnTitle = ""
 TIMEIT:
@@ -99,19 +99,19 @@ zap:
         If ColumnIndex3 > GridSize Then
             ' Go back to the last accepted sum so the variance below is not taken from a rejected
             ' step.
-            ColumnIndex3 = ColumnIndex3 - 1 : ConvergenceCode = ResidualSum
+            ColumnIndex3 = ColumnIndex3 - 1 : ResidualSumOfSquares = ResidualSum
             DisplayName = StringTable2.GetText(807650)
             GoTo 1
         End If
         Call ComputeScoreMatrix()
         If Len(ErrorMessage) > 0 Then Exit Sub
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ConvergenceCode)
-        If ConvergenceCode = -100 Then 'messed it up somehow
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
+        If ResidualSumOfSquares = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub
         End If
         Call FillValueMatrix()
-        If ResidualSum < ConvergenceCode Then
+        If ResidualSum < ResidualSumOfSquares Then
             ' Ten times the damping on a worse fit. Adding 1e-20 lets a damping of zero still
             ' grow.
             BaseValueA = BaseValueA * 10 + 1.0E-20
@@ -122,15 +122,15 @@ zap:
         End If
         BaseValueA = BaseValueA * 0.4
         ' Relative change in the sum: going from 100 to 99.99 gives 1e-4.
-        If System.Math.Abs(ResidualSum - ConvergenceCode) / ConvergenceCode < ResidualScale Then
+        If System.Math.Abs(ResidualSum - ResidualSumOfSquares) / ResidualSumOfSquares < ResidualScale Then
             DisplayName = StringTable2.GetText(807707)
             GoTo 1
         End If
-        ResidualSum = ConvergenceCode
+        ResidualSum = ResidualSumOfSquares
         GoTo TIMEIT
 1:
         ' Residual variance is the sum over (observations minus estimated coefficients).
-        ForecastValue = ConvergenceCode / (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - SeasonalMaOrder2)
+        ForecastValue = ResidualSumOfSquares / (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - SeasonalMaOrder2)
         MatrixPrinter.InvertGaussJordan(CovarianceMatrix, ForecastLength, VarianceValue, MeanValue)
         AppHelpers.Tick()
         ReDim PartialAutocorrelation(ForecastLength)

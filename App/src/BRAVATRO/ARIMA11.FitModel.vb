@@ -36,9 +36,9 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 
-		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, DataCount, RegressorCount, 0, 0, ConvergenceCode)
+		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, DataCount, RegressorCount, 0, 0, ResidualSumOfSquares)
 		' On failure MissingCount is left unchanged.
-		If ConvergenceCode = -100 Then
+		If ResidualSumOfSquares = -100 Then
 			HandleFitFailure()
 			Exit Sub
 		End If

@@ -67,7 +67,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim Intercept As Double
     Dim LagCount As Integer
     Dim LastPlotIndex As Integer
-    Dim ConvergenceCode As Double
+    Dim ResidualSumOfSquares As Double
     Dim OutlierCount As Integer
     Dim DiffCount As Integer
     Dim DifferenceMode As Integer
