@@ -165,7 +165,7 @@ Public Class BravatroAnalysisTests
                 ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
             Next
         End Try
-        Dim s2 = CDbl(GetField(arima, "ForecastValue"))
+        Dim s2 = CDbl(GetField(arima, "ResidualVariance"))
         Dim errors = CType(GetField(arima, "ErrorVector"), Double())
         Assert.True(s2 > 0)
         Assert.Equal(Math.Sqrt(s2), errors(1), 12)

@@ -130,13 +130,13 @@ zap:
         GoTo TIMEIT
 1:
         ' Residual variance is the sum over (observations minus estimated coefficients).
-        ForecastValue = ResidualSumOfSquares / (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - SeasonalMaOrder2)
+        ResidualVariance = ResidualSumOfSquares / (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - SeasonalMaOrder2)
         MatrixPrinter.InvertGaussJordan(CovarianceMatrix, ForecastLength, VarianceValue, MeanValue)
         AppHelpers.Tick()
         ReDim PartialAutocorrelation(ForecastLength)
         ' Standard errors must be taken before the loop below overwrites the diagonal with 1.
         For ColumnIndex = 1 To ForecastLength
-            PartialAutocorrelation(ColumnIndex) = System.Math.Sqrt(ForecastValue * CovarianceMatrix(ColumnIndex, ColumnIndex))
+            PartialAutocorrelation(ColumnIndex) = System.Math.Sqrt(ResidualVariance * CovarianceMatrix(ColumnIndex, ColumnIndex))
         Next ColumnIndex
         'sets sd, need to convert to corr
         For ColumnIndex = 1 To ForecastLength

@@ -82,11 +82,11 @@ Partial Public NotInheritable Class ARIMA11
 		ReDim PlotSizes(LastPlotIndex)
 		ReDim ErrorVector(leadCount)
 		ErrorVector(0) = 0
-		ErrorVector(1) = ForecastValue
+		ErrorVector(1) = ResidualVariance
 		For ColumnIndex = 2 To leadCount
-			' The running sum gives the error variance at each lead. For example, ForecastValue 4
+			' The running sum gives the error variance at each lead. For example, ResidualVariance 4
 			' and ReserveVector(1) 0.5 give 4 at lead 1 and 4 + 1 = 5 at lead 2, then a square root of about 2.236.
-			ErrorVector(ColumnIndex) = ErrorVector(ColumnIndex - 1) + ForecastValue * ReserveVector(ColumnIndex - 1) * ReserveVector(ColumnIndex - 1)
+			ErrorVector(ColumnIndex) = ErrorVector(ColumnIndex - 1) + ResidualVariance * ReserveVector(ColumnIndex - 1) * ReserveVector(ColumnIndex - 1)
 		Next
 		Charting.AppHelpers.Tick()
 		For ColumnIndex = 1 To leadCount

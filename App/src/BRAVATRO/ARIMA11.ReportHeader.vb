@@ -17,8 +17,8 @@ Namespace BRAVATRO
             ReportPrinter.ApplyTabsToSelection(RulerList(9), Document)
 
             ' Sum of squared residuals and pseudo R-squared
-            MaximumValue = ForecastValue * (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - SeasonalMaOrder2)
-            ' MaximumValue is ForecastValue times the observations left after subtracting the five
+            MaximumValue = ResidualVariance * (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - SeasonalMaOrder2)
+            ' MaximumValue is ResidualVariance times the observations left after subtracting the five
             ' order counts. For example, 2.5 with 100 observations and orders summing to 4 gives
             ' 2.5 × 96 = 240.
             MinimumValue = 0
@@ -56,9 +56,9 @@ Namespace BRAVATRO
             ReportPrinter.WriteCell(StringTable2.GetText(723139), 0, ColumnIndex3, CellWidth, Document)
             ReportPrinter.WriteCell(StringTable2.GetText(734830), 0, FormatHelpers.FormatNumber(MinimumValue, StringTable2.GetText(802553)), CellWidth, Document)
             ReportPrinter.WriteCell(StringTable2.GetText(735374), 0, MaximumValue, CellWidth, Document)
-            ReportPrinter.WriteCell(StringTable2.GetText(735421), 0, ForecastValue, CellWidth, Document)
-            ' A negative ForecastValue gives NaN here, because Math.Sqrt is undefined below zero.
-            ReportPrinter.WriteCell(StringTable2.GetText(735456), 0, Math.Sqrt(ForecastValue), CellWidth, Document)
+            ReportPrinter.WriteCell(StringTable2.GetText(735421), 0, ResidualVariance, CellWidth, Document)
+            ' A negative ResidualVariance gives NaN here, because Math.Sqrt is undefined below zero.
+            ReportPrinter.WriteCell(StringTable2.GetText(735456), 0, Math.Sqrt(ResidualVariance), CellWidth, Document)
             ' The extra row is written only once ColumnIndex3 has reached GridSize.
             If ColumnIndex3 >= GridSize Then
                 ReportPrinter.WriteCell(StringTable2.GetText(735035), 0, Document)

@@ -61,7 +61,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim MissingCount As Integer
     Dim DeltaValue As Double
     Dim BackcastValue As Double
-    Dim ForecastValue As Double
+    Dim ResidualVariance As Double
     Dim Estimate As Double
     Dim Drift As Double
     Dim Intercept As Double
