@@ -34,12 +34,12 @@ Namespace BRAVATRO
             ' A SeasonLength of 0 uses fixed text. Any other value builds the second order triple and
             ' appends SeasonLength itself.
             If SeasonLength = 0 Then
-                OutputFormat = StringTable2.GetText(808293)
+                SeasonalOrderText = StringTable2.GetText(808293)
             Else
-                OutputFormat = StringTable2.GetText(37187) & SeasonalArOrder2 & StringTable2.GetText(37146) & SeasonalDiffOrder & StringTable2.GetText(37146) & SeasonalMaOrder2 & StringTable2.GetText(808342) & SeasonLength
+                SeasonalOrderText = StringTable2.GetText(37187) & SeasonalArOrder2 & StringTable2.GetText(37146) & SeasonalDiffOrder & StringTable2.GetText(37146) & SeasonalMaOrder2 & StringTable2.GetText(808342) & SeasonLength
             End If
             ReportPrinter.WriteCell(LabelTexts(48), 0, ModelLabel, 0, Document)
-            ReportPrinter.WriteCell(LabelTexts(44), 0, LabelTexts(45) & FilePathText & StringTable2.GetText(529827) & LabelTexts(46) & OutputFormat, 0, Document)
+            ReportPrinter.WriteCell(LabelTexts(44), 0, LabelTexts(45) & FilePathText & StringTable2.GetText(529827) & LabelTexts(46) & SeasonalOrderText, 0, Document)
 
             ' CountBuffer = 1 takes precedence, so DifferenceCounter is only checked when
             ' CountBuffer is not 1.

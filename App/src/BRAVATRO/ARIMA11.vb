@@ -32,7 +32,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ForecastHorizon As Integer
     Dim FirstLoopLimit As Integer
     Dim EndIndex As Integer
-    Dim OutputFormat As String
+    Dim SeasonalOrderText As String
     Dim FilePathText As String
     Dim MinimumValue As Double
     Dim MaximumValue As Double
