@@ -18,25 +18,25 @@ Partial Public NotInheritable Class ARIMA11
 
         For ColumnIndex = 1 To FirstLoopLimit
             If ColumnIndex <= ArOrder2 Then
-                ForecastHorizon = ColumnIndex
+                ArTermIndex = ColumnIndex
                 SampleSize = 1
                 CoefficientFirst = ArCoefficients2(ColumnIndex)
                 ScaleFactor = PartialAutocorrelation(ColumnIndex)
-                LabelFirst = StringTable2.GetText(807618) & ForecastHorizon & StringTable2.GetText(36886)
+                LabelFirst = StringTable2.GetText(807618) & ArTermIndex & StringTable2.GetText(36886)
             Else
                 ' Indices past ArOrder2 are shifted into SeasonalArCoefficients, e.g. ArOrder2 = 2 makes
                 ' ColumnIndex 3 read SeasonalArCoefficients(1).
-                ForecastHorizon = ColumnIndex - ArOrder2
+                ArTermIndex = ColumnIndex - ArOrder2
                 SampleSize = SeasonLength
-                CoefficientFirst = SeasonalArCoefficients(ForecastHorizon)
+                CoefficientFirst = SeasonalArCoefficients(ArTermIndex)
                 ' PartialAutocorrelation holds the first block's standard errors at indices
                 ' 1..FirstLoopLimit.
                 ScaleFactor = PartialAutocorrelation(ColumnIndex)
-                LabelFirst = StringTable2.GetText(807625) & ForecastHorizon & StringTable2.GetText(36886)
+                LabelFirst = StringTable2.GetText(807625) & ArTermIndex & StringTable2.GetText(36886)
             End If
-            ' When ForecastHorizon is not positive, the statistic and probability from the
+            ' When ArTermIndex is not positive, the statistic and probability from the
             ' previous pass are written again unchanged.
-            If (ForecastHorizon > 0) Then
+            If (ArTermIndex > 0) Then
                 ' A non-positive standard error writes 0 for both the statistic and the
                 ' probability instead of dividing by it.
                 If ScaleFactor > 0 Then

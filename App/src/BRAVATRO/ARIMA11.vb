@@ -29,7 +29,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ScaleFactor As Double
     Dim CoefficientFirst As Double
     Dim SampleSize As Integer
-    Dim ForecastHorizon As Integer
+    Dim ArTermIndex As Integer
     Dim FirstLoopLimit As Integer
     Dim EndIndex As Integer
     Dim SeasonalOrderText As String
