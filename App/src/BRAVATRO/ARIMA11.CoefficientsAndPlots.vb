@@ -19,7 +19,7 @@ Partial Public NotInheritable Class ARIMA11
         For ColumnIndex = 1 To FirstLoopLimit
             If ColumnIndex <= ArOrder2 Then
                 ArTermIndex = ColumnIndex
-                SampleSize = 1
+                ArLagStep = 1
                 CoefficientFirst = ArCoefficients2(ColumnIndex)
                 ScaleFactor = PartialAutocorrelation(ColumnIndex)
                 LabelFirst = StringTable2.GetText(807618) & ArTermIndex & StringTable2.GetText(36886)
@@ -27,7 +27,7 @@ Partial Public NotInheritable Class ARIMA11
                 ' Indices past ArOrder2 are shifted into SeasonalArCoefficients, e.g. ArOrder2 = 2 makes
                 ' ColumnIndex 3 read SeasonalArCoefficients(1).
                 ArTermIndex = ColumnIndex - ArOrder2
-                SampleSize = SeasonLength
+                ArLagStep = SeasonLength
                 CoefficientFirst = SeasonalArCoefficients(ArTermIndex)
                 ' PartialAutocorrelation holds the first block's standard errors at indices
                 ' 1..FirstLoopLimit.

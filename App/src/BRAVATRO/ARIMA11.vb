@@ -28,7 +28,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim LabelFirst As String
     Dim ScaleFactor As Double
     Dim CoefficientFirst As Double
-    Dim SampleSize As Integer
+    Dim ArLagStep As Integer
     Dim ArTermIndex As Integer
     Dim FirstLoopLimit As Integer
     Dim EndIndex As Integer
