@@ -20,7 +20,7 @@ Partial Public NotInheritable Class ARIMA11
             If ColumnIndex <= ArOrder2 Then
                 ArTermIndex = ColumnIndex
                 ArLagStep = 1
-                CoefficientFirst = ArCoefficients2(ColumnIndex)
+                ArCoefficient = ArCoefficients2(ColumnIndex)
                 ScaleFactor = PartialAutocorrelation(ColumnIndex)
                 LabelFirst = StringTable2.GetText(807618) & ArTermIndex & StringTable2.GetText(36886)
             Else
@@ -28,7 +28,7 @@ Partial Public NotInheritable Class ARIMA11
                 ' ColumnIndex 3 read SeasonalArCoefficients(1).
                 ArTermIndex = ColumnIndex - ArOrder2
                 ArLagStep = SeasonLength
-                CoefficientFirst = SeasonalArCoefficients(ArTermIndex)
+                ArCoefficient = SeasonalArCoefficients(ArTermIndex)
                 ' PartialAutocorrelation holds the first block's standard errors at indices
                 ' 1..FirstLoopLimit.
                 ScaleFactor = PartialAutocorrelation(ColumnIndex)
@@ -40,7 +40,7 @@ Partial Public NotInheritable Class ARIMA11
                 ' A non-positive standard error writes 0 for both the statistic and the
                 ' probability instead of dividing by it.
                 If ScaleFactor > 0 Then
-                    SigmaSquared = CoefficientFirst / ScaleFactor
+                    SigmaSquared = ArCoefficient / ScaleFactor
                     ' Two-sided normal probability for the ratio: 2*(1 - Phi(|z|)), so z = 1.96
                     ' gives about 0.05 and z = 0 gives 1.
                     ArCoefficientSum = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(SigmaSquared)))
@@ -49,7 +49,7 @@ Partial Public NotInheritable Class ARIMA11
                     ArCoefficientSum = 0
                 End If
             End If
-            ReportPrinter.WriteCell(LabelFirst, 0, CoefficientFirst, CellWidth, ScaleFactor, CellWidth, _
+            ReportPrinter.WriteCell(LabelFirst, 0, ArCoefficient, CellWidth, ScaleFactor, CellWidth, _
                                     FormatHelpers.FormatNumber(SigmaSquared, StringTable2.GetText(804723)), CellWidth, _
                                     FormatHelpers.FormatNumber(ArCoefficientSum, StringTable2.GetText(802553)), CellWidth, Document)
         Next

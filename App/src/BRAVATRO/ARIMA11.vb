@@ -27,7 +27,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim SigmaSquared As Double
     Dim LabelFirst As String
     Dim ScaleFactor As Double
-    Dim CoefficientFirst As Double
+    Dim ArCoefficient As Double
     Dim ArLagStep As Integer
     Dim ArTermIndex As Integer
     Dim FirstLoopLimit As Integer
