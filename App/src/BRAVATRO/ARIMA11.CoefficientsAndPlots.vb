@@ -21,7 +21,7 @@ Partial Public NotInheritable Class ARIMA11
                 ArTermIndex = ColumnIndex
                 ArLagStep = 1
                 ArCoefficient = ArCoefficients2(ColumnIndex)
-                ScaleFactor = PartialAutocorrelation(ColumnIndex)
+                ArStandardError = PartialAutocorrelation(ColumnIndex)
                 LabelFirst = StringTable2.GetText(807618) & ArTermIndex & StringTable2.GetText(36886)
             Else
                 ' Indices past ArOrder2 are shifted into SeasonalArCoefficients, e.g. ArOrder2 = 2 makes
@@ -31,7 +31,7 @@ Partial Public NotInheritable Class ARIMA11
                 ArCoefficient = SeasonalArCoefficients(ArTermIndex)
                 ' PartialAutocorrelation holds the first block's standard errors at indices
                 ' 1..FirstLoopLimit.
-                ScaleFactor = PartialAutocorrelation(ColumnIndex)
+                ArStandardError = PartialAutocorrelation(ColumnIndex)
                 LabelFirst = StringTable2.GetText(807625) & ArTermIndex & StringTable2.GetText(36886)
             End If
             ' When ArTermIndex is not positive, the statistic and probability from the
@@ -39,8 +39,8 @@ Partial Public NotInheritable Class ARIMA11
             If (ArTermIndex > 0) Then
                 ' A non-positive standard error writes 0 for both the statistic and the
                 ' probability instead of dividing by it.
-                If ScaleFactor > 0 Then
-                    SigmaSquared = ArCoefficient / ScaleFactor
+                If ArStandardError > 0 Then
+                    SigmaSquared = ArCoefficient / ArStandardError
                     ' Two-sided normal probability for the ratio: 2*(1 - Phi(|z|)), so z = 1.96
                     ' gives about 0.05 and z = 0 gives 1.
                     ArCoefficientSum = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(SigmaSquared)))
@@ -49,7 +49,7 @@ Partial Public NotInheritable Class ARIMA11
                     ArCoefficientSum = 0
                 End If
             End If
-            ReportPrinter.WriteCell(LabelFirst, 0, ArCoefficient, CellWidth, ScaleFactor, CellWidth, _
+            ReportPrinter.WriteCell(LabelFirst, 0, ArCoefficient, CellWidth, ArStandardError, CellWidth, _
                                     FormatHelpers.FormatNumber(SigmaSquared, StringTable2.GetText(804723)), CellWidth, _
                                     FormatHelpers.FormatNumber(ArCoefficientSum, StringTable2.GetText(802553)), CellWidth, Document)
         Next

@@ -26,7 +26,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ArCoefficientSum As Double
     Dim SigmaSquared As Double
     Dim LabelFirst As String
-    Dim ScaleFactor As Double
+    Dim ArStandardError As Double
     Dim ArCoefficient As Double
     Dim ArLagStep As Integer
     Dim ArTermIndex As Integer
