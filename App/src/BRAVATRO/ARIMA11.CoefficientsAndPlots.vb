@@ -40,17 +40,17 @@ Partial Public NotInheritable Class ARIMA11
                 ' A non-positive standard error writes 0 for both the statistic and the
                 ' probability instead of dividing by it.
                 If ArStandardError > 0 Then
-                    SigmaSquared = ArCoefficient / ArStandardError
+                    ArZValue = ArCoefficient / ArStandardError
                     ' Two-sided normal probability for the ratio: 2*(1 - Phi(|z|)), so z = 1.96
                     ' gives about 0.05 and z = 0 gives 1.
-                    ArCoefficientSum = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(SigmaSquared)))
+                    ArCoefficientSum = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(ArZValue)))
                 Else
-                    SigmaSquared = 0
+                    ArZValue = 0
                     ArCoefficientSum = 0
                 End If
             End If
             ReportPrinter.WriteCell(LabelFirst, 0, ArCoefficient, CellWidth, ArStandardError, CellWidth, _
-                                    FormatHelpers.FormatNumber(SigmaSquared, StringTable2.GetText(804723)), CellWidth, _
+                                    FormatHelpers.FormatNumber(ArZValue, StringTable2.GetText(804723)), CellWidth, _
                                     FormatHelpers.FormatNumber(ArCoefficientSum, StringTable2.GetText(802553)), CellWidth, Document)
         Next
 

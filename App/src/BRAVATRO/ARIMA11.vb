@@ -24,7 +24,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ArOrder As Integer
     Dim MaOrder As Integer
     Dim ArCoefficientSum As Double
-    Dim SigmaSquared As Double
+    Dim ArZValue As Double
     Dim LabelFirst As String
     Dim ArStandardError As Double
     Dim ArCoefficient As Double
