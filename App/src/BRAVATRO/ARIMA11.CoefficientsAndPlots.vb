@@ -43,15 +43,15 @@ Partial Public NotInheritable Class ARIMA11
                     ArZValue = ArCoefficient / ArStandardError
                     ' Two-sided normal probability for the ratio: 2*(1 - Phi(|z|)), so z = 1.96
                     ' gives about 0.05 and z = 0 gives 1.
-                    ArCoefficientSum = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(ArZValue)))
+                    ArProbability = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(ArZValue)))
                 Else
                     ArZValue = 0
-                    ArCoefficientSum = 0
+                    ArProbability = 0
                 End If
             End If
             ReportPrinter.WriteCell(LabelFirst, 0, ArCoefficient, CellWidth, ArStandardError, CellWidth, _
                                     FormatHelpers.FormatNumber(ArZValue, StringTable2.GetText(804723)), CellWidth, _
-                                    FormatHelpers.FormatNumber(ArCoefficientSum, StringTable2.GetText(802553)), CellWidth, Document)
+                                    FormatHelpers.FormatNumber(ArProbability, StringTable2.GetText(802553)), CellWidth, Document)
         Next
 
         For ColumnIndex = 1 To EndIndex

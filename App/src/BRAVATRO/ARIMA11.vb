@@ -23,7 +23,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim AicValue As Double
     Dim ArOrder As Integer
     Dim MaOrder As Integer
-    Dim ArCoefficientSum As Double
+    Dim ArProbability As Double
     Dim ArZValue As Double
     Dim LabelFirst As String
     Dim ArStandardError As Double
