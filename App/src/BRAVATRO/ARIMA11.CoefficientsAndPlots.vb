@@ -22,7 +22,7 @@ Partial Public NotInheritable Class ARIMA11
                 ArLagStep = 1
                 ArCoefficient = ArCoefficients2(ColumnIndex)
                 ArStandardError = PartialAutocorrelation(ColumnIndex)
-                LabelFirst = StringTable2.GetText(807618) & ArTermIndex & StringTable2.GetText(36886)
+                ArTermLabel = StringTable2.GetText(807618) & ArTermIndex & StringTable2.GetText(36886)
             Else
                 ' Indices past ArOrder2 are shifted into SeasonalArCoefficients, e.g. ArOrder2 = 2 makes
                 ' ColumnIndex 3 read SeasonalArCoefficients(1).
@@ -32,7 +32,7 @@ Partial Public NotInheritable Class ARIMA11
                 ' PartialAutocorrelation holds the first block's standard errors at indices
                 ' 1..FirstLoopLimit.
                 ArStandardError = PartialAutocorrelation(ColumnIndex)
-                LabelFirst = StringTable2.GetText(807625) & ArTermIndex & StringTable2.GetText(36886)
+                ArTermLabel = StringTable2.GetText(807625) & ArTermIndex & StringTable2.GetText(36886)
             End If
             ' When ArTermIndex is not positive, the statistic and probability from the
             ' previous pass are written again unchanged.
@@ -49,7 +49,7 @@ Partial Public NotInheritable Class ARIMA11
                     ArProbability = 0
                 End If
             End If
-            ReportPrinter.WriteCell(LabelFirst, 0, ArCoefficient, CellWidth, ArStandardError, CellWidth, _
+            ReportPrinter.WriteCell(ArTermLabel, 0, ArCoefficient, CellWidth, ArStandardError, CellWidth, _
                                     FormatHelpers.FormatNumber(ArZValue, StringTable2.GetText(804723)), CellWidth, _
                                     FormatHelpers.FormatNumber(ArProbability, StringTable2.GetText(802553)), CellWidth, Document)
         Next

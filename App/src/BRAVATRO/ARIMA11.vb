@@ -25,7 +25,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim MaOrder As Integer
     Dim ArProbability As Double
     Dim ArZValue As Double
-    Dim LabelFirst As String
+    Dim ArTermLabel As String
     Dim ArStandardError As Double
     Dim ArCoefficient As Double
     Dim ArLagStep As Integer
