@@ -56,20 +56,20 @@ Partial Public NotInheritable Class ARIMA11
 
         For ColumnIndex = 1 To EndIndex
             If ColumnIndex <= MaOrder2 Then
-                MaOrder = ColumnIndex
+                MaTermIndex = ColumnIndex
                 ArOrder = 1
                 AicValue = MaCoefficients2(ColumnIndex)
                 ' The second block's standard errors follow the first block's in the same array,
                 ' hence the FirstLoopLimit offset.
                 LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
-                LabelSecond = StringTable2.GetText(807634) & MaOrder & StringTable2.GetText(36886)
+                LabelSecond = StringTable2.GetText(807634) & MaTermIndex & StringTable2.GetText(36886)
             Else
                 ' Indices past MaOrder2 map into SeasonalMaCoefficients starting at 1.
-                MaOrder = ColumnIndex - MaOrder2
+                MaTermIndex = ColumnIndex - MaOrder2
                 ArOrder = SeasonLength
-                AicValue = SeasonalMaCoefficients(MaOrder)
+                AicValue = SeasonalMaCoefficients(MaTermIndex)
                 LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
-                LabelSecond = StringTable2.GetText(807641) & MaOrder & StringTable2.GetText(36886)
+                LabelSecond = StringTable2.GetText(807641) & MaTermIndex & StringTable2.GetText(36886)
             End If
             If LogLikelihood > 0 Then
                 PartialCorrTerm = AicValue / LogLikelihood

@@ -22,7 +22,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim LogLikelihood As Double
     Dim AicValue As Double
     Dim ArOrder As Integer
-    Dim MaOrder As Integer
+    Dim MaTermIndex As Integer
     Dim ArProbability As Double
     Dim ArZValue As Double
     Dim ArTermLabel As String
