@@ -57,7 +57,7 @@ Partial Public NotInheritable Class ARIMA11
         For ColumnIndex = 1 To EndIndex
             If ColumnIndex <= MaOrder2 Then
                 MaTermIndex = ColumnIndex
-                ArOrder = 1
+                MaLagStep = 1
                 AicValue = MaCoefficients2(ColumnIndex)
                 ' The second block's standard errors follow the first block's in the same array,
                 ' hence the FirstLoopLimit offset.
@@ -66,7 +66,7 @@ Partial Public NotInheritable Class ARIMA11
             Else
                 ' Indices past MaOrder2 map into SeasonalMaCoefficients starting at 1.
                 MaTermIndex = ColumnIndex - MaOrder2
-                ArOrder = SeasonLength
+                MaLagStep = SeasonLength
                 AicValue = SeasonalMaCoefficients(MaTermIndex)
                 LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
                 LabelSecond = StringTable2.GetText(807641) & MaTermIndex & StringTable2.GetText(36886)

@@ -21,7 +21,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim LabelSecond As String
     Dim LogLikelihood As Double
     Dim AicValue As Double
-    Dim ArOrder As Integer
+    Dim MaLagStep As Integer
     Dim MaTermIndex As Integer
     Dim ArProbability As Double
     Dim ArZValue As Double
