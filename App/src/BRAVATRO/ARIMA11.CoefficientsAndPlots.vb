@@ -58,7 +58,7 @@ Partial Public NotInheritable Class ARIMA11
             If ColumnIndex <= MaOrder2 Then
                 MaTermIndex = ColumnIndex
                 MaLagStep = 1
-                AicValue = MaCoefficients2(ColumnIndex)
+                MaCoefficient = MaCoefficients2(ColumnIndex)
                 ' The second block's standard errors follow the first block's in the same array,
                 ' hence the FirstLoopLimit offset.
                 LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
@@ -67,18 +67,18 @@ Partial Public NotInheritable Class ARIMA11
                 ' Indices past MaOrder2 map into SeasonalMaCoefficients starting at 1.
                 MaTermIndex = ColumnIndex - MaOrder2
                 MaLagStep = SeasonLength
-                AicValue = SeasonalMaCoefficients(MaTermIndex)
+                MaCoefficient = SeasonalMaCoefficients(MaTermIndex)
                 LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
                 LabelSecond = StringTable2.GetText(807641) & MaTermIndex & StringTable2.GetText(36886)
             End If
             If LogLikelihood > 0 Then
-                PartialCorrTerm = AicValue / LogLikelihood
+                PartialCorrTerm = MaCoefficient / LogLikelihood
                 AutoCorrTerm = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(PartialCorrTerm)))
             Else
                 PartialCorrTerm = 0
                 AutoCorrTerm = 0
             End If
-            ReportPrinter.WriteCell(LabelSecond, 0, AicValue, CellWidth, LogLikelihood, CellWidth, _
+            ReportPrinter.WriteCell(LabelSecond, 0, MaCoefficient, CellWidth, LogLikelihood, CellWidth, _
                                     FormatHelpers.FormatNumber(PartialCorrTerm, StringTable2.GetText(804723)), CellWidth, _
                                     FormatHelpers.FormatNumber(AutoCorrTerm, StringTable2.GetText(802553)), CellWidth, Document)
         Next

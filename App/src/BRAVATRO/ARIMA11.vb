@@ -20,7 +20,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim PartialCorrTerm As Double
     Dim LabelSecond As String
     Dim LogLikelihood As Double
-    Dim AicValue As Double
+    Dim MaCoefficient As Double
     Dim MaLagStep As Integer
     Dim MaTermIndex As Integer
     Dim ArProbability As Double
