@@ -61,24 +61,24 @@ Partial Public NotInheritable Class ARIMA11
                 MaCoefficient = MaCoefficients2(ColumnIndex)
                 ' The second block's standard errors follow the first block's in the same array,
                 ' hence the FirstLoopLimit offset.
-                LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
+                MaStandardError = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
                 LabelSecond = StringTable2.GetText(807634) & MaTermIndex & StringTable2.GetText(36886)
             Else
                 ' Indices past MaOrder2 map into SeasonalMaCoefficients starting at 1.
                 MaTermIndex = ColumnIndex - MaOrder2
                 MaLagStep = SeasonLength
                 MaCoefficient = SeasonalMaCoefficients(MaTermIndex)
-                LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
+                MaStandardError = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
                 LabelSecond = StringTable2.GetText(807641) & MaTermIndex & StringTable2.GetText(36886)
             End If
-            If LogLikelihood > 0 Then
-                PartialCorrTerm = MaCoefficient / LogLikelihood
+            If MaStandardError > 0 Then
+                PartialCorrTerm = MaCoefficient / MaStandardError
                 AutoCorrTerm = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(PartialCorrTerm)))
             Else
                 PartialCorrTerm = 0
                 AutoCorrTerm = 0
             End If
-            ReportPrinter.WriteCell(LabelSecond, 0, MaCoefficient, CellWidth, LogLikelihood, CellWidth, _
+            ReportPrinter.WriteCell(LabelSecond, 0, MaCoefficient, CellWidth, MaStandardError, CellWidth, _
                                     FormatHelpers.FormatNumber(PartialCorrTerm, StringTable2.GetText(804723)), CellWidth, _
                                     FormatHelpers.FormatNumber(AutoCorrTerm, StringTable2.GetText(802553)), CellWidth, Document)
         Next

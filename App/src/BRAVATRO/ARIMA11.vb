@@ -19,7 +19,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim AutoCorrTerm As Double
     Dim PartialCorrTerm As Double
     Dim LabelSecond As String
-    Dim LogLikelihood As Double
+    Dim MaStandardError As Double
     Dim MaCoefficient As Double
     Dim MaLagStep As Integer
     Dim MaTermIndex As Integer
