@@ -72,14 +72,14 @@ Partial Public NotInheritable Class ARIMA11
                 LabelSecond = StringTable2.GetText(807641) & MaTermIndex & StringTable2.GetText(36886)
             End If
             If MaStandardError > 0 Then
-                PartialCorrTerm = MaCoefficient / MaStandardError
-                AutoCorrTerm = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(PartialCorrTerm)))
+                MaZValue = MaCoefficient / MaStandardError
+                AutoCorrTerm = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(MaZValue)))
             Else
-                PartialCorrTerm = 0
+                MaZValue = 0
                 AutoCorrTerm = 0
             End If
             ReportPrinter.WriteCell(LabelSecond, 0, MaCoefficient, CellWidth, MaStandardError, CellWidth, _
-                                    FormatHelpers.FormatNumber(PartialCorrTerm, StringTable2.GetText(804723)), CellWidth, _
+                                    FormatHelpers.FormatNumber(MaZValue, StringTable2.GetText(804723)), CellWidth, _
                                     FormatHelpers.FormatNumber(AutoCorrTerm, StringTable2.GetText(802553)), CellWidth, Document)
         Next
         ' All rows from both loops are committed in one step at the end.

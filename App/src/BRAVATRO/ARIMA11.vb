@@ -17,7 +17,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim PlotY As Double
     Dim IterationCount As Integer
     Dim AutoCorrTerm As Double
-    Dim PartialCorrTerm As Double
+    Dim MaZValue As Double
     Dim LabelSecond As String
     Dim MaStandardError As Double
     Dim MaCoefficient As Double
