@@ -73,14 +73,14 @@ Partial Public NotInheritable Class ARIMA11
             End If
             If MaStandardError > 0 Then
                 MaZValue = MaCoefficient / MaStandardError
-                AutoCorrTerm = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(MaZValue)))
+                MaProbability = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(MaZValue)))
             Else
                 MaZValue = 0
-                AutoCorrTerm = 0
+                MaProbability = 0
             End If
             ReportPrinter.WriteCell(LabelSecond, 0, MaCoefficient, CellWidth, MaStandardError, CellWidth, _
                                     FormatHelpers.FormatNumber(MaZValue, StringTable2.GetText(804723)), CellWidth, _
-                                    FormatHelpers.FormatNumber(AutoCorrTerm, StringTable2.GetText(802553)), CellWidth, Document)
+                                    FormatHelpers.FormatNumber(MaProbability, StringTable2.GetText(802553)), CellWidth, Document)
         Next
         ' All rows from both loops are committed in one step at the end.
         ReportPrinter.Commit(Document)

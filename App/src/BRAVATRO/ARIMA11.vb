@@ -16,7 +16,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim LowerBound As Double
     Dim PlotY As Double
     Dim IterationCount As Integer
-    Dim AutoCorrTerm As Double
+    Dim MaProbability As Double
     Dim MaZValue As Double
     Dim LabelSecond As String
     Dim MaStandardError As Double
