@@ -62,14 +62,14 @@ Partial Public NotInheritable Class ARIMA11
                 ' The second block's standard errors follow the first block's in the same array,
                 ' hence the FirstLoopLimit offset.
                 MaStandardError = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
-                LabelSecond = StringTable2.GetText(807634) & MaTermIndex & StringTable2.GetText(36886)
+                MaTermLabel = StringTable2.GetText(807634) & MaTermIndex & StringTable2.GetText(36886)
             Else
                 ' Indices past MaOrder2 map into SeasonalMaCoefficients starting at 1.
                 MaTermIndex = ColumnIndex - MaOrder2
                 MaLagStep = SeasonLength
                 MaCoefficient = SeasonalMaCoefficients(MaTermIndex)
                 MaStandardError = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
-                LabelSecond = StringTable2.GetText(807641) & MaTermIndex & StringTable2.GetText(36886)
+                MaTermLabel = StringTable2.GetText(807641) & MaTermIndex & StringTable2.GetText(36886)
             End If
             If MaStandardError > 0 Then
                 MaZValue = MaCoefficient / MaStandardError
@@ -78,7 +78,7 @@ Partial Public NotInheritable Class ARIMA11
                 MaZValue = 0
                 MaProbability = 0
             End If
-            ReportPrinter.WriteCell(LabelSecond, 0, MaCoefficient, CellWidth, MaStandardError, CellWidth, _
+            ReportPrinter.WriteCell(MaTermLabel, 0, MaCoefficient, CellWidth, MaStandardError, CellWidth, _
                                     FormatHelpers.FormatNumber(MaZValue, StringTable2.GetText(804723)), CellWidth, _
                                     FormatHelpers.FormatNumber(MaProbability, StringTable2.GetText(802553)), CellWidth, Document)
         Next

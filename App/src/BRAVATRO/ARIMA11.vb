@@ -18,7 +18,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim IterationCount As Integer
     Dim MaProbability As Double
     Dim MaZValue As Double
-    Dim LabelSecond As String
+    Dim MaTermLabel As String
     Dim MaStandardError As Double
     Dim MaCoefficient As Double
     Dim MaLagStep As Integer
