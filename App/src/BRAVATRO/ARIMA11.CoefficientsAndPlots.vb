@@ -21,7 +21,7 @@ Partial Public NotInheritable Class ARIMA11
                 ArTermIndex = ColumnIndex
                 ArLagStep = 1
                 ArCoefficient = ArCoefficients2(ColumnIndex)
-                ArStandardError = PartialAutocorrelation(ColumnIndex)
+                ArStandardError = CoefficientStandardErrors(ColumnIndex)
                 ArTermLabel = StringTable2.GetText(807618) & ArTermIndex & StringTable2.GetText(36886)
             Else
                 ' Indices past ArOrder2 are shifted into SeasonalArCoefficients, e.g. ArOrder2 = 2 makes
@@ -29,9 +29,9 @@ Partial Public NotInheritable Class ARIMA11
                 ArTermIndex = ColumnIndex - ArOrder2
                 ArLagStep = SeasonLength
                 ArCoefficient = SeasonalArCoefficients(ArTermIndex)
-                ' PartialAutocorrelation holds the first block's standard errors at indices
+                ' CoefficientStandardErrors holds the first block's standard errors at indices
                 ' 1..FirstLoopLimit.
-                ArStandardError = PartialAutocorrelation(ColumnIndex)
+                ArStandardError = CoefficientStandardErrors(ColumnIndex)
                 ArTermLabel = StringTable2.GetText(807625) & ArTermIndex & StringTable2.GetText(36886)
             End If
             ' When ArTermIndex is not positive, the statistic and probability from the
@@ -61,14 +61,14 @@ Partial Public NotInheritable Class ARIMA11
                 MaCoefficient = MaCoefficients2(ColumnIndex)
                 ' The second block's standard errors follow the first block's in the same array,
                 ' hence the FirstLoopLimit offset.
-                MaStandardError = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
+                MaStandardError = CoefficientStandardErrors(ColumnIndex + FirstLoopLimit)
                 MaTermLabel = StringTable2.GetText(807634) & MaTermIndex & StringTable2.GetText(36886)
             Else
                 ' Indices past MaOrder2 map into SeasonalMaCoefficients starting at 1.
                 MaTermIndex = ColumnIndex - MaOrder2
                 MaLagStep = SeasonLength
                 MaCoefficient = SeasonalMaCoefficients(MaTermIndex)
-                MaStandardError = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
+                MaStandardError = CoefficientStandardErrors(ColumnIndex + FirstLoopLimit)
                 MaTermLabel = StringTable2.GetText(807641) & MaTermIndex & StringTable2.GetText(36886)
             End If
             If MaStandardError > 0 Then

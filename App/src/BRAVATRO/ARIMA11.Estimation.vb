@@ -133,10 +133,10 @@ zap:
         ResidualVariance = ResidualSumOfSquares / (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - SeasonalMaOrder2)
         MatrixPrinter.InvertGaussJordan(CovarianceMatrix, ForecastLength, VarianceValue, MeanValue)
         AppHelpers.Tick()
-        ReDim PartialAutocorrelation(ForecastLength)
+        ReDim CoefficientStandardErrors(ForecastLength)
         ' Standard errors must be taken before the loop below overwrites the diagonal with 1.
         For ColumnIndex = 1 To ForecastLength
-            PartialAutocorrelation(ColumnIndex) = System.Math.Sqrt(ResidualVariance * CovarianceMatrix(ColumnIndex, ColumnIndex))
+            CoefficientStandardErrors(ColumnIndex) = System.Math.Sqrt(ResidualVariance * CovarianceMatrix(ColumnIndex, ColumnIndex))
         Next ColumnIndex
         'sets sd, need to convert to corr
         For ColumnIndex = 1 To ForecastLength

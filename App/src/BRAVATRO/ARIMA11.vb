@@ -167,7 +167,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ForecastSeries() As Double
     Dim CoefficientVector() As Double
     Dim AutocorrelationVector() As Double
-    Dim PartialAutocorrelation() As Double
+    Dim CoefficientStandardErrors() As Double
     Dim MeanVector() As Double
     Dim RawSeries() As Double
     Dim DiffSeries() As Double
