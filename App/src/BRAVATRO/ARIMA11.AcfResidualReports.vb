@@ -81,9 +81,9 @@ Partial Public NotInheritable Class ARIMA11
             End If
 
             ReDim ValueCells(5)
-            ' The second column is the lag minus ForecastLength. Lags where this is zero or less
+            ' The second column is the lag minus CoefficientCount. Lags where this is zero or less
             ' produce no row at all.
-            ParameterLimit = ColumnIndex - ForecastLength
+            ParameterLimit = ColumnIndex - CoefficientCount
             If ParameterLimit > 0 Then
                 ValueCells(1) = ColumnIndex
                 ValueCells(2) = ParameterLimit

@@ -39,8 +39,8 @@ Partial Public NotInheritable Class ARIMA11
             CoefficientVector(ColumnIndex) = CopiedSeries(OutlierCount)
         Next OutlierCount
         AppHelpers.Tick()
-        ForecastLength = ArOrder2 + SeasonalArOrder2 + MaOrder2 + SeasonalMaOrder2
-        ReDim RawSeries(ForecastLength), HeaderLabels(ForecastLength)
+        CoefficientCount = ArOrder2 + SeasonalArOrder2 + MaOrder2 + SeasonalMaOrder2
+        ReDim RawSeries(CoefficientCount), HeaderLabels(CoefficientCount)
         SeasonalPeriod = 0
         For ColumnIndex = 1 To ArOrder2
             SeasonalPeriod = SeasonalPeriod + 1
@@ -72,8 +72,8 @@ Partial Public NotInheritable Class ARIMA11
         'now iterate to get best parameters
         ColumnIndex3 = 0
         CenterValue = 0.01
-        If ForecastLength < 4 Then
-            ColumnCount = ForecastLength
+        If CoefficientCount < 4 Then
+            ColumnCount = CoefficientCount
         Else
             ColumnCount = 4
         End If
@@ -131,16 +131,16 @@ zap:
 1:
         ' Residual variance is the sum over (observations minus estimated coefficients).
         ResidualVariance = ResidualSumOfSquares / (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - SeasonalMaOrder2)
-        MatrixPrinter.InvertGaussJordan(CovarianceMatrix, ForecastLength, VarianceValue, MeanValue)
+        MatrixPrinter.InvertGaussJordan(CovarianceMatrix, CoefficientCount, VarianceValue, MeanValue)
         AppHelpers.Tick()
-        ReDim CoefficientStandardErrors(ForecastLength)
+        ReDim CoefficientStandardErrors(CoefficientCount)
         ' Standard errors must be taken before the loop below overwrites the diagonal with 1.
-        For ColumnIndex = 1 To ForecastLength
+        For ColumnIndex = 1 To CoefficientCount
             CoefficientStandardErrors(ColumnIndex) = System.Math.Sqrt(ResidualVariance * CovarianceMatrix(ColumnIndex, ColumnIndex))
         Next ColumnIndex
         'sets sd, need to convert to corr
-        For ColumnIndex = 1 To ForecastLength
-            For ColIndex = ColumnIndex + 1 To ForecastLength
+        For ColumnIndex = 1 To CoefficientCount
+            For ColIndex = ColumnIndex + 1 To CoefficientCount
                 If CovarianceMatrix(ColumnIndex, ColumnIndex) > ReportSettings.Tolerance And CovarianceMatrix(ColIndex, ColIndex) > ReportSettings.Tolerance Then
                     CovarianceMatrix(ColumnIndex, ColIndex) = CovarianceMatrix(ColumnIndex, ColIndex) / System.Math.Sqrt(CovarianceMatrix(ColumnIndex, ColumnIndex) * CovarianceMatrix(ColIndex, ColIndex))
                 Else : CovarianceMatrix(ColumnIndex, ColIndex) = 0 : End If
@@ -158,12 +158,12 @@ zap:
     ''' unscaled step to each coefficient. Every diagonal entry must be positive.
     ''' </summary>
     Private Sub ComputeScoreMatrix()
-        ReDim HessianMatrix(ForecastLength, ForecastLength), ResultVector(ForecastLength), ParameterVector(ForecastLength)
-        For ColumnIndex = 1 To ForecastLength
+        ReDim HessianMatrix(CoefficientCount, CoefficientCount), ResultVector(CoefficientCount), ParameterVector(CoefficientCount)
+        For ColumnIndex = 1 To CoefficientCount
             ParameterVector(ColumnIndex) = System.Math.Sqrt(CovarianceMatrix(ColumnIndex, ColumnIndex))
             ResultVector(ColumnIndex) = ScaleVector(ColumnIndex) / ParameterVector(ColumnIndex)
         Next ColumnIndex
-        For ColumnIndex = 1 To ForecastLength
+        For ColumnIndex = 1 To CoefficientCount
             ' After scaling the diagonal is 1 plus the damping, e.g. 1.01 for a damping of 0.01.
             HessianMatrix(ColumnIndex, ColumnIndex) = 1 + BaseValueA
             For ColIndex = 1 To ColumnIndex - 1
@@ -173,16 +173,16 @@ zap:
                 HessianMatrix(ColumnIndex, ColIndex) = HessianMatrix(ColIndex, ColumnIndex)
             Next ColIndex
         Next ColumnIndex
-        MatrixPrinter.InvertGaussJordan(HessianMatrix, ForecastLength, VarianceValue, ReportSettings.Tolerance)
+        MatrixPrinter.InvertGaussJordan(HessianMatrix, CoefficientCount, VarianceValue, ReportSettings.Tolerance)
         ' A near-singular system stops the fit with an error message rather than taking a step.
         If VarianceValue < ReportSettings.Tolerance Then
             ErrorMessage = StringTable2.GetText(807746)
             Exit Sub
         End If
-        ReDim DeltaVector(ForecastLength)
+        ReDim DeltaVector(CoefficientCount)
         AppHelpers.Tick()
-        For ColumnIndex = 1 To ForecastLength
-            For ColIndex = 1 To ForecastLength
+        For ColumnIndex = 1 To CoefficientCount
+            For ColIndex = 1 To CoefficientCount
                 DeltaVector(ColumnIndex) = DeltaVector(ColumnIndex) + HessianMatrix(ColumnIndex, ColIndex) * ResultVector(ColIndex)
             Next ColIndex
             DeltaVector(ColumnIndex) = DeltaVector(ColumnIndex) / ParameterVector(ColumnIndex)

@@ -7,8 +7,8 @@ Partial Public NotInheritable Class ARIMA11
 
 	Private Sub BuildNormalEquations()
 		'** Calculate DesignMatrix
-		ReDim DesignMatrix(ForecastLength, DifferenceMode)
-		For ColumnIndex = 1 To ForecastLength
+		ReDim DesignMatrix(CoefficientCount, DifferenceMode)
+		For ColumnIndex = 1 To CoefficientCount
 			' Each entry packs a block and a position as block*1000 + position, so 2003 means
 			' position 3 of SeasonalArCoefficients. SubtractOffsets must decode it the same way.
 			BlockIndex = Int(RawSeries(ColumnIndex) / 1000)
@@ -54,18 +54,18 @@ Partial Public NotInheritable Class ARIMA11
 			Next ColIndex
 		Next ColumnIndex
 		'** zero out CovarianceMatrix & find ScaleVector
-		ReDim CovarianceMatrix(ForecastLength, ForecastLength), ScaleVector(ForecastLength)
+		ReDim CovarianceMatrix(CoefficientCount, CoefficientCount), ScaleVector(CoefficientCount)
 		For ColumnIndex2 = 1 To DifferenceMode
-			For ColumnIndex = 1 To ForecastLength
+			For ColumnIndex = 1 To CoefficientCount
 				ScaleVector(ColumnIndex) = ScaleVector(ColumnIndex) + DesignMatrix(ColumnIndex, ColumnIndex2) * ForecastSeries(ColumnIndex2)
 				' Only the upper triangle is summed here. The loop after this one mirrors it into
 				' the lower triangle.
-				For ColIndex = ColumnIndex To ForecastLength
+				For ColIndex = ColumnIndex To CoefficientCount
 					CovarianceMatrix(ColumnIndex, ColIndex) = CovarianceMatrix(ColumnIndex, ColIndex) + DesignMatrix(ColumnIndex, ColumnIndex2) * DesignMatrix(ColIndex, ColumnIndex2)
 				Next ColIndex
 			Next ColumnIndex
 		Next ColumnIndex2
-		For ColumnIndex = 1 To ForecastLength
+		For ColumnIndex = 1 To CoefficientCount
 			For ColIndex = 1 To ColumnIndex - 1
 				CovarianceMatrix(ColumnIndex, ColIndex) = CovarianceMatrix(ColIndex, ColumnIndex)
 			Next ColIndex
@@ -75,7 +75,7 @@ Partial Public NotInheritable Class ARIMA11
 
 	Private Sub SubtractOffsets()
 		'** Subtract the parameter changes
-		For ColumnIndex = 1 To ForecastLength
+		For ColumnIndex = 1 To CoefficientCount
 			BlockIndex = Int(RawSeries(ColumnIndex) / 1000)
 			ColumnIndex2 = RawSeries(ColumnIndex) - (BlockIndex * 1000)
 			Select Case BlockIndex
@@ -113,7 +113,7 @@ Partial Public NotInheritable Class ARIMA11
 				' At most four parameter headers fit. With fewer parameters, the remaining slots
 				' stay Nothing.
 				For ColumnIndex = 1 To 4
-					If ColumnIndex <= ForecastLength Then
+					If ColumnIndex <= CoefficientCount Then
 						ExtraValues(ColumnIndex) = HeaderLabels(ColumnIndex)
 					End If
 				Next ColumnIndex

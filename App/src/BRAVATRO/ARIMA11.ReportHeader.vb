@@ -68,9 +68,9 @@ Namespace BRAVATRO
 
         Private Sub WriteMatrixTable()
             ReportPrinter.AddSection(156, 49, SectionCount, SectionList)
-            ' The report style grows with ForecastLength, which is also the row and column count
+            ' The report style grows with CoefficientCount, which is also the row and column count
             ' of the square matrix below.
-            ReportSettings.LayoutSettings.ReportStyle = 4 + ForecastLength
+            ReportSettings.LayoutSettings.ReportStyle = 4 + CoefficientCount
             MatrixPrinter.InitPrinter(MatrixPrint)
             MatrixPrint.Page = Document.PageTitle
             MatrixPrint.SectionTitle = StringTable2.GetText(725270)
@@ -83,8 +83,8 @@ Namespace BRAVATRO
             MatrixPrint.BoldHeaders = -1
             MatrixPrint.UnderlineHeaders = -1
             MatrixPrint.MatFormat = 1
-            MatrixPrint.NumRows = ForecastLength
-            MatrixPrint.NumColumns = ForecastLength
+            MatrixPrint.NumRows = CoefficientCount
+            MatrixPrint.NumColumns = CoefficientCount
             MatrixPrint.MaxRows = ReportSettings.LayoutSettings.MaxCount
             MatrixPrint.MaxColumns = 6
             MatrixPrint.LabelRuler = RulerList(10)

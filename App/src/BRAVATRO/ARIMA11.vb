@@ -78,7 +78,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim DataCount As Integer
     Dim ParameterStep As Double
     Dim ParameterLimit As Double
-    Dim ForecastLength As Integer
+    Dim CoefficientCount As Integer
     Dim ForecastStart As Integer
     Dim ArIndex As Integer
     Dim MaIndex As Integer
