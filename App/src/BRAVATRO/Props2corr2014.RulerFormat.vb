@@ -60,7 +60,7 @@ Public Partial NotInheritable Class Props2corr2014
             If ColumnOptions.FirstInterval.Lower <> -1.7E+308 And ColumnOptions.FirstInterval.Upper <> -1.7E+308 Then
                 _rowValues(7) = Charting.FormatHelpers.FormatNumber(ColumnOptions.FirstInterval.Upper - ColumnOptions.FirstInterval.Lower, ColumnOptions.NumberFormat)
             End If
-            Charting.ReportPrinter.WriteCell(CObj(_rowValues(1)), 0, CObj(_rowValues(2)), 0, CObj(_rowValues(3)), 0, CObj(_rowValues(4)), 0, CObj(_rowValues(5)), 0, CObj(_rowValues(6)), 0, CObj(_rowValues(7)), 0, _report)
+            Charting.ReportPrinter.WriteCell(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _report)
         End If
 
         If ColumnOptions.SecondStratum Then
@@ -75,7 +75,7 @@ Public Partial NotInheritable Class Props2corr2014
             If ColumnOptions.SecondInterval.Lower <> -1.7E+308 And ColumnOptions.SecondInterval.Upper <> -1.7E+308 Then
                 _rowValues(7) = Charting.FormatHelpers.FormatNumber(ColumnOptions.SecondInterval.Upper - ColumnOptions.SecondInterval.Lower, ColumnOptions.NumberFormat)
             End If
-            Charting.ReportPrinter.WriteCell(CObj(_rowValues(1)), 0, CObj(_rowValues(2)), 0, CObj(_rowValues(3)), 0, CObj(_rowValues(4)), 0, CObj(_rowValues(5)), 0, CObj(_rowValues(6)), 0, CObj(_rowValues(7)), 0, _report)
+            Charting.ReportPrinter.WriteCell(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _report)
         End If
 
         If ColumnOptions.ThirdStratum Then
@@ -90,7 +90,7 @@ Public Partial NotInheritable Class Props2corr2014
             If ColumnOptions.ThirdInterval.Lower <> -1.7E+308 And ColumnOptions.ThirdInterval.Upper <> -1.7E+308 Then
                 _rowValues(7) = Charting.FormatHelpers.FormatNumber(ColumnOptions.ThirdInterval.Upper - ColumnOptions.ThirdInterval.Lower, ColumnOptions.NumberFormat)
             End If
-            Charting.ReportPrinter.WriteCell(CObj(_rowValues(1)), 0, CObj(_rowValues(2)), 0, CObj(_rowValues(3)), 0, CObj(_rowValues(4)), 0, CObj(_rowValues(5)), 0, CObj(_rowValues(6)), 0, CObj(_rowValues(7)), 0, _report)
+            Charting.ReportPrinter.WriteCell(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _report)
         End If
 
         If ColumnOptions.FourthStratum Then
@@ -105,7 +105,7 @@ Public Partial NotInheritable Class Props2corr2014
             If ColumnOptions.FourthInterval.Lower <> -1.7E+308 And ColumnOptions.FourthInterval.Upper <> -1.7E+308 Then
                 _rowValues(7) = Charting.FormatHelpers.FormatNumber(ColumnOptions.FourthInterval.Upper - ColumnOptions.FourthInterval.Lower, ColumnOptions.NumberFormat)
             End If
-            Charting.ReportPrinter.WriteCell(CObj(_rowValues(1)), 0, CObj(_rowValues(2)), 0, CObj(_rowValues(3)), 0, CObj(_rowValues(4)), 0, CObj(_rowValues(5)), 0, CObj(_rowValues(6)), 0, CObj(_rowValues(7)), 0, _report)
+            Charting.ReportPrinter.WriteCell(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _report)
         End If
 
         ' The footnote comes after all rows and only when the first method is chosen. Its own
