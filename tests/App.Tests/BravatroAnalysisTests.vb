@@ -180,16 +180,16 @@ Public Class BravatroAnalysisTests
         ' variables (2, 7), the variables in cell 75. No file reads the statistics or rows from
         ' the panel (the statistics list's texts are filled by nothing), so they are set here.
         Dim tables As New BRAVATRO.DescTables11()
-        Dim ptt As ResultTypes.PanelData
-        ptt.GroupCount = 1
-        ptt.GroupOrder = New Integer() {0, 4}
-        ptt.IncludeStats = New Integer(24) {}
-        ptt.IncludeStats(4) = -1
-        ptt.GroupNames = New String(24) {}
-        ptt.GroupNames(4) = "Mean"
+        Dim dataPanel As ResultTypes.PanelData
+        dataPanel.GroupCount = 1
+        dataPanel.GroupOrder = New Integer() {0, 4}
+        dataPanel.IncludeStats = New Integer(24) {}
+        dataPanel.IncludeStats(4) = -1
+        dataPanel.GroupNames = New String(24) {}
+        dataPanel.GroupNames(4) = "Mean"
         Dim formats(24) As String
         formats(4) = "0.000"
-        SetField(tables, "ptt", ptt) : SetField(tables, "NGroups", 1) : SetField(tables, "BoxColName", formats)
+        SetField(tables, "DataPanel", dataPanel) : SetField(tables, "NGroups", 1) : SetField(tables, "BoxColName", formats)
         SetField(tables, "brk", New PlotData.BreakParmType(1) {})
         SetField(tables, "vargrp", New Integer() {0, 1, 1, 1, 1})
         SetField(tables, "NRows", 4) : SetField(tables, "FirstRow", 1) : SetField(tables, "LastRow", 4)

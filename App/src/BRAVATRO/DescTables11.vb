@@ -31,7 +31,7 @@ Partial Public NotInheritable Class DescTables11
     Private he As Charting.PlotData.HeType
     Private spfctr As Charting.StatisticalTypes.FactorType()
     Private cprint() As Object
-    Private ptt As Charting.ResultTypes.PanelData
+    Private DataPanel As Charting.ResultTypes.PanelData
     Private extra As Charting.MatrixPrinter.MatPrintExtraType
     Private rrX As Integer
     Private rlX As Integer
@@ -81,19 +81,19 @@ Partial Public NotInheritable Class DescTables11
         Dim factorcode As Integer = 0
         Dim cnt As Integer = 0
         Dim bm As Charting.ResultTypes.TableData
-        bm.Allocate(ptt.GroupCount, nFactors, 0)
+        bm.Allocate(DataPanel.GroupCount, nFactors, 0)
         bm.Title = ""
         bm.Subtitle = Charting.StringTable2.GetText(402948)
         bm.XLabel = Charting.StringTable2.GetText(403011)
         cnt = 0
         Dim d As Integer
         For d = 1 To NGroups
-            factorcode = ptt.GroupOrder(d)
+            factorcode = DataPanel.GroupOrder(d)
             ' Rows are counted with the same filter and order as in the cell fill below, which
             ' keeps row labels and cell rows aligned. Changing one requires changing the other.
-            If ptt.IncludeStats(factorcode) < 0 Then
+            If DataPanel.IncludeStats(factorcode) < 0 Then
                 cnt = cnt + 1
-                bm.RowLabels(cnt) = ptt.GroupNames(factorcode)
+                bm.RowLabels(cnt) = DataPanel.GroupNames(factorcode)
             End If
         Next
 
@@ -106,12 +106,12 @@ Partial Public NotInheritable Class DescTables11
         Dim g As Integer
         ' When GroupCount is zero or no row belongs to group_No, no statistics are computed, and
         ' the table is still split and printed with only its labels.
-        If ptt.GroupCount > 0 Then
-            ' pVars is rebuilt on every call; ptt.NumRows counts the matching rows and is the used
+        If DataPanel.GroupCount > 0 Then
+            ' pVars is rebuilt on every call; DataPanel.NumRows counts the matching rows and is the used
             ' length of pVars.
             ReDim pVars(NRows)
             Charting.RecordHelper.InitRecords(NRows, pVars)
-            ptt.NumRows = 0
+            DataPanel.NumRows = 0
             For g = FirstRow To LastRow 'Identify the data for 1 variable group at a time
                 ' Every 1000 rows, the application is ticked and a progress note with the row
                 ' number is appended.
@@ -120,29 +120,29 @@ Partial Public NotInheritable Class DescTables11
                     Charting.RichTextHelper.AppendNote(panel.RichTextBox_Notes, Charting.StringTable2.GetText(268331) + CStr(g))
                 End If
                 If vargrp(g) = group_No Then
-                    ptt.NumRows = ptt.NumRows + 1
-                    pVars(ptt.NumRows).obsIndex = g
-                    pVars(ptt.NumRows).Values(0) = 1
+                    DataPanel.NumRows = DataPanel.NumRows + 1
+                    pVars(DataPanel.NumRows).obsIndex = g
+                    pVars(DataPanel.NumRows).Values(0) = 1
                 End If
             Next
 
             ' Compute box plot factor summaries if factors are present
-            If ptt.NumRows > 0 Then
-                ptt.NumGroups = 0
+            If DataPanel.NumRows > 0 Then
+                DataPanel.NumGroups = 0
                 Dim spno As Integer
                 For spno = 1 To nFactors
                     ' These are reset before every factor rather than once, so no factor starts
                     ' from values left by the previous one.
-                    ptt.IncludeAll = 1
-                    ptt.BreakValue = 0
-                    Charting.TableLayout.ComputeStatistics(pVars, spfctr(spno), brk(1).Freq, ptt, panel)
+                    DataPanel.IncludeAll = 1
+                    DataPanel.BreakValue = 0
+                    Charting.TableLayout.ComputeStatistics(pVars, spfctr(spno), brk(1).Freq, DataPanel, panel)
                     cnt = 0
                     Dim x As Integer
                     For x = 1 To NGroups
-                        factorcode = ptt.GroupOrder(x)
-                        If ptt.IncludeStats(factorcode) < 0 Then
+                        factorcode = DataPanel.GroupOrder(x)
+                        If DataPanel.IncludeStats(factorcode) < 0 Then
                             cnt = cnt + 1
-                            bm.Cells(cnt, spno) = Charting.TableLayout.GetStatisticValue(factorcode, ptt.Cell, BoxColName(factorcode))
+                            bm.Cells(cnt, spno) = Charting.TableLayout.GetStatisticValue(factorcode, DataPanel.Cell, BoxColName(factorcode))
                         End If
                     Next
                 Next
