@@ -4,7 +4,7 @@ Namespace BRAVATRO
 Partial Public NotInheritable Class GridForm
 
     ''' <summary>The spread of the pane that has the focus (the one a context menu item acts on).</summary>
-    Private ReadOnly Property SS() As FarPoint.Win.Spread.FpSpread
+    Private ReadOnly Property FocusedSpread() As FarPoint.Win.Spread.FpSpread
         Get
             Return ActiveSpread()
         End Get
