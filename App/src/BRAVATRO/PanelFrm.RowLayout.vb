@@ -149,7 +149,7 @@ Partial Public NotInheritable Class PanelFrm
                 If EventsEnabled Then NewTopTweak = DpiScaler.ScaleHeight(NewTopTweak)
                 Textbox1(num).Top = NewTop
                 ' The button sits one unit above the raised top while the text box sits at NewTop.
-                Button1(num).Top = NewTopTweak - 0
+                Button1(num).Top = NewTopTweak
             Case Enums._ButtonType.PicBoxSingleColorNoButton_34, Enums._ButtonType.PicBoxLines_35
                 Dim SlightlyLower As Integer
                 SlightlyLower = ControlTop + 20
