@@ -8,13 +8,13 @@ Partial Public NotInheritable Class GeoRegCode
         'Put data into _dataPoints() for vectors of independent and dependent variables
         'Xt1,Xt2,...,Xtn,Y Missing values are not allowed.
         VarTotals = New Double(GRSummary.NumNXVars + 3) {}
-        VarSums = New Double(GRSummary.NumNXVars + 3) {}
+        VarMinimums = New Double(GRSummary.NumNXVars + 3) {}
         VarMeans = New Double(GRSummary.NumNXVars + 3) {}
         For I = 1 To GRSummary.NumNXVars + 3
-            ' VarSums holds each column's running minimum and VarMeans its running maximum, so
+            ' VarMinimums holds each column's running minimum and VarMeans its running maximum, so
             ' they start at the opposite extremes. Slots 1..NumNXVars are numeric predictors,
             ' NumNXVars+1 the response, +2 the weight and +3 the time.
-            VarSums(I) = 1.7E+308
+            VarMinimums(I) = 1.7E+308
             VarMeans(I) = -1.7E+308
         Next
         GRSummary.SumWeights = 0
@@ -139,8 +139,8 @@ Partial Public NotInheritable Class GeoRegCode
                             GRSummary.SumY = GRSummary.SumY + .D * .F
                             For K = 1 To GRSummary.NumNXVars
                                 X = _rawValues(_valueTypes(K).VarNo)
-                                If X < VarSums(K) Then
-                                    VarSums(K) = X
+                                If X < VarMinimums(K) Then
+                                    VarMinimums(K) = X
                                 End If
                                 If X > VarMeans(K) Then
                                     VarMeans(K) = X
@@ -151,8 +151,8 @@ Partial Public NotInheritable Class GeoRegCode
                             ' weight or time variables exist.
                             K = GRSummary.NumNXVars + 1
                             VarTotals(K) += .D * .F
-                            If .D < VarSums(K) Then
-                                VarSums(K) = .D
+                            If .D < VarMinimums(K) Then
+                                VarMinimums(K) = .D
                             End If
                             If .D > VarMeans(K) Then
                                 VarMeans(K) = .D
@@ -160,8 +160,8 @@ Partial Public NotInheritable Class GeoRegCode
                             If GRSummary.NumFreqs > 0 Then
                                 K = GRSummary.NumNXVars + 2
                                 VarTotals(K) += .F
-                                If .F < VarSums(K) Then
-                                    VarSums(K) = .F
+                                If .F < VarMinimums(K) Then
+                                    VarMinimums(K) = .F
                                 End If
                                 If .F > VarMeans(K) Then
                                     VarMeans(K) = .F
@@ -170,8 +170,8 @@ Partial Public NotInheritable Class GeoRegCode
                             If GRSummary.NumTVars > 0 Then
                                 K = GRSummary.NumNXVars + 3
                                 VarTotals(K) += .PassIndex * .F
-                                If .PassIndex < VarSums(K) Then
-                                    VarSums(K) = .PassIndex
+                                If .PassIndex < VarMinimums(K) Then
+                                    VarMinimums(K) = .PassIndex
                                 End If
                                 If .PassIndex > VarMeans(K) Then
                                     VarMeans(K) = .PassIndex

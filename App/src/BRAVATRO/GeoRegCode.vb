@@ -24,7 +24,7 @@ Partial Public NotInheritable Class GeoRegCode
     Private VarMeans() As Double
     Private _rowCount As Integer
     Private VarTotals() As Double
-    Private VarSums() As Double
+    Private VarMinimums() As Double
     Private _currentModel As GeoSubModelType
     Private _bestModel As GeoSubModelType
     Private _status As Integer
