@@ -9,13 +9,13 @@ Partial Public NotInheritable Class GeoRegCode
         'Xt1,Xt2,...,Xtn,Y Missing values are not allowed.
         VarTotals = New Double(GRSummary.NumNXVars + 3) {}
         VarMinimums = New Double(GRSummary.NumNXVars + 3) {}
-        VarMeans = New Double(GRSummary.NumNXVars + 3) {}
+        VarMaximums = New Double(GRSummary.NumNXVars + 3) {}
         For I = 1 To GRSummary.NumNXVars + 3
-            ' VarMinimums holds each column's running minimum and VarMeans its running maximum, so
+            ' VarMinimums holds each column's running minimum and VarMaximums its running maximum, so
             ' they start at the opposite extremes. Slots 1..NumNXVars are numeric predictors,
             ' NumNXVars+1 the response, +2 the weight and +3 the time.
             VarMinimums(I) = 1.7E+308
-            VarMeans(I) = -1.7E+308
+            VarMaximums(I) = -1.7E+308
         Next
         GRSummary.SumWeights = 0
         _rawValues = New Object(_iterationLimit) {}
@@ -142,8 +142,8 @@ Partial Public NotInheritable Class GeoRegCode
                                 If X < VarMinimums(K) Then
                                     VarMinimums(K) = X
                                 End If
-                                If X > VarMeans(K) Then
-                                    VarMeans(K) = X
+                                If X > VarMaximums(K) Then
+                                    VarMaximums(K) = X
                                 End If
                                 VarTotals(K) += X * .F
                             Next
@@ -154,8 +154,8 @@ Partial Public NotInheritable Class GeoRegCode
                             If .D < VarMinimums(K) Then
                                 VarMinimums(K) = .D
                             End If
-                            If .D > VarMeans(K) Then
-                                VarMeans(K) = .D
+                            If .D > VarMaximums(K) Then
+                                VarMaximums(K) = .D
                             End If
                             If GRSummary.NumFreqs > 0 Then
                                 K = GRSummary.NumNXVars + 2
@@ -163,8 +163,8 @@ Partial Public NotInheritable Class GeoRegCode
                                 If .F < VarMinimums(K) Then
                                     VarMinimums(K) = .F
                                 End If
-                                If .F > VarMeans(K) Then
-                                    VarMeans(K) = .F
+                                If .F > VarMaximums(K) Then
+                                    VarMaximums(K) = .F
                                 End If
                             End If
                             If GRSummary.NumTVars > 0 Then
@@ -173,8 +173,8 @@ Partial Public NotInheritable Class GeoRegCode
                                 If .PassIndex < VarMinimums(K) Then
                                     VarMinimums(K) = .PassIndex
                                 End If
-                                If .PassIndex > VarMeans(K) Then
-                                    VarMeans(K) = .PassIndex
+                                If .PassIndex > VarMaximums(K) Then
+                                    VarMaximums(K) = .PassIndex
                                 End If
                             End If
                         End If

@@ -21,7 +21,7 @@ Partial Public NotInheritable Class GeoRegCode
     Private _rowsOnPage As Integer
     Private _defaultAmount As Double
     Private _iterationLimit As Integer
-    Private VarMeans() As Double
+    Private VarMaximums() As Double
     Private _rowCount As Integer
     Private VarTotals() As Double
     Private VarMinimums() As Double
