@@ -97,18 +97,18 @@ Partial Public NotInheritable Class GeoRegCode
                         'Time variable
                         .TVar = 0
                         If GRSummary.TPos > 0 Then
-                            .PassIndex = _rawValues(GRSummary.TVarNo)
+                            .T = _rawValues(GRSummary.TVarNo)
                             ' A non-positive time is flagged and replaced by 1, so its log offset
                             ' is 0.
-                            If .PassIndex <= 0 Then
+                            If .T <= 0 Then
                                 .TVar = 1
-                                .PassIndex = 1
+                                .T = 1
                             End If
                         Else
-                            .PassIndex = 1
+                            .T = 1
                         End If
                         If .TVar = 0 Then
-                            .LnT = Math.Log(.PassIndex)
+                            .LnT = Math.Log(.T)
                         Else
                             .LnT = 0
                         End If
@@ -134,8 +134,8 @@ Partial Public NotInheritable Class GeoRegCode
                             If .D > 0 Then
                                 GRSummary.SumYLnY = GRSummary.SumYLnY + .D * Math.Log(.D) * .F
                             End If
-                            GRSummary.SumT = GRSummary.SumT + .PassIndex * .F
-                            GRSummary.SumYLnT = GRSummary.SumYLnT + .D * Math.Log(.PassIndex) * .F
+                            GRSummary.SumT = GRSummary.SumT + .T * .F
+                            GRSummary.SumYLnT = GRSummary.SumYLnT + .D * Math.Log(.T) * .F
                             GRSummary.SumY = GRSummary.SumY + .D * .F
                             For K = 1 To GRSummary.NumNXVars
                                 X = _rawValues(_valueTypes(K).VarNo)
@@ -169,12 +169,12 @@ Partial Public NotInheritable Class GeoRegCode
                             End If
                             If GRSummary.NumTVars > 0 Then
                                 K = GRSummary.NumNXVars + 3
-                                VarTotals(K) += .PassIndex * .F
-                                If .PassIndex < VarMinimums(K) Then
-                                    VarMinimums(K) = .PassIndex
+                                VarTotals(K) += .T * .F
+                                If .T < VarMinimums(K) Then
+                                    VarMinimums(K) = .T
                                 End If
-                                If .PassIndex > VarMaximums(K) Then
-                                    VarMaximums(K) = .PassIndex
+                                If .T > VarMaximums(K) Then
+                                    VarMaximums(K) = .T
                                 End If
                             End If
                         End If

@@ -3,7 +3,7 @@ Namespace BRAVATRO
 Partial Public NotInheritable Class GeoRegCode
 
     ''' <summary>
-    ''' One row of the count regression: the count D, its frequency F, the exposure PassIndex with
+    ''' One row of the count regression: the count D, its frequency F, the exposure T with
     ''' its log LnT (the offset of the fit), the values X, the design row JDX and the
     ''' categories CIndx, the flags of an invalid count, weight or time (YVar, FVar, TVar), and what the fit leaves: the
     ''' prediction, the raw, Pearson and deviance residuals, and the claim figures of the report.
@@ -13,7 +13,7 @@ Partial Public NotInheritable Class GeoRegCode
         Public ID As Object
         Public D As Double
         Public F As Double
-        Public PassIndex As Double
+        Public T As Double
         Public LnT As Double
         Public LogGamma As Double
         Public X() As Double
