@@ -38,14 +38,14 @@ Partial Public NotInheritable Class GeoRegCode
 					Next X
 					_currentModel.NumActiveXs = Ix
 
-					FitLogisticModel(reg, _currentModel, _dataPoints, _panelForm)
+					FitCountModel(reg, _currentModel, _dataPoints, _panelForm)
 
 					reg.Mdl.Terms(i).LogLike = _currentModel.LogLike
 
 				Next i
 			End If
 
-			FitLogisticModel(reg, Mdl, _dataPoints, _panelForm)
+			FitCountModel(reg, Mdl, _dataPoints, _panelForm)
 			If Len(reg.FormError) > 0 Then Exit Sub
 			reg.Iterations = Mdl.Iterations
 			reg.LogLike = Mdl.LogLike
@@ -109,7 +109,7 @@ Partial Public NotInheritable Class GeoRegCode
 						Next i
 						_currentModel.NumActiveXs = Ix
 
-						FitLogisticModel(reg, _currentModel, _dataPoints, _panelForm)
+						FitCountModel(reg, _currentModel, _dataPoints, _panelForm)
 						If reg.Mdl.Intercept = 1 Then
 							' The intercept-only step is recorded once, as step 1, before any
 							' added term.
@@ -185,7 +185,7 @@ Partial Public NotInheritable Class GeoRegCode
 											ModelFitter.SelectActiveXs(reg.Mdl, _currentModel.IXD, reg.Status, _activeXCount)
 											_currentModel.NumActiveXs = _activeXCount
 
-											FitLogisticModel(reg, _currentModel, _dataPoints, _panelForm)
+											FitCountModel(reg, _currentModel, _dataPoints, _panelForm)
 											If LogLikeBest < _currentModel.LogLike Then
 												_bestModel = _currentModel.Clone
 												LogLikeBest = _currentModel.LogLike
@@ -238,7 +238,7 @@ Partial Public NotInheritable Class GeoRegCode
 
 			' The best model is refit so that Mdl and reg carry its final statistics.
 			_currentModel = _bestModel.Clone
-			FitLogisticModel(reg, _currentModel, _dataPoints, _panelForm)
+			FitCountModel(reg, _currentModel, _dataPoints, _panelForm)
 			Mdl = _currentModel.Clone
 			reg.Iterations = Mdl.Iterations
 			reg.LogLike = Mdl.LogLike

@@ -55,7 +55,7 @@ Partial Public NotInheritable Class GeoRegCode
     ''' Beta(1..NumActiveXs) are slopes on the design columns (JDX) picked through IXD. Rows 1..NumRows.Total
     ''' of MySection are read, and every row gets a fitted value.
     ''' </summary>
-    Private Sub FitLogisticModel(ByRef MyRowSum As GeoRegSumType, ByRef MySubModel As GeoSubModelType, ByRef MySection() As DataPoint, ByRef w_Frm As PanelFrm)
+    Private Sub FitCountModel(ByRef MyRowSum As GeoRegSumType, ByRef MySubModel As GeoSubModelType, ByRef MySection() As DataPoint, ByRef w_Frm As PanelFrm)
         Dim i, j, k, l, TempIteration, u2 As Integer
         Dim TempReal, LastLogLike, u, v, WW As Double
         Dim SumLogFactorialY, SumX, SumXLF, SumC0, WSum, SumLogMuFactorialY, SumXLMuFactorial As Double
