@@ -37,7 +37,7 @@ Public NotInheritable Class LP11Code
     Private Scaled As Integer
     Private FieldTable As PlotData.VariableInfo()
     Private CVal As Object()
-    Private Temp As Double
+    Private ObjectiveTotal As Double
     Private CRowLab As String()
     Private StatL As Integer
     Private StatMe As Integer
@@ -71,7 +71,7 @@ Public NotInheritable Class LP11Code
 
         ReportSettings.LayoutSettings.ReportStyle = 5 + StatN
         GrpCount = 0
-        Temp = 0
+        ObjectiveTotal = 0
         Section2.FirstSectionTitle = 1
         ReportPrinter.SetTabStops(RulerStops(2), 7, 0.5, 2.5, 4.0, 5.5, 7, 7.5, 8, 0, 1, 1, 1, 1, 0, 0)
         For I = 1 To StatN
@@ -125,7 +125,7 @@ Public NotInheritable Class LP11Code
             CVal(5) = ""
             ' The total is the sum of Rows(StatMe) times Rows(StatL) for each variable. For
             ' example, 2 × 5 + 3 × 4 = 22.
-            Temp = (Temp + (Rows(StatMe).Values(I) * Rows(StatL).Values(I)))
+            ObjectiveTotal = (ObjectiveTotal + (Rows(StatMe).Values(I) * Rows(StatL).Values(I)))
             ' J starts at 3, so optional values land in cells 4 and 5 in the same order as the
             ' headings. Cells left unused print as empty strings.
             J = 3
@@ -148,9 +148,9 @@ Public NotInheritable Class LP11Code
         ReportPrinter.Commit(Section2)
         Select Case Style
             Case 0
-                ReportPrinter.WriteCell(StringTable2.GetText(1005604), 0, "", 0, FormatHelpers.FormatNumber(Temp, Frmt(2)), 0, Section2)
+                ReportPrinter.WriteCell(StringTable2.GetText(1005604), 0, "", 0, FormatHelpers.FormatNumber(ObjectiveTotal, Frmt(2)), 0, Section2)
             Case 1
-                ReportPrinter.WriteCell(StringTable2.GetText(1005663), 0, "", 0, FormatHelpers.FormatNumber(Temp, Frmt(2)), 0, Section2)
+                ReportPrinter.WriteCell(StringTable2.GetText(1005663), 0, "", 0, FormatHelpers.FormatNumber(ObjectiveTotal, Frmt(2)), 0, Section2)
         End Select
         ReportPrinter.Commit(Section2)
         ReportPrinter.WriteCell(StringTable2.GetText(810311) & ClientName, 0, Section2)
@@ -167,7 +167,7 @@ Public NotInheritable Class LP11Code
 
         ReportSettings.LayoutSettings.ReportStyle = 3 + ItemM
         GrpCount = 0
-        Temp = 0
+        ObjectiveTotal = 0
         Section2.FirstSectionTitle = 1
         ReportPrinter.SetTabStops(RulerStops(3), 7, 0.5, 2.5, 4.0, 5.5, 6, 6.5, 7, 0, 1, 1, 1, 1, 0, 0)
         For I = 1 To ItemM
