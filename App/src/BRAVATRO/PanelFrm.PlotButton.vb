@@ -64,10 +64,9 @@ Partial Public NotInheritable Class PanelFrm
 								ReportSettings.InputOK = False
 							End If
 							' Open dialog
-							Dim rv As DialogResult
 							' ShowDialog blocks until the form closes. Whether to save is decided
 							' by the form's CancelClick flag, not by the returned DialogResult.
-							rv = ScatterPlotFrm1.ShowDialog
+							ScatterPlotFrm1.ShowDialog
 							' If user clicked OK, Save Cancel setting
 							If Not (ScatterPlotFrm1.Cancelled) Then
 								' Records(index).InputOK is used as an index twice: into Records
@@ -129,8 +128,7 @@ Partial Public NotInheritable Class PanelFrm
 							End If
 							
 							' Open dialog
-							Dim rv As DialogResult
-							rv = ScatterPlotErrorFrm.ShowDialog
+							ScatterPlotErrorFrm.ShowDialog
 							' If user clicked OK, Save Cancel setting
 							If Not (ScatterPlotErrorFrm.Cancelled) Then
 								If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -158,8 +156,7 @@ Partial Public NotInheritable Class PanelFrm
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						
 						' Open dialog
-						Dim rv As DialogResult
-						rv = ECGDisplay1Frm.ShowDialog
+						ECGDisplay1Frm.ShowDialog
 						' If user clicked OK, Save Cancel setting
 						If Not (ECGDisplay1Frm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -185,8 +182,7 @@ Partial Public NotInheritable Class PanelFrm
 							ReportSettings.InputOK = .InputOK > 0
 							If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(.InputOK).FilespecArray(0)
 							' Open dialog
-							Dim rv As DialogResult
-							rv = ScatterPlotFrm1.ShowDialog
+							ScatterPlotFrm1.ShowDialog
 							' If user clicked OK, Save Cancel setting
 							If Not (ScatterPlotFrm1.Cancelled) Then
 								If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -222,8 +218,7 @@ Partial Public NotInheritable Class PanelFrm
 							End If
 							
 							' Open dialog
-							Dim rv As DialogResult
-							rv = ScatterPlot3DFrm.ShowDialog
+							ScatterPlot3DFrm.ShowDialog
 							
 							' If user clicked OK, Save Cancel setting
 							If Not (ScatterPlot3DFrm.Cancelled) Then
@@ -257,8 +252,7 @@ Partial Public NotInheritable Class PanelFrm
 							End If
 							
 							' Open dialog
-							Dim rv As DialogResult
-							rv = SurfacePlot3DFrm.ShowDialog
+							SurfacePlot3DFrm.ShowDialog
 							' If user clicked OK, Save Cancel setting
 							If Not (SurfacePlot3DFrm.Cancelled) Then
 								If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -282,8 +276,7 @@ Partial Public NotInheritable Class PanelFrm
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
-						Dim rv As DialogResult
-						rv = RegressionPlotFrm.ShowDialog
+						RegressionPlotFrm.ShowDialog
 						' If user clicked OK, Save Cancel setting
 						If Not (RegressionPlotFrm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -305,8 +298,7 @@ Partial Public NotInheritable Class PanelFrm
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
-						Dim rv As DialogResult
-						rv = RegressionPlot2Frm.ShowDialog
+						RegressionPlot2Frm.ShowDialog
 						' If user clicked OK, Save Cancel setting
 						If Not (RegressionPlot2Frm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -328,8 +320,7 @@ Partial Public NotInheritable Class PanelFrm
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
-						Dim rv As DialogResult
-						rv = CurveFitPlotFrm.ShowDialog
+						CurveFitPlotFrm.ShowDialog
 						' If user clicked OK, Save Cancel setting
 						If Not (CurveFitPlotFrm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -352,8 +343,7 @@ Partial Public NotInheritable Class PanelFrm
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
-						Dim rv As DialogResult
-						rv = ParetoDialog.ShowDialog
+						ParetoDialog.ShowDialog
 						' If user clicked OK, Save Cancel setting
 						If Not (ParetoDialog.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -383,8 +373,7 @@ Partial Public NotInheritable Class PanelFrm
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
-						Dim rv As DialogResult
-						rv = BarChartDialog.ShowDialog
+						BarChartDialog.ShowDialog
 						' If user clicked OK, Save Cancel setting
 						If Not (BarChartDialog.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -414,8 +403,7 @@ Partial Public NotInheritable Class PanelFrm
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
-						Dim rv As DialogResult
-						rv = BarChart3DDialog.ShowDialog
+						BarChart3DDialog.ShowDialog
 						' If user clicked OK, Save Cancel setting
 						If Not (BarChart3DDialog.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -442,8 +430,7 @@ Partial Public NotInheritable Class PanelFrm
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						
 						' Open dialog
-						Dim rv As DialogResult
-						rv = MosaicDialog.ShowDialog()
+						MosaicDialog.ShowDialog()
 						
 						' If user clicked OK, Save Cancel setting
 						If Not (MosaicDialog.Cancelled) Then
@@ -510,8 +497,7 @@ Partial Public NotInheritable Class PanelFrm
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						
 						' Open dialog
-						Dim rv As DialogResult
-						rv = BoxPlotDialog.ShowDialog
+						BoxPlotDialog.ShowDialog
 						
 						' If user clicked OK, Save Cancel setting
 						If Not (BoxPlotDialog.Cancelled) Then
@@ -539,7 +525,7 @@ Partial Public NotInheritable Class PanelFrm
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
-						Dim rv As DialogResult = HistogramFrm.ShowDialog
+						HistogramFrm.ShowDialog
 						
 						' If user clicked OK, Save Cancel setting
 						If Not (HistogramFrm.Cancelled) Then
@@ -559,8 +545,7 @@ Partial Public NotInheritable Class PanelFrm
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
-						Dim rv As DialogResult
-						rv = RocPlotFrm.ShowDialog()
+						RocPlotFrm.ShowDialog()
 						' If user clicked OK, Save Cancel setting
 						If Not (RocPlotFrm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -581,8 +566,7 @@ Partial Public NotInheritable Class PanelFrm
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
-						Dim rv As DialogResult
-						rv = ECGDisplay2Frm.ShowDialog()
+						ECGDisplay2Frm.ShowDialog()
 						' If user clicked OK, Save Cancel setting
 						If Not (ECGDisplay2Frm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -603,8 +587,7 @@ Partial Public NotInheritable Class PanelFrm
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
-						Dim rv As DialogResult
-						rv = PassingBablokFrm.ShowDialog()
+						PassingBablokFrm.ShowDialog()
 						
 						' If user clicked OK, Save Cancel setting
 						If Not (PassingBablokFrm.Cancelled) Then
@@ -630,8 +613,7 @@ Partial Public NotInheritable Class PanelFrm
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
-						Dim rv As DialogResult
-						rv = ForestPlotDialog.ShowDialog
+						ForestPlotDialog.ShowDialog
 						' If user clicked OK, Save Cancel setting
 						If Not (ForestPlotDialog.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -656,8 +638,7 @@ Partial Public NotInheritable Class PanelFrm
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						
 						' Open dialog
-						Dim rv As DialogResult
-						rv = ContourDialog.ShowDialog
+						ContourDialog.ShowDialog
 						' If user clicked OK, Save Cancel setting
 						If Not (ContourDialog.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -679,8 +660,7 @@ Partial Public NotInheritable Class PanelFrm
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
-						Dim rv As DialogResult
-						rv = KMPlotFrm.ShowDialog()
+						KMPlotFrm.ShowDialog()
 						' If user clicked OK, Save Cancel setting
 						If Not (KMPlotFrm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
@@ -701,8 +681,7 @@ Partial Public NotInheritable Class PanelFrm
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
-						Dim rv As DialogResult
-						rv = QCPlotFrm.ShowDialog()
+						QCPlotFrm.ShowDialog()
 						' If user clicked OK, Save Cancel setting
 						If Not (QCPlotFrm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
