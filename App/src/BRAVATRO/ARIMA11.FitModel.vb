@@ -14,17 +14,17 @@ Partial Public NotInheritable Class ARIMA11
 		ReDim ReserveVector(SeasonalDifferenceOrder)
 		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, DataCount, RegressorCount, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, ReserveVector, BackupVector, UpperLimits)
 		RemoveTrend()
-		FlagIndex = ForecastEnd
+		SeriesLength = ForecastEnd
 		NumberOfParameters = DataCount + RegressorCount + 4
-		' Layout is NumberOfParameters + 1 leading slots, FlagIndex data points, then
+		' Layout is NumberOfParameters + 1 leading slots, SeriesLength data points, then
 		' NumberOfParameters + 2 trailing slots.
-		DifferenceMode = NumberOfParameters + 1 + FlagIndex + NumberOfParameters + 2
+		DifferenceMode = NumberOfParameters + 1 + SeriesLength + NumberOfParameters + 2
 		ReDim CoefficientVector(DifferenceMode)
 		ReDim ForecastSeries(DifferenceMode)
 		ReDim MeanVector(DifferenceMode)
 		DiffCount = NumberOfParameters + 1
 
-		For OutlierCount = 1 To FlagIndex
+		For OutlierCount = 1 To SeriesLength
 			If OutlierCount Mod 100 = 0 Then
 				Charting.AppHelpers.Tick()
 			End If
@@ -36,14 +36,14 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 
-		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, DataCount, RegressorCount, 0, 0, ResidualSumOfSquares)
+		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, DiffCount, SeriesLength, DifferenceMode, NumberOfParameters, DataCount, RegressorCount, 0, 0, ResidualSumOfSquares)
 		' On failure MissingCount is left unchanged.
 		If ResidualSumOfSquares = -100 Then
 			HandleFitFailure()
 			Exit Sub
 		End If
 
-		LastPlotIndex = FlagIndex + PaddingLength
+		LastPlotIndex = SeriesLength + PaddingLength
 		ReDim ResidualSeries(LastPlotIndex)
 		For OutlierCount = 1 To LastPlotIndex
 			ColumnIndex = OutlierCount + DiffCount
@@ -51,7 +51,7 @@ Partial Public NotInheritable Class ARIMA11
 				LagCount = ColumnIndex - ColIndex
 				' Inside the observed span the series value is used; past it, earlier results from
 				' this loop are fed back, so forecasts build on forecasts.
-				If LagCount <= FlagIndex + DiffCount Then
+				If LagCount <= SeriesLength + DiffCount Then
 					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) + BackupVector(ColIndex) * CoefficientVector(LagCount)
 				Else
 					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) + BackupVector(ColIndex) * ResidualSeries(OutlierCount - ColIndex)
@@ -60,7 +60,7 @@ Partial Public NotInheritable Class ARIMA11
 			For ColIndex = 1 To RegressorCount
 				LagCount = ColumnIndex - ColIndex
 				' Past the observed span no term is added, so future errors count as zero.
-				If LagCount <= FlagIndex + DiffCount Then
+				If LagCount <= SeriesLength + DiffCount Then
 					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) - UpperLimits(ColIndex) * ForecastSeries(LagCount)
 				End If
 			Next
@@ -100,14 +100,14 @@ Partial Public NotInheritable Class ARIMA11
 		MeanAccumulator = 0
 		For OutlierCount = 1 To LastPlotIndex
 			' In-sample points use the one-step error. Later points use lead OutlierCount -
-			' FlagIndex, which reaches PaddingLength, so ErrorVector needs that many entries.
-			If OutlierCount <= FlagIndex Then
+			' SeriesLength, which reaches PaddingLength, so ErrorVector needs that many entries.
+			If OutlierCount <= SeriesLength Then
 				' LowerLimits gets the value plus the margin and PlotSizes the value minus it.
 				LowerLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(1)
 				PlotSizes(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(1)
 			Else
-				LowerLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(OutlierCount - FlagIndex)
-				PlotSizes(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(OutlierCount - FlagIndex)
+				LowerLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(OutlierCount - SeriesLength)
+				PlotSizes(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(OutlierCount - SeriesLength)
 			End If
 			' Limits are formed before the power of 10 is taken, so they end up uneven around the
 			' value.

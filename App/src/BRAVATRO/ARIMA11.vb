@@ -72,7 +72,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim DiffCount As Integer
     Dim DifferenceMode As Integer
     Dim NumberOfParameters As Integer
-    Dim FlagIndex As Integer
+    Dim SeriesLength As Integer
     Dim SeasonalDifferenceOrder As Integer
     Dim RegressorCount As Integer
     Dim DataCount As Integer
