@@ -33,9 +33,9 @@ Partial Public NotInheritable Class ARIMA11
         ' parameters and 100 observations it is 113 long, and the data fills 7..106.
         DifferenceMode = NumberOfParameters + 1 + SeriesLength + NumberOfParameters + 2
         ReDim CoefficientVector(DifferenceMode), ForecastSeries(DifferenceMode), MeanVector(DifferenceMode)
-        DiffCount = NumberOfParameters + 1
+        SeriesOffset = NumberOfParameters + 1
         For OutlierCount = 1 To SeriesLength
-            ColumnIndex = OutlierCount + DiffCount
+            ColumnIndex = OutlierCount + SeriesOffset
             CoefficientVector(ColumnIndex) = CopiedSeries(OutlierCount)
         Next OutlierCount
         AppHelpers.Tick()
@@ -79,7 +79,7 @@ Partial Public NotInheritable Class ARIMA11
         End If
         ReDim DataTable(ColumnCount + 1, GridSize + 1)
         'get set here to start
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, DiffCount, SeriesLength, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
         If ResidualSumOfSquares = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub
@@ -105,7 +105,7 @@ zap:
         End If
         Call ComputeScoreMatrix()
         If Len(ErrorMessage) > 0 Then Exit Sub
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, DiffCount, SeriesLength, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
         If ResidualSumOfSquares = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub

@@ -22,13 +22,13 @@ Partial Public NotInheritable Class ARIMA11
 		ReDim CoefficientVector(DifferenceMode)
 		ReDim ForecastSeries(DifferenceMode)
 		ReDim MeanVector(DifferenceMode)
-		DiffCount = NumberOfParameters + 1
+		SeriesOffset = NumberOfParameters + 1
 
 		For OutlierCount = 1 To SeriesLength
 			If OutlierCount Mod 100 = 0 Then
 				Charting.AppHelpers.Tick()
 			End If
-			ColumnIndex = OutlierCount + DiffCount
+			ColumnIndex = OutlierCount + SeriesOffset
 			If DifferenceCounter = 1 Or CountBuffer = 1 Then
 				CoefficientVector(ColumnIndex) = CopiedSeries(OutlierCount)
 			Else
@@ -36,7 +36,7 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 
-		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, DiffCount, SeriesLength, DifferenceMode, NumberOfParameters, DataCount, RegressorCount, 0, 0, ResidualSumOfSquares)
+		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, DifferenceMode, NumberOfParameters, DataCount, RegressorCount, 0, 0, ResidualSumOfSquares)
 		' On failure MissingCount is left unchanged.
 		If ResidualSumOfSquares = -100 Then
 			HandleFitFailure()
@@ -46,12 +46,12 @@ Partial Public NotInheritable Class ARIMA11
 		LastPlotIndex = SeriesLength + PaddingLength
 		ReDim ResidualSeries(LastPlotIndex)
 		For OutlierCount = 1 To LastPlotIndex
-			ColumnIndex = OutlierCount + DiffCount
+			ColumnIndex = OutlierCount + SeriesOffset
 			For ColIndex = 1 To DataCount
 				LagCount = ColumnIndex - ColIndex
 				' Inside the observed span the series value is used; past it, earlier results from
 				' this loop are fed back, so forecasts build on forecasts.
-				If LagCount <= SeriesLength + DiffCount Then
+				If LagCount <= SeriesLength + SeriesOffset Then
 					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) + BackupVector(ColIndex) * CoefficientVector(LagCount)
 				Else
 					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) + BackupVector(ColIndex) * ResidualSeries(OutlierCount - ColIndex)
@@ -60,7 +60,7 @@ Partial Public NotInheritable Class ARIMA11
 			For ColIndex = 1 To RegressorCount
 				LagCount = ColumnIndex - ColIndex
 				' Past the observed span no term is added, so future errors count as zero.
-				If LagCount <= SeriesLength + DiffCount Then
+				If LagCount <= SeriesLength + SeriesOffset Then
 					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) - UpperLimits(ColIndex) * ForecastSeries(LagCount)
 				End If
 			Next

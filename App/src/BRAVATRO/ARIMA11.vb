@@ -69,7 +69,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim LastPlotIndex As Integer
     Dim ResidualSumOfSquares As Double
     Dim OutlierCount As Integer
-    Dim DiffCount As Integer
+    Dim SeriesOffset As Integer
     Dim DifferenceMode As Integer
     Dim NumberOfParameters As Integer
     Dim SeriesLength As Integer
