@@ -31,8 +31,8 @@ Partial Public NotInheritable Class ARIMA11
         End If
         ' The working series has NumberOfParameters + 1 slots of padding on each side. With 5
         ' parameters and 100 observations it is 113 long, and the data fills 7..106.
-        DifferenceMode = NumberOfParameters + 1 + SeriesLength + NumberOfParameters + 2
-        ReDim CoefficientVector(DifferenceMode), ForecastSeries(DifferenceMode), MeanVector(DifferenceMode)
+        WorkLength = NumberOfParameters + 1 + SeriesLength + NumberOfParameters + 2
+        ReDim CoefficientVector(WorkLength), ForecastSeries(WorkLength), MeanVector(WorkLength)
         SeriesOffset = NumberOfParameters + 1
         For OutlierCount = 1 To SeriesLength
             ColumnIndex = OutlierCount + SeriesOffset
@@ -79,7 +79,7 @@ Partial Public NotInheritable Class ARIMA11
         End If
         ReDim DataTable(ColumnCount + 1, GridSize + 1)
         'get set here to start
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, WorkLength, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
         If ResidualSumOfSquares = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub
@@ -87,7 +87,7 @@ Partial Public NotInheritable Class ARIMA11
         Call FillValueMatrix()
         ' ResidualSum always holds the residual sum at the last accepted parameters.
         ResidualSum = ResidualSumOfSquares
-        ReDim AutocorrelationVector(DifferenceMode)
+        ReDim AutocorrelationVector(WorkLength)
         ColumnTitle = ""
 TIMEIT:
         AppHelpers.Tick()
@@ -105,7 +105,7 @@ zap:
         End If
         Call ComputeScoreMatrix()
         If Len(ErrorMessage) > 0 Then Exit Sub
-        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
+        ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, WorkLength, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
         If ResidualSumOfSquares = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub

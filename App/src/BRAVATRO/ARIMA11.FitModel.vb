@@ -18,10 +18,10 @@ Partial Public NotInheritable Class ARIMA11
 		NumberOfParameters = DataCount + RegressorCount + 4
 		' Layout is NumberOfParameters + 1 leading slots, SeriesLength data points, then
 		' NumberOfParameters + 2 trailing slots.
-		DifferenceMode = NumberOfParameters + 1 + SeriesLength + NumberOfParameters + 2
-		ReDim CoefficientVector(DifferenceMode)
-		ReDim ForecastSeries(DifferenceMode)
-		ReDim MeanVector(DifferenceMode)
+		WorkLength = NumberOfParameters + 1 + SeriesLength + NumberOfParameters + 2
+		ReDim CoefficientVector(WorkLength)
+		ReDim ForecastSeries(WorkLength)
+		ReDim MeanVector(WorkLength)
 		SeriesOffset = NumberOfParameters + 1
 
 		For OutlierCount = 1 To SeriesLength
@@ -36,7 +36,7 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 
-		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, DifferenceMode, NumberOfParameters, DataCount, RegressorCount, 0, 0, ResidualSumOfSquares)
+		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, NumberOfParameters, DataCount, RegressorCount, 0, 0, ResidualSumOfSquares)
 		' On failure MissingCount is left unchanged.
 		If ResidualSumOfSquares = -100 Then
 			HandleFitFailure()

@@ -7,7 +7,7 @@ Partial Public NotInheritable Class ARIMA11
 
 	Private Sub BuildNormalEquations()
 		'** Calculate DesignMatrix
-		ReDim DesignMatrix(CoefficientCount, DifferenceMode)
+		ReDim DesignMatrix(CoefficientCount, WorkLength)
 		For ColumnIndex = 1 To CoefficientCount
 			' Each entry packs a block and a position as block*1000 + position, so 2003 means
 			' position 3 of SeasonalArCoefficients. SubtractOffsets must decode it the same way.
@@ -29,7 +29,7 @@ Partial Public NotInheritable Class ARIMA11
 			End Select
 			' Runs the model with only the current parameter moved by CenterValue. Its output
 			' lands in AutocorrelationVector.
-			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, DifferenceMode, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
+			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, CoefficientVector, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, WorkLength, NumberOfParameters, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
 			AppHelpers.Tick()
 			' Exits without restoring the perturbed parameter or finishing DesignMatrix.
 			If ResidualSumOfSquares = -100 Then HandleFitFailure() : Exit Sub
@@ -47,7 +47,7 @@ Partial Public NotInheritable Class ARIMA11
 					SeasonalMaCoefficients(ColumnIndex2) = PredictionValue
 			End Select
 
-			For ColIndex = 1 To DifferenceMode
+			For ColIndex = 1 To WorkLength
 				' Forward difference against the unperturbed values in ForecastSeries. CenterValue
 				' must be nonzero.
 				DesignMatrix(ColumnIndex, ColIndex) = (ForecastSeries(ColIndex) - AutocorrelationVector(ColIndex)) / CenterValue
@@ -55,7 +55,7 @@ Partial Public NotInheritable Class ARIMA11
 		Next ColumnIndex
 		'** zero out CovarianceMatrix & find ScaleVector
 		ReDim CovarianceMatrix(CoefficientCount, CoefficientCount), ScaleVector(CoefficientCount)
-		For ColumnIndex2 = 1 To DifferenceMode
+		For ColumnIndex2 = 1 To WorkLength
 			For ColumnIndex = 1 To CoefficientCount
 				ScaleVector(ColumnIndex) = ScaleVector(ColumnIndex) + DesignMatrix(ColumnIndex, ColumnIndex2) * ForecastSeries(ColumnIndex2)
 				' Only the upper triangle is summed here. The loop after this one mirrors it into

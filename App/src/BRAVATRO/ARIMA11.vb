@@ -70,7 +70,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ResidualSumOfSquares As Double
     Dim OutlierCount As Integer
     Dim SeriesOffset As Integer
-    Dim DifferenceMode As Integer
+    Dim WorkLength As Integer
     Dim NumberOfParameters As Integer
     Dim SeriesLength As Integer
     Dim SeasonalDifferenceOrder As Integer
