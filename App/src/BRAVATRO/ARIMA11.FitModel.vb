@@ -15,14 +15,14 @@ Partial Public NotInheritable Class ARIMA11
 		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, DataCount, RegressorCount, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, ReserveVector, BackupVector, UpperLimits)
 		RemoveTrend()
 		SeriesLength = ForecastEnd
-		NumberOfParameters = DataCount + RegressorCount + 4
-		' Layout is NumberOfParameters + 1 leading slots, SeriesLength data points, then
-		' NumberOfParameters + 2 trailing slots.
-		WorkLength = NumberOfParameters + 1 + SeriesLength + NumberOfParameters + 2
+		EdgePadding = DataCount + RegressorCount + 4
+		' Layout is EdgePadding + 1 leading slots, SeriesLength data points, then
+		' EdgePadding + 2 trailing slots.
+		WorkLength = EdgePadding + 1 + SeriesLength + EdgePadding + 2
 		ReDim CoefficientVector(WorkLength)
 		ReDim ForecastSeries(WorkLength)
 		ReDim MeanVector(WorkLength)
-		SeriesOffset = NumberOfParameters + 1
+		SeriesOffset = EdgePadding + 1
 
 		For OutlierCount = 1 To SeriesLength
 			If OutlierCount Mod 100 = 0 Then
@@ -36,7 +36,7 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 
-		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, NumberOfParameters, DataCount, RegressorCount, 0, 0, ResidualSumOfSquares)
+		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, EdgePadding, DataCount, RegressorCount, 0, 0, ResidualSumOfSquares)
 		' On failure MissingCount is left unchanged.
 		If ResidualSumOfSquares = -100 Then
 			HandleFitFailure()

@@ -71,7 +71,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim OutlierCount As Integer
     Dim SeriesOffset As Integer
     Dim WorkLength As Integer
-    Dim NumberOfParameters As Integer
+    Dim EdgePadding As Integer
     Dim SeriesLength As Integer
     Dim SeasonalDifferenceOrder As Integer
     Dim RegressorCount As Integer
