@@ -5,17 +5,17 @@ Partial Public NotInheritable Class ARIMA11
 
 	Private Sub FitModel()
 		' For example, orders 1, 1, 1, 1 with SeasonLength 12 give 1 + 12 + 1 + 12 = 26.
-		DataCount = ArOrder2 + SeasonalArOrder2 * SeasonLength + Differences + SeasonalDiffOrder * SeasonLength
+		ExpandedArOrder = ArOrder2 + SeasonalArOrder2 * SeasonLength + Differences + SeasonalDiffOrder * SeasonLength
 		RegressorCount = MaOrder2 + SeasonalMaOrder2 * SeasonLength + Differences + SeasonalDiffOrder * SeasonLength
-		ReDim BackupVector(DataCount)
+		ReDim BackupVector(ExpandedArOrder)
 		ReDim UpperLimits(RegressorCount)
 		Dim leadCount As Integer = Charting.MathHelper.Larger(PaddingLength, 1)
 		SeasonalDifferenceOrder = leadCount
 		ReDim ReserveVector(SeasonalDifferenceOrder)
-		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, DataCount, RegressorCount, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, ReserveVector, BackupVector, UpperLimits)
+		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, ExpandedArOrder, RegressorCount, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, ReserveVector, BackupVector, UpperLimits)
 		RemoveTrend()
 		SeriesLength = ForecastEnd
-		EdgePadding = DataCount + RegressorCount + 4
+		EdgePadding = ExpandedArOrder + RegressorCount + 4
 		' Layout is EdgePadding + 1 leading slots, SeriesLength data points, then
 		' EdgePadding + 2 trailing slots.
 		WorkLength = EdgePadding + 1 + SeriesLength + EdgePadding + 2
@@ -36,7 +36,7 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 
-		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, EdgePadding, DataCount, RegressorCount, 0, 0, ResidualSumOfSquares)
+		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ExpandedArOrder, RegressorCount, 0, 0, ResidualSumOfSquares)
 		' On failure MissingCount is left unchanged.
 		If ResidualSumOfSquares = -100 Then
 			HandleFitFailure()
@@ -47,7 +47,7 @@ Partial Public NotInheritable Class ARIMA11
 		ReDim ResidualSeries(LastPlotIndex)
 		For OutlierCount = 1 To LastPlotIndex
 			ColumnIndex = OutlierCount + SeriesOffset
-			For ColIndex = 1 To DataCount
+			For ColIndex = 1 To ExpandedArOrder
 				LagCount = ColumnIndex - ColIndex
 				' Inside the observed span the series value is used; past it, earlier results from
 				' this loop are fed back, so forecasts build on forecasts.

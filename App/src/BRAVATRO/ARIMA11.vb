@@ -75,7 +75,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim SeriesLength As Integer
     Dim SeasonalDifferenceOrder As Integer
     Dim RegressorCount As Integer
-    Dim DataCount As Integer
+    Dim ExpandedArOrder As Integer
     Dim ParameterStep As Double
     Dim ParameterLimit As Double
     Dim CoefficientCount As Integer
