@@ -6,16 +6,16 @@ Partial Public NotInheritable Class ARIMA11
 	Private Sub FitModel()
 		' For example, orders 1, 1, 1, 1 with SeasonLength 12 give 1 + 12 + 1 + 12 = 26.
 		ExpandedArOrder = ArOrder2 + SeasonalArOrder2 * SeasonLength + Differences + SeasonalDiffOrder * SeasonLength
-		RegressorCount = MaOrder2 + SeasonalMaOrder2 * SeasonLength + Differences + SeasonalDiffOrder * SeasonLength
+		ExpandedMaOrder = MaOrder2 + SeasonalMaOrder2 * SeasonLength + Differences + SeasonalDiffOrder * SeasonLength
 		ReDim BackupVector(ExpandedArOrder)
-		ReDim UpperLimits(RegressorCount)
+		ReDim UpperLimits(ExpandedMaOrder)
 		Dim leadCount As Integer = Charting.MathHelper.Larger(PaddingLength, 1)
 		SeasonalDifferenceOrder = leadCount
 		ReDim ReserveVector(SeasonalDifferenceOrder)
-		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, ExpandedArOrder, RegressorCount, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, ReserveVector, BackupVector, UpperLimits)
+		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, ExpandedArOrder, ExpandedMaOrder, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, ReserveVector, BackupVector, UpperLimits)
 		RemoveTrend()
 		SeriesLength = ForecastEnd
-		EdgePadding = ExpandedArOrder + RegressorCount + 4
+		EdgePadding = ExpandedArOrder + ExpandedMaOrder + 4
 		' Layout is EdgePadding + 1 leading slots, SeriesLength data points, then
 		' EdgePadding + 2 trailing slots.
 		WorkLength = EdgePadding + 1 + SeriesLength + EdgePadding + 2
@@ -36,7 +36,7 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 
-		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ExpandedArOrder, RegressorCount, 0, 0, ResidualSumOfSquares)
+		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ExpandedArOrder, ExpandedMaOrder, 0, 0, ResidualSumOfSquares)
 		' On failure MissingCount is left unchanged.
 		If ResidualSumOfSquares = -100 Then
 			HandleFitFailure()
@@ -57,7 +57,7 @@ Partial Public NotInheritable Class ARIMA11
 					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) + BackupVector(ColIndex) * ResidualSeries(OutlierCount - ColIndex)
 				End If
 			Next
-			For ColIndex = 1 To RegressorCount
+			For ColIndex = 1 To ExpandedMaOrder
 				LagCount = ColumnIndex - ColIndex
 				' Past the observed span no term is added, so future errors count as zero.
 				If LagCount <= SeriesLength + SeriesOffset Then

@@ -74,7 +74,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim EdgePadding As Integer
     Dim SeriesLength As Integer
     Dim SeasonalDifferenceOrder As Integer
-    Dim RegressorCount As Integer
+    Dim ExpandedMaOrder As Integer
     Dim ExpandedArOrder As Integer
     Dim ParameterStep As Double
     Dim ParameterLimit As Double
