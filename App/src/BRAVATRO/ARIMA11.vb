@@ -209,7 +209,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim OwnerPanel As PanelFrm
 
 
-    Dim BackupVector() As Double
+    Dim ExpandedAr() As Double
     Dim ReserveVector() As Double
     Dim LoopCounterA As Integer
     Dim LoopCounterB As Integer
