@@ -8,11 +8,11 @@ Partial Public NotInheritable Class ARIMA11
 		ExpandedArOrder = ArOrder2 + SeasonalArOrder2 * SeasonLength + Differences + SeasonalDiffOrder * SeasonLength
 		ExpandedMaOrder = MaOrder2 + SeasonalMaOrder2 * SeasonLength + Differences + SeasonalDiffOrder * SeasonLength
 		ReDim ExpandedAr(ExpandedArOrder)
-		ReDim UpperLimits(ExpandedMaOrder)
+		ReDim ExpandedMa(ExpandedMaOrder)
 		Dim leadCount As Integer = Charting.MathHelper.Larger(PaddingLength, 1)
 		SeasonalDifferenceOrder = leadCount
 		ReDim ReserveVector(SeasonalDifferenceOrder)
-		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, ExpandedArOrder, ExpandedMaOrder, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, ReserveVector, ExpandedAr, UpperLimits)
+		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, ExpandedArOrder, ExpandedMaOrder, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, ReserveVector, ExpandedAr, ExpandedMa)
 		RemoveTrend()
 		SeriesLength = ForecastEnd
 		EdgePadding = ExpandedArOrder + ExpandedMaOrder + 4
@@ -36,7 +36,7 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 
-		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ExpandedAr, SeasonalArCoefficients, UpperLimits, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ExpandedArOrder, ExpandedMaOrder, 0, 0, ResidualSumOfSquares)
+		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ExpandedAr, SeasonalArCoefficients, ExpandedMa, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ExpandedArOrder, ExpandedMaOrder, 0, 0, ResidualSumOfSquares)
 		' On failure MissingCount is left unchanged.
 		If ResidualSumOfSquares = -100 Then
 			HandleFitFailure()
@@ -61,7 +61,7 @@ Partial Public NotInheritable Class ARIMA11
 				LagCount = ColumnIndex - ColIndex
 				' Past the observed span no term is added, so future errors count as zero.
 				If LagCount <= SeriesLength + SeriesOffset Then
-					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) - UpperLimits(ColIndex) * ForecastSeries(LagCount)
+					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) - ExpandedMa(ColIndex) * ForecastSeries(LagCount)
 				End If
 			Next
 		Next

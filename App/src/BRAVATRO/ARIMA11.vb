@@ -188,7 +188,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ResultVector() As Double
     Dim ParameterVector() As Double
     Dim StartValues() As Double
-    Dim UpperLimits() As Double
+    Dim ExpandedMa() As Double
     Dim LowerLimits() As Double
     Dim PlotSizes() As Double
     Dim ErrorVector() As Double
