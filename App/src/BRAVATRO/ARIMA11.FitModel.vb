@@ -11,8 +11,8 @@ Partial Public NotInheritable Class ARIMA11
 		ReDim ExpandedMa(ExpandedMaOrder)
 		Dim leadCount As Integer = Charting.MathHelper.Larger(PaddingLength, 1)
 		SeasonalDifferenceOrder = leadCount
-		ReDim ReserveVector(SeasonalDifferenceOrder)
-		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, ExpandedArOrder, ExpandedMaOrder, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, ReserveVector, ExpandedAr, ExpandedMa)
+		ReDim PsiWeights(SeasonalDifferenceOrder)
+		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, ExpandedArOrder, ExpandedMaOrder, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, PsiWeights, ExpandedAr, ExpandedMa)
 		RemoveTrend()
 		SeriesLength = ForecastEnd
 		EdgePadding = ExpandedArOrder + ExpandedMaOrder + 4
@@ -85,8 +85,8 @@ Partial Public NotInheritable Class ARIMA11
 		ErrorVector(1) = ResidualVariance
 		For ColumnIndex = 2 To leadCount
 			' The running sum gives the error variance at each lead. For example, ResidualVariance 4
-			' and ReserveVector(1) 0.5 give 4 at lead 1 and 4 + 1 = 5 at lead 2, then a square root of about 2.236.
-			ErrorVector(ColumnIndex) = ErrorVector(ColumnIndex - 1) + ResidualVariance * ReserveVector(ColumnIndex - 1) * ReserveVector(ColumnIndex - 1)
+			' and PsiWeights(1) 0.5 give 4 at lead 1 and 4 + 1 = 5 at lead 2, then a square root of about 2.236.
+			ErrorVector(ColumnIndex) = ErrorVector(ColumnIndex - 1) + ResidualVariance * PsiWeights(ColumnIndex - 1) * PsiWeights(ColumnIndex - 1)
 		Next
 		Charting.AppHelpers.Tick()
 		For ColumnIndex = 1 To leadCount

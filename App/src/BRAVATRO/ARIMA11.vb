@@ -210,7 +210,7 @@ Partial Public NotInheritable Class ARIMA11
 
 
     Dim ExpandedAr() As Double
-    Dim ReserveVector() As Double
+    Dim PsiWeights() As Double
     Dim LoopCounterA As Integer
     Dim LoopCounterB As Integer
 
