@@ -10,9 +10,9 @@ Partial Public NotInheritable Class ARIMA11
 		ReDim ExpandedAr(ExpandedArOrder)
 		ReDim ExpandedMa(ExpandedMaOrder)
 		Dim leadCount As Integer = Charting.MathHelper.Larger(PaddingLength, 1)
-		SeasonalDifferenceOrder = leadCount
-		ReDim PsiWeights(SeasonalDifferenceOrder)
-		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, ExpandedArOrder, ExpandedMaOrder, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, PsiWeights, ExpandedAr, ExpandedMa)
+		PsiLeadCount = leadCount
+		ReDim PsiWeights(PsiLeadCount)
+		Charting.ArimaModule.ComputeMaPolynomial(PsiLeadCount, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, ExpandedArOrder, ExpandedMaOrder, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, PsiWeights, ExpandedAr, ExpandedMa)
 		RemoveTrend()
 		SeriesLength = ForecastEnd
 		EdgePadding = ExpandedArOrder + ExpandedMaOrder + 4

@@ -73,7 +73,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim WorkLength As Integer
     Dim EdgePadding As Integer
     Dim SeriesLength As Integer
-    Dim SeasonalDifferenceOrder As Integer
+    Dim PsiLeadCount As Integer
     Dim ExpandedMaOrder As Integer
     Dim ExpandedArOrder As Integer
     Dim ParameterStep As Double
