@@ -78,7 +78,7 @@ Partial Public NotInheritable Class ARIMA11
 			Next
 		End If
 
-		ReDim LowerLimits(LastPlotIndex)
+		ReDim UpperLimits(LastPlotIndex)
 		ReDim PlotSizes(LastPlotIndex)
 		ReDim ErrorVector(leadCount)
 		ErrorVector(0) = 0
@@ -102,11 +102,11 @@ Partial Public NotInheritable Class ARIMA11
 			' In-sample points use the one-step error. Later points use lead OutlierCount -
 			' SeriesLength, which reaches PaddingLength, so ErrorVector needs that many entries.
 			If OutlierCount <= SeriesLength Then
-				' LowerLimits gets the value plus the margin and PlotSizes the value minus it.
-				LowerLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(1)
+				' UpperLimits gets the value plus the margin and PlotSizes the value minus it.
+				UpperLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(1)
 				PlotSizes(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(1)
 			Else
-				LowerLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(OutlierCount - SeriesLength)
+				UpperLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(OutlierCount - SeriesLength)
 				PlotSizes(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(OutlierCount - SeriesLength)
 			End If
 			' Limits are formed before the power of 10 is taken, so they end up uneven around the
@@ -114,7 +114,7 @@ Partial Public NotInheritable Class ARIMA11
 			If LogScaleFlag = 1 Then
 				ResidualSeries(OutlierCount) = 10 ^ ResidualSeries(OutlierCount)
 				PlotSizes(OutlierCount) = 10 ^ PlotSizes(OutlierCount)
-				LowerLimits(OutlierCount) = 10 ^ LowerLimits(OutlierCount)
+				UpperLimits(OutlierCount) = 10 ^ UpperLimits(OutlierCount)
 			End If
 			If OutlierCount <= DataLength Then
 				If LogScaleFlag = 1 Then

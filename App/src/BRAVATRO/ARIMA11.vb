@@ -189,7 +189,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ParameterVector() As Double
     Dim StartValues() As Double
     Dim ExpandedMa() As Double
-    Dim LowerLimits() As Double
+    Dim UpperLimits() As Double
     Dim PlotSizes() As Double
     Dim ErrorVector() As Double
     Dim WorkVector() As Double
