@@ -154,11 +154,11 @@ Partial Public NotInheritable Class ARIMA11
                 End If
             Next
 
-            ' Points after DataLength also carry the PlotSizes and UpperLimits values for each
+            ' Points after DataLength also carry the LowerLimits and UpperLimits values for each
             ' index.
             For ColIndex = DataLength + 1 To LastPlotIndex
                 If Not ResidualSeries(ColIndex) = -1.7E+308 Then
-                    KMPlotHelpers.AddDataPoint(SeasonPositions(ColIndex), ResidualSeries(ColIndex), PlotSizes(ColIndex), UpperLimits(ColIndex), -1, LinePlotLines(1).Groups(1))
+                    KMPlotHelpers.AddDataPoint(SeasonPositions(ColIndex), ResidualSeries(ColIndex), LowerLimits(ColIndex), UpperLimits(ColIndex), -1, LinePlotLines(1).Groups(1))
                 End If
             Next
 

@@ -79,7 +79,7 @@ Partial Public NotInheritable Class ARIMA11
 		End If
 
 		ReDim UpperLimits(LastPlotIndex)
-		ReDim PlotSizes(LastPlotIndex)
+		ReDim LowerLimits(LastPlotIndex)
 		ReDim ErrorVector(leadCount)
 		ErrorVector(0) = 0
 		ErrorVector(1) = ResidualVariance
@@ -102,18 +102,18 @@ Partial Public NotInheritable Class ARIMA11
 			' In-sample points use the one-step error. Later points use lead OutlierCount -
 			' SeriesLength, which reaches PaddingLength, so ErrorVector needs that many entries.
 			If OutlierCount <= SeriesLength Then
-				' UpperLimits gets the value plus the margin and PlotSizes the value minus it.
+				' UpperLimits gets the value plus the margin and LowerLimits the value minus it.
 				UpperLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(1)
-				PlotSizes(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(1)
+				LowerLimits(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(1)
 			Else
 				UpperLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(OutlierCount - SeriesLength)
-				PlotSizes(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(OutlierCount - SeriesLength)
+				LowerLimits(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(OutlierCount - SeriesLength)
 			End If
 			' Limits are formed before the power of 10 is taken, so they end up uneven around the
 			' value.
 			If LogScaleFlag = 1 Then
 				ResidualSeries(OutlierCount) = 10 ^ ResidualSeries(OutlierCount)
-				PlotSizes(OutlierCount) = 10 ^ PlotSizes(OutlierCount)
+				LowerLimits(OutlierCount) = 10 ^ LowerLimits(OutlierCount)
 				UpperLimits(OutlierCount) = 10 ^ UpperLimits(OutlierCount)
 			End If
 			If OutlierCount <= DataLength Then

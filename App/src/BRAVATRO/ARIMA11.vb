@@ -190,7 +190,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim StartValues() As Double
     Dim ExpandedMa() As Double
     Dim UpperLimits() As Double
-    Dim PlotSizes() As Double
+    Dim LowerLimits() As Double
     Dim ErrorVector() As Double
     Dim WorkVector() As Double
     Dim SpareVector() As Double
