@@ -157,8 +157,8 @@ Partial Public NotInheritable Class ARIMA11
             ' Points after DataLength also carry the LowerLimits and UpperLimits values for each
             ' index.
             For ColIndex = DataLength + 1 To LastPlotIndex
-                If Not ResidualSeries(ColIndex) = -1.7E+308 Then
-                    KMPlotHelpers.AddDataPoint(SeasonPositions(ColIndex), ResidualSeries(ColIndex), LowerLimits(ColIndex), UpperLimits(ColIndex), -1, LinePlotLines(1).Groups(1))
+                If Not Predictions(ColIndex) = -1.7E+308 Then
+                    KMPlotHelpers.AddDataPoint(SeasonPositions(ColIndex), Predictions(ColIndex), LowerLimits(ColIndex), UpperLimits(ColIndex), -1, LinePlotLines(1).Groups(1))
                 End If
             Next
 

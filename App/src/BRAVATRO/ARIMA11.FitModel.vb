@@ -44,7 +44,7 @@ Partial Public NotInheritable Class ARIMA11
 		End If
 
 		LastPlotIndex = SeriesLength + PaddingLength
-		ReDim ResidualSeries(LastPlotIndex)
+		ReDim Predictions(LastPlotIndex)
 		For OutlierCount = 1 To LastPlotIndex
 			ColumnIndex = OutlierCount + SeriesOffset
 			For ColIndex = 1 To ExpandedArOrder
@@ -52,16 +52,16 @@ Partial Public NotInheritable Class ARIMA11
 				' Inside the observed span the series value is used; past it, earlier results from
 				' this loop are fed back, so forecasts build on forecasts.
 				If LagCount <= SeriesLength + SeriesOffset Then
-					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) + ExpandedAr(ColIndex) * CoefficientVector(LagCount)
+					Predictions(OutlierCount) = Predictions(OutlierCount) + ExpandedAr(ColIndex) * CoefficientVector(LagCount)
 				Else
-					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) + ExpandedAr(ColIndex) * ResidualSeries(OutlierCount - ColIndex)
+					Predictions(OutlierCount) = Predictions(OutlierCount) + ExpandedAr(ColIndex) * Predictions(OutlierCount - ColIndex)
 				End If
 			Next
 			For ColIndex = 1 To ExpandedMaOrder
 				LagCount = ColumnIndex - ColIndex
 				' Past the observed span no term is added, so future errors count as zero.
 				If LagCount <= SeriesLength + SeriesOffset Then
-					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) - ExpandedMa(ColIndex) * ForecastSeries(LagCount)
+					Predictions(OutlierCount) = Predictions(OutlierCount) - ExpandedMa(ColIndex) * ForecastSeries(LagCount)
 				End If
 			Next
 		Next
@@ -70,11 +70,11 @@ Partial Public NotInheritable Class ARIMA11
 		' This adds back what RemoveTrend subtracted.
 		If CountBuffer = 1 Then
 			For ColumnIndex = 1 To LastPlotIndex
-				ResidualSeries(ColumnIndex) = ResidualSeries(ColumnIndex) + Intercept + Drift * SeasonPositions(ColumnIndex)
+				Predictions(ColumnIndex) = Predictions(ColumnIndex) + Intercept + Drift * SeasonPositions(ColumnIndex)
 			Next
 		ElseIf DifferenceCounter = 1 Then
 			For ColumnIndex = 1 To LastPlotIndex
-				ResidualSeries(ColumnIndex) = ResidualSeries(ColumnIndex) + Estimate
+				Predictions(ColumnIndex) = Predictions(ColumnIndex) + Estimate
 			Next
 		End If
 
@@ -103,24 +103,24 @@ Partial Public NotInheritable Class ARIMA11
 			' SeriesLength, which reaches PaddingLength, so ErrorVector needs that many entries.
 			If OutlierCount <= SeriesLength Then
 				' UpperLimits gets the value plus the margin and LowerLimits the value minus it.
-				UpperLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(1)
-				LowerLimits(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(1)
+				UpperLimits(OutlierCount) = Predictions(OutlierCount) + DeltaValue * ErrorVector(1)
+				LowerLimits(OutlierCount) = Predictions(OutlierCount) - DeltaValue * ErrorVector(1)
 			Else
-				UpperLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(OutlierCount - SeriesLength)
-				LowerLimits(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(OutlierCount - SeriesLength)
+				UpperLimits(OutlierCount) = Predictions(OutlierCount) + DeltaValue * ErrorVector(OutlierCount - SeriesLength)
+				LowerLimits(OutlierCount) = Predictions(OutlierCount) - DeltaValue * ErrorVector(OutlierCount - SeriesLength)
 			End If
 			' Limits are formed before the power of 10 is taken, so they end up uneven around the
 			' value.
 			If LogScaleFlag = 1 Then
-				ResidualSeries(OutlierCount) = 10 ^ ResidualSeries(OutlierCount)
+				Predictions(OutlierCount) = 10 ^ Predictions(OutlierCount)
 				LowerLimits(OutlierCount) = 10 ^ LowerLimits(OutlierCount)
 				UpperLimits(OutlierCount) = 10 ^ UpperLimits(OutlierCount)
 			End If
 			If OutlierCount <= DataLength Then
 				If LogScaleFlag = 1 Then
-					InputSeries(OutlierCount) = 10 ^ LogValues(OutlierCount) - ResidualSeries(OutlierCount)
+					InputSeries(OutlierCount) = 10 ^ LogValues(OutlierCount) - Predictions(OutlierCount)
 				Else
-					InputSeries(OutlierCount) = LogValues(OutlierCount) - ResidualSeries(OutlierCount)
+					InputSeries(OutlierCount) = LogValues(OutlierCount) - Predictions(OutlierCount)
 				End If
 				MeanAccumulator += InputSeries(OutlierCount)
 			End If

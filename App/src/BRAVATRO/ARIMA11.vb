@@ -162,7 +162,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim LogValues() As Double
     Dim SeasonPositions() As Double
 
-    Dim ResidualSeries() As Double
+    Dim Predictions() As Double
     Dim InputSeries() As Double
     Dim ForecastSeries() As Double
     Dim CoefficientVector() As Double
