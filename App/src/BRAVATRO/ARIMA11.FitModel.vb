@@ -96,7 +96,7 @@ Partial Public NotInheritable Class ARIMA11
 		' For example, WeightSum 0.05 gives 0.975 before conversion.
 		BackcastValue = 1 - WeightSum / 2
 		DeltaValue = Charting.MathHelper2.ToAbsoluteValue(BackcastValue)
-		ReDim InputSeries(DataLength)
+		ReDim FitResiduals(DataLength)
 		MeanAccumulator = 0
 		For OutlierCount = 1 To LastPlotIndex
 			' In-sample points use the one-step error. Later points use lead OutlierCount -
@@ -118,11 +118,11 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 			If OutlierCount <= DataLength Then
 				If LogScaleFlag = 1 Then
-					InputSeries(OutlierCount) = 10 ^ LogValues(OutlierCount) - Predictions(OutlierCount)
+					FitResiduals(OutlierCount) = 10 ^ LogValues(OutlierCount) - Predictions(OutlierCount)
 				Else
-					InputSeries(OutlierCount) = LogValues(OutlierCount) - Predictions(OutlierCount)
+					FitResiduals(OutlierCount) = LogValues(OutlierCount) - Predictions(OutlierCount)
 				End If
-				MeanAccumulator += InputSeries(OutlierCount)
+				MeanAccumulator += FitResiduals(OutlierCount)
 			End If
 		Next
 		Charting.AppHelpers.Tick()

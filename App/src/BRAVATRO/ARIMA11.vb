@@ -163,7 +163,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim SeasonPositions() As Double
 
     Dim Predictions() As Double
-    Dim InputSeries() As Double
+    Dim FitResiduals() As Double
     Dim ForecastSeries() As Double
     Dim CoefficientVector() As Double
     Dim AutocorrelationVector() As Double
@@ -343,7 +343,7 @@ Partial Public NotInheritable Class ARIMA11
         VarianceAccumulator = 0
         For ColumnIndex2 = 1 To DataLength
             ' MeanAccumulator is used as it stands, because this routine never sets it.
-            VarianceAccumulator = VarianceAccumulator + Math.Pow(InputSeries(ColumnIndex2) - MeanAccumulator, 2)
+            VarianceAccumulator = VarianceAccumulator + Math.Pow(FitResiduals(ColumnIndex2) - MeanAccumulator, 2)
         Next
         ' The lag-zero and lag-k sums are both divided by n, so LagWeights(k) is the ratio
         ' c(k)/c(0).
@@ -357,7 +357,7 @@ Partial Public NotInheritable Class ARIMA11
                     Call Charting.AppHelpers.Tick()
                 End If
                 For ColumnIndex2 = 1 To DataLength - ColIndex
-                    SumSquares = SumSquares + (InputSeries(ColumnIndex2) - MeanAccumulator) * (InputSeries(ColumnIndex2 + ColIndex) - MeanAccumulator)
+                    SumSquares = SumSquares + (FitResiduals(ColumnIndex2) - MeanAccumulator) * (FitResiduals(ColumnIndex2 + ColIndex) - MeanAccumulator)
                 Next
                 LagWeights(ColIndex) = SumSquares / SampleCount / VarianceAccumulator
             Next
