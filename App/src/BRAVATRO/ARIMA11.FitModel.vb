@@ -19,7 +19,7 @@ Partial Public NotInheritable Class ARIMA11
 		' Layout is EdgePadding + 1 leading slots, SeriesLength data points, then
 		' EdgePadding + 2 trailing slots.
 		WorkLength = EdgePadding + 1 + SeriesLength + EdgePadding + 2
-		ReDim CoefficientVector(WorkLength)
+		ReDim WorkingSeries(WorkLength)
 		ReDim ForecastSeries(WorkLength)
 		ReDim MeanVector(WorkLength)
 		SeriesOffset = EdgePadding + 1
@@ -30,13 +30,13 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 			ColumnIndex = OutlierCount + SeriesOffset
 			If DifferenceCounter = 1 Or CountBuffer = 1 Then
-				CoefficientVector(ColumnIndex) = CopiedSeries(OutlierCount)
+				WorkingSeries(ColumnIndex) = CopiedSeries(OutlierCount)
 			Else
-				CoefficientVector(ColumnIndex) = LogValues(OutlierCount)
+				WorkingSeries(ColumnIndex) = LogValues(OutlierCount)
 			End If
 		Next
 
-		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ExpandedAr, SeasonalArCoefficients, ExpandedMa, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ExpandedArOrder, ExpandedMaOrder, 0, 0, ResidualSumOfSquares)
+		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, WorkingSeries, MeanVector, ExpandedAr, SeasonalArCoefficients, ExpandedMa, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ExpandedArOrder, ExpandedMaOrder, 0, 0, ResidualSumOfSquares)
 		' On failure MissingCount is left unchanged.
 		If ResidualSumOfSquares = -100 Then
 			HandleFitFailure()
@@ -52,7 +52,7 @@ Partial Public NotInheritable Class ARIMA11
 				' Inside the observed span the series value is used; past it, earlier results from
 				' this loop are fed back, so forecasts build on forecasts.
 				If LagCount <= SeriesLength + SeriesOffset Then
-					Predictions(OutlierCount) = Predictions(OutlierCount) + ExpandedAr(ColIndex) * CoefficientVector(LagCount)
+					Predictions(OutlierCount) = Predictions(OutlierCount) + ExpandedAr(ColIndex) * WorkingSeries(LagCount)
 				Else
 					Predictions(OutlierCount) = Predictions(OutlierCount) + ExpandedAr(ColIndex) * Predictions(OutlierCount - ColIndex)
 				End If
