@@ -20,7 +20,7 @@ Partial Public NotInheritable Class ARIMA11
 		' EdgePadding + 2 trailing slots.
 		WorkLength = EdgePadding + 1 + SeriesLength + EdgePadding + 2
 		ReDim WorkingSeries(WorkLength)
-		ReDim ForecastSeries(WorkLength)
+		ReDim PassResiduals(WorkLength)
 		ReDim MeanVector(WorkLength)
 		SeriesOffset = EdgePadding + 1
 
@@ -36,7 +36,7 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 
-		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, WorkingSeries, MeanVector, ExpandedAr, SeasonalArCoefficients, ExpandedMa, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ExpandedArOrder, ExpandedMaOrder, 0, 0, ResidualSumOfSquares)
+		Charting.ArimaModule.ForwardBackwardPass(PassResiduals, WorkingSeries, MeanVector, ExpandedAr, SeasonalArCoefficients, ExpandedMa, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ExpandedArOrder, ExpandedMaOrder, 0, 0, ResidualSumOfSquares)
 		' On failure MissingCount is left unchanged.
 		If ResidualSumOfSquares = -100 Then
 			HandleFitFailure()
@@ -61,7 +61,7 @@ Partial Public NotInheritable Class ARIMA11
 				LagCount = ColumnIndex - ColIndex
 				' Past the observed span no term is added, so future errors count as zero.
 				If LagCount <= SeriesLength + SeriesOffset Then
-					Predictions(OutlierCount) = Predictions(OutlierCount) - ExpandedMa(ColIndex) * ForecastSeries(LagCount)
+					Predictions(OutlierCount) = Predictions(OutlierCount) - ExpandedMa(ColIndex) * PassResiduals(LagCount)
 				End If
 			Next
 		Next

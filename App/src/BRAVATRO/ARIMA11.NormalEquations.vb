@@ -48,16 +48,16 @@ Partial Public NotInheritable Class ARIMA11
 			End Select
 
 			For ColIndex = 1 To WorkLength
-				' Forward difference against the unperturbed values in ForecastSeries. CenterValue
+				' Forward difference against the unperturbed values in PassResiduals. CenterValue
 				' must be nonzero.
-				DesignMatrix(ColumnIndex, ColIndex) = (ForecastSeries(ColIndex) - AutocorrelationVector(ColIndex)) / CenterValue
+				DesignMatrix(ColumnIndex, ColIndex) = (PassResiduals(ColIndex) - AutocorrelationVector(ColIndex)) / CenterValue
 			Next ColIndex
 		Next ColumnIndex
 		'** zero out CovarianceMatrix & find ScaleVector
 		ReDim CovarianceMatrix(CoefficientCount, CoefficientCount), ScaleVector(CoefficientCount)
 		For ColumnIndex2 = 1 To WorkLength
 			For ColumnIndex = 1 To CoefficientCount
-				ScaleVector(ColumnIndex) = ScaleVector(ColumnIndex) + DesignMatrix(ColumnIndex, ColumnIndex2) * ForecastSeries(ColumnIndex2)
+				ScaleVector(ColumnIndex) = ScaleVector(ColumnIndex) + DesignMatrix(ColumnIndex, ColumnIndex2) * PassResiduals(ColumnIndex2)
 				' Only the upper triangle is summed here. The loop after this one mirrors it into
 				' the lower triangle.
 				For ColIndex = ColumnIndex To CoefficientCount

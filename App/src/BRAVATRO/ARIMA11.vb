@@ -164,7 +164,7 @@ Partial Public NotInheritable Class ARIMA11
 
     Dim Predictions() As Double
     Dim FitResiduals() As Double
-    Dim ForecastSeries() As Double
+    Dim PassResiduals() As Double
     Dim WorkingSeries() As Double
     Dim AutocorrelationVector() As Double
     Dim CoefficientStandardErrors() As Double
