@@ -32,7 +32,7 @@ Partial Public NotInheritable Class ARIMA11
         ' The working series has EdgePadding + 1 slots of padding on each side. With 5
         ' parameters and 100 observations it is 113 long, and the data fills 7..106.
         WorkLength = EdgePadding + 1 + SeriesLength + EdgePadding + 2
-        ReDim WorkingSeries(WorkLength), PassResiduals(WorkLength), MeanVector(WorkLength)
+        ReDim WorkingSeries(WorkLength), PassResiduals(WorkLength), BackwardResiduals(WorkLength)
         SeriesOffset = EdgePadding + 1
         For OutlierCount = 1 To SeriesLength
             ColumnIndex = OutlierCount + SeriesOffset
@@ -79,7 +79,7 @@ Partial Public NotInheritable Class ARIMA11
         End If
         ReDim DataTable(ColumnCount + 1, GridSize + 1)
         'get set here to start
-        ArimaModule.ForwardBackwardPass(PassResiduals, WorkingSeries, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
+        ArimaModule.ForwardBackwardPass(PassResiduals, WorkingSeries, BackwardResiduals, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
         If ResidualSumOfSquares = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub
@@ -105,7 +105,7 @@ zap:
         End If
         Call ComputeScoreMatrix()
         If Len(ErrorMessage) > 0 Then Exit Sub
-        ArimaModule.ForwardBackwardPass(PassResiduals, WorkingSeries, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
+        ArimaModule.ForwardBackwardPass(PassResiduals, WorkingSeries, BackwardResiduals, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
         If ResidualSumOfSquares = -100 Then 'messed it up somehow
             Call HandleFitFailure()
             Exit Sub

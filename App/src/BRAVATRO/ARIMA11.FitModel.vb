@@ -21,7 +21,7 @@ Partial Public NotInheritable Class ARIMA11
 		WorkLength = EdgePadding + 1 + SeriesLength + EdgePadding + 2
 		ReDim WorkingSeries(WorkLength)
 		ReDim PassResiduals(WorkLength)
-		ReDim MeanVector(WorkLength)
+		ReDim BackwardResiduals(WorkLength)
 		SeriesOffset = EdgePadding + 1
 
 		For OutlierCount = 1 To SeriesLength
@@ -36,7 +36,7 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 
-		Charting.ArimaModule.ForwardBackwardPass(PassResiduals, WorkingSeries, MeanVector, ExpandedAr, SeasonalArCoefficients, ExpandedMa, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ExpandedArOrder, ExpandedMaOrder, 0, 0, ResidualSumOfSquares)
+		Charting.ArimaModule.ForwardBackwardPass(PassResiduals, WorkingSeries, BackwardResiduals, ExpandedAr, SeasonalArCoefficients, ExpandedMa, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ExpandedArOrder, ExpandedMaOrder, 0, 0, ResidualSumOfSquares)
 		' On failure MissingCount is left unchanged.
 		If ResidualSumOfSquares = -100 Then
 			HandleFitFailure()

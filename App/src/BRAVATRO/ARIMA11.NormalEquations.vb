@@ -29,7 +29,7 @@ Partial Public NotInheritable Class ARIMA11
 			End Select
 			' Runs the model with only the current parameter moved by CenterValue. Its output
 			' lands in AutocorrelationVector.
-			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, WorkingSeries, MeanVector, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
+			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, WorkingSeries, BackwardResiduals, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
 			AppHelpers.Tick()
 			' Exits without restoring the perturbed parameter or finishing DesignMatrix.
 			If ResidualSumOfSquares = -100 Then HandleFitFailure() : Exit Sub

@@ -168,7 +168,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim WorkingSeries() As Double
     Dim AutocorrelationVector() As Double
     Dim CoefficientStandardErrors() As Double
-    Dim MeanVector() As Double
+    Dim BackwardResiduals() As Double
     Dim RawSeries() As Double
     Dim DiffSeries() As Double
     Dim CopiedSeries() As Double
