@@ -87,7 +87,7 @@ Partial Public NotInheritable Class ARIMA11
         Call FillValueMatrix()
         ' ResidualSum always holds the residual sum at the last accepted parameters.
         ResidualSum = ResidualSumOfSquares
-        ReDim AutocorrelationVector(WorkLength)
+        ReDim PerturbedResiduals(WorkLength)
         ColumnTitle = ""
 TIMEIT:
         AppHelpers.Tick()

@@ -28,8 +28,8 @@ Partial Public NotInheritable Class ARIMA11
 					SeasonalMaCoefficients(ColumnIndex2) = SeasonalMaCoefficients(ColumnIndex2) + CenterValue
 			End Select
 			' Runs the model with only the current parameter moved by CenterValue. Its output
-			' lands in AutocorrelationVector.
-			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, WorkingSeries, BackwardResiduals, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
+			' lands in PerturbedResiduals.
+			Call ArimaModule.ForwardBackwardPass(PerturbedResiduals, WorkingSeries, BackwardResiduals, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
 			AppHelpers.Tick()
 			' Exits without restoring the perturbed parameter or finishing DesignMatrix.
 			If ResidualSumOfSquares = -100 Then HandleFitFailure() : Exit Sub
@@ -50,7 +50,7 @@ Partial Public NotInheritable Class ARIMA11
 			For ColIndex = 1 To WorkLength
 				' Forward difference against the unperturbed values in PassResiduals. CenterValue
 				' must be nonzero.
-				DesignMatrix(ColumnIndex, ColIndex) = (PassResiduals(ColIndex) - AutocorrelationVector(ColIndex)) / CenterValue
+				DesignMatrix(ColumnIndex, ColIndex) = (PassResiduals(ColIndex) - PerturbedResiduals(ColIndex)) / CenterValue
 			Next ColIndex
 		Next ColumnIndex
 		'** zero out CovarianceMatrix & find ScaleVector

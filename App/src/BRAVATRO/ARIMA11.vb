@@ -166,7 +166,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim FitResiduals() As Double
     Dim PassResiduals() As Double
     Dim WorkingSeries() As Double
-    Dim AutocorrelationVector() As Double
+    Dim PerturbedResiduals() As Double
     Dim CoefficientStandardErrors() As Double
     Dim BackwardResiduals() As Double
     Dim RawSeries() As Double
