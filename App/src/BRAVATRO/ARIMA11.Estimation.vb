@@ -34,10 +34,10 @@ Partial Public NotInheritable Class ARIMA11
         WorkLength = EdgePadding + 1 + SeriesLength + EdgePadding + 2
         ReDim WorkingSeries(WorkLength), PassResiduals(WorkLength), BackwardResiduals(WorkLength)
         SeriesOffset = EdgePadding + 1
-        For OutlierCount = 1 To SeriesLength
-            ColumnIndex = OutlierCount + SeriesOffset
-            WorkingSeries(ColumnIndex) = CopiedSeries(OutlierCount)
-        Next OutlierCount
+        For TimeIndex = 1 To SeriesLength
+            ColumnIndex = TimeIndex + SeriesOffset
+            WorkingSeries(ColumnIndex) = CopiedSeries(TimeIndex)
+        Next TimeIndex
         AppHelpers.Tick()
         CoefficientCount = ArOrder2 + SeasonalArOrder2 + MaOrder2 + SeasonalMaOrder2
         ReDim RawSeries(CoefficientCount), HeaderLabels(CoefficientCount)

@@ -24,15 +24,15 @@ Partial Public NotInheritable Class ARIMA11
 		ReDim BackwardResiduals(WorkLength)
 		SeriesOffset = EdgePadding + 1
 
-		For OutlierCount = 1 To SeriesLength
-			If OutlierCount Mod 100 = 0 Then
+		For TimeIndex = 1 To SeriesLength
+			If TimeIndex Mod 100 = 0 Then
 				Charting.AppHelpers.Tick()
 			End If
-			ColumnIndex = OutlierCount + SeriesOffset
+			ColumnIndex = TimeIndex + SeriesOffset
 			If DifferenceCounter = 1 Or CountBuffer = 1 Then
-				WorkingSeries(ColumnIndex) = CopiedSeries(OutlierCount)
+				WorkingSeries(ColumnIndex) = CopiedSeries(TimeIndex)
 			Else
-				WorkingSeries(ColumnIndex) = LogValues(OutlierCount)
+				WorkingSeries(ColumnIndex) = LogValues(TimeIndex)
 			End If
 		Next
 
@@ -45,23 +45,23 @@ Partial Public NotInheritable Class ARIMA11
 
 		LastPlotIndex = SeriesLength + PaddingLength
 		ReDim Predictions(LastPlotIndex)
-		For OutlierCount = 1 To LastPlotIndex
-			ColumnIndex = OutlierCount + SeriesOffset
+		For TimeIndex = 1 To LastPlotIndex
+			ColumnIndex = TimeIndex + SeriesOffset
 			For ColIndex = 1 To ExpandedArOrder
 				LagCount = ColumnIndex - ColIndex
 				' Inside the observed span the series value is used; past it, earlier results from
 				' this loop are fed back, so forecasts build on forecasts.
 				If LagCount <= SeriesLength + SeriesOffset Then
-					Predictions(OutlierCount) = Predictions(OutlierCount) + ExpandedAr(ColIndex) * WorkingSeries(LagCount)
+					Predictions(TimeIndex) = Predictions(TimeIndex) + ExpandedAr(ColIndex) * WorkingSeries(LagCount)
 				Else
-					Predictions(OutlierCount) = Predictions(OutlierCount) + ExpandedAr(ColIndex) * Predictions(OutlierCount - ColIndex)
+					Predictions(TimeIndex) = Predictions(TimeIndex) + ExpandedAr(ColIndex) * Predictions(TimeIndex - ColIndex)
 				End If
 			Next
 			For ColIndex = 1 To ExpandedMaOrder
 				LagCount = ColumnIndex - ColIndex
 				' Past the observed span no term is added, so future errors count as zero.
 				If LagCount <= SeriesLength + SeriesOffset Then
-					Predictions(OutlierCount) = Predictions(OutlierCount) - ExpandedMa(ColIndex) * PassResiduals(LagCount)
+					Predictions(TimeIndex) = Predictions(TimeIndex) - ExpandedMa(ColIndex) * PassResiduals(LagCount)
 				End If
 			Next
 		Next
@@ -98,31 +98,31 @@ Partial Public NotInheritable Class ARIMA11
 		DeltaValue = Charting.MathHelper2.ToAbsoluteValue(BackcastValue)
 		ReDim FitResiduals(DataLength)
 		MeanAccumulator = 0
-		For OutlierCount = 1 To LastPlotIndex
-			' In-sample points use the one-step error. Later points use lead OutlierCount -
+		For TimeIndex = 1 To LastPlotIndex
+			' In-sample points use the one-step error. Later points use lead TimeIndex -
 			' SeriesLength, which reaches PaddingLength, so ErrorVector needs that many entries.
-			If OutlierCount <= SeriesLength Then
+			If TimeIndex <= SeriesLength Then
 				' UpperLimits gets the value plus the margin and LowerLimits the value minus it.
-				UpperLimits(OutlierCount) = Predictions(OutlierCount) + DeltaValue * ErrorVector(1)
-				LowerLimits(OutlierCount) = Predictions(OutlierCount) - DeltaValue * ErrorVector(1)
+				UpperLimits(TimeIndex) = Predictions(TimeIndex) + DeltaValue * ErrorVector(1)
+				LowerLimits(TimeIndex) = Predictions(TimeIndex) - DeltaValue * ErrorVector(1)
 			Else
-				UpperLimits(OutlierCount) = Predictions(OutlierCount) + DeltaValue * ErrorVector(OutlierCount - SeriesLength)
-				LowerLimits(OutlierCount) = Predictions(OutlierCount) - DeltaValue * ErrorVector(OutlierCount - SeriesLength)
+				UpperLimits(TimeIndex) = Predictions(TimeIndex) + DeltaValue * ErrorVector(TimeIndex - SeriesLength)
+				LowerLimits(TimeIndex) = Predictions(TimeIndex) - DeltaValue * ErrorVector(TimeIndex - SeriesLength)
 			End If
 			' Limits are formed before the power of 10 is taken, so they end up uneven around the
 			' value.
 			If LogScaleFlag = 1 Then
-				Predictions(OutlierCount) = 10 ^ Predictions(OutlierCount)
-				LowerLimits(OutlierCount) = 10 ^ LowerLimits(OutlierCount)
-				UpperLimits(OutlierCount) = 10 ^ UpperLimits(OutlierCount)
+				Predictions(TimeIndex) = 10 ^ Predictions(TimeIndex)
+				LowerLimits(TimeIndex) = 10 ^ LowerLimits(TimeIndex)
+				UpperLimits(TimeIndex) = 10 ^ UpperLimits(TimeIndex)
 			End If
-			If OutlierCount <= DataLength Then
+			If TimeIndex <= DataLength Then
 				If LogScaleFlag = 1 Then
-					FitResiduals(OutlierCount) = 10 ^ LogValues(OutlierCount) - Predictions(OutlierCount)
+					FitResiduals(TimeIndex) = 10 ^ LogValues(TimeIndex) - Predictions(TimeIndex)
 				Else
-					FitResiduals(OutlierCount) = LogValues(OutlierCount) - Predictions(OutlierCount)
+					FitResiduals(TimeIndex) = LogValues(TimeIndex) - Predictions(TimeIndex)
 				End If
-				MeanAccumulator += FitResiduals(OutlierCount)
+				MeanAccumulator += FitResiduals(TimeIndex)
 			End If
 		Next
 		Charting.AppHelpers.Tick()

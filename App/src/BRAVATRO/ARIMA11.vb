@@ -68,7 +68,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim LagCount As Integer
     Dim LastPlotIndex As Integer
     Dim ResidualSumOfSquares As Double
-    Dim OutlierCount As Integer
+    Dim TimeIndex As Integer
     Dim SeriesOffset As Integer
     Dim WorkLength As Integer
     Dim EdgePadding As Integer
