@@ -15,16 +15,16 @@ Partial Public NotInheritable Class ARIMA11
 			ColumnIndex2 = RawSeries(ColumnIndex) - (BlockIndex * 1000)
 			Select Case BlockIndex
 				Case 1
-					PredictionValue = ArCoefficients2(ColumnIndex2)
+					SavedCoefficient = ArCoefficients2(ColumnIndex2)
 					ArCoefficients2(ColumnIndex2) = ArCoefficients2(ColumnIndex2) + CenterValue
 				Case 2
-					PredictionValue = SeasonalArCoefficients(ColumnIndex2)
+					SavedCoefficient = SeasonalArCoefficients(ColumnIndex2)
 					SeasonalArCoefficients(ColumnIndex2) = SeasonalArCoefficients(ColumnIndex2) + CenterValue
 				Case 3
-					PredictionValue = MaCoefficients2(ColumnIndex2)
+					SavedCoefficient = MaCoefficients2(ColumnIndex2)
 					MaCoefficients2(ColumnIndex2) = MaCoefficients2(ColumnIndex2) + CenterValue
 				Case Else
-					PredictionValue = SeasonalMaCoefficients(ColumnIndex2)
+					SavedCoefficient = SeasonalMaCoefficients(ColumnIndex2)
 					SeasonalMaCoefficients(ColumnIndex2) = SeasonalMaCoefficients(ColumnIndex2) + CenterValue
 			End Select
 			' Runs the model with only the current parameter moved by CenterValue. Its output
@@ -38,13 +38,13 @@ Partial Public NotInheritable Class ARIMA11
 			' DesignMatrix reflects exactly one changed parameter.
 			Select Case BlockIndex
 				Case 1
-					ArCoefficients2(ColumnIndex2) = PredictionValue
+					ArCoefficients2(ColumnIndex2) = SavedCoefficient
 				Case 2
-					SeasonalArCoefficients(ColumnIndex2) = PredictionValue
+					SeasonalArCoefficients(ColumnIndex2) = SavedCoefficient
 				Case 3
-					MaCoefficients2(ColumnIndex2) = PredictionValue
+					MaCoefficients2(ColumnIndex2) = SavedCoefficient
 				Case Else
-					SeasonalMaCoefficients(ColumnIndex2) = PredictionValue
+					SeasonalMaCoefficients(ColumnIndex2) = SavedCoefficient
 			End Select
 
 			For ColIndex = 1 To WorkLength

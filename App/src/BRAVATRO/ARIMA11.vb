@@ -37,7 +37,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim MinimumValue As Double
     Dim MaximumValue As Double
     Dim ReportPageCount As Integer
-    Dim PredictionValue As Double
+    Dim SavedCoefficient As Double
     Dim BlockIndex As Integer
     Dim ErrorCount As Integer
     Dim MeanValue As Double
