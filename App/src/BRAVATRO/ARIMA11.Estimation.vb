@@ -71,7 +71,7 @@ Partial Public NotInheritable Class ARIMA11
         AppHelpers.Tick()
         'now iterate to get best parameters
         ColumnIndex3 = 0
-        CenterValue = 0.01
+        PerturbationStep = 0.01
         If CoefficientCount < 4 Then
             ColumnCount = CoefficientCount
         Else

@@ -16,18 +16,18 @@ Partial Public NotInheritable Class ARIMA11
 			Select Case BlockIndex
 				Case 1
 					SavedCoefficient = ArCoefficients2(ColumnIndex2)
-					ArCoefficients2(ColumnIndex2) = ArCoefficients2(ColumnIndex2) + CenterValue
+					ArCoefficients2(ColumnIndex2) = ArCoefficients2(ColumnIndex2) + PerturbationStep
 				Case 2
 					SavedCoefficient = SeasonalArCoefficients(ColumnIndex2)
-					SeasonalArCoefficients(ColumnIndex2) = SeasonalArCoefficients(ColumnIndex2) + CenterValue
+					SeasonalArCoefficients(ColumnIndex2) = SeasonalArCoefficients(ColumnIndex2) + PerturbationStep
 				Case 3
 					SavedCoefficient = MaCoefficients2(ColumnIndex2)
-					MaCoefficients2(ColumnIndex2) = MaCoefficients2(ColumnIndex2) + CenterValue
+					MaCoefficients2(ColumnIndex2) = MaCoefficients2(ColumnIndex2) + PerturbationStep
 				Case Else
 					SavedCoefficient = SeasonalMaCoefficients(ColumnIndex2)
-					SeasonalMaCoefficients(ColumnIndex2) = SeasonalMaCoefficients(ColumnIndex2) + CenterValue
+					SeasonalMaCoefficients(ColumnIndex2) = SeasonalMaCoefficients(ColumnIndex2) + PerturbationStep
 			End Select
-			' Runs the model with only the current parameter moved by CenterValue. Its output
+			' Runs the model with only the current parameter moved by PerturbationStep. Its output
 			' lands in PerturbedResiduals.
 			Call ArimaModule.ForwardBackwardPass(PerturbedResiduals, WorkingSeries, BackwardResiduals, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
 			AppHelpers.Tick()
@@ -48,9 +48,9 @@ Partial Public NotInheritable Class ARIMA11
 			End Select
 
 			For ColIndex = 1 To WorkLength
-				' Forward difference against the unperturbed values in PassResiduals. CenterValue
+				' Forward difference against the unperturbed values in PassResiduals. PerturbationStep
 				' must be nonzero.
-				DesignMatrix(ColumnIndex, ColIndex) = (PassResiduals(ColIndex) - PerturbedResiduals(ColIndex)) / CenterValue
+				DesignMatrix(ColumnIndex, ColIndex) = (PassResiduals(ColIndex) - PerturbedResiduals(ColIndex)) / PerturbationStep
 			Next ColIndex
 		Next ColumnIndex
 		'** zero out CovarianceMatrix & find ScaleVector

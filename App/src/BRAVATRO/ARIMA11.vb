@@ -46,7 +46,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ColumnTitle As String
     Dim ResidualSum As Double
     Dim ColumnCount As Integer
-    Dim CenterValue As Double
+    Dim PerturbationStep As Double
     Dim ColumnIndex3 As Integer
     Dim SeasonalPeriod As Integer
     Dim TrendOrder As Integer
