@@ -40,32 +40,32 @@ Partial Public NotInheritable Class ARIMA11
         Next TimeIndex
         AppHelpers.Tick()
         CoefficientCount = ArOrder2 + SeasonalArOrder2 + MaOrder2 + SeasonalMaOrder2
-        ReDim RawSeries(CoefficientCount), HeaderLabels(CoefficientCount)
+        ReDim CoefficientCodes(CoefficientCount), HeaderLabels(CoefficientCount)
         SeasonalPeriod = 0
         For ColumnIndex = 1 To ArOrder2
             SeasonalPeriod = SeasonalPeriod + 1
             ' The code packs block and position as block*1000 + index, which ComputeScoreMatrix
             ' decodes back; 2003 means SeasonalArCoefficients(3). This holds only while every order stays below
             ' 1000.
-            RawSeries(SeasonalPeriod) = 1000 + ColumnIndex
+            CoefficientCodes(SeasonalPeriod) = 1000 + ColumnIndex
             HeaderLabels(SeasonalPeriod) = StringTable2.GetText(807618) & CStr(ColumnIndex) & StringTable2.GetText(36886)
         Next ColumnIndex
         AppHelpers.Tick()
         For ColumnIndex = 1 To SeasonalArOrder2
             SeasonalPeriod = SeasonalPeriod + 1
-            RawSeries(SeasonalPeriod) = 2000 + ColumnIndex
+            CoefficientCodes(SeasonalPeriod) = 2000 + ColumnIndex
             HeaderLabels(SeasonalPeriod) = StringTable2.GetText(807625) & CStr(ColumnIndex) & StringTable2.GetText(36886)
         Next ColumnIndex
         AppHelpers.Tick()
         For ColumnIndex = 1 To MaOrder2
             SeasonalPeriod = SeasonalPeriod + 1
-            RawSeries(SeasonalPeriod) = 3000 + ColumnIndex
+            CoefficientCodes(SeasonalPeriod) = 3000 + ColumnIndex
             HeaderLabels(SeasonalPeriod) = StringTable2.GetText(807634) & CStr(ColumnIndex) & StringTable2.GetText(36886)
         Next ColumnIndex
         AppHelpers.Tick()
         For ColumnIndex = 1 To SeasonalMaOrder2
             SeasonalPeriod = SeasonalPeriod + 1
-            RawSeries(SeasonalPeriod) = 4000 + ColumnIndex
+            CoefficientCodes(SeasonalPeriod) = 4000 + ColumnIndex
             HeaderLabels(SeasonalPeriod) = StringTable2.GetText(807641) & CStr(ColumnIndex) & StringTable2.GetText(36886)
         Next ColumnIndex
         AppHelpers.Tick()
@@ -186,8 +186,8 @@ zap:
                 DeltaVector(ColumnIndex) = DeltaVector(ColumnIndex) + HessianMatrix(ColumnIndex, ColIndex) * ResultVector(ColIndex)
             Next ColIndex
             DeltaVector(ColumnIndex) = DeltaVector(ColumnIndex) / ParameterVector(ColumnIndex)
-            BlockIndex = CInt(Int(RawSeries(ColumnIndex) / 1000))
-            ColumnIndex2 = CInt(RawSeries(ColumnIndex) - BlockIndex * 1000)
+            BlockIndex = CInt(Int(CoefficientCodes(ColumnIndex) / 1000))
+            ColumnIndex2 = CInt(CoefficientCodes(ColumnIndex) - BlockIndex * 1000)
             Select Case BlockIndex
                 Case 1
                     ArCoefficients2(ColumnIndex2) = ArCoefficients2(ColumnIndex2) + DeltaVector(ColumnIndex)

@@ -11,8 +11,8 @@ Partial Public NotInheritable Class ARIMA11
 		For ColumnIndex = 1 To CoefficientCount
 			' Each entry packs a block and a position as block*1000 + position, so 2003 means
 			' position 3 of SeasonalArCoefficients. SubtractOffsets must decode it the same way.
-			BlockIndex = Int(RawSeries(ColumnIndex) / 1000)
-			ColumnIndex2 = RawSeries(ColumnIndex) - (BlockIndex * 1000)
+			BlockIndex = Int(CoefficientCodes(ColumnIndex) / 1000)
+			ColumnIndex2 = CoefficientCodes(ColumnIndex) - (BlockIndex * 1000)
 			Select Case BlockIndex
 				Case 1
 					SavedCoefficient = ArCoefficients2(ColumnIndex2)
@@ -76,11 +76,11 @@ Partial Public NotInheritable Class ARIMA11
 	Private Sub SubtractOffsets()
 		'** Subtract the parameter changes
 		For ColumnIndex = 1 To CoefficientCount
-			BlockIndex = Int(RawSeries(ColumnIndex) / 1000)
-			ColumnIndex2 = RawSeries(ColumnIndex) - (BlockIndex * 1000)
+			BlockIndex = Int(CoefficientCodes(ColumnIndex) / 1000)
+			ColumnIndex2 = CoefficientCodes(ColumnIndex) - (BlockIndex * 1000)
 			Select Case BlockIndex
 				Case 1
-					' DeltaVector(i) belongs to the parameter named by RawSeries(i), the same
+					' DeltaVector(i) belongs to the parameter named by CoefficientCodes(i), the same
 					' ordering used to build DesignMatrix.
 					ArCoefficients2(ColumnIndex2) = ArCoefficients2(ColumnIndex2) - DeltaVector(ColumnIndex)
 				Case 2

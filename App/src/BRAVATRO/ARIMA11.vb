@@ -169,7 +169,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim PerturbedResiduals() As Double
     Dim CoefficientStandardErrors() As Double
     Dim BackwardResiduals() As Double
-    Dim RawSeries() As Double
+    Dim CoefficientCodes() As Double
     Dim DiffSeries() As Double
     Dim CopiedSeries() As Double
     Dim ArCoefficients() As Double
