@@ -41,32 +41,32 @@ Partial Public NotInheritable Class ARIMA11
         AppHelpers.Tick()
         CoefficientCount = ArOrder2 + SeasonalArOrder2 + MaOrder2 + SeasonalMaOrder2
         ReDim CoefficientCodes(CoefficientCount), HeaderLabels(CoefficientCount)
-        SeasonalPeriod = 0
+        CoefficientPosition = 0
         For ColumnIndex = 1 To ArOrder2
-            SeasonalPeriod = SeasonalPeriod + 1
+            CoefficientPosition = CoefficientPosition + 1
             ' The code packs block and position as block*1000 + index, which ComputeScoreMatrix
             ' decodes back; 2003 means SeasonalArCoefficients(3). This holds only while every order stays below
             ' 1000.
-            CoefficientCodes(SeasonalPeriod) = 1000 + ColumnIndex
-            HeaderLabels(SeasonalPeriod) = StringTable2.GetText(807618) & CStr(ColumnIndex) & StringTable2.GetText(36886)
+            CoefficientCodes(CoefficientPosition) = 1000 + ColumnIndex
+            HeaderLabels(CoefficientPosition) = StringTable2.GetText(807618) & CStr(ColumnIndex) & StringTable2.GetText(36886)
         Next ColumnIndex
         AppHelpers.Tick()
         For ColumnIndex = 1 To SeasonalArOrder2
-            SeasonalPeriod = SeasonalPeriod + 1
-            CoefficientCodes(SeasonalPeriod) = 2000 + ColumnIndex
-            HeaderLabels(SeasonalPeriod) = StringTable2.GetText(807625) & CStr(ColumnIndex) & StringTable2.GetText(36886)
+            CoefficientPosition = CoefficientPosition + 1
+            CoefficientCodes(CoefficientPosition) = 2000 + ColumnIndex
+            HeaderLabels(CoefficientPosition) = StringTable2.GetText(807625) & CStr(ColumnIndex) & StringTable2.GetText(36886)
         Next ColumnIndex
         AppHelpers.Tick()
         For ColumnIndex = 1 To MaOrder2
-            SeasonalPeriod = SeasonalPeriod + 1
-            CoefficientCodes(SeasonalPeriod) = 3000 + ColumnIndex
-            HeaderLabels(SeasonalPeriod) = StringTable2.GetText(807634) & CStr(ColumnIndex) & StringTable2.GetText(36886)
+            CoefficientPosition = CoefficientPosition + 1
+            CoefficientCodes(CoefficientPosition) = 3000 + ColumnIndex
+            HeaderLabels(CoefficientPosition) = StringTable2.GetText(807634) & CStr(ColumnIndex) & StringTable2.GetText(36886)
         Next ColumnIndex
         AppHelpers.Tick()
         For ColumnIndex = 1 To SeasonalMaOrder2
-            SeasonalPeriod = SeasonalPeriod + 1
-            CoefficientCodes(SeasonalPeriod) = 4000 + ColumnIndex
-            HeaderLabels(SeasonalPeriod) = StringTable2.GetText(807641) & CStr(ColumnIndex) & StringTable2.GetText(36886)
+            CoefficientPosition = CoefficientPosition + 1
+            CoefficientCodes(CoefficientPosition) = 4000 + ColumnIndex
+            HeaderLabels(CoefficientPosition) = StringTable2.GetText(807641) & CStr(ColumnIndex) & StringTable2.GetText(36886)
         Next ColumnIndex
         AppHelpers.Tick()
         'now iterate to get best parameters

@@ -48,7 +48,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ColumnCount As Integer
     Dim PerturbationStep As Double
     Dim ColumnIndex3 As Integer
-    Dim SeasonalPeriod As Integer
+    Dim CoefficientPosition As Integer
     Dim TrendOrder As Integer
     Dim Iteration As Integer
     Dim BaseValue As Double
