@@ -137,10 +137,10 @@ Partial Public NotInheritable Class ARIMA11
 		ConvergenceTolerance = 0
 		PreviousLikelihood = 0
 		For ColumnIndex2 = 1 To ObservationCount
-			CurrentLikelihood = CopiedSeries(ColumnIndex2)
+			SeriesValue = CopiedSeries(ColumnIndex2)
 			CostValue = ColumnIndex2
 			ConvergenceTolerance += CostValue
-			PreviousLikelihood += CurrentLikelihood
+			PreviousLikelihood += SeriesValue
 		Next
 		Charting.AppHelpers.Tick()
 		' ObservationCount must be positive; with zero these averages become NaN.
@@ -150,11 +150,11 @@ Partial Public NotInheritable Class ARIMA11
 		HessianValue = 0
 		BaseValue = 0
 		For ColumnIndex2 = 1 To ObservationCount
-			CurrentLikelihood = CopiedSeries(ColumnIndex2) - Estimate
+			SeriesValue = CopiedSeries(ColumnIndex2) - Estimate
 			CostValue = ColumnIndex2 - ConvergenceTolerance
-			StepSize += CostValue * CurrentLikelihood
+			StepSize += CostValue * SeriesValue
 			HessianValue += CostValue * CostValue
-			BaseValue += CurrentLikelihood * CurrentLikelihood
+			BaseValue += SeriesValue * SeriesValue
 		Next
 		Drift = 0
 		' With a single point the spread is zero, so drift stays 0 and the intercept equals the

@@ -55,7 +55,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim HessianValue As Double
     Dim StepSize As Double
     Dim CostValue As Double
-    Dim CurrentLikelihood As Double
+    Dim SeriesValue As Double
     Dim PreviousLikelihood As Double
     Dim ConvergenceTolerance As Double
     Dim MissingCount As Integer
