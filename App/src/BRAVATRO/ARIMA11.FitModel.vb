@@ -135,16 +135,16 @@ Partial Public NotInheritable Class ARIMA11
 
 	Private Sub EstimateTrend()
 		ConvergenceTolerance = 0
-		PreviousLikelihood = 0
+		SeriesSum = 0
 		For ColumnIndex2 = 1 To ObservationCount
 			SeriesValue = CopiedSeries(ColumnIndex2)
 			CostValue = ColumnIndex2
 			ConvergenceTolerance += CostValue
-			PreviousLikelihood += SeriesValue
+			SeriesSum += SeriesValue
 		Next
 		Charting.AppHelpers.Tick()
 		' ObservationCount must be positive; with zero these averages become NaN.
-		Estimate = PreviousLikelihood / ObservationCount
+		Estimate = SeriesSum / ObservationCount
 		ConvergenceTolerance /= ObservationCount
 		StepSize = 0
 		HessianValue = 0

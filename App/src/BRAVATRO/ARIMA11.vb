@@ -56,7 +56,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim StepSize As Double
     Dim CostValue As Double
     Dim SeriesValue As Double
-    Dim PreviousLikelihood As Double
+    Dim SeriesSum As Double
     Dim ConvergenceTolerance As Double
     Dim MissingCount As Integer
     Dim DeltaValue As Double
