@@ -134,24 +134,24 @@ Partial Public NotInheritable Class ARIMA11
 	End Sub
 
 	Private Sub EstimateTrend()
-		ConvergenceTolerance = 0
+		MeanTime = 0
 		SeriesSum = 0
 		For ColumnIndex2 = 1 To ObservationCount
 			SeriesValue = CopiedSeries(ColumnIndex2)
 			CostValue = ColumnIndex2
-			ConvergenceTolerance += CostValue
+			MeanTime += CostValue
 			SeriesSum += SeriesValue
 		Next
 		Charting.AppHelpers.Tick()
 		' ObservationCount must be positive; with zero these averages become NaN.
 		Estimate = SeriesSum / ObservationCount
-		ConvergenceTolerance /= ObservationCount
+		MeanTime /= ObservationCount
 		StepSize = 0
 		HessianValue = 0
 		BaseValue = 0
 		For ColumnIndex2 = 1 To ObservationCount
 			SeriesValue = CopiedSeries(ColumnIndex2) - Estimate
-			CostValue = ColumnIndex2 - ConvergenceTolerance
+			CostValue = ColumnIndex2 - MeanTime
 			StepSize += CostValue * SeriesValue
 			HessianValue += CostValue * CostValue
 			BaseValue += SeriesValue * SeriesValue
@@ -162,7 +162,7 @@ Partial Public NotInheritable Class ARIMA11
 		If HessianValue > 0.000000001 Then
 			Drift = StepSize / HessianValue
 		End If
-		Intercept = Estimate - Drift * ConvergenceTolerance
+		Intercept = Estimate - Drift * MeanTime
 	End Sub
 
 	Private Sub RemoveTrend()

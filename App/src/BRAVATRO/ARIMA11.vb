@@ -57,7 +57,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim CostValue As Double
     Dim SeriesValue As Double
     Dim SeriesSum As Double
-    Dim ConvergenceTolerance As Double
+    Dim MeanTime As Double
     Dim MissingCount As Integer
     Dim DeltaValue As Double
     Dim BackcastValue As Double
