@@ -138,8 +138,8 @@ Partial Public NotInheritable Class ARIMA11
 		SeriesSum = 0
 		For ColumnIndex2 = 1 To ObservationCount
 			SeriesValue = CopiedSeries(ColumnIndex2)
-			CostValue = ColumnIndex2
-			MeanTime += CostValue
+			TimeValue = ColumnIndex2
+			MeanTime += TimeValue
 			SeriesSum += SeriesValue
 		Next
 		Charting.AppHelpers.Tick()
@@ -151,9 +151,9 @@ Partial Public NotInheritable Class ARIMA11
 		BaseValue = 0
 		For ColumnIndex2 = 1 To ObservationCount
 			SeriesValue = CopiedSeries(ColumnIndex2) - Estimate
-			CostValue = ColumnIndex2 - MeanTime
-			StepSize += CostValue * SeriesValue
-			HessianValue += CostValue * CostValue
+			TimeValue = ColumnIndex2 - MeanTime
+			StepSize += TimeValue * SeriesValue
+			HessianValue += TimeValue * TimeValue
 			BaseValue += SeriesValue * SeriesValue
 		Next
 		Drift = 0

@@ -54,7 +54,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim BaseValue As Double
     Dim HessianValue As Double
     Dim StepSize As Double
-    Dim CostValue As Double
+    Dim TimeValue As Double
     Dim SeriesValue As Double
     Dim SeriesSum As Double
     Dim MeanTime As Double
