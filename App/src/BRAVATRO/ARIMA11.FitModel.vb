@@ -146,13 +146,13 @@ Partial Public NotInheritable Class ARIMA11
 		' ObservationCount must be positive; with zero these averages become NaN.
 		Estimate = SeriesSum / ObservationCount
 		MeanTime /= ObservationCount
-		StepSize = 0
+		CrossProductSum = 0
 		HessianValue = 0
 		BaseValue = 0
 		For ColumnIndex2 = 1 To ObservationCount
 			SeriesValue = CopiedSeries(ColumnIndex2) - Estimate
 			TimeValue = ColumnIndex2 - MeanTime
-			StepSize += TimeValue * SeriesValue
+			CrossProductSum += TimeValue * SeriesValue
 			HessianValue += TimeValue * TimeValue
 			BaseValue += SeriesValue * SeriesValue
 		Next
@@ -160,7 +160,7 @@ Partial Public NotInheritable Class ARIMA11
 		' With a single point the spread is zero, so drift stays 0 and the intercept equals the
 		' mean. For example, 2, 4, 6 give drift 2 and intercept 0.
 		If HessianValue > 0.000000001 Then
-			Drift = StepSize / HessianValue
+			Drift = CrossProductSum / HessianValue
 		End If
 		Intercept = Estimate - Drift * MeanTime
 	End Sub

@@ -53,7 +53,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim Iteration As Integer
     Dim BaseValue As Double
     Dim HessianValue As Double
-    Dim StepSize As Double
+    Dim CrossProductSum As Double
     Dim TimeValue As Double
     Dim SeriesValue As Double
     Dim SeriesSum As Double
