@@ -147,20 +147,20 @@ Partial Public NotInheritable Class ARIMA11
 		Estimate = SeriesSum / ObservationCount
 		MeanTime /= ObservationCount
 		CrossProductSum = 0
-		HessianValue = 0
+		TimeSumOfSquares = 0
 		BaseValue = 0
 		For ColumnIndex2 = 1 To ObservationCount
 			SeriesValue = CopiedSeries(ColumnIndex2) - Estimate
 			TimeValue = ColumnIndex2 - MeanTime
 			CrossProductSum += TimeValue * SeriesValue
-			HessianValue += TimeValue * TimeValue
+			TimeSumOfSquares += TimeValue * TimeValue
 			BaseValue += SeriesValue * SeriesValue
 		Next
 		Drift = 0
 		' With a single point the spread is zero, so drift stays 0 and the intercept equals the
 		' mean. For example, 2, 4, 6 give drift 2 and intercept 0.
-		If HessianValue > 0.000000001 Then
-			Drift = CrossProductSum / HessianValue
+		If TimeSumOfSquares > 0.000000001 Then
+			Drift = CrossProductSum / TimeSumOfSquares
 		End If
 		Intercept = Estimate - Drift * MeanTime
 	End Sub

@@ -52,7 +52,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim TrendOrder As Integer
     Dim Iteration As Integer
     Dim BaseValue As Double
-    Dim HessianValue As Double
+    Dim TimeSumOfSquares As Double
     Dim CrossProductSum As Double
     Dim TimeValue As Double
     Dim SeriesValue As Double
