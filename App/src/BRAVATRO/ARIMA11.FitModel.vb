@@ -148,13 +148,13 @@ Partial Public NotInheritable Class ARIMA11
 		MeanTime /= ObservationCount
 		CrossProductSum = 0
 		TimeSumOfSquares = 0
-		BaseValue = 0
+		TotalSumOfSquares = 0
 		For ColumnIndex2 = 1 To ObservationCount
 			SeriesValue = CopiedSeries(ColumnIndex2) - Estimate
 			TimeValue = ColumnIndex2 - MeanTime
 			CrossProductSum += TimeValue * SeriesValue
 			TimeSumOfSquares += TimeValue * TimeValue
-			BaseValue += SeriesValue * SeriesValue
+			TotalSumOfSquares += SeriesValue * SeriesValue
 		Next
 		Drift = 0
 		' With a single point the spread is zero, so drift stays 0 and the intercept equals the

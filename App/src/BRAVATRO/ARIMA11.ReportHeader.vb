@@ -22,10 +22,10 @@ Namespace BRAVATRO
             ' order counts. For example, 2.5 with 100 observations and orders summing to 4 gives
             ' 2.5 × 96 = 240.
             MinimumValue = 0
-            ' MinimumValue stays 0 when BaseValue is zero or negative, which avoids dividing by
+            ' MinimumValue stays 0 when TotalSumOfSquares is zero or negative, which avoids dividing by
             ' zero. Otherwise it is a percentage: 240 against 960 gives 100 × (1 − 0.25) = 75.
-            If BaseValue > 0 Then
-                MinimumValue = 100 * (1 - MaximumValue / BaseValue)
+            If TotalSumOfSquares > 0 Then
+                MinimumValue = 100 * (1 - MaximumValue / TotalSumOfSquares)
             End If
 
             ' Model order text

@@ -51,7 +51,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim CoefficientPosition As Integer
     Dim TrendOrder As Integer
     Dim Iteration As Integer
-    Dim BaseValue As Double
+    Dim TotalSumOfSquares As Double
     Dim TimeSumOfSquares As Double
     Dim CrossProductSum As Double
     Dim TimeValue As Double
