@@ -74,7 +74,7 @@ Partial Public NotInheritable Class ARIMA11
 			Next
 		ElseIf DifferenceCounter = 1 Then
 			For ColumnIndex = 1 To LastPlotIndex
-				Predictions(ColumnIndex) = Predictions(ColumnIndex) + Estimate
+				Predictions(ColumnIndex) = Predictions(ColumnIndex) + SeriesMean
 			Next
 		End If
 
@@ -144,13 +144,13 @@ Partial Public NotInheritable Class ARIMA11
 		Next
 		Charting.AppHelpers.Tick()
 		' ObservationCount must be positive; with zero these averages become NaN.
-		Estimate = SeriesSum / ObservationCount
+		SeriesMean = SeriesSum / ObservationCount
 		MeanTime /= ObservationCount
 		CrossProductSum = 0
 		TimeSumOfSquares = 0
 		TotalSumOfSquares = 0
 		For ColumnIndex2 = 1 To ObservationCount
-			SeriesValue = CopiedSeries(ColumnIndex2) - Estimate
+			SeriesValue = CopiedSeries(ColumnIndex2) - SeriesMean
 			TimeValue = ColumnIndex2 - MeanTime
 			CrossProductSum += TimeValue * SeriesValue
 			TimeSumOfSquares += TimeValue * TimeValue
@@ -162,7 +162,7 @@ Partial Public NotInheritable Class ARIMA11
 		If TimeSumOfSquares > 0.000000001 Then
 			Drift = CrossProductSum / TimeSumOfSquares
 		End If
-		Intercept = Estimate - Drift * MeanTime
+		Intercept = SeriesMean - Drift * MeanTime
 	End Sub
 
 	Private Sub RemoveTrend()
@@ -171,7 +171,7 @@ Partial Public NotInheritable Class ARIMA11
 			If CountBuffer = 1 Then
 				CopiedSeries(ColumnIndex2) = LogValues(ColumnIndex2) - (Intercept + Drift * SeasonPositions(ColumnIndex2))
 			ElseIf DifferenceCounter = 1 Then
-				CopiedSeries(ColumnIndex2) = LogValues(ColumnIndex2) - Estimate
+				CopiedSeries(ColumnIndex2) = LogValues(ColumnIndex2) - SeriesMean
 			End If
 		Next
 	End Sub

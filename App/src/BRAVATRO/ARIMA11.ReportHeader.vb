@@ -48,7 +48,7 @@ Namespace BRAVATRO
                 FormatHelpers.StripText(FilePathText, StringTable2.GetText(50052))
                 ReportPrinter.WriteCell(LabelTexts(42), 0, FilePathText, 0, Document)
             ElseIf DifferenceCounter = 1 Then
-                ReportPrinter.WriteCell(LabelTexts(6), 0, Estimate, CellWidth, Document)
+                ReportPrinter.WriteCell(LabelTexts(6), 0, SeriesMean, CellWidth, Document)
             End If
             ReportPrinter.Commit(Document)
 

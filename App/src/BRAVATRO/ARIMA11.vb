@@ -62,7 +62,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim DeltaValue As Double
     Dim BackcastValue As Double
     Dim ResidualVariance As Double
-    Dim Estimate As Double
+    Dim SeriesMean As Double
     Dim Drift As Double
     Dim Intercept As Double
     Dim LagCount As Integer
