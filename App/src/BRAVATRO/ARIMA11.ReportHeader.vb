@@ -21,11 +21,11 @@ Namespace BRAVATRO
             ' MaximumValue is ResidualVariance times the observations left after subtracting the five
             ' order counts. For example, 2.5 with 100 observations and orders summing to 4 gives
             ' 2.5 × 96 = 240.
-            MinimumValue = 0
-            ' MinimumValue stays 0 when TotalSumOfSquares is zero or negative, which avoids dividing by
+            PseudoRSquared = 0
+            ' PseudoRSquared stays 0 when TotalSumOfSquares is zero or negative, which avoids dividing by
             ' zero. Otherwise it is a percentage: 240 against 960 gives 100 × (1 − 0.25) = 75.
             If TotalSumOfSquares > 0 Then
-                MinimumValue = 100 * (1 - MaximumValue / TotalSumOfSquares)
+                PseudoRSquared = 100 * (1 - MaximumValue / TotalSumOfSquares)
             End If
 
             ' Model order text
@@ -54,7 +54,7 @@ Namespace BRAVATRO
 
             ReportPrinter.WriteCell(StringTable2.GetText(735349), 0, ForecastEnd, CellWidth, Document)
             ReportPrinter.WriteCell(StringTable2.GetText(723139), 0, ColumnIndex3, CellWidth, Document)
-            ReportPrinter.WriteCell(StringTable2.GetText(734830), 0, FormatHelpers.FormatNumber(MinimumValue, StringTable2.GetText(802553)), CellWidth, Document)
+            ReportPrinter.WriteCell(StringTable2.GetText(734830), 0, FormatHelpers.FormatNumber(PseudoRSquared, StringTable2.GetText(802553)), CellWidth, Document)
             ReportPrinter.WriteCell(StringTable2.GetText(735374), 0, MaximumValue, CellWidth, Document)
             ReportPrinter.WriteCell(StringTable2.GetText(735421), 0, ResidualVariance, CellWidth, Document)
             ' A negative ResidualVariance gives NaN here, because Math.Sqrt is undefined below zero.

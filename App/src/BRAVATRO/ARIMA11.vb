@@ -34,7 +34,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim EndIndex As Integer
     Dim SeasonalOrderText As String
     Dim FilePathText As String
-    Dim MinimumValue As Double
+    Dim PseudoRSquared As Double
     Dim MaximumValue As Double
     Dim ReportPageCount As Integer
     Dim SavedCoefficient As Double
