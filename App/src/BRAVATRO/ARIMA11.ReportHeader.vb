@@ -17,15 +17,15 @@ Namespace BRAVATRO
             ReportPrinter.ApplyTabsToSelection(RulerList(9), Document)
 
             ' Sum of squared residuals and pseudo R-squared
-            MaximumValue = ResidualVariance * (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - SeasonalMaOrder2)
-            ' MaximumValue is ResidualVariance times the observations left after subtracting the five
+            ErrorSumOfSquares = ResidualVariance * (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - SeasonalMaOrder2)
+            ' ErrorSumOfSquares is ResidualVariance times the observations left after subtracting the five
             ' order counts. For example, 2.5 with 100 observations and orders summing to 4 gives
             ' 2.5 × 96 = 240.
             PseudoRSquared = 0
             ' PseudoRSquared stays 0 when TotalSumOfSquares is zero or negative, which avoids dividing by
             ' zero. Otherwise it is a percentage: 240 against 960 gives 100 × (1 − 0.25) = 75.
             If TotalSumOfSquares > 0 Then
-                PseudoRSquared = 100 * (1 - MaximumValue / TotalSumOfSquares)
+                PseudoRSquared = 100 * (1 - ErrorSumOfSquares / TotalSumOfSquares)
             End If
 
             ' Model order text
@@ -55,7 +55,7 @@ Namespace BRAVATRO
             ReportPrinter.WriteCell(StringTable2.GetText(735349), 0, ForecastEnd, CellWidth, Document)
             ReportPrinter.WriteCell(StringTable2.GetText(723139), 0, ColumnIndex3, CellWidth, Document)
             ReportPrinter.WriteCell(StringTable2.GetText(734830), 0, FormatHelpers.FormatNumber(PseudoRSquared, StringTable2.GetText(802553)), CellWidth, Document)
-            ReportPrinter.WriteCell(StringTable2.GetText(735374), 0, MaximumValue, CellWidth, Document)
+            ReportPrinter.WriteCell(StringTable2.GetText(735374), 0, ErrorSumOfSquares, CellWidth, Document)
             ReportPrinter.WriteCell(StringTable2.GetText(735421), 0, ResidualVariance, CellWidth, Document)
             ' A negative ResidualVariance gives NaN here, because Math.Sqrt is undefined below zero.
             ReportPrinter.WriteCell(StringTable2.GetText(735456), 0, Math.Sqrt(ResidualVariance), CellWidth, Document)

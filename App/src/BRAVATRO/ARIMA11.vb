@@ -35,7 +35,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim SeasonalOrderText As String
     Dim FilePathText As String
     Dim PseudoRSquared As Double
-    Dim MaximumValue As Double
+    Dim ErrorSumOfSquares As Double
     Dim ReportPageCount As Integer
     Dim SavedCoefficient As Double
     Dim BlockIndex As Integer
