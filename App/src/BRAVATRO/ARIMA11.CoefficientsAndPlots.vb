@@ -88,33 +88,33 @@ Partial Public NotInheritable Class ARIMA11
 
     Private Sub FillValueMatrix()
         ' Rows 0 and 1 of the column take BaseValueA and ResidualSumOfSquares before any coefficients.
-        DataTable(0, ColumnIndex3 + 1) = BaseValueA
-        DataTable(1, ColumnIndex3 + 1) = ResidualSumOfSquares
+        DataTable(0, SolveCount + 1) = BaseValueA
+        DataTable(1, SolveCount + 1) = ResidualSumOfSquares
         ' IterationCount is shared by all four loops, so at most four coefficients fill rows 2 to
         ' 5 across all of them. Once it passes 4, every later loop exits on its first step.
         IterationCount = 0
         For ColumnIndex = 1 To ArOrder2
             IterationCount = IterationCount + 1
             If IterationCount > 4 Then Exit For
-            DataTable(IterationCount + 1, ColumnIndex3 + 1) = ArCoefficients2(ColumnIndex)
+            DataTable(IterationCount + 1, SolveCount + 1) = ArCoefficients2(ColumnIndex)
         Next
 
         For ColumnIndex = 1 To SeasonalArOrder2
             IterationCount = IterationCount + 1
             If IterationCount > 4 Then Exit For
-            DataTable(IterationCount + 1, ColumnIndex3 + 1) = SeasonalArCoefficients(ColumnIndex)
+            DataTable(IterationCount + 1, SolveCount + 1) = SeasonalArCoefficients(ColumnIndex)
         Next
 
         For ColumnIndex = 1 To MaOrder2
             IterationCount = IterationCount + 1
             If IterationCount > 4 Then Exit For
-            DataTable(IterationCount + 1, ColumnIndex3 + 1) = MaCoefficients2(ColumnIndex)
+            DataTable(IterationCount + 1, SolveCount + 1) = MaCoefficients2(ColumnIndex)
         Next
 
         For ColumnIndex = 1 To SeasonalMaOrder2
             IterationCount = IterationCount + 1
             If IterationCount > 4 Then Exit For
-            DataTable(IterationCount + 1, ColumnIndex3 + 1) = SeasonalMaCoefficients(ColumnIndex)
+            DataTable(IterationCount + 1, SolveCount + 1) = SeasonalMaCoefficients(ColumnIndex)
         Next
 
     End Sub

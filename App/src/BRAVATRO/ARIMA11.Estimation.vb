@@ -70,7 +70,7 @@ Partial Public NotInheritable Class ARIMA11
         Next ColumnIndex
         AppHelpers.Tick()
         'now iterate to get best parameters
-        ColumnIndex3 = 0
+        SolveCount = 0
         PerturbationStep = 0.01
         If CoefficientCount < 4 Then
             ColumnCount = CoefficientCount
@@ -95,11 +95,11 @@ TIMEIT:
         If Len(ErrorMessage) > 0 Then Exit Sub
 zap:
         ' This counts rejected retries too, so GridSize limits the total number of solves.
-        ColumnIndex3 = ColumnIndex3 + 1
-        If ColumnIndex3 > GridSize Then
+        SolveCount = SolveCount + 1
+        If SolveCount > GridSize Then
             ' Go back to the last accepted sum so the variance below is not taken from a rejected
             ' step.
-            ColumnIndex3 = ColumnIndex3 - 1 : ResidualSumOfSquares = ResidualSum
+            SolveCount = SolveCount - 1 : ResidualSumOfSquares = ResidualSum
             DisplayName = StringTable2.GetText(807650)
             GoTo 1
         End If

@@ -99,7 +99,7 @@ Partial Public NotInheritable Class ARIMA11
 		ReportSettings.LayoutSettings.ReportStyle = ReportPageCount + 4
 		ForecastStart = 0
 		Document.FirstSectionTitle = 1
-		For ColumnIndex2 = 0 To ColumnIndex3
+		For ColumnIndex2 = 0 To SolveCount
 			' ForecastStart is 0 whenever a page starts, so the title and column headers are
 			' written again on every page.
 			If ForecastStart = 0 Then

@@ -53,14 +53,14 @@ Namespace BRAVATRO
             ReportPrinter.Commit(Document)
 
             ReportPrinter.WriteCell(StringTable2.GetText(735349), 0, ForecastEnd, CellWidth, Document)
-            ReportPrinter.WriteCell(StringTable2.GetText(723139), 0, ColumnIndex3, CellWidth, Document)
+            ReportPrinter.WriteCell(StringTable2.GetText(723139), 0, SolveCount, CellWidth, Document)
             ReportPrinter.WriteCell(StringTable2.GetText(734830), 0, FormatHelpers.FormatNumber(PseudoRSquared, StringTable2.GetText(802553)), CellWidth, Document)
             ReportPrinter.WriteCell(StringTable2.GetText(735374), 0, ErrorSumOfSquares, CellWidth, Document)
             ReportPrinter.WriteCell(StringTable2.GetText(735421), 0, ResidualVariance, CellWidth, Document)
             ' A negative ResidualVariance gives NaN here, because Math.Sqrt is undefined below zero.
             ReportPrinter.WriteCell(StringTable2.GetText(735456), 0, Math.Sqrt(ResidualVariance), CellWidth, Document)
-            ' The extra row is written only once ColumnIndex3 has reached GridSize.
-            If ColumnIndex3 >= GridSize Then
+            ' The extra row is written only once SolveCount has reached GridSize.
+            If SolveCount >= GridSize Then
                 ReportPrinter.WriteCell(StringTable2.GetText(735035), 0, Document)
             End If
             ReportPrinter.Commit(Document)

@@ -47,7 +47,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ResidualSum As Double
     Dim ColumnCount As Integer
     Dim PerturbationStep As Double
-    Dim ColumnIndex3 As Integer
+    Dim SolveCount As Integer
     Dim CoefficientPosition As Integer
     Dim TrendOrder As Integer
     Dim Iteration As Integer
