@@ -5,7 +5,7 @@ Partial Public NotInheritable Class ARIMA11
 
     ''' <summary>
     ''' Fits the coefficients by damped least squares: a rejected step raises the damping and
-    ''' retries, an accepted one lowers it. Stops on relative convergence or after GridSize solves.
+    ''' retries, an accepted one lowers it. Stops on relative convergence or after MaxSolves solves.
     ''' </summary>
     Private Sub EstimateModel()
         ' All four coefficient arrays are 1-based, index 0 unused, and every coefficient starts at
@@ -77,7 +77,7 @@ Partial Public NotInheritable Class ARIMA11
         Else
             ColumnCount = 4
         End If
-        ReDim DataTable(ColumnCount + 1, GridSize + 1)
+        ReDim DataTable(ColumnCount + 1, MaxSolves + 1)
         'get set here to start
         ArimaModule.ForwardBackwardPass(PassResiduals, WorkingSeries, BackwardResiduals, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
         If ResidualSumOfSquares = -100 Then 'messed it up somehow
@@ -94,9 +94,9 @@ TIMEIT:
         Call BuildNormalEquations()
         If Len(ErrorMessage) > 0 Then Exit Sub
 zap:
-        ' This counts rejected retries too, so GridSize limits the total number of solves.
+        ' This counts rejected retries too, so MaxSolves limits the total number of solves.
         SolveCount = SolveCount + 1
-        If SolveCount > GridSize Then
+        If SolveCount > MaxSolves Then
             ' Go back to the last accepted sum so the variance below is not taken from a rejected
             ' step.
             SolveCount = SolveCount - 1 : ResidualSumOfSquares = ResidualSum

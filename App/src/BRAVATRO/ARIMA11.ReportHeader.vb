@@ -59,8 +59,8 @@ Namespace BRAVATRO
             ReportPrinter.WriteCell(StringTable2.GetText(735421), 0, ResidualVariance, CellWidth, Document)
             ' A negative ResidualVariance gives NaN here, because Math.Sqrt is undefined below zero.
             ReportPrinter.WriteCell(StringTable2.GetText(735456), 0, Math.Sqrt(ResidualVariance), CellWidth, Document)
-            ' The extra row is written only once SolveCount has reached GridSize.
-            If SolveCount >= GridSize Then
+            ' The extra row is written only once SolveCount has reached MaxSolves.
+            If SolveCount >= MaxSolves Then
                 ReportPrinter.WriteCell(StringTable2.GetText(735035), 0, Document)
             End If
             ReportPrinter.Commit(Document)

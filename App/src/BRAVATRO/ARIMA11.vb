@@ -133,7 +133,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim WeightSum As Double
     Dim BaseValueA As Double
     Dim ResidualScale As Double
-    Dim GridSize As Integer
+    Dim MaxSolves As Integer
     Dim PaddingLength As Integer
     Dim BaseLength As Integer
     Dim BlockLength As Integer
