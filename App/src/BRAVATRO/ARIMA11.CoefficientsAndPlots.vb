@@ -16,7 +16,7 @@ Partial Public NotInheritable Class ARIMA11
         ' The summary is written before any coefficient rows.
         WriteReportSummary()
 
-        For ColumnIndex = 1 To FirstLoopLimit
+        For ColumnIndex = 1 To ArTermCount
             If ColumnIndex <= ArOrder2 Then
                 ArTermIndex = ColumnIndex
                 ArLagStep = 1
@@ -30,7 +30,7 @@ Partial Public NotInheritable Class ARIMA11
                 ArLagStep = SeasonLength
                 ArCoefficient = SeasonalArCoefficients(ArTermIndex)
                 ' CoefficientStandardErrors holds the first block's standard errors at indices
-                ' 1..FirstLoopLimit.
+                ' 1..ArTermCount.
                 ArStandardError = CoefficientStandardErrors(ColumnIndex)
                 ArTermLabel = StringTable2.GetText(807625) & ArTermIndex & StringTable2.GetText(36886)
             End If
@@ -60,15 +60,15 @@ Partial Public NotInheritable Class ARIMA11
                 MaLagStep = 1
                 MaCoefficient = MaCoefficients2(ColumnIndex)
                 ' The second block's standard errors follow the first block's in the same array,
-                ' hence the FirstLoopLimit offset.
-                MaStandardError = CoefficientStandardErrors(ColumnIndex + FirstLoopLimit)
+                ' hence the ArTermCount offset.
+                MaStandardError = CoefficientStandardErrors(ColumnIndex + ArTermCount)
                 MaTermLabel = StringTable2.GetText(807634) & MaTermIndex & StringTable2.GetText(36886)
             Else
                 ' Indices past MaOrder2 map into SeasonalMaCoefficients starting at 1.
                 MaTermIndex = ColumnIndex - MaOrder2
                 MaLagStep = SeasonLength
                 MaCoefficient = SeasonalMaCoefficients(MaTermIndex)
-                MaStandardError = CoefficientStandardErrors(ColumnIndex + FirstLoopLimit)
+                MaStandardError = CoefficientStandardErrors(ColumnIndex + ArTermCount)
                 MaTermLabel = StringTable2.GetText(807641) & MaTermIndex & StringTable2.GetText(36886)
             End If
             If MaStandardError > 0 Then

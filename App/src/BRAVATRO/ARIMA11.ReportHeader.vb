@@ -94,12 +94,12 @@ Namespace BRAVATRO
         End Sub
 
         Private Sub WriteReportSummary()
-            ' EndIndex and FirstLoopLimit are shared fields and are overwritten on every call. For
+            ' EndIndex and ArTermCount are shared fields and are overwritten on every call. For
             ' example, MaOrder2 1, SeasonalMaOrder2 1, ArOrder2 2 and SeasonalArOrder2 0 give a
             ' report style of 3 + 2 + 2 = 7.
             EndIndex = MaOrder2 + SeasonalMaOrder2
-            FirstLoopLimit = ArOrder2 + SeasonalArOrder2
-            ReportSettings.LayoutSettings.ReportStyle = 3 + EndIndex + FirstLoopLimit
+            ArTermCount = ArOrder2 + SeasonalArOrder2
+            ReportSettings.LayoutSettings.ReportStyle = 3 + EndIndex + ArTermCount
             Document.TitleRuler = RulerList(6)
             ReportPrinter.PrintReport(Document)
             ReportPrinter.ApplyTabsToSelection(RulerList(1), Document)

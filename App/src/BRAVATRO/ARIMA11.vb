@@ -30,7 +30,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ArCoefficient As Double
     Dim ArLagStep As Integer
     Dim ArTermIndex As Integer
-    Dim FirstLoopLimit As Integer
+    Dim ArTermCount As Integer
     Dim EndIndex As Integer
     Dim SeasonalOrderText As String
     Dim FilePathText As String
