@@ -54,7 +54,7 @@ Partial Public NotInheritable Class ARIMA11
                                     FormatHelpers.FormatNumber(ArProbability, StringTable2.GetText(802553)), CellWidth, Document)
         Next
 
-        For ColumnIndex = 1 To EndIndex
+        For ColumnIndex = 1 To MaTermCount
             If ColumnIndex <= MaOrder2 Then
                 MaTermIndex = ColumnIndex
                 MaLagStep = 1

@@ -94,12 +94,12 @@ Namespace BRAVATRO
         End Sub
 
         Private Sub WriteReportSummary()
-            ' EndIndex and ArTermCount are shared fields and are overwritten on every call. For
+            ' MaTermCount and ArTermCount are shared fields and are overwritten on every call. For
             ' example, MaOrder2 1, SeasonalMaOrder2 1, ArOrder2 2 and SeasonalArOrder2 0 give a
             ' report style of 3 + 2 + 2 = 7.
-            EndIndex = MaOrder2 + SeasonalMaOrder2
+            MaTermCount = MaOrder2 + SeasonalMaOrder2
             ArTermCount = ArOrder2 + SeasonalArOrder2
-            ReportSettings.LayoutSettings.ReportStyle = 3 + EndIndex + ArTermCount
+            ReportSettings.LayoutSettings.ReportStyle = 3 + MaTermCount + ArTermCount
             Document.TitleRuler = RulerList(6)
             ReportPrinter.PrintReport(Document)
             ReportPrinter.ApplyTabsToSelection(RulerList(1), Document)

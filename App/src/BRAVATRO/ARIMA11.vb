@@ -31,7 +31,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ArLagStep As Integer
     Dim ArTermIndex As Integer
     Dim ArTermCount As Integer
-    Dim EndIndex As Integer
+    Dim MaTermCount As Integer
     Dim SeasonalOrderText As String
     Dim FilePathText As String
     Dim PseudoRSquared As Double
