@@ -177,7 +177,7 @@ Partial Public NotInheritable Class ARIMA11
 	End Sub
 
 	Private Sub ApplyDifferencing()
-		Iteration = 1
+		DifferenceLag = 1
 		For TrendOrder = 1 To Differences
 			DifferenceOnce()
 			' ErrorMessage must be empty on entry, or the loop stops after one pass.
@@ -186,7 +186,7 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 		Charting.AppHelpers.Tick()
-		Iteration = SeasonLength
+		DifferenceLag = SeasonLength
 		' Seasonal passes use lag SeasonLength after all lag-1 passes.
 		For TrendOrder = 1 To SeasonalDiffOrder
 			DifferenceOnce()
@@ -198,15 +198,15 @@ Partial Public NotInheritable Class ARIMA11
 
 	Private Sub DifferenceOnce()
 		' The count shrinks by the lag even when the length check then fails.
-		ObservationCount = ObservationCount - Iteration
+		ObservationCount = ObservationCount - DifferenceLag
 		If ObservationCount < ArOrder2 + MaOrder2 + SeasonalArOrder2 + SeasonalMaOrder2 Then
 			ErrorMessage = Charting.StringTable2.GetText(807484)
 			Exit Sub
 		End If
 		For ColumnIndex2 = 1 To ObservationCount
-			' Writing upward in place is safe because index ColumnIndex2 + Iteration is read
+			' Writing upward in place is safe because index ColumnIndex2 + DifferenceLag is read
 			' before it is overwritten; e.g. 5, 7, 10 at lag 1 becomes 2, 3.
-			CopiedSeries(ColumnIndex2) = CopiedSeries(ColumnIndex2 + Iteration) - CopiedSeries(ColumnIndex2)
+			CopiedSeries(ColumnIndex2) = CopiedSeries(ColumnIndex2 + DifferenceLag) - CopiedSeries(ColumnIndex2)
 		Next
 	End Sub
 End Class

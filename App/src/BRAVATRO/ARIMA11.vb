@@ -50,7 +50,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim SolveCount As Integer
     Dim CoefficientPosition As Integer
     Dim TrendOrder As Integer
-    Dim Iteration As Integer
+    Dim DifferenceLag As Integer
     Dim TotalSumOfSquares As Double
     Dim TimeSumOfSquares As Double
     Dim CrossProductSum As Double
