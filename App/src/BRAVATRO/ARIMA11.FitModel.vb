@@ -29,7 +29,7 @@ Partial Public NotInheritable Class ARIMA11
 				Charting.AppHelpers.Tick()
 			End If
 			ColumnIndex = TimeIndex + SeriesOffset
-			If DifferenceCounter = 1 Or CountBuffer = 1 Then
+			If DifferenceCounter = 1 Or RemoveTrendFlag = 1 Then
 				WorkingSeries(ColumnIndex) = CopiedSeries(TimeIndex)
 			Else
 				WorkingSeries(ColumnIndex) = LogValues(TimeIndex)
@@ -68,7 +68,7 @@ Partial Public NotInheritable Class ARIMA11
 		Charting.AppHelpers.Tick()
 
 		' This adds back what RemoveTrend subtracted.
-		If CountBuffer = 1 Then
+		If RemoveTrendFlag = 1 Then
 			For ColumnIndex = 1 To LastPlotIndex
 				Predictions(ColumnIndex) = Predictions(ColumnIndex) + Intercept + Drift * SeasonPositions(ColumnIndex)
 			Next
@@ -167,8 +167,8 @@ Partial Public NotInheritable Class ARIMA11
 
 	Private Sub RemoveTrend()
 		For ColumnIndex2 = 1 To ForecastEnd
-			' CountBuffer takes precedence. With neither flag set, CopiedSeries is left as it was.
-			If CountBuffer = 1 Then
+			' RemoveTrendFlag takes precedence. With neither flag set, CopiedSeries is left as it was.
+			If RemoveTrendFlag = 1 Then
 				CopiedSeries(ColumnIndex2) = LogValues(ColumnIndex2) - (Intercept + Drift * SeasonPositions(ColumnIndex2))
 			ElseIf DifferenceCounter = 1 Then
 				CopiedSeries(ColumnIndex2) = LogValues(ColumnIndex2) - SeriesMean

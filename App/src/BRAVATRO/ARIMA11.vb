@@ -139,7 +139,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim BlockLength As Integer
     Dim SeasonLength As Integer
     Dim SeasonalPeriodLength As Integer
-    Dim CountBuffer As Integer
+    Dim RemoveTrendFlag As Integer
     Dim DifferenceCounter As Integer
     Dim SeasonalMaOrder2 As Integer
     Dim SeasonalDiffOrder As Integer
