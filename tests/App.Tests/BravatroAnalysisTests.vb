@@ -103,7 +103,7 @@ Public Class BravatroAnalysisTests
         Dim column(1) As ValueModule.ValueType
         column(1).VarNo = 60 : column(1).InternalType = BRAVATRO.Enums._InternalType.Numeric
         SetField(arima, "ValueList", column) : SetField(arima, "ValueColumnIndex", 60)
-        SetField(arima, "DataLength", 5) : SetField(arima, "DifferenceCounter", 1)
+        SetField(arima, "DataLength", 5) : SetField(arima, "RemoveMeanFlag", 1)
         SetField(arima, "MaxSolves", 20) : SetField(arima, "ResidualScale", 0.0001)
         SetField(arima, "WeightSum", 0.05) : SetField(arima, "PaddingLength", 2)
         SetField(arima, "Document", Report("ARIMA"))

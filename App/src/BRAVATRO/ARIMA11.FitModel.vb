@@ -29,7 +29,7 @@ Partial Public NotInheritable Class ARIMA11
 				Charting.AppHelpers.Tick()
 			End If
 			ColumnIndex = TimeIndex + SeriesOffset
-			If DifferenceCounter = 1 Or RemoveTrendFlag = 1 Then
+			If RemoveMeanFlag = 1 Or RemoveTrendFlag = 1 Then
 				WorkingSeries(ColumnIndex) = CopiedSeries(TimeIndex)
 			Else
 				WorkingSeries(ColumnIndex) = LogValues(TimeIndex)
@@ -72,7 +72,7 @@ Partial Public NotInheritable Class ARIMA11
 			For ColumnIndex = 1 To LastPlotIndex
 				Predictions(ColumnIndex) = Predictions(ColumnIndex) + Intercept + Drift * SeasonPositions(ColumnIndex)
 			Next
-		ElseIf DifferenceCounter = 1 Then
+		ElseIf RemoveMeanFlag = 1 Then
 			For ColumnIndex = 1 To LastPlotIndex
 				Predictions(ColumnIndex) = Predictions(ColumnIndex) + SeriesMean
 			Next
@@ -170,7 +170,7 @@ Partial Public NotInheritable Class ARIMA11
 			' RemoveTrendFlag takes precedence. With neither flag set, CopiedSeries is left as it was.
 			If RemoveTrendFlag = 1 Then
 				CopiedSeries(ColumnIndex2) = LogValues(ColumnIndex2) - (Intercept + Drift * SeasonPositions(ColumnIndex2))
-			ElseIf DifferenceCounter = 1 Then
+			ElseIf RemoveMeanFlag = 1 Then
 				CopiedSeries(ColumnIndex2) = LogValues(ColumnIndex2) - SeriesMean
 			End If
 		Next

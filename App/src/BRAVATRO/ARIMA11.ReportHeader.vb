@@ -41,13 +41,13 @@ Namespace BRAVATRO
             ReportPrinter.WriteCell(LabelTexts(48), 0, ModelLabel, 0, Document)
             ReportPrinter.WriteCell(LabelTexts(44), 0, LabelTexts(45) & FilePathText & StringTable2.GetText(529827) & LabelTexts(46) & SeasonalOrderText, 0, Document)
 
-            ' RemoveTrendFlag = 1 takes precedence, so DifferenceCounter is only checked when
+            ' RemoveTrendFlag = 1 takes precedence, so RemoveMeanFlag is only checked when
             ' RemoveTrendFlag is not 1.
             If RemoveTrendFlag = 1 Then
                 FilePathText = StringTable2.GetText(37187) & CSng(Intercept) & StringTable2.GetText(524510) & CSng(Drift) & LabelTexts(43)
                 FormatHelpers.StripText(FilePathText, StringTable2.GetText(50052))
                 ReportPrinter.WriteCell(LabelTexts(42), 0, FilePathText, 0, Document)
-            ElseIf DifferenceCounter = 1 Then
+            ElseIf RemoveMeanFlag = 1 Then
                 ReportPrinter.WriteCell(LabelTexts(6), 0, SeriesMean, CellWidth, Document)
             End If
             ReportPrinter.Commit(Document)

@@ -140,7 +140,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim SeasonLength As Integer
     Dim SeasonalPeriodLength As Integer
     Dim RemoveTrendFlag As Integer
-    Dim DifferenceCounter As Integer
+    Dim RemoveMeanFlag As Integer
     Dim SeasonalMaOrder2 As Integer
     Dim SeasonalDiffOrder As Integer
     Dim SeasonalArOrder2 As Integer
