@@ -93,8 +93,8 @@ Partial Public NotInheritable Class ARIMA11
 			ErrorVector(ColumnIndex) = Sqrt(ErrorVector(ColumnIndex))
 		Next
 
-		' For example, WeightSum 0.05 gives 0.975 before conversion.
-		BackcastValue = 1 - WeightSum / 2
+		' For example, Alpha 0.05 gives 0.975 before conversion.
+		BackcastValue = 1 - Alpha / 2
 		DeltaValue = Charting.MathHelper2.ToAbsoluteValue(BackcastValue)
 		ReDim FitResiduals(DataLength)
 		MeanAccumulator = 0

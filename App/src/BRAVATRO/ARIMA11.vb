@@ -130,7 +130,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim PredictionCount As Integer
     Dim ResultCount As Integer
     Dim ResultIndex As Integer
-    Dim WeightSum As Double
+    Dim Alpha As Double
     Dim BaseValueA As Double
     Dim ResidualScale As Double
     Dim MaxSolves As Integer
