@@ -104,7 +104,7 @@ Public Class BravatroAnalysisTests
         column(1).VarNo = 60 : column(1).InternalType = BRAVATRO.Enums._InternalType.Numeric
         SetField(arima, "ValueList", column) : SetField(arima, "ValueColumnIndex", 60)
         SetField(arima, "DataLength", 5) : SetField(arima, "RemoveMeanFlag", 1)
-        SetField(arima, "MaxSolves", 20) : SetField(arima, "ResidualScale", 0.0001)
+        SetField(arima, "MaxSolves", 20) : SetField(arima, "RelativeTolerance", 0.0001)
         SetField(arima, "Alpha", 0.05) : SetField(arima, "PaddingLength", 2)
         SetField(arima, "Document", Report("ARIMA"))
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
@@ -143,7 +143,7 @@ Public Class BravatroAnalysisTests
         column(1).VarNo = 60 : column(1).InternalType = BRAVATRO.Enums._InternalType.Numeric
         SetField(arima, "ValueList", column) : SetField(arima, "ValueColumnIndex", 60)
         SetField(arima, "DataLength", 6) : SetField(arima, "Differences", 1)
-        SetField(arima, "MaxSolves", 20) : SetField(arima, "ResidualScale", 0.0001)
+        SetField(arima, "MaxSolves", 20) : SetField(arima, "RelativeTolerance", 0.0001)
         SetField(arima, "Alpha", 0.05) : SetField(arima, "PaddingLength", 2)
         SetField(arima, "Document", Report("ARIMA"))
         Dim walk() As Double = {0, 1, 3, 2, 5, 4, 7}

@@ -122,7 +122,7 @@ zap:
         End If
         BaseValueA = BaseValueA * 0.4
         ' Relative change in the sum: going from 100 to 99.99 gives 1e-4.
-        If System.Math.Abs(ResidualSum - ResidualSumOfSquares) / ResidualSumOfSquares < ResidualScale Then
+        If System.Math.Abs(ResidualSum - ResidualSumOfSquares) / ResidualSumOfSquares < RelativeTolerance Then
             DisplayName = StringTable2.GetText(807707)
             GoTo 1
         End If

@@ -132,7 +132,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ResultIndex As Integer
     Dim Alpha As Double
     Dim BaseValueA As Double
-    Dim ResidualScale As Double
+    Dim RelativeTolerance As Double
     Dim MaxSolves As Integer
     Dim PaddingLength As Integer
     Dim BaseLength As Integer
