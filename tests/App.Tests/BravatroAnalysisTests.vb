@@ -105,7 +105,7 @@ Public Class BravatroAnalysisTests
         SetField(arima, "ValueList", column) : SetField(arima, "ValueColumnIndex", 60)
         SetField(arima, "DataLength", 5) : SetField(arima, "RemoveMeanFlag", 1)
         SetField(arima, "MaxSolves", 20) : SetField(arima, "RelativeTolerance", 0.0001)
-        SetField(arima, "Alpha", 0.05) : SetField(arima, "PaddingLength", 2)
+        SetField(arima, "Alpha", 0.05) : SetField(arima, "ForecastCount", 2)
         SetField(arima, "Document", Report("ARIMA"))
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim columns As Integer = ReportSettings.SortColumnIndex
@@ -144,7 +144,7 @@ Public Class BravatroAnalysisTests
         SetField(arima, "ValueList", column) : SetField(arima, "ValueColumnIndex", 60)
         SetField(arima, "DataLength", 6) : SetField(arima, "Differences", 1)
         SetField(arima, "MaxSolves", 20) : SetField(arima, "RelativeTolerance", 0.0001)
-        SetField(arima, "Alpha", 0.05) : SetField(arima, "PaddingLength", 2)
+        SetField(arima, "Alpha", 0.05) : SetField(arima, "ForecastCount", 2)
         SetField(arima, "Document", Report("ARIMA"))
         Dim walk() As Double = {0, 1, 3, 2, 5, 4, 7}
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet

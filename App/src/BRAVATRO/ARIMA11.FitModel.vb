@@ -9,7 +9,7 @@ Partial Public NotInheritable Class ARIMA11
 		ExpandedMaOrder = MaOrder2 + SeasonalMaOrder2 * SeasonLength + Differences + SeasonalDiffOrder * SeasonLength
 		ReDim ExpandedAr(ExpandedArOrder)
 		ReDim ExpandedMa(ExpandedMaOrder)
-		Dim leadCount As Integer = Charting.MathHelper.Larger(PaddingLength, 1)
+		Dim leadCount As Integer = Charting.MathHelper.Larger(ForecastCount, 1)
 		PsiLeadCount = leadCount
 		ReDim PsiWeights(PsiLeadCount)
 		Charting.ArimaModule.ComputeMaPolynomial(PsiLeadCount, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, ExpandedArOrder, ExpandedMaOrder, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, PsiWeights, ExpandedAr, ExpandedMa)
@@ -43,7 +43,7 @@ Partial Public NotInheritable Class ARIMA11
 			Exit Sub
 		End If
 
-		LastPlotIndex = SeriesLength + PaddingLength
+		LastPlotIndex = SeriesLength + ForecastCount
 		ReDim Predictions(LastPlotIndex)
 		For TimeIndex = 1 To LastPlotIndex
 			ColumnIndex = TimeIndex + SeriesOffset
@@ -100,7 +100,7 @@ Partial Public NotInheritable Class ARIMA11
 		MeanAccumulator = 0
 		For TimeIndex = 1 To LastPlotIndex
 			' In-sample points use the one-step error. Later points use lead TimeIndex -
-			' SeriesLength, which reaches PaddingLength, so ErrorVector needs that many entries.
+			' SeriesLength, which reaches ForecastCount, so ErrorVector needs that many entries.
 			If TimeIndex <= SeriesLength Then
 				' UpperLimits gets the value plus the margin and LowerLimits the value minus it.
 				UpperLimits(TimeIndex) = Predictions(TimeIndex) + DeltaValue * ErrorVector(1)

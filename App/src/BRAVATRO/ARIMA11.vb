@@ -134,7 +134,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim BaseValueA As Double
     Dim RelativeTolerance As Double
     Dim MaxSolves As Integer
-    Dim PaddingLength As Integer
+    Dim ForecastCount As Integer
     Dim BaseLength As Integer
     Dim BlockLength As Integer
     Dim SeasonLength As Integer
@@ -290,9 +290,9 @@ Partial Public NotInheritable Class ARIMA11
         Else
             SeasonIndexCounter = BaseLength - 1
         End If
-        ' Positions also cover the PaddingLength rows past the last observation.
-        ReDim SeasonPositions(DataLength + PaddingLength)
-        For ColumnIndex2 = 1 To DataLength + PaddingLength
+        ' Positions also cover the ForecastCount rows past the last observation.
+        ReDim SeasonPositions(DataLength + ForecastCount)
+        For ColumnIndex2 = 1 To DataLength + ForecastCount
             If SeasonalPeriodLength > 0 Then
                 PeriodPosition = PeriodPosition + 1
                 If PeriodPosition > SeasonalPeriodLength Then
