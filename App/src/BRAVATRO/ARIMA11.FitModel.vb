@@ -95,7 +95,7 @@ Partial Public NotInheritable Class ARIMA11
 
 		' For example, Alpha 0.05 gives 0.975 before conversion.
 		BackcastValue = 1 - Alpha / 2
-		DeltaValue = Charting.MathHelper2.ToAbsoluteValue(BackcastValue)
+		LimitZ = Charting.MathHelper2.ToAbsoluteValue(BackcastValue)
 		ReDim FitResiduals(DataLength)
 		MeanAccumulator = 0
 		For TimeIndex = 1 To LastPlotIndex
@@ -103,11 +103,11 @@ Partial Public NotInheritable Class ARIMA11
 			' SeriesLength, which reaches ForecastCount, so ErrorVector needs that many entries.
 			If TimeIndex <= SeriesLength Then
 				' UpperLimits gets the value plus the margin and LowerLimits the value minus it.
-				UpperLimits(TimeIndex) = Predictions(TimeIndex) + DeltaValue * ErrorVector(1)
-				LowerLimits(TimeIndex) = Predictions(TimeIndex) - DeltaValue * ErrorVector(1)
+				UpperLimits(TimeIndex) = Predictions(TimeIndex) + LimitZ * ErrorVector(1)
+				LowerLimits(TimeIndex) = Predictions(TimeIndex) - LimitZ * ErrorVector(1)
 			Else
-				UpperLimits(TimeIndex) = Predictions(TimeIndex) + DeltaValue * ErrorVector(TimeIndex - SeriesLength)
-				LowerLimits(TimeIndex) = Predictions(TimeIndex) - DeltaValue * ErrorVector(TimeIndex - SeriesLength)
+				UpperLimits(TimeIndex) = Predictions(TimeIndex) + LimitZ * ErrorVector(TimeIndex - SeriesLength)
+				LowerLimits(TimeIndex) = Predictions(TimeIndex) - LimitZ * ErrorVector(TimeIndex - SeriesLength)
 			End If
 			' Limits are formed before the power of 10 is taken, so they end up uneven around the
 			' value.

@@ -59,7 +59,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim SeriesSum As Double
     Dim MeanTime As Double
     Dim MissingCount As Integer
-    Dim DeltaValue As Double
+    Dim LimitZ As Double
     Dim BackcastValue As Double
     Dim ResidualVariance As Double
     Dim SeriesMean As Double
