@@ -94,8 +94,8 @@ Partial Public NotInheritable Class ARIMA11
 		Next
 
 		' For example, Alpha 0.05 gives 0.975 before conversion.
-		BackcastValue = 1 - Alpha / 2
-		LimitZ = Charting.MathHelper2.ToAbsoluteValue(BackcastValue)
+		LimitProbability = 1 - Alpha / 2
+		LimitZ = Charting.MathHelper2.ToAbsoluteValue(LimitProbability)
 		ReDim FitResiduals(DataLength)
 		MeanAccumulator = 0
 		For TimeIndex = 1 To LastPlotIndex

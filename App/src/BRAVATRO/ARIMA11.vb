@@ -60,7 +60,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim MeanTime As Double
     Dim MissingCount As Integer
     Dim LimitZ As Double
-    Dim BackcastValue As Double
+    Dim LimitProbability As Double
     Dim ResidualVariance As Double
     Dim SeriesMean As Double
     Dim Drift As Double
