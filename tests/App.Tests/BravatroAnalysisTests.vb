@@ -128,7 +128,7 @@ Public Class BravatroAnalysisTests
                 ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
             Next
         End Try
-        Dim acf = CType(GetField(arima, "LagWeights"), Double())
+        Dim acf = CType(GetField(arima, "ResidualAutocorrelations"), Double())
         Dim q = CType(GetField(arima, "CorrectionVector"), Double())
         Assert.Equal(0.4, acf(1), 12) : Assert.Equal(-0.1, acf(2), 12)
         Assert.Equal(1.4, q(1), 12) : Assert.Equal(1.4 + 0.35 / 3, q(2), 12)

@@ -42,7 +42,7 @@ Partial Public NotInheritable Class ARIMA11
                 If MaIndex <= MaxLag Then
                     ArIndex = 2 * (ColIndex - 1)
                     ValueCells(1 + ArIndex) = MaIndex
-                    ValueCells(2 + ArIndex) = FormatHelpers.FormatNumber(LagWeights(MaIndex), StringTable2.GetText(802553))
+                    ValueCells(2 + ArIndex) = FormatHelpers.FormatNumber(ResidualAutocorrelations(MaIndex), StringTable2.GetText(802553))
                 End If
             Next ColIndex
 

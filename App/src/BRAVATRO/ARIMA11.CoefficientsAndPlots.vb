@@ -187,7 +187,7 @@ Partial Public NotInheritable Class ARIMA11
 
             ' One point per lag from 1 to MaxLag, with the lag number as the x value.
             For ColumnIndex2 = 1 To MaxLag
-                Call KMPlotHelpers.AddDataPoint(ColumnIndex2, LagWeights(ColumnIndex2), LinePlotLines(1).Groups(1))
+                Call KMPlotHelpers.AddDataPoint(ColumnIndex2, ResidualAutocorrelations(ColumnIndex2), LinePlotLines(1).Groups(1))
             Next
 
             GraphData.M = StringTable2.GetText(13672)

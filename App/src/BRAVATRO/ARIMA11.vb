@@ -182,7 +182,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim CovarianceMatrix(,) As Double
     Dim ScaleVector() As Double
     Dim DataTable(,) As Double
-    Dim LagWeights() As Double
+    Dim ResidualAutocorrelations() As Double
     Dim CorrectionVector() As Double
     Dim HessianMatrix(,) As Double
     Dim ResultVector() As Double
@@ -338,14 +338,14 @@ Partial Public NotInheritable Class ARIMA11
         Else
             MaxLag = 48
         End If
-        ReDim LagWeights(MaxLag)
+        ReDim ResidualAutocorrelations(MaxLag)
         ReDim CorrectionVector(MaxLag)
         VarianceAccumulator = 0
         For ColumnIndex2 = 1 To DataLength
             ' MeanAccumulator is used as it stands, because this routine never sets it.
             VarianceAccumulator = VarianceAccumulator + Math.Pow(FitResiduals(ColumnIndex2) - MeanAccumulator, 2)
         Next
-        ' The lag-zero and lag-k sums are both divided by n, so LagWeights(k) is the ratio
+        ' The lag-zero and lag-k sums are both divided by n, so ResidualAutocorrelations(k) is the ratio
         ' c(k)/c(0).
         VarianceAccumulator = VarianceAccumulator / SampleCount
         ' For a near-constant series both arrays stay at the zeros left by ReDim, which also
@@ -359,7 +359,7 @@ Partial Public NotInheritable Class ARIMA11
                 For ColumnIndex2 = 1 To DataLength - ColIndex
                     SumSquares = SumSquares + (FitResiduals(ColumnIndex2) - MeanAccumulator) * (FitResiduals(ColumnIndex2 + ColIndex) - MeanAccumulator)
                 Next
-                LagWeights(ColIndex) = SumSquares / SampleCount / VarianceAccumulator
+                ResidualAutocorrelations(ColIndex) = SumSquares / SampleCount / VarianceAccumulator
             Next
             VarianceBoundTerm = SampleCount * (SampleCount + 2)
             For ColIndex = 1 To MaxLag
@@ -369,7 +369,7 @@ Partial Public NotInheritable Class ARIMA11
                 ' Each term is n(n+2)·r(k)²/(n−k) and is added to every lag from k up to MaxLag.
                 ' CorrectionVector(m) therefore holds the running sum over lags 1..m. For n = 10
                 ' and r(1) = 0.5, the term is 0.25·120/9 ≈ 3.33.
-                DampingTerm = LagWeights(ColIndex) * VarianceBoundTerm * LagWeights(ColIndex) / (SampleCount - ColIndex)
+                DampingTerm = ResidualAutocorrelations(ColIndex) * VarianceBoundTerm * ResidualAutocorrelations(ColIndex) / (SampleCount - ColIndex)
                 For ColumnIndex2 = ColIndex To MaxLag
                     CorrectionVector(ColumnIndex2) = CorrectionVector(ColumnIndex2) + DampingTerm
                 Next
