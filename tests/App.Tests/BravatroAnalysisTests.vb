@@ -129,7 +129,7 @@ Public Class BravatroAnalysisTests
             Next
         End Try
         Dim acf = CType(GetField(arima, "ResidualAutocorrelations"), Double())
-        Dim q = CType(GetField(arima, "CorrectionVector"), Double())
+        Dim q = CType(GetField(arima, "QStatistics"), Double())
         Assert.Equal(0.4, acf(1), 12) : Assert.Equal(-0.1, acf(2), 12)
         Assert.Equal(1.4, q(1), 12) : Assert.Equal(1.4 + 0.35 / 3, q(2), 12)
     End Sub

@@ -87,8 +87,8 @@ Partial Public NotInheritable Class ARIMA11
             If ParameterLimit > 0 Then
                 ValueCells(1) = ColumnIndex
                 ValueCells(2) = ParameterLimit
-                ValueCells(3) = FormatHelpers.FormatNumber(CorrectionVector(ColumnIndex), StringTable2.GetText(804256))
-                ParameterStep = 1 - MathHelper2.Evaluate(CorrectionVector(ColumnIndex), ParameterLimit)
+                ValueCells(3) = FormatHelpers.FormatNumber(QStatistics(ColumnIndex), StringTable2.GetText(804256))
+                ParameterStep = 1 - MathHelper2.Evaluate(QStatistics(ColumnIndex), ParameterLimit)
                 ValueCells(4) = FormatHelpers.FormatNumber(ParameterStep, StringTable2.GetText(802553))
                 ' A probability below 0.05 picks LabelTexts(64), and anything else picks
                 ' LabelTexts(65).

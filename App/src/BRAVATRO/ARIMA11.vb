@@ -183,7 +183,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ScaleVector() As Double
     Dim DataTable(,) As Double
     Dim ResidualAutocorrelations() As Double
-    Dim CorrectionVector() As Double
+    Dim QStatistics() As Double
     Dim HessianMatrix(,) As Double
     Dim ResultVector() As Double
     Dim ParameterVector() As Double
@@ -339,7 +339,7 @@ Partial Public NotInheritable Class ARIMA11
             MaxLag = 48
         End If
         ReDim ResidualAutocorrelations(MaxLag)
-        ReDim CorrectionVector(MaxLag)
+        ReDim QStatistics(MaxLag)
         VarianceAccumulator = 0
         For ColumnIndex2 = 1 To DataLength
             ' MeanAccumulator is used as it stands, because this routine never sets it.
@@ -367,11 +367,11 @@ Partial Public NotInheritable Class ARIMA11
                     Call Charting.AppHelpers.Tick()
                 End If
                 ' Each term is n(n+2)·r(k)²/(n−k) and is added to every lag from k up to MaxLag.
-                ' CorrectionVector(m) therefore holds the running sum over lags 1..m. For n = 10
+                ' QStatistics(m) therefore holds the running sum over lags 1..m. For n = 10
                 ' and r(1) = 0.5, the term is 0.25·120/9 ≈ 3.33.
                 DampingTerm = ResidualAutocorrelations(ColIndex) * VarianceBoundTerm * ResidualAutocorrelations(ColIndex) / (SampleCount - ColIndex)
                 For ColumnIndex2 = ColIndex To MaxLag
-                    CorrectionVector(ColumnIndex2) = CorrectionVector(ColumnIndex2) + DampingTerm
+                    QStatistics(ColumnIndex2) = QStatistics(ColumnIndex2) + DampingTerm
                 Next
             Next
         End If
