@@ -85,7 +85,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim SeasonalIndex As Integer
     Dim ScoreValue As Double
     Dim DampingTerm As Double
-    Dim VarianceBoundTerm As Double
+    Dim QScale As Double
     Dim SumSquares As Double
     Dim MeanAccumulator As Double
     Dim VarianceAccumulator As Double
@@ -361,7 +361,7 @@ Partial Public NotInheritable Class ARIMA11
                 Next
                 ResidualAutocorrelations(ColIndex) = SumSquares / SampleCount / VarianceAccumulator
             Next
-            VarianceBoundTerm = SampleCount * (SampleCount + 2)
+            QScale = SampleCount * (SampleCount + 2)
             For ColIndex = 1 To MaxLag
                 If ColIndex Mod 5 = 0 Then
                     Call Charting.AppHelpers.Tick()
@@ -369,7 +369,7 @@ Partial Public NotInheritable Class ARIMA11
                 ' Each term is n(n+2)·r(k)²/(n−k) and is added to every lag from k up to MaxLag.
                 ' QStatistics(m) therefore holds the running sum over lags 1..m. For n = 10
                 ' and r(1) = 0.5, the term is 0.25·120/9 ≈ 3.33.
-                DampingTerm = ResidualAutocorrelations(ColIndex) * VarianceBoundTerm * ResidualAutocorrelations(ColIndex) / (SampleCount - ColIndex)
+                DampingTerm = ResidualAutocorrelations(ColIndex) * QScale * ResidualAutocorrelations(ColIndex) / (SampleCount - ColIndex)
                 For ColumnIndex2 = ColIndex To MaxLag
                     QStatistics(ColumnIndex2) = QStatistics(ColumnIndex2) + DampingTerm
                 Next
