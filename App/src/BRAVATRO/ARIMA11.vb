@@ -84,7 +84,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim MaIndex As Integer
     Dim SeasonalIndex As Integer
     Dim ScoreValue As Double
-    Dim DampingTerm As Double
+    Dim QTerm As Double
     Dim QScale As Double
     Dim SumSquares As Double
     Dim MeanAccumulator As Double
@@ -369,9 +369,9 @@ Partial Public NotInheritable Class ARIMA11
                 ' Each term is n(n+2)·r(k)²/(n−k) and is added to every lag from k up to MaxLag.
                 ' QStatistics(m) therefore holds the running sum over lags 1..m. For n = 10
                 ' and r(1) = 0.5, the term is 0.25·120/9 ≈ 3.33.
-                DampingTerm = ResidualAutocorrelations(ColIndex) * QScale * ResidualAutocorrelations(ColIndex) / (SampleCount - ColIndex)
+                QTerm = ResidualAutocorrelations(ColIndex) * QScale * ResidualAutocorrelations(ColIndex) / (SampleCount - ColIndex)
                 For ColumnIndex2 = ColIndex To MaxLag
-                    QStatistics(ColumnIndex2) = QStatistics(ColumnIndex2) + DampingTerm
+                    QStatistics(ColumnIndex2) = QStatistics(ColumnIndex2) + QTerm
                 Next
             Next
         End If
