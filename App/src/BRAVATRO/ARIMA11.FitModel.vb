@@ -97,7 +97,7 @@ Partial Public NotInheritable Class ARIMA11
 		LimitProbability = 1 - Alpha / 2
 		LimitZ = Charting.MathHelper2.ToAbsoluteValue(LimitProbability)
 		ReDim FitResiduals(DataLength)
-		MeanAccumulator = 0
+		ResidualMean = 0
 		For TimeIndex = 1 To LastPlotIndex
 			' In-sample points use the one-step error. Later points use lead TimeIndex -
 			' SeriesLength, which reaches ForecastCount, so ErrorVector needs that many entries.
@@ -122,13 +122,13 @@ Partial Public NotInheritable Class ARIMA11
 				Else
 					FitResiduals(TimeIndex) = LogValues(TimeIndex) - Predictions(TimeIndex)
 				End If
-				MeanAccumulator += FitResiduals(TimeIndex)
+				ResidualMean += FitResiduals(TimeIndex)
 			End If
 		Next
 		Charting.AppHelpers.Tick()
 		' Guards against division by zero when there is no data.
 		If DataLength > 0 Then
-			MeanAccumulator /= DataLength
+			ResidualMean /= DataLength
 		End If
 		MissingCount = 1
 	End Sub

@@ -87,7 +87,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim QTerm As Double
     Dim QScale As Double
     Dim SumSquares As Double
-    Dim MeanAccumulator As Double
+    Dim ResidualMean As Double
     Dim VarianceAccumulator As Double
     Dim MaxLag As Integer
     Dim SampleCount As Double
@@ -342,8 +342,8 @@ Partial Public NotInheritable Class ARIMA11
         ReDim QStatistics(MaxLag)
         VarianceAccumulator = 0
         For ColumnIndex2 = 1 To DataLength
-            ' MeanAccumulator is used as it stands, because this routine never sets it.
-            VarianceAccumulator = VarianceAccumulator + Math.Pow(FitResiduals(ColumnIndex2) - MeanAccumulator, 2)
+            ' ResidualMean is used as it stands, because this routine never sets it.
+            VarianceAccumulator = VarianceAccumulator + Math.Pow(FitResiduals(ColumnIndex2) - ResidualMean, 2)
         Next
         ' The lag-zero and lag-k sums are both divided by n, so ResidualAutocorrelations(k) is the ratio
         ' c(k)/c(0).
@@ -357,7 +357,7 @@ Partial Public NotInheritable Class ARIMA11
                     Call Charting.AppHelpers.Tick()
                 End If
                 For ColumnIndex2 = 1 To DataLength - ColIndex
-                    SumSquares = SumSquares + (FitResiduals(ColumnIndex2) - MeanAccumulator) * (FitResiduals(ColumnIndex2 + ColIndex) - MeanAccumulator)
+                    SumSquares = SumSquares + (FitResiduals(ColumnIndex2) - ResidualMean) * (FitResiduals(ColumnIndex2 + ColIndex) - ResidualMean)
                 Next
                 ResidualAutocorrelations(ColIndex) = SumSquares / SampleCount / VarianceAccumulator
             Next
