@@ -88,7 +88,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim QScale As Double
     Dim SumSquares As Double
     Dim ResidualMean As Double
-    Dim VarianceAccumulator As Double
+    Dim LagZeroCovariance As Double
     Dim MaxLag As Integer
     Dim SampleCount As Double
     Dim ForecastEnd As Integer
@@ -340,17 +340,17 @@ Partial Public NotInheritable Class ARIMA11
         End If
         ReDim ResidualAutocorrelations(MaxLag)
         ReDim QStatistics(MaxLag)
-        VarianceAccumulator = 0
+        LagZeroCovariance = 0
         For ColumnIndex2 = 1 To DataLength
             ' ResidualMean is used as it stands, because this routine never sets it.
-            VarianceAccumulator = VarianceAccumulator + Math.Pow(FitResiduals(ColumnIndex2) - ResidualMean, 2)
+            LagZeroCovariance = LagZeroCovariance + Math.Pow(FitResiduals(ColumnIndex2) - ResidualMean, 2)
         Next
         ' The lag-zero and lag-k sums are both divided by n, so ResidualAutocorrelations(k) is the ratio
         ' c(k)/c(0).
-        VarianceAccumulator = VarianceAccumulator / SampleCount
+        LagZeroCovariance = LagZeroCovariance / SampleCount
         ' For a near-constant series both arrays stay at the zeros left by ReDim, which also
         ' avoids dividing by a tiny variance.
-        If VarianceAccumulator > Charting.ReportSettings.Tolerance Then
+        If LagZeroCovariance > Charting.ReportSettings.Tolerance Then
             For ColIndex = 1 To MaxLag
                 SumSquares = 0
                 If ColIndex Mod 5 = 0 Then
@@ -359,7 +359,7 @@ Partial Public NotInheritable Class ARIMA11
                 For ColumnIndex2 = 1 To DataLength - ColIndex
                     SumSquares = SumSquares + (FitResiduals(ColumnIndex2) - ResidualMean) * (FitResiduals(ColumnIndex2 + ColIndex) - ResidualMean)
                 Next
-                ResidualAutocorrelations(ColIndex) = SumSquares / SampleCount / VarianceAccumulator
+                ResidualAutocorrelations(ColIndex) = SumSquares / SampleCount / LagZeroCovariance
             Next
             QScale = SampleCount * (SampleCount + 2)
             For ColIndex = 1 To MaxLag
