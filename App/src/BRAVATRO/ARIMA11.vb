@@ -86,7 +86,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ScoreValue As Double
     Dim QTerm As Double
     Dim QScale As Double
-    Dim SumSquares As Double
+    Dim LagCovarianceSum As Double
     Dim ResidualMean As Double
     Dim LagZeroCovariance As Double
     Dim MaxLag As Integer
@@ -352,14 +352,14 @@ Partial Public NotInheritable Class ARIMA11
         ' avoids dividing by a tiny variance.
         If LagZeroCovariance > Charting.ReportSettings.Tolerance Then
             For ColIndex = 1 To MaxLag
-                SumSquares = 0
+                LagCovarianceSum = 0
                 If ColIndex Mod 5 = 0 Then
                     Call Charting.AppHelpers.Tick()
                 End If
                 For ColumnIndex2 = 1 To DataLength - ColIndex
-                    SumSquares = SumSquares + (FitResiduals(ColumnIndex2) - ResidualMean) * (FitResiduals(ColumnIndex2 + ColIndex) - ResidualMean)
+                    LagCovarianceSum = LagCovarianceSum + (FitResiduals(ColumnIndex2) - ResidualMean) * (FitResiduals(ColumnIndex2 + ColIndex) - ResidualMean)
                 Next
-                ResidualAutocorrelations(ColIndex) = SumSquares / SampleCount / LagZeroCovariance
+                ResidualAutocorrelations(ColIndex) = LagCovarianceSum / SampleCount / LagZeroCovariance
             Next
             QScale = SampleCount * (SampleCount + 2)
             For ColIndex = 1 To MaxLag
