@@ -8,7 +8,7 @@ Partial Public NotInheritable Class ARIMA11
         ReportSettings.LayoutSettings.ReportStyle = CInt(MaxLag / 4)
         ' The critical value is 2 divided by the square root of the series length. For example,
         ' 100 observations give 0.2. It is printed under the table.
-        ScoreValue = 2 / Math.Sqrt(DataLength)
+        AcfCriticalValue = 2 / Math.Sqrt(DataLength)
         ' This is the row count, the ceiling of MaxLag/4. CInt rounds halves to even, so 2.5
         ' becomes 2, and the loop then raises it to 3.
         SeasonalIndex = CInt(MaxLag / 4)
@@ -49,7 +49,7 @@ Partial Public NotInheritable Class ARIMA11
             ReportPrinter.WriteCell(ValueCells(1), 0, ValueCells(2), CellWidth, ValueCells(3), 0, ValueCells(4), CellWidth, ValueCells(5), 0, ValueCells(6), CellWidth, ValueCells(7), 0, ValueCells(8), CellWidth, Document)
         Next ColumnIndex
 
-        ReportPrinter.WriteCell(LabelTexts(58) & StringTable2.GetText(50052) & FormatHelpers.FormatNumber(ScoreValue, StringTable2.GetText(802553)), 0, Document)
+        ReportPrinter.WriteCell(LabelTexts(58) & StringTable2.GetText(50052) & FormatHelpers.FormatNumber(AcfCriticalValue, StringTable2.GetText(802553)), 0, Document)
         ReportPrinter.WriteCell("", 0, Document)
     End Sub
 

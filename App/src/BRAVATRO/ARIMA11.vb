@@ -83,7 +83,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ArIndex As Integer
     Dim MaIndex As Integer
     Dim SeasonalIndex As Integer
-    Dim ScoreValue As Double
+    Dim AcfCriticalValue As Double
     Dim QTerm As Double
     Dim QScale As Double
     Dim LagCovarianceSum As Double
