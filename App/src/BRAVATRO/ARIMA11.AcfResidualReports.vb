@@ -11,9 +11,9 @@ Partial Public NotInheritable Class ARIMA11
         AcfCriticalValue = 2 / Math.Sqrt(DataLength)
         ' This is the row count, the ceiling of MaxLag/4. CInt rounds halves to even, so 2.5
         ' becomes 2, and the loop then raises it to 3.
-        SeasonalIndex = CInt(MaxLag / 4)
-        While SeasonalIndex * 4 < MaxLag
-            SeasonalIndex = SeasonalIndex + 1
+        AcfRowCount = CInt(MaxLag / 4)
+        While AcfRowCount * 4 < MaxLag
+            AcfRowCount = AcfRowCount + 1
         End While
 
         Document.TitleRuler = RulerList(6)
@@ -31,14 +31,14 @@ Partial Public NotInheritable Class ARIMA11
         ReportPrinter.SetPosition(Document, 0, 0)
         ReportPrinter.ApplyTabsToSelection(RulerList(14), Document)
 
-        For ColumnIndex = 1 To SeasonalIndex
+        For ColumnIndex = 1 To AcfRowCount
             ' Re-dimensioning clears every cell, so slots past MaxLag print blank instead of
             ' keeping the previous row's values.
             ReDim ValueCells(8)
             For ColIndex = 1 To 4
                 ' Lags run down the columns. With MaxLag 10 there are 3 rows: row 1 shows lags 1,
                 ' 4, 7 and 10, and row 3 shows 3, 6 and 9 with the fourth pair left empty.
-                MaIndex = ColumnIndex + (ColIndex - 1) * SeasonalIndex
+                MaIndex = ColumnIndex + (ColIndex - 1) * AcfRowCount
                 If MaIndex <= MaxLag Then
                     ArIndex = 2 * (ColIndex - 1)
                     ValueCells(1 + ArIndex) = MaIndex

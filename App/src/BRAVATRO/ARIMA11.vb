@@ -82,7 +82,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ForecastStart As Integer
     Dim ArIndex As Integer
     Dim MaIndex As Integer
-    Dim SeasonalIndex As Integer
+    Dim AcfRowCount As Integer
     Dim AcfCriticalValue As Double
     Dim QTerm As Double
     Dim QScale As Double
