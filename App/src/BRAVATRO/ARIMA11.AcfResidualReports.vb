@@ -38,11 +38,11 @@ Partial Public NotInheritable Class ARIMA11
             For ColIndex = 1 To 4
                 ' Lags run down the columns. With MaxLag 10 there are 3 rows: row 1 shows lags 1,
                 ' 4, 7 and 10, and row 3 shows 3, 6 and 9 with the fourth pair left empty.
-                MaIndex = ColumnIndex + (ColIndex - 1) * AcfRowCount
-                If MaIndex <= MaxLag Then
+                AcfLag = ColumnIndex + (ColIndex - 1) * AcfRowCount
+                If AcfLag <= MaxLag Then
                     ArIndex = 2 * (ColIndex - 1)
-                    ValueCells(1 + ArIndex) = MaIndex
-                    ValueCells(2 + ArIndex) = FormatHelpers.FormatNumber(ResidualAutocorrelations(MaIndex), StringTable2.GetText(802553))
+                    ValueCells(1 + ArIndex) = AcfLag
+                    ValueCells(2 + ArIndex) = FormatHelpers.FormatNumber(ResidualAutocorrelations(AcfLag), StringTable2.GetText(802553))
                 End If
             Next ColIndex
 

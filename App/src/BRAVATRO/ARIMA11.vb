@@ -81,7 +81,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim CoefficientCount As Integer
     Dim ForecastStart As Integer
     Dim ArIndex As Integer
-    Dim MaIndex As Integer
+    Dim AcfLag As Integer
     Dim AcfRowCount As Integer
     Dim AcfCriticalValue As Double
     Dim QTerm As Double
