@@ -40,9 +40,9 @@ Partial Public NotInheritable Class ARIMA11
                 ' 4, 7 and 10, and row 3 shows 3, 6 and 9 with the fourth pair left empty.
                 AcfLag = ColumnIndex + (ColIndex - 1) * AcfRowCount
                 If AcfLag <= MaxLag Then
-                    ArIndex = 2 * (ColIndex - 1)
-                    ValueCells(1 + ArIndex) = AcfLag
-                    ValueCells(2 + ArIndex) = FormatHelpers.FormatNumber(ResidualAutocorrelations(AcfLag), StringTable2.GetText(802553))
+                    CellOffset = 2 * (ColIndex - 1)
+                    ValueCells(1 + CellOffset) = AcfLag
+                    ValueCells(2 + CellOffset) = FormatHelpers.FormatNumber(ResidualAutocorrelations(AcfLag), StringTable2.GetText(802553))
                 End If
             Next ColIndex
 

@@ -80,7 +80,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ParameterLimit As Double
     Dim CoefficientCount As Integer
     Dim ForecastStart As Integer
-    Dim ArIndex As Integer
+    Dim CellOffset As Integer
     Dim AcfLag As Integer
     Dim AcfRowCount As Integer
     Dim AcfCriticalValue As Double
