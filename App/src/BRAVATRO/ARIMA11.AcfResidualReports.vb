@@ -56,13 +56,13 @@ Partial Public NotInheritable Class ARIMA11
     Private Sub WriteResidualReport()
 
         ReportSettings.LayoutSettings.ReportStyle = MaxLag + 4
-        ForecastStart = 0
+        HeaderWritten = 0
         Document.FirstSectionTitle = 1
 
         For ColumnIndex = 1 To MaxLag
-            ' ForecastStart is the "header written" flag. At 0, the title and column headings are
+            ' HeaderWritten is the "header written" flag. At 0, the title and column headings are
             ' printed before the next row.
-            If ForecastStart = 0 Then
+            If HeaderWritten = 0 Then
                 Document.TitleRuler = RulerList(6)
                 ReportPrinter.PrintReport(Document)
                 ReportPrinter.ApplyTabsToSelection(RulerList(1), Document)
@@ -71,7 +71,7 @@ Partial Public NotInheritable Class ARIMA11
                 ReportPrinter.AddSection(124, 59, SectionCount, SectionList)
                 ReportPrinter.SetPosition(Document, 0, 0)
                 ReportPrinter.ApplyTabsToSelection(RulerList(2), Document)
-                ForecastStart = 1
+                HeaderWritten = 1
                 ReportPrinter.ApplyTabsToSelection(RulerList(3), Document)
                 ReportPrinter.SetPosition(Document, 1, 1)
                 ReportPrinter.WriteCell("", 0, "", 0, StringTable2.GetText(735789), 0, StringTable2.GetText(529533), 0, "", 0, Document)
@@ -104,7 +104,7 @@ Partial Public NotInheritable Class ARIMA11
                 ' the header repeats. The last lag never triggers this, so no empty page follows.
                 If ReportSettings.LayoutSettings.CurrentCount = ReportSettings.LayoutSettings.MaxCount And ColumnIndex < MaxLag Then
                     ReportSettings.LayoutSettings.LineNumber = -1
-                    ForecastStart = 0
+                    HeaderWritten = 0
                     ReportPrinter.EndTable(Document)
                 End If
             End If

@@ -97,13 +97,13 @@ Partial Public NotInheritable Class ARIMA11
 	Private Sub WriteReport()
 		'** Output covariance matrix of estimates
 		ReportSettings.LayoutSettings.ReportStyle = ReportPageCount + 4
-		ForecastStart = 0
+		HeaderWritten = 0
 		Document.FirstSectionTitle = 1
 		For ColumnIndex2 = 0 To SolveCount
-			' ForecastStart is 0 whenever a page starts, so the title and column headers are
+			' HeaderWritten is 0 whenever a page starts, so the title and column headers are
 			' written again on every page.
-			If ForecastStart = 0 Then
-				ForecastStart = 1
+			If HeaderWritten = 0 Then
+				HeaderWritten = 1
 				Document.TitleRuler = RulerList(1)
 				ReportPrinter.PrintReport(Document)
 				ReportPrinter.ApplyTabsToSelection(RulerList(1), Document)
@@ -129,9 +129,9 @@ Partial Public NotInheritable Class ARIMA11
 				ExtraValues(ColIndex) = DataTable(ColIndex + 1, ColumnIndex2 + 1)
 			Next ColIndex
 			ReportPrinter.WriteCell(ColumnIndex2, 0, DataTable(1, ColumnIndex2 + 1), CellWidth, DataTable(0, ColumnIndex2 + 1), CellWidth, ExtraValues(1), CellWidth, ExtraValues(2), CellWidth, ExtraValues(3), CellWidth, ExtraValues(4), CellWidth, Document)
-			' Reaching MaxCount forces a new page and clears ForecastStart so the next row
+			' Reaching MaxCount forces a new page and clears HeaderWritten so the next row
 			' reprints the headers.
-			If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then ReportSettings.LayoutSettings.NewPage = -1 : ForecastStart = 0
+			If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then ReportSettings.LayoutSettings.NewPage = -1 : HeaderWritten = 0
 		Next ColumnIndex2
 		If Len(DisplayName) > 0 Then ReportPrinter.WriteCell(DisplayName, 0, Document)
 		If InterpolationFlag = 1 Then ReportPrinter.WriteCell(StringTable2.GetText(809017), 0, Document)

@@ -79,7 +79,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ParameterStep As Double
     Dim ParameterLimit As Double
     Dim CoefficientCount As Integer
-    Dim ForecastStart As Integer
+    Dim HeaderWritten As Integer
     Dim CellOffset As Integer
     Dim AcfLag As Integer
     Dim AcfRowCount As Integer
