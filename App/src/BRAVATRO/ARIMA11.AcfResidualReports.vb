@@ -83,12 +83,12 @@ Partial Public NotInheritable Class ARIMA11
             ReDim ValueCells(5)
             ' The second column is the lag minus CoefficientCount. Lags where this is zero or less
             ' produce no row at all.
-            ParameterLimit = ColumnIndex - CoefficientCount
-            If ParameterLimit > 0 Then
+            QDegreesOfFreedom = ColumnIndex - CoefficientCount
+            If QDegreesOfFreedom > 0 Then
                 ValueCells(1) = ColumnIndex
-                ValueCells(2) = ParameterLimit
+                ValueCells(2) = QDegreesOfFreedom
                 ValueCells(3) = FormatHelpers.FormatNumber(QStatistics(ColumnIndex), StringTable2.GetText(804256))
-                ParameterStep = 1 - MathHelper2.Evaluate(QStatistics(ColumnIndex), ParameterLimit)
+                ParameterStep = 1 - MathHelper2.Evaluate(QStatistics(ColumnIndex), QDegreesOfFreedom)
                 ValueCells(4) = FormatHelpers.FormatNumber(ParameterStep, StringTable2.GetText(802553))
                 ' A probability below 0.05 picks LabelTexts(64), and anything else picks
                 ' LabelTexts(65).

@@ -77,7 +77,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ExpandedMaOrder As Integer
     Dim ExpandedArOrder As Integer
     Dim ParameterStep As Double
-    Dim ParameterLimit As Double
+    Dim QDegreesOfFreedom As Double
     Dim CoefficientCount As Integer
     Dim HeaderWritten As Integer
     Dim CellOffset As Integer
