@@ -88,11 +88,11 @@ Partial Public NotInheritable Class ARIMA11
                 ValueCells(1) = ColumnIndex
                 ValueCells(2) = QDegreesOfFreedom
                 ValueCells(3) = FormatHelpers.FormatNumber(QStatistics(ColumnIndex), StringTable2.GetText(804256))
-                ParameterStep = 1 - MathHelper2.Evaluate(QStatistics(ColumnIndex), QDegreesOfFreedom)
-                ValueCells(4) = FormatHelpers.FormatNumber(ParameterStep, StringTable2.GetText(802553))
+                QProbability = 1 - MathHelper2.Evaluate(QStatistics(ColumnIndex), QDegreesOfFreedom)
+                ValueCells(4) = FormatHelpers.FormatNumber(QProbability, StringTable2.GetText(802553))
                 ' A probability below 0.05 picks LabelTexts(64), and anything else picks
                 ' LabelTexts(65).
-                If ParameterStep < 0.05 Then
+                If QProbability < 0.05 Then
                     ValueCells(5) = LabelTexts(64)
                 Else
                     ValueCells(5) = LabelTexts(65)

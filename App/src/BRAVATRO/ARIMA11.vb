@@ -76,7 +76,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim PsiLeadCount As Integer
     Dim ExpandedMaOrder As Integer
     Dim ExpandedArOrder As Integer
-    Dim ParameterStep As Double
+    Dim QProbability As Double
     Dim QDegreesOfFreedom As Double
     Dim CoefficientCount As Integer
     Dim HeaderWritten As Integer
