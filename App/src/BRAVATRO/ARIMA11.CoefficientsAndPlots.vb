@@ -167,7 +167,7 @@ Partial Public NotInheritable Class ARIMA11
             GraphData.T = StringTable2.GetText(808854) & GraphData.Y
 
             Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.DualGroupPlain, MathHelper.Larger(DataLength, LastPlotIndex), LinePlotLines, GraphData, LoopCounterA, LoopCounterB, _
-                           DifferenceOrder, NameList, ReportSections, OwnerPanel)
+                           SeriesPlotCount, NameList, ReportSections, OwnerPanel)
         Catch ex As Exception
             ErrorMessage = StringTable2.GetText(808871)
         End Try
@@ -208,8 +208,8 @@ Partial Public NotInheritable Class ARIMA11
 #Region " Partial AC and PAC Report"
 
     Private Sub WriteFirstSection()
-        ' Nothing is written when DifferenceOrder is zero or negative.
-        If DifferenceOrder > 0 Then
+        ' Nothing is written when SeriesPlotCount is zero or negative.
+        If SeriesPlotCount > 0 Then
             ' Pending document content is committed before the sections are written.
             ReportPrinter.Commit(Document)
 
@@ -220,7 +220,7 @@ Partial Public NotInheritable Class ARIMA11
                 Document.PictureSizeFlag = 1
             End If
             Document.FirstSectionTitle = 1
-            Call ReportPrinter.WriteSections(DifferenceOrder, LabelTexts(30), 30, 30, 7, NameList, SectionCount, LabelTexts, RulerList, SectionList, Document)
+            Call ReportPrinter.WriteSections(SeriesPlotCount, LabelTexts(30), 30, 30, 7, NameList, SectionCount, LabelTexts, RulerList, SectionList, Document)
         End If
     End Sub
 

@@ -11,7 +11,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ParameterCount As Integer
     Dim TitleText As String
     Dim LinePlotCount As Integer
-    Dim DifferenceOrder As Integer
+    Dim SeriesPlotCount As Integer
     Dim ReportLabel As String
     Dim LowerBound As Double
     Dim PlotY As Double
