@@ -197,7 +197,7 @@ Partial Public NotInheritable Class ARIMA11
             GraphData.X = StringTable2.GetText(735588)
 
             Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.SingleGroupCentered, MaxLag, LinePlotLines, GraphData, LoopCounterA, LoopCounterB, _
-                           LinePlotCount, LabelList, ReportSections, OwnerPanel)
+                           AcfPlotCount, LabelList, ReportSections, OwnerPanel)
         Catch ex As Exception
             ErrorMessage = StringTable2.GetText(808932)
         End Try
@@ -225,8 +225,8 @@ Partial Public NotInheritable Class ARIMA11
     End Sub
 
     Private Sub WriteSecondSection()
-        ' Nothing is written when LinePlotCount is zero or negative.
-        If LinePlotCount > 0 Then
+        ' Nothing is written when AcfPlotCount is zero or negative.
+        If AcfPlotCount > 0 Then
             ReportPrinter.Commit(Document)
 
             If PeriodLength = 0 Then
@@ -235,7 +235,7 @@ Partial Public NotInheritable Class ARIMA11
                 Document.PictureSizeFlag = 1
             End If
             Document.FirstSectionTitle = 1
-            Call ReportPrinter.WriteSections(LinePlotCount, LabelTexts(68), 68, 68, 7, LabelList, SectionCount, LabelTexts, RulerList, SectionList, Document)
+            Call ReportPrinter.WriteSections(AcfPlotCount, LabelTexts(68), 68, 68, 7, LabelList, SectionCount, LabelTexts, RulerList, SectionList, Document)
         End If
     End Sub
 #End Region

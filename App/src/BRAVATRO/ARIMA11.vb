@@ -10,7 +10,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim StandardError As Double
     Dim ParameterCount As Integer
     Dim TitleText As String
-    Dim LinePlotCount As Integer
+    Dim AcfPlotCount As Integer
     Dim SeriesPlotCount As Integer
     Dim ReportLabel As String
     Dim LowerBound As Double
