@@ -167,7 +167,7 @@ Partial Public NotInheritable Class ARIMA11
             GraphData.T = StringTable2.GetText(808854) & GraphData.Y
 
             Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.DualGroupPlain, MathHelper.Larger(DataLength, LastPlotIndex), LinePlotLines, GraphData, LoopCounterA, LoopCounterB, _
-                           SeriesPlotCount, NameList, ReportSections, OwnerPanel)
+                           SeriesPlotCount, SeriesPlotFiles, ReportSections, OwnerPanel)
         Catch ex As Exception
             ErrorMessage = StringTable2.GetText(808871)
         End Try
@@ -220,7 +220,7 @@ Partial Public NotInheritable Class ARIMA11
                 Document.PictureSizeFlag = 1
             End If
             Document.FirstSectionTitle = 1
-            Call ReportPrinter.WriteSections(SeriesPlotCount, LabelTexts(30), 30, 30, 7, NameList, SectionCount, LabelTexts, RulerList, SectionList, Document)
+            Call ReportPrinter.WriteSections(SeriesPlotCount, LabelTexts(30), 30, 30, 7, SeriesPlotFiles, SectionCount, LabelTexts, RulerList, SectionList, Document)
         End If
     End Sub
 

@@ -197,7 +197,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim DesignMatrix(,) As Double
     Dim DeltaVector() As Double
     Dim IndexMap() As Integer
-    Dim NameList() As String
+    Dim SeriesPlotFiles() As String
     Dim LabelList() As String
     Dim CategoryCodes() As Integer
 
