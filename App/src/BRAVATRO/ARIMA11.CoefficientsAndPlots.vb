@@ -197,7 +197,7 @@ Partial Public NotInheritable Class ARIMA11
             GraphData.X = StringTable2.GetText(735588)
 
             Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.SingleGroupCentered, MaxLag, LinePlotLines, GraphData, LoopCounterA, LoopCounterB, _
-                           AcfPlotCount, LabelList, ReportSections, OwnerPanel)
+                           AcfPlotCount, AcfPlotFiles, ReportSections, OwnerPanel)
         Catch ex As Exception
             ErrorMessage = StringTable2.GetText(808932)
         End Try
@@ -235,7 +235,7 @@ Partial Public NotInheritable Class ARIMA11
                 Document.PictureSizeFlag = 1
             End If
             Document.FirstSectionTitle = 1
-            Call ReportPrinter.WriteSections(AcfPlotCount, LabelTexts(68), 68, 68, 7, LabelList, SectionCount, LabelTexts, RulerList, SectionList, Document)
+            Call ReportPrinter.WriteSections(AcfPlotCount, LabelTexts(68), 68, 68, 7, AcfPlotFiles, SectionCount, LabelTexts, RulerList, SectionList, Document)
         End If
     End Sub
 #End Region

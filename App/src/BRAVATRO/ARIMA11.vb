@@ -198,7 +198,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim DeltaVector() As Double
     Dim IndexMap() As Integer
     Dim SeriesPlotFiles() As String
-    Dim LabelList() As String
+    Dim AcfPlotFiles() As String
     Dim CategoryCodes() As Integer
 
 #End Region
