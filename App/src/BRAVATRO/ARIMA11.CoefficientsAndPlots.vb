@@ -134,7 +134,7 @@ Partial Public NotInheritable Class ARIMA11
                 ReDim LinePlotLines(Cntr).Groups(1)
             Next
 
-            LoopCounterA = 24
+            PlotSettingsIndex = 24
 
             LoopCounterB = 25
 
@@ -166,7 +166,7 @@ Partial Public NotInheritable Class ARIMA11
             GraphData.X = StringTable2.GetText(171937)
             GraphData.T = StringTable2.GetText(808854) & GraphData.Y
 
-            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.DualGroupPlain, MathHelper.Larger(DataLength, LastPlotIndex), LinePlotLines, GraphData, LoopCounterA, LoopCounterB, _
+            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.DualGroupPlain, MathHelper.Larger(DataLength, LastPlotIndex), LinePlotLines, GraphData, PlotSettingsIndex, LoopCounterB, _
                            SeriesPlotCount, SeriesPlotFiles, ReportSections, OwnerPanel)
         Catch ex As Exception
             ErrorMessage = StringTable2.GetText(808871)
@@ -182,7 +182,7 @@ Partial Public NotInheritable Class ARIMA11
             LinePlotLines(1).NumGroups = 1
             ReDim LinePlotLines(1).Groups(1)
 
-            LoopCounterA = 28
+            PlotSettingsIndex = 28
             LoopCounterB = 29
 
             ' One point per lag from 1 to MaxLag, with the lag number as the x value.
@@ -196,7 +196,7 @@ Partial Public NotInheritable Class ARIMA11
             GraphData.T = GraphData.Y & StringTable2.GetText(268544) & GraphData.M
             GraphData.X = StringTable2.GetText(735588)
 
-            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.SingleGroupCentered, MaxLag, LinePlotLines, GraphData, LoopCounterA, LoopCounterB, _
+            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.SingleGroupCentered, MaxLag, LinePlotLines, GraphData, PlotSettingsIndex, LoopCounterB, _
                            AcfPlotCount, AcfPlotFiles, ReportSections, OwnerPanel)
         Catch ex As Exception
             ErrorMessage = StringTable2.GetText(808932)

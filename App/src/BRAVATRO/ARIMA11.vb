@@ -211,7 +211,7 @@ Partial Public NotInheritable Class ARIMA11
 
     Dim ExpandedAr() As Double
     Dim PsiWeights() As Double
-    Dim LoopCounterA As Integer
+    Dim PlotSettingsIndex As Integer
     Dim LoopCounterB As Integer
 
 #End Region
