@@ -136,7 +136,7 @@ Partial Public NotInheritable Class ARIMA11
 
             PlotSettingsIndex = 24
 
-            LoopCounterB = 25
+            PlotEditIndex = 25
 
             For ColumnIndex2 = 1 To DataLength
                 If LogScaleFlag = 0 Then
@@ -166,7 +166,7 @@ Partial Public NotInheritable Class ARIMA11
             GraphData.X = StringTable2.GetText(171937)
             GraphData.T = StringTable2.GetText(808854) & GraphData.Y
 
-            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.DualGroupPlain, MathHelper.Larger(DataLength, LastPlotIndex), LinePlotLines, GraphData, PlotSettingsIndex, LoopCounterB, _
+            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.DualGroupPlain, MathHelper.Larger(DataLength, LastPlotIndex), LinePlotLines, GraphData, PlotSettingsIndex, PlotEditIndex, _
                            SeriesPlotCount, SeriesPlotFiles, ReportSections, OwnerPanel)
         Catch ex As Exception
             ErrorMessage = StringTable2.GetText(808871)
@@ -183,7 +183,7 @@ Partial Public NotInheritable Class ARIMA11
             ReDim LinePlotLines(1).Groups(1)
 
             PlotSettingsIndex = 28
-            LoopCounterB = 29
+            PlotEditIndex = 29
 
             ' One point per lag from 1 to MaxLag, with the lag number as the x value.
             For ColumnIndex2 = 1 To MaxLag
@@ -196,7 +196,7 @@ Partial Public NotInheritable Class ARIMA11
             GraphData.T = GraphData.Y & StringTable2.GetText(268544) & GraphData.M
             GraphData.X = StringTable2.GetText(735588)
 
-            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.SingleGroupCentered, MaxLag, LinePlotLines, GraphData, PlotSettingsIndex, LoopCounterB, _
+            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.SingleGroupCentered, MaxLag, LinePlotLines, GraphData, PlotSettingsIndex, PlotEditIndex, _
                            AcfPlotCount, AcfPlotFiles, ReportSections, OwnerPanel)
         Catch ex As Exception
             ErrorMessage = StringTable2.GetText(808932)

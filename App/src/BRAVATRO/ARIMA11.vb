@@ -212,7 +212,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ExpandedAr() As Double
     Dim PsiWeights() As Double
     Dim PlotSettingsIndex As Integer
-    Dim LoopCounterB As Integer
+    Dim PlotEditIndex As Integer
 
 #End Region
     Private Sub InitializeSeries()
