@@ -146,11 +146,11 @@ Partial Public NotInheritable Class ARIMA11
                 Else
                     PlotY = 10 ^ LogValues(ColumnIndex2)
                 End If
-                LowerBound = SeasonPositions(ColumnIndex2)
+                PlotX = SeasonPositions(ColumnIndex2)
                 ' -1.7E+308 marks a missing value, and such points are left off the chart.
                 If Not PlotY = -1.7E+308 Then
-                    KMPlotHelpers.AddDataPoint(LowerBound, PlotY, LinePlotLines(1).Groups(1))
-                    KMPlotHelpers.AddDataPoint(LowerBound, PlotY, LinePlotLines(2).Groups(1))
+                    KMPlotHelpers.AddDataPoint(PlotX, PlotY, LinePlotLines(1).Groups(1))
+                    KMPlotHelpers.AddDataPoint(PlotX, PlotY, LinePlotLines(2).Groups(1))
                 End If
             Next
 

@@ -13,7 +13,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim AcfPlotCount As Integer
     Dim SeriesPlotCount As Integer
     Dim ReportLabel As String
-    Dim LowerBound As Double
+    Dim PlotX As Double
     Dim PlotY As Double
     Dim IterationCount As Integer
     Dim MaProbability As Double
