@@ -87,8 +87,8 @@ Partial Public NotInheritable Class ARIMA11
     End Sub
 
     Private Sub FillValueMatrix()
-        ' Rows 0 and 1 of the column take BaseValueA and ResidualSumOfSquares before any coefficients.
-        DataTable(0, SolveCount + 1) = BaseValueA
+        ' Rows 0 and 1 of the column take DampingFactor and ResidualSumOfSquares before any coefficients.
+        DataTable(0, SolveCount + 1) = DampingFactor
         DataTable(1, SolveCount + 1) = ResidualSumOfSquares
         ' IterationCount is shared by all four loops, so at most four coefficients fill rows 2 to
         ' 5 across all of them. Once it passes 4, every later loop exits on its first step.

@@ -114,13 +114,13 @@ zap:
         If ResidualSum < ResidualSumOfSquares Then
             ' Ten times the damping on a worse fit. Adding 1e-20 lets a damping of zero still
             ' grow.
-            BaseValueA = BaseValueA * 10 + 1.0E-20
+            DampingFactor = DampingFactor * 10 + 1.0E-20
             Call SubtractOffsets()
             ' Retry from zap, which skips BuildNormalEquations and reuses the system from the last
             ' accepted point.
             GoTo zap
         End If
-        BaseValueA = BaseValueA * 0.4
+        DampingFactor = DampingFactor * 0.4
         ' Relative change in the sum: going from 100 to 99.99 gives 1e-4.
         If System.Math.Abs(ResidualSum - ResidualSumOfSquares) / ResidualSumOfSquares < RelativeTolerance Then
             DisplayName = StringTable2.GetText(807707)
@@ -165,7 +165,7 @@ zap:
         Next ColumnIndex
         For ColumnIndex = 1 To CoefficientCount
             ' After scaling the diagonal is 1 plus the damping, e.g. 1.01 for a damping of 0.01.
-            HessianMatrix(ColumnIndex, ColumnIndex) = 1 + BaseValueA
+            HessianMatrix(ColumnIndex, ColumnIndex) = 1 + DampingFactor
             For ColIndex = 1 To ColumnIndex - 1
                 ' Mirror the upper triangle so that the lower one matches it.
                 CovarianceMatrix(ColumnIndex, ColIndex) = CovarianceMatrix(ColIndex, ColumnIndex)

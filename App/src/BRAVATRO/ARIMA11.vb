@@ -131,7 +131,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ResultCount As Integer
     Dim ResultIndex As Integer
     Dim Alpha As Double
-    Dim BaseValueA As Double
+    Dim DampingFactor As Double
     Dim RelativeTolerance As Double
     Dim MaxSolves As Integer
     Dim ForecastCount As Integer
