@@ -100,7 +100,7 @@ zap:
             ' Go back to the last accepted sum so the variance below is not taken from a rejected
             ' step.
             SolveCount = SolveCount - 1 : ResidualSumOfSquares = ResidualSum
-            DisplayName = StringTable2.GetText(807650)
+            StopMessage = StringTable2.GetText(807650)
             GoTo 1
         End If
         Call ComputeScoreMatrix()
@@ -123,7 +123,7 @@ zap:
         DampingFactor = DampingFactor * 0.4
         ' Relative change in the sum: going from 100 to 99.99 gives 1e-4.
         If System.Math.Abs(ResidualSum - ResidualSumOfSquares) / ResidualSumOfSquares < RelativeTolerance Then
-            DisplayName = StringTable2.GetText(807707)
+            StopMessage = StringTable2.GetText(807707)
             GoTo 1
         End If
         ResidualSum = ResidualSumOfSquares

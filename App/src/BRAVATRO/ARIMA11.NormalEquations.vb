@@ -133,7 +133,7 @@ Partial Public NotInheritable Class ARIMA11
 			' reprints the headers.
 			If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then ReportSettings.LayoutSettings.NewPage = -1 : HeaderWritten = 0
 		Next ColumnIndex2
-		If Len(DisplayName) > 0 Then ReportPrinter.WriteCell(DisplayName, 0, Document)
+		If Len(StopMessage) > 0 Then ReportPrinter.WriteCell(StopMessage, 0, Document)
 		If InterpolationFlag = 1 Then ReportPrinter.WriteCell(StringTable2.GetText(809017), 0, Document)
 		ReportPrinter.Commit(Document)
 	End Sub

@@ -42,7 +42,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim ErrorCount As Integer
     Dim MeanValue As Double
     Dim VarianceValue As Double
-    Dim DisplayName As String
+    Dim StopMessage As String
     Dim ColumnTitle As String
     Dim ResidualSum As Double
     Dim ColumnCount As Integer
