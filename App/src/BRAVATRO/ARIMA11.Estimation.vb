@@ -131,7 +131,7 @@ zap:
 1:
         ' Residual variance is the sum over (observations minus estimated coefficients).
         ResidualVariance = ResidualSumOfSquares / (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - SeasonalMaOrder2)
-        MatrixPrinter.InvertGaussJordan(CovarianceMatrix, CoefficientCount, VarianceValue, MeanValue)
+        MatrixPrinter.InvertGaussJordan(CovarianceMatrix, CoefficientCount, Determinant, MeanValue)
         AppHelpers.Tick()
         ReDim CoefficientStandardErrors(CoefficientCount)
         ' Standard errors must be taken before the loop below overwrites the diagonal with 1.
@@ -173,9 +173,9 @@ zap:
                 HessianMatrix(ColumnIndex, ColIndex) = HessianMatrix(ColIndex, ColumnIndex)
             Next ColIndex
         Next ColumnIndex
-        MatrixPrinter.InvertGaussJordan(HessianMatrix, CoefficientCount, VarianceValue, ReportSettings.Tolerance)
+        MatrixPrinter.InvertGaussJordan(HessianMatrix, CoefficientCount, Determinant, ReportSettings.Tolerance)
         ' A near-singular system stops the fit with an error message rather than taking a step.
-        If VarianceValue < ReportSettings.Tolerance Then
+        If Determinant < ReportSettings.Tolerance Then
             ErrorMessage = StringTable2.GetText(807746)
             Exit Sub
         End If

@@ -41,7 +41,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim BlockIndex As Integer
     Dim ErrorCount As Integer
     Dim MeanValue As Double
-    Dim VarianceValue As Double
+    Dim Determinant As Double
     Dim StopMessage As String
     Dim ColumnTitle As String
     Dim ResidualSum As Double
