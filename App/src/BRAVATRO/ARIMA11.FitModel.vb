@@ -178,7 +178,7 @@ Partial Public NotInheritable Class ARIMA11
 
 	Private Sub ApplyDifferencing()
 		DifferenceLag = 1
-		For TrendOrder = 1 To Differences
+		For DifferencePass = 1 To Differences
 			DifferenceOnce()
 			' ErrorMessage must be empty on entry, or the loop stops after one pass.
 			If Len(ErrorMessage) > 0 Then
@@ -188,7 +188,7 @@ Partial Public NotInheritable Class ARIMA11
 		Charting.AppHelpers.Tick()
 		DifferenceLag = SeasonLength
 		' Seasonal passes use lag SeasonLength after all lag-1 passes.
-		For TrendOrder = 1 To SeasonalDiffOrder
+		For DifferencePass = 1 To SeasonalDiffOrder
 			DifferenceOnce()
 			If Len(ErrorMessage) > 0 Then
 				Exit Sub

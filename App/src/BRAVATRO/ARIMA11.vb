@@ -49,7 +49,7 @@ Partial Public NotInheritable Class ARIMA11
     Dim PerturbationStep As Double
     Dim SolveCount As Integer
     Dim CoefficientPosition As Integer
-    Dim TrendOrder As Integer
+    Dim DifferencePass As Integer
     Dim DifferenceLag As Integer
     Dim TotalSumOfSquares As Double
     Dim TimeSumOfSquares As Double
