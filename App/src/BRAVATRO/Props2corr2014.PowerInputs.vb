@@ -41,11 +41,11 @@ Partial Public NotInheritable Class Props2corr2014
         ColumnOptions.SeventhStratum = CellGrid(467).Con(0)
         ColumnOptions.EighthStratum = CellGrid(468).Con(0)
 
-        ' Limit decides how the method code is read. For 339 the cell value is stored as is. For
+        ' ProcId decides how the method code is read. For 339 the cell value is stored as is. For
         ' 351 and 349 a cell value of 0 becomes code 1 and 1 becomes code 2, each with its own
-        ' rate cell. For 350 the code is forced to 99. Any other Limit or cell value leaves the
+        ' rate cell. For 350 the code is forced to 99. Any other ProcId or cell value leaves the
         ' code unchanged.
-        Select Case Limit
+        Select Case ProcId
             Case 339
                 ColumnOptions.SamplingMethodCode = CellGrid(469).Con(0)
                 ColumnOptions.SamplingRate.Value = MathHelper.ReadDouble(CellGrid(470).Con(0))
@@ -156,7 +156,7 @@ Partial Public NotInheritable Class Props2corr2014
 
         End Select
 
-        Select Case Limit
+        Select Case ProcId
             Case 339
 
                 ColumnOptions.SamplingMethodCodeSecond = CellGrid(511).Con(0)

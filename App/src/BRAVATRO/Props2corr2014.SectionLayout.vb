@@ -70,10 +70,10 @@ Partial Public Class Props2corr2014
                     Charting.ReportPrinter.ApplyTabsToSelection(_rulers(6), _report)
                     Charting.ReportPrinter.SetPosition(_report, 1, 1)
                     _report.FirstSectionTitle = 1
-                    ' Only Limit values 339, 349, 350 and 351 get a title, and 339 and 350 share
+                    ' Only ProcId values 339, 349, 350 and 351 get a title, and 339 and 350 share
                     ' the same text. For any other value the title is skipped and the section
                     ' starts straight at the level line.
-                    Select Case Limit
+                    Select Case ProcId
                         Case 339
                             Charting.ReportPrinter.WriteTitle(Charting.StringTable2.GetText(1087465), 0, _report)
                         Case 351
@@ -119,8 +119,8 @@ Partial Public Class Props2corr2014
                     Charting.ReportPrinter.SetPosition(_report, 1, 1)
                     _report.FirstSectionTitle = 1
                     ' Same rule as in the code-1 branch, using the titles for this design: only
-                    ' four Limit values produce a title, and 339 and 350 share one.
-                    Select Case Limit
+                    ' four ProcId values produce a title, and 339 and 350 share one.
+                    Select Case ProcId
                         Case 339
                             Charting.ReportPrinter.WriteTitle(Charting.StringTable2.GetText(1087812), 0, _report)
                         Case 351

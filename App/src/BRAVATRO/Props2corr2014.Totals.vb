@@ -72,8 +72,8 @@ Private Sub ComputeTotals()
 		If (Charting.ReportSettings.LayoutSettings.EntireCorrelations > 0) Then
 			Charting.ReportPrinter.EndTable(_report)
 		End If
-		' Any other Limit value leaves the page title as it was.
-		Select Case Limit
+		' Any other ProcId value leaves the page title as it was.
+		Select Case ProcId
 		Case 339
 			_report.PageTitle.Title = Charting.StringTable2.GetText(791377)
 		Case 351

@@ -147,9 +147,9 @@ Partial Public NotInheritable Class Props2corr2014
                     ReportPrinter.ApplyTabsToSelection(_rulers(6), _report)
                     ReportPrinter.SetPosition(_report, 1, 1)
                     _report.FirstSectionTitle = 1
-                    ' Limit values 339 and 350 share one title. Any other value writes no title,
+                    ' ProcId values 339 and 350 share one title. Any other value writes no title,
                     ' but the rest of the header is still written.
-                    Select Case Limit
+                    Select Case ProcId
                         Case 339
                             ReportPrinter.WriteTitle(StringTable2.GetText(1085881), 0, _report)
                         Case 351
@@ -219,9 +219,9 @@ Partial Public NotInheritable Class Props2corr2014
                     ReportPrinter.ApplyTabsToSelection(_rulers(6), _report)
                     ReportPrinter.SetPosition(_report, 1, 1)
                     _report.FirstSectionTitle = 1
-                    ' Limit values 339 and 350 share one title here too. Any other value writes no
+                    ' ProcId values 339 and 350 share one title here too. Any other value writes no
                     ' title.
-                    Select Case Limit
+                    Select Case ProcId
                         Case 339
                             ReportPrinter.WriteTitle(StringTable2.GetText(1086284), 0, _report)
                         Case 351

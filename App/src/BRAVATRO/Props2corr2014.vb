@@ -33,7 +33,7 @@ Partial Public NotInheritable Class Props2corr2014
 	Private MaxWidth As Integer
 	Private StartIndex As Integer
 	Private Widths() As Integer
-	Private Limit As Integer
+	Private ProcId As Integer
 
 	' The rulers of the output sections: ruler 1 for the section titles, ruler 2 for the title
 	' lines (the tables set their own rulers from preset widths).
@@ -130,7 +130,7 @@ Partial Public NotInheritable Class Props2corr2014
 	Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
 		CellGrid = Records
 		Panel = Frm
-		Limit = ProcIdNum
+		ProcId = ProcIdNum
 		' The four counts of the paired table, as the panel's labels read them (cells 1 to 4).
 		Totals.InputValues.Cell11 = Charting.MathHelper.ReadDouble(Records(1).Values(0)) : Totals.InputValues.Value1 = Totals.InputValues.Cell11
 		Totals.InputValues.Cell12 = Charting.MathHelper.ReadDouble(Records(2).Values(0)) : Totals.InputValues.Value2 = Totals.InputValues.Cell12
