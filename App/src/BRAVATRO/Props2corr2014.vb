@@ -30,7 +30,7 @@ Partial Public NotInheritable Class Props2corr2014
 	Private Depth As Integer
 	Private IsEnabled As Boolean
 	Private MinWidth As Integer
-	Private MaxWidth As Integer
+	Private PlotSettingsCell As Integer
 	Private StartIndex As Integer
 	Private Widths() As Integer
 	Private ProcId As Integer
