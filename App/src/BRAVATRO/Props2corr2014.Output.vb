@@ -83,10 +83,10 @@ Partial Public NotInheritable Class Props2corr2014
             Pr1 = StringTable2.GetText(1088589)    'Correlation Properties
             Title30 = StringTable2.GetText(527147)  '95% Confidence Interval Based Upon The
 
-            ' PlotSettingsCell and StartIndex are CellGrid indices read when the chart dialog is
+            ' PlotSettingsCell and PlotEditCell are CellGrid indices read when the chart dialog is
             ' configured, here 273 and 274.
             PlotSettingsCell = 273
-            StartIndex = PlotSettingsCell + 1
+            PlotEditCell = PlotSettingsCell + 1
          Case 1
             FillSummedPercentages(OutReal66, Title29, OutReal67, Pr2, False)
             Pr1 = StringTable2.GetText(1088642)    'Evaluation of Test Statistic
@@ -94,7 +94,7 @@ Partial Public NotInheritable Class Props2corr2014
 
             ' Here 277 and 278.
             PlotSettingsCell = 277
-            StartIndex = PlotSettingsCell + 1
+            PlotEditCell = PlotSettingsCell + 1
       End Select
 
       Yy2 = StringTable2.GetText(527551)               'In A Sample Of Size
@@ -117,7 +117,7 @@ Partial Public NotInheritable Class Props2corr2014
       If CellGrid(276).Itm(0) = 1 Then Param2 = _report.PageTitle.Line2b
       BarChartRenderer.InitTwoFactorData(2, 2, ReM6, Pp, Title7b, Yy2, Title30, Pr3, Pr1, Param2, BoxIn)
 
-      BarChartRenderer.ConfigurePlotAndShowDialog(50, 0, 4, BoxIn, Depth, Names, CellGrid(PlotSettingsCell).Itm(0), CInt(CellGrid(StartIndex).Itm(0)), Panel, IsEnabled)
+      BarChartRenderer.ConfigurePlotAndShowDialog(50, 0, 4, BoxIn, Depth, Names, CellGrid(PlotSettingsCell).Itm(0), CInt(CellGrid(PlotEditCell).Itm(0)), Panel, IsEnabled)
 
    End Sub
 

@@ -31,7 +31,7 @@ Partial Public NotInheritable Class Props2corr2014
 	Private IsEnabled As Boolean
 	Private MinWidth As Integer
 	Private PlotSettingsCell As Integer
-	Private StartIndex As Integer
+	Private PlotEditCell As Integer
 	Private Widths() As Integer
 	Private ProcId As Integer
 
