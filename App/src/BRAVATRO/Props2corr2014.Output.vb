@@ -43,17 +43,17 @@ Partial Public NotInheritable Class Props2corr2014
 
    Private Sub WriteOutput()
 
-      ' Nothing is written when MinWidth is zero. Depth restarts at 0 and is shared by the chart
+      ' Nothing is written when MinWidth is zero. PlotCount restarts at 0 and is shared by the chart
       ' calls and WriteSections.
       If MinWidth <> 0 Then
-         Depth = 0
+         PlotCount = 0
          For Kolumn = 0 To 1
             If Widths(Kolumn) <> 0 Then FillCorrelationTable(Kolumn)
          Next Kolumn
 
          _report.PictureSizeFlag = 0
          _report.FirstSectionTitle = 1
-         ReportPrinter.WriteSections(Depth, StringTable2.GetText(710027), _crossTab.SectionAddLong, 10, 11, 4, Names, ColumnCount, Labels, _rulers, SectionLists, _report)
+         ReportPrinter.WriteSections(PlotCount, StringTable2.GetText(710027), _crossTab.SectionAddLong, 10, 11, 4, Names, ColumnCount, Labels, _rulers, SectionLists, _report)
       End If
    End Sub
 
@@ -117,7 +117,7 @@ Partial Public NotInheritable Class Props2corr2014
       If CellGrid(276).Itm(0) = 1 Then Param2 = _report.PageTitle.Line2b
       BarChartRenderer.InitTwoFactorData(2, 2, ReM6, Pp, Title7b, Yy2, Title30, Pr3, Pr1, Param2, BoxIn)
 
-      BarChartRenderer.ConfigurePlotAndShowDialog(50, 0, 4, BoxIn, Depth, Names, CellGrid(PlotSettingsCell).Itm(0), CInt(CellGrid(PlotEditCell).Itm(0)), Panel, IsEnabled)
+      BarChartRenderer.ConfigurePlotAndShowDialog(50, 0, 4, BoxIn, PlotCount, Names, CellGrid(PlotSettingsCell).Itm(0), CInt(CellGrid(PlotEditCell).Itm(0)), Panel, IsEnabled)
 
    End Sub
 

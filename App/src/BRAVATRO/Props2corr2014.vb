@@ -27,7 +27,7 @@ Partial Public NotInheritable Class Props2corr2014
 	Private Layout As Charting.PlotData.AnalysisRow
 	Private Names() As String
 	Private Units As String
-	Private Depth As Integer
+	Private PlotCount As Integer
 	Private IsEnabled As Boolean
 	Private MinWidth As Integer
 	Private PlotSettingsCell As Integer
