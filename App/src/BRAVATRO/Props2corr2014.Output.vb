@@ -53,7 +53,7 @@ Partial Public NotInheritable Class Props2corr2014
 
          _report.PictureSizeFlag = 0
          _report.FirstSectionTitle = 1
-         ReportPrinter.WriteSections(PlotCount, StringTable2.GetText(710027), _crossTab.SectionAddLong, 10, 11, 4, Names, ColumnCount, Labels, _rulers, SectionLists, _report)
+         ReportPrinter.WriteSections(PlotCount, StringTable2.GetText(710027), _crossTab.SectionAddLong, 10, 11, 4, PlotFiles, ColumnCount, Labels, _rulers, SectionLists, _report)
       End If
    End Sub
 
@@ -117,7 +117,7 @@ Partial Public NotInheritable Class Props2corr2014
       If CellGrid(276).Itm(0) = 1 Then Param2 = _report.PageTitle.Line2b
       BarChartRenderer.InitTwoFactorData(2, 2, ReM6, Pp, Title7b, Yy2, Title30, Pr3, Pr1, Param2, BoxIn)
 
-      BarChartRenderer.ConfigurePlotAndShowDialog(50, 0, 4, BoxIn, PlotCount, Names, CellGrid(PlotSettingsCell).Itm(0), CInt(CellGrid(PlotEditCell).Itm(0)), Panel, IsEnabled)
+      BarChartRenderer.ConfigurePlotAndShowDialog(50, 0, 4, BoxIn, PlotCount, PlotFiles, CellGrid(PlotSettingsCell).Itm(0), CInt(CellGrid(PlotEditCell).Itm(0)), Panel, IsEnabled)
 
    End Sub
 

@@ -25,7 +25,7 @@ Partial Public NotInheritable Class Props2corr2014
 	Private Offset As Integer
 	Private Scale As Double
 	Private Layout As Charting.PlotData.AnalysisRow
-	Private Names() As String
+	Private PlotFiles() As String
 	Private Units As String
 	Private PlotCount As Integer
 	Private IsEnabled As Boolean
