@@ -140,26 +140,26 @@ Partial Public NotInheritable Class Prop2Inference2014
          Case 0 : TransferCells(Table, TableTotal, NoTotal, BlankTotal, False)
             Heading1 = Charting.StringTable2.GetText(471900)
             Col3Heading = Charting.StringTable2.GetText(527147)
-            ' _plotSettingsCell and _minLength are indexes into _cellRows that are read when the plot is
-            ' configured. Because _minLength is _plotSettingsCell + 1, each page reads two adjacent rows,
+            ' _plotSettingsCell and _plotEditCell are indexes into _cellRows that are read when the plot is
+            ' configured. Because _plotEditCell is _plotSettingsCell + 1, each page reads two adjacent rows,
             ' for example 273 and 274.
             _plotSettingsCell = 273
-            _minLength = _plotSettingsCell + 1
+            _plotEditCell = _plotSettingsCell + 1
          Case 1 : WriteRowPercentages(Table, TableTotal, NoTotal, BlankTotal, False)
             Heading1 = Charting.StringTable2.GetText(1081121) & _options.RowHead1
             Col3Heading = Charting.StringTable2.GetText(1081160) & _options.RowHead1
             _plotSettingsCell = 277
-            _minLength = _plotSettingsCell + 1
+            _plotEditCell = _plotSettingsCell + 1
          Case 2 : WriteColumnPercentages(Table, TableTotal, NoTotal, BlankTotal, False)
             Heading1 = Charting.StringTable2.GetText(1081121) & _options.RowHead2
             Col3Heading = Charting.StringTable2.GetText(1081160) & _options.RowHead2
             _plotSettingsCell = 279
-            _minLength = _plotSettingsCell + 1
+            _plotEditCell = _plotSettingsCell + 1
          Case 3 : WriteOverallPercentages(Table, TableTotal, NoTotal, BlankTotal, False)
             Heading1 = Charting.StringTable2.GetText(843438)
             Col3Heading = Charting.StringTable2.GetText(841408)
             _plotSettingsCell = 281
-            _minLength = _plotSettingsCell + 1
+            _plotEditCell = _plotSettingsCell + 1
       End Select
 
       ' Row headings take the column heads and column headings take the row labels, so the chart
@@ -179,7 +179,7 @@ Partial Public NotInheritable Class Prop2Inference2014
       If _cellRows(276).Value(0) = 1 Then TableText = _heReport.PageTitle.Line2b
       Charting.BarChartRenderer.InitTwoFactorData(2, 2, Table2, RowHead, ColHead, _options.RowHead1, Col3Heading, _options.RowHead2, Heading1, TableText, Ptz)
 
-      Charting.BarChartRenderer.ConfigurePlotAndShowDialog(Enums._FormType.vbPanelForm, Charting.BarChartRenderer.PlotKind.vbInferences, 4, Ptz, _pageCounter, _names, _cellRows(_plotSettingsCell).Value(0), _cellRows(_minLength).Value(0), _panel, _isEnabled)
+      Charting.BarChartRenderer.ConfigurePlotAndShowDialog(Enums._FormType.vbPanelForm, Charting.BarChartRenderer.PlotKind.vbInferences, 4, Ptz, _pageCounter, _names, _cellRows(_plotSettingsCell).Value(0), _cellRows(_plotEditCell).Value(0), _panel, _isEnabled)
 
    End Sub
 

@@ -42,7 +42,7 @@ Partial Public NotInheritable Class Prop2Inference2014
     Private _isEnabled As Boolean
     Private _depth As Integer
     Private _plotSettingsCell As Integer
-    Private _minLength As Integer
+    Private _plotEditCell As Integer
     Private _pageFlags As Integer()
     Private _reportKind As Integer
 
