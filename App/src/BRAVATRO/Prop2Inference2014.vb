@@ -38,7 +38,7 @@ Partial Public NotInheritable Class Prop2Inference2014
     Private _layout As Charting.PlotData.AnalysisRow
     Private _names As String()
     Private _suffix As String
-    Private _pageCounter As Integer
+    Private _plotCount As Integer
     Private _isEnabled As Boolean
     Private _depth As Integer
     Private _plotSettingsCell As Integer
