@@ -115,7 +115,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 
       _heReport.PictureSizeFlag = 0
       _heReport.FirstSectionTitle = 1
-      Charting.ReportPrinter.WriteSections(_plotCount, Charting.StringTable2.GetText(710027), _crossTab.SectionAddLong, 10, 11, 4, _names, _rulerCount, _labels, _rulers, _sectionLists, _heReport)
+      Charting.ReportPrinter.WriteSections(_plotCount, Charting.StringTable2.GetText(710027), _crossTab.SectionAddLong, 10, 11, 4, _plotFiles, _rulerCount, _labels, _rulers, _sectionLists, _heReport)
 
    End Sub
 
@@ -179,7 +179,7 @@ Partial Public NotInheritable Class Prop2Inference2014
       If _cellRows(276).Value(0) = 1 Then TableText = _heReport.PageTitle.Line2b
       Charting.BarChartRenderer.InitTwoFactorData(2, 2, Table2, RowHead, ColHead, _options.RowHead1, Col3Heading, _options.RowHead2, Heading1, TableText, Ptz)
 
-      Charting.BarChartRenderer.ConfigurePlotAndShowDialog(Enums._FormType.vbPanelForm, Charting.BarChartRenderer.PlotKind.vbInferences, 4, Ptz, _plotCount, _names, _cellRows(_plotSettingsCell).Value(0), _cellRows(_plotEditCell).Value(0), _panel, _isEnabled)
+      Charting.BarChartRenderer.ConfigurePlotAndShowDialog(Enums._FormType.vbPanelForm, Charting.BarChartRenderer.PlotKind.vbInferences, 4, Ptz, _plotCount, _plotFiles, _cellRows(_plotSettingsCell).Value(0), _cellRows(_plotEditCell).Value(0), _panel, _isEnabled)
 
    End Sub
 

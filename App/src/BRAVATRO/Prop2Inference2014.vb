@@ -36,7 +36,7 @@ Partial Public NotInheritable Class Prop2Inference2014
     Private _height As Integer
     Private _scale As Double
     Private _layout As Charting.PlotData.AnalysisRow
-    Private _names As String()
+    Private _plotFiles As String()
     Private _suffix As String
     Private _plotCount As Integer
     Private _isEnabled As Boolean
