@@ -70,7 +70,7 @@ Namespace BRAVATRO
         Private NumNotes As Integer
         Private LabelOption As Integer
         Private Config As CrossTabModule.ConfigSettings
-        Private OutputLines As String()
+        Private PlotFiles As String()
         Private ResultObject As Object
         Private SubtitleText As String
         Private TitleText As String
@@ -260,7 +260,7 @@ Namespace BRAVATRO
                     Section2.PictureSizeFlag = 0
                 End If
                 Call ReportPrinter.WriteSections(NumSections, sectionTitle, Section2.PageTitle.Line2b, 32, 33, 1, _
-                             OutputLines, MessageCount, MessageTable, RulerStops, SectionList, Section2)
+                             PlotFiles, MessageCount, MessageTable, RulerStops, SectionList, Section2)
             End If
 
         End Sub
@@ -561,10 +561,10 @@ Namespace BRAVATRO
                 ' The two calls differ only in which pair of FieldTable settings they pass: 86 and
                 ' 87 for the alternate form, 84 and 85 otherwise. The value count is outRows *
                 ' outCols.
-                Call BarChartRenderer.ConfigurePlotAndShowDialog(49, 0, outRows * outCols, boxPlot, NumSections, OutputLines, _
+                Call BarChartRenderer.ConfigurePlotAndShowDialog(49, 0, outRows * outCols, boxPlot, NumSections, PlotFiles, _
                     FieldTable(86).Values(0), CInt(FieldTable(87).Values(0)), PanelForm, ShowPlotDialog)
             Else
-                Call BarChartRenderer.ConfigurePlotAndShowDialog(49, 0, outRows * outCols, boxPlot, NumSections, OutputLines, _
+                Call BarChartRenderer.ConfigurePlotAndShowDialog(49, 0, outRows * outCols, boxPlot, NumSections, PlotFiles, _
                     FieldTable(84).Values(0), CInt(FieldTable(85).Values(0)), PanelForm, ShowPlotDialog)
             End If
 
