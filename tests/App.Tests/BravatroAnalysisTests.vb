@@ -103,9 +103,9 @@ Public Class BravatroAnalysisTests
         Dim column(1) As ValueModule.ValueType
         column(1).VarNo = 60 : column(1).InternalType = BRAVATRO.Enums._InternalType.Numeric
         SetField(arima, "ValueList", column) : SetField(arima, "ValueColumnIndex", 60)
-        SetField(arima, "DataLength", 5) : SetField(arima, "DifferenceCounter", 1)
-        SetField(arima, "GridSize", 20) : SetField(arima, "ResidualScale", 0.0001)
-        SetField(arima, "WeightSum", 0.05) : SetField(arima, "PaddingLength", 2)
+        SetField(arima, "DataLength", 5) : SetField(arima, "RemoveMeanFlag", 1)
+        SetField(arima, "MaxSolves", 20) : SetField(arima, "RelativeTolerance", 0.0001)
+        SetField(arima, "Alpha", 0.05) : SetField(arima, "ForecastCount", 2)
         SetField(arima, "Document", Report("ARIMA"))
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim columns As Integer = ReportSettings.SortColumnIndex
@@ -128,8 +128,8 @@ Public Class BravatroAnalysisTests
                 ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
             Next
         End Try
-        Dim acf = CType(GetField(arima, "LagWeights"), Double())
-        Dim q = CType(GetField(arima, "CorrectionVector"), Double())
+        Dim acf = CType(GetField(arima, "ResidualAutocorrelations"), Double())
+        Dim q = CType(GetField(arima, "QStatistics"), Double())
         Assert.Equal(0.4, acf(1), 12) : Assert.Equal(-0.1, acf(2), 12)
         Assert.Equal(1.4, q(1), 12) : Assert.Equal(1.4 + 0.35 / 3, q(2), 12)
     End Sub
@@ -143,8 +143,8 @@ Public Class BravatroAnalysisTests
         column(1).VarNo = 60 : column(1).InternalType = BRAVATRO.Enums._InternalType.Numeric
         SetField(arima, "ValueList", column) : SetField(arima, "ValueColumnIndex", 60)
         SetField(arima, "DataLength", 6) : SetField(arima, "Differences", 1)
-        SetField(arima, "GridSize", 20) : SetField(arima, "ResidualScale", 0.0001)
-        SetField(arima, "WeightSum", 0.05) : SetField(arima, "PaddingLength", 2)
+        SetField(arima, "MaxSolves", 20) : SetField(arima, "RelativeTolerance", 0.0001)
+        SetField(arima, "Alpha", 0.05) : SetField(arima, "ForecastCount", 2)
         SetField(arima, "Document", Report("ARIMA"))
         Dim walk() As Double = {0, 1, 3, 2, 5, 4, 7}
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
@@ -165,7 +165,7 @@ Public Class BravatroAnalysisTests
                 ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
             Next
         End Try
-        Dim s2 = CDbl(GetField(arima, "ForecastValue"))
+        Dim s2 = CDbl(GetField(arima, "ResidualVariance"))
         Dim errors = CType(GetField(arima, "ErrorVector"), Double())
         Assert.True(s2 > 0)
         Assert.Equal(Math.Sqrt(s2), errors(1), 12)
@@ -180,16 +180,16 @@ Public Class BravatroAnalysisTests
         ' variables (2, 7), the variables in cell 75. No file reads the statistics or rows from
         ' the panel (the statistics list's texts are filled by nothing), so they are set here.
         Dim tables As New BRAVATRO.DescTables11()
-        Dim ptt As ResultTypes.PanelData
-        ptt.GroupCount = 1
-        ptt.GroupOrder = New Integer() {0, 4}
-        ptt.IncludeStats = New Integer(24) {}
-        ptt.IncludeStats(4) = -1
-        ptt.GroupNames = New String(24) {}
-        ptt.GroupNames(4) = "Mean"
+        Dim dataPanel As ResultTypes.PanelData
+        dataPanel.GroupCount = 1
+        dataPanel.GroupOrder = New Integer() {0, 4}
+        dataPanel.IncludeStats = New Integer(24) {}
+        dataPanel.IncludeStats(4) = -1
+        dataPanel.GroupNames = New String(24) {}
+        dataPanel.GroupNames(4) = "Mean"
         Dim formats(24) As String
         formats(4) = "0.000"
-        SetField(tables, "ptt", ptt) : SetField(tables, "NGroups", 1) : SetField(tables, "BoxColName", formats)
+        SetField(tables, "DataPanel", dataPanel) : SetField(tables, "NGroups", 1) : SetField(tables, "BoxColName", formats)
         SetField(tables, "brk", New PlotData.BreakParmType(1) {})
         SetField(tables, "vargrp", New Integer() {0, 1, 1, 1, 1})
         SetField(tables, "NRows", 4) : SetField(tables, "FirstRow", 1) : SetField(tables, "LastRow", 4)

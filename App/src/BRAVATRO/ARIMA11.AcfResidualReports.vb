@@ -8,12 +8,12 @@ Partial Public NotInheritable Class ARIMA11
         ReportSettings.LayoutSettings.ReportStyle = CInt(MaxLag / 4)
         ' The critical value is 2 divided by the square root of the series length. For example,
         ' 100 observations give 0.2. It is printed under the table.
-        ScoreValue = 2 / Math.Sqrt(DataLength)
+        AcfCriticalValue = 2 / Math.Sqrt(DataLength)
         ' This is the row count, the ceiling of MaxLag/4. CInt rounds halves to even, so 2.5
         ' becomes 2, and the loop then raises it to 3.
-        SeasonalIndex = CInt(MaxLag / 4)
-        While SeasonalIndex * 4 < MaxLag
-            SeasonalIndex = SeasonalIndex + 1
+        AcfRowCount = CInt(MaxLag / 4)
+        While AcfRowCount * 4 < MaxLag
+            AcfRowCount = AcfRowCount + 1
         End While
 
         Document.TitleRuler = RulerList(6)
@@ -31,38 +31,38 @@ Partial Public NotInheritable Class ARIMA11
         ReportPrinter.SetPosition(Document, 0, 0)
         ReportPrinter.ApplyTabsToSelection(RulerList(14), Document)
 
-        For ColumnIndex = 1 To SeasonalIndex
+        For ColumnIndex = 1 To AcfRowCount
             ' Re-dimensioning clears every cell, so slots past MaxLag print blank instead of
             ' keeping the previous row's values.
             ReDim ValueCells(8)
             For ColIndex = 1 To 4
                 ' Lags run down the columns. With MaxLag 10 there are 3 rows: row 1 shows lags 1,
                 ' 4, 7 and 10, and row 3 shows 3, 6 and 9 with the fourth pair left empty.
-                MaIndex = ColumnIndex + (ColIndex - 1) * SeasonalIndex
-                If MaIndex <= MaxLag Then
-                    ArIndex = 2 * (ColIndex - 1)
-                    ValueCells(1 + ArIndex) = MaIndex
-                    ValueCells(2 + ArIndex) = FormatHelpers.FormatNumber(LagWeights(MaIndex), StringTable2.GetText(802553))
+                AcfLag = ColumnIndex + (ColIndex - 1) * AcfRowCount
+                If AcfLag <= MaxLag Then
+                    CellOffset = 2 * (ColIndex - 1)
+                    ValueCells(1 + CellOffset) = AcfLag
+                    ValueCells(2 + CellOffset) = FormatHelpers.FormatNumber(ResidualAutocorrelations(AcfLag), StringTable2.GetText(802553))
                 End If
             Next ColIndex
 
             ReportPrinter.WriteCell(ValueCells(1), 0, ValueCells(2), CellWidth, ValueCells(3), 0, ValueCells(4), CellWidth, ValueCells(5), 0, ValueCells(6), CellWidth, ValueCells(7), 0, ValueCells(8), CellWidth, Document)
         Next ColumnIndex
 
-        ReportPrinter.WriteCell(LabelTexts(58) & StringTable2.GetText(50052) & FormatHelpers.FormatNumber(ScoreValue, StringTable2.GetText(802553)), 0, Document)
+        ReportPrinter.WriteCell(LabelTexts(58) & StringTable2.GetText(50052) & FormatHelpers.FormatNumber(AcfCriticalValue, StringTable2.GetText(802553)), 0, Document)
         ReportPrinter.WriteCell("", 0, Document)
     End Sub
 
     Private Sub WriteResidualReport()
 
         ReportSettings.LayoutSettings.ReportStyle = MaxLag + 4
-        ForecastStart = 0
+        HeaderWritten = 0
         Document.FirstSectionTitle = 1
 
         For ColumnIndex = 1 To MaxLag
-            ' ForecastStart is the "header written" flag. At 0, the title and column headings are
+            ' HeaderWritten is the "header written" flag. At 0, the title and column headings are
             ' printed before the next row.
-            If ForecastStart = 0 Then
+            If HeaderWritten = 0 Then
                 Document.TitleRuler = RulerList(6)
                 ReportPrinter.PrintReport(Document)
                 ReportPrinter.ApplyTabsToSelection(RulerList(1), Document)
@@ -71,7 +71,7 @@ Partial Public NotInheritable Class ARIMA11
                 ReportPrinter.AddSection(124, 59, SectionCount, SectionList)
                 ReportPrinter.SetPosition(Document, 0, 0)
                 ReportPrinter.ApplyTabsToSelection(RulerList(2), Document)
-                ForecastStart = 1
+                HeaderWritten = 1
                 ReportPrinter.ApplyTabsToSelection(RulerList(3), Document)
                 ReportPrinter.SetPosition(Document, 1, 1)
                 ReportPrinter.WriteCell("", 0, "", 0, StringTable2.GetText(735789), 0, StringTable2.GetText(529533), 0, "", 0, Document)
@@ -81,18 +81,18 @@ Partial Public NotInheritable Class ARIMA11
             End If
 
             ReDim ValueCells(5)
-            ' The second column is the lag minus ForecastLength. Lags where this is zero or less
+            ' The second column is the lag minus CoefficientCount. Lags where this is zero or less
             ' produce no row at all.
-            ParameterLimit = ColumnIndex - ForecastLength
-            If ParameterLimit > 0 Then
+            QDegreesOfFreedom = ColumnIndex - CoefficientCount
+            If QDegreesOfFreedom > 0 Then
                 ValueCells(1) = ColumnIndex
-                ValueCells(2) = ParameterLimit
-                ValueCells(3) = FormatHelpers.FormatNumber(CorrectionVector(ColumnIndex), StringTable2.GetText(804256))
-                ParameterStep = 1 - MathHelper2.Evaluate(CorrectionVector(ColumnIndex), ParameterLimit)
-                ValueCells(4) = FormatHelpers.FormatNumber(ParameterStep, StringTable2.GetText(802553))
+                ValueCells(2) = QDegreesOfFreedom
+                ValueCells(3) = FormatHelpers.FormatNumber(QStatistics(ColumnIndex), StringTable2.GetText(804256))
+                QProbability = 1 - MathHelper2.Evaluate(QStatistics(ColumnIndex), QDegreesOfFreedom)
+                ValueCells(4) = FormatHelpers.FormatNumber(QProbability, StringTable2.GetText(802553))
                 ' A probability below 0.05 picks LabelTexts(64), and anything else picks
                 ' LabelTexts(65).
-                If ParameterStep < 0.05 Then
+                If QProbability < 0.05 Then
                     ValueCells(5) = LabelTexts(64)
                 Else
                     ValueCells(5) = LabelTexts(65)
@@ -104,7 +104,7 @@ Partial Public NotInheritable Class ARIMA11
                 ' the header repeats. The last lag never triggers this, so no empty page follows.
                 If ReportSettings.LayoutSettings.CurrentCount = ReportSettings.LayoutSettings.MaxCount And ColumnIndex < MaxLag Then
                     ReportSettings.LayoutSettings.LineNumber = -1
-                    ForecastStart = 0
+                    HeaderWritten = 0
                     ReportPrinter.EndTable(Document)
                 End If
             End If

@@ -16,105 +16,105 @@ Partial Public NotInheritable Class ARIMA11
         ' The summary is written before any coefficient rows.
         WriteReportSummary()
 
-        For ColumnIndex = 1 To FirstLoopLimit
+        For ColumnIndex = 1 To ArTermCount
             If ColumnIndex <= ArOrder2 Then
-                ForecastHorizon = ColumnIndex
-                SampleSize = 1
-                CoefficientFirst = ArCoefficients2(ColumnIndex)
-                ScaleFactor = PartialAutocorrelation(ColumnIndex)
-                LabelFirst = StringTable2.GetText(807618) & ForecastHorizon & StringTable2.GetText(36886)
+                ArTermIndex = ColumnIndex
+                ArLagStep = 1
+                ArCoefficient = ArCoefficients2(ColumnIndex)
+                ArStandardError = CoefficientStandardErrors(ColumnIndex)
+                ArTermLabel = StringTable2.GetText(807618) & ArTermIndex & StringTable2.GetText(36886)
             Else
-                ' Indices past ArOrder2 are shifted into ErrorsA, e.g. ArOrder2 = 2 makes
-                ' ColumnIndex 3 read ErrorsA(1).
-                ForecastHorizon = ColumnIndex - ArOrder2
-                SampleSize = ModelType
-                CoefficientFirst = ErrorsA(ForecastHorizon)
-                ' PartialAutocorrelation holds the first block's standard errors at indices
-                ' 1..FirstLoopLimit.
-                ScaleFactor = PartialAutocorrelation(ColumnIndex)
-                LabelFirst = StringTable2.GetText(807625) & ForecastHorizon & StringTable2.GetText(36886)
+                ' Indices past ArOrder2 are shifted into SeasonalArCoefficients, e.g. ArOrder2 = 2 makes
+                ' ColumnIndex 3 read SeasonalArCoefficients(1).
+                ArTermIndex = ColumnIndex - ArOrder2
+                ArLagStep = SeasonLength
+                ArCoefficient = SeasonalArCoefficients(ArTermIndex)
+                ' CoefficientStandardErrors holds the first block's standard errors at indices
+                ' 1..ArTermCount.
+                ArStandardError = CoefficientStandardErrors(ColumnIndex)
+                ArTermLabel = StringTable2.GetText(807625) & ArTermIndex & StringTable2.GetText(36886)
             End If
-            ' When ForecastHorizon is not positive, the statistic and probability from the
+            ' When ArTermIndex is not positive, the statistic and probability from the
             ' previous pass are written again unchanged.
-            If (ForecastHorizon > 0) Then
+            If (ArTermIndex > 0) Then
                 ' A non-positive standard error writes 0 for both the statistic and the
                 ' probability instead of dividing by it.
-                If ScaleFactor > 0 Then
-                    SigmaSquared = CoefficientFirst / ScaleFactor
+                If ArStandardError > 0 Then
+                    ArZValue = ArCoefficient / ArStandardError
                     ' Two-sided normal probability for the ratio: 2*(1 - Phi(|z|)), so z = 1.96
                     ' gives about 0.05 and z = 0 gives 1.
-                    ArCoefficientSum = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(SigmaSquared)))
+                    ArProbability = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(ArZValue)))
                 Else
-                    SigmaSquared = 0
-                    ArCoefficientSum = 0
+                    ArZValue = 0
+                    ArProbability = 0
                 End If
             End If
-            ReportPrinter.WriteCell(LabelFirst, 0, CoefficientFirst, CellWidth, ScaleFactor, CellWidth, _
-                                    FormatHelpers.FormatNumber(SigmaSquared, StringTable2.GetText(804723)), CellWidth, _
-                                    FormatHelpers.FormatNumber(ArCoefficientSum, StringTable2.GetText(802553)), CellWidth, Document)
+            ReportPrinter.WriteCell(ArTermLabel, 0, ArCoefficient, CellWidth, ArStandardError, CellWidth, _
+                                    FormatHelpers.FormatNumber(ArZValue, StringTable2.GetText(804723)), CellWidth, _
+                                    FormatHelpers.FormatNumber(ArProbability, StringTable2.GetText(802553)), CellWidth, Document)
         Next
 
-        For ColumnIndex = 1 To EndIndex
-            If ColumnIndex <= ConvergedFlag Then
-                MaOrder = ColumnIndex
-                ArOrder = 1
-                AicValue = CoefficientsB(ColumnIndex)
+        For ColumnIndex = 1 To MaTermCount
+            If ColumnIndex <= MaOrder2 Then
+                MaTermIndex = ColumnIndex
+                MaLagStep = 1
+                MaCoefficient = MaCoefficients2(ColumnIndex)
                 ' The second block's standard errors follow the first block's in the same array,
-                ' hence the FirstLoopLimit offset.
-                LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
-                LabelSecond = StringTable2.GetText(807634) & MaOrder & StringTable2.GetText(36886)
+                ' hence the ArTermCount offset.
+                MaStandardError = CoefficientStandardErrors(ColumnIndex + ArTermCount)
+                MaTermLabel = StringTable2.GetText(807634) & MaTermIndex & StringTable2.GetText(36886)
             Else
-                ' Indices past ConvergedFlag map into ErrorsB starting at 1.
-                MaOrder = ColumnIndex - ConvergedFlag
-                ArOrder = ModelType
-                AicValue = ErrorsB(MaOrder)
-                LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
-                LabelSecond = StringTable2.GetText(807641) & MaOrder & StringTable2.GetText(36886)
+                ' Indices past MaOrder2 map into SeasonalMaCoefficients starting at 1.
+                MaTermIndex = ColumnIndex - MaOrder2
+                MaLagStep = SeasonLength
+                MaCoefficient = SeasonalMaCoefficients(MaTermIndex)
+                MaStandardError = CoefficientStandardErrors(ColumnIndex + ArTermCount)
+                MaTermLabel = StringTable2.GetText(807641) & MaTermIndex & StringTable2.GetText(36886)
             End If
-            If LogLikelihood > 0 Then
-                PartialCorrTerm = AicValue / LogLikelihood
-                AutoCorrTerm = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(PartialCorrTerm)))
+            If MaStandardError > 0 Then
+                MaZValue = MaCoefficient / MaStandardError
+                MaProbability = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(MaZValue)))
             Else
-                PartialCorrTerm = 0
-                AutoCorrTerm = 0
+                MaZValue = 0
+                MaProbability = 0
             End If
-            ReportPrinter.WriteCell(LabelSecond, 0, AicValue, CellWidth, LogLikelihood, CellWidth, _
-                                    FormatHelpers.FormatNumber(PartialCorrTerm, StringTable2.GetText(804723)), CellWidth, _
-                                    FormatHelpers.FormatNumber(AutoCorrTerm, StringTable2.GetText(802553)), CellWidth, Document)
+            ReportPrinter.WriteCell(MaTermLabel, 0, MaCoefficient, CellWidth, MaStandardError, CellWidth, _
+                                    FormatHelpers.FormatNumber(MaZValue, StringTable2.GetText(804723)), CellWidth, _
+                                    FormatHelpers.FormatNumber(MaProbability, StringTable2.GetText(802553)), CellWidth, Document)
         Next
         ' All rows from both loops are committed in one step at the end.
         ReportPrinter.Commit(Document)
     End Sub
 
     Private Sub FillValueMatrix()
-        ' Rows 0 and 1 of the column take BaseValueA and ConvergenceCode before any coefficients.
-        DataTable(0, ColumnIndex3 + 1) = BaseValueA
-        DataTable(1, ColumnIndex3 + 1) = ConvergenceCode
+        ' Rows 0 and 1 of the column take DampingFactor and ResidualSumOfSquares before any coefficients.
+        DataTable(0, SolveCount + 1) = DampingFactor
+        DataTable(1, SolveCount + 1) = ResidualSumOfSquares
         ' IterationCount is shared by all four loops, so at most four coefficients fill rows 2 to
         ' 5 across all of them. Once it passes 4, every later loop exits on its first step.
         IterationCount = 0
         For ColumnIndex = 1 To ArOrder2
             IterationCount = IterationCount + 1
             If IterationCount > 4 Then Exit For
-            DataTable(IterationCount + 1, ColumnIndex3 + 1) = ArCoefficients2(ColumnIndex)
+            DataTable(IterationCount + 1, SolveCount + 1) = ArCoefficients2(ColumnIndex)
         Next
 
-        For ColumnIndex = 1 To IterationCount2
+        For ColumnIndex = 1 To SeasonalArOrder2
             IterationCount = IterationCount + 1
             If IterationCount > 4 Then Exit For
-            DataTable(IterationCount + 1, ColumnIndex3 + 1) = ErrorsA(ColumnIndex)
+            DataTable(IterationCount + 1, SolveCount + 1) = SeasonalArCoefficients(ColumnIndex)
         Next
 
-        For ColumnIndex = 1 To ConvergedFlag
+        For ColumnIndex = 1 To MaOrder2
             IterationCount = IterationCount + 1
             If IterationCount > 4 Then Exit For
-            DataTable(IterationCount + 1, ColumnIndex3 + 1) = CoefficientsB(ColumnIndex)
+            DataTable(IterationCount + 1, SolveCount + 1) = MaCoefficients2(ColumnIndex)
         Next
 
-        For ColumnIndex = 1 To ArrayStart
+        For ColumnIndex = 1 To SeasonalMaOrder2
             IterationCount = IterationCount + 1
             If IterationCount > 4 Then Exit For
-            DataTable(IterationCount + 1, ColumnIndex3 + 1) = ErrorsB(ColumnIndex)
+            DataTable(IterationCount + 1, SolveCount + 1) = SeasonalMaCoefficients(ColumnIndex)
         Next
 
     End Sub
@@ -134,9 +134,9 @@ Partial Public NotInheritable Class ARIMA11
                 ReDim LinePlotLines(Cntr).Groups(1)
             Next
 
-            LoopCounterA = 24
+            PlotSettingsIndex = 24
 
-            LoopCounterB = 25
+            PlotEditIndex = 25
 
             For ColumnIndex2 = 1 To DataLength
                 If LogScaleFlag = 0 Then
@@ -146,19 +146,19 @@ Partial Public NotInheritable Class ARIMA11
                 Else
                     PlotY = 10 ^ LogValues(ColumnIndex2)
                 End If
-                LowerBound = SeasonPositions(ColumnIndex2)
+                PlotX = SeasonPositions(ColumnIndex2)
                 ' -1.7E+308 marks a missing value, and such points are left off the chart.
                 If Not PlotY = -1.7E+308 Then
-                    KMPlotHelpers.AddDataPoint(LowerBound, PlotY, LinePlotLines(1).Groups(1))
-                    KMPlotHelpers.AddDataPoint(LowerBound, PlotY, LinePlotLines(2).Groups(1))
+                    KMPlotHelpers.AddDataPoint(PlotX, PlotY, LinePlotLines(1).Groups(1))
+                    KMPlotHelpers.AddDataPoint(PlotX, PlotY, LinePlotLines(2).Groups(1))
                 End If
             Next
 
-            ' Points after DataLength also carry the PlotSizes and LowerLimits values for each
+            ' Points after DataLength also carry the LowerLimits and UpperLimits values for each
             ' index.
             For ColIndex = DataLength + 1 To LastPlotIndex
-                If Not ResidualSeries(ColIndex) = -1.7E+308 Then
-                    KMPlotHelpers.AddDataPoint(SeasonPositions(ColIndex), ResidualSeries(ColIndex), PlotSizes(ColIndex), LowerLimits(ColIndex), -1, LinePlotLines(1).Groups(1))
+                If Not Predictions(ColIndex) = -1.7E+308 Then
+                    KMPlotHelpers.AddDataPoint(SeasonPositions(ColIndex), Predictions(ColIndex), LowerLimits(ColIndex), UpperLimits(ColIndex), -1, LinePlotLines(1).Groups(1))
                 End If
             Next
 
@@ -166,8 +166,8 @@ Partial Public NotInheritable Class ARIMA11
             GraphData.X = StringTable2.GetText(171937)
             GraphData.T = StringTable2.GetText(808854) & GraphData.Y
 
-            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.DualGroupPlain, MathHelper.Larger(DataLength, LastPlotIndex), LinePlotLines, GraphData, LoopCounterA, LoopCounterB, _
-                           DifferenceOrder, NameList, ReportSections, OwnerPanel)
+            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.DualGroupPlain, MathHelper.Larger(DataLength, LastPlotIndex), LinePlotLines, GraphData, PlotSettingsIndex, PlotEditIndex, _
+                           SeriesPlotCount, SeriesPlotFiles, ReportSections, OwnerPanel)
         Catch ex As Exception
             ErrorMessage = StringTable2.GetText(808871)
         End Try
@@ -182,12 +182,12 @@ Partial Public NotInheritable Class ARIMA11
             LinePlotLines(1).NumGroups = 1
             ReDim LinePlotLines(1).Groups(1)
 
-            LoopCounterA = 28
-            LoopCounterB = 29
+            PlotSettingsIndex = 28
+            PlotEditIndex = 29
 
             ' One point per lag from 1 to MaxLag, with the lag number as the x value.
             For ColumnIndex2 = 1 To MaxLag
-                Call KMPlotHelpers.AddDataPoint(ColumnIndex2, LagWeights(ColumnIndex2), LinePlotLines(1).Groups(1))
+                Call KMPlotHelpers.AddDataPoint(ColumnIndex2, ResidualAutocorrelations(ColumnIndex2), LinePlotLines(1).Groups(1))
             Next
 
             GraphData.M = StringTable2.GetText(13672)
@@ -196,8 +196,8 @@ Partial Public NotInheritable Class ARIMA11
             GraphData.T = GraphData.Y & StringTable2.GetText(268544) & GraphData.M
             GraphData.X = StringTable2.GetText(735588)
 
-            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.SingleGroupCentered, MaxLag, LinePlotLines, GraphData, LoopCounterA, LoopCounterB, _
-                           LinePlotCount, LabelList, ReportSections, OwnerPanel)
+            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.SingleGroupCentered, MaxLag, LinePlotLines, GraphData, PlotSettingsIndex, PlotEditIndex, _
+                           AcfPlotCount, AcfPlotFiles, ReportSections, OwnerPanel)
         Catch ex As Exception
             ErrorMessage = StringTable2.GetText(808932)
         End Try
@@ -208,8 +208,8 @@ Partial Public NotInheritable Class ARIMA11
 #Region " Partial AC and PAC Report"
 
     Private Sub WriteFirstSection()
-        ' Nothing is written when DifferenceOrder is zero or negative.
-        If DifferenceOrder > 0 Then
+        ' Nothing is written when SeriesPlotCount is zero or negative.
+        If SeriesPlotCount > 0 Then
             ' Pending document content is committed before the sections are written.
             ReportPrinter.Commit(Document)
 
@@ -220,13 +220,13 @@ Partial Public NotInheritable Class ARIMA11
                 Document.PictureSizeFlag = 1
             End If
             Document.FirstSectionTitle = 1
-            Call ReportPrinter.WriteSections(DifferenceOrder, LabelTexts(30), 30, 30, 7, NameList, SectionCount, LabelTexts, RulerList, SectionList, Document)
+            Call ReportPrinter.WriteSections(SeriesPlotCount, LabelTexts(30), 30, 30, 7, SeriesPlotFiles, SectionCount, LabelTexts, RulerList, SectionList, Document)
         End If
     End Sub
 
     Private Sub WriteSecondSection()
-        ' Nothing is written when LinePlotCount is zero or negative.
-        If LinePlotCount > 0 Then
+        ' Nothing is written when AcfPlotCount is zero or negative.
+        If AcfPlotCount > 0 Then
             ReportPrinter.Commit(Document)
 
             If PeriodLength = 0 Then
@@ -235,7 +235,7 @@ Partial Public NotInheritable Class ARIMA11
                 Document.PictureSizeFlag = 1
             End If
             Document.FirstSectionTitle = 1
-            Call ReportPrinter.WriteSections(LinePlotCount, LabelTexts(68), 68, 68, 7, LabelList, SectionCount, LabelTexts, RulerList, SectionList, Document)
+            Call ReportPrinter.WriteSections(AcfPlotCount, LabelTexts(68), 68, 68, 7, AcfPlotFiles, SectionCount, LabelTexts, RulerList, SectionList, Document)
         End If
     End Sub
 #End Region

@@ -4,181 +4,181 @@ Namespace BRAVATRO
 Partial Public NotInheritable Class ARIMA11
 
 	Private Sub FitModel()
-		' For example, orders 1, 1, 1, 1 with ModelType 12 give 1 + 12 + 1 + 12 = 26.
-		DataCount = ArOrder2 + IterationCount2 * ModelType + Differences + ArrayEnd * ModelType
-		RegressorCount = ConvergedFlag + ArrayStart * ModelType + Differences + ArrayEnd * ModelType
-		ReDim BackupVector(DataCount)
-		ReDim UpperLimits(RegressorCount)
-		Dim leadCount As Integer = Charting.MathHelper.Larger(PaddingLength, 1)
-		SeasonalDifferenceOrder = leadCount
-		ReDim ReserveVector(SeasonalDifferenceOrder)
-		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, IterationCount2, Differences, ArrayEnd, ModelType, ConvergedFlag, ArrayStart, DataCount, RegressorCount, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ReserveVector, BackupVector, UpperLimits)
+		' For example, orders 1, 1, 1, 1 with SeasonLength 12 give 1 + 12 + 1 + 12 = 26.
+		ExpandedArOrder = ArOrder2 + SeasonalArOrder2 * SeasonLength + Differences + SeasonalDiffOrder * SeasonLength
+		ExpandedMaOrder = MaOrder2 + SeasonalMaOrder2 * SeasonLength + Differences + SeasonalDiffOrder * SeasonLength
+		ReDim ExpandedAr(ExpandedArOrder)
+		ReDim ExpandedMa(ExpandedMaOrder)
+		Dim leadCount As Integer = Charting.MathHelper.Larger(ForecastCount, 1)
+		PsiLeadCount = leadCount
+		ReDim PsiWeights(PsiLeadCount)
+		Charting.ArimaModule.ComputeMaPolynomial(PsiLeadCount, ArOrder2, SeasonalArOrder2, Differences, SeasonalDiffOrder, SeasonLength, MaOrder2, SeasonalMaOrder2, ExpandedArOrder, ExpandedMaOrder, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, PsiWeights, ExpandedAr, ExpandedMa)
 		RemoveTrend()
-		FlagIndex = ForecastEnd
-		NumberOfParameters = DataCount + RegressorCount + 4
-		' Layout is NumberOfParameters + 1 leading slots, FlagIndex data points, then
-		' NumberOfParameters + 2 trailing slots.
-		DifferenceMode = NumberOfParameters + 1 + FlagIndex + NumberOfParameters + 2
-		ReDim CoefficientVector(DifferenceMode)
-		ReDim ForecastSeries(DifferenceMode)
-		ReDim MeanVector(DifferenceMode)
-		DiffCount = NumberOfParameters + 1
+		SeriesLength = ForecastEnd
+		EdgePadding = ExpandedArOrder + ExpandedMaOrder + 4
+		' Layout is EdgePadding + 1 leading slots, SeriesLength data points, then
+		' EdgePadding + 2 trailing slots.
+		WorkLength = EdgePadding + 1 + SeriesLength + EdgePadding + 2
+		ReDim WorkingSeries(WorkLength)
+		ReDim PassResiduals(WorkLength)
+		ReDim BackwardResiduals(WorkLength)
+		SeriesOffset = EdgePadding + 1
 
-		For OutlierCount = 1 To FlagIndex
-			If OutlierCount Mod 100 = 0 Then
+		For TimeIndex = 1 To SeriesLength
+			If TimeIndex Mod 100 = 0 Then
 				Charting.AppHelpers.Tick()
 			End If
-			ColumnIndex = OutlierCount + DiffCount
-			If DifferenceCounter = 1 Or CountBuffer = 1 Then
-				CoefficientVector(ColumnIndex) = CopiedSeries(OutlierCount)
+			ColumnIndex = TimeIndex + SeriesOffset
+			If RemoveMeanFlag = 1 Or RemoveTrendFlag = 1 Then
+				WorkingSeries(ColumnIndex) = CopiedSeries(TimeIndex)
 			Else
-				CoefficientVector(ColumnIndex) = LogValues(OutlierCount)
+				WorkingSeries(ColumnIndex) = LogValues(TimeIndex)
 			End If
 		Next
 
-		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, ErrorsA, UpperLimits, ErrorsB, 1, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, DataCount, RegressorCount, 0, 0, ConvergenceCode)
+		Charting.ArimaModule.ForwardBackwardPass(PassResiduals, WorkingSeries, BackwardResiduals, ExpandedAr, SeasonalArCoefficients, ExpandedMa, SeasonalMaCoefficients, 1, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ExpandedArOrder, ExpandedMaOrder, 0, 0, ResidualSumOfSquares)
 		' On failure MissingCount is left unchanged.
-		If ConvergenceCode = -100 Then
+		If ResidualSumOfSquares = -100 Then
 			HandleFitFailure()
 			Exit Sub
 		End If
 
-		LastPlotIndex = FlagIndex + PaddingLength
-		ReDim ResidualSeries(LastPlotIndex)
-		For OutlierCount = 1 To LastPlotIndex
-			ColumnIndex = OutlierCount + DiffCount
-			For ColIndex = 1 To DataCount
+		LastPlotIndex = SeriesLength + ForecastCount
+		ReDim Predictions(LastPlotIndex)
+		For TimeIndex = 1 To LastPlotIndex
+			ColumnIndex = TimeIndex + SeriesOffset
+			For ColIndex = 1 To ExpandedArOrder
 				LagCount = ColumnIndex - ColIndex
 				' Inside the observed span the series value is used; past it, earlier results from
 				' this loop are fed back, so forecasts build on forecasts.
-				If LagCount <= FlagIndex + DiffCount Then
-					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) + BackupVector(ColIndex) * CoefficientVector(LagCount)
+				If LagCount <= SeriesLength + SeriesOffset Then
+					Predictions(TimeIndex) = Predictions(TimeIndex) + ExpandedAr(ColIndex) * WorkingSeries(LagCount)
 				Else
-					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) + BackupVector(ColIndex) * ResidualSeries(OutlierCount - ColIndex)
+					Predictions(TimeIndex) = Predictions(TimeIndex) + ExpandedAr(ColIndex) * Predictions(TimeIndex - ColIndex)
 				End If
 			Next
-			For ColIndex = 1 To RegressorCount
+			For ColIndex = 1 To ExpandedMaOrder
 				LagCount = ColumnIndex - ColIndex
 				' Past the observed span no term is added, so future errors count as zero.
-				If LagCount <= FlagIndex + DiffCount Then
-					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) - UpperLimits(ColIndex) * ForecastSeries(LagCount)
+				If LagCount <= SeriesLength + SeriesOffset Then
+					Predictions(TimeIndex) = Predictions(TimeIndex) - ExpandedMa(ColIndex) * PassResiduals(LagCount)
 				End If
 			Next
 		Next
 		Charting.AppHelpers.Tick()
 
 		' This adds back what RemoveTrend subtracted.
-		If CountBuffer = 1 Then
+		If RemoveTrendFlag = 1 Then
 			For ColumnIndex = 1 To LastPlotIndex
-				ResidualSeries(ColumnIndex) = ResidualSeries(ColumnIndex) + Intercept + Drift * SeasonPositions(ColumnIndex)
+				Predictions(ColumnIndex) = Predictions(ColumnIndex) + Intercept + Drift * SeasonPositions(ColumnIndex)
 			Next
-		ElseIf DifferenceCounter = 1 Then
+		ElseIf RemoveMeanFlag = 1 Then
 			For ColumnIndex = 1 To LastPlotIndex
-				ResidualSeries(ColumnIndex) = ResidualSeries(ColumnIndex) + Estimate
+				Predictions(ColumnIndex) = Predictions(ColumnIndex) + SeriesMean
 			Next
 		End If
 
+		ReDim UpperLimits(LastPlotIndex)
 		ReDim LowerLimits(LastPlotIndex)
-		ReDim PlotSizes(LastPlotIndex)
 		ReDim ErrorVector(leadCount)
 		ErrorVector(0) = 0
-		ErrorVector(1) = ForecastValue
+		ErrorVector(1) = ResidualVariance
 		For ColumnIndex = 2 To leadCount
-			' The running sum gives the error variance at each lead. For example, ForecastValue 4
-			' and ReserveVector(1) 0.5 give 4 at lead 1 and 4 + 1 = 5 at lead 2, then a square root of about 2.236.
-			ErrorVector(ColumnIndex) = ErrorVector(ColumnIndex - 1) + ForecastValue * ReserveVector(ColumnIndex - 1) * ReserveVector(ColumnIndex - 1)
+			' The running sum gives the error variance at each lead. For example, ResidualVariance 4
+			' and PsiWeights(1) 0.5 give 4 at lead 1 and 4 + 1 = 5 at lead 2, then a square root of about 2.236.
+			ErrorVector(ColumnIndex) = ErrorVector(ColumnIndex - 1) + ResidualVariance * PsiWeights(ColumnIndex - 1) * PsiWeights(ColumnIndex - 1)
 		Next
 		Charting.AppHelpers.Tick()
 		For ColumnIndex = 1 To leadCount
 			ErrorVector(ColumnIndex) = Sqrt(ErrorVector(ColumnIndex))
 		Next
 
-		' For example, WeightSum 0.05 gives 0.975 before conversion.
-		BackcastValue = 1 - WeightSum / 2
-		DeltaValue = Charting.MathHelper2.NormalQuantile(BackcastValue)
-		ReDim InputSeries(DataLength)
-		MeanAccumulator = 0
-		For OutlierCount = 1 To LastPlotIndex
-			' In-sample points use the one-step error. Later points use lead OutlierCount -
-			' FlagIndex, which reaches PaddingLength, so ErrorVector needs that many entries.
-			If OutlierCount <= FlagIndex Then
-				' LowerLimits gets the value plus the margin and PlotSizes the value minus it.
-				LowerLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(1)
-				PlotSizes(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(1)
+		' For example, Alpha 0.05 gives 0.975 before conversion.
+		LimitProbability = 1 - Alpha / 2
+		LimitZ = Charting.MathHelper2.NormalQuantile(LimitProbability)
+		ReDim FitResiduals(DataLength)
+		ResidualMean = 0
+		For TimeIndex = 1 To LastPlotIndex
+			' In-sample points use the one-step error. Later points use lead TimeIndex -
+			' SeriesLength, which reaches ForecastCount, so ErrorVector needs that many entries.
+			If TimeIndex <= SeriesLength Then
+				' UpperLimits gets the value plus the margin and LowerLimits the value minus it.
+				UpperLimits(TimeIndex) = Predictions(TimeIndex) + LimitZ * ErrorVector(1)
+				LowerLimits(TimeIndex) = Predictions(TimeIndex) - LimitZ * ErrorVector(1)
 			Else
-				LowerLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(OutlierCount - FlagIndex)
-				PlotSizes(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(OutlierCount - FlagIndex)
+				UpperLimits(TimeIndex) = Predictions(TimeIndex) + LimitZ * ErrorVector(TimeIndex - SeriesLength)
+				LowerLimits(TimeIndex) = Predictions(TimeIndex) - LimitZ * ErrorVector(TimeIndex - SeriesLength)
 			End If
 			' Limits are formed before the power of 10 is taken, so they end up uneven around the
 			' value.
 			If LogScaleFlag = 1 Then
-				ResidualSeries(OutlierCount) = 10 ^ ResidualSeries(OutlierCount)
-				PlotSizes(OutlierCount) = 10 ^ PlotSizes(OutlierCount)
-				LowerLimits(OutlierCount) = 10 ^ LowerLimits(OutlierCount)
+				Predictions(TimeIndex) = 10 ^ Predictions(TimeIndex)
+				LowerLimits(TimeIndex) = 10 ^ LowerLimits(TimeIndex)
+				UpperLimits(TimeIndex) = 10 ^ UpperLimits(TimeIndex)
 			End If
-			If OutlierCount <= DataLength Then
+			If TimeIndex <= DataLength Then
 				If LogScaleFlag = 1 Then
-					InputSeries(OutlierCount) = 10 ^ LogValues(OutlierCount) - ResidualSeries(OutlierCount)
+					FitResiduals(TimeIndex) = 10 ^ LogValues(TimeIndex) - Predictions(TimeIndex)
 				Else
-					InputSeries(OutlierCount) = LogValues(OutlierCount) - ResidualSeries(OutlierCount)
+					FitResiduals(TimeIndex) = LogValues(TimeIndex) - Predictions(TimeIndex)
 				End If
-				MeanAccumulator += InputSeries(OutlierCount)
+				ResidualMean += FitResiduals(TimeIndex)
 			End If
 		Next
 		Charting.AppHelpers.Tick()
 		' Guards against division by zero when there is no data.
 		If DataLength > 0 Then
-			MeanAccumulator /= DataLength
+			ResidualMean /= DataLength
 		End If
 		MissingCount = 1
 	End Sub
 
 	Private Sub EstimateTrend()
-		ConvergenceTolerance = 0
-		PreviousLikelihood = 0
+		MeanTime = 0
+		SeriesSum = 0
 		For ColumnIndex2 = 1 To ObservationCount
-			CurrentLikelihood = CopiedSeries(ColumnIndex2)
-			CostValue = ColumnIndex2
-			ConvergenceTolerance += CostValue
-			PreviousLikelihood += CurrentLikelihood
+			SeriesValue = CopiedSeries(ColumnIndex2)
+			TimeValue = ColumnIndex2
+			MeanTime += TimeValue
+			SeriesSum += SeriesValue
 		Next
 		Charting.AppHelpers.Tick()
 		' ObservationCount must be positive; with zero these averages become NaN.
-		Estimate = PreviousLikelihood / ObservationCount
-		ConvergenceTolerance /= ObservationCount
-		StepSize = 0
-		HessianValue = 0
-		BaseValue = 0
+		SeriesMean = SeriesSum / ObservationCount
+		MeanTime /= ObservationCount
+		CrossProductSum = 0
+		TimeSumOfSquares = 0
+		TotalSumOfSquares = 0
 		For ColumnIndex2 = 1 To ObservationCount
-			CurrentLikelihood = CopiedSeries(ColumnIndex2) - Estimate
-			CostValue = ColumnIndex2 - ConvergenceTolerance
-			StepSize += CostValue * CurrentLikelihood
-			HessianValue += CostValue * CostValue
-			BaseValue += CurrentLikelihood * CurrentLikelihood
+			SeriesValue = CopiedSeries(ColumnIndex2) - SeriesMean
+			TimeValue = ColumnIndex2 - MeanTime
+			CrossProductSum += TimeValue * SeriesValue
+			TimeSumOfSquares += TimeValue * TimeValue
+			TotalSumOfSquares += SeriesValue * SeriesValue
 		Next
 		Drift = 0
 		' With a single point the spread is zero, so drift stays 0 and the intercept equals the
 		' mean. For example, 2, 4, 6 give drift 2 and intercept 0.
-		If HessianValue > 0.000000001 Then
-			Drift = StepSize / HessianValue
+		If TimeSumOfSquares > 0.000000001 Then
+			Drift = CrossProductSum / TimeSumOfSquares
 		End If
-		Intercept = Estimate - Drift * ConvergenceTolerance
+		Intercept = SeriesMean - Drift * MeanTime
 	End Sub
 
 	Private Sub RemoveTrend()
 		For ColumnIndex2 = 1 To ForecastEnd
-			' CountBuffer takes precedence. With neither flag set, CopiedSeries is left as it was.
-			If CountBuffer = 1 Then
+			' RemoveTrendFlag takes precedence. With neither flag set, CopiedSeries is left as it was.
+			If RemoveTrendFlag = 1 Then
 				CopiedSeries(ColumnIndex2) = LogValues(ColumnIndex2) - (Intercept + Drift * SeasonPositions(ColumnIndex2))
-			ElseIf DifferenceCounter = 1 Then
-				CopiedSeries(ColumnIndex2) = LogValues(ColumnIndex2) - Estimate
+			ElseIf RemoveMeanFlag = 1 Then
+				CopiedSeries(ColumnIndex2) = LogValues(ColumnIndex2) - SeriesMean
 			End If
 		Next
 	End Sub
 
 	Private Sub ApplyDifferencing()
-		Iteration = 1
-		For TrendOrder = 1 To Differences
+		DifferenceLag = 1
+		For DifferencePass = 1 To Differences
 			DifferenceOnce()
 			' ErrorMessage must be empty on entry, or the loop stops after one pass.
 			If Len(ErrorMessage) > 0 Then
@@ -186,9 +186,9 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 		Charting.AppHelpers.Tick()
-		Iteration = ModelType
-		' Seasonal passes use lag ModelType after all lag-1 passes.
-		For TrendOrder = 1 To ArrayEnd
+		DifferenceLag = SeasonLength
+		' Seasonal passes use lag SeasonLength after all lag-1 passes.
+		For DifferencePass = 1 To SeasonalDiffOrder
 			DifferenceOnce()
 			If Len(ErrorMessage) > 0 Then
 				Exit Sub
@@ -198,15 +198,15 @@ Partial Public NotInheritable Class ARIMA11
 
 	Private Sub DifferenceOnce()
 		' The count shrinks by the lag even when the length check then fails.
-		ObservationCount = ObservationCount - Iteration
-		If ObservationCount < ArOrder2 + ConvergedFlag + IterationCount2 + ArrayStart Then
+		ObservationCount = ObservationCount - DifferenceLag
+		If ObservationCount < ArOrder2 + MaOrder2 + SeasonalArOrder2 + SeasonalMaOrder2 Then
 			ErrorMessage = Charting.StringTable2.GetText(807484)
 			Exit Sub
 		End If
 		For ColumnIndex2 = 1 To ObservationCount
-			' Writing upward in place is safe because index ColumnIndex2 + Iteration is read
+			' Writing upward in place is safe because index ColumnIndex2 + DifferenceLag is read
 			' before it is overwritten; e.g. 5, 7, 10 at lag 1 becomes 2, 3.
-			CopiedSeries(ColumnIndex2) = CopiedSeries(ColumnIndex2 + Iteration) - CopiedSeries(ColumnIndex2)
+			CopiedSeries(ColumnIndex2) = CopiedSeries(ColumnIndex2 + DifferenceLag) - CopiedSeries(ColumnIndex2)
 		Next
 	End Sub
 End Class

@@ -7,65 +7,65 @@ Partial Public NotInheritable Class ARIMA11
 
 	Private Sub BuildNormalEquations()
 		'** Calculate DesignMatrix
-		ReDim DesignMatrix(ForecastLength, DifferenceMode)
-		For ColumnIndex = 1 To ForecastLength
+		ReDim DesignMatrix(CoefficientCount, WorkLength)
+		For ColumnIndex = 1 To CoefficientCount
 			' Each entry packs a block and a position as block*1000 + position, so 2003 means
-			' position 3 of ErrorsA. SubtractOffsets must decode it the same way.
-			BlockIndex = Int(RawSeries(ColumnIndex) / 1000)
-			ColumnIndex2 = RawSeries(ColumnIndex) - (BlockIndex * 1000)
+			' position 3 of SeasonalArCoefficients. SubtractOffsets must decode it the same way.
+			BlockIndex = Int(CoefficientCodes(ColumnIndex) / 1000)
+			ColumnIndex2 = CoefficientCodes(ColumnIndex) - (BlockIndex * 1000)
 			Select Case BlockIndex
 				Case 1
-					PredictionValue = ArCoefficients2(ColumnIndex2)
-					ArCoefficients2(ColumnIndex2) = ArCoefficients2(ColumnIndex2) + CenterValue
+					SavedCoefficient = ArCoefficients2(ColumnIndex2)
+					ArCoefficients2(ColumnIndex2) = ArCoefficients2(ColumnIndex2) + PerturbationStep
 				Case 2
-					PredictionValue = ErrorsA(ColumnIndex2)
-					ErrorsA(ColumnIndex2) = ErrorsA(ColumnIndex2) + CenterValue
+					SavedCoefficient = SeasonalArCoefficients(ColumnIndex2)
+					SeasonalArCoefficients(ColumnIndex2) = SeasonalArCoefficients(ColumnIndex2) + PerturbationStep
 				Case 3
-					PredictionValue = CoefficientsB(ColumnIndex2)
-					CoefficientsB(ColumnIndex2) = CoefficientsB(ColumnIndex2) + CenterValue
+					SavedCoefficient = MaCoefficients2(ColumnIndex2)
+					MaCoefficients2(ColumnIndex2) = MaCoefficients2(ColumnIndex2) + PerturbationStep
 				Case Else
-					PredictionValue = ErrorsB(ColumnIndex2)
-					ErrorsB(ColumnIndex2) = ErrorsB(ColumnIndex2) + CenterValue
+					SavedCoefficient = SeasonalMaCoefficients(ColumnIndex2)
+					SeasonalMaCoefficients(ColumnIndex2) = SeasonalMaCoefficients(ColumnIndex2) + PerturbationStep
 			End Select
-			' Runs the model with only the current parameter moved by CenterValue. Its output
-			' lands in AutocorrelationVector.
-			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ModelType, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, ConvergedFlag, IterationCount2, ArrayStart, ConvergenceCode)
+			' Runs the model with only the current parameter moved by PerturbationStep. Its output
+			' lands in PerturbedResiduals.
+			Call ArimaModule.ForwardBackwardPass(PerturbedResiduals, WorkingSeries, BackwardResiduals, ArCoefficients2, SeasonalArCoefficients, MaCoefficients2, SeasonalMaCoefficients, SeasonLength, SeriesOffset, SeriesLength, WorkLength, EdgePadding, ArOrder2, MaOrder2, SeasonalArOrder2, SeasonalMaOrder2, ResidualSumOfSquares)
 			AppHelpers.Tick()
 			' Exits without restoring the perturbed parameter or finishing DesignMatrix.
-			If ConvergenceCode = -100 Then HandleFitFailure() : Exit Sub
+			If ResidualSumOfSquares = -100 Then HandleFitFailure() : Exit Sub
 
 			' Puts the saved value back before the next parameter is perturbed, so each row of
 			' DesignMatrix reflects exactly one changed parameter.
 			Select Case BlockIndex
 				Case 1
-					ArCoefficients2(ColumnIndex2) = PredictionValue
+					ArCoefficients2(ColumnIndex2) = SavedCoefficient
 				Case 2
-					ErrorsA(ColumnIndex2) = PredictionValue
+					SeasonalArCoefficients(ColumnIndex2) = SavedCoefficient
 				Case 3
-					CoefficientsB(ColumnIndex2) = PredictionValue
+					MaCoefficients2(ColumnIndex2) = SavedCoefficient
 				Case Else
-					ErrorsB(ColumnIndex2) = PredictionValue
+					SeasonalMaCoefficients(ColumnIndex2) = SavedCoefficient
 			End Select
 
-			For ColIndex = 1 To DifferenceMode
-				' Forward difference against the unperturbed values in ForecastSeries. CenterValue
+			For ColIndex = 1 To WorkLength
+				' Forward difference against the unperturbed values in PassResiduals. PerturbationStep
 				' must be nonzero.
-				DesignMatrix(ColumnIndex, ColIndex) = (ForecastSeries(ColIndex) - AutocorrelationVector(ColIndex)) / CenterValue
+				DesignMatrix(ColumnIndex, ColIndex) = (PassResiduals(ColIndex) - PerturbedResiduals(ColIndex)) / PerturbationStep
 			Next ColIndex
 		Next ColumnIndex
 		'** zero out CovarianceMatrix & find ScaleVector
-		ReDim CovarianceMatrix(ForecastLength, ForecastLength), ScaleVector(ForecastLength)
-		For ColumnIndex2 = 1 To DifferenceMode
-			For ColumnIndex = 1 To ForecastLength
-				ScaleVector(ColumnIndex) = ScaleVector(ColumnIndex) + DesignMatrix(ColumnIndex, ColumnIndex2) * ForecastSeries(ColumnIndex2)
+		ReDim CovarianceMatrix(CoefficientCount, CoefficientCount), ScaleVector(CoefficientCount)
+		For ColumnIndex2 = 1 To WorkLength
+			For ColumnIndex = 1 To CoefficientCount
+				ScaleVector(ColumnIndex) = ScaleVector(ColumnIndex) + DesignMatrix(ColumnIndex, ColumnIndex2) * PassResiduals(ColumnIndex2)
 				' Only the upper triangle is summed here. The loop after this one mirrors it into
 				' the lower triangle.
-				For ColIndex = ColumnIndex To ForecastLength
+				For ColIndex = ColumnIndex To CoefficientCount
 					CovarianceMatrix(ColumnIndex, ColIndex) = CovarianceMatrix(ColumnIndex, ColIndex) + DesignMatrix(ColumnIndex, ColumnIndex2) * DesignMatrix(ColIndex, ColumnIndex2)
 				Next ColIndex
 			Next ColumnIndex
 		Next ColumnIndex2
-		For ColumnIndex = 1 To ForecastLength
+		For ColumnIndex = 1 To CoefficientCount
 			For ColIndex = 1 To ColumnIndex - 1
 				CovarianceMatrix(ColumnIndex, ColIndex) = CovarianceMatrix(ColIndex, ColumnIndex)
 			Next ColIndex
@@ -75,20 +75,20 @@ Partial Public NotInheritable Class ARIMA11
 
 	Private Sub SubtractOffsets()
 		'** Subtract the parameter changes
-		For ColumnIndex = 1 To ForecastLength
-			BlockIndex = Int(RawSeries(ColumnIndex) / 1000)
-			ColumnIndex2 = RawSeries(ColumnIndex) - (BlockIndex * 1000)
+		For ColumnIndex = 1 To CoefficientCount
+			BlockIndex = Int(CoefficientCodes(ColumnIndex) / 1000)
+			ColumnIndex2 = CoefficientCodes(ColumnIndex) - (BlockIndex * 1000)
 			Select Case BlockIndex
 				Case 1
-					' DeltaVector(i) belongs to the parameter named by RawSeries(i), the same
+					' DeltaVector(i) belongs to the parameter named by CoefficientCodes(i), the same
 					' ordering used to build DesignMatrix.
 					ArCoefficients2(ColumnIndex2) = ArCoefficients2(ColumnIndex2) - DeltaVector(ColumnIndex)
 				Case 2
-					ErrorsA(ColumnIndex2) = ErrorsA(ColumnIndex2) - DeltaVector(ColumnIndex)
+					SeasonalArCoefficients(ColumnIndex2) = SeasonalArCoefficients(ColumnIndex2) - DeltaVector(ColumnIndex)
 				Case 3
-					CoefficientsB(ColumnIndex2) = CoefficientsB(ColumnIndex2) - DeltaVector(ColumnIndex)
+					MaCoefficients2(ColumnIndex2) = MaCoefficients2(ColumnIndex2) - DeltaVector(ColumnIndex)
 				Case Else
-					ErrorsB(ColumnIndex2) = ErrorsB(ColumnIndex2) - DeltaVector(ColumnIndex)
+					SeasonalMaCoefficients(ColumnIndex2) = SeasonalMaCoefficients(ColumnIndex2) - DeltaVector(ColumnIndex)
 			End Select
 		Next ColumnIndex
 	End Sub
@@ -97,13 +97,13 @@ Partial Public NotInheritable Class ARIMA11
 	Private Sub WriteReport()
 		'** Output covariance matrix of estimates
 		ReportSettings.LayoutSettings.ReportStyle = ReportPageCount + 4
-		ForecastStart = 0
+		HeaderWritten = 0
 		Document.FirstSectionTitle = 1
-		For ColumnIndex2 = 0 To ColumnIndex3
-			' ForecastStart is 0 whenever a page starts, so the title and column headers are
+		For ColumnIndex2 = 0 To SolveCount
+			' HeaderWritten is 0 whenever a page starts, so the title and column headers are
 			' written again on every page.
-			If ForecastStart = 0 Then
-				ForecastStart = 1
+			If HeaderWritten = 0 Then
+				HeaderWritten = 1
 				Document.TitleRuler = RulerList(1)
 				ReportPrinter.PrintReport(Document)
 				ReportPrinter.ApplyTabsToSelection(RulerList(1), Document)
@@ -113,7 +113,7 @@ Partial Public NotInheritable Class ARIMA11
 				' At most four parameter headers fit. With fewer parameters, the remaining slots
 				' stay Nothing.
 				For ColumnIndex = 1 To 4
-					If ColumnIndex <= ForecastLength Then
+					If ColumnIndex <= CoefficientCount Then
 						ExtraValues(ColumnIndex) = HeaderLabels(ColumnIndex)
 					End If
 				Next ColumnIndex
@@ -129,11 +129,11 @@ Partial Public NotInheritable Class ARIMA11
 				ExtraValues(ColIndex) = DataTable(ColIndex + 1, ColumnIndex2 + 1)
 			Next ColIndex
 			ReportPrinter.WriteCell(ColumnIndex2, 0, DataTable(1, ColumnIndex2 + 1), CellWidth, DataTable(0, ColumnIndex2 + 1), CellWidth, ExtraValues(1), CellWidth, ExtraValues(2), CellWidth, ExtraValues(3), CellWidth, ExtraValues(4), CellWidth, Document)
-			' Reaching MaxCount forces a new page and clears ForecastStart so the next row
+			' Reaching MaxCount forces a new page and clears HeaderWritten so the next row
 			' reprints the headers.
-			If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then ReportSettings.LayoutSettings.NewPage = -1 : ForecastStart = 0
+			If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then ReportSettings.LayoutSettings.NewPage = -1 : HeaderWritten = 0
 		Next ColumnIndex2
-		If Len(DisplayName) > 0 Then ReportPrinter.WriteCell(DisplayName, 0, Document)
+		If Len(StopMessage) > 0 Then ReportPrinter.WriteCell(StopMessage, 0, Document)
 		If InterpolationFlag = 1 Then ReportPrinter.WriteCell(StringTable2.GetText(809017), 0, Document)
 		ReportPrinter.Commit(Document)
 	End Sub

@@ -17,50 +17,50 @@ Namespace BRAVATRO
             ReportPrinter.ApplyTabsToSelection(RulerList(9), Document)
 
             ' Sum of squared residuals and pseudo R-squared
-            MaximumValue = ForecastValue * (ObservationCount - ArOrder2 - ConvergedFlag - IterationCount2 - ArrayStart)
-            ' MaximumValue is ForecastValue times the observations left after subtracting the five
+            ErrorSumOfSquares = ResidualVariance * (ObservationCount - ArOrder2 - MaOrder2 - SeasonalArOrder2 - SeasonalMaOrder2)
+            ' ErrorSumOfSquares is ResidualVariance times the observations left after subtracting the five
             ' order counts. For example, 2.5 with 100 observations and orders summing to 4 gives
             ' 2.5 × 96 = 240.
-            MinimumValue = 0
-            ' MinimumValue stays 0 when BaseValue is zero or negative, which avoids dividing by
+            PseudoRSquared = 0
+            ' PseudoRSquared stays 0 when TotalSumOfSquares is zero or negative, which avoids dividing by
             ' zero. Otherwise it is a percentage: 240 against 960 gives 100 × (1 − 0.25) = 75.
-            If BaseValue > 0 Then
-                MinimumValue = 100 * (1 - MaximumValue / BaseValue)
+            If TotalSumOfSquares > 0 Then
+                PseudoRSquared = 100 * (1 - ErrorSumOfSquares / TotalSumOfSquares)
             End If
 
             ' Model order text
-            FilePathText = StringTable2.GetText(37187) & ArOrder2 & StringTable2.GetText(37146) & Differences & StringTable2.GetText(37146) & ConvergedFlag & StringTable2.GetText(36886)
+            FilePathText = StringTable2.GetText(37187) & ArOrder2 & StringTable2.GetText(37146) & Differences & StringTable2.GetText(37146) & MaOrder2 & StringTable2.GetText(36886)
             FormatHelpers.StripText(FilePathText, StringTable2.GetText(50052))
-            ' A ModelType of 0 uses fixed text. Any other value builds the second order triple and
-            ' appends ModelType itself.
-            If ModelType = 0 Then
-                OutputFormat = StringTable2.GetText(808293)
+            ' A SeasonLength of 0 uses fixed text. Any other value builds the second order triple and
+            ' appends SeasonLength itself.
+            If SeasonLength = 0 Then
+                SeasonalOrderText = StringTable2.GetText(808293)
             Else
-                OutputFormat = StringTable2.GetText(37187) & IterationCount2 & StringTable2.GetText(37146) & ArrayEnd & StringTable2.GetText(37146) & ArrayStart & StringTable2.GetText(808342) & ModelType
+                SeasonalOrderText = StringTable2.GetText(37187) & SeasonalArOrder2 & StringTable2.GetText(37146) & SeasonalDiffOrder & StringTable2.GetText(37146) & SeasonalMaOrder2 & StringTable2.GetText(808342) & SeasonLength
             End If
             ReportPrinter.WriteCell(LabelTexts(48), 0, ModelLabel, 0, Document)
-            ReportPrinter.WriteCell(LabelTexts(44), 0, LabelTexts(45) & FilePathText & StringTable2.GetText(529827) & LabelTexts(46) & OutputFormat, 0, Document)
+            ReportPrinter.WriteCell(LabelTexts(44), 0, LabelTexts(45) & FilePathText & StringTable2.GetText(529827) & LabelTexts(46) & SeasonalOrderText, 0, Document)
 
-            ' CountBuffer = 1 takes precedence, so DifferenceCounter is only checked when
-            ' CountBuffer is not 1.
-            If CountBuffer = 1 Then
+            ' RemoveTrendFlag = 1 takes precedence, so RemoveMeanFlag is only checked when
+            ' RemoveTrendFlag is not 1.
+            If RemoveTrendFlag = 1 Then
                 FilePathText = StringTable2.GetText(37187) & CSng(Intercept) & StringTable2.GetText(524510) & CSng(Drift) & LabelTexts(43)
                 FormatHelpers.StripText(FilePathText, StringTable2.GetText(50052))
                 ReportPrinter.WriteCell(LabelTexts(42), 0, FilePathText, 0, Document)
-            ElseIf DifferenceCounter = 1 Then
-                ReportPrinter.WriteCell(LabelTexts(6), 0, Estimate, CellWidth, Document)
+            ElseIf RemoveMeanFlag = 1 Then
+                ReportPrinter.WriteCell(LabelTexts(6), 0, SeriesMean, CellWidth, Document)
             End If
             ReportPrinter.Commit(Document)
 
             ReportPrinter.WriteCell(StringTable2.GetText(735349), 0, ForecastEnd, CellWidth, Document)
-            ReportPrinter.WriteCell(StringTable2.GetText(723139), 0, ColumnIndex3, CellWidth, Document)
-            ReportPrinter.WriteCell(StringTable2.GetText(734830), 0, FormatHelpers.FormatNumber(MinimumValue, StringTable2.GetText(802553)), CellWidth, Document)
-            ReportPrinter.WriteCell(StringTable2.GetText(735374), 0, MaximumValue, CellWidth, Document)
-            ReportPrinter.WriteCell(StringTable2.GetText(735421), 0, ForecastValue, CellWidth, Document)
-            ' A negative ForecastValue gives NaN here, because Math.Sqrt is undefined below zero.
-            ReportPrinter.WriteCell(StringTable2.GetText(735456), 0, Math.Sqrt(ForecastValue), CellWidth, Document)
-            ' The extra row is written only once ColumnIndex3 has reached GridSize.
-            If ColumnIndex3 >= GridSize Then
+            ReportPrinter.WriteCell(StringTable2.GetText(723139), 0, SolveCount, CellWidth, Document)
+            ReportPrinter.WriteCell(StringTable2.GetText(734830), 0, FormatHelpers.FormatNumber(PseudoRSquared, StringTable2.GetText(802553)), CellWidth, Document)
+            ReportPrinter.WriteCell(StringTable2.GetText(735374), 0, ErrorSumOfSquares, CellWidth, Document)
+            ReportPrinter.WriteCell(StringTable2.GetText(735421), 0, ResidualVariance, CellWidth, Document)
+            ' A negative ResidualVariance gives NaN here, because Math.Sqrt is undefined below zero.
+            ReportPrinter.WriteCell(StringTable2.GetText(735456), 0, Math.Sqrt(ResidualVariance), CellWidth, Document)
+            ' The extra row is written only once SolveCount has reached MaxSolves.
+            If SolveCount >= MaxSolves Then
                 ReportPrinter.WriteCell(StringTable2.GetText(735035), 0, Document)
             End If
             ReportPrinter.Commit(Document)
@@ -68,9 +68,9 @@ Namespace BRAVATRO
 
         Private Sub WriteMatrixTable()
             ReportPrinter.AddSection(156, 49, SectionCount, SectionList)
-            ' The report style grows with ForecastLength, which is also the row and column count
+            ' The report style grows with CoefficientCount, which is also the row and column count
             ' of the square matrix below.
-            ReportSettings.LayoutSettings.ReportStyle = 4 + ForecastLength
+            ReportSettings.LayoutSettings.ReportStyle = 4 + CoefficientCount
             MatrixPrinter.InitPrinter(MatrixPrint)
             MatrixPrint.Page = Document.PageTitle
             MatrixPrint.SectionTitle = StringTable2.GetText(725270)
@@ -83,8 +83,8 @@ Namespace BRAVATRO
             MatrixPrint.BoldHeaders = -1
             MatrixPrint.UnderlineHeaders = -1
             MatrixPrint.MatFormat = 1
-            MatrixPrint.NumRows = ForecastLength
-            MatrixPrint.NumColumns = ForecastLength
+            MatrixPrint.NumRows = CoefficientCount
+            MatrixPrint.NumColumns = CoefficientCount
             MatrixPrint.MaxRows = ReportSettings.LayoutSettings.MaxCount
             MatrixPrint.MaxColumns = 6
             MatrixPrint.LabelRuler = RulerList(10)
@@ -94,12 +94,12 @@ Namespace BRAVATRO
         End Sub
 
         Private Sub WriteReportSummary()
-            ' EndIndex and FirstLoopLimit are shared fields and are overwritten on every call. For
-            ' example, ConvergedFlag 1, ArrayStart 1, ArOrder2 2 and IterationCount2 0 give a
+            ' MaTermCount and ArTermCount are shared fields and are overwritten on every call. For
+            ' example, MaOrder2 1, SeasonalMaOrder2 1, ArOrder2 2 and SeasonalArOrder2 0 give a
             ' report style of 3 + 2 + 2 = 7.
-            EndIndex = ConvergedFlag + ArrayStart
-            FirstLoopLimit = ArOrder2 + IterationCount2
-            ReportSettings.LayoutSettings.ReportStyle = 3 + EndIndex + FirstLoopLimit
+            MaTermCount = MaOrder2 + SeasonalMaOrder2
+            ArTermCount = ArOrder2 + SeasonalArOrder2
+            ReportSettings.LayoutSettings.ReportStyle = 3 + MaTermCount + ArTermCount
             Document.TitleRuler = RulerList(6)
             ReportPrinter.PrintReport(Document)
             ReportPrinter.ApplyTabsToSelection(RulerList(1), Document)

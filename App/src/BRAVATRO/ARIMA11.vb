@@ -10,85 +10,85 @@ Partial Public NotInheritable Class ARIMA11
     Dim StandardError As Double
     Dim ParameterCount As Integer
     Dim TitleText As String
-    Dim LinePlotCount As Integer
-    Dim DifferenceOrder As Integer
+    Dim AcfPlotCount As Integer
+    Dim SeriesPlotCount As Integer
     Dim ReportLabel As String
-    Dim LowerBound As Double
+    Dim PlotX As Double
     Dim PlotY As Double
     Dim IterationCount As Integer
-    Dim AutoCorrTerm As Double
-    Dim PartialCorrTerm As Double
-    Dim LabelSecond As String
-    Dim LogLikelihood As Double
-    Dim AicValue As Double
-    Dim ArOrder As Integer
-    Dim MaOrder As Integer
-    Dim ArCoefficientSum As Double
-    Dim SigmaSquared As Double
-    Dim LabelFirst As String
-    Dim ScaleFactor As Double
-    Dim CoefficientFirst As Double
-    Dim SampleSize As Integer
-    Dim ForecastHorizon As Integer
-    Dim FirstLoopLimit As Integer
-    Dim EndIndex As Integer
-    Dim OutputFormat As String
+    Dim MaProbability As Double
+    Dim MaZValue As Double
+    Dim MaTermLabel As String
+    Dim MaStandardError As Double
+    Dim MaCoefficient As Double
+    Dim MaLagStep As Integer
+    Dim MaTermIndex As Integer
+    Dim ArProbability As Double
+    Dim ArZValue As Double
+    Dim ArTermLabel As String
+    Dim ArStandardError As Double
+    Dim ArCoefficient As Double
+    Dim ArLagStep As Integer
+    Dim ArTermIndex As Integer
+    Dim ArTermCount As Integer
+    Dim MaTermCount As Integer
+    Dim SeasonalOrderText As String
     Dim FilePathText As String
-    Dim MinimumValue As Double
-    Dim MaximumValue As Double
+    Dim PseudoRSquared As Double
+    Dim ErrorSumOfSquares As Double
     Dim ReportPageCount As Integer
-    Dim PredictionValue As Double
+    Dim SavedCoefficient As Double
     Dim BlockIndex As Integer
     Dim ErrorCount As Integer
     Dim MeanValue As Double
-    Dim VarianceValue As Double
-    Dim DisplayName As String
+    Dim Determinant As Double
+    Dim StopMessage As String
     Dim ColumnTitle As String
     Dim ResidualSum As Double
     Dim ColumnCount As Integer
-    Dim CenterValue As Double
-    Dim ColumnIndex3 As Integer
-    Dim SeasonalPeriod As Integer
-    Dim TrendOrder As Integer
-    Dim Iteration As Integer
-    Dim BaseValue As Double
-    Dim HessianValue As Double
-    Dim StepSize As Double
-    Dim CostValue As Double
-    Dim CurrentLikelihood As Double
-    Dim PreviousLikelihood As Double
-    Dim ConvergenceTolerance As Double
+    Dim PerturbationStep As Double
+    Dim SolveCount As Integer
+    Dim CoefficientPosition As Integer
+    Dim DifferencePass As Integer
+    Dim DifferenceLag As Integer
+    Dim TotalSumOfSquares As Double
+    Dim TimeSumOfSquares As Double
+    Dim CrossProductSum As Double
+    Dim TimeValue As Double
+    Dim SeriesValue As Double
+    Dim SeriesSum As Double
+    Dim MeanTime As Double
     Dim MissingCount As Integer
-    Dim DeltaValue As Double
-    Dim BackcastValue As Double
-    Dim ForecastValue As Double
-    Dim Estimate As Double
+    Dim LimitZ As Double
+    Dim LimitProbability As Double
+    Dim ResidualVariance As Double
+    Dim SeriesMean As Double
     Dim Drift As Double
     Dim Intercept As Double
     Dim LagCount As Integer
     Dim LastPlotIndex As Integer
-    Dim ConvergenceCode As Double
-    Dim OutlierCount As Integer
-    Dim DiffCount As Integer
-    Dim DifferenceMode As Integer
-    Dim NumberOfParameters As Integer
-    Dim FlagIndex As Integer
-    Dim SeasonalDifferenceOrder As Integer
-    Dim RegressorCount As Integer
-    Dim DataCount As Integer
-    Dim ParameterStep As Double
-    Dim ParameterLimit As Double
-    Dim ForecastLength As Integer
-    Dim ForecastStart As Integer
-    Dim ArIndex As Integer
-    Dim MaIndex As Integer
-    Dim SeasonalIndex As Integer
-    Dim ScoreValue As Double
-    Dim DampingTerm As Double
-    Dim VarianceBoundTerm As Double
-    Dim SumSquares As Double
-    Dim MeanAccumulator As Double
-    Dim VarianceAccumulator As Double
+    Dim ResidualSumOfSquares As Double
+    Dim TimeIndex As Integer
+    Dim SeriesOffset As Integer
+    Dim WorkLength As Integer
+    Dim EdgePadding As Integer
+    Dim SeriesLength As Integer
+    Dim PsiLeadCount As Integer
+    Dim ExpandedMaOrder As Integer
+    Dim ExpandedArOrder As Integer
+    Dim QProbability As Double
+    Dim QDegreesOfFreedom As Double
+    Dim CoefficientCount As Integer
+    Dim HeaderWritten As Integer
+    Dim CellOffset As Integer
+    Dim AcfLag As Integer
+    Dim AcfRowCount As Integer
+    Dim AcfCriticalValue As Double
+    Dim QTerm As Double
+    Dim QScale As Double
+    Dim LagCovarianceSum As Double
+    Dim ResidualMean As Double
+    Dim LagZeroCovariance As Double
     Dim MaxLag As Integer
     Dim SampleCount As Double
     Dim ForecastEnd As Integer
@@ -130,21 +130,21 @@ Partial Public NotInheritable Class ARIMA11
     Dim PredictionCount As Integer
     Dim ResultCount As Integer
     Dim ResultIndex As Integer
-    Dim WeightSum As Double
-    Dim BaseValueA As Double
-    Dim ResidualScale As Double
-    Dim GridSize As Integer
-    Dim PaddingLength As Integer
+    Dim Alpha As Double
+    Dim DampingFactor As Double
+    Dim RelativeTolerance As Double
+    Dim MaxSolves As Integer
+    Dim ForecastCount As Integer
     Dim BaseLength As Integer
     Dim BlockLength As Integer
-    Dim ModelType As Integer
+    Dim SeasonLength As Integer
     Dim SeasonalPeriodLength As Integer
-    Dim CountBuffer As Integer
-    Dim DifferenceCounter As Integer
-    Dim ArrayStart As Integer
-    Dim ArrayEnd As Integer
-    Dim IterationCount2 As Integer
-    Dim ConvergedFlag As Integer
+    Dim RemoveTrendFlag As Integer
+    Dim RemoveMeanFlag As Integer
+    Dim SeasonalMaOrder2 As Integer
+    Dim SeasonalDiffOrder As Integer
+    Dim SeasonalArOrder2 As Integer
+    Dim MaOrder2 As Integer
     Dim Differences As Integer
     Dim ArOrder2 As Integer
     Dim LogScaleFlag As Integer
@@ -162,43 +162,43 @@ Partial Public NotInheritable Class ARIMA11
     Dim LogValues() As Double
     Dim SeasonPositions() As Double
 
-    Dim ResidualSeries() As Double
-    Dim InputSeries() As Double
-    Dim ForecastSeries() As Double
-    Dim CoefficientVector() As Double
-    Dim AutocorrelationVector() As Double
-    Dim PartialAutocorrelation() As Double
-    Dim MeanVector() As Double
-    Dim RawSeries() As Double
+    Dim Predictions() As Double
+    Dim FitResiduals() As Double
+    Dim PassResiduals() As Double
+    Dim WorkingSeries() As Double
+    Dim PerturbedResiduals() As Double
+    Dim CoefficientStandardErrors() As Double
+    Dim BackwardResiduals() As Double
+    Dim CoefficientCodes() As Double
     Dim DiffSeries() As Double
     Dim CopiedSeries() As Double
     Dim ArCoefficients() As Double
     Dim MaCoefficients() As Double
     Dim HeaderLabels() As String
     Dim ArCoefficients2() As Double
-    Dim CoefficientsB() As Double
-    Dim ErrorsA() As Double
-    Dim ErrorsB() As Double
+    Dim MaCoefficients2() As Double
+    Dim SeasonalArCoefficients() As Double
+    Dim SeasonalMaCoefficients() As Double
     Dim CovarianceMatrix(,) As Double
     Dim ScaleVector() As Double
     Dim DataTable(,) As Double
-    Dim LagWeights() As Double
-    Dim CorrectionVector() As Double
+    Dim ResidualAutocorrelations() As Double
+    Dim QStatistics() As Double
     Dim HessianMatrix(,) As Double
     Dim ResultVector() As Double
     Dim ParameterVector() As Double
     Dim StartValues() As Double
+    Dim ExpandedMa() As Double
     Dim UpperLimits() As Double
     Dim LowerLimits() As Double
-    Dim PlotSizes() As Double
     Dim ErrorVector() As Double
     Dim WorkVector() As Double
     Dim SpareVector() As Double
     Dim DesignMatrix(,) As Double
     Dim DeltaVector() As Double
     Dim IndexMap() As Integer
-    Dim NameList() As String
-    Dim LabelList() As String
+    Dim SeriesPlotFiles() As String
+    Dim AcfPlotFiles() As String
     Dim CategoryCodes() As Integer
 
 #End Region
@@ -209,10 +209,10 @@ Partial Public NotInheritable Class ARIMA11
     Dim OwnerPanel As PanelFrm
 
 
-    Dim BackupVector() As Double
-    Dim ReserveVector() As Double
-    Dim LoopCounterA As Integer
-    Dim LoopCounterB As Integer
+    Dim ExpandedAr() As Double
+    Dim PsiWeights() As Double
+    Dim PlotSettingsIndex As Integer
+    Dim PlotEditIndex As Integer
 
 #End Region
     Private Sub InitializeSeries()
@@ -284,15 +284,15 @@ Partial Public NotInheritable Class ARIMA11
                 LogValues(ColumnIndex2) = Charting.MathHelper.SafeLog(LogValues(ColumnIndex2))
             Next
         End If
-        If ModelType > 0 Then
+        If SeasonLength > 0 Then
             PeriodPosition = BlockLength - 1
             SeasonIndexCounter = BaseLength
         Else
             SeasonIndexCounter = BaseLength - 1
         End If
-        ' Positions also cover the PaddingLength rows past the last observation.
-        ReDim SeasonPositions(DataLength + PaddingLength)
-        For ColumnIndex2 = 1 To DataLength + PaddingLength
+        ' Positions also cover the ForecastCount rows past the last observation.
+        ReDim SeasonPositions(DataLength + ForecastCount)
+        For ColumnIndex2 = 1 To DataLength + ForecastCount
             If SeasonalPeriodLength > 0 Then
                 PeriodPosition = PeriodPosition + 1
                 If PeriodPosition > SeasonalPeriodLength Then
@@ -300,7 +300,7 @@ Partial Public NotInheritable Class ARIMA11
                     SeasonIndexCounter = SeasonIndexCounter + 1
                 End If
                 ' Each row advances one place within the period, and a new index starts after
-                ' SeasonalPeriodLength places. For ModelType > 0 with BaseLength 10, BlockLength 3
+                ' SeasonalPeriodLength places. For SeasonLength > 0 with BaseLength 10, BlockLength 3
                 ' and period 4, the rows read 10.5, 10.75, 11.0, 11.25.
                 SeasonPositions(ColumnIndex2) = SeasonIndexCounter + CDbl(PeriodPosition - 1) / SeasonalPeriodLength
             Else
@@ -338,40 +338,40 @@ Partial Public NotInheritable Class ARIMA11
         Else
             MaxLag = 48
         End If
-        ReDim LagWeights(MaxLag)
-        ReDim CorrectionVector(MaxLag)
-        VarianceAccumulator = 0
+        ReDim ResidualAutocorrelations(MaxLag)
+        ReDim QStatistics(MaxLag)
+        LagZeroCovariance = 0
         For ColumnIndex2 = 1 To DataLength
-            ' MeanAccumulator is used as it stands, because this routine never sets it.
-            VarianceAccumulator = VarianceAccumulator + Math.Pow(InputSeries(ColumnIndex2) - MeanAccumulator, 2)
+            ' ResidualMean is used as it stands, because this routine never sets it.
+            LagZeroCovariance = LagZeroCovariance + Math.Pow(FitResiduals(ColumnIndex2) - ResidualMean, 2)
         Next
-        ' The lag-zero and lag-k sums are both divided by n, so LagWeights(k) is the ratio
+        ' The lag-zero and lag-k sums are both divided by n, so ResidualAutocorrelations(k) is the ratio
         ' c(k)/c(0).
-        VarianceAccumulator = VarianceAccumulator / SampleCount
+        LagZeroCovariance = LagZeroCovariance / SampleCount
         ' For a near-constant series both arrays stay at the zeros left by ReDim, which also
         ' avoids dividing by a tiny variance.
-        If VarianceAccumulator > Charting.ReportSettings.Tolerance Then
+        If LagZeroCovariance > Charting.ReportSettings.Tolerance Then
             For ColIndex = 1 To MaxLag
-                SumSquares = 0
+                LagCovarianceSum = 0
                 If ColIndex Mod 5 = 0 Then
                     Call Charting.AppHelpers.Tick()
                 End If
                 For ColumnIndex2 = 1 To DataLength - ColIndex
-                    SumSquares = SumSquares + (InputSeries(ColumnIndex2) - MeanAccumulator) * (InputSeries(ColumnIndex2 + ColIndex) - MeanAccumulator)
+                    LagCovarianceSum = LagCovarianceSum + (FitResiduals(ColumnIndex2) - ResidualMean) * (FitResiduals(ColumnIndex2 + ColIndex) - ResidualMean)
                 Next
-                LagWeights(ColIndex) = SumSquares / SampleCount / VarianceAccumulator
+                ResidualAutocorrelations(ColIndex) = LagCovarianceSum / SampleCount / LagZeroCovariance
             Next
-            VarianceBoundTerm = SampleCount * (SampleCount + 2)
+            QScale = SampleCount * (SampleCount + 2)
             For ColIndex = 1 To MaxLag
                 If ColIndex Mod 5 = 0 Then
                     Call Charting.AppHelpers.Tick()
                 End If
                 ' Each term is n(n+2)·r(k)²/(n−k) and is added to every lag from k up to MaxLag.
-                ' CorrectionVector(m) therefore holds the running sum over lags 1..m. For n = 10
+                ' QStatistics(m) therefore holds the running sum over lags 1..m. For n = 10
                 ' and r(1) = 0.5, the term is 0.25·120/9 ≈ 3.33.
-                DampingTerm = LagWeights(ColIndex) * VarianceBoundTerm * LagWeights(ColIndex) / (SampleCount - ColIndex)
+                QTerm = ResidualAutocorrelations(ColIndex) * QScale * ResidualAutocorrelations(ColIndex) / (SampleCount - ColIndex)
                 For ColumnIndex2 = ColIndex To MaxLag
-                    CorrectionVector(ColumnIndex2) = CorrectionVector(ColumnIndex2) + DampingTerm
+                    QStatistics(ColumnIndex2) = QStatistics(ColumnIndex2) + QTerm
                 Next
             Next
         End If

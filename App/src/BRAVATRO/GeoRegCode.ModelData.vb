@@ -8,14 +8,14 @@ Partial Public NotInheritable Class GeoRegCode
         'Put data into _dataPoints() for vectors of independent and dependent variables
         'Xt1,Xt2,...,Xtn,Y Missing values are not allowed.
         VarTotals = New Double(GRSummary.NumNXVars + 3) {}
-        VarSums = New Double(GRSummary.NumNXVars + 3) {}
-        VarMeans = New Double(GRSummary.NumNXVars + 3) {}
+        VarMinimums = New Double(GRSummary.NumNXVars + 3) {}
+        VarMaximums = New Double(GRSummary.NumNXVars + 3) {}
         For I = 1 To GRSummary.NumNXVars + 3
-            ' VarSums holds each column's running minimum and VarMeans its running maximum, so
+            ' VarMinimums holds each column's running minimum and VarMaximums its running maximum, so
             ' they start at the opposite extremes. Slots 1..NumNXVars are numeric predictors,
             ' NumNXVars+1 the response, +2 the weight and +3 the time.
-            VarSums(I) = 1.7E+308
-            VarMeans(I) = -1.7E+308
+            VarMinimums(I) = 1.7E+308
+            VarMaximums(I) = -1.7E+308
         Next
         GRSummary.SumWeights = 0
         _rawValues = New Object(_iterationLimit) {}
@@ -97,18 +97,18 @@ Partial Public NotInheritable Class GeoRegCode
                         'Time variable
                         .TVar = 0
                         If GRSummary.TPos > 0 Then
-                            .PassIndex = _rawValues(GRSummary.TVarNo)
+                            .T = _rawValues(GRSummary.TVarNo)
                             ' A non-positive time is flagged and replaced by 1, so its log offset
                             ' is 0.
-                            If .PassIndex <= 0 Then
+                            If .T <= 0 Then
                                 .TVar = 1
-                                .PassIndex = 1
+                                .T = 1
                             End If
                         Else
-                            .PassIndex = 1
+                            .T = 1
                         End If
                         If .TVar = 0 Then
-                            .LnT = Math.Log(.PassIndex)
+                            .LnT = Math.Log(.T)
                         Else
                             .LnT = 0
                         End If
@@ -134,16 +134,16 @@ Partial Public NotInheritable Class GeoRegCode
                             If .D > 0 Then
                                 GRSummary.SumYLnY = GRSummary.SumYLnY + .D * Math.Log(.D) * .F
                             End If
-                            GRSummary.SumT = GRSummary.SumT + .PassIndex * .F
-                            GRSummary.SumYLnT = GRSummary.SumYLnT + .D * Math.Log(.PassIndex) * .F
+                            GRSummary.SumT = GRSummary.SumT + .T * .F
+                            GRSummary.SumYLnT = GRSummary.SumYLnT + .D * Math.Log(.T) * .F
                             GRSummary.SumY = GRSummary.SumY + .D * .F
                             For K = 1 To GRSummary.NumNXVars
                                 X = _rawValues(_valueTypes(K).VarNo)
-                                If X < VarSums(K) Then
-                                    VarSums(K) = X
+                                If X < VarMinimums(K) Then
+                                    VarMinimums(K) = X
                                 End If
-                                If X > VarMeans(K) Then
-                                    VarMeans(K) = X
+                                If X > VarMaximums(K) Then
+                                    VarMaximums(K) = X
                                 End If
                                 VarTotals(K) += X * .F
                             Next
@@ -151,30 +151,30 @@ Partial Public NotInheritable Class GeoRegCode
                             ' weight or time variables exist.
                             K = GRSummary.NumNXVars + 1
                             VarTotals(K) += .D * .F
-                            If .D < VarSums(K) Then
-                                VarSums(K) = .D
+                            If .D < VarMinimums(K) Then
+                                VarMinimums(K) = .D
                             End If
-                            If .D > VarMeans(K) Then
-                                VarMeans(K) = .D
+                            If .D > VarMaximums(K) Then
+                                VarMaximums(K) = .D
                             End If
                             If GRSummary.NumFreqs > 0 Then
                                 K = GRSummary.NumNXVars + 2
                                 VarTotals(K) += .F
-                                If .F < VarSums(K) Then
-                                    VarSums(K) = .F
+                                If .F < VarMinimums(K) Then
+                                    VarMinimums(K) = .F
                                 End If
-                                If .F > VarMeans(K) Then
-                                    VarMeans(K) = .F
+                                If .F > VarMaximums(K) Then
+                                    VarMaximums(K) = .F
                                 End If
                             End If
                             If GRSummary.NumTVars > 0 Then
                                 K = GRSummary.NumNXVars + 3
-                                VarTotals(K) += .PassIndex * .F
-                                If .PassIndex < VarSums(K) Then
-                                    VarSums(K) = .PassIndex
+                                VarTotals(K) += .T * .F
+                                If .T < VarMinimums(K) Then
+                                    VarMinimums(K) = .T
                                 End If
-                                If .PassIndex > VarMeans(K) Then
-                                    VarMeans(K) = .PassIndex
+                                If .T > VarMaximums(K) Then
+                                    VarMaximums(K) = .T
                                 End If
                             End If
                         End If

@@ -36,13 +36,13 @@ Partial Public NotInheritable Class Prop2Inference2014
     Private _height As Integer
     Private _scale As Double
     Private _layout As Charting.PlotData.AnalysisRow
-    Private _names As String()
+    Private _plotFiles As String()
     Private _suffix As String
-    Private _pageCounter As Integer
+    Private _plotCount As Integer
     Private _isEnabled As Boolean
     Private _depth As Integer
-    Private _maxLength As Integer
-    Private _minLength As Integer
+    Private _plotSettingsCell As Integer
+    Private _plotEditCell As Integer
     Private _pageFlags As Integer()
     Private _reportKind As Integer
 

@@ -43,17 +43,17 @@ Partial Public NotInheritable Class Props2corr2014
 
    Private Sub WriteOutput()
 
-      ' Nothing is written when MinWidth is zero. Depth restarts at 0 and is shared by the chart
+      ' Nothing is written when MinWidth is zero. PlotCount restarts at 0 and is shared by the chart
       ' calls and WriteSections.
       If MinWidth <> 0 Then
-         Depth = 0
+         PlotCount = 0
          For Kolumn = 0 To 1
             If Widths(Kolumn) <> 0 Then FillCorrelationTable(Kolumn)
          Next Kolumn
 
          _report.PictureSizeFlag = 0
          _report.FirstSectionTitle = 1
-         ReportPrinter.WriteSections(Depth, StringTable2.GetText(710027), _crossTab.SectionAddLong, 10, 11, 4, Names, ColumnCount, Labels, _rulers, SectionLists, _report)
+         ReportPrinter.WriteSections(PlotCount, StringTable2.GetText(710027), _crossTab.SectionAddLong, 10, 11, 4, PlotFiles, ColumnCount, Labels, _rulers, SectionLists, _report)
       End If
    End Sub
 
@@ -83,18 +83,18 @@ Partial Public NotInheritable Class Props2corr2014
             Pr1 = StringTable2.GetText(1088589)    'Correlation Properties
             Title30 = StringTable2.GetText(527147)  '95% Confidence Interval Based Upon The
 
-            ' MaxWidth and StartIndex are CellGrid indices read when the chart dialog is
+            ' PlotSettingsCell and PlotEditCell are CellGrid indices read when the chart dialog is
             ' configured, here 273 and 274.
-            MaxWidth = 273
-            StartIndex = MaxWidth + 1
+            PlotSettingsCell = 273
+            PlotEditCell = PlotSettingsCell + 1
          Case 1
             FillSummedPercentages(OutReal66, Title29, OutReal67, Pr2, False)
             Pr1 = StringTable2.GetText(1088642)    'Evaluation of Test Statistic
             Title30 = StringTable2.GetText(355198)  '95% Confidence Interval for
 
             ' Here 277 and 278.
-            MaxWidth = 277
-            StartIndex = MaxWidth + 1
+            PlotSettingsCell = 277
+            PlotEditCell = PlotSettingsCell + 1
       End Select
 
       Yy2 = StringTable2.GetText(527551)               'In A Sample Of Size
@@ -117,7 +117,7 @@ Partial Public NotInheritable Class Props2corr2014
       If CellGrid(276).Itm(0) = 1 Then Param2 = _report.PageTitle.Line2b
       BarChartRenderer.InitTwoFactorData(2, 2, ReM6, Pp, Title7b, Yy2, Title30, Pr3, Pr1, Param2, BoxIn)
 
-      BarChartRenderer.ConfigurePlotAndShowDialog(50, 0, 4, BoxIn, Depth, Names, CellGrid(MaxWidth).Itm(0), CInt(CellGrid(StartIndex).Itm(0)), Panel, IsEnabled)
+      BarChartRenderer.ConfigurePlotAndShowDialog(50, 0, 4, BoxIn, PlotCount, PlotFiles, CellGrid(PlotSettingsCell).Itm(0), CInt(CellGrid(PlotEditCell).Itm(0)), Panel, IsEnabled)
 
    End Sub
 

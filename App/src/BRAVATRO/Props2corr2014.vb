@@ -25,15 +25,15 @@ Partial Public NotInheritable Class Props2corr2014
 	Private Offset As Integer
 	Private Scale As Double
 	Private Layout As Charting.PlotData.AnalysisRow
-	Private Names() As String
+	Private PlotFiles() As String
 	Private Units As String
-	Private Depth As Integer
+	Private PlotCount As Integer
 	Private IsEnabled As Boolean
 	Private MinWidth As Integer
-	Private MaxWidth As Integer
-	Private StartIndex As Integer
+	Private PlotSettingsCell As Integer
+	Private PlotEditCell As Integer
 	Private Widths() As Integer
-	Private Limit As Integer
+	Private ProcId As Integer
 
 	' The rulers of the output sections: ruler 1 for the section titles, ruler 2 for the title
 	' lines (the tables set their own rulers from preset widths).
@@ -130,7 +130,7 @@ Partial Public NotInheritable Class Props2corr2014
 	Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
 		CellGrid = Records
 		Panel = Frm
-		Limit = ProcIdNum
+		ProcId = ProcIdNum
 		' The four counts of the paired table, as the panel's labels read them (cells 1 to 4).
 		Totals.InputValues.Cell11 = Charting.MathHelper.ReadDouble(Records(1).Values(0)) : Totals.InputValues.Value1 = Totals.InputValues.Cell11
 		Totals.InputValues.Cell12 = Charting.MathHelper.ReadDouble(Records(2).Values(0)) : Totals.InputValues.Value2 = Totals.InputValues.Cell12
