@@ -482,7 +482,7 @@ Partial Module LabelLayout
                             .D(0) = ReplaceSeparator(Term(9))
                             If .Type = 13 Then
                                 .D(1) = Term(11)
-                                .D(2) = CType(ReplaceSeparator(Term(12)), String)
+                                .D(2) = ReplaceSeparator(Term(12))
                                 .D(3) = Term(13)
                                 .D(4) = Term(14)
                                 .D(5) = Term(15)
@@ -581,7 +581,7 @@ Partial Module LabelLayout
                             .Tag = Term(8)
                             .TabIndex = Term(1)
                             .D(0) = ReplaceSeparator(Term(9))
-                            .D(1) = CType(ReplaceSeparator(Term(11)), String)
+                            .D(1) = ReplaceSeparator(Term(11))
                             .D(2) = Term(12)
                             .D(3) = Term(13)
                             Num += 1
@@ -601,7 +601,7 @@ Partial Module LabelLayout
                             .D(0) = ReplaceSeparator(Term(9))
                             .LblCaption = Trim(Term(10))
                             .D(1) = Term(11)
-                            .D(2) = CType(ReplaceSeparator(Term(12)), String)
+                            .D(2) = ReplaceSeparator(Term(12))
                             .D(3) = Term(13)
                             .D(4) = Term(14)
                             .D(5) = Term(15)
@@ -620,9 +620,9 @@ Partial Module LabelLayout
                             .Tag = Term(8)
                             .TabIndex = CInt(NumericConverter.ParseNumber(Term(1)))
                             .D(0) = ReplaceSeparator(Term(9))
-                            .D(1) = CType(ReplaceSeparator(Term(11)), String)
+                            .D(1) = ReplaceSeparator(Term(11))
                             .D(2) = Term(12)
-                            .D(3) = CType(ReplaceSeparator(Term(13)), String)
+                            .D(3) = ReplaceSeparator(Term(13))
                             .D(4) = Term(14)
                             .D(5) = Term(15)
                             Num += 1
@@ -642,7 +642,7 @@ Partial Module LabelLayout
                             .D(0) = ReplaceSeparator(Term(9))
                             .LblCaption = Trim(Term(10))
                             .D(1) = Term(11)
-                            .D(2) = CType(ReplaceSeparator(Term(12)), String)
+                            .D(2) = ReplaceSeparator(Term(12))
                             .D(3) = Term(13)
                             .D(4) = Term(14)    'scale 1 value
                             .D(5) = Term(15)    'scale 2 value
@@ -662,7 +662,7 @@ Partial Module LabelLayout
                             .LblCaption = Term(10)
                             .Tag = Term(8)
                             .TabIndex = Term(1)
-                            .D(0) = CType(ReplaceSeparator(Term(9)), String)
+                            .D(0) = ReplaceSeparator(Term(9))
                             .D(1) = Term(11)
                             .D(2) = Term(12)
                             Num += 1
@@ -680,7 +680,7 @@ Partial Module LabelLayout
                             .LblCaption = Term(10)
                             .Tag = Term(8)
                             .TabIndex = Term(1)
-                            .D(0) = CType(ReplaceSeparator(Term(9)), String)
+                            .D(0) = ReplaceSeparator(Term(9))
                             .D(1) = Term(11)
                             .D(2) = Term(12)
                             .D(3) = Term(13)
@@ -705,7 +705,7 @@ Partial Module LabelLayout
                             .LblCaption = Term(10)
                             .Tag = Term(8)
                             .TabIndex = Term(1)
-                            .D(0) = CType(ReplaceSeparator(Term(9)), String)
+                            .D(0) = ReplaceSeparator(Term(9))
                             Num += 1
                             If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, items)
                         Case 22
@@ -818,7 +818,7 @@ Partial Module LabelLayout
                             .Tag = Term(8)
                             .TabIndex = Term(1)
                             .D(0) = Term(9)
-                            .D(1) = CType(ReplaceSeparator(Term(11)), String)
+                            .D(1) = ReplaceSeparator(Term(11))
                             If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, items)
                             Num += 1
                         Case 39

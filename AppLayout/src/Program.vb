@@ -39,7 +39,7 @@ Partial Module PageUtilities
         IniFile.WriteValue(IniFile.IniSections.Settings, ResourceStrings.Lookup(294600), ResourceStrings.Lookup(294621), text, True)
         ' The favourites list box is rebuilt only when the first 19 characters of the header
         ' caption match the favourites title.
-        If Left(CType(My.Forms.PASSFrm.HeaderLabel, Label).Text, 19) = ResourceStrings.Lookup(229902) Then
+        If Left(My.Forms.PASSFrm.HeaderLabel.Text, 19) = ResourceStrings.Lookup(229902) Then
             My.Forms.PASSFrm.FillListBoxfromNode(PASS_15.Enums._OutLineTop.Favorites)
         End If
     End Sub
