@@ -9,7 +9,7 @@ Partial Module LabelLayout
     Public Sub ReadPanelObjects(ByRef fileName As String, ByRef maxPanels As Integer, ByRef procedureId As Integer, ByRef panelObjects() As SharedTypes.PanelObjType)
         Dim filePath As String
 
-        Dim session As New DbSession
+        Dim template As New DbSession
         Dim panelCount As Integer
         Dim objectCount As Integer
         Dim serviceCount As Integer
@@ -21,7 +21,7 @@ Partial Module LabelLayout
 
         Try
 
-            ' An empty name skips loading entirely. The session is still closed and the cursor
+            ' An empty name skips loading entirely. The template is still closed and the cursor
             ' reset below.
             If Len(fileName) > 0 Then
                 Select Case True
@@ -36,28 +36,28 @@ Partial Module LabelLayout
 
                 If FileChecker.FileExists(filePath) Then
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-                    Dim blnOK As Boolean = session.Open(FileChecker.AccessMode.Read, filePath, False)
+                    Dim blnOK As Boolean = template.Open(FileChecker.AccessMode.Read, filePath, False)
                     ' The leading count is the formatVersion value that WritePanelObjects writes
                     ' (4). It doubles as the number of header values that follow: LevelMode,
                     ' SourceFileName, the list separator and the save date land in V(1) to V(4) of entry
                     ' 0.
-                    FileChecker.ReadItem(session, serviceCount)
+                    FileChecker.ReadItem(template, serviceCount)
                     ReDim panelObjects(0).V(serviceCount)  'Numero di servizi aggiuntivi presenti nel modello
                     For serviceIdx = 1 To serviceCount
-                        FileChecker.ReadItem(session, panelObjects(0).V(serviceIdx))
+                        FileChecker.ReadItem(template, panelObjects(0).V(serviceIdx))
                     Next
-                    FileChecker.ReadItem(session, panelCount) 'Numero di pannelli presenti nel modello
+                    FileChecker.ReadItem(template, panelCount) 'Numero di pannelli presenti nel modello
                     ' Entries added by this resize start with a default Type, so they are read
                     ' through the generic branch.
                     If panelCount > maxPanels Then
                         ReDim Preserve panelObjects(panelCount)
                     End If
                     For panelIdx = 1 To panelCount
-                        FileChecker.ReadItem(session, objectCount) 'Numero di oggetti nel pannello
+                        FileChecker.ReadItem(template, objectCount) 'Numero di oggetti nel pannello
                         With panelObjects(panelIdx)
                             Select Case .Type
                                 Case 45 'fABSLEVEL
-                                    FileChecker.ReadItem(session, .V(0)) 'Legge e posiziona il puntatore sulla variabile Absolute Level
+                                    FileChecker.ReadItem(template, .V(0)) 'Legge e posiziona il puntatore sulla variabile Absolute Level
                                     itemText = Trim(CStr(.V(0)))
                                     ' V(1) holds the LevelMode the template was saved under. When
                                     ' it differs from the current mode, the formula is
@@ -69,36 +69,36 @@ Partial Module LabelLayout
                                     ' objectCount is the Nd that was written, so V(0) plus V(1) to
                                     ' V(objectCount) matches the writer's V(0) to V(Nd).
                                     For valueIdx = 1 To objectCount
-                                        FileChecker.ReadItem(session, .V(valueIdx))
+                                        FileChecker.ReadItem(template, .V(valueIdx))
                                     Next
                                 Case 46, 47, 50, 61
                                     ' A chunk count of zero leaves the text empty, which is what
                                     ' an empty value produces on save.
-                                    FileChecker.ReadItem(session, chunkCount)
+                                    FileChecker.ReadItem(template, chunkCount)
                                     text = ""
                                     For chunkIdx = 1 To chunkCount
-                                        FileChecker.ReadItem(session, chunk)
+                                        FileChecker.ReadItem(template, chunk)
                                         text = text & chunk
                                         chunk = ""
                                     Next
                                     .V(0) = PanelTextCodec.Decode(text)
                                     text = ""
                                 Case 60 'fBITMAPFILE
-                                    FileChecker.ReadItem(session, chunkCount)
+                                    FileChecker.ReadItem(template, chunkCount)
                                     text = ""
                                     For bitmapChunkIdx = 1 To chunkCount
-                                        FileChecker.ReadItem(session, chunk)
+                                        FileChecker.ReadItem(template, chunk)
                                         text = text & chunk
                                         chunk = ""
                                     Next
                                     .V(0) = PanelTextCodec.Decode(text)
                                     text = ""
                                 Case 48 'fTextFILE
-                                    FileChecker.ReadItem(session, itemText)
+                                    FileChecker.ReadItem(template, itemText)
                                     .V(0) = PanelTextCodec.Decode(itemText)
                                 Case Else
                                     For childIdx = 0 To objectCount
-                                        FileChecker.ReadItem(session, .V(childIdx))
+                                        FileChecker.ReadItem(template, .V(childIdx))
                                     Next
                                     Call ApplyTrialDefault(panelObjects(panelIdx), CType(procedureId, PASS_15.Enums.ProcedureId))
                             End Select
@@ -149,15 +149,15 @@ Partial Module LabelLayout
             fileName = ""
 
         End Try
-        ' This runs after the Try, so the session is closed whether loading succeeded or failed.
-        session.Close()
+        ' This runs after the Try, so the template is closed whether loading succeeded or failed.
+        template.Close()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
     End Sub
 
     Public Sub WritePanelObjects(ByRef result As Integer, ByRef saveMode As Integer, ByRef fileName As String, ByRef panelCount As Integer, ByRef panelObjects() As SharedTypes.PanelObjType, ByRef procedureId As Integer)
         Dim filePath As String
-        Dim session As New DbSession
+        Dim template As New DbSession
         Dim lastLength, formatVersion, chunkCount As Integer
         Dim ratio As Double
         Dim chunkSize As Integer
@@ -183,21 +183,21 @@ Partial Module LabelLayout
                 Else
                     filePath = SharedState.ErrorMessage & ResourceStrings.Lookup(21931) & fileName & ResourceStrings.Lookup(21951) & Trim(Str(procedureId))
                 End If
-                Dim blnOK As Boolean = session.Open(FileChecker.AccessMode.Write, filePath, False)
+                Dim blnOK As Boolean = template.Open(FileChecker.AccessMode.Write, filePath, False)
                 ' Must equal the number of header values written after it, because the reader uses
                 ' it as that count.
                 formatVersion = 4
-                FileChecker.WriteItem(session, formatVersion)
-                FileChecker.WriteItem(session, SharedState.LevelMode)
-                FileChecker.WriteItem(session, SharedState.SourceFileName)
-                FileChecker.WriteItem(session, Markers.ListSeparator)
-                FileChecker.WriteItem(session, Date.Now)
-                FileChecker.WriteItem(session, panelCount)
+                FileChecker.WriteItem(template, formatVersion)
+                FileChecker.WriteItem(template, SharedState.LevelMode)
+                FileChecker.WriteItem(template, SharedState.SourceFileName)
+                FileChecker.WriteItem(template, Markers.ListSeparator)
+                FileChecker.WriteItem(template, Date.Now)
+                FileChecker.WriteItem(template, panelCount)
                 For panelIdx = 1 To panelCount
                     With panelObjects(panelIdx)
                         ' Nd is written before each panel's data so the reader knows how many
                         ' values follow.
-                        FileChecker.WriteItem(session, .Nd)
+                        FileChecker.WriteItem(template, .Nd)
                         Select Case panelObjects(panelIdx).Type
                             Case 46, 47, 50, 61
                                 chunkSize = 10000
@@ -209,14 +209,14 @@ Partial Module LabelLayout
                                 ' gives 0 chunks.
                                 chunkCount = Math.Ceiling(ratio)
                                 lastLength = encoded.Length - ((chunkCount - 1) * chunkSize)
-                                FileChecker.WriteItem(session, chunkCount)
+                                FileChecker.WriteItem(template, chunkCount)
                                 For chunkIdx = 1 To chunkCount
                                     If chunkIdx = chunkCount Then
                                         chunk = Mid(encoded, (chunkIdx - 1) * chunkSize + 1, lastLength)
                                     Else
                                         chunk = Mid(encoded, (chunkIdx - 1) * chunkSize + 1, chunkSize)
                                     End If
-                                    FileChecker.WriteItem(session, chunk)
+                                    FileChecker.WriteItem(template, chunk)
                                 Next
                                 encoded = ""
                                 chunk = ""
@@ -226,24 +226,24 @@ Partial Module LabelLayout
                                 ratio = encoded.Length / chunkSize
                                 chunkCount = Math.Ceiling(ratio)
                                 lastLength = encoded.Length - ((chunkCount - 1) * chunkSize)
-                                FileChecker.WriteItem(session, chunkCount)
+                                FileChecker.WriteItem(template, chunkCount)
                                 For bitmapChunkIdx = 1 To chunkCount
                                     If bitmapChunkIdx = chunkCount Then
                                         chunk = Mid(encoded, (bitmapChunkIdx - 1) * chunkSize + 1, lastLength)
                                     Else
                                         chunk = Mid(encoded, (bitmapChunkIdx - 1) * chunkSize + 1, chunkSize)
                                     End If
-                                    FileChecker.WriteItem(session, chunk)
+                                    FileChecker.WriteItem(template, chunk)
                                 Next
                                 encoded = ""
                                 chunk = ""
                             Case 48 'fTextFILE
                                 encoded = .V(0)
                                 encoded = PanelTextCodec.Encode(encoded)
-                                FileChecker.WriteItem(session, encoded)
+                                FileChecker.WriteItem(template, encoded)
                             Case Else
                                 For childIdx = 0 To .Nd
-                                    FileChecker.WriteItem(session, .V(childIdx))
+                                    FileChecker.WriteItem(template, .V(childIdx))
                                 Next
                         End Select
                     End With
@@ -264,7 +264,7 @@ Partial Module LabelLayout
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             MsgBox(ResourceStrings.Lookup(319786))
         End Try
-        session.Close()
+        template.Close()
         If saveMode = 0 Then
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         End If

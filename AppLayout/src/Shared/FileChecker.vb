@@ -30,7 +30,7 @@ Public Module FileChecker
     ' One item a line: a type letter, a colon and the value. Text keeps its line breaks through
     ' escapes, numbers and dates are written culture-free, so a file reads back the same
     ' anywhere.
-    Public Sub WriteItem(ByVal session As DbSession, ByVal value As Object)
+    Public Sub WriteItem(ByVal template As DbSession, ByVal value As Object)
         Dim line As String
         If value Is Nothing OrElse IsDBNull(value) Then
             line = "N:"
@@ -45,12 +45,12 @@ Public Module FileChecker
         Else
             line = "D:" & CDbl(value).ToString("R", CultureInfo.InvariantCulture)
         End If
-        session.Writer.WriteLine(line)
+        template.Writer.WriteLine(line)
     End Sub
 
     ''' <summary>Reads the next item; reading past the end of the file fails, as a file read does.</summary>
-    Public Sub ReadItem(ByVal session As DbSession, ByRef value As Object)
-        Dim line As String = session.Reader.ReadLine()
+    Public Sub ReadItem(ByVal template As DbSession, ByRef value As Object)
+        Dim line As String = template.Reader.ReadLine()
         If line Is Nothing Then Throw New IO.EndOfStreamException()
         If line.Length < 2 Then
             value = Nothing
