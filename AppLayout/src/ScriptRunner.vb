@@ -147,7 +147,6 @@ Friend Module ScriptRunner
         Dim tokens() As String
         Dim token As String
         Dim condIndex As Integer
-        Dim session As New DbSession
         Dim pos, tokenIndex, convResult As Integer
         Dim line, leftPart As String
         Dim combine, lineCount, tokenCount As Integer
