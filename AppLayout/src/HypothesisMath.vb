@@ -4,7 +4,7 @@ Friend Module HypothesisMath
     ''' options.TailType. standardError, criticalValue and the bounds must already be set, as
     ''' ComputeCriticalBounds does. Power and beta always sum to 1.
     ''' </summary>
-    Public Sub ComputePValues( _
+    Public Sub ComputePower( _
             ByRef testType As Integer, _
             ByRef mean1 As Double, _
             ByRef mean2 As Double, _

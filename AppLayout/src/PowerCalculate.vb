@@ -210,7 +210,7 @@ Module PowerCalculate
             Dim z, power, lowerZ, upperZ, ncp As Double, factor As Double = 1
             HypothesisMath.LoadRowWithDirection(errorCode, warningCode, c, s1, s2, m1, m2, sd1, sd2, alpha, target, n1, n2, data, factor, se, beta, df, crit, lower, upper, options)
             testType = 4
-            HypothesisMath.ComputePValues(testType, m1, m2, df, n1, n2, ncp, sd1, sd2, z, crit, lower, upper, se, power, beta, lowerZ, upperZ, options)
+            HypothesisMath.ComputePower(testType, m1, m2, df, n1, n2, ncp, sd1, sd2, z, crit, lower, upper, se, power, beta, lowerZ, upperZ, options)
             ReportWriter.AddLine(Row(n1, n2, m1, m2, sd1, sd2, alpha, Format(power, "0.000000")), 0, layout)
         Next
     End Sub

@@ -15,7 +15,7 @@ Public Class TwoMeansPowerTests
         Dim factor As Double = 1, z, power, lowerZ, upperZ, ncp As Double
         Dim testType As Integer = 1
         HypothesisMath.LoadRowWithoutDirection(errorCode, warningCode, col, s1, s2, m1, m2, sd1, sd2, alpha, target, n1, n2, data, factor, se, beta, df, crit, lower, upper, options)
-        HypothesisMath.ComputePValues(testType, m1, m2, df, n1, n2, ncp, sd1, sd2, z, crit, lower, upper, se, power, beta, lowerZ, upperZ, options)
+        HypothesisMath.ComputePower(testType, m1, m2, df, n1, n2, ncp, sd1, sd2, z, crit, lower, upper, se, power, beta, lowerZ, upperZ, options)
         Assert.Equal(1.0, power + beta, 9)
         Return power
     End Function
