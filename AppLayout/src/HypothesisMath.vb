@@ -273,8 +273,8 @@ Friend Module HypothesisMath
         ComputeCriticalBounds(alpha, tailAlpha, n1, n2, degreesOfFreedom, criticalValue, lowerBound, upperBound, sd1, sd2, standardError, options)
 
         ' Resets both search results to a value near the most negative Double.
-        searchResult1 = -1.7E+308
-        searchResult2 = -1.7E+308
+        searchResult1 = SharedState.NegativeHuge
+        searchResult2 = SharedState.NegativeHuge
 
     End Sub
 
@@ -401,8 +401,8 @@ Friend Module HypothesisMath
 
         ComputeCriticalBounds(alpha, tailAlpha, n1, n2, degreesOfFreedom, criticalValue, lowerBound, upperBound, sd1, sd2, standardError, options)
 
-        searchResult1 = -1.7E+308
-        searchResult2 = -1.7E+308
+        searchResult1 = SharedState.NegativeHuge
+        searchResult2 = SharedState.NegativeHuge
 
     End Sub
 
