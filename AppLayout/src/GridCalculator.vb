@@ -49,8 +49,8 @@ Partial Module GridCalculator
 		End Select
 		' nK has a floor of 1 in every mode.
 		If nK < 1 Then nK = 1
-		nI = -1.7E+308
-		nP = -1.7E+308
+		nI = SharedState.NegativeHuge
+		nP = SharedState.NegativeHuge
 	End Sub
 	
 	Private Sub ComputeProbability(ByRef iC As Integer, ByRef nI As Double, ByRef nP As Double, ByRef nH As Double, ByRef nL As Double, ByRef nK As Double, ByRef nM As Double, ByRef nO As Double, ByRef nR As Double, ByRef nX As Double, ByRef nY As Double, ByRef nA As Double)
