@@ -145,7 +145,7 @@ Module LayoutBuilder5
         Dim compareSortIndex As System.String
         Dim sortSettings As System.String
         Dim indexText As System.String
-        Dim emailText As System.String
+        Dim compareIndicatorText As System.String
         Dim criteria As System.String
         Dim spacing As System.Int32
         Dim columnLeft As System.Int32
@@ -188,9 +188,9 @@ Module LayoutBuilder5
                 ' The sort and report list settings are built from the same three text pieces, put
                 ' together in different orders.
                 indexText = StringTable.Lookup(773059) & sortText & indicatorText & compareText
-                emailText = compareText & indicatorText & StringTable.Lookup(773152)
+                compareIndicatorText = compareText & indicatorText & StringTable.Lookup(773152)
 
-                sortSettings = StringTable.Lookup(773223) & indexText & StringTable.Lookup(734595) & indexText & StringTable.Lookup(773232) & emailText & StringTable.Lookup(734595) & indexText & StringTable.Lookup(773243) & emailText & StringTable.Lookup(773243) & emailText
+                sortSettings = StringTable.Lookup(773223) & indexText & StringTable.Lookup(734595) & indexText & StringTable.Lookup(773232) & compareIndicatorText & StringTable.Lookup(734595) & indexText & StringTable.Lookup(773243) & compareIndicatorText & StringTable.Lookup(773243) & compareIndicatorText
                 ' This line reads the value set on the previous line, so the two assignments must
                 ' stay in this order. The header comes before a Lookup(734719) break and the
                 ' entries come after it.
