@@ -152,10 +152,10 @@ Partial Module LayoutBuilder9
                 ' hWizard99 grows by one Lookup(740447) separator plus one number per step,
                 ' and the append order is the entry order. This loop adds 18 numbers: 41, 51,
                 ' 61, then 42, 52, 62, and so on up to 46, 56, 66.
-                For monthIndex As Integer = 1 To 6
-                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (40 + monthIndex).ToString
-                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (50 + monthIndex).ToString
-                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (60 + monthIndex).ToString
+                For entryIndex As Integer = 1 To 6
+                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (40 + entryIndex).ToString
+                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (50 + entryIndex).ToString
+                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (60 + entryIndex).ToString
                 Next
                 ' This loop adds 19 × 4 = 76 numbers, with the inner offset changing fastest:
                 ' 301, 321, 341, 361, 302, 322, and so on, ending 319, 339, 359, 379.
