@@ -166,8 +166,8 @@ Partial Module LayoutBuilder9
                 Next
                 ' This loop adds 19 more numbers, 261 to 279. After the text from
                 ' Lookup(740376), hWizard99 then carries 18 + 76 + 19 = 113 appended entries.
-                For streamIndex As Integer = 1 To 19
-                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (260 + streamIndex).ToString
+                For pageIndex As Integer = 1 To 19
+                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (260 + pageIndex).ToString
                 Next
 
                 panel.SetStart(142)
