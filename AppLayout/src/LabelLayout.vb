@@ -12,12 +12,12 @@ Partial Module LabelLayout
         Dim template As New DbSession
         Dim panelCount As Integer
         Dim objectCount As Integer
-        Dim serviceCount As Integer
+        Dim headerCount As Integer
         Dim chunkCount As Integer
         Dim text As String
         Dim itemText As String
         Dim chunk As String
-        Dim serviceIdx, panelIdx, valueIdx, chunkIdx, bitmapChunkIdx, childIdx, optionIdx As Integer
+        Dim headerIdx, panelIdx, valueIdx, chunkIdx, bitmapChunkIdx, childIdx, optionIdx As Integer
 
         Try
 
@@ -41,10 +41,10 @@ Partial Module LabelLayout
                     ' (4). It doubles as the number of header values that follow: LevelMode,
                     ' SourceFileName, the list separator and the save date land in V(1) to V(4) of entry
                     ' 0.
-                    FileChecker.ReadItem(template, serviceCount)
-                    ReDim panelObjects(0).V(serviceCount)  'Numero di servizi aggiuntivi presenti nel modello
-                    For serviceIdx = 1 To serviceCount
-                        FileChecker.ReadItem(template, panelObjects(0).V(serviceIdx))
+                    FileChecker.ReadItem(template, headerCount)
+                    ReDim panelObjects(0).V(headerCount)  'Numero di servizi aggiuntivi presenti nel modello
+                    For headerIdx = 1 To headerCount
+                        FileChecker.ReadItem(template, panelObjects(0).V(headerIdx))
                     Next
                     FileChecker.ReadItem(template, panelCount) 'Numero di pannelli presenti nel modello
                     ' Entries added by this resize start with a default Type, so they are read
