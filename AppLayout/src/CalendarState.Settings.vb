@@ -112,15 +112,15 @@ Partial Module CalendarState
             ' The loop below reads up to fields(count + 1) without checking fieldCount, so the
             ' stored text must supply that many values.
             fieldCount = ColumnParser.SplitFields(slotText, ResourceStrings.GetString(33410), fields)
-            SharedState.SingleSlot(0) = Val(fields(1))
+            SharedState.FavoriteIds(0) = Val(fields(1))
             ' With a count of 0 or less, the array keeps its current size and its entries above
             ' index 0 are left as they were.
-            If SharedState.SingleSlot(0) > 0 Then
+            If SharedState.FavoriteIds(0) > 0 Then
                 ' ReDim Preserve keeps any existing values while resizing. A count of 3 gives
                 ' indices 0 to 3, with slots 1 to 3 taken from fields(2) to fields(4).
-                ReDim Preserve SharedState.SingleSlot(SharedState.SingleSlot(0))
-                For x = 1 To SharedState.SingleSlot(0)
-                    SharedState.SingleSlot(x) = Val(fields(x + 1))
+                ReDim Preserve SharedState.FavoriteIds(SharedState.FavoriteIds(0))
+                For x = 1 To SharedState.FavoriteIds(0)
+                    SharedState.FavoriteIds(x) = Val(fields(x + 1))
                 Next x
             End If
             SharedState.CounterC(0) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(294657), ResourceStrings.GetString(1976), 500))

@@ -84,15 +84,15 @@ Partial Public Class PASSFrm
     ''' Fills the procedure list with one group of the catalogue and puts its name in HeaderLabel.
     ''' A group lists the entries of its sections, a section without entries stands for itself,
     ''' and a group without sections for itself. Favorites lists the favourite procedures
-    ''' (SingleSlot), each under the name of the catalogue line that starts with it.
+    ''' (FavoriteIds), each under the name of the catalogue line that starts with it.
     ''' </summary>
     Public Sub FillListBoxfromNode(ByVal node As PASS_15.Enums._OutLineTop)
         ProcedureListBox.BeginUpdate()
         ProcedureListBox.Items.Clear()
         If node = PASS_15.Enums._OutLineTop.Favorites Then
             HeaderLabel.Text = ResourceStrings.Lookup(229902)
-            For k As Integer = 1 To SharedState.SingleSlot(0)
-                ProcedureListBox.Items.Add(New ProcedureItem(ProcedureName(SharedState.SingleSlot(k)), CStr(SharedState.SingleSlot(k))))
+            For k As Integer = 1 To SharedState.FavoriteIds(0)
+                ProcedureListBox.Items.Add(New ProcedureItem(ProcedureName(SharedState.FavoriteIds(k)), CStr(SharedState.FavoriteIds(k))))
             Next
         Else
             For i As Integer = 1 To CatalogBuilder.Catalog.Capacity
@@ -151,7 +151,7 @@ Partial Public Class PASSFrm
 
     ''' <summary>
     ''' Fills one procedure menu from its list of procedure numbers (count in slot 0): the
-    ''' favourites (Unset, SingleSlot), the recent procedures (Selected, CounterC) or the open
+    ''' favourites (Unset, FavoriteIds), the recent procedures (Selected, CounterC) or the open
     ''' ones (Locked, IndexBuffer).
     ''' </summary>
     Friend Sub FillProcedureMenu(ByVal mode As PageUtilities.AccessMode)
@@ -159,7 +159,7 @@ Partial Public Class PASSFrm
         Dim ids() As Integer
         Select Case mode
             Case PageUtilities.AccessMode.Unset
-                menu = FavoritesMenu : ids = SharedState.SingleSlot
+                menu = FavoritesMenu : ids = SharedState.FavoriteIds
             Case PageUtilities.AccessMode.Selected
                 menu = RecentMenu : ids = SharedState.CounterC
             Case Else

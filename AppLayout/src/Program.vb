@@ -32,9 +32,9 @@ Partial Module PageUtilities
         Next
         ' The saved value starts with the item count, then each item from index 1, each
         ' preceded by the separator string.
-        text = CStr(SharedState.SingleSlot(0))
-        For k = 1 To SharedState.SingleSlot(0)
-            text = text & ResourceStrings.Lookup(33410) & CStr(SharedState.SingleSlot(k))
+        text = CStr(SharedState.FavoriteIds(0))
+        For k = 1 To SharedState.FavoriteIds(0)
+            text = text & ResourceStrings.Lookup(33410) & CStr(SharedState.FavoriteIds(k))
         Next
         IniFile.WriteValue(IniFile.IniSections.Settings, ResourceStrings.Lookup(294600), ResourceStrings.Lookup(294621), text, True)
         ' The favourites list box is rebuilt only when the first 19 characters of the header

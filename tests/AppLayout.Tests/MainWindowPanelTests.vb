@@ -25,15 +25,15 @@ Public Class MainWindowPanelTests
     <Fact>
     Public Sub FavoritesAreListedFirstAndStoredWhenTheWindowLoads()
         Dim main As PASSFrm = MainWindow()
-        ReDim SharedState.SingleSlot(1)
-        SharedState.SingleSlot(0) = 1
-        SharedState.SingleSlot(1) = 383
+        ReDim SharedState.FavoriteIds(1)
+        SharedState.FavoriteIds(0) = 1
+        SharedState.FavoriteIds(1) = 383
         main.Show()
         Assert.Equal(ResourceStrings.Lookup(229902), main.HeaderLabel.Text)
         Assert.Equal(PASSFrm.ProcedureName(383), main.ProcedureListBox.Items(0).ToString())
         Assert.Equal("1" & ResourceStrings.Lookup(33410) & "383", IniFile.ReadValue(IniFile.IniSections.Settings, ResourceStrings.Lookup(294600), ResourceStrings.Lookup(294621), "", 500))
         main.Dispose()
-        ReDim SharedState.SingleSlot(0)
+        ReDim SharedState.FavoriteIds(0)
     End Sub
 
     <Fact>
