@@ -123,15 +123,15 @@ Partial Module CalendarState
                     SharedState.FavoriteIds(x) = Val(fields(x + 1))
                 Next x
             End If
-            SharedState.CounterC(0) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(294657), ResourceStrings.GetString(1976), 500))
-            SharedState.CounterC(1) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(82066), ResourceStrings.GetString(1976), 500))
-            SharedState.CounterC(2) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(82081), ResourceStrings.GetString(1976), 500))
-            SharedState.CounterC(3) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(301952), ResourceStrings.GetString(1976), 500))
-            SharedState.CounterC(4) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(301967), ResourceStrings.GetString(1976), 500))
-            SharedState.CounterC(5) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(301982), ResourceStrings.GetString(1976), 500))
-            SharedState.CounterC(6) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(301997), ResourceStrings.GetString(1976), 500))
-            SharedState.CounterC(7) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(302012), ResourceStrings.GetString(1976), 500))
-            SharedState.CounterC(8) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(302027), ResourceStrings.GetString(1976), 500))
+            SharedState.RecentIds(0) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(294657), ResourceStrings.GetString(1976), 500))
+            SharedState.RecentIds(1) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(82066), ResourceStrings.GetString(1976), 500))
+            SharedState.RecentIds(2) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(82081), ResourceStrings.GetString(1976), 500))
+            SharedState.RecentIds(3) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(301952), ResourceStrings.GetString(1976), 500))
+            SharedState.RecentIds(4) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(301967), ResourceStrings.GetString(1976), 500))
+            SharedState.RecentIds(5) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(301982), ResourceStrings.GetString(1976), 500))
+            SharedState.RecentIds(6) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(301997), ResourceStrings.GetString(1976), 500))
+            SharedState.RecentIds(7) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(302012), ResourceStrings.GetString(1976), 500))
+            SharedState.RecentIds(8) = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294636), ResourceStrings.GetString(302027), ResourceStrings.GetString(1976), 500))
             ' White as decimal text: RGB(255, 255, 255) is 16777215. Str$ puts a leading space
             ' before positive numbers, and Trim removes it so the default matches a stored value.
             Dim defaultColor As String = Trim(Str$(RGB(255, 255, 255)))

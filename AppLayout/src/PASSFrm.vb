@@ -151,7 +151,7 @@ Partial Public Class PASSFrm
 
     ''' <summary>
     ''' Fills one procedure menu from its list of procedure numbers (count in slot 0): the
-    ''' favourites (Unset, FavoriteIds), the recent procedures (Selected, CounterC) or the open
+    ''' favourites (Unset, FavoriteIds), the recent procedures (Selected, RecentIds) or the open
     ''' ones (Locked, IndexBuffer).
     ''' </summary>
     Friend Sub FillProcedureMenu(ByVal mode As PageUtilities.AccessMode)
@@ -161,7 +161,7 @@ Partial Public Class PASSFrm
             Case PageUtilities.AccessMode.Unset
                 menu = FavoritesMenu : ids = SharedState.FavoriteIds
             Case PageUtilities.AccessMode.Selected
-                menu = RecentMenu : ids = SharedState.CounterC
+                menu = RecentMenu : ids = SharedState.RecentIds
             Case Else
                 menu = OpenProceduresMenuItem : ids = SharedState.IndexBuffer
         End Select

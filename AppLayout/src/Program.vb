@@ -48,15 +48,15 @@ Partial Module PageUtilities
         Dim n As Integer
         Dim found As Integer
         Dim j As Integer
-        ' CounterC(0) holds the list length and entries 1 to that length hold page ids, newest
+        ' RecentIds(0) holds the list length and entries 1 to that length hold page ids, newest
         ' first.
-        For n = 1 To SharedState.CounterC(0)
-            If SharedState.CounterC(n) = pageId Then
+        For n = 1 To SharedState.RecentIds(0)
+            If SharedState.RecentIds(n) = pageId Then
                 found = 1
                 ' Removes the existing entry by shifting later ones left, so the length stays
                 ' the same and the page is moved to the front rather than duplicated.
-                For j = n To SharedState.CounterC(0) - 1
-                    SharedState.CounterC(j) = SharedState.CounterC(j + 1)
+                For j = n To SharedState.RecentIds(0) - 1
+                    SharedState.RecentIds(j) = SharedState.RecentIds(j + 1)
                 Next
                 Exit For
             End If
@@ -65,14 +65,14 @@ Partial Module PageUtilities
         If found = 0 Then
             ' A new page grows the list by one, up to 8; at 8 the shift below drops the oldest
             ' entry.
-            SharedState.CounterC(0) = CInt(NumericConverter.MinOf(SharedState.CounterC(0) + 1, 8))
+            SharedState.RecentIds(0) = CInt(NumericConverter.MinOf(SharedState.RecentIds(0) + 1, 8))
         End If
         ' Example: [3,5,9,2] with page 9 becomes [3,5,2,2] after removal, then [3,3,5,2] after
         ' this shift, then [9,3,5,2].
-        For n = SharedState.CounterC(0) To 2 Step -1
-            SharedState.CounterC(n) = SharedState.CounterC(n - 1)
+        For n = SharedState.RecentIds(0) To 2 Step -1
+            SharedState.RecentIds(n) = SharedState.RecentIds(n - 1)
         Next
-        SharedState.CounterC(1) = pageId
+        SharedState.RecentIds(1) = pageId
         SetFormAccess(AccessMode.Selected, My.Forms.PASSFrm, False)
         For j = 1 To SharedState.SlotCount
             If SharedState.RecordTable(j).Status <> 0 Then
@@ -92,9 +92,9 @@ Partial Module PageUtilities
         Next
         ' The count is stored under its own key and each entry under a key ending in its
         ' position, 1 to count.
-        IniFile.WriteValue(IniFile.IniSections.Settings, ResourceStrings.Lookup(294636), ResourceStrings.Lookup(294657), CStr(SharedState.CounterC(0)), True)
-        For n = 1 To SharedState.CounterC(0)
-            IniFile.WriteValue(IniFile.IniSections.Settings, ResourceStrings.Lookup(294636), ResourceStrings.Lookup(294684) & CStr(n), CStr(SharedState.CounterC(n)), True)
+        IniFile.WriteValue(IniFile.IniSections.Settings, ResourceStrings.Lookup(294636), ResourceStrings.Lookup(294657), CStr(SharedState.RecentIds(0)), True)
+        For n = 1 To SharedState.RecentIds(0)
+            IniFile.WriteValue(IniFile.IniSections.Settings, ResourceStrings.Lookup(294636), ResourceStrings.Lookup(294684) & CStr(n), CStr(SharedState.RecentIds(n)), True)
         Next
     End Sub
 

@@ -57,7 +57,7 @@ Public Class MainWindowPanelTests
         Assert.Same(panel.LayoutPanel1(2), panel.Textbox1(21).Parent)
         Assert.Equal("1", panel.Textbox1(21).Text)
         Assert.Equal(ResourceStrings.Lookup(585577), panel.Combobox1(5).Text)
-        Assert.Equal(134, SharedState.CounterC(1))
+        Assert.Equal(134, SharedState.RecentIds(1))
         ' What is typed into a field goes to its item once the field is validated.
         panel.Textbox1(21).Text = "2"
         panel.ValidateChildren(ValidationConstraints.None)
