@@ -140,7 +140,7 @@ Partial Module CalendarState
 		Application.DoEvents()
 
 		ReportLayout.Build()
-		SharedState.IndexBuffer(0) = 0
+		SharedState.OpenProcedureIds(0) = 0
 		DisplayModes.Refresh()
 		Application.DoEvents()
 		ParameterParser.Advance()

@@ -152,7 +152,7 @@ Partial Public Class PASSFrm
     ''' <summary>
     ''' Fills one procedure menu from its list of procedure numbers (count in slot 0): the
     ''' favourites (Unset, FavoriteIds), the recent procedures (Selected, RecentIds) or the open
-    ''' ones (Locked, IndexBuffer).
+    ''' ones (Locked, OpenProcedureIds).
     ''' </summary>
     Friend Sub FillProcedureMenu(ByVal mode As PageUtilities.AccessMode)
         Dim menu As ToolStripMenuItem
@@ -163,7 +163,7 @@ Partial Public Class PASSFrm
             Case PageUtilities.AccessMode.Selected
                 menu = RecentMenu : ids = SharedState.RecentIds
             Case Else
-                menu = OpenProceduresMenuItem : ids = SharedState.IndexBuffer
+                menu = OpenProceduresMenuItem : ids = SharedState.OpenProcedureIds
         End Select
         menu.DropDownItems.Clear()
         For k As Integer = 1 To ids(0)

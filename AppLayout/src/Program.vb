@@ -102,16 +102,16 @@ Partial Module PageUtilities
     Public Sub IndexActiveItems()
         ' ReDim clears earlier contents; index 0 gets the count, and the buffer holds at least
         ' 20 entries and never fewer than the number of slots.
-        ReDim SharedState.IndexBuffer(Math.Max(20, SharedState.SlotCount))
+        ReDim SharedState.OpenProcedureIds(Math.Max(20, SharedState.SlotCount))
         Dim count As Integer = 0
         Dim n As Integer, j As Integer, k As Integer
         For n = 1 To SharedState.SlotCount
             If SharedState.RecordTable(n).Status = 1 Then
                 count = count + 1
-                SharedState.IndexBuffer(count) = n
+                SharedState.OpenProcedureIds(count) = n
             End If
         Next
-        SharedState.IndexBuffer(0) = count
+        SharedState.OpenProcedureIds(0) = count
         SetFormAccess(AccessMode.Locked, My.Forms.PASSFrm, False)
         For j = 1 To SharedState.SlotCount
             If SharedState.RecordTable(j).Status <> 0 Then

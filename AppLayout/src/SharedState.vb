@@ -503,7 +503,7 @@ Module SharedState
     Public MinimumDigits As Integer = 2
     ''' <summary>
     ''' The numbers are upper bounds, so each of these arrays holds 17 labels. SeriesPair has two
-    ''' entries, FavoriteIds one, each counter and RecentIds nine, and IndexBuffer 21.
+    ''' entries, FavoriteIds one, each counter and RecentIds nine, and OpenProcedureIds 21.
     ''' </summary>
     Public LabelsA(16) As String
     Public LabelsB(16) As String
@@ -524,7 +524,7 @@ Module SharedState
     Public CounterB(8) As Integer
     Public FavoriteIds(0) As Integer
     Public RecentIds(8) As Integer
-    Public IndexBuffer(20) As Integer
+    Public OpenProcedureIds(20) As Integer
 
 #Region "       Settings and state kept for the whole program"
     Public Structure ScreenMetricsType

@@ -70,20 +70,20 @@ Public Class MainWindowPanelTests
     Public Sub MoreThanTwentyOpenProceduresAreAllListed()
         Dim main As PASSFrm = MainWindow()
         If SharedState.PanelForms Is Nothing Then ReDim SharedState.PanelForms(UBound(SharedState.RecordTable))
-        Dim saved(SharedState.SlotCount) As Integer, savedBuffer() As Integer = SharedState.IndexBuffer
+        Dim saved(SharedState.SlotCount) As Integer, savedBuffer() As Integer = SharedState.OpenProcedureIds
         For n As Integer = 1 To SharedState.SlotCount
             saved(n) = SharedState.RecordTable(n).Status
             SharedState.RecordTable(n).Status = If(n <= 21, 1, 0)
         Next
         Try
             PageUtilities.IndexActiveItems()
-            Assert.Equal(21, SharedState.IndexBuffer(0))
-            Assert.Equal(21, SharedState.IndexBuffer(21))
+            Assert.Equal(21, SharedState.OpenProcedureIds(0))
+            Assert.Equal(21, SharedState.OpenProcedureIds(21))
         Finally
             For n As Integer = 1 To SharedState.SlotCount
                 SharedState.RecordTable(n).Status = saved(n)
             Next
-            SharedState.IndexBuffer = savedBuffer
+            SharedState.OpenProcedureIds = savedBuffer
             main.Dispose()
         End Try
     End Sub
