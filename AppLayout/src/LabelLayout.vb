@@ -29,7 +29,7 @@ Partial Module LabelLayout
                     ' WritePanelObjects builds for its default save mode. Any other name is used
                     ' as a path.
                     Case UCase(fileName) = ResourceStrings.Lookup(297415)
-                        filePath = SharedState.ErrorMessage & ResourceStrings.Lookup(21931) & fileName & ResourceStrings.Lookup(21951) & Trim(Str(procedureId))
+                        filePath = SharedState.TemplateFolder & ResourceStrings.Lookup(21931) & fileName & ResourceStrings.Lookup(21951) & Trim(Str(procedureId))
                     Case Else
                         filePath = fileName
                 End Select
@@ -181,7 +181,7 @@ Partial Module LabelLayout
                     filePath = fileName & ResourceStrings.Lookup(21951) & Trim(Str(procedureId))
                     SharedState.LastSavedFile = filePath
                 Else
-                    filePath = SharedState.ErrorMessage & ResourceStrings.Lookup(21931) & fileName & ResourceStrings.Lookup(21951) & Trim(Str(procedureId))
+                    filePath = SharedState.TemplateFolder & ResourceStrings.Lookup(21931) & fileName & ResourceStrings.Lookup(21951) & Trim(Str(procedureId))
                 End If
                 Dim blnOK As Boolean = template.Open(FileChecker.AccessMode.Write, filePath, False)
                 ' Must equal the number of header values written after it, because the reader uses

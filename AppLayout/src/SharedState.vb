@@ -67,7 +67,7 @@ Module SharedState
     Public TooltipText As String
     Public PrefixText As String
     Public SuffixText As String
-    Public ErrorMessage As String
+    Public TemplateFolder As String
     Public WarningMessage As String
     Public InfoMessage As String
     Public UnitLabel As String
