@@ -72,9 +72,9 @@ Partial Module CalendarState
 		appPath = My.Application.Info.DirectoryPath
 		ColumnParser.NormalizePath(appPath)
 		ParameterParser.Advance()
-		SharedState.HeaderText = appPath
-		SharedState.FooterText = SharedState.HeaderText & StringTable.Lookup(299285)
-		SharedState.CaptionText = SharedState.HeaderText & StringTable.Lookup(299322)
+		SharedState.AppFolder = appPath
+		SharedState.FooterText = SharedState.AppFolder & StringTable.Lookup(299285)
+		SharedState.CaptionText = SharedState.AppFolder & StringTable.Lookup(299322)
 
 		IniFile.ReadGeneral("", False)
 		IniFile.ReadDefaults()

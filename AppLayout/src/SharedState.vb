@@ -61,7 +61,7 @@ Module SharedState
     ''' </summary>
     Public Const InvalidArgumentCode As Integer = -2147024809
     Public ActiveTab As Integer
-    Public HeaderText As String
+    Public AppFolder As String
     Public FooterText As String
     Public CaptionText As String
     Public TooltipText As String
