@@ -1,5 +1,5 @@
 Namespace Global.PASS_15
-''' <summary>Data of the popup events (see the handlers in PopupClosedEventArgs.vb).</summary>
+''' <summary>Data of the popup events (see the handlers in PopupEventHandlers.vb).</summary>
 Public Class PopupShownEventArgs
     Inherits EventArgs
 End Class
