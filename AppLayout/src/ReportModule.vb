@@ -8,7 +8,7 @@ Module ReportModule
 	
 	Public Structure ReportPage
 		Dim PageNumber As Integer
-		Dim HeaderText As String
+		Dim ScriptText As String
 		Dim Columns As Integer
 		Dim Logo As Bitmap
 		Dim Thumbnail As Bitmap

@@ -137,9 +137,9 @@ Friend Module ScriptRunner
 
     Public Sub ResolveProcedure(ByVal procIndex As Integer, ByRef count As Integer, ByRef fields() As String)
         count = 0
-        ' Splits the procedure's header text into lines with the same separator ParseScript uses;
+        ' Splits the procedure's script text into lines with the same separator ParseScript uses;
         ' count is the number of lines.
-        count = ColumnParser.SplitFields(SharedState.RecordTable(procIndex).HeaderText, ResourceStrings.Lookup(34324), fields)
+        count = ColumnParser.SplitFields(SharedState.RecordTable(procIndex).ScriptText, ResourceStrings.Lookup(34324), fields)
     End Sub
 
     ' Parses the script of the current procedure into steps
@@ -154,7 +154,7 @@ Friend Module ScriptRunner
         Dim target As Integer
         Dim lines() As String
 
-        lineCount = ColumnParser.SplitFields(SharedState.RecordTable(form.ProcIdNum).HeaderText, ResourceStrings.Lookup(34324), lines)
+        lineCount = ColumnParser.SplitFields(SharedState.RecordTable(form.ProcIdNum).ScriptText, ResourceStrings.Lookup(34324), lines)
         ' Steps are 1-based and at most 2000 fit. Element 0 is never filled, so Steps(0).Target
         ' stays 0, and SwapColors ignores it before the first field is highlighted. The array is
         ' trimmed to StepCount after parsing.
