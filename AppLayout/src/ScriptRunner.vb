@@ -15,7 +15,7 @@ Friend Module ScriptRunner
     End Sub
 
     ' Evaluates the conditions of the current step; result is 0 when the conditions fail
-    Public Sub EvaluateRow(ByRef result As Integer, ByRef objs() As SharedTypes.PanelObjType, ByRef scheme As SharedTypes.ColorSchemeType)
+    Public Sub EvaluateStepConditions(ByRef result As Integer, ByRef objs() As SharedTypes.PanelObjType, ByRef scheme As SharedTypes.ColorSchemeType)
         ' Starts at 1 so a step with no conditions passes. The first parsed condition has Combine
         ' 0 and overwrites this value. Callers only test for 0, because OR sums can exceed 1.
         result = 1
@@ -439,7 +439,7 @@ Friend Module ScriptRunner
                     ' going back from here returns to the last focused field.
                     scheme.Halted = 1
                 Case 11
-                    EvaluateRow(result, objs, scheme)
+                    EvaluateStepConditions(result, objs, scheme)
                     ' When the conditions fail, the step is skipped. Otherwise it behaves exactly
                     ' like a focus step.
                     If result = 0 Then
@@ -456,7 +456,7 @@ Friend Module ScriptRunner
                         again = 1
                     End If
                 Case 13
-                    EvaluateRow(result, objs, scheme)
+                    EvaluateStepConditions(result, objs, scheme)
                     If result = 0 Then
                         again = 1
                     Else
@@ -471,7 +471,7 @@ Friend Module ScriptRunner
                 Case 14
                     ' Conditions met stop the script; conditions failed fall through to the next
                     ' step.
-                    EvaluateRow(result, objs, scheme)
+                    EvaluateStepConditions(result, objs, scheme)
                     If result = 0 Then
                         again = 1
                     Else
