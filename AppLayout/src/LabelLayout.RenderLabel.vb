@@ -89,7 +89,7 @@ Partial Module LabelLayout
         panel.PopState()
         panel.SetControlOffset(CInt(310 - y / 2))
 
-        labels(ids.Slot81) = panel.BuildSubHeading(ResourceStrings.Lookup(321322), NumericConverter.Convert(300 + y, 340))
+        labels(ids.Slot81) = panel.BuildSubHeading(ResourceStrings.Lookup(321322), NumericConverter.CapAt(300 + y, 340))
         labels(ids.Slot15) = panel.AddLabel(ResourceStrings.Lookup(321375))
         panel.Deactivate()
         labels(ids.Slot27) = panel.AddLabel(ResourceStrings.Lookup(321412), panel.Indent + panel.Margin - 3)
@@ -122,7 +122,7 @@ Partial Module LabelLayout
         panel.Activate()
         panel.PopState()
         panel.SetControlOffset(CInt(310 - y / 2))
-        labels(ids.Slot83) = panel.BuildSubHeading(ResourceStrings.Lookup(321322), NumericConverter.Convert(300 + y, 340))
+        labels(ids.Slot83) = panel.BuildSubHeading(ResourceStrings.Lookup(321322), NumericConverter.CapAt(300 + y, 340))
         labels(ids.Slot60) = panel.AddLabel(ResourceStrings.Lookup(321375))
         panel.Deactivate()
         labels(ids.Slot61) = panel.AddLabel(ResourceStrings.Lookup(321412), panel.Indent + panel.Margin - 3)

@@ -62,7 +62,7 @@ Public Module NumericConverter
     End Function
 
     ''' <summary>The width a heading asks for, capped at the limit.</summary>
-    Public Function Convert(ByVal value As Integer, ByVal limit As Integer) As Integer
+    Public Function CapAt(ByVal value As Integer, ByVal limit As Integer) As Integer
         Return Math.Min(value, limit)
     End Function
 
