@@ -49,7 +49,7 @@ Public Module NumericConverter
     End Function
 
     ''' <summary>GridCalculator's sample-size rounding; the same rule as RoundValue.</summary>
-    Public Function ZPositive(ByVal value As Double) As Double
+    Public Function RoundSampleSize(ByVal value As Double) As Double
         Return RoundValue(value)
     End Function
 
