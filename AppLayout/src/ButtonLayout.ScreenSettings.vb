@@ -374,18 +374,18 @@ ByRef layout As LabelLayout.PanelState)
                     values(3) = .AddRangeBox(PASS_15.Enums._RangeType.Prop01, StringTable.Lookup(766041), StringTable.Lookup(766082), 336, 3643)
                     rangeA = StringTable.Lookup(766091)
                     ' Each of these four loops appends twenty negated numbers, each wrapped on
-                    ' both sides by the separator text from Lookup(78786). The integer goes to
-                    ' text, then to Double, is negated and goes back to text. For index1 = 111 the
+                    ' both sides by the separator text from Lookup(78786). The integer is negated
+                    ' and goes to text. For index1 = 111 the
                     ' appended piece is separator & "-111" & separator. The whole loop runs -111
                     ' through -130. The other loops cover -141 to -160, -51 to -70 and -81 to
                     ' -100. Changing a loop bound changes how many entries each list holds.
-                    For index1 = 111 To 130 : rangeA = rangeA & StringTable.Lookup(78786) & CStr(-CDbl(index1.ToString())) & StringTable.Lookup(78786) : Next
+                    For index1 = 111 To 130 : rangeA = rangeA & StringTable.Lookup(78786) & CStr(-index1) & StringTable.Lookup(78786) : Next
                     rangeB = StringTable.Lookup(766104)
-                    For index2 = 141 To 160 : rangeB = rangeB & StringTable.Lookup(78786) & CStr(-CDbl(index2.ToString())) & StringTable.Lookup(78786) : Next
+                    For index2 = 141 To 160 : rangeB = rangeB & StringTable.Lookup(78786) & CStr(-index2) & StringTable.Lookup(78786) : Next
                     rangeN = StringTable.Lookup(766117)
-                    For index3 = 51 To 70 : rangeN = rangeN & StringTable.Lookup(78786) & CStr(-CDbl(index3.ToString())) & StringTable.Lookup(78786) : Next
+                    For index3 = 51 To 70 : rangeN = rangeN & StringTable.Lookup(78786) & CStr(-index3) & StringTable.Lookup(78786) : Next
                     rangeT = StringTable.Lookup(766128)
-                    For index4 = 81 To 100 : rangeT = rangeT & StringTable.Lookup(78786) & CStr(-CDbl(index4.ToString())) & StringTable.Lookup(78786) : Next
+                    For index4 = 81 To 100 : rangeT = rangeT & StringTable.Lookup(78786) & CStr(-index4) & StringTable.Lookup(78786) : Next
                     clusterText = StringTable.Lookup(766139) & rangeN & rangeT & rangeA &
                         StringTable.Lookup(766158) & rangeN & rangeT &
                         StringTable.Lookup(766175) & rangeN & rangeT & rangeA &
