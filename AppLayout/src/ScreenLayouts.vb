@@ -7,13 +7,13 @@ Imports PASS_15.Enums
 Module ScreenLayouts
 
 	''' <summary>
-	''' Builds the entry screen chosen by whichParam and hands back its title, highest entry
+	''' Builds the entry screen chosen by screenId and hands back its title, highest entry
 	''' index and panel entries through the ByRef arguments, while boxHead collects the layout.
 	''' A code outside 400 to 407 matches no case, so title, numDesignParams and designPanelName
 	''' come back exactly as passed and nothing is added to boxHead. Every matching case
 	''' replaces the caller's array, so no entry from an earlier screen survives.
 	''' </summary>
-	Public Sub BuildScreen(ByRef whichParam As Integer, ByRef title As String, ByRef numDesignParams As Integer, ByRef designPanelName() As String, ByRef boxHead As LabelLayout.PanelState)
+	Public Sub BuildScreen(ByRef screenId As Integer, ByRef title As String, ByRef numDesignParams As Integer, ByRef designPanelName() As String, ByRef boxHead As LabelLayout.PanelState)
 
 		'-------------------------------------------------------------------- Declarations --------------------------------------------------------------------
 		Dim listText, listItemA, listItemB, listItemC, listItemD, listItemE, listItemF As String
@@ -25,7 +25,7 @@ Module ScreenLayouts
 		Dim listCode, listBoxWidth, leftCol1, leftCol2, labelWidth1, labelWidth2 As Integer
 		'-----------------------------------------------------------------------------------------------------------------------------------------------------
 
-		Select Case whichParam
+		Select Case screenId
 			' Cases 400, 401 and 403 build the same entries at the same indexes. They differ
 			' only in entries 5, 325, 32 and 160, and case 400 alone builds entry 325 as an
 			' option rather than a list. A change to one of these cases usually needs the same
