@@ -9,11 +9,11 @@ Module ScreenLayouts
 	''' <summary>
 	''' Builds the entry screen chosen by screenId and hands back its title, highest entry
 	''' index and panel entries through the ByRef arguments, while boxHead collects the layout.
-	''' A code outside 400 to 407 matches no case, so title, numDesignParams and designPanelName
+	''' A code outside 400 to 407 matches no case, so title, lastIndex and designPanelName
 	''' come back exactly as passed and nothing is added to boxHead. Every matching case
 	''' replaces the caller's array, so no entry from an earlier screen survives.
 	''' </summary>
-	Public Sub BuildScreen(ByRef screenId As Integer, ByRef title As String, ByRef numDesignParams As Integer, ByRef designPanelName() As String, ByRef boxHead As LabelLayout.PanelState)
+	Public Sub BuildScreen(ByRef screenId As Integer, ByRef title As String, ByRef lastIndex As Integer, ByRef designPanelName() As String, ByRef boxHead As LabelLayout.PanelState)
 
 		'-------------------------------------------------------------------- Declarations --------------------------------------------------------------------
 		Dim listText, listItemA, listItemB, listItemC, listItemD, listItemE, listItemF As String
@@ -32,13 +32,13 @@ Module ScreenLayouts
 			' change in the other two.
 			Case 400
 				title = StringTable.Lookup(596287)
-				numDesignParams = 342
+				lastIndex = 342
 				' ReDim without Preserve allocates indexes 0 to 342 (343 slots) and drops
 				' whatever the caller's array held. The bound must be at least the largest
 				' index written below, which here is 342 itself. Writing an entry above it
 				' throws IndexOutOfRangeException. Slot 0 and every index not assigned stay
 				' Nothing, so code reading the array has to allow for empty slots.
-				ReDim designPanelName(numDesignParams)
+				ReDim designPanelName(lastIndex)
 
 				boxHead.Add(150, 270, True)
 				listItemA = StringTable.Lookup(769847)
@@ -115,8 +115,8 @@ Module ScreenLayouts
 
 			Case 401
 				title = StringTable.Lookup(596287)
-				numDesignParams = 342
-				ReDim designPanelName(numDesignParams)
+				lastIndex = 342
+				ReDim designPanelName(lastIndex)
 
 				boxHead.Add(150, 270, True)
 				listItemA = StringTable.Lookup(769847)
@@ -182,8 +182,8 @@ Module ScreenLayouts
 			' 330) and two more report lists in each report section.
 			Case 402
 				title = StringTable.Lookup(596287)
-				numDesignParams = 342
-				ReDim designPanelName(numDesignParams)
+				lastIndex = 342
+				ReDim designPanelName(lastIndex)
 
 				boxHead.Add(155, 270, True)
 				listItemA = StringTable.Lookup(769625)
@@ -293,8 +293,8 @@ Module ScreenLayouts
 
 			Case 403
 				title = StringTable.Lookup(596287)
-				numDesignParams = 342
-				ReDim designPanelName(numDesignParams)
+				lastIndex = 342
+				ReDim designPanelName(lastIndex)
 
 				boxHead.Add(150, 270, True)
 				listItemA = StringTable.Lookup(769847)
@@ -358,9 +358,9 @@ Module ScreenLayouts
 
 			Case 404
 				title = StringTable.Lookup(596287)
-				numDesignParams = 310
+				lastIndex = 310
 				' Bound 310 leaves room above 301, the largest index written in this case.
-				ReDim designPanelName(numDesignParams)
+				ReDim designPanelName(lastIndex)
 
 				boxHead.Add(160, 270, True)
 				designPanelName(1) = boxHead.BuildRow(1, 2577, boxHead.NormalizeSelection(StringTable.Lookup(770289), ""), 160)
@@ -436,11 +436,11 @@ Module ScreenLayouts
 
 			Case 405
 				title = StringTable.Lookup(666535)
-				numDesignParams = 79
+				lastIndex = 79
 				' The bound equals the highest index used in this case, designPanelName(79) in
 				' the report lists, so there is no spare room. A new entry past 79 needs this
 				' number raised.
-				ReDim designPanelName(numDesignParams)
+				ReDim designPanelName(lastIndex)
 
 				boxHead.Add(75, 270, 0, True)
 
@@ -584,9 +584,9 @@ Module ScreenLayouts
 
 			Case 406
 				title = StringTable.Lookup(596287)
-				numDesignParams = 303
+				lastIndex = 303
 				' The largest index written in this case is 301, two under the bound of 303.
-				ReDim designPanelName(numDesignParams)
+				ReDim designPanelName(lastIndex)
 
 				boxHead.Add(205, 270, True)
 				designPanelName(10) = boxHead.BuildRow(1, 2582, boxHead.NormalizeSelection(StringTable.Lookup(771224), ""), 150)
@@ -644,8 +644,8 @@ Module ScreenLayouts
 
 			Case 407
 				title = StringTable.Lookup(596287)
-				numDesignParams = 303
-				ReDim designPanelName(numDesignParams)
+				lastIndex = 303
+				ReDim designPanelName(lastIndex)
 
 				boxHead.Add(205, 270, True)
 				designPanelName(10) = boxHead.BuildRow(1, 2585, boxHead.NormalizeSelection(StringTable.Lookup(771855), ""))
