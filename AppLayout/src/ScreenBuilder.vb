@@ -7,11 +7,11 @@ Imports PASS_15.Enums
 Module ScreenBuilder
 
     ''' <summary>
-    ''' Fills the label array and layout for the selected procedure. The procedure's module name,
+    ''' Fills the label array and layout for the selected procedure. The procedure's title,
     ''' its highest label index and its labels are written to the caller's variables. _Structure is
     ''' extended in place and is never replaced.
     ''' </summary>
-    Public Sub BuildScreen(ByRef procedureId As Integer, ByRef moduleName As String, ByRef lastIndex As Integer, ByRef _Lbls() As String, ByRef _Structure As LabelLayout.PanelState)
+    Public Sub BuildScreen(ByRef procedureId As Integer, ByRef title As String, ByRef lastIndex As Integer, ByRef _Lbls() As String, ByRef _Structure As LabelLayout.PanelState)
         Dim _Help1 As String
         Dim _Help2 As String
         Dim _Help3 As String
@@ -22,10 +22,10 @@ Module ScreenBuilder
         Dim _HelpText As String
         Dim _ComboScope As LabelLayout.EntryScope
         ' Only 249, 251 and 253 are handled. There is no Case Else, so any other value returns
-        ' with moduleName, lastIndex, _Lbls and _Structure exactly as the caller passed them.
+        ' with title, lastIndex, _Lbls and _Structure exactly as the caller passed them.
         Select Case procedureId
             Case 249
-                moduleName = ResourceStrings.Lookup(596287)
+                title = ResourceStrings.Lookup(596287)
                 lastIndex = 345
                 ' ReDim without Preserve drops any labels from an earlier call, and every slot
                 ' this case does not assign stays Nothing. lastIndex must be at least the highest
@@ -166,7 +166,7 @@ Module ScreenBuilder
                 _Lbls(151) = _Structure.Create_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(616303), ResourceStrings.Lookup(615810))
                 _Lbls(152) = _Structure.Create_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(616326), ResourceStrings.Lookup(616351))
             Case 251
-                moduleName = ResourceStrings.Lookup(596287)
+                title = ResourceStrings.Lookup(596287)
                 lastIndex = 342
                 ' The highest index written in this case is 342, from _Lbls(342), so a bound of
                 ' 342 is exactly enough. Any control with a higher slot needs this raised.
@@ -291,7 +291,7 @@ Module ScreenBuilder
                 _Lbls(152) = _Structure.Create_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(616303), ResourceStrings.Lookup(663781))
                 _Lbls(153) = _Structure.Create_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(616326), ResourceStrings.Lookup(616351))
             Case 253
-                moduleName = ResourceStrings.Lookup(686710)
+                title = ResourceStrings.Lookup(686710)
                 lastIndex = 312
                 ' The highest index written here is 312, from the second block's title _Lbls(312).
                 ' The formula loops below stop at 275.
