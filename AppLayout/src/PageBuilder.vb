@@ -6,9 +6,9 @@ Module PageBuilder
     ''' by ReDim, and only a ByRef array lets the caller see the new array rather than the one
     ''' it passed in.
     ''' </summary>
-    Public Sub BuildPage(ByRef pageId As Integer, ByRef xmlFile As String, ByRef upperBound As Integer, ByRef keys() As String, ByRef panel As LabelLayout.PanelState)
+    Public Sub BuildPage(ByRef pageId As Integer, ByRef title As String, ByRef upperBound As Integer, ByRef keys() As String, ByRef panel As LabelLayout.PanelState)
 
-        ' There is no Case Else. A pageId not listed here returns with xmlFile, upperBound and
+        ' There is no Case Else. A pageId not listed here returns with title, upperBound and
         ' keys exactly as the caller passed them, and nothing is added to panel.
         Select Case pageId
 
@@ -21,7 +21,7 @@ Module PageBuilder
                 ' in this structure.
                 Dim entryScope As LabelLayout.EntryScope
 
-                xmlFile = StringTable.Lookup(596287)
+                title = StringTable.Lookup(596287)
                 upperBound = 310
                 ' ReDim without Preserve drops whatever array the caller passed and gives
                 ' indices 0 to 310, all Nothing. Every index written below must stay within
@@ -147,7 +147,7 @@ Module PageBuilder
                 Dim part6 As String
                 Dim joined As String
 
-                xmlFile = StringTable.Lookup(596287)
+                title = StringTable.Lookup(596287)
                 ' 342 is the smallest bound that fits this page, because keys(342) is written
                 ' in the report block. A lower value makes that write throw.
                 upperBound = 342
@@ -304,7 +304,7 @@ Module PageBuilder
                 Dim part6 As String
                 Dim joined As String
 
-                xmlFile = StringTable.Lookup(596287)
+                title = StringTable.Lookup(596287)
                 upperBound = 342
                 ReDim keys(upperBound)
 
@@ -467,7 +467,7 @@ Module PageBuilder
                 Dim left2 As Integer
                 Dim left3 As Integer
 
-                xmlFile = StringTable.Lookup(596287)
+                title = StringTable.Lookup(596287)
                 ' The highest index written on this page is 186, so 200 leaves room. Any new
                 ' key must stay at or below 200.
                 upperBound = 200
@@ -695,7 +695,7 @@ Module PageBuilder
                 Dim top1 As Integer
                 Dim top2 As Integer
 
-                xmlFile = StringTable.Lookup(596287)
+                title = StringTable.Lookup(596287)
                 ' The highest index written here is 161, within 200.
                 upperBound = 200
                 ReDim keys(upperBound)
@@ -808,7 +808,7 @@ Module PageBuilder
                 Dim top1 As Integer
                 Dim top2 As Integer
 
-                xmlFile = StringTable.Lookup(596287)
+                title = StringTable.Lookup(596287)
                 upperBound = 200
                 ReDim keys(upperBound)
 
