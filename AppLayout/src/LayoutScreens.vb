@@ -3,21 +3,21 @@ Imports FarPoint.Win
 Module LayoutScreens
 
     ''' <summary>
-    ''' Lays out one of screens 200 to 203 on the panel. It fills fileName and upperBound, and
+    ''' Lays out one of screens 200 to 203 on the panel. It fills title and upperBound, and
     ''' resizes labels so each placed item lands in a fixed slot. Slot numbers carry meaning only
     ''' within one screen: the same index can hold different kinds of control on different screens.
     ''' </summary>
-    Sub PopulateScreen(ByRef screenId As Integer, ByRef fileName As String, ByRef upperBound As Integer, ByRef labels() As String, ByRef panel As LabelLayout.PanelState)
+    Sub PopulateScreen(ByRef screenId As Integer, ByRef title As String, ByRef upperBound As Integer, ByRef labels() As String, ByRef panel As LabelLayout.PanelState)
         ' In Visual Basic, "As String" applies to every name in this list, so all six are strings.
         ' They are reused for separate joins within a case.
         Dim joined, first, second, third, fourth, fifth As String
 
-        ' There is no Case Else. Any other screenId leaves fileName, upperBound and labels as the
+        ' There is no Case Else. Any other screenId leaves title, upperBound and labels as the
         ' caller passed them and places nothing on the panel.
         Select Case screenId
             Case 203
                 ' All four screens read their settings file name from the same lookup, 616360.
-                fileName = ResourceStrings.Lookup(616360)
+                title = ResourceStrings.Lookup(616360)
                 upperBound = 443
                 ' ReDim without Preserve throws away whatever the caller passed in. It gives 444
                 ' empty slots, numbered 0 to 443. labels(443), set further down, uses the last
@@ -252,7 +252,7 @@ Module LayoutScreens
             ' and some prompt lookups. A change to the shared steps has to be made in both cases
             ' to keep them alike.
             Case 202
-                fileName = ResourceStrings.Lookup(616360)
+                title = ResourceStrings.Lookup(616360)
                 upperBound = 443
                 ' Same size as screen 203: 444 slots, 0 to 443, with labels(443) filling the last
                 ' one. Slots left unassigned stay Nothing.
@@ -439,7 +439,7 @@ Module LayoutScreens
             ' 202 place grouped lists and inputs. It also adds a Corr_LT_P5 input, and it uses the
             ' SaveStart/RestoreStart pair around the AddRow.
             Case 201
-                fileName = ResourceStrings.Lookup(616360)
+                title = ResourceStrings.Lookup(616360)
                 upperBound = 326
                 ' 326 gives 327 slots, 0 to 326. The highest index this case assigns is 325, so
                 ' labels(326) and every other unassigned slot stay Nothing.
@@ -612,7 +612,7 @@ Module LayoutScreens
             ' instead of Add(115), SetBounds(115, 140) instead of SetBounds(130, 140), and some
             ' prompt lookups. Shared steps have to change in both cases.
             Case 200
-                fileName = ResourceStrings.Lookup(616360)
+                title = ResourceStrings.Lookup(616360)
                 upperBound = 325
                 ' 325 gives 326 slots, 0 to 325, with no spare. labels(325), the last check box in
                 ' the options group, lands in the final slot, so upperBound cannot go any lower.
