@@ -1,13 +1,13 @@
 Module LayoutModule2
     ''' <summary>
-    ''' Only layout ids 424 and 425 do anything. Any other id leaves category, entryCount, entries
+    ''' Only layout ids 424 and 425 do anything. Any other id leaves title, entryCount, entries
     ''' and panel exactly as the caller passed them, because the Select has no Case Else.
     ''' </summary>
-    Public Sub BuildLayout(ByRef layoutId As Integer, ByRef category As String, ByRef entryCount As Integer, ByRef entries As String(), ByRef panel As _
+    Public Sub BuildLayout(ByRef layoutId As Integer, ByRef title As String, ByRef entryCount As Integer, ByRef entries As String(), ByRef panel As _
     LabelLayout.PanelState)
         Select Case layoutId
             Case 424
-                category = ResourceStrings.Lookup(596287)
+                title = ResourceStrings.Lookup(596287)
                 entryCount = 170
                 ' Without Preserve, this ReDim throws away the caller's array. With entryCount =
                 ' 170 it holds slots 0 to 170, which is 171 in all. Slot 0 and every slot not
@@ -125,7 +125,7 @@ Module LayoutModule2
 
                 End With
             Case 425
-                category = ResourceStrings.Lookup(596287)
+                title = ResourceStrings.Lookup(596287)
                 entryCount = 170
                 ReDim entries(entryCount)
                 With panel
