@@ -5,11 +5,11 @@ Module TextTableBuilder
     ''' Only page ids 326 and 325 are handled. Any other id changes nothing, so the ByRef outputs
     ''' keep whatever the caller passed in.
     ''' </summary>
-    Public Sub FillTextTable(ByRef pageId As Integer, ByRef tabName As String, ByRef itemCount As Integer, ByRef items() As String, ByRef state As LabelLayout.PanelState)
+    Public Sub FillTextTable(ByRef pageId As Integer, ByRef title As String, ByRef itemCount As Integer, ByRef items() As String, ByRef state As LabelLayout.PanelState)
         Select Case pageId
             ' Both pages use the same tab text and the same item count of 309.
             Case 326
-                tabName = StringTable.Lookup(596287)
+                title = StringTable.Lookup(596287)
                 itemCount = 309
                 ' ReDim without Preserve throws away the old contents. With itemCount 309 the
                 ' slots run 0 to 309, and the highest slot written here is 307. Slot 0 and every
@@ -82,7 +82,7 @@ Module TextTableBuilder
             ' This block mirrors the 326 block line for line. Only some text ids and help ids
             ' differ, so a layout change made in one block must be repeated in the other.
             Case 325
-                tabName = StringTable.Lookup(596287)
+                title = StringTable.Lookup(596287)
                 itemCount = 309
                 ReDim items(itemCount)
                 state.Add(185, 270, True)
