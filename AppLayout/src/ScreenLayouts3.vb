@@ -3,11 +3,11 @@ Imports PASS_15.Enums
 Friend Module ScreenLayouts3
 
     ''' <summary>
-    ''' Fills title, the highest control index vsLast and the control array items for the screen
+    ''' Fills title, the highest control index lastIndex and the control array items for the screen
     ''' picked by screenId. Only screenId = 396 is handled. Any other value returns with title,
-    ''' vsLast and items left as the caller passed them.
+    ''' lastIndex and items left as the caller passed them.
     ''' </summary>
-    Public Sub BuildFieldList(ByRef screenId As Integer, ByRef title As String, ByRef vsLast As Integer, ByRef items() As String, ByRef panel As LabelLayout.PanelState)
+    Public Sub BuildFieldList(ByRef screenId As Integer, ByRef title As String, ByRef lastIndex As Integer, ByRef items() As String, ByRef panel As LabelLayout.PanelState)
 
         Dim ss As String
         Dim s1 As String
@@ -20,11 +20,11 @@ Friend Module ScreenLayouts3
         Select Case screenId
             Case 396
                 title = ResourceStrings.Lookup(608139)
-                vsLast = 450
+                lastIndex = 450
                 ' ReDim without Preserve replaces the caller's array, so any earlier entries are
                 ' lost. The slots used below run from 1 to 430, all within 0..450. A new control
-                ' needs an index of at most 450, or vsLast must be raised first.
-                ReDim items(vsLast)
+                ' needs an index of at most 450, or lastIndex must be raised first.
+                ReDim items(lastIndex)
 
                 ' The third argument evaluates to -5.
                 panel.Add(243, 270, 1 - 6, True)
