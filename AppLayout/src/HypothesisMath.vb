@@ -4,7 +4,7 @@ Friend Module HypothesisMath
     ''' options.TailType. standardError, criticalValue and the bounds must already be set, as
     ''' ComputeCriticalBounds does. Power and beta always sum to 1.
     ''' </summary>
-    Public Sub ComputePValues( _
+    Public Sub ComputePower( _
             ByRef testType As Integer, _
             ByRef mean1 As Double, _
             ByRef mean2 As Double, _
@@ -273,8 +273,8 @@ Friend Module HypothesisMath
         ComputeCriticalBounds(alpha, tailAlpha, n1, n2, degreesOfFreedom, criticalValue, lowerBound, upperBound, sd1, sd2, standardError, options)
 
         ' Resets both search results to a value near the most negative Double.
-        searchResult1 = -1.7E+308
-        searchResult2 = -1.7E+308
+        searchResult1 = SharedState.NegativeHuge
+        searchResult2 = SharedState.NegativeHuge
 
     End Sub
 
@@ -401,8 +401,8 @@ Friend Module HypothesisMath
 
         ComputeCriticalBounds(alpha, tailAlpha, n1, n2, degreesOfFreedom, criticalValue, lowerBound, upperBound, sd1, sd2, standardError, options)
 
-        searchResult1 = -1.7E+308
-        searchResult2 = -1.7E+308
+        searchResult1 = SharedState.NegativeHuge
+        searchResult2 = SharedState.NegativeHuge
 
     End Sub
 

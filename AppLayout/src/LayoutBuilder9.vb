@@ -152,10 +152,10 @@ Partial Module LayoutBuilder9
                 ' hWizard99 grows by one Lookup(740447) separator plus one number per step,
                 ' and the append order is the entry order. This loop adds 18 numbers: 41, 51,
                 ' 61, then 42, 52, 62, and so on up to 46, 56, 66.
-                For monthIndex As Integer = 1 To 6
-                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (40 + monthIndex).ToString
-                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (50 + monthIndex).ToString
-                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (60 + monthIndex).ToString
+                For entryIndex As Integer = 1 To 6
+                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (40 + entryIndex).ToString
+                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (50 + entryIndex).ToString
+                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (60 + entryIndex).ToString
                 Next
                 ' This loop adds 19 × 4 = 76 numbers, with the inner offset changing fastest:
                 ' 301, 321, 341, 361, 302, 322, and so on, ending 319, 339, 359, 379.
@@ -166,8 +166,8 @@ Partial Module LayoutBuilder9
                 Next
                 ' This loop adds 19 more numbers, 261 to 279. After the text from
                 ' Lookup(740376), hWizard99 then carries 18 + 76 + 19 = 113 appended entries.
-                For streamIndex As Integer = 1 To 19
-                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (260 + streamIndex).ToString
+                For pageIndex As Integer = 1 To 19
+                    hWizard99 = hWizard99 & ResourceStrings.Lookup(740447) & (260 + pageIndex).ToString
                 Next
 
                 panel.SetStart(142)

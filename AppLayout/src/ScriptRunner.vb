@@ -15,7 +15,7 @@ Friend Module ScriptRunner
     End Sub
 
     ' Evaluates the conditions of the current step; result is 0 when the conditions fail
-    Public Sub EvaluateRow(ByRef result As Integer, ByRef objs() As SharedTypes.PanelObjType, ByRef scheme As SharedTypes.ColorSchemeType)
+    Public Sub EvaluateStepConditions(ByRef result As Integer, ByRef objs() As SharedTypes.PanelObjType, ByRef scheme As SharedTypes.ColorSchemeType)
         ' Starts at 1 so a step with no conditions passes. The first parsed condition has Combine
         ' 0 and overwrites this value. Callers only test for 0, because OR sums can exceed 1.
         result = 1
@@ -137,9 +137,9 @@ Friend Module ScriptRunner
 
     Public Sub ResolveProcedure(ByVal procIndex As Integer, ByRef count As Integer, ByRef fields() As String)
         count = 0
-        ' Splits the procedure's header text into lines with the same separator ParseScript uses;
+        ' Splits the procedure's script text into lines with the same separator ParseScript uses;
         ' count is the number of lines.
-        count = ColumnParser.SplitFields(SharedState.RecordTable(procIndex).HeaderText, ResourceStrings.Lookup(34324), fields)
+        count = ColumnParser.SplitFields(SharedState.RecordTable(procIndex).ScriptText, ResourceStrings.Lookup(34324), fields)
     End Sub
 
     ' Parses the script of the current procedure into steps
@@ -147,7 +147,6 @@ Friend Module ScriptRunner
         Dim tokens() As String
         Dim token As String
         Dim condIndex As Integer
-        Dim session As New DbSession
         Dim pos, tokenIndex, convResult As Integer
         Dim line, leftPart As String
         Dim combine, lineCount, tokenCount As Integer
@@ -155,7 +154,7 @@ Friend Module ScriptRunner
         Dim target As Integer
         Dim lines() As String
 
-        lineCount = ColumnParser.SplitFields(SharedState.RecordTable(form.ProcIdNum).HeaderText, ResourceStrings.Lookup(34324), lines)
+        lineCount = ColumnParser.SplitFields(SharedState.RecordTable(form.ProcIdNum).ScriptText, ResourceStrings.Lookup(34324), lines)
         ' Steps are 1-based and at most 2000 fit. Element 0 is never filled, so Steps(0).Target
         ' stays 0, and SwapColors ignores it before the first field is highlighted. The array is
         ' trimmed to StepCount after parsing.
@@ -440,7 +439,7 @@ Friend Module ScriptRunner
                     ' going back from here returns to the last focused field.
                     scheme.Halted = 1
                 Case 11
-                    EvaluateRow(result, objs, scheme)
+                    EvaluateStepConditions(result, objs, scheme)
                     ' When the conditions fail, the step is skipped. Otherwise it behaves exactly
                     ' like a focus step.
                     If result = 0 Then
@@ -457,7 +456,7 @@ Friend Module ScriptRunner
                         again = 1
                     End If
                 Case 13
-                    EvaluateRow(result, objs, scheme)
+                    EvaluateStepConditions(result, objs, scheme)
                     If result = 0 Then
                         again = 1
                     Else
@@ -472,7 +471,7 @@ Friend Module ScriptRunner
                 Case 14
                     ' Conditions met stop the script; conditions failed fall through to the next
                     ' step.
-                    EvaluateRow(result, objs, scheme)
+                    EvaluateStepConditions(result, objs, scheme)
                     If result = 0 Then
                         again = 1
                     Else

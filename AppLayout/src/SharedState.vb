@@ -61,13 +61,13 @@ Module SharedState
     ''' </summary>
     Public Const InvalidArgumentCode As Integer = -2147024809
     Public ActiveTab As Integer
-    Public HeaderText As String
+    Public AppFolder As String
     Public FooterText As String
     Public CaptionText As String
     Public TooltipText As String
     Public PrefixText As String
     Public SuffixText As String
-    Public ErrorMessage As String
+    Public TemplateFolder As String
     Public WarningMessage As String
     Public InfoMessage As String
     Public UnitLabel As String
@@ -503,7 +503,7 @@ Module SharedState
     Public MinimumDigits As Integer = 2
     ''' <summary>
     ''' The numbers are upper bounds, so each of these arrays holds 17 labels. SeriesPair has two
-    ''' entries, SingleSlot one, each counter nine, and IndexBuffer 21.
+    ''' entries, FavoriteIds one, each counter and RecentIds nine, and OpenProcedureIds 21.
     ''' </summary>
     Public LabelsA(16) As String
     Public LabelsB(16) As String
@@ -522,9 +522,9 @@ Module SharedState
     Public RecordTable(SlotCount + 50) As ReportModule.ReportPage
     Public CounterA(8) As Integer
     Public CounterB(8) As Integer
-    Public SingleSlot(0) As Integer
-    Public CounterC(8) As Integer
-    Public IndexBuffer(20) As Integer
+    Public FavoriteIds(0) As Integer
+    Public RecentIds(8) As Integer
+    Public OpenProcedureIds(20) As Integer
 
 #Region "       Settings and state kept for the whole program"
     Public Structure ScreenMetricsType

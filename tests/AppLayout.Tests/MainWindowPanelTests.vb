@@ -25,15 +25,15 @@ Public Class MainWindowPanelTests
     <Fact>
     Public Sub FavoritesAreListedFirstAndStoredWhenTheWindowLoads()
         Dim main As PASSFrm = MainWindow()
-        ReDim SharedState.SingleSlot(1)
-        SharedState.SingleSlot(0) = 1
-        SharedState.SingleSlot(1) = 383
+        ReDim SharedState.FavoriteIds(1)
+        SharedState.FavoriteIds(0) = 1
+        SharedState.FavoriteIds(1) = 383
         main.Show()
         Assert.Equal(ResourceStrings.Lookup(229902), main.HeaderLabel.Text)
         Assert.Equal(PASSFrm.ProcedureName(383), main.ProcedureListBox.Items(0).ToString())
         Assert.Equal("1" & ResourceStrings.Lookup(33410) & "383", IniFile.ReadValue(IniFile.IniSections.Settings, ResourceStrings.Lookup(294600), ResourceStrings.Lookup(294621), "", 500))
         main.Dispose()
-        ReDim SharedState.SingleSlot(0)
+        ReDim SharedState.FavoriteIds(0)
     End Sub
 
     <Fact>
@@ -57,7 +57,7 @@ Public Class MainWindowPanelTests
         Assert.Same(panel.LayoutPanel1(2), panel.Textbox1(21).Parent)
         Assert.Equal("1", panel.Textbox1(21).Text)
         Assert.Equal(ResourceStrings.Lookup(585577), panel.Combobox1(5).Text)
-        Assert.Equal(134, SharedState.CounterC(1))
+        Assert.Equal(134, SharedState.RecentIds(1))
         ' What is typed into a field goes to its item once the field is validated.
         panel.Textbox1(21).Text = "2"
         panel.ValidateChildren(ValidationConstraints.None)
@@ -70,20 +70,20 @@ Public Class MainWindowPanelTests
     Public Sub MoreThanTwentyOpenProceduresAreAllListed()
         Dim main As PASSFrm = MainWindow()
         If SharedState.PanelForms Is Nothing Then ReDim SharedState.PanelForms(UBound(SharedState.RecordTable))
-        Dim saved(SharedState.SlotCount) As Integer, savedBuffer() As Integer = SharedState.IndexBuffer
+        Dim saved(SharedState.SlotCount) As Integer, savedBuffer() As Integer = SharedState.OpenProcedureIds
         For n As Integer = 1 To SharedState.SlotCount
             saved(n) = SharedState.RecordTable(n).Status
             SharedState.RecordTable(n).Status = If(n <= 21, 1, 0)
         Next
         Try
             PageUtilities.IndexActiveItems()
-            Assert.Equal(21, SharedState.IndexBuffer(0))
-            Assert.Equal(21, SharedState.IndexBuffer(21))
+            Assert.Equal(21, SharedState.OpenProcedureIds(0))
+            Assert.Equal(21, SharedState.OpenProcedureIds(21))
         Finally
             For n As Integer = 1 To SharedState.SlotCount
                 SharedState.RecordTable(n).Status = saved(n)
             Next
-            SharedState.IndexBuffer = savedBuffer
+            SharedState.OpenProcedureIds = savedBuffer
             main.Dispose()
         End Try
     End Sub
