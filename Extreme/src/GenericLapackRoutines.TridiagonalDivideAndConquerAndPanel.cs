@@ -8,202 +8,202 @@ namespace Extreme
 {
     internal partial class GenericLapackRoutines<A>
     {
-        public static void O(int _a0, int _a1, int _a2, Array1D<A> _a3, Array1D<A> _a4, Array2D<A> _a5, Array2D<A> _a6,
-            int _a7, Array1D<A> _a8, Array1D<int> _a9, out int _a10)
+        public static void O(int icompq, int qsiz, int n, Array1D<A> d, Array1D<A> e, Array2D<A> q, Array2D<A> qstore,
+            int ldqs, Array1D<A> work, Array1D<int> iwork, out int info)
         {
-            _a10 = 0;
-            int _i0 = 0, _i8 = 0, _i9 = 0, _i14 = 0, _i16 = 0, _i17 = 0, _i18 = 0, _i19 = 0, _i20 = 0, _i21 = 0, _i22 = 0,
-                _i23 = 0, _i24 = 0, _i25 = 0, _i26 = 0, _i27 = 0, _i28 = 0, _i29 = 0, _i30 = 0, _i31 = 0, _i32 = 0, _i33 = 0, _i34 = 0, _i35, _i37 = 0;
-            A _r0 = Operations<A>.Zero;
-            int _i36 = _a5.LeadingDimension;
-            _a10 = 0;
-            // Negative codes name the offending argument. _a1 is checked only when _a0 == 1.
-            if (!(_a0 >= 0 && !(_a0 > 2))) _a10 = -1;
-            else if (!(_a0 != 1 || !(_a1 < Math.Max(0, _a2)))) _a10 = -2;
-            else if (!(_a2 >= 0)) _a10 = -3;
-            else if (!(_i36 >= Math.Max(1, _a2))) _a10 = -7;
-            else if (!(_a7 >= Math.Max(1, _a2))) _a10 = -9;
-            if (_a10 != 0)
+            info = 0;
+            int i = 0, blockSize = 0, row = 0, curprb = 0, nextRow = 0, spm2 = 0, msd2 = 0, spm1 = 0, iqptr = 0, iperm = 0, iprmpt = 0,
+                iwrem = 0, j = 0, igivcl = 0, igivnm = 0, igivpt = 0, curlvl = 0, lgn = 0, iq = 0, k = 0, curr = 0, smlsiz = 0, lastBlock = 0, tlvls, indxq = 0;
+            A temp = Operations<A>.Zero;
+            int ldq = q.LeadingDimension;
+            info = 0;
+            // Negative codes name the offending argument. qsiz is checked only when icompq == 1.
+            if (!(icompq >= 0 && !(icompq > 2))) info = -1;
+            else if (!(icompq != 1 || !(qsiz < Math.Max(0, n)))) info = -2;
+            else if (!(n >= 0)) info = -3;
+            else if (!(ldq >= Math.Max(1, n))) info = -7;
+            else if (!(ldqs >= Math.Max(1, n))) info = -9;
+            if (info != 0)
             {
-                CoreImplementations<A>.Blas.XERBLA("DLAED0", -_a10);
+                CoreImplementations<A>.Blas.XERBLA("DLAED0", -info);
                 return;
             }
             // With n=0 there is nothing to compute, and no workspace is touched.
-            if (_a2 == 0) return;
-            _i33 = GenericLapackRoutines<A>.Ilaenv(9, "DLAED0", " ", 0, 0, 0, 0);
-            _a9[0] = _a2;
-            _i34 = 0;
-            _i35 = 0;
+            if (n == 0) return;
+            smlsiz = GenericLapackRoutines<A>.Ilaenv(9, "DLAED0", " ", 0, 0, 0, 0);
+            iwork[0] = n;
+            lastBlock = 0;
+            tlvls = 0;
             // Halve every block size until none exceeds the threshold from Z. Each half is written
             // as ceil then floor to slots 2i+1 and 2i, going downward so no size is overwritten
             // before it is read. For example, n=10 with threshold 4 gives [5,5] and then
-            // [2,3,2,3]. _i35 counts the levels.
-            while (!(_a9[_i34] <= _i33))
+            // [2,3,2,3]. tlvls counts the levels.
+            while (!(iwork[lastBlock] <= smlsiz))
             {
-                for (_i24 = _i34; !(_i24 < 0); _i24--)
+                for (j = lastBlock; !(j < 0); j--)
                 {
-                    _a9[(2 * (_i24 + 1)) - 1] = (_a9[_i24] + 1) / 2;
-                    _a9[2 * (_i24 + 1) - 2] = _a9[_i24] / 2;
+                    iwork[(2 * (j + 1)) - 1] = (iwork[j] + 1) / 2;
+                    iwork[2 * (j + 1) - 2] = iwork[j] / 2;
                 }
-                _i35++;
-                _i34 = (2 * (_i34 + 1)) - 1;
+                tlvls++;
+                lastBlock = (2 * (lastBlock + 1)) - 1;
             }
             // Prefix sums turn the sizes into end offsets. For example, [2,3,2,3] becomes
             // [2,5,7,10], and each entry is also the start of the next block.
-            for (_i24 = 1; !(_i24 > _i34); _i24++)
+            for (j = 1; !(j > lastBlock); j++)
             {
-                _a9[_i24] = _a9[_i24] + _a9[_i24 - 1];
+                iwork[j] = iwork[j] + iwork[j - 1];
             }
-            _i19 = _i34;
+            spm1 = lastBlock;
             // Tear the matrix at every block boundary by subtracting |e| from both adjacent
             // diagonal entries. This lets the blocks be solved independently and joined later with
-            // a rank-one correction. _i9 is the last row of the left block and _i16 is the first
+            // a rank-one correction. row is the last row of the left block and nextRow is the first
             // row of the right one.
-            for (_i0 = 0; !(_i0 >= _i19); _i0++)
+            for (i = 0; !(i >= spm1); i++)
             {
-                _i16 = _a9[_i0];
-                _i9 = _i16 - 1;
-                _a3[_i9] = Operations<A>.Subtract.Invoke(_a3[_i9], Operations<A>.Abs(_a4[_i9]));
-                _a3[_i16] = Operations<A>.Subtract.Invoke(_a3[_i16], Operations<A>.Abs(_a4[_i9]));
+                nextRow = iwork[i];
+                row = nextRow - 1;
+                d[row] = Operations<A>.Subtract.Invoke(d[row], Operations<A>.Abs(e[row]));
+                d[nextRow] = Operations<A>.Subtract.Invoke(d[nextRow], Operations<A>.Abs(e[row]));
             }
-            _i37 = (4 * _a2) + 3;
-            if (!(_a0 == 2))
+            indxq = (4 * n) + 3;
+            if (!(icompq == 2))
             {
                 // This is the smallest k with 2^k >= n. Rounding in the log or in the conversion
                 // can leave k one short, so up to two increments correct it. For example, n=10
                 // gives log2 3.32, so k=3; 2^3=8<10, so k becomes 4.
-                _r0 = Operations<A>.Divide.Invoke(Operations<A>.Log(Operations<A>.FromInt32.Invoke(_a2)), Operations<A>.Log(Operations<A>.FromInt32.Invoke(2)));
-                _i29 = Operations<A>.ToInt32.Invoke(_r0);
-                if (!((int)Elementary.Pow(2D, _i29) >= _a2)) _i29++;
-                if (!((int)Elementary.Pow(2D, _i29) >= _a2)) _i29++;
+                temp = Operations<A>.Divide.Invoke(Operations<A>.Log(Operations<A>.FromInt32.Invoke(n)), Operations<A>.Log(Operations<A>.FromInt32.Invoke(2)));
+                lgn = Operations<A>.ToInt32.Invoke(temp);
+                if (!((int)Elementary.Pow(2D, lgn) >= n)) lgn++;
+                if (!((int)Elementary.Pow(2D, lgn) >= n)) lgn++;
                 // These are consecutive regions of the integer and real workspaces, used by the
-                // merge routine. Their sizes grow with n*k, so _a9 and _a8 must be at least that
+                // merge routine. Their sizes grow with n*k, so iwork and work must be at least that
                 // long.
-                _i22 = _i37 + _a2;
-                _i21 = _i22 + (_a2 * _i29);
-                _i20 = _i21 + (_a2 * _i29);
-                _i27 = _i20 + _a2 + 2;
-                _i25 = _i27 + (_a2 * _i29);
-                _i26 = 0;
-                _i30 = _i26 + (2 * _a2 * _i29);
-                _i23 = _i30 + (int)Elementary.Pow(_a2, 2) + 1;
+                iprmpt = indxq + n;
+                iperm = iprmpt + (n * lgn);
+                iqptr = iperm + (n * lgn);
+                igivpt = iqptr + n + 2;
+                igivcl = igivpt + (n * lgn);
+                igivnm = 0;
+                iq = igivnm + (2 * n * lgn);
+                iwrem = iq + (int)Elementary.Pow(n, 2) + 1;
                 // Starting at -1 also sets the slot before the first subproblem, so each region
                 // holds one more entry than there are subproblems.
-                for (_i0 = -1; !(_i0 > _i34); _i0++)
+                for (i = -1; !(i > lastBlock); i++)
                 {
-                    _a9[_i22 + _i0 + 1] = 1;
-                    _a9[_i27 + _i0 + 1] = 1;
+                    iwork[iprmpt + i + 1] = 1;
+                    iwork[igivpt + i + 1] = 1;
                 }
                 // Stored eigenvector blocks start at offset 1 (1-based), and each later start adds
                 // the previous block's size squared.
-                _a9[_i20] = 1;
+                iwork[iqptr] = 1;
             }
-            _i32 = 0;
+            curr = 0;
             // Index -1 stands for the first block, which starts at row 0 and has no preceding end
             // offset.
-            for (_i0 = -1; !(_i0 >= _i19); _i0++)
+            for (i = -1; !(i >= spm1); i++)
             {
-                if (!((_i0 + 1) != 0)) { _i9 = 0; _i8 = _a9[0]; }
-                else { _i9 = _a9[_i0]; _i8 = _a9[_i0 + 1] - _i9; }
-                if (_a0 == 2)
+                if (!((i + 1) != 0)) { row = 0; blockSize = iwork[0]; }
+                else { row = iwork[i]; blockSize = iwork[i + 1] - row; }
+                if (icompq == 2)
                 {
-                    GenericLapackRoutines<A>.V('I', _i8, _a3.From(_i9), _a4.From(_i9), _a5.From(_i9, _i9), _a8, out _a10);
+                    GenericLapackRoutines<A>.V('I', blockSize, d.From(row), e.From(row), q.From(row, row), work, out info);
                     // A failure is reported as a positive code, (start+1)*(n+1)+start+size, so the
                     // caller can recover which block failed.
-                    if (_a10 != 0) { _a10 = ((_i9 + 1) * (_a2 + 1)) + _i9 + _i8; return; }
+                    if (info != 0) { info = ((row + 1) * (n + 1)) + row + blockSize; return; }
                 }
                 else
                 {
-                    GenericLapackRoutines<A>.V('I', _i8, _a3.From(_i9), _a4.From(_i9), _a8.AsArray2DFrom(_i30 + _a9[_i20 + _i32] - 1, _i8), _a8, out _a10);
-                    if (_a10 != 0) { _a10 = ((_i9 + 1) * (_a2 + 1)) + _i9 + _i8; return; }
-                    // With _a0 == 1, the block's local eigenvectors are applied to the matching
-                    // columns of _a5, giving full eigenvector columns in _a6.
-                    if (_a0 == 1) CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.None, _a1, _i8, _i8, Operations<A>.One,
-                        _a5.From(0, _i9), _a8.AsArray2DFrom(_i30 + _a9[_i20 + _i32] - 1, _i8), Operations<A>.Zero, _a6.From(0, _i9));
-                    _a9[_i20 + _i32 + 1] = _a9[_i20 + _i32] + (int)Elementary.Pow(_i8, 2);
-                    _i32++;
+                    GenericLapackRoutines<A>.V('I', blockSize, d.From(row), e.From(row), work.AsArray2DFrom(iq + iwork[iqptr + curr] - 1, blockSize), work, out info);
+                    if (info != 0) { info = ((row + 1) * (n + 1)) + row + blockSize; return; }
+                    // With icompq == 1, the block's local eigenvectors are applied to the matching
+                    // columns of q, giving full eigenvector columns in qstore.
+                    if (icompq == 1) CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.None, qsiz, blockSize, blockSize, Operations<A>.One,
+                        q.From(0, row), work.AsArray2DFrom(iq + iwork[iqptr + curr] - 1, blockSize), Operations<A>.Zero, qstore.From(0, row));
+                    iwork[iqptr + curr + 1] = iwork[iqptr + curr] + (int)Elementary.Pow(blockSize, 2);
+                    curr++;
                 }
-                _i31 = 1;
+                k = 1;
                 // Within each block, the permutation entries restart at 1. The merge step reads
                 // them as local indices.
-                for (_i24 = _i9; !(_i24 >= _a9[_i0 + 1]); _i24++)
+                for (j = row; !(j >= iwork[i + 1]); j++)
                 {
-                    _a9[_i37 + _i24] = _i31;
-                    _i31 = _i31 + 1;
+                    iwork[indxq + j] = k;
+                    k = k + 1;
                 }
             }
-            _i28 = 1;
+            curlvl = 1;
             // Each pass merges adjacent pairs of blocks, roughly halving their number until a
-            // single block remains. _i28 is the current level, and _i14 counts the merges within
+            // single block remains. curlvl is the current level, and curprb counts the merges within
             // it.
-            while (!(_i34 + 1 <= 1))
+            while (!(lastBlock + 1 <= 1))
             {
-                _i17 = _i34 + -1;
-                for (_i0 = -1; !(_i0 >= _i17); _i0 = _i0 + 2)
+                spm2 = lastBlock + -1;
+                for (i = -1; !(i >= spm2); i = i + 2)
                 {
-                    if (!((_i0 + 1) != 0))
+                    if (!((i + 1) != 0))
                     {
-                        _i9 = 0;
-                        _i8 = _a9[1];
-                        _i18 = _a9[0];
-                        _i14 = 0;
+                        row = 0;
+                        blockSize = iwork[1];
+                        msd2 = iwork[0];
+                        curprb = 0;
                     }
                     else
                     {
-                        _i9 = _a9[_i0];
-                        _i8 = _a9[_i0 + 2] - _i9;
+                        row = iwork[i];
+                        blockSize = iwork[i + 2] - row;
                         // The split point is taken as half of the combined size. The first pair,
-                        // however, uses its exact left size, _a9[0].
-                        _i18 = _i8 / 2;
-                        _i14 = _i14 + 1;
+                        // however, uses its exact left size, iwork[0].
+                        msd2 = blockSize / 2;
+                        curprb = curprb + 1;
                     }
-                    // _a4 at the split point is the coupling that was removed by tearing, and it
+                    // e at the split point is the coupling that was removed by tearing, and it
                     // is passed back as the rank-one weight.
-                    if (_a0 == 2) GenericLapackRoutines<A>.O(_i8, _a3.From(_i9), _a5.From(_i9, _i9), _a9.From(_i37 + _i9), _a4[_i9 + _i18 - 1], _i18, _a8, _a9.From(_i34 + 1), out _a10);
-                    else GenericLapackRoutines<A>.O(_a0, _i8, _a1, _i35, _i28, _i14, _a3.From(_i9), _a6.From(0, _i9), _a9.From(_i37 + _i9), _a4[_i9 + _i18 - 1], _i18, _a8.From(_i30), _a9.From(_i20), _a9.From(_i22),
-                        _a9.From(_i21), _a9.From(_i27), _a9.AsArray2DFrom(_i25, 2), _a8.AsArray2DFrom(_i26, 2), _a8.From(_i23), _a9.From(_i34 + 1), out _a10);
-                    if (_a10 != 0) { _a10 = ((_i9 + 1) * (_a2 + 1)) + _i9 + _i8; return; }
+                    if (icompq == 2) GenericLapackRoutines<A>.O(blockSize, d.From(row), q.From(row, row), iwork.From(indxq + row), e[row + msd2 - 1], msd2, work, iwork.From(lastBlock + 1), out info);
+                    else GenericLapackRoutines<A>.O(icompq, blockSize, qsiz, tlvls, curlvl, curprb, d.From(row), qstore.From(0, row), iwork.From(indxq + row), e[row + msd2 - 1], msd2, work.From(iq), iwork.From(iqptr), iwork.From(iprmpt),
+                        iwork.From(iperm), iwork.From(igivpt), iwork.AsArray2DFrom(igivcl, 2), work.AsArray2DFrom(igivnm, 2), work.From(iwrem), iwork.From(lastBlock + 1), out info);
+                    if (info != 0) { info = ((row + 1) * (n + 1)) + row + blockSize; return; }
                     // The merged block ends where the right block ended. Its entry is compacted
                     // into slot (i+1)/2, so the next level sees a list half as long.
-                    _a9[(_i0 + 1) / 2] = _a9[_i0 + 2];
+                    iwork[(i + 1) / 2] = iwork[i + 2];
                 }
-                _i34 = ((_i34 + 1) / 2) - 1;
-                _i28 = _i28 + 1;
+                lastBlock = ((lastBlock + 1) / 2) - 1;
+                curlvl = curlvl + 1;
             }
             // The merged eigenvalues come in permuted order. Each branch gathers them through the
-            // 1-based permutation into _a8 and then copies them back to _a3.
-            if (_a0 == 1)
+            // 1-based permutation into work and then copies them back to d.
+            if (icompq == 1)
             {
-                for (_i0 = 0; !(_i0 >= _a2); _i0++)
+                for (i = 0; !(i >= n); i++)
                 {
-                    _i24 = _a9[_i37 + _i0] - 1;
-                    _a8[_i0] = _a3[_i24];
-                    // The reordered eigenvector columns move from _a6 back into _a5.
-                    CoreImplementations<A>.Blas.Copy(_a1, (ArraySlice<A>)_a6.Column(_i24), (ArraySlice<A>)_a5.Column(_i0));
+                    j = iwork[indxq + i] - 1;
+                    work[i] = d[j];
+                    // The reordered eigenvector columns move from qstore back into q.
+                    CoreImplementations<A>.Blas.Copy(qsiz, (ArraySlice<A>)qstore.Column(j), (ArraySlice<A>)q.Column(i));
                 }
-                CoreImplementations<A>.Blas.Copy(_a2, (ArraySlice<A>)_a8, (ArraySlice<A>)_a3);
+                CoreImplementations<A>.Blas.Copy(n, (ArraySlice<A>)work, (ArraySlice<A>)d);
             }
-            else if (_a0 == 2)
+            else if (icompq == 2)
             {
-                for (_i0 = 0; !(_i0 >= _a2); _i0++)
+                for (i = 0; !(i >= n); i++)
                 {
-                    _i24 = _a9[_i37 + _i0] - 1;
-                    _a8[_i0] = _a3[_i24];
-                    CoreImplementations<A>.Blas.Copy(_a2, (ArraySlice<A>)_a5.Column(_i24), (ArraySlice<A>)_a8.From(_a2 * (_i0 + 1)));
+                    j = iwork[indxq + i] - 1;
+                    work[i] = d[j];
+                    CoreImplementations<A>.Blas.Copy(n, (ArraySlice<A>)q.Column(j), (ArraySlice<A>)work.From(n * (i + 1)));
                 }
-                CoreImplementations<A>.Blas.Copy(_a2, (ArraySlice<A>)_a8, (ArraySlice<A>)_a3);
-                // The reordered eigenvectors were staged in _a8 starting after the first n
-                // entries. They are copied back into _a5 here.
-                GenericLapackRoutines<A>.V(MatrixTriangle.Both, _a2, _a2, _a8.AsArray2DFrom(_a2, _a2), _a5);
+                CoreImplementations<A>.Blas.Copy(n, (ArraySlice<A>)work, (ArraySlice<A>)d);
+                // The reordered eigenvectors were staged in work starting after the first n
+                // entries. They are copied back into q here.
+                GenericLapackRoutines<A>.V(MatrixTriangle.Both, n, n, work.AsArray2DFrom(n, n), q);
             }
             else
             {
-                for (_i0 = 0; !(_i0 >= _a2); _i0++)
+                for (i = 0; !(i >= n); i++)
                 {
-                    _i24 = _a9[_i37 + _i0] - 1;
-                    _a8[_i0] = _a3[_i24];
+                    j = iwork[indxq + i] - 1;
+                    work[i] = d[j];
                 }
-                CoreImplementations<A>.Blas.Copy(_a2, (ArraySlice<A>)_a8, (ArraySlice<A>)_a3);
+                CoreImplementations<A>.Blas.Copy(n, (ArraySlice<A>)work, (ArraySlice<A>)d);
             }
         }
 
