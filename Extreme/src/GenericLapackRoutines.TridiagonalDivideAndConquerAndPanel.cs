@@ -208,90 +208,90 @@ namespace Extreme
         }
 
         /// <summary>
-        /// This routine reduces _a2 rows or columns of a symmetric matrix and accumulates in _a6
-        /// the panel needed for the later rank-2k update. It does nothing when the order _a1 &lt;=
+        /// This routine reduces nb rows or columns of a symmetric matrix and accumulates in w
+        /// the panel needed for the later rank-2k update. It does nothing when the order n &lt;=
         /// 0.
         /// </summary>
-        public static void Z(MatrixTriangle _a0, int _a1, int _a2, Array2D<A> _a5, Array1D<A> _a8, Array1D<A> _a9, Array2D<A> _a6)
+        public static void Z(MatrixTriangle uplo, int n, int nb, Array2D<A> a, Array1D<A> e, Array1D<A> tau, Array2D<A> w)
         {
-            int _i0, _i1;
-            A _r0 = Operations<A>.Zero;
-            int _i36 = _a5.LeadingDimension;
-            int _i38 = _a6.LeadingDimension;
-            if (!(_a1 > 0))
+            int i, iw;
+            A alpha = Operations<A>.Zero;
+            int lda = a.LeadingDimension;
+            int ldw = w.LeadingDimension;
+            if (!(n > 0))
             {
                 return;
             }
-            if (_a0 == MatrixTriangle.Upper)
+            if (uplo == MatrixTriangle.Upper)
             {
-                // The upper case works on the last _a2 columns, from right to left. _i1 is the
-                // matching column of _a6.
-                for (_i0 = _a1 - 1; !(_i0 < _a1 - _a2); _i0--)
+                // The upper case works on the last nb columns, from right to left. iw is the
+                // matching column of w.
+                for (i = n - 1; !(i < n - nb); i--)
                 {
-                    _i1 = _i0 - _a1 + _a2;
+                    iw = i - n + nb;
                     // First, the column is updated with the reflectors already produced in this
                     // panel, before its own reflector is generated.
-                    if (!(_i0 + 1 >= _a1))
+                    if (!(i + 1 >= n))
                     {
-                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, _i0 + 1, _a1 - _i0 - 1, Operations<A>.Negate.Invoke(Operations<A>.One), _a5.From(0, _i0 + 1), _a6.RowFrom(_i0, _i1 + 1), Operations<A>.One, (ArraySlice<A>)_a5.Column(_i0));
-                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, _i0 + 1, _a1 - _i0 - 1, Operations<A>.Negate.Invoke(Operations<A>.One), _a6.From(0, _i1 + 1), _a5.RowFrom(_i0, _i0 + 1), Operations<A>.One, (ArraySlice<A>)_a5.Column(_i0));
+                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, i + 1, n - i - 1, Operations<A>.Negate.Invoke(Operations<A>.One), a.From(0, i + 1), w.RowFrom(i, iw + 1), Operations<A>.One, (ArraySlice<A>)a.Column(i));
+                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, i + 1, n - i - 1, Operations<A>.Negate.Invoke(Operations<A>.One), w.From(0, iw + 1), a.RowFrom(i, i + 1), Operations<A>.One, (ArraySlice<A>)a.Column(i));
                     }
-                    if (!(_i0 + 1 <= 1))
+                    if (!(i + 1 <= 1))
                     {
-                        int _i40 = _i0;
-                        // This generates the reflector that zeroes column _i0 above row _i0-1. The
-                        // scale factor goes into _a9.
-                        GenericLapackRoutines<A>.O(_i40, ref _a5.Values[_a5.GetIndex(_i0 - 1, _i0)], (ArraySlice<A>)_a5.Column(_i0), out _a9.Values[_a9.GetIndex(_i0 - 1)]);
-                        // The off-diagonal value is saved in _a8 before being replaced by 1, so
+                        int _i40 = i;
+                        // This generates the reflector that zeroes column i above row i-1. The
+                        // scale factor goes into tau.
+                        GenericLapackRoutines<A>.O(_i40, ref a.Values[a.GetIndex(i - 1, i)], (ArraySlice<A>)a.Column(i), out tau.Values[tau.GetIndex(i - 1)]);
+                        // The off-diagonal value is saved in e before being replaced by 1, so
                         // the column can serve directly as the reflector vector.
-                        _a8[_i0 - 1] = _a5[_i0 - 1, _i0];
-                        _a5[_i0 - 1, _i0] = Operations<A>.One;
-                        CoreImplementations<A>.Blas.SymmetricMultiplyAndAddInPlace(MatrixTriangle.Upper, _i0, Operations<A>.One, _a5, (ArraySlice<A>)_a5.Column(_i0), Operations<A>.Zero, (ArraySlice<A>) _a6.Column(_i1));
-                        if (!(_i0 + 1 >= _a1))
+                        e[i - 1] = a[i - 1, i];
+                        a[i - 1, i] = Operations<A>.One;
+                        CoreImplementations<A>.Blas.SymmetricMultiplyAndAddInPlace(MatrixTriangle.Upper, i, Operations<A>.One, a, (ArraySlice<A>)a.Column(i), Operations<A>.Zero, (ArraySlice<A>) w.Column(iw));
+                        if (!(i + 1 >= n))
                         {
-                            CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.Transpose, _i0, _a1 - _i0 - 1, Operations<A>.One, _a6.From(0, _i1 + 1), (ArraySlice<A>)_a5.Column(_i0), Operations<A>.Zero, (ArraySlice<A>)_a6.ColumnFrom(_i0 + 1, _i1));
-                            CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, _i0, _a1 - _i0 - 1, Operations<A>.Negate.Invoke(Operations<A>.One), _a5.From(0, _i0 + 1), (ArraySlice<A>)_a6.ColumnFrom(_i0 + 1, _i1), Operations<A>.One, (ArraySlice<A>)_a6.Column(_i1));
-                            CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.Transpose, _i0, _a1 - _i0 - 1, Operations<A>.One, _a5.From(0, _i0 + 1), (ArraySlice<A>)_a5.Column(_i0), Operations<A>.Zero,
-                                (ArraySlice<A>)_a6.ColumnFrom(_i0 + 1, _i1));
-                            CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, _i0, _a1 - _i0 - 1, Operations<A>.Negate.Invoke(Operations<A>.One), _a6.From(0, _i1 + 1), (ArraySlice<A>)_a6.ColumnFrom(_i0 + 1, _i1), Operations<A>.One,
-                                (ArraySlice<A>)_a6.Column(_i1));
+                            CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.Transpose, i, n - i - 1, Operations<A>.One, w.From(0, iw + 1), (ArraySlice<A>)a.Column(i), Operations<A>.Zero, (ArraySlice<A>)w.ColumnFrom(i + 1, iw));
+                            CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, i, n - i - 1, Operations<A>.Negate.Invoke(Operations<A>.One), a.From(0, i + 1), (ArraySlice<A>)w.ColumnFrom(i + 1, iw), Operations<A>.One, (ArraySlice<A>)w.Column(iw));
+                            CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.Transpose, i, n - i - 1, Operations<A>.One, a.From(0, i + 1), (ArraySlice<A>)a.Column(i), Operations<A>.Zero,
+                                (ArraySlice<A>)w.ColumnFrom(i + 1, iw));
+                            CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, i, n - i - 1, Operations<A>.Negate.Invoke(Operations<A>.One), w.From(0, iw + 1), (ArraySlice<A>)w.ColumnFrom(i + 1, iw), Operations<A>.One,
+                                (ArraySlice<A>)w.Column(iw));
                         }
-                        CoreImplementations<A>.Blas.MultiplyInPlace(_i0, _a9[_i0 - 1], (ArraySlice<A>)_a6.Column(_i1));
+                        CoreImplementations<A>.Blas.MultiplyInPlace(i, tau[i - 1], (ArraySlice<A>)w.Column(iw));
                         // Here alpha = -0.5 * tau * (w·v). Adding alpha*v to w makes the later
                         // symmetric rank-2 update exact.
-                        _r0 = Operations<A>.Negate.Invoke(Operations<A>.Multiply.Invoke(Operations<A>.Multiply
-                            .Invoke(Operations<A>.FromDouble.Invoke(0.5), _a9[_i0 - 1]), CoreImplementations<A>.Blas.DotProduct(_i0, (ArraySlice<A>)_a6.Column(_i1), (ArraySlice<A>)_a5.Column(_i0))));
-                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(_i0, _r0, (ArraySlice<A>)_a5.Column(_i0), (ArraySlice<A>)_a6.Column(_i1));
+                        alpha = Operations<A>.Negate.Invoke(Operations<A>.Multiply.Invoke(Operations<A>.Multiply
+                            .Invoke(Operations<A>.FromDouble.Invoke(0.5), tau[i - 1]), CoreImplementations<A>.Blas.DotProduct(i, (ArraySlice<A>)w.Column(iw), (ArraySlice<A>)a.Column(i))));
+                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(i, alpha, (ArraySlice<A>)a.Column(i), (ArraySlice<A>)w.Column(iw));
                     }
                 }
             }
             else
             {
-                // The lower case moves left to right through the first _a2 columns.
-                for (_i0 = 0; !(_i0 >= _a2); _i0++)
+                // The lower case moves left to right through the first nb columns.
+                for (i = 0; !(i >= nb); i++)
                 {
-                    CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, _a1 - _i0, _i0, Operations<A>.Negate.Invoke(Operations<A>.One), _a5.From(_i0, 0), _a6.Row(_i0), Operations<A>.One, (ArraySlice<A>)_a5.ColumnFrom(_i0, _i0));
-                    CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, _a1 - _i0, _i0, Operations<A>.Negate.Invoke(Operations<A>.One), _a6.From(_i0, 0), _a5.Row(_i0), Operations<A>.One, (ArraySlice<A>)_a5.ColumnFrom(_i0, _i0));
-                    if (!(_i0 + 1 >= _a1))
+                    CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, n - i, i, Operations<A>.Negate.Invoke(Operations<A>.One), a.From(i, 0), w.Row(i), Operations<A>.One, (ArraySlice<A>)a.ColumnFrom(i, i));
+                    CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, n - i, i, Operations<A>.Negate.Invoke(Operations<A>.One), w.From(i, 0), a.Row(i), Operations<A>.One, (ArraySlice<A>)a.ColumnFrom(i, i));
+                    if (!(i + 1 >= n))
                     {
-                        int _i53 = _a1 - _i0 - 1;
+                        int _i53 = n - i - 1;
                         // The reflector zeroes rows from min(i+3,n)-1 downward. Near the last rows
                         // that slice is empty.
-                        GenericLapackRoutines<A>.O(_i53, ref _a5.Values[_a5.GetIndex(_i0 + 1, _i0)], (ArraySlice<A>)_a5.ColumnFrom(Math.Min(_i0 + 3, _a1) - 1, _i0), out _a9.Values[_a9.GetIndex(_i0)]);
-                        _a8[_i0] = _a5[_i0 + 1, _i0];
-                        _a5[_i0 + 1, _i0] = Operations<A>.One;
-                        CoreImplementations<A>.Blas.SymmetricMultiplyAndAddInPlace(MatrixTriangle.Lower, _a1 - _i0 - 1, Operations<A>.One, _a5.From(_i0 + 1, _i0 + 1), (ArraySlice<A>)_a5.ColumnFrom(_i0 + 1, _i0),
-                            Operations<A>.Zero, (ArraySlice<A>)_a6.ColumnFrom(_i0 + 1, _i0));
-                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.Transpose, _a1 - _i0 - 1, _i0, Operations<A>.One, _a6.From(_i0 + 1, 0), (ArraySlice<A>)_a5.ColumnFrom(_i0 + 1, _i0), Operations<A>.Zero, (ArraySlice<A>)_a6.Column(_i0));
-                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, _a1 - _i0 - 1, _i0, Operations<A>.Negate.Invoke(Operations<A>.One), _a5.From(_i0 + 1, 0), (ArraySlice<A>)_a6.Column(_i0), Operations<A>.One, (ArraySlice<A>)_a6.ColumnFrom(_i0 + 1, _i0));
-                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.Transpose, _a1 - _i0 - 1, _i0, Operations<A>.One, _a5.From(_i0 + 1, 0), (ArraySlice<A>)_a5.ColumnFrom(_i0 + 1, _i0), Operations<A>.Zero,
-                            (ArraySlice<A>)_a6.Column(_i0));
-                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, _a1 - _i0 - 1, _i0, Operations<A>.Negate.Invoke(Operations<A>.One), _a6.From(_i0 + 1, 0), (ArraySlice<A>)_a6.Column(_i0), Operations<A>.One,
-                            (ArraySlice<A>)_a6.ColumnFrom(_i0 + 1, _i0));
-                        CoreImplementations<A>.Blas.MultiplyInPlace(_a1 - _i0 - 1, _a9[_i0], (ArraySlice<A>)_a6.ColumnFrom(_i0 + 1, _i0));
-                        _r0 = Operations<A>.Negate.Invoke(Operations<A>.Multiply.Invoke(Operations<A>.Multiply.Invoke(Operations<A>.FromDouble.Invoke(0.5), _a9[_i0]),
-                            CoreImplementations<A>.Blas.DotProduct(_a1 - _i0 - 1, (ArraySlice<A>)_a6.ColumnFrom(_i0 + 1, _i0), (ArraySlice<A>)_a5.ColumnFrom(_i0 + 1, _i0))));
-                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(_a1 - _i0 - 1, _r0, (ArraySlice<A>)_a5.ColumnFrom(_i0 + 1, _i0), (ArraySlice<A>)_a6.ColumnFrom(_i0 + 1, _i0));
+                        GenericLapackRoutines<A>.O(_i53, ref a.Values[a.GetIndex(i + 1, i)], (ArraySlice<A>)a.ColumnFrom(Math.Min(i + 3, n) - 1, i), out tau.Values[tau.GetIndex(i)]);
+                        e[i] = a[i + 1, i];
+                        a[i + 1, i] = Operations<A>.One;
+                        CoreImplementations<A>.Blas.SymmetricMultiplyAndAddInPlace(MatrixTriangle.Lower, n - i - 1, Operations<A>.One, a.From(i + 1, i + 1), (ArraySlice<A>)a.ColumnFrom(i + 1, i),
+                            Operations<A>.Zero, (ArraySlice<A>)w.ColumnFrom(i + 1, i));
+                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.Transpose, n - i - 1, i, Operations<A>.One, w.From(i + 1, 0), (ArraySlice<A>)a.ColumnFrom(i + 1, i), Operations<A>.Zero, (ArraySlice<A>)w.Column(i));
+                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, n - i - 1, i, Operations<A>.Negate.Invoke(Operations<A>.One), a.From(i + 1, 0), (ArraySlice<A>)w.Column(i), Operations<A>.One, (ArraySlice<A>)w.ColumnFrom(i + 1, i));
+                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.Transpose, n - i - 1, i, Operations<A>.One, a.From(i + 1, 0), (ArraySlice<A>)a.ColumnFrom(i + 1, i), Operations<A>.Zero,
+                            (ArraySlice<A>)w.Column(i));
+                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, n - i - 1, i, Operations<A>.Negate.Invoke(Operations<A>.One), w.From(i + 1, 0), (ArraySlice<A>)w.Column(i), Operations<A>.One,
+                            (ArraySlice<A>)w.ColumnFrom(i + 1, i));
+                        CoreImplementations<A>.Blas.MultiplyInPlace(n - i - 1, tau[i], (ArraySlice<A>)w.ColumnFrom(i + 1, i));
+                        alpha = Operations<A>.Negate.Invoke(Operations<A>.Multiply.Invoke(Operations<A>.Multiply.Invoke(Operations<A>.FromDouble.Invoke(0.5), tau[i]),
+                            CoreImplementations<A>.Blas.DotProduct(n - i - 1, (ArraySlice<A>)w.ColumnFrom(i + 1, i), (ArraySlice<A>)a.ColumnFrom(i + 1, i))));
+                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(n - i - 1, alpha, (ArraySlice<A>)a.ColumnFrom(i + 1, i), (ArraySlice<A>)w.ColumnFrom(i + 1, i));
                     }
                 }
             }

@@ -17,84 +17,84 @@ namespace Extreme
         /// DLATRD: reduces nb rows and columns of a symmetric matrix to tridiagonal form and
         /// returns the matrix w needed to update the rest.
         /// </summary>
-        public static void Z(MatrixTriangle _a0, int _a1, int _a2, Array2D<double> _a5, Array1D<double> _a8, Array1D<double> _a9, Array2D<double> _a6)
+        public static void Z(MatrixTriangle uplo, int n, int nb, Array2D<double> a, Array1D<double> e, Array1D<double> tau, Array2D<double> w)
         {
-            int _i0, _i1;
-            double _r0 = 0.0;
-            int _i36 = _a5.LeadingDimension;
-            int _i38 = _a6.LeadingDimension;
-            if (!(_a1 > 0))
+            int i, iw;
+            double alpha = 0.0;
+            int lda = a.LeadingDimension;
+            int ldw = w.LeadingDimension;
+            if (!(n > 0))
             {
                 return;
             }
-            if (_a0 == MatrixTriangle.Upper)
+            if (uplo == MatrixTriangle.Upper)
             {
-                // The upper case works on the last _a2 columns, from right to left. _i1 is the
-                // matching column of _a6.
-                for (_i0 = _a1 - 1; !(_i0 < _a1 - _a2); _i0--)
+                // The upper case works on the last nb columns, from right to left. iw is the
+                // matching column of w.
+                for (i = n - 1; !(i < n - nb); i--)
                 {
-                    _i1 = _i0 - _a1 + _a2;
+                    iw = i - n + nb;
                     // First, the column is updated with the reflectors already produced in this
                     // panel, before its own reflector is generated.
-                    if (!(_i0 + 1 >= _a1))
+                    if (!(i + 1 >= n))
                     {
-                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, _i0 + 1, _a1 - _i0 - 1, (-1.0), _a5.From(0, _i0 + 1), _a6.RowFrom(_i0, _i1 + 1), 1.0, (ArraySlice<double>)_a5.Column(_i0));
-                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, _i0 + 1, _a1 - _i0 - 1, (-1.0), _a6.From(0, _i1 + 1), _a5.RowFrom(_i0, _i0 + 1), 1.0, (ArraySlice<double>)_a5.Column(_i0));
+                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, i + 1, n - i - 1, (-1.0), a.From(0, i + 1), w.RowFrom(i, iw + 1), 1.0, (ArraySlice<double>)a.Column(i));
+                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, i + 1, n - i - 1, (-1.0), w.From(0, iw + 1), a.RowFrom(i, i + 1), 1.0, (ArraySlice<double>)a.Column(i));
                     }
-                    if (!(_i0 + 1 <= 1))
+                    if (!(i + 1 <= 1))
                     {
-                        int _i40 = _i0;
-                        // This generates the reflector that zeroes column _i0 above row _i0-1. The
-                        // scale factor goes into _a9.
-                        O(_i40, ref _a5.Values[_a5.GetIndex(_i0 - 1, _i0)], (ArraySlice<double>)_a5.Column(_i0), out _a9.Values[_a9.GetIndex(_i0 - 1)]);
-                        // The off-diagonal value is saved in _a8 before being replaced by 1, so
+                        int _i40 = i;
+                        // This generates the reflector that zeroes column i above row i-1. The
+                        // scale factor goes into tau.
+                        O(_i40, ref a.Values[a.GetIndex(i - 1, i)], (ArraySlice<double>)a.Column(i), out tau.Values[tau.GetIndex(i - 1)]);
+                        // The off-diagonal value is saved in e before being replaced by 1, so
                         // the column can serve directly as the reflector vector.
-                        _a8[_i0 - 1] = _a5[_i0 - 1, _i0];
-                        _a5[_i0 - 1, _i0] = 1.0;
-                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.SymmetricMultiplyAndAddInPlace(MatrixTriangle.Upper, _i0, 1.0, _a5, (ArraySlice<double>)_a5.Column(_i0), 0.0, (ArraySlice<double>) _a6.Column(_i1));
-                        if (!(_i0 + 1 >= _a1))
+                        e[i - 1] = a[i - 1, i];
+                        a[i - 1, i] = 1.0;
+                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.SymmetricMultiplyAndAddInPlace(MatrixTriangle.Upper, i, 1.0, a, (ArraySlice<double>)a.Column(i), 0.0, (ArraySlice<double>) w.Column(iw));
+                        if (!(i + 1 >= n))
                         {
-                            Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.Transpose, _i0, _a1 - _i0 - 1, 1.0, _a6.From(0, _i1 + 1), (ArraySlice<double>)_a5.Column(_i0), 0.0, (ArraySlice<double>)_a6.ColumnFrom(_i0 + 1, _i1));
-                            Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, _i0, _a1 - _i0 - 1, (-1.0), _a5.From(0, _i0 + 1), (ArraySlice<double>)_a6.ColumnFrom(_i0 + 1, _i1), 1.0, (ArraySlice<double>)_a6.Column(_i1));
-                            Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.Transpose, _i0, _a1 - _i0 - 1, 1.0, _a5.From(0, _i0 + 1), (ArraySlice<double>)_a5.Column(_i0), 0.0,
-                                (ArraySlice<double>)_a6.ColumnFrom(_i0 + 1, _i1));
-                            Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, _i0, _a1 - _i0 - 1, (-1.0), _a6.From(0, _i1 + 1), (ArraySlice<double>)_a6.ColumnFrom(_i0 + 1, _i1), 1.0,
-                                (ArraySlice<double>)_a6.Column(_i1));
+                            Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.Transpose, i, n - i - 1, 1.0, w.From(0, iw + 1), (ArraySlice<double>)a.Column(i), 0.0, (ArraySlice<double>)w.ColumnFrom(i + 1, iw));
+                            Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, i, n - i - 1, (-1.0), a.From(0, i + 1), (ArraySlice<double>)w.ColumnFrom(i + 1, iw), 1.0, (ArraySlice<double>)w.Column(iw));
+                            Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.Transpose, i, n - i - 1, 1.0, a.From(0, i + 1), (ArraySlice<double>)a.Column(i), 0.0,
+                                (ArraySlice<double>)w.ColumnFrom(i + 1, iw));
+                            Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, i, n - i - 1, (-1.0), w.From(0, iw + 1), (ArraySlice<double>)w.ColumnFrom(i + 1, iw), 1.0,
+                                (ArraySlice<double>)w.Column(iw));
                         }
-                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyInPlace(_i0, _a9[_i0 - 1], (ArraySlice<double>)_a6.Column(_i1));
+                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyInPlace(i, tau[i - 1], (ArraySlice<double>)w.Column(iw));
                         // Here alpha = -0.5 * tau * (w·v). Adding alpha*v to w makes the later
                         // symmetric rank-2 update exact.
-                        _r0 = (-((((double)(0.5)) * _a9[_i0 - 1]) * Extreme.Mathematics.CoreImplementations.LinearAlgebra.DotProduct(_i0, (ArraySlice<double>)_a6.Column(_i1), (ArraySlice<double>)_a5.Column(_i0))));
-                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(_i0, _r0, (ArraySlice<double>)_a5.Column(_i0), (ArraySlice<double>)_a6.Column(_i1));
+                        alpha = (-((((double)(0.5)) * tau[i - 1]) * Extreme.Mathematics.CoreImplementations.LinearAlgebra.DotProduct(i, (ArraySlice<double>)w.Column(iw), (ArraySlice<double>)a.Column(i))));
+                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(i, alpha, (ArraySlice<double>)a.Column(i), (ArraySlice<double>)w.Column(iw));
                     }
                 }
             }
             else
             {
-                // The lower case moves left to right through the first _a2 columns.
-                for (_i0 = 0; !(_i0 >= _a2); _i0++)
+                // The lower case moves left to right through the first nb columns.
+                for (i = 0; !(i >= nb); i++)
                 {
-                    Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, _a1 - _i0, _i0, (-1.0), _a5.From(_i0, 0), _a6.Row(_i0), 1.0, (ArraySlice<double>)_a5.ColumnFrom(_i0, _i0));
-                    Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, _a1 - _i0, _i0, (-1.0), _a6.From(_i0, 0), _a5.Row(_i0), 1.0, (ArraySlice<double>)_a5.ColumnFrom(_i0, _i0));
-                    if (!(_i0 + 1 >= _a1))
+                    Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, n - i, i, (-1.0), a.From(i, 0), w.Row(i), 1.0, (ArraySlice<double>)a.ColumnFrom(i, i));
+                    Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, n - i, i, (-1.0), w.From(i, 0), a.Row(i), 1.0, (ArraySlice<double>)a.ColumnFrom(i, i));
+                    if (!(i + 1 >= n))
                     {
-                        int _i53 = _a1 - _i0 - 1;
+                        int _i53 = n - i - 1;
                         // The reflector zeroes rows from min(i+3,n)-1 downward. Near the last rows
                         // that slice is empty.
-                        O(_i53, ref _a5.Values[_a5.GetIndex(_i0 + 1, _i0)], (ArraySlice<double>)_a5.ColumnFrom(Math.Min(_i0 + 3, _a1) - 1, _i0), out _a9.Values[_a9.GetIndex(_i0)]);
-                        _a8[_i0] = _a5[_i0 + 1, _i0];
-                        _a5[_i0 + 1, _i0] = 1.0;
-                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.SymmetricMultiplyAndAddInPlace(MatrixTriangle.Lower, _a1 - _i0 - 1, 1.0, _a5.From(_i0 + 1, _i0 + 1), (ArraySlice<double>)_a5.ColumnFrom(_i0 + 1, _i0),
-                            0.0, (ArraySlice<double>)_a6.ColumnFrom(_i0 + 1, _i0));
-                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.Transpose, _a1 - _i0 - 1, _i0, 1.0, _a6.From(_i0 + 1, 0), (ArraySlice<double>)_a5.ColumnFrom(_i0 + 1, _i0), 0.0, (ArraySlice<double>)_a6.Column(_i0));
-                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, _a1 - _i0 - 1, _i0, (-1.0), _a5.From(_i0 + 1, 0), (ArraySlice<double>)_a6.Column(_i0), 1.0, (ArraySlice<double>)_a6.ColumnFrom(_i0 + 1, _i0));
-                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.Transpose, _a1 - _i0 - 1, _i0, 1.0, _a5.From(_i0 + 1, 0), (ArraySlice<double>)_a5.ColumnFrom(_i0 + 1, _i0), 0.0,
-                            (ArraySlice<double>)_a6.Column(_i0));
-                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, _a1 - _i0 - 1, _i0, (-1.0), _a6.From(_i0 + 1, 0), (ArraySlice<double>)_a6.Column(_i0), 1.0,
-                            (ArraySlice<double>)_a6.ColumnFrom(_i0 + 1, _i0));
-                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyInPlace(_a1 - _i0 - 1, _a9[_i0], (ArraySlice<double>)_a6.ColumnFrom(_i0 + 1, _i0));
-                        _r0 = (-((((double)(0.5)) * _a9[_i0]) * Extreme.Mathematics.CoreImplementations.LinearAlgebra.DotProduct(_a1 - _i0 - 1, (ArraySlice<double>)_a6.ColumnFrom(_i0 + 1, _i0), (ArraySlice<double>)_a5.ColumnFrom(_i0 + 1, _i0))));
-                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(_a1 - _i0 - 1, _r0, (ArraySlice<double>)_a5.ColumnFrom(_i0 + 1, _i0), (ArraySlice<double>)_a6.ColumnFrom(_i0 + 1, _i0));
+                        O(_i53, ref a.Values[a.GetIndex(i + 1, i)], (ArraySlice<double>)a.ColumnFrom(Math.Min(i + 3, n) - 1, i), out tau.Values[tau.GetIndex(i)]);
+                        e[i] = a[i + 1, i];
+                        a[i + 1, i] = 1.0;
+                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.SymmetricMultiplyAndAddInPlace(MatrixTriangle.Lower, n - i - 1, 1.0, a.From(i + 1, i + 1), (ArraySlice<double>)a.ColumnFrom(i + 1, i),
+                            0.0, (ArraySlice<double>)w.ColumnFrom(i + 1, i));
+                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.Transpose, n - i - 1, i, 1.0, w.From(i + 1, 0), (ArraySlice<double>)a.ColumnFrom(i + 1, i), 0.0, (ArraySlice<double>)w.Column(i));
+                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, n - i - 1, i, (-1.0), a.From(i + 1, 0), (ArraySlice<double>)w.Column(i), 1.0, (ArraySlice<double>)w.ColumnFrom(i + 1, i));
+                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.Transpose, n - i - 1, i, 1.0, a.From(i + 1, 0), (ArraySlice<double>)a.ColumnFrom(i + 1, i), 0.0,
+                            (ArraySlice<double>)w.Column(i));
+                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, n - i - 1, i, (-1.0), w.From(i + 1, 0), (ArraySlice<double>)w.Column(i), 1.0,
+                            (ArraySlice<double>)w.ColumnFrom(i + 1, i));
+                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyInPlace(n - i - 1, tau[i], (ArraySlice<double>)w.ColumnFrom(i + 1, i));
+                        alpha = (-((((double)(0.5)) * tau[i]) * Extreme.Mathematics.CoreImplementations.LinearAlgebra.DotProduct(n - i - 1, (ArraySlice<double>)w.ColumnFrom(i + 1, i), (ArraySlice<double>)a.ColumnFrom(i + 1, i))));
+                        Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(n - i - 1, alpha, (ArraySlice<double>)a.ColumnFrom(i + 1, i), (ArraySlice<double>)w.ColumnFrom(i + 1, i));
                     }
                 }
             }
