@@ -238,10 +238,9 @@ namespace Extreme
                     }
                     if (!(i + 1 <= 1))
                     {
-                        int _i40 = i;
                         // This generates the reflector that zeroes column i above row i-1. The
                         // scale factor goes into tau.
-                        GenericLapackRoutines<A>.O(_i40, ref a.Values[a.GetIndex(i - 1, i)], (ArraySlice<A>)a.Column(i), out tau.Values[tau.GetIndex(i - 1)]);
+                        GenericLapackRoutines<A>.O(i, ref a.Values[a.GetIndex(i - 1, i)], (ArraySlice<A>)a.Column(i), out tau.Values[tau.GetIndex(i - 1)]);
                         // The off-diagonal value is saved in e before being replaced by 1, so
                         // the column can serve directly as the reflector vector.
                         e[i - 1] = a[i - 1, i];
@@ -274,10 +273,9 @@ namespace Extreme
                     CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, n - i, i, Operations<A>.Negate.Invoke(Operations<A>.One), w.From(i, 0), a.Row(i), Operations<A>.One, (ArraySlice<A>)a.ColumnFrom(i, i));
                     if (!(i + 1 >= n))
                     {
-                        int _i53 = n - i - 1;
                         // The reflector zeroes rows from min(i+3,n)-1 downward. Near the last rows
                         // that slice is empty.
-                        GenericLapackRoutines<A>.O(_i53, ref a.Values[a.GetIndex(i + 1, i)], (ArraySlice<A>)a.ColumnFrom(Math.Min(i + 3, n) - 1, i), out tau.Values[tau.GetIndex(i)]);
+                        GenericLapackRoutines<A>.O(n - i - 1, ref a.Values[a.GetIndex(i + 1, i)], (ArraySlice<A>)a.ColumnFrom(Math.Min(i + 3, n) - 1, i), out tau.Values[tau.GetIndex(i)]);
                         e[i] = a[i + 1, i];
                         a[i + 1, i] = Operations<A>.One;
                         CoreImplementations<A>.Blas.SymmetricMultiplyAndAddInPlace(MatrixTriangle.Lower, n - i - 1, Operations<A>.One, a.From(i + 1, i + 1), (ArraySlice<A>)a.ColumnFrom(i + 1, i),

@@ -43,10 +43,9 @@ namespace Extreme
                     }
                     if (!(i + 1 <= 1))
                     {
-                        int _i40 = i;
                         // This generates the reflector that zeroes column i above row i-1. The
                         // scale factor goes into tau.
-                        O(_i40, ref a.Values[a.GetIndex(i - 1, i)], (ArraySlice<double>)a.Column(i), out tau.Values[tau.GetIndex(i - 1)]);
+                        O(i, ref a.Values[a.GetIndex(i - 1, i)], (ArraySlice<double>)a.Column(i), out tau.Values[tau.GetIndex(i - 1)]);
                         // The off-diagonal value is saved in e before being replaced by 1, so
                         // the column can serve directly as the reflector vector.
                         e[i - 1] = a[i - 1, i];
@@ -78,10 +77,9 @@ namespace Extreme
                     Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, n - i, i, (-1.0), w.From(i, 0), a.Row(i), 1.0, (ArraySlice<double>)a.ColumnFrom(i, i));
                     if (!(i + 1 >= n))
                     {
-                        int _i53 = n - i - 1;
                         // The reflector zeroes rows from min(i+3,n)-1 downward. Near the last rows
                         // that slice is empty.
-                        O(_i53, ref a.Values[a.GetIndex(i + 1, i)], (ArraySlice<double>)a.ColumnFrom(Math.Min(i + 3, n) - 1, i), out tau.Values[tau.GetIndex(i)]);
+                        O(n - i - 1, ref a.Values[a.GetIndex(i + 1, i)], (ArraySlice<double>)a.ColumnFrom(Math.Min(i + 3, n) - 1, i), out tau.Values[tau.GetIndex(i)]);
                         e[i] = a[i + 1, i];
                         a[i + 1, i] = 1.0;
                         Extreme.Mathematics.CoreImplementations.LinearAlgebra.SymmetricMultiplyAndAddInPlace(MatrixTriangle.Lower, n - i - 1, 1.0, a.From(i + 1, i + 1), (ArraySlice<double>)a.ColumnFrom(i + 1, i),
