@@ -54,7 +54,7 @@ namespace Extreme
         /// matrix a, one column at a time; jpvt records the permutation, vn1 and vn2 hold the
         /// partial and exact column norms, work n entries.
         /// </summary>
-        public static void O(int m, int n, int offset, Array2D<A> a, Array1D<int> jpvt, Array1D<A> tau,
+        public static void DLAQP2(int m, int n, int offset, Array2D<A> a, Array1D<int> jpvt, Array1D<A> tau,
             Array1D<A> vn1, Array1D<A> vn2, Array1D<A> work)
         {
             var blas = CoreImplementations<A>.Blas;
@@ -316,7 +316,7 @@ namespace Extreme
                     }
                 }
                 if (jj < minmn)
-                    GenericLapackRoutines<A>.O(m, n - jj, jj, a.From(0, jj), jpvt.From(jj), tau.From(jj), work.From(jj), work.From(n + jj), work.From(2 * n));
+                    GenericLapackRoutines<A>.DLAQP2(m, n - jj, jj, a.From(0, jj), jpvt.From(jj), tau.From(jj), work.From(jj), work.From(n + jj), work.From(2 * n));
             }
             work[0] = Operations<A>.FromInt32(iws);
         }

@@ -183,7 +183,7 @@ namespace Extreme {
                     j = nfxd + 1;
                 }
                 if (j < minmn) {
-                    O(m, (n - j),
+                    DLAQP2(m, (n - j),
                         j,
                         a.From(0, j),
                         jpvt.From(j),

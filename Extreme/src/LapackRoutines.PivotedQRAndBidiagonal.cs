@@ -43,7 +43,7 @@ namespace Extreme
         /// matrix a, one column at a time; jpvt records the permutation, vn1 and vn2 hold the
         /// partial and exact column norms, work n entries.
         /// </summary>
-        public static void O(int m, int n, int offset, Array2D<double> a, Array1D<int> jpvt, Array1D<double> tau,
+        public static void DLAQP2(int m, int n, int offset, Array2D<double> a, Array1D<int> jpvt, Array1D<double> tau,
             Array1D<double> vn1, Array1D<double> vn2, Array1D<double> work)
         {
             var ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
