@@ -120,7 +120,7 @@ namespace Extreme
         /// of the rest needs; columns whose norm estimate became unreliable stop the block and
         /// have their norms recomputed.
         /// </summary>
-        public static void V(int m, int n, int offset, int nb, out int kb, Array2D<A> a, Array1D<int> jpvt,
+        public static void DLAQPS(int m, int n, int offset, int nb, out int kb, Array2D<A> a, Array1D<int> jpvt,
             Array1D<A> tau, Array1D<A> vn1, Array1D<A> vn2, Array1D<A> auxv, Array2D<A> f)
         {
             var blas = CoreImplementations<A>.Blas;
@@ -310,7 +310,7 @@ namespace Extreme
                     {
                         int jb = Math.Min(nb, topbmn - jj);
                         int fjb;
-                        GenericLapackRoutines<A>.V(m, n - jj, jj, jb, out fjb, a.From(0, jj), jpvt.From(jj), tau.From(jj), work.From(jj),
+                        GenericLapackRoutines<A>.DLAQPS(m, n - jj, jj, jb, out fjb, a.From(0, jj), jpvt.From(jj), tau.From(jj), work.From(jj),
                             work.From(n + jj), work.From(2 * n), work.AsArray2DFrom(2 * n + jb, n - jj));
                         jj += fjb;
                     }

@@ -167,7 +167,7 @@ namespace Extreme {
                     while (j < topbmn) {
                         jb = System.Math.Min(nb, topbmn - j);
                         //*                 Factorize NB columns among columns J:N.
-                        V(m, (n - j), j, jb, out fjb,
+                        DLAQPS(m, (n - j), j, jb, out fjb,
                             a.From(0, j),
                             jpvt.From(j),
                             tau.From(j),

@@ -119,7 +119,7 @@ namespace Extreme
         /// the block, with f (n by nb) holding what it needs; columns whose norm estimate became
         /// unreliable stop the block and have their norms recomputed.
         /// </summary>
-        public static void V(int m, int n, int offset, int nb, out int kb, Array2D<double> a, Array1D<int> jpvt,
+        public static void DLAQPS(int m, int n, int offset, int nb, out int kb, Array2D<double> a, Array1D<int> jpvt,
             Array1D<double> tau, Array1D<double> vn1, Array1D<double> vn2, Array1D<double> auxv, Array2D<double> f)
         {
             var ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
