@@ -720,7 +720,7 @@ namespace Extreme
         /// 
         /// This is the right-looking Level 2 BLAS version of the algorithm.
         /// </summary>
-        public static void O(
+        public static void DGETF2(
             int a,
             int b,
             Array2D<double> c,
@@ -859,7 +859,7 @@ namespace Extreme
                             {
                                 if ((optimalBlockSize <= 1) || (optimalBlockSize >= System.Math.Min(a, b)))
                                 {
-                                    O(a, b, c, e, out f);
+                                    DGETF2(a, b, c, e, out f);
                                 }
                                 else
                                     do
@@ -870,7 +870,7 @@ namespace Extreme
                                             // The panel is factored on all rows from blockStart
                                             // down, so its pivot search covers the full remaining
                                             // column.
-                                            O(a - blockStart, blockSize, c.From(blockStart, blockStart), e.From(blockStart), out blockInfo);
+                                            DGETF2(a - blockStart, blockSize, c.From(blockStart, blockStart), e.From(blockStart), out blockInfo);
                                             do
                                             {
                                                 // Panel info is relative to the panel, so blockStart
