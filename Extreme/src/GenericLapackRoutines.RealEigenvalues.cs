@@ -263,7 +263,7 @@ namespace Extreme
                 if (wantvl)
                 {
                     // Undo balancing of the left eigenvectors
-                    O('B', MatrixOperationSide.Left, n, ilo, ihi, work.From(ibal), n, vl, out ierr);
+                    DGEBAK('B', MatrixOperationSide.Left, n, ilo, ihi, work.From(ibal), n, vl, out ierr);
 
                     // Normalize left eigenvectors and make largest component real
                     for (i = 0; i < n; i++)
@@ -307,7 +307,7 @@ namespace Extreme
                 if (wantvr)
                 {
                     // Undo balancing of the right eigenvectors
-                    O('B', MatrixOperationSide.Right, n, ilo, ihi, work.From(ibal), n, vr, out ierr);
+                    DGEBAK('B', MatrixOperationSide.Right, n, ilo, ihi, work.From(ibal), n, vr, out ierr);
 
                     // Normalize right eigenvectors and make largest component real
                     for (i = 0; i < n; i++)
@@ -1950,7 +1950,7 @@ namespace Extreme
         /// by backward transformation on the computed eigenvectors of the
         /// balanced matrix.
         /// </summary>
-        public static void O( char a, MatrixOperationSide b, int c, int e, int f, Array1D<A> i, int k, Array2D<A> m, out int n)
+        public static void DGEBAK( char a, MatrixOperationSide b, int c, int e, int f, Array1D<A> i, int k, Array2D<A> m, out int n)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

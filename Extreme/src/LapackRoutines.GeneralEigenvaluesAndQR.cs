@@ -792,7 +792,7 @@ namespace Extreme
                 if (wantvl)
                 {
                     // Undo balancing of the left eigenvectors
-                    O('B', MatrixOperationSide.Left, n, ilo, ihi, work.From(ibal), n, vl, out ierr);
+                    DGEBAK('B', MatrixOperationSide.Left, n, ilo, ihi, work.From(ibal), n, vl, out ierr);
 
                     // Normalize left eigenvectors and make largest component real
                     for (i = 0; i < n; i++)
@@ -836,7 +836,7 @@ namespace Extreme
                 if (wantvr)
                 {
                     // Undo balancing of the right eigenvectors
-                    O('B', MatrixOperationSide.Right, n, ilo, ihi, work.From(ibal), n, vr, out ierr);
+                    DGEBAK('B', MatrixOperationSide.Right, n, ilo, ihi, work.From(ibal), n, vr, out ierr);
 
                     // Normalize right eigenvectors and make largest component real
                     for (i = 0; i < n; i++)

@@ -1171,7 +1171,7 @@ namespace Extreme
         /// by backward transformation on the computed eigenvectors of the
         /// balanced matrix.
         /// </summary>
-        public static void O(
+        public static void DGEBAK(
             char a,
             MatrixOperationSide b,
             int c,
