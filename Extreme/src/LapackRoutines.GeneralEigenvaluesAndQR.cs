@@ -516,7 +516,7 @@ namespace Extreme
                     ib = Math.Min(nb, ihi - i - 1);
 
                     // Reduce the current block and compute its block reflector.
-                    O(ihi, i + 1, ib, a.From(0, i), tau.From(i), t, work.AsArray2DFrom(0, ldwork));
+                    DLAHR2(ihi, i + 1, ib, a.From(0, i), tau.From(i), t, work.AsArray2DFrom(0, ldwork));
 
                     // The subdiagonal entry is overwritten with 1 so the stored reflectors form a
                     // unit lower-trapezoidal V for the product below, and it is restored straight

@@ -1001,7 +1001,7 @@ namespace Extreme
         /// the elements below the k-th subdiagonal are zero, and returns the matrices
         /// T and Y needed to apply the transformation to the unreduced part of A.
         /// </summary>
-        public static void O(int n, int k, int nb, Collections.Array2D<double> a, Collections.Array1D<double> tau, Collections.Array2D<double> t, Collections.Array2D<double> y)
+        public static void DLAHR2(int n, int k, int nb, Collections.Array2D<double> a, Collections.Array1D<double> tau, Collections.Array2D<double> t, Collections.Array2D<double> y)
         {
             Extreme.Mathematics.Implementation.LinearAlgebraOperations<double, Extreme.Mathematics.DoubleComplex> la = Mathematics.CoreImplementations.LinearAlgebra;
             int i = 0;
