@@ -19,7 +19,7 @@ namespace Extreme
         /// tridiagonal form on entry and the eigenvectors on exit; qStore (ldqs) keeps parts of
         /// the eigenvector matrix during the updates. info &gt; 0 encodes the submatrix that failed.
         /// </summary>
-        public static void O(int qSize, int n, Array1D<A> diagonal, Array1D<A> offDiagonal, Array2D<Complex<A>> q, Array2D<Complex<A>> qStore, int ldqs, Array1D<A> work, Array1D<int> intWork, out int info)
+        public static void ZLAED0(int qSize, int n, Array1D<A> diagonal, Array1D<A> offDiagonal, Array2D<Complex<A>> q, Array2D<Complex<A>> qStore, int ldqs, Array1D<A> work, Array1D<int> intWork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

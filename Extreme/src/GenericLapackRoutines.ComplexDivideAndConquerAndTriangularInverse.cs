@@ -149,7 +149,7 @@ namespace Extreme
                                 diagonal.AsArray2DFrom(start, blockSize), out info); 
                             GenericLapackRoutines<A>.O('G', 0, 0, norm, Operations<A>.One, blockSize - 1, 1, 
                                 offDiagonal.AsArray2DFrom(start, blockSize - 1), out info); 
-                            GenericLapackRoutines<A>.O(order, blockSize, diagonal.From(start), offDiagonal.From(start), vectors.From(0, start), work.AsArray2DFrom(0, order), order, 
+                            GenericLapackRoutines<A>.ZLAED0(order, blockSize, diagonal.From(start), offDiagonal.From(start), vectors.From(0, start), work.AsArray2DFrom(0, order), order, 
                                 realWork, intWork, out info); 
                             if (info > 0) 
                             { 
