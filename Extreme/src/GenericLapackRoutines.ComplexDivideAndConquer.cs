@@ -235,7 +235,7 @@ namespace Extreme
         /// the columns of the complex q are permuted and rotated alike through q2, and perm,
         /// givptr, givcol and givnum record what was done for DLAEDA (one-based).
         /// </summary>
-        public static void O(out int k, int n, int qsiz, Array2D<Complex<A>> q, Array1D<A> d, ref A rho, int cutpnt, Array1D<A> z, Array1D<A> dlamda, Array2D<Complex<A>> q2, Array1D<A> w, Array1D<int> indxp, Array1D<int> indx, Array1D<int> indxq, Array1D<int> perm, out int givptr, Array2D<int> givcol, Array2D<A> givnum, out int info)
+        public static void ZLAED8(out int k, int n, int qsiz, Array2D<Complex<A>> q, Array1D<A> d, ref A rho, int cutpnt, Array1D<A> z, Array1D<A> dlamda, Array2D<Complex<A>> q2, Array1D<A> w, Array1D<int> indxp, Array1D<int> indx, Array1D<int> indxq, Array1D<int> perm, out int givptr, Array2D<int> givcol, Array2D<A> givnum, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -490,7 +490,7 @@ namespace Extreme
             }
 
             // Sort and deflate the eigenvalues.
-                O(out int k, n, qsiz, q, d, ref rho, cutpnt, rwork.From(iz), rwork.From(idlmda), work.AsArray2DFrom(0, qsiz), rwork.From(iw), iwork.From(indxp), iwork.From(indx), indxq, perm.From(prmptr[curr] - 1), out int rotations, givcol.From(0, givptr[curr] - 1), givnum.From(0, givptr[curr] - 1), out info);
+                ZLAED8(out int k, n, qsiz, q, d, ref rho, cutpnt, rwork.From(iz), rwork.From(idlmda), work.AsArray2DFrom(0, qsiz), rwork.From(iw), iwork.From(indxp), iwork.From(indx), indxq, perm.From(prmptr[curr] - 1), out int rotations, givcol.From(0, givptr[curr] - 1), givnum.From(0, givptr[curr] - 1), out info);
             givptr[curr + 1] = rotations;
             prmptr[curr + 1] = prmptr[curr] + n;
             givptr[curr + 1] = givptr[curr + 1] + givptr[curr];

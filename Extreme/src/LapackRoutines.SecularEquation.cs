@@ -947,7 +947,7 @@ namespace Extreme
         /// the columns of the complex q are permuted and rotated alike through q2, and perm,
         /// givptr, givcol and givnum record what was done for DLAEDA (one-based).
         /// </summary>
-        public static void O(out int k, int n, int qsiz, Array2D<DoubleComplex> q, Array1D<double> d, ref double rho,
+        public static void ZLAED8(out int k, int n, int qsiz, Array2D<DoubleComplex> q, Array1D<double> d, ref double rho,
             int cutpnt, Array1D<double> z, Array1D<double> dlamda, Array2D<DoubleComplex> q2, Array1D<double> w,
             Array1D<int> indxp, Array1D<int> indx, Array1D<int> indxq, Array1D<int> perm, out int givptr,
             Array2D<int> givcol, Array2D<double> givnum, out int info)
@@ -1203,7 +1203,7 @@ namespace Extreme
             }
 
             // Sort and deflate the eigenvalues.
-            O(out int k, n, qsiz, q, d, ref rho, cutpnt, rwork.From(iz), rwork.From(idlmda), work.AsArray2DFrom(0, qsiz),
+            ZLAED8(out int k, n, qsiz, q, d, ref rho, cutpnt, rwork.From(iz), rwork.From(idlmda), work.AsArray2DFrom(0, qsiz),
                 rwork.From(iw), iwork.From(indxp), iwork.From(indx), indxq, perm.From(prmptr[curr] - 1),
                 out int rotations, givcol.From(0, givptr[curr] - 1), givnum.From(0, givptr[curr] - 1), out info);
             givptr[curr + 1] = rotations;
