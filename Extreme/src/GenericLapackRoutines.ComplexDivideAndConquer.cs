@@ -200,7 +200,7 @@ namespace Extreme
                     // The coupling passed in is the off-diagonal entry at the cut. It is the same
                     // magnitude that was subtracted from the two diagonal entries before the
                     // leaves were solved.
-                    O(matrixSize, cutPoint, qSize, levels, currentLevel, currentProblem, diagonal.From(subMatrix), qStore.From(0, subMatrix), offDiagonal[subMatrix + cutPoint - 1], intWork.From(indexQ + subMatrix), work.From(qOffset), intWork.From(qPointer), intWork.From(permutationPointer), intWork.From(permutation), intWork.From(givensPointer), intWork.AsArray2DFrom(givensColumn, 2), work.AsArray2DFrom(givensNumber, 2), q.Column(subMatrix), work.From(workRemainder), intWork.From(lastSubProblem + 1), out info);
+                    ZLAED7(matrixSize, cutPoint, qSize, levels, currentLevel, currentProblem, diagonal.From(subMatrix), qStore.From(0, subMatrix), offDiagonal[subMatrix + cutPoint - 1], intWork.From(indexQ + subMatrix), work.From(qOffset), intWork.From(qPointer), intWork.From(permutationPointer), intWork.From(permutation), intWork.From(givensPointer), intWork.AsArray2DFrom(givensColumn, 2), work.AsArray2DFrom(givensNumber, 2), q.Column(subMatrix), work.From(workRemainder), intWork.From(lastSubProblem + 1), out info);
                     if (info > 0)
                     {
                         info = (subMatrix + 1) * (n + 1) + subMatrix + matrixSize;
@@ -441,7 +441,7 @@ namespace Extreme
         /// qstore, qptr, prmptr, perm, givptr, givcol and givnum keep what the next levels need.
         /// work (qsiz by n complex), rwork and iwork are scratch.
         /// </summary>
-        public static void O(int n, int cutpnt, int qsiz, int tlvls, int curlvl, int curpbm, Array1D<A> d, Array2D<Complex<A>> q, A rho, Array1D<int> indxq, Array1D<A> qstore, Array1D<int> qptr, Array1D<int> prmptr, Array1D<int> perm, Array1D<int> givptr, Array2D<int> givcol, Array2D<A> givnum, Array1D<Complex<A>> work, Array1D<A> rwork, Array1D<int> iwork, out int info)
+        public static void ZLAED7(int n, int cutpnt, int qsiz, int tlvls, int curlvl, int curpbm, Array1D<A> d, Array2D<Complex<A>> q, A rho, Array1D<int> indxq, Array1D<A> qstore, Array1D<int> qptr, Array1D<int> prmptr, Array1D<int> perm, Array1D<int> givptr, Array2D<int> givcol, Array2D<A> givnum, Array1D<Complex<A>> work, Array1D<A> rwork, Array1D<int> iwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

@@ -214,7 +214,7 @@ namespace Extreme
                     // The coupling passed in is the off-diagonal entry at the cut. It is the same
                     // magnitude that was subtracted from the two diagonal entries before the
                     // leaves were solved.
-                    O(matrixSize, cutPoint, qSize, levels, currentLevel, currentProblem, diagonal.From(subMatrix), qStore.From(0, subMatrix), offDiagonal[subMatrix + cutPoint - 1], intWork.From(indexQ + subMatrix), work.From(qOffset), intWork.From(qPointer), intWork.From(permutationPointer), intWork.From(permutation), intWork.From(givensPointer), intWork.AsArray2DFrom(givensColumn, 2), work.AsArray2DFrom(givensNumber, 2), q.Column(subMatrix), work.From(workRemainder), intWork.From(lastSubProblem + 1), out info);
+                    ZLAED7(matrixSize, cutPoint, qSize, levels, currentLevel, currentProblem, diagonal.From(subMatrix), qStore.From(0, subMatrix), offDiagonal[subMatrix + cutPoint - 1], intWork.From(indexQ + subMatrix), work.From(qOffset), intWork.From(qPointer), intWork.From(permutationPointer), intWork.From(permutation), intWork.From(givensPointer), intWork.AsArray2DFrom(givensColumn, 2), work.AsArray2DFrom(givensNumber, 2), q.Column(subMatrix), work.From(workRemainder), intWork.From(lastSubProblem + 1), out info);
                     if (info > 0)
                     {
                         info = (subMatrix + 1) * (n + 1) + subMatrix + matrixSize;

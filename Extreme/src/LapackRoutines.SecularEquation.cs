@@ -1153,7 +1153,7 @@ namespace Extreme
         /// qstore, qptr, prmptr, perm, givptr, givcol and givnum keep what the next levels need.
         /// work (qsiz by n complex), rwork and iwork are scratch.
         /// </summary>
-        public static void O(int n, int cutpnt, int qsiz, int tlvls, int curlvl, int curpbm, Array1D<double> d,
+        public static void ZLAED7(int n, int cutpnt, int qsiz, int tlvls, int curlvl, int curpbm, Array1D<double> d,
             Array2D<DoubleComplex> q, double rho, Array1D<int> indxq, Array1D<double> qstore, Array1D<int> qptr,
             Array1D<int> prmptr, Array1D<int> perm, Array1D<int> givptr, Array2D<int> givcol, Array2D<double> givnum,
             Array1D<DoubleComplex> work, Array1D<double> rwork, Array1D<int> iwork, out int info)
