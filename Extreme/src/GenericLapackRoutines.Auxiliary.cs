@@ -22,7 +22,7 @@ namespace Extreme
         /// <summary>
         /// DLADIV: p + i*q = (a + i*b) / (c + i*d) in real arithmetic, scaled to avoid overflow.
         /// </summary>
-        public static void V(A a, A b, A c, A d, out A p, out A q)
+        public static void DLADIV(A a, A b, A c, A d, out A p, out A q)
         {
             if (Operations<A>.LessThan(Operations<A>.Abs(d), Operations<A>.Abs(c)))
             {

@@ -143,7 +143,7 @@ namespace Extreme
                         if (Operations<A>.GreaterThan(bNorm, Operations<A>.Multiply(bigNumber, cNorm)))
                             scale = Operations<A>.Divide(Operations<A>.One, bNorm);
                     }
-                    V(Operations<A>.Multiply(scale, rightHandSide[0, 0]),
+                    DLADIV(Operations<A>.Multiply(scale, rightHandSide[0, 0]),
                       Operations<A>.Multiply(scale, rightHandSide[0, 1]),
                       csr,
                       csi,
@@ -396,7 +396,7 @@ namespace Extreme
                             bi2 = Operations<A>.Multiply(scale, bi2);
                         }
                     }
-                    V(br2, bi2, ur22, ui22, out xr2, out xi2);
+                    DLADIV(br2, bi2, ur22, ui22, out xr2, out xi2);
                     // Back substitution for the first unknown: (b1 - u12*x2)/u11, using the
                     // reciprocal and the u12/u11 quotients computed earlier.
                     xr1 = Operations<A>.Add(Operations<A>.Subtract(Operations<A>.Subtract(Operations<A>.Multiply(ur11r, br1), Operations<A>.Multiply(ui11r, bi1)), Operations<A>.Multiply(ur12s, xr2)), Operations<A>.Multiply(ui12s, xi2));

@@ -215,7 +215,7 @@ namespace Extreme
             var result = Complex<A>.Zero;
             A imaginary = Operations<A>.Zero;
             A real = Operations<A>.Zero;
-            GenericLapackRoutines<A>.V(dividend.Re, dividend.Im, divisor.Re, divisor.Im, out real, out imaginary);
+            GenericLapackRoutines<A>.DLADIV(dividend.Re, dividend.Im, divisor.Re, divisor.Im, out real, out imaginary);
             result = new Complex<A>(real, imaginary);
             return result;
         }
