@@ -97,7 +97,7 @@ namespace Extreme
         /// DLANSY: the max-abs, one (= infinity) or Frobenius norm of the symmetric matrix whose
         /// uplo triangle is stored in a. work (n entries) is used for the one and infinity norms.
         /// </summary>
-        public static A O(MatrixNorm norm, MatrixTriangle uplo, int n, Array2D<A> a, Array1D<A> work)
+        public static A DLANSY(MatrixNorm norm, MatrixTriangle uplo, int n, Array2D<A> a, Array1D<A> work)
         {
             A value = Operations<A>.Zero;
             if (n == 0) return value;

@@ -658,7 +658,7 @@ namespace Extreme
 			rmax = Math.Sqrt(bignum);
 
 			/* Scale matrix to allowable range, if necessary. */
-			anrm = O(MatrixNorm.Maximum, uplo, n, a, work);
+			anrm = DLANSY(MatrixNorm.Maximum, uplo, n, a, work);
 			iscale = 0;
 			// Scaling the norm into [sqrt(safmin/eps), sqrt(1/that)] keeps the reduction and
 			// iteration from overflowing or losing precision to underflow. The eigenvalues are

@@ -338,7 +338,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 norm == MatrixNorm.OneNorm)
                 work = new Array1D<double>(Math.Max(n, 1));
 
-            return LapackRoutines.O(norm, storageTriangle, n, a, work);
+            return LapackRoutines.DLANSY(norm, storageTriangle, n, a, work);
         }
 
         /// <summary>
