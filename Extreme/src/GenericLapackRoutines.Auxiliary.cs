@@ -173,7 +173,7 @@ namespace Extreme
         /// whose uplo part is stored in a; with a unit diagonal the stored diagonal is not read.
         /// work (m entries) is used for the infinity norm only.
         /// </summary>
-        public static A O(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int m, int n, Array2D<A> a, Array1D<A> work)
+        public static A DLANTR(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int m, int n, Array2D<A> a, Array1D<A> work)
         {
             A value = Operations<A>.Zero;
             if (Math.Min(m, n) == 0) return value;

@@ -320,7 +320,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (norm == MatrixNorm.InfinityNorm)
                 work = new Array1D<double>(Math.Max(m, 1));
 
-            return LapackRoutines.O(norm, storageTriangle,
+            return LapackRoutines.DLANTR(norm, storageTriangle,
                 diag, m, n, a, work);
         }
         #endregion
