@@ -460,7 +460,7 @@ namespace Extreme
                 // Reduce rows and columns i:i+nb-1 to bidiagonal form and return
                 // the matrices X and Y which are needed to update the unreduced
                 // part of the matrix.
-                O(m - i, n - i, nb, a.From(i, i), d.From(i), e.From(i), tauq.From(i), taup.From(i), work.AsArray2DFrom(0, ldwrkx), work.AsArray2DFrom(ldwrkx * nb, ldwrky));
+                DLABRD(m - i, n - i, nb, a.From(i, i), d.From(i), e.From(i), tauq.From(i), taup.From(i), work.AsArray2DFrom(0, ldwrkx), work.AsArray2DFrom(ldwrkx * nb, ldwrky));
                 // Update the trailing submatrix A(i+nb:m,i+nb:n), using an update
                 // of the form  A := A - V*Y' - X*U'
                 la.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.Transpose, (m - i) - nb, (n - i) - nb, nb, Operations<A>.MinusOne, a.From(i + nb, i), work.AsArray2DFrom(ldwrkx * nb + nb, ldwrky), Operations<A>.One, a.From(i + nb, i + nb));
@@ -1194,7 +1194,7 @@ namespace Extreme
         /// matrices x (m by nb) and y (n by nb) needed to update the rest as
         /// A := A - V Y' - X U'. d, e get the bidiagonal, tauq and taup the reflector scalars.
         /// </summary>
-        public static void O(int m, int n, int nb, Array2D<A> a, Array1D<A> d, Array1D<A> e, Array1D<A> tauq, Array1D<A> taup, Array2D<A> x, Array2D<A> y)
+        public static void DLABRD(int m, int n, int nb, Array2D<A> a, Array1D<A> d, Array1D<A> e, Array1D<A> tauq, Array1D<A> taup, Array2D<A> x, Array2D<A> y)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

@@ -435,7 +435,7 @@ namespace Extreme {
                 // Reduce rows and columns i:i+nb-1 to bidiagonal form and return
                 // the matrices X and Y which are needed to update the unreduced
                 // part of the matrix.
-                O(m - i, n - i, nb,
+                DLABRD(m - i, n - i, nb,
                     a.From(i, i),
                     d.From(i),
                     e.From(i),

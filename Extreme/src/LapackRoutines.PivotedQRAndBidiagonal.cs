@@ -232,7 +232,7 @@ namespace Extreme
         /// matrices x (m by nb) and y (n by nb) needed to update the rest as
         /// A := A - V Y' - X U'. d, e get the bidiagonal, tauq and taup the reflector scalars.
         /// </summary>
-        public static void O(int m, int n, int nb, Array2D<double> a, Array1D<double> d, Array1D<double> e,
+        public static void DLABRD(int m, int n, int nb, Array2D<double> a, Array1D<double> d, Array1D<double> e,
             Array1D<double> tauq, Array1D<double> taup, Array2D<double> x, Array2D<double> y)
         {
             if (m <= 0 || n <= 0) return;
