@@ -17,7 +17,7 @@ namespace Extreme
         /// interchanges (one-based, negative for a 2 by 2 block). info &gt; 0: d(info, info) is
         /// exactly zero.
         /// </summary>
-        public static void O(MatrixTriangle uplo, int n, Array2D<A> a, Array1D<int> ipiv, out int info)
+        public static void DSYTF2(MatrixTriangle uplo, int n, Array2D<A> a, Array1D<int> ipiv, out int info)
         {
             info = 0;
             bool upper = uplo == MatrixTriangle.Upper;

@@ -101,7 +101,7 @@ namespace Extreme
                     {
                         // The remaining leading columns fit in one panel and are finished by the
                         // unblocked routine, which ends the loop.
-                        GenericLapackRoutines<A>.O(triangle, index + 1, matrix, pivots, out stepInfo);
+                        GenericLapackRoutines<A>.DSYTF2(triangle, index + 1, matrix, pivots, out stepInfo);
                         blockSize = index + 1;
                     }
                     // Only the first singular diagonal is recorded; later zero pivots do not
@@ -126,7 +126,7 @@ namespace Extreme
                     }
                     else
                     {
-                        GenericLapackRoutines<A>.O(triangle, order - index, matrix.From(index, index), pivots.From(index), out stepInfo);
+                        GenericLapackRoutines<A>.DSYTF2(triangle, order - index, matrix.From(index, index), pivots.From(index), out stepInfo);
                         blockSize = order - index;
                     }
                     if (!(info != 0 || !(stepInfo > 0)))

@@ -98,7 +98,7 @@ namespace Extreme
                     {
                         // The remaining leading columns fit in one panel and are finished by the
                         // unblocked routine, which ends the loop.
-                        O(triangle, index + 1, matrix, pivots, out stepInfo);
+                        DSYTF2(triangle, index + 1, matrix, pivots, out stepInfo);
                         blockSize = index + 1;
                     }
                     // Only the first singular diagonal is recorded; later zero pivots do not
@@ -123,7 +123,7 @@ namespace Extreme
                     }
                     else
                     {
-                        O(triangle, order - index, matrix.From(index, index), pivots.From(index), out stepInfo);
+                        DSYTF2(triangle, order - index, matrix.From(index, index), pivots.From(index), out stepInfo);
                         blockSize = order - index;
                     }
                     if (!(info != 0 || !(stepInfo > 0)))
@@ -152,7 +152,7 @@ namespace Extreme
         /// interchanges (one-based, negative for a 2 by 2 block). info &gt; 0: d(info, info) is
         /// exactly zero.
         /// </summary>
-        public static void O(MatrixTriangle uplo, int n, Array2D<double> a, Array1D<int> ipiv, out int info)
+        public static void DSYTF2(MatrixTriangle uplo, int n, Array2D<double> a, Array1D<int> ipiv, out int info)
         {
             info = 0;
             bool upper = uplo == MatrixTriangle.Upper;
