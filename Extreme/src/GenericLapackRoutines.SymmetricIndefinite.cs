@@ -254,7 +254,7 @@ namespace Extreme
         /// ones for Lower), kb returns how many, and the rest of a is updated with the panel
         /// W = U12 D (or L21 D) held in w (n by nb). info &gt; 0: d(info, info) is exactly zero.
         /// </summary>
-        public static void V(MatrixTriangle uplo, int n, int nb, out int kb, Array2D<A> a, Array1D<int> ipiv, Array2D<A> w, out int info)
+        public static void DLASYF(MatrixTriangle uplo, int n, int nb, out int kb, Array2D<A> a, Array1D<int> ipiv, Array2D<A> w, out int info)
         {
             kb = 0;
             info = 0;

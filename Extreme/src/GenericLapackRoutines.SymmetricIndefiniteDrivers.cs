@@ -95,7 +95,7 @@ namespace Extreme
                     // panelSize so that a 2 by 2 pivot is never split.
                     if (!(index + 1 <= panelSize))
                     {
-                        GenericLapackRoutines<A>.V(triangle, index + 1, panelSize, out blockSize, matrix, pivots, work.AsArray2DFrom(0, ldWork), out stepInfo);
+                        GenericLapackRoutines<A>.DLASYF(triangle, index + 1, panelSize, out blockSize, matrix, pivots, work.AsArray2DFrom(0, ldWork), out stepInfo);
                     }
                     else
                     {
@@ -121,7 +121,7 @@ namespace Extreme
                     {
                         // The lower case factors the trailing submatrix starting at (index,
                         // index), so step results and pivots are relative to that offset.
-                        GenericLapackRoutines<A>.V(triangle, order - index, panelSize, out blockSize, matrix.From(index, index), pivots.From(index), work.AsArray2DFrom(0, ldWork), out stepInfo
+                        GenericLapackRoutines<A>.DLASYF(triangle, order - index, panelSize, out blockSize, matrix.From(index, index), pivots.From(index), work.AsArray2DFrom(0, ldWork), out stepInfo
                         );
                     }
                     else

@@ -92,7 +92,7 @@ namespace Extreme
                     // panelSize so that a 2 by 2 pivot is never split.
                     if (!(index + 1 <= panelSize))
                     {
-                        V(triangle, index + 1, panelSize, out blockSize, matrix, pivots, work.AsArray2DFrom(0, ldWork), out stepInfo);
+                        DLASYF(triangle, index + 1, panelSize, out blockSize, matrix, pivots, work.AsArray2DFrom(0, ldWork), out stepInfo);
                     }
                     else
                     {
@@ -118,7 +118,7 @@ namespace Extreme
                     {
                         // The lower case factors the trailing submatrix starting at (index,
                         // index), so step results and pivots are relative to that offset.
-                        V(triangle, order - index, panelSize, out blockSize, matrix.From(index, index), pivots.From(index), work.AsArray2DFrom(0, ldWork), out stepInfo
+                        DLASYF(triangle, order - index, panelSize, out blockSize, matrix.From(index, index), pivots.From(index), work.AsArray2DFrom(0, ldWork), out stepInfo
                         );
                     }
                     else
@@ -433,7 +433,7 @@ namespace Extreme
         /// = 0:  successful exit
         /// &gt; 0:  if INFO = k, D(k,k) is exactly zero.
         /// </param>
-        public static void V(MatrixTriangle  uplo,
+        public static void DLASYF(MatrixTriangle  uplo,
             int  n,
             int  nb,
             out int  kb,
