@@ -223,7 +223,7 @@ namespace Extreme
         /// DGEBD2 reduces a real general m by n matrix A to upper or lower
         /// bidiagonal form B by an orthogonal transformation: Q' * A * P = B.
         /// </summary>
-        public static void AB(int m, int n, Array2D<A> a, Array1D<A> d, Array1D<A> e, Array1D<A> tauq, Array1D<A> taup, Array1D<A> work, out int info)
+        public static void DGEBD2(int m, int n, Array2D<A> a, Array1D<A> d, Array1D<A> e, Array1D<A> tauq, Array1D<A> taup, Array1D<A> work, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -493,7 +493,7 @@ namespace Extreme
                 i += nb;
             }
             // Use unblocked code to reduce the remainder of the matrix.
-            AB(m - i, n - i, a.From(i, i), d.From(i), e.From(i), tauq.From(i), taup.From(i), work, out iinfo);
+            DGEBD2(m - i, n - i, a.From(i, i), d.From(i), e.From(i), tauq.From(i), taup.From(i), work, out iinfo);
             // The workspace actually used is reported back; it can be smaller than the lwkopt
             // returned by a query.
             work[0] = ws;

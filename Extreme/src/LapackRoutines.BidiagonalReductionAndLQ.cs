@@ -207,7 +207,7 @@ namespace Extreme {
         /// DGEBD2 reduces a real general m by n matrix A to upper or lower
         /// bidiagonal form B by an orthogonal transformation: Q' * A * P = B.
         /// </summary>
-        public static void AB(int m, int n, Extreme.Collections.Array2D<double> a,
+        public static void DGEBD2(int m, int n, Extreme.Collections.Array2D<double> a,
             Extreme.Collections.Array1D<double> d, Extreme.Collections.Array1D<double> e,
             Extreme.Collections.Array1D<double> tauq, Extreme.Collections.Array1D<double> taup,
             Extreme.Collections.Array1D<double> work, out int info) {
@@ -481,7 +481,7 @@ namespace Extreme {
                 i += nb;
             }
             // Use unblocked code to reduce the remainder of the matrix.
-            AB(m - i, n - i, a.From(i, i),
+            DGEBD2(m - i, n - i, a.From(i, i),
                 d.From(i),
                 e.From(i),
                 tauq.From(i),
