@@ -505,7 +505,7 @@ namespace Extreme
         /// <summary>
         /// DGELQ2 computes an LQ factorization of a real m by n matrix A:A = L * Q.
         /// </summary>
-        public static void Z(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, out int info)
+        public static void DGELQ2(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -646,7 +646,7 @@ namespace Extreme
                     //*           Compute the LQ factorization of the current block
                     //*           A(i:i+ib-1,i:n)
                     //*
-                    Z(ib, (n - i), a.From(i, i), tau.From(i), work, out iinfo);
+                    DGELQ2(ib, (n - i), a.From(i, i), tau.From(i), work, out iinfo);
                     // The triangular factor is formed and applied only when rows remain below the
                     // current block.
                     if ((i + ib) < m)
@@ -671,7 +671,7 @@ namespace Extreme
                 //*
                 //*        Use unblocked code to factor the last or only block.
                 //*
-                Z(m - (i), n - (i), a.From(i, i), tau.From(i), work, out iinfo);
+                DGELQ2(m - (i), n - (i), a.From(i, i), tau.From(i), work, out iinfo);
             }
             // The minimum workspace actually required is reported back, not the optimal size set
             // earlier.

@@ -497,7 +497,7 @@ namespace Extreme {
         /// <summary>
         /// DGELQ2 computes an LQ factorization of a real m by n matrix A:A = L * Q.
         /// </summary>
-        public static void Z(int m, int n, Extreme.Collections.Array2D<double> a, Extreme.Collections.Array1D<double> tau, Extreme.Collections.Array1D<double> work, out int info) {
+        public static void DGELQ2(int m, int n, Extreme.Collections.Array2D<double> a, Extreme.Collections.Array1D<double> tau, Extreme.Collections.Array1D<double> work, out int info) {
             info = 0;
             //*     .. Local Scalars ..
             int i = 0;
@@ -615,7 +615,7 @@ namespace Extreme {
                     //*           Compute the LQ factorization of the current block
                     //*           A(i:i+ib-1,i:n)
                     //*
-                    Z(ib,
+                    DGELQ2(ib,
                         (n - i),
                         a.From(i, i),
                         tau.From(i),
@@ -652,7 +652,7 @@ namespace Extreme {
                 //*
                 //*        Use unblocked code to factor the last or only block.
                 //*
-                Z(m - (i),
+                DGELQ2(m - (i),
                     n - (i),
                     a.From(i, i),
                     tau.From(i),
