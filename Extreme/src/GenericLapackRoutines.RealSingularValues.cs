@@ -564,7 +564,7 @@ namespace Extreme
         /// <summary>
         /// DGELQF computes an LQ factorization of a real M-by-N matrix A: A = L * Q.
         /// </summary>
-        public static void Z(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, int lwork, out int info)
+        public static void DGELQF(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, int lwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

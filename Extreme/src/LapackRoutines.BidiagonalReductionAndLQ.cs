@@ -548,7 +548,7 @@ namespace Extreme {
         /// <summary>
         /// DGELQF computes an LQ factorization of a real M-by-N matrix A: A = L * Q.
         /// </summary>
-        public static void Z(int m, int n, Extreme.Collections.Array2D<double> a, Extreme.Collections.Array1D<double> tau, Extreme.Collections.Array1D<double> work, int lwork, out int info) {
+        public static void DGELQF(int m, int n, Extreme.Collections.Array2D<double> a, Extreme.Collections.Array1D<double> tau, Extreme.Collections.Array1D<double> work, int lwork, out int info) {
             info = 0;
             //*     .. Local Scalars ..
             bool lquery = false;
