@@ -1509,7 +1509,7 @@ namespace Extreme
         /// values only). Leaves of at most smlsiz rows are solved by DLASDQ and merged bottom-up
         /// by DLASD6.
         /// </summary>
-        public static void O(int icompq, int smlsiz, int n, int sqre, Array1D<double> d, Array1D<double> e, Array2D<double> u,
+        public static void DLASDA(int icompq, int smlsiz, int n, int sqre, Array1D<double> d, Array1D<double> e, Array2D<double> u,
             Array2D<double> vt, Array1D<int> k, Array2D<double> difl, Array2D<double> difr, Array2D<double> z,
             Array2D<double> poles, Array1D<int> givptr, Array2D<int> givcol, int ldgcol, Array2D<int> perm,
             Array2D<double> givnum, Array1D<double> c, Array1D<double> s, Array1D<double> work, Array1D<int> iwork, out int info)

@@ -404,7 +404,7 @@ namespace Extreme
                                                                         // block writes into its own rows and columns.
                                                                         if (compq == 2) V(subSize, sqre, e.From(start), f.From(start), i.From(start, start), k.From(start, start), smallSize, q, p.From(workStart), out r);
                                                                         else
-                                                                            O(
+                                                                            DLASDA(
                                                                                 compq,
                                                                                 smallSize,
                                                                                 subSize,
