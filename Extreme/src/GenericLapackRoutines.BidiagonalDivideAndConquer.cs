@@ -376,7 +376,7 @@ namespace Extreme
                 }
             }
             //Call the updating procedure.
-            GenericLapackRoutines<A>.O(MatrixTriangle.Upper, c, e, f, i, k, m, n, p, q, r, out s);
+            GenericLapackRoutines<A>.DBDSQR(MatrixTriangle.Upper, c, e, f, i, k, m, n, p, q, r, out s);
             //Sort the singular values into increasing order ( insertion sort on s
             //ingular values, but only one transposition per singular vector ).
             for (u = 0; u < c; u++)

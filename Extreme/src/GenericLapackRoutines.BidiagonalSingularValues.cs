@@ -20,7 +20,7 @@ namespace Extreme
         /// columns) becomes P' vt, u (nru rows) u Q and c (ncc columns) Q' c. work holds 4 n
         /// entries. info &gt; 0 counts the off-diagonal entries that did not converge.
         /// </summary>
-        public static void O(MatrixTriangle uplo, int n, int ncvt, int nru, int ncc, Array1D<A> d, Array1D<A> e, Array2D<A> vt, Array2D<A> u, Array2D<A> c, Array1D<A> work, out int info)
+        public static void DBDSQR(MatrixTriangle uplo, int n, int ncvt, int nru, int ncc, Array1D<A> d, Array1D<A> e, Array2D<A> vt, Array2D<A> u, Array2D<A> c, Array1D<A> work, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

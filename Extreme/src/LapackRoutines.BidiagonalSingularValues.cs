@@ -21,7 +21,7 @@ namespace Extreme
         /// columns) becomes P' vt, u (nru rows) u Q and c (ncc columns) Q' c. work holds 4 n
         /// entries. info &gt; 0 counts the off-diagonal entries that did not converge.
         /// </summary>
-        public static void O(MatrixTriangle uplo, int n, int ncvt, int nru, int ncc, Array1D<double> d, Array1D<double> e,
+        public static void DBDSQR(MatrixTriangle uplo, int n, int ncvt, int nru, int ncc, Array1D<double> d, Array1D<double> e,
             Array2D<double> vt, Array2D<double> u, Array2D<double> c, Array1D<double> work, out int info)
         {
             const double hndrth = 0.01, ten = 10.0, hndrd = 100.0, meigth = -0.125;
@@ -1877,7 +1877,7 @@ namespace Extreme
                 }
             }
             //Call the updating procedure.
-            O(MatrixTriangle.Upper, c, e, f, i, k, m, n, p, q, r, out s);
+            DBDSQR(MatrixTriangle.Upper, c, e, f, i, k, m, n, p, q, r, out s);
             //Sort the singular values into increasing order ( insertion sort on s
             //ingular values, but only one transposition per singular vector ).
             for (u = 0; u < c; u++)
