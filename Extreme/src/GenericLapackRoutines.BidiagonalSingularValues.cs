@@ -412,7 +412,7 @@ namespace Extreme
         /// 1 + rho * sum(z(j)^2 / ((d(j) - sigma)(d(j) + sigma))) = 0 with 0 &lt;= d(1) &lt; d(2);
         /// delta(j) returns d(j) - sigma and work(j) d(j) + sigma.
         /// </summary>
-        public static void V(int i, Array1D<A> d, Array1D<A> z, Array1D<A> delta, A rho, out A dsigma, Array1D<A> work)
+        public static void DLASD5(int i, Array1D<A> d, Array1D<A> z, Array1D<A> delta, A rho, out A dsigma, Array1D<A> work)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -494,7 +494,7 @@ namespace Extreme
             }
             if (n == 2)
             {
-                V(i, d, z, delta, rho, out sigma, work);
+                DLASD5(i, d, z, delta, rho, out sigma, work);
                 return;
             }
 

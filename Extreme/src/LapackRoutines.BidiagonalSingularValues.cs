@@ -412,7 +412,7 @@ namespace Extreme
         /// 1 + rho * sum(z(j)^2 / ((d(j) - sigma)(d(j) + sigma))) = 0 with 0 &lt;= d(1) &lt; d(2);
         /// delta(j) returns d(j) - sigma and work(j) d(j) + sigma.
         /// </summary>
-        public static void V(int i, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho,
+        public static void DLASD5(int i, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho,
             out double dsigma, Array1D<double> work)
         {
             double b, c, tau, w;
@@ -490,7 +490,7 @@ namespace Extreme
             }
             if (n == 2)
             {
-                V(i, d, z, delta, rho, out sigma, work);
+                DLASD5(i, d, z, delta, rho, out sigma, work);
                 return;
             }
 
