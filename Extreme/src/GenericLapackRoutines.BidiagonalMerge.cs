@@ -322,7 +322,7 @@ namespace Extreme
                 // Solve for the j-th root. The solver returns the distances dsigma[i]-root in
                 // work[iwk1..] and the sums dsigma[i]+root in work[iwk2..], and writes the root
                 // itself into d[j].
-                O(k, j + 1, dsigma, z, work.From(iwk1), rho, out d.Values[d.GetIndex(j)], work.From(iwk2), out info);
+                DLASD4(k, j + 1, dsigma, z, work.From(iwk1), rho, out d.Values[d.GetIndex(j)], work.From(iwk2), out info);
                 if (info != 0)
                 {
                     CoreImplementations<A>.Blas.XERBLA("DLASD4", -info);

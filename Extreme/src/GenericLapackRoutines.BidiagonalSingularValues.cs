@@ -477,7 +477,7 @@ namespace Extreme
         /// rho &gt; 0 and norm(z) = 1; delta(j) returns d(j) - sigma and work(j) d(j) + sigma,
         /// both accurate. info = 1 when 400 iterations did not converge.
         /// </summary>
-        public static void O(int n, int i, Array1D<A> d, Array1D<A> z, Array1D<A> delta, A rho, out A sigma, Array1D<A> work, out int info)
+        public static void DLASD4(int n, int i, Array1D<A> d, Array1D<A> z, Array1D<A> delta, A rho, out A sigma, Array1D<A> work, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -1407,7 +1407,7 @@ namespace Extreme
             // The new singular values.
             for (int j = 1; j <= k; j++)
             {
-                O(k, j, dsigma, z, u.Column(j - 1), rho, out A sigma, vt.Column(j - 1), out info);
+                DLASD4(k, j, dsigma, z, u.Column(j - 1), rho, out A sigma, vt.Column(j - 1), out info);
                 d[j - 1] = sigma;
                 // If the zero finder fails, report the convergence failure.
                 if (info != 0) return;

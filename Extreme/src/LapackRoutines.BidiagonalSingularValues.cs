@@ -475,7 +475,7 @@ namespace Extreme
         /// rho &gt; 0 and norm(z) = 1; delta(j) returns d(j) - sigma and work(j) d(j) + sigma,
         /// both accurate. info = 1 when 400 iterations did not converge.
         /// </summary>
-        public static void O(int n, int i, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho,
+        public static void DLASD4(int n, int i, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho,
             out double sigma, Array1D<double> work, out int info)
         {
             const int maxit = 400;
@@ -1398,7 +1398,7 @@ namespace Extreme
             // The new singular values.
             for (int j = 1; j <= k; j++)
             {
-                O(k, j, dsigma, z, u.Column(j - 1), rho, out double sigma, vt.Column(j - 1), out info);
+                DLASD4(k, j, dsigma, z, u.Column(j - 1), rho, out double sigma, vt.Column(j - 1), out info);
                 d[j - 1] = sigma;
                 // If the zero finder fails, report the convergence failure.
                 if (info != 0) return;
@@ -2467,7 +2467,7 @@ namespace Extreme
                 // Solve for the j-th root. The solver returns the distances dsigma[i]-root in
                 // work[iwk1..] and the sums dsigma[i]+root in work[iwk2..], and writes the root
                 // itself into d[j].
-                O(k, j + 1, dsigma, z, work.From(iwk1), rho, out d.Values[d.GetIndex(j)], work.From(iwk2), out info);
+                DLASD4(k, j + 1, dsigma, z, work.From(iwk1), rho, out d.Values[d.GetIndex(j)], work.From(iwk2), out info);
                 if (info != 0)
                 {
                     Extreme.Mathematics.CoreImplementations.LinearAlgebra.XERBLA("DLASD4", -info);
