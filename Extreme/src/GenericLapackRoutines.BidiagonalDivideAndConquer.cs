@@ -645,7 +645,7 @@ namespace Extreme
                     // merging overwrites them.
                     kd = c[s];
                     kl = e[s];
-                    GenericLapackRoutines<A>.Z(@do, @if, @is, c.From(dx), ref kd, ref kl, f.From(dx, dx), i.From(dx, dx), m.From(u), m.From(z), n, out p);
+                    GenericLapackRoutines<A>.DLASD1(@do, @if, @is, c.From(dx), ref kd, ref kl, f.From(dx, dx), i.From(dx, dx), m.From(u), m.From(z), n, out p);
                     if (p != 0)
                     {
                         return;

@@ -1019,7 +1019,7 @@ namespace Extreme
         /// vectors u (n by n) and vt (m by m) (DLASD3), and returns in idxq the permutation that
         /// sorts d in ascending order. iwork and work are scratch.
         /// </summary>
-        public static void Z(int nl, int nr, int sqre, Array1D<A> d, ref A alpha, ref A beta, Array2D<A> u, Array2D<A> vt, Array1D<int> idxq, Array1D<int> iwork, Array1D<A> work, out int info)
+        public static void DLASD1(int nl, int nr, int sqre, Array1D<A> d, ref A alpha, ref A beta, Array2D<A> u, Array2D<A> vt, Array1D<int> idxq, Array1D<int> iwork, Array1D<A> work, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

@@ -1011,7 +1011,7 @@ namespace Extreme
         /// vectors u (n by n) and vt (m by m) (DLASD3), and returns in idxq the permutation that
         /// sorts d in ascending order. iwork and work are scratch.
         /// </summary>
-        public static void Z(int nl, int nr, int sqre, Array1D<double> d, ref double alpha, ref double beta,
+        public static void DLASD1(int nl, int nr, int sqre, Array1D<double> d, ref double alpha, ref double beta,
             Array2D<double> u, Array2D<double> vt, Array1D<int> idxq, Array1D<int> iwork, Array1D<double> work, out int info)
         {
             info = 0;
@@ -2148,7 +2148,7 @@ namespace Extreme
                     // merging overwrites them.
                     kd = c[s];
                     kl = e[s];
-                    Z(@do, @if, @is, c.From(dx), ref kd, ref kl, f.From(dx, dx), i.From(dx, dx), m.From(u), m.From(z), n, out p);
+                    DLASD1(@do, @if, @is, c.From(dx), ref kd, ref kl, f.From(dx, dx), i.From(dx, dx), m.From(u), m.From(z), n, out p);
                     if (p != 0)
                     {
                         return;
