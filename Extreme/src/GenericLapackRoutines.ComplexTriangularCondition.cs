@@ -56,7 +56,7 @@ namespace Extreme
 			// The safe minimum is scaled by the order and used as the threshold below which
 			// rescaling would overflow.
 			var smallNumber = mul(DLAMCH('S'), Operations<A>.FromInt32(Math.Max(1, size)));
-			var matrixNorm = O(norm, triangle, diagonal, size, size, matrix, realWork);
+			var matrixNorm = ZLANTR(norm, triangle, diagonal, size, size, matrix, realWork);
 			// A zero norm, or a NaN one, leaves reciprocalCondition at 0, which marks the matrix
 			// as singular.
 			if (!(gt(matrixNorm, zero)))
@@ -98,7 +98,7 @@ namespace Extreme
         /// matrix whose uplo part is stored in a; with a unit diagonal the stored diagonal is not
         /// read. work (m entries) is used for the infinity norm only.
         /// </summary>
-        public static A O(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int m, int n, Array2D<Complex<A>> a, Array1D<A> work)
+        public static A ZLANTR(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int m, int n, Array2D<Complex<A>> a, Array1D<A> work)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

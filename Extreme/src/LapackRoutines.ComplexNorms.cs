@@ -91,7 +91,7 @@ namespace Extreme
         /// matrix whose uplo part is stored in a; with a unit diagonal the stored diagonal is not
         /// read. work (m entries) is used for the infinity norm only.
         /// </summary>
-        public static double O(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int m, int n, Array2D<DoubleComplex> a, Array1D<double> work)
+        public static double ZLANTR(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int m, int n, Array2D<DoubleComplex> a, Array1D<double> work)
         {
             double value = 0.0;
             if (Math.Min(m, n) == 0) return value;

@@ -52,7 +52,7 @@ namespace Extreme
 			// The safe minimum is scaled by the order and used as the threshold below which
 			// rescaling would overflow.
 			var smallNumber = DLAMCH('S')*Math.Max(1, size);
-			var matrixNorm = O(norm, triangle, diagonal, size, size, matrix, realWork);
+			var matrixNorm = ZLANTR(norm, triangle, diagonal, size, size, matrix, realWork);
 			// A zero norm, or a NaN one, leaves reciprocalCondition at 0, which marks the matrix
 			// as singular.
 			if (!(matrixNorm > 0.0))

@@ -665,7 +665,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
       if (norm == MatrixNorm.InfinityNorm) 
         work = new Array1D<double>(Math.Max(m, 1));
 
-      return LapackRoutines.O(norm, storageTriangle, diag, m, n, a, work);
+      return LapackRoutines.ZLANTR(norm, storageTriangle, diag, m, n, a, work);
     }
 
     /// <summary>
