@@ -11,7 +11,7 @@ namespace Extreme {
     /// <param name="N">The number of rows and columns in the matrix.</param>
     /// <param name="Z">The array containing the qd array.</param>
     /// <param name="Info">Output flag : 0 = no errors, negative = illegal input, 1 = negative shift, 2 = some eigenvalues failed to converge, 3 = too many iterations.</param>
-    public static void O(int N, Array1D<A> Z, out int Info) {
+    public static void DLASQ2(int N, Array1D<A> Z, out int Info) {
       // Local variables
       bool Ieee = false;
       int I = 0;

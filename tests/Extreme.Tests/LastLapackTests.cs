@@ -22,7 +22,7 @@ namespace Extreme.Tests
             var z = new Array1D<double>(12);
             double[] qd = { 1, 1, 1, 1, 1 };
             for (int i = 0; i < qd.Length; i++) z[i] = qd[i];
-            GenericLapackRoutines<double>.O(3, z, out int info);
+            GenericLapackRoutines<double>.DLASQ2(3, z, out int info);
             Assert.Equal(0, info);
             for (int k = 1; k <= 3; k++)
                 Assert.Equal(2 * Math.Cos(k * Math.PI / 7), Math.Sqrt(z[k - 1]), 12);
