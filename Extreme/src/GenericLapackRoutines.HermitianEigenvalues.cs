@@ -343,7 +343,7 @@ namespace Extreme
                             // Reduces the last blockSize columns of the leading i + blockSize
                             // block. The panel reduction also fills the matrix W held in work,
                             // which the rank-2k update below needs, so it must come first.
-                            O(triangle, i + blockSize, blockSize, matrix, offDiagonal, tau, work.AsArray2DFrom(0, ldwork));
+                            ZLATRD(triangle, i + blockSize, blockSize, matrix, offDiagonal, tau, work.AsArray2DFrom(0, ldwork));
                             // Applies A := A - V W' - W V' to the leading i-by-i block that is
                             // still unreduced.
                             lapack.HermitianRankUpdate(triangle, TransposeOperation.None, i, blockSize, (-Complex<A>.One), matrix.From(0, i), work.AsArray2DFrom(0, ldwork), Operations<A>.One, matrix);
@@ -368,7 +368,7 @@ namespace Extreme
                         // columns remain after the current block.
                         while (blockSize > 0 ? i <= n - crossover - 1 : i >= n - crossover - 1)
                         {
-                            O(triangle, n - i, blockSize, matrix.From(i, i), offDiagonal.From(i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                            ZLATRD(triangle, n - i, blockSize, matrix.From(i, i), offDiagonal.From(i), tau.From(i), work.AsArray2DFrom(0, ldwork));
                             // The update skips the panel's own rows, because W's rows for the
                             // trailing block begin at offset blockSize in work.
                             lapack.HermitianRankUpdate(triangle, TransposeOperation.None, n - i - blockSize, blockSize, (-Complex<A>.One), matrix.From(i + blockSize, i), work.AsArray2DFrom(blockSize, ldwork), Operations<A>.One, matrix.From(i + blockSize, i + blockSize));
@@ -395,7 +395,7 @@ namespace Extreme
         /// similarity, and returns the n by nb matrix w needed to update the rest as
         /// A := A - V W^H - W V^H. e gets the off-diagonal entries, tau the reflector scalars.
         /// </summary>
-        public static void O(MatrixTriangle uplo, int n, int nb, Array2D<Complex<A>> a, Array1D<A> e, Array1D<Complex<A>> tau, Array2D<Complex<A>> w)
+        public static void ZLATRD(MatrixTriangle uplo, int n, int nb, Array2D<Complex<A>> a, Array1D<A> e, Array1D<Complex<A>> tau, Array2D<Complex<A>> w)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

@@ -630,7 +630,7 @@ namespace Extreme
                             // Reduces the last blockSize columns of the leading i + blockSize
                             // block. The panel reduction also fills the matrix W held in work,
                             // which the rank-2k update below needs, so it must come first.
-                            O(triangle, i + blockSize, blockSize, matrix, offDiagonal, tau, work.AsArray2DFrom(0, ldwork));
+                            ZLATRD(triangle, i + blockSize, blockSize, matrix, offDiagonal, tau, work.AsArray2DFrom(0, ldwork));
                             // Applies A := A - V W' - W V' to the leading i-by-i block that is
                             // still unreduced.
                             lapack.HermitianRankUpdate(triangle, Extreme.Mathematics.TransposeOperation.None, i, blockSize, -Extreme.Mathematics.DoubleComplex.One, matrix.From(0, i), work.AsArray2DFrom(0, ldwork), 1, matrix);
@@ -655,7 +655,7 @@ namespace Extreme
                         // columns remain after the current block.
                         while (blockSize > 0 ? i <= n - crossover - 1 : i >= n - crossover - 1)
                         {
-                            O(triangle, n - i, blockSize, matrix.From(i, i), offDiagonal.From(i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                            ZLATRD(triangle, n - i, blockSize, matrix.From(i, i), offDiagonal.From(i), tau.From(i), work.AsArray2DFrom(0, ldwork));
                             // The update skips the panel's own rows, because W's rows for the
                             // trailing block begin at offset blockSize in work.
                             lapack.HermitianRankUpdate(triangle, Extreme.Mathematics.TransposeOperation.None, n - i - blockSize, blockSize, -Extreme.Mathematics.DoubleComplex.One, matrix.From(i + blockSize, i), work.AsArray2DFrom(blockSize, ldwork), 1, matrix.From(i + blockSize, i + blockSize));

@@ -18,7 +18,7 @@ namespace Extreme
         /// similarity, and returns the n by nb matrix w needed to update the rest as
         /// A := A - V W^H - W V^H. e gets the off-diagonal entries, tau the reflector scalars.
         /// </summary>
-        public static void O(MatrixTriangle uplo, int n, int nb, Array2D<DoubleComplex> a, Array1D<double> e,
+        public static void ZLATRD(MatrixTriangle uplo, int n, int nb, Array2D<DoubleComplex> a, Array1D<double> e,
             Array1D<DoubleComplex> tau, Array2D<DoubleComplex> w)
         {
             if (n <= 0) return;
