@@ -17,7 +17,7 @@ namespace Extreme
         /// DLASQ3: checks the block I0..N0 for deflation, chooses a shift and takes one dqds step;
         /// sigma accumulates the shifts (desig holds the rounding error of the sum).
         /// </summary>
-        public static void V(int I0, ref int N0, Array1D<A> Z, ref int PP, ref A DMin, ref A Sigma, ref A Desig, A QMax, ref int NFail, ref int Iter, ref int NDiv, bool Ieee, ref int TType, ref A DMin1, ref A DMin2, ref A DN, ref A DN1, ref A DN2, ref A G, ref A Tau)
+        public static void DLASQ3(int I0, ref int N0, Array1D<A> Z, ref int PP, ref A DMin, ref A Sigma, ref A Desig, A QMax, ref int NFail, ref int Iter, ref int NDiv, bool Ieee, ref int TType, ref A DMin1, ref A DMin2, ref A DN, ref A DN1, ref A DN2, ref A G, ref A Tau)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

@@ -331,7 +331,7 @@ namespace Extreme {
           for (IWhilB = 0; IWhilB < NBig; IWhilB++) {
             if (I0 > N0) break;
             // While submatrix unfinished take a good dqds step.
-            GenericLapackRoutines<A>.V(I0, ref N0, Z, ref PP, ref DMin, ref Sigma, ref Desig, QMax, ref NFail, ref Iter, ref NDiv, Ieee, ref TType, ref DMin1, ref DMin2, ref DN, ref DNm1, ref DNm2, ref G, ref Tau);
+            GenericLapackRoutines<A>.DLASQ3(I0, ref N0, Z, ref PP, ref DMin, ref Sigma, ref Desig, QMax, ref NFail, ref Iter, ref NDiv, Ieee, ref TType, ref DMin1, ref DMin2, ref DN, ref DNm1, ref DNm2, ref G, ref Tau);
             // The step has consumed one half of the array, so the next step reads the other half.
             PP = 1 - PP;
             // When EMIN is very small check for splits.
