@@ -105,7 +105,7 @@ namespace Extreme
                 }
             }
             // Choose a shift.
-            V(I0, N0, Z, PP, n0in, DMin, DMin1, DMin2, DN, DN1, DN2, ref Tau, ref TType, ref G);
+            DLASQ4(I0, N0, Z, PP, n0in, DMin, DMin1, DMin2, DN, DN1, DN2, ref Tau, ref TType, ref G);
             bool safe = false;
             // Call dqds until DMin > 0.
             while (true)
@@ -178,7 +178,7 @@ namespace Extreme
         /// the last dqds step; tType records which case gave it. Where a case finds no bound,
         /// tau keeps its value.
         /// </summary>
-        public static void V(int I0, int N0, Array1D<A> Z, int PP, int N0In, A DMin, A DMin1, A DMin2, A DN, A DN1, A DN2, ref A Tau, ref int TType, ref A G)
+        public static void DLASQ4(int I0, int N0, Array1D<A> Z, int PP, int N0In, A DMin, A DMin1, A DMin2, A DN, A DN1, A DN2, ref A Tau, ref int TType, ref A G)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan;
