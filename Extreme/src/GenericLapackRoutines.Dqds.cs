@@ -110,7 +110,7 @@ namespace Extreme
             // Call dqds until DMin > 0.
             while (true)
             {
-                V(I0, N0, Z, PP, Tau, ref DMin, ref DMin1, ref DMin2, ref DN, ref DN1, ref DN2, Ieee);
+                DLASQ5(I0, N0, Z, PP, Tau, ref DMin, ref DMin1, ref DMin2, ref DN, ref DN1, ref DN2, Ieee);
                 NDiv += N0 - I0 + 2;
                 Iter++;
                 if (ge(DMin, zero) && ge(DMin1, zero))
@@ -402,7 +402,7 @@ namespace Extreme
         /// dnm1 and dnm2 the last three d's. Without IEEE arithmetic the step stops at the first
         /// negative d.
         /// </summary>
-        public static void V(int I0, int N0, Array1D<A> Z, int PP, A Tau, ref A DMin, ref A DMin1, ref A DMin2, ref A DN, ref A DNm1, ref A DNm2, bool Ieee)
+        public static void DLASQ5(int I0, int N0, Array1D<A> Z, int PP, A Tau, ref A DMin, ref A DMin1, ref A DMin2, ref A DN, ref A DNm1, ref A DNm2, bool Ieee)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             A z(int k) => Z[k - 1];
