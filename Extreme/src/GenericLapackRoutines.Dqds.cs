@@ -154,7 +154,7 @@ namespace Extreme
             if (safe)
             {
                 // Risk of underflow.
-                V(I0, N0, Z, PP, ref DMin, ref DMin1, ref DMin2, ref DN, ref DN1, ref DN2);
+                DLASQ6(I0, N0, Z, PP, ref DMin, ref DMin1, ref DMin2, ref DN, ref DN1, ref DN2);
                 NDiv += N0 - I0 + 2;
                 Iter++;
                 Tau = zero;
@@ -454,7 +454,7 @@ namespace Extreme
         /// DLASQ6: one dqd step (no shift) on the block I0..N0, in the form that avoids underflow;
         /// a zero new q restarts the running d from the next q.
         /// </summary>
-        public static void V(int I0, int N0, Array1D<A> Z, int PP, ref A DMin, ref A DMin1, ref A DMin2, ref A DN, ref A DNm1, ref A DNm2)
+        public static void DLASQ6(int I0, int N0, Array1D<A> Z, int PP, ref A DMin, ref A DMin1, ref A DMin2, ref A DN, ref A DNm1, ref A DNm2)
         {
             Func<A, A, A> add = Operations<A>.Add, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan;
