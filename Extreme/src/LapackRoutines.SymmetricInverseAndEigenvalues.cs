@@ -510,7 +510,7 @@ namespace Extreme
 				kk = n - (n - nx + nb - 1) / nb * nb;
 				for (i = n - nb; -nb > 0 ? i <= kk : i >= kk; i -= nb)
 				{
-					Z(uplo, i + nb, nb, a, e, tau, work.AsArray2DFrom(0, ldwork));
+					DLATRD(uplo, i + nb, nb, a, e, tau, work.AsArray2DFrom(0, ldwork));
 
 					linearAlgebra.SymmetricRankUpdate(uplo, TransposeOperation.None, i, nb, -1, a.From(0, i), work.AsArray2DFrom(0, ldwork), 1, a);
 
@@ -528,7 +528,7 @@ namespace Extreme
 			{
 				for (i = 0; nb > 0 ? i <= n - nx - 1 : i >= n - nx - 1; i += nb)
 				{
-					Z(uplo, n - i, nb, a.From(i, i), e.From(i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+					DLATRD(uplo, n - i, nb, a.From(i, i), e.From(i), tau.From(i), work.AsArray2DFrom(0, ldwork));
 
 					linearAlgebra.SymmetricRankUpdate(uplo, TransposeOperation.None, n - i - nb, nb, -1, a.From(i + nb, i), work.AsArray2DFrom(nb, ldwork), 1, a.From(i + nb, i + nb));
 

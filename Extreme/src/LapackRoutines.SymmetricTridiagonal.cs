@@ -17,7 +17,7 @@ namespace Extreme
         /// DLATRD: reduces nb rows and columns of a symmetric matrix to tridiagonal form and
         /// returns the matrix w needed to update the rest.
         /// </summary>
-        public static void Z(MatrixTriangle uplo, int n, int nb, Array2D<double> a, Array1D<double> e, Array1D<double> tau, Array2D<double> w)
+        public static void DLATRD(MatrixTriangle uplo, int n, int nb, Array2D<double> a, Array1D<double> e, Array1D<double> tau, Array2D<double> w)
         {
             int i, iw;
             double alpha = 0.0;
