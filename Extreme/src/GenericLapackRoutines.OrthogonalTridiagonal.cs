@@ -184,7 +184,7 @@ namespace Extreme
         /// Upper means reflectors of a QL form, Lower of a QR form). lwork -1 only returns the
         /// optimal workspace size in work[0].
         /// </summary>
-        public static void V(MatrixOperationSide side, MatrixTriangle uplo, TransposeOperation trans, int m, int n, Array2D<A> a, Array1D<A> tau, Array2D<A> c, Array1D<A> work, int lwork, out int info)
+        public static void DORMTR(MatrixOperationSide side, MatrixTriangle uplo, TransposeOperation trans, int m, int n, Array2D<A> a, Array1D<A> tau, Array2D<A> c, Array1D<A> work, int lwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             A zero = Operations<A>.Zero, one = Operations<A>.One;

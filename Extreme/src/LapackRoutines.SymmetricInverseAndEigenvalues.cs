@@ -699,7 +699,7 @@ namespace Extreme
 				V('I', n, w, work.From(inde), work.AsArray2DFrom(indwrk, n), work.From(indwk2), llwrk2, iwork, liwork, out info);
 
 				/* Apply orthogonal matrix used in reduction to tridiagonal form to eigenvectors returned by DSTEDC. */
-				V(MatrixOperationSide.Left, uplo, TransposeOperation.None, n, n, a, work.From(indtau), work.AsArray2DFrom(indwrk, n), work.From(indwk2), llwrk2, out iinfo);
+				DORMTR(MatrixOperationSide.Left, uplo, TransposeOperation.None, n, n, a, work.From(indtau), work.AsArray2DFrom(indwrk, n), work.From(indwk2), llwrk2, out iinfo);
 
 				/* Copy results to Z. */
 				V(MatrixTriangle.Both, n, n, work.AsArray2DFrom(indwrk, n), a);

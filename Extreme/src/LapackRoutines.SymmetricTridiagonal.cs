@@ -464,7 +464,7 @@ namespace Extreme
         /// Upper means reflectors of a QL form, Lower of a QR form). lwork -1 only returns the
         /// optimal workspace size in work[0].
         /// </summary>
-        public static void V(MatrixOperationSide side, MatrixTriangle uplo, TransposeOperation trans, int m, int n,
+        public static void DORMTR(MatrixOperationSide side, MatrixTriangle uplo, TransposeOperation trans, int m, int n,
             Array2D<double> a, Array1D<double> tau, Array2D<double> c, Array1D<double> work, int lwork, out int info)
         {
             info = 0;
