@@ -14,7 +14,7 @@ namespace Extreme
         /// <summary>
         /// DTRTI2: inverts the uplo triangle of a in place, unblocked.
         /// </summary>
-        public static void O(MatrixTriangle uplo, MatrixDiagonal diag, int n, Array2D<A> a, out int info)
+        public static void DTRTI2(MatrixTriangle uplo, MatrixDiagonal diag, int n, Array2D<A> a, out int info)
         {
             var blas = Mathematics.Generic.CoreImplementations<A>.Blas;
             bool upper = uplo == MatrixTriangle.Upper;
@@ -107,7 +107,7 @@ namespace Extreme
             int nb = Ilaenv(1, "DTRTRI", options, n, -1, -1, -1);
             if (nb <= 1 || nb >= n)
             {
-                O(uplo, diag, n, a, out info);
+                DTRTI2(uplo, diag, n, a, out info);
                 return;
             }
             if (upper)
@@ -119,7 +119,7 @@ namespace Extreme
                     // triangle, then solve with the diagonal block.
                     blas.TriangularMultiplyInPlace(MatrixOperationSide.Left, MatrixTriangle.Upper, TransposeOperation.None, diag, j, jb, Operations<A>.One, a, a.From(0, j));
                     blas.TriangularSolveInPlace(MatrixOperationSide.Right, MatrixTriangle.Upper, TransposeOperation.None, diag, j, jb, Operations<A>.MinusOne, a.From(j, j), a.From(0, j));
-                    O(MatrixTriangle.Upper, diag, jb, a.From(j, j), out info);
+                    DTRTI2(MatrixTriangle.Upper, diag, jb, a.From(j, j), out info);
                 }
             }
             else
@@ -133,7 +133,7 @@ namespace Extreme
                         blas.TriangularMultiplyInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, TransposeOperation.None, diag, n - j - jb, jb, Operations<A>.One, a.From(j + jb, j + jb), a.From(j + jb, j));
                         blas.TriangularSolveInPlace(MatrixOperationSide.Right, MatrixTriangle.Lower, TransposeOperation.None, diag, n - j - jb, jb, Operations<A>.MinusOne, a.From(j, j), a.From(j + jb, j));
                     }
-                    O(MatrixTriangle.Lower, diag, jb, a.From(j, j), out info);
+                    DTRTI2(MatrixTriangle.Lower, diag, jb, a.From(j, j), out info);
                 }
             }
         }

@@ -544,7 +544,7 @@ namespace Extreme
         /// <summary>
         /// DTRTI2: inverts the uplo triangle of a in place, unblocked.
         /// </summary>
-        public static void O(MatrixTriangle uplo, MatrixDiagonal diag, int n, Array2D<double> a, out int info)
+        public static void DTRTI2(MatrixTriangle uplo, MatrixDiagonal diag, int n, Array2D<double> a, out int info)
         {
             var blas = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
             bool upper = uplo == MatrixTriangle.Upper;
@@ -637,7 +637,7 @@ namespace Extreme
             int nb = Ilaenv(1, "DTRTRI", options, n, -1, -1, -1);
             if (nb <= 1 || nb >= n)
             {
-                O(uplo, diag, n, a, out info);
+                DTRTI2(uplo, diag, n, a, out info);
                 return;
             }
             if (upper)
@@ -649,7 +649,7 @@ namespace Extreme
                     // triangle, then solve with the diagonal block.
                     blas.TriangularMultiplyInPlace(MatrixOperationSide.Left, MatrixTriangle.Upper, TransposeOperation.None, diag, j, jb, 1.0, a, a.From(0, j));
                     blas.TriangularSolveInPlace(MatrixOperationSide.Right, MatrixTriangle.Upper, TransposeOperation.None, diag, j, jb, -1.0, a.From(j, j), a.From(0, j));
-                    O(MatrixTriangle.Upper, diag, jb, a.From(j, j), out info);
+                    DTRTI2(MatrixTriangle.Upper, diag, jb, a.From(j, j), out info);
                 }
             }
             else
@@ -663,7 +663,7 @@ namespace Extreme
                         blas.TriangularMultiplyInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, TransposeOperation.None, diag, n - j - jb, jb, 1.0, a.From(j + jb, j + jb), a.From(j + jb, j));
                         blas.TriangularSolveInPlace(MatrixOperationSide.Right, MatrixTriangle.Lower, TransposeOperation.None, diag, n - j - jb, jb, -1.0, a.From(j, j), a.From(j + jb, j));
                     }
-                    O(MatrixTriangle.Lower, diag, jb, a.From(j, j), out info);
+                    DTRTI2(MatrixTriangle.Lower, diag, jb, a.From(j, j), out info);
                 }
             }
         }
