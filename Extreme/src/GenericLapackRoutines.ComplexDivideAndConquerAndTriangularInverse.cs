@@ -105,7 +105,7 @@ namespace Extreme
                 // The eigenvectors occupy the first order*order entries of realWork, and the
                 // solver's scratch space starts after them.
                 workOffset = order * order; 
-                GenericLapackRoutines<A>.V('I', order, diagonal, offDiagonal, realWork.AsArray2DFrom(0, order), realWork.From(workOffset), realWorkLength - workOffset, intWork, intWorkLength, out info); 
+                GenericLapackRoutines<A>.DSTEDC('I', order, diagonal, offDiagonal, realWork.AsArray2DFrom(0, order), realWork.From(workOffset), realWorkLength - workOffset, intWork, intWorkLength, out info); 
                 for (j = 0; j < order; j++) 
                 { 
                     var column = vectors.Column(j); 

@@ -801,7 +801,7 @@ namespace Extreme
         /// rows are solved by DSTEQR. lwork or liwork -1 only returns the workspace sizes in
         /// work[0] and iwork[0].
         /// </summary>
-        public static void V(char compz, int n, Array1D<A> d, Array1D<A> e, Array2D<A> z, Array1D<A> work, int lwork, Array1D<int> iwork, int liwork, out int info)
+        public static void DSTEDC(char compz, int n, Array1D<A> d, Array1D<A> e, Array2D<A> z, Array1D<A> work, int lwork, Array1D<int> iwork, int liwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

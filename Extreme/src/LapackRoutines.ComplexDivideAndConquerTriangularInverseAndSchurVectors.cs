@@ -183,7 +183,7 @@ namespace Extreme
                 // The first n*n reals of rwork hold the real eigenvector matrix, and the rest is
                 // handed on as scratch. The remaining length must therefore shrink by ll.
                 ll = n * n;
-                LapackRoutines.V('I', n, d, e, rwork.AsArray2DFrom(0, n), rwork.From(ll), lrwork - ll, iwork, liwork, out info);
+                LapackRoutines.DSTEDC('I', n, d, e, rwork.AsArray2DFrom(0, n), rwork.From(ll), lrwork - ll, iwork, liwork, out info);
                 for (j = 0; j < n; j++)
                 {
                     column = z.Column(j);

@@ -696,7 +696,7 @@ namespace Extreme
 			{
 
 				/* For eigenvalues and eigenvectors, call DSTEDC, which calls DSTEQR. */
-				V('I', n, w, work.From(inde), work.AsArray2DFrom(indwrk, n), work.From(indwk2), llwrk2, iwork, liwork, out info);
+				DSTEDC('I', n, w, work.From(inde), work.AsArray2DFrom(indwrk, n), work.From(indwk2), llwrk2, iwork, liwork, out info);
 
 				/* Apply orthogonal matrix used in reduction to tridiagonal form to eigenvectors returned by DSTEDC. */
 				DORMTR(MatrixOperationSide.Left, uplo, TransposeOperation.None, n, n, a, work.From(indtau), work.AsArray2DFrom(indwrk, n), work.From(indwk2), llwrk2, out iinfo);

@@ -19,7 +19,7 @@ namespace Extreme
         /// rows are solved by DSTEQR. lwork or liwork -1 only returns the workspace sizes in
         /// work[0] and iwork[0].
         /// </summary>
-        public static void V(char compz, int n, Array1D<double> d, Array1D<double> e, Array2D<double> z,
+        public static void DSTEDC(char compz, int n, Array1D<double> d, Array1D<double> e, Array2D<double> z,
             Array1D<double> work, int lwork, Array1D<int> iwork, int liwork, out int info)
         {
             info = 0;
