@@ -159,7 +159,7 @@ namespace Extreme
                     }
                     // e at the split point is the coupling that was removed by tearing, and it
                     // is passed back as the rank-one weight.
-                    if (icompq == 2) GenericLapackRoutines<A>.O(blockSize, d.From(row), q.From(row, row), iwork.From(indxq + row), e[row + msd2 - 1], msd2, work, iwork.From(lastBlock + 1), out info);
+                    if (icompq == 2) GenericLapackRoutines<A>.DLAED1(blockSize, d.From(row), q.From(row, row), iwork.From(indxq + row), e[row + msd2 - 1], msd2, work, iwork.From(lastBlock + 1), out info);
                     else GenericLapackRoutines<A>.O(icompq, blockSize, qsiz, tlvls, curlvl, curprb, d.From(row), qstore.From(0, row), iwork.From(indxq + row), e[row + msd2 - 1], msd2, work.From(iq), iwork.From(iqptr), iwork.From(iprmpt),
                         iwork.From(iperm), iwork.From(igivpt), iwork.AsArray2DFrom(igivcl, 2), work.AsArray2DFrom(igivnm, 2), work.From(iwrem), iwork.From(lastBlock + 1), out info);
                     if (info != 0) { info = ((row + 1) * (n + 1)) + row + blockSize; return; }

@@ -984,7 +984,7 @@ namespace Extreme
         /// the secular equation and updates q (DLAED3), and returns in indxq the permutation
         /// that sorts d. work and iwork are scratch.
         /// </summary>
-        public static void O(int n, Array1D<A> d, Array2D<A> q, Array1D<int> indxq, A rho, int cutpnt, Array1D<A> work, Array1D<int> iwork, out int info)
+        public static void DLAED1(int n, Array1D<A> d, Array2D<A> q, Array1D<int> indxq, A rho, int cutpnt, Array1D<A> work, Array1D<int> iwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

@@ -203,7 +203,7 @@ namespace Extreme
         /// the secular equation and updates q (DLAED3), and returns in indxq the permutation
         /// that sorts d. work and iwork are scratch.
         /// </summary>
-        public static void O(int n, Array1D<double> d, Array2D<double> q, Array1D<int> indxq, double rho, int cutpnt,
+        public static void DLAED1(int n, Array1D<double> d, Array2D<double> q, Array1D<int> indxq, double rho, int cutpnt,
             Array1D<double> work, Array1D<int> iwork, out int info)
         {
             info = 0;
@@ -724,7 +724,7 @@ namespace Extreme
                     }
                     // e at the split point is the coupling that was removed by tearing, and it
                     // is passed back as the rank-one weight.
-                    if (icompq == 2) O(blockSize, d.From(row), q.From(row, row), iwork.From(indxq + row), e[row + msd2 - 1], msd2, work, iwork.From(lastBlock + 1), out info);
+                    if (icompq == 2) DLAED1(blockSize, d.From(row), q.From(row, row), iwork.From(indxq + row), e[row + msd2 - 1], msd2, work, iwork.From(lastBlock + 1), out info);
                     else O(icompq, blockSize, qsiz, tlvls, curlvl, curprb, d.From(row), qstore.From(0, row), iwork.From(indxq + row), e[row + msd2 - 1], msd2, work.From(iq), iwork.From(iqptr), iwork.From(iprmpt),
                         iwork.From(iperm), iwork.From(igivpt), iwork.AsArray2DFrom(igivcl, 2), work.AsArray2DFrom(igivnm, 2), work.From(iwrem), iwork.From(lastBlock + 1), out info);
                     if (info != 0) { info = ((row + 1) * (n + 1)) + row + blockSize; return; }
