@@ -1027,7 +1027,7 @@ namespace Extreme
             if (k != 0)
             {
                 int iS = (iwork[coltyp] + iwork[coltyp + 1]) * cutpnt + (iwork[coltyp + 1] + iwork[coltyp + 2]) * (n - cutpnt) + iq2;
-                    O(k, n, cutpnt, d, q, rho, work.From(idlmda), work.From(iq2), iwork.From(indxc), iwork.From(coltyp), work.From(iw), work.From(iS), out info);
+                    DLAED3(k, n, cutpnt, d, q, rho, work.From(idlmda), work.From(iq2), iwork.From(indxc), iwork.From(coltyp), work.From(iw), work.From(iS), out info);
                 if (info != 0) return;
 
                 // The permutation that sorts d.
@@ -1047,7 +1047,7 @@ namespace Extreme
         /// orthogonal) multiplied into the deflated blocks of q2 (DLAED2's layout, ctot counting
         /// its column types, indx its order). s is scratch.
         /// </summary>
-        public static void O(int k, int n, int n1, Array1D<A> d, Array2D<A> q, A rho, Array1D<A> dlamda, Array1D<A> q2, Array1D<int> indx, Array1D<int> ctot, Array1D<A> w, Array1D<A> s, out int info)
+        public static void DLAED3(int k, int n, int n1, Array1D<A> d, Array2D<A> q, A rho, Array1D<A> dlamda, Array1D<A> q2, Array1D<int> indx, Array1D<int> ctot, Array1D<A> w, Array1D<A> s, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

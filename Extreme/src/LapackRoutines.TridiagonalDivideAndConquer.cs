@@ -245,7 +245,7 @@ namespace Extreme
             if (k != 0)
             {
                 int iS = (iwork[coltyp] + iwork[coltyp + 1]) * cutpnt + (iwork[coltyp + 1] + iwork[coltyp + 2]) * (n - cutpnt) + iq2;
-                O(k, n, cutpnt, d, q, rho, work.From(idlmda), work.From(iq2), iwork.From(indxc), iwork.From(coltyp),
+                DLAED3(k, n, cutpnt, d, q, rho, work.From(idlmda), work.From(iq2), iwork.From(indxc), iwork.From(coltyp),
                     work.From(iw), work.From(iS), out info);
                 if (info != 0) return;
 
@@ -266,7 +266,7 @@ namespace Extreme
         /// orthogonal) multiplied into the deflated blocks of q2 (DLAED2's layout, ctot counting
         /// its column types, indx its order). s is scratch.
         /// </summary>
-        public static void O(int k, int n, int n1, Array1D<double> d, Array2D<double> q, double rho, Array1D<double> dlamda,
+        public static void DLAED3(int k, int n, int n1, Array1D<double> d, Array2D<double> q, double rho, Array1D<double> dlamda,
             Array1D<double> q2, Array1D<int> indx, Array1D<int> ctot, Array1D<double> w, Array1D<double> s, out int info)
         {
             info = 0;
