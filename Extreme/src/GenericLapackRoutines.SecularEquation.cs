@@ -20,7 +20,7 @@ namespace Extreme
         /// norm(z) = 1. delta(j) returns d(j) - lambda, computed so that the differences stay
         /// accurate; info = 1 when 30 iterations did not converge.
         /// </summary>
-        public static void O(int n, int i, Array1D<A> d, Array1D<A> z, Array1D<A> delta, A rho, out A dlam, out int info)
+        public static void DLAED4(int n, int i, Array1D<A> d, Array1D<A> z, Array1D<A> delta, A rho, out A dlam, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -799,7 +799,7 @@ namespace Extreme
 
             for (int j = kstart; j <= kstop; j++)
             {
-                O(k, j, dlamda, w, q.Column(j - 1), rho, out A root, out info);
+                DLAED4(k, j, dlamda, w, q.Column(j - 1), rho, out A root, out info);
                 d[j - 1] = root;
                 // If the zero finder fails, the computation is terminated.
                 if (info != 0) return;

@@ -1068,7 +1068,7 @@ namespace Extreme
 
             for (int j = 1; j <= k; j++)
             {
-                O(k, j, dlamda, w, q.Column(j - 1), rho, out A root, out info);
+                DLAED4(k, j, dlamda, w, q.Column(j - 1), rho, out A root, out info);
                 d[j - 1] = root;
                 // If the zero finder fails, the computation is terminated.
                 if (info != 0) return;

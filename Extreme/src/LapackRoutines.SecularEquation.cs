@@ -19,7 +19,7 @@ namespace Extreme
         /// norm(z) = 1. delta(j) returns d(j) - lambda, computed so that the differences stay
         /// accurate; info = 1 when 30 iterations did not converge.
         /// </summary>
-        public static void O(int n, int i, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho,
+        public static void DLAED4(int n, int i, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho,
             out double dlam, out int info)
         {
             const int maxit = 30;
@@ -788,7 +788,7 @@ namespace Extreme
 
             for (int j = kstart; j <= kstop; j++)
             {
-                O(k, j, dlamda, w, q.Column(j - 1), rho, out double root, out info);
+                DLAED4(k, j, dlamda, w, q.Column(j - 1), rho, out double root, out info);
                 d[j - 1] = root;
                 // If the zero finder fails, the computation is terminated.
                 if (info != 0) return;

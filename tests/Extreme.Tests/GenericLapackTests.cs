@@ -173,7 +173,7 @@ namespace Extreme.Tests
             double sum = 0;
             for (int i = 1; i <= 3; i++)
             {
-                GenericLapackRoutines<double>.O(3, i, d, z, new Array1D<double>(3), 1.0, out double root, out int info);
+                GenericLapackRoutines<double>.DLAED4(3, i, d, z, new Array1D<double>(3), 1.0, out double root, out int info);
                 Assert.Equal(0, info);
                 Assert.True(root > i - 1 && root < i);
                 double f = 1.0;
