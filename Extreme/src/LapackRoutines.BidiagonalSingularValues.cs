@@ -906,7 +906,7 @@ namespace Extreme
                 dd[0] = dtiim;
                 dd[1] = delta[ii - 1] * work[ii - 1];
                 dd[2] = dtiip;
-                O(niter, orgati, c, new Array1D<double>(dd), new Array1D<double>(zz), w, out eta, out info);
+                DLAED6(niter, orgati, c, new Array1D<double>(dd), new Array1D<double>(zz), w, out eta, out info);
                 if (info == 0) return eta;
                 // DLAED6 failed: switch back to two-pole interpolation.
                 swtch3 = false;

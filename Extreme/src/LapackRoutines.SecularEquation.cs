@@ -327,7 +327,7 @@ namespace Extreme
                         zz[2] = z[iip1 - 1] * z[iip1 - 1];
                     }
                     zz[1] = z[ii - 1] * z[ii - 1];
-                    O(niter, orgati, c, delta.From(iim1 - 1), new Array1D<double>(zz), w, out eta, out info);
+                    DLAED6(niter, orgati, c, delta.From(iim1 - 1), new Array1D<double>(zz), w, out eta, out info);
                     if (info != 0)
                         return;
                 }
@@ -452,7 +452,7 @@ namespace Extreme
                                 zz[2] = z[iip1 - 1] * z[iip1 - 1];
                             }
                         }
-                        O(niter, orgati, c, delta.From(iim1 - 1), new Array1D<double>(zz), w, out eta, out info);
+                        DLAED6(niter, orgati, c, delta.From(iim1 - 1), new Array1D<double>(zz), w, out eta, out info);
                         if (info != 0)
                             return;
                     }
@@ -548,7 +548,7 @@ namespace Extreme
         /// Gragg-Thornton-Warner cubically convergent scheme; rho is the starting constant term.
         /// info = 1 when 40 iterations did not converge.
         /// </summary>
-        public static void O(int kniter, bool orgati, double rho, Array1D<double> d, Array1D<double> z, double finit,
+        public static void DLAED6(int kniter, bool orgati, double rho, Array1D<double> d, Array1D<double> z, double finit,
             out double tau, out int info)
         {
             const int maxit = 40;
