@@ -498,7 +498,7 @@ namespace Extreme
             // Solve the secular equation.
             if (k != 0)
             {
-                    O(k, 1, k, n, d, rwork.AsArray2DFrom(iq, k), rho, rwork.From(idlmda), rwork.From(iw), qstore.AsArray2DFrom(qptr[curr] - 1, k), out info);
+                    DLAED9(k, 1, k, n, d, rwork.AsArray2DFrom(iq, k), rho, rwork.From(idlmda), rwork.From(iw), qstore.AsArray2DFrom(qptr[curr] - 1, k), out info);
                 O(qsiz, k, work.AsArray2DFrom(0, qsiz), qstore.AsArray2DFrom(qptr[curr] - 1, k), q, rwork.From(iq));
                 qptr[curr + 1] = qptr[curr] + k * k;
                 if (info != 0) return;

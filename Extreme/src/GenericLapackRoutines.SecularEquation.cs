@@ -772,7 +772,7 @@ namespace Extreme
         /// that the vectors stay orthogonal. q (k by k) is scratch. info is DLAED4's when a root
         /// does not converge.
         /// </summary>
-        public static void O(int k, int kstart, int kstop, int n, Array1D<A> d, Array2D<A> q, A rho, Array1D<A> dlamda, Array1D<A> w, Array2D<A> s, out int info)
+        public static void DLAED9(int k, int kstart, int kstop, int n, Array1D<A> d, Array2D<A> q, A rho, Array1D<A> dlamda, Array1D<A> w, Array2D<A> s, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

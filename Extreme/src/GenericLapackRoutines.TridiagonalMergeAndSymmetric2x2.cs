@@ -191,7 +191,7 @@ namespace Extreme
             givptr[curr + 1] = givptr[curr + 1] + givptr[curr];
             if (k != 0)
             {
-                GenericLapackRoutines<A>.O(k, 1, k, n, d, work.AsArray2DFrom(iS, k), rho, work.From(idlmda), work.From(iw),
+                GenericLapackRoutines<A>.DLAED9(k, 1, k, n, d, work.AsArray2DFrom(iS, k), rho, work.From(idlmda), work.From(iw),
                     qstore.AsArray2DFrom(qptr[curr] - 1, k), out info);
                 // On failure the method returns before qptr and indxq are updated.
                 if (info != 0) return;

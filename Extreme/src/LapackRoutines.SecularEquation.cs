@@ -763,7 +763,7 @@ namespace Extreme
         /// that the vectors stay orthogonal. q (k by k) is scratch. info is DLAED4's when a root
         /// does not converge.
         /// </summary>
-        public static void O(int k, int kstart, int kstop, int n, Array1D<double> d, Array2D<double> q, double rho,
+        public static void DLAED9(int k, int kstart, int kstop, int n, Array1D<double> d, Array2D<double> q, double rho,
             Array1D<double> dlamda, Array1D<double> w, Array2D<double> s, out int info)
         {
             info = 0;
@@ -1213,7 +1213,7 @@ namespace Extreme
             // Solve the secular equation.
             if (k != 0)
             {
-                O(k, 1, k, n, d, rwork.AsArray2DFrom(iq, k), rho, rwork.From(idlmda), rwork.From(iw),
+                DLAED9(k, 1, k, n, d, rwork.AsArray2DFrom(iq, k), rho, rwork.From(idlmda), rwork.From(iw),
                     qstore.AsArray2DFrom(qptr[curr] - 1, k), out info);
                 O(qsiz, k, work.AsArray2DFrom(0, qsiz), qstore.AsArray2DFrom(qptr[curr] - 1, k), q, rwork.From(iq));
                 qptr[curr + 1] = qptr[curr] + k * k;
