@@ -839,7 +839,7 @@ namespace Extreme
         /// pointer arrays (qptr, prmptr, givptr) and perm hold one-based positions; ztemp is
         /// scratch.
         /// </summary>
-        public static void O(int n, int tlvls, int curlvl, int curpbm, Array1D<int> prmptr, Array1D<int> perm,
+        public static void DLAEDA(int n, int tlvls, int curlvl, int curpbm, Array1D<int> prmptr, Array1D<int> perm,
             Array1D<int> givptr, Array2D<int> givcol, Array2D<double> givnum, Array1D<double> q, Array1D<int> qptr,
             Array1D<double> z, Array1D<double> ztemp, out int info)
         {
@@ -1190,7 +1190,7 @@ namespace Extreme
             for (int i = 1; i <= curlvl - 1; i++)
                 ptr = ptr + (1 << (tlvls - i));
             int curr = ptr + curpbm - 1;
-            O(n, tlvls, curlvl, curpbm, prmptr, perm, givptr, givcol, givnum, qstore, qptr, rwork.From(iz),
+            DLAEDA(n, tlvls, curlvl, curpbm, prmptr, perm, givptr, givcol, givnum, qstore, qptr, rwork.From(iz),
                 rwork.From(iz + n), out info);
 
             // For the final problem the stored data are no longer needed, so this level's data

@@ -1084,7 +1084,7 @@ namespace Extreme
 
             curr = ptr + curpbm - 1;
             // The merge z vector goes into work from iz, and work from iz + n serves as scratch.
-            O(n, tlvls, curlvl, curpbm, prmptr, perm, givptr, givcol, givnum,
+            DLAEDA(n, tlvls, curlvl, curpbm, prmptr, perm, givptr, givcol, givnum,
                 qstore, qptr, work.From(iz), work.From(iz + n), out info);
             // At the deepest level the pointers start at 1, as nothing has been stored before this
             // subproblem.
