@@ -34,7 +34,7 @@ namespace Extreme
             }
             if (n == 2)
             {
-                O(i, d, z, delta, rho, out dlam);
+                DLAED5(i, d, z, delta, rho, out dlam);
                 return;
             }
 
@@ -1235,7 +1235,7 @@ namespace Extreme
         /// z1^2/(d1-x)) = 0, with d[0] &lt; d[1] required. index selects the root; delta returns
         /// the normalized eigenvector.
         /// </summary>
-        public static void O(int index, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho, out double lambda)
+        public static void DLAED5(int index, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho, out double lambda)
         {
             lambda = 0.0;
             double linear = 0.0;
