@@ -92,7 +92,7 @@ namespace Extreme
                 // In the upper case the reflectors start in the second column of a, so a.From(0,
                 // 1) is passed and C is used whole.
                 if (upper)
-                    Z(side, trans, mi, ni, nq - (1), a.From(0, (1)), tau, c, work, lwork, out iinfo);
+                    ZUNMQL(side, trans, mi, ni, nq - (1), a.From(0, (1)), tau, c, work, lwork, out iinfo);
                 else
                 {
                     // In the lower case the reflectors start one row down in a. The first row of C

@@ -258,7 +258,7 @@ namespace Extreme
         /// (ZLARFT and ZLARFB, backward and columnwise). lwork -1 only returns the optimal
         /// workspace size in work[0].
         /// </summary>
-        public static void Z(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k,
+        public static void ZUNMQL(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k,
             Array2D<DoubleComplex> a, Array1D<DoubleComplex> tau, Array2D<DoubleComplex> c, Array1D<DoubleComplex> work, int lwork, out int info)
         {
             const int nbmax = 64;
@@ -421,7 +421,7 @@ namespace Extreme
             if (upper)
             {
                 // Q from ZHETRD with uplo Upper.
-                Z(side, trans, mi, ni, nq - 1, a.From(0, 1), tau, c, work, lwork, out iinfo);
+                ZUNMQL(side, trans, mi, ni, nq - 1, a.From(0, 1), tau, c, work, lwork, out iinfo);
             }
             else
             {
