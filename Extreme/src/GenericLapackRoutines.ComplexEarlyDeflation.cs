@@ -101,7 +101,7 @@ Array1D<Complex<A>> eigenvalues, int iloz, int ihiz, Array2D<Complex<A>> z, Arra
                 nsr = System.Math.Max(2, nsr - nsr % 2);
                 // Workspace query for a window of nwr + 1, the largest size the window-growing
                 // step below can reach.
-                O(computeSchur, computeVectors, n, ilo, ihi, nwr + 1, h, iloz, ihiz, z, out shiftCount, out deflatedCount,
+                ZLAQR2(computeSchur, computeVectors, n, ilo, ihi, nwr + 1, h, iloz, ihiz, z, out shiftCount, out deflatedCount,
 eigenvalues, h, n, h, n, h, work, -1);
                 // Room for 3*nsr/2 entries is also reserved.
                 optimalWork = System.Math.Max(3 * nsr / 2, Operations<A>.ToInt32(work[0].Re));
@@ -177,7 +177,7 @@ eigenvalues, h, n, h, n, h, work, -1);
                     nho = n - nw - kt - 1;
                     kwv = nw + 1;
                     nve = n - nw - kwv;
-                    O(computeSchur, computeVectors, n, top, bottom + 1, nw, h, iloz, ihiz, z, out shiftCount, out deflatedCount,
+                    ZLAQR2(computeSchur, computeVectors, n, top, bottom + 1, nw, h, iloz, ihiz, z, out shiftCount, out deflatedCount,
 eigenvalues, h.From(kv, 0), nho, h.From(kv, kt), nve, h.From(kwv, 0), work, lwork);
                     // Deflated eigenvalues leave the bottom of the block; the undeflated window
                     // eigenvalues just above the new bottom become the candidate shifts.

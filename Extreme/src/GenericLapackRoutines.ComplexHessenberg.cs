@@ -893,7 +893,7 @@ namespace Extreme
         /// ZLAQR4: the same steps, with the window always reduced to Schur form by the single
         /// shift QR (ZLAHQR) rather than by ZLAQR4.
         /// </summary>
-        public static void O(bool computeSchur, bool computeVectors, int n, int top, int bottom, int windowSize, Array2D<Complex<A>> h, int iloz, int ihiz,
+        public static void ZLAQR2(bool computeSchur, bool computeVectors, int n, int top, int bottom, int windowSize, Array2D<Complex<A>> h, int iloz, int ihiz,
 Array2D<Complex<A>> z, out int shiftCount, out int deflatedCount, Array1D<Complex<A>> shifts, Array2D<Complex<A>> v, int nh, Array2D<Complex<A>> t,
 int nv, Array2D<Complex<A>> wv, Array1D<Complex<A>> work, int lwork) {
             shiftCount = 0;
