@@ -269,7 +269,7 @@ cabs1(h[bottom, bottom - 1])), cabs1(h[bottom - 1, bottom])), cabs1(h[bottom, bo
                         nho = n - kdu - kdu + -3;
                         kwv = kdu + 3;
                         nve = n - kdu - kwv;
-                        O(computeSchur, computeVectors, kacc22, n, top, bottom + 1, ns, eigenvalues.From(ks), h, iloz, ihiz, z, work.AsArray2DFrom(0, 3), h.From(ku, 0),
+                        ZLAQR5(computeSchur, computeVectors, kacc22, n, top, bottom + 1, ns, eigenvalues.From(ks), h, iloz, ihiz, z, work.AsArray2DFrom(0, 3), h.From(ku, 0),
 nve, h.From(kwv, 0), nho, h.From(ku, kwh));
                     }
                     if (deflatedCount > 0) {

@@ -1149,7 +1149,7 @@ Complex<A>.One, z.From(krow, kwtop), v, Complex<A>.Zero, wv);
         /// are taken with all of u also where kacc22 2 allows its 2 by 2 block structure. v (3 by
         /// nshfts/2) holds the reflectors.
         /// </summary>
-        public static void O(bool wantt, bool wantz, int kacc22, int n, int ktop, int kbot, int nshfts, Array1D<Complex<A>> s,
+        public static void ZLAQR5(bool wantt, bool wantz, int kacc22, int n, int ktop, int kbot, int nshfts, Array1D<Complex<A>> s,
             Array2D<Complex<A>> h, int iloz, int ihiz, Array2D<Complex<A>> z, Array2D<Complex<A>> v, Array2D<Complex<A>> u,
             int nv, Array2D<Complex<A>> wv, int nh, Array2D<Complex<A>> wh)
         {

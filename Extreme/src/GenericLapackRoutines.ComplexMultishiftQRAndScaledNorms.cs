@@ -363,7 +363,7 @@ namespace Extreme
                             kwv = kdu + 3;
                             nve = n - kdu - kwv;
 
-                            O
+                            ZLAQR5
                             (
                                 wantT, wantZ, kacc22, n, kTop, kBot + 1, ns, w.From(ks), h, iLoZ, iHiZ,
                                 z, work.AsArray2DFrom(0, 3), h.From(ku, 0), nve, h.From(kwv, 0), nho,

@@ -64,7 +64,7 @@ namespace Extreme
         /// are taken with all of u also where kacc22 2 allows its 2 by 2 block structure. v (3 by
         /// nshfts/2) holds the reflectors.
         /// </summary>
-        public static void O(bool wantt, bool wantz, int kacc22, int n, int ktop, int kbot, int nshfts, Array1D<DoubleComplex> s,
+        public static void ZLAQR5(bool wantt, bool wantz, int kacc22, int n, int ktop, int kbot, int nshfts, Array1D<DoubleComplex> s,
             Array2D<DoubleComplex> h, int iloz, int ihiz, Array2D<DoubleComplex> z, Array2D<DoubleComplex> v, Array2D<DoubleComplex> u,
             int nv, Array2D<DoubleComplex> wv, int nh, Array2D<DoubleComplex> wh)
         {

@@ -406,7 +406,7 @@ namespace Extreme
                             nve = n - kdu - kwv;
 
                             // ==== Multi-shift sweep ====
-                            O(wantT, wantZ, kacc22,
+                            ZLAQR5(wantT, wantZ, kacc22,
                                 n, ktop,
                                 kbot + 1, ns, w.From(ks),
                                 h, iloz, ihiz, z, work.AsArray2DFrom(0, 3),
