@@ -13,7 +13,7 @@ namespace Extreme
         ///  problem where singular values are close together or where an entry
         ///  of the Z vector is negligible.
         /// </summary>
-        public static void O
+        public static void DLASD7
         (
             int icompq, int nl, int nr, int sqre, out int k, Array1D<A> d, Array1D<A> z, Array1D<A> zw,
             Array1D<A> vf, Array1D<A> vfw, Array1D<A> vl, Array1D<A> vlw, A alpha, A beta, Array1D<A> dsigma,
@@ -458,7 +458,7 @@ namespace Extreme
             O('G', 0, 0, orgnrm, Operations<A>.One, n, 1, d.AsArray2DFrom(0, n), out info);
             alpha = Operations<A>.Divide.Invoke(alpha, orgnrm);
             beta = Operations<A>.Divide.Invoke(beta, orgnrm);
-            O
+            DLASD7
             (
                 icompq, nl, nr, sqre, out k, d, z, work.From(iw), vf, work.From(ivfw), vl, work.From(ivlw),
                 alpha, beta, work.From(isigma), iwork.From(idx), iwork.From(idxp), idxq, perm, out givptr,

@@ -2163,7 +2163,7 @@ namespace Extreme
         ///  problem where singular values are close together or where an entry
         ///  of the Z vector is negligible.
         /// </summary>
-        public static void O
+        public static void DLASD7
         (
             int icompq, int nl, int nr, int sqre, out int k, Array1D<double> d, Array1D<double> z, Array1D<double> zw,
             Array1D<double> vf, Array1D<double> vfw, Array1D<double> vl, Array1D<double> vlw, double alpha, double beta, Array1D<double> dsigma,
@@ -2593,7 +2593,7 @@ namespace Extreme
             O('G', 0, 0, orgnrm, 1.0, n, 1, d.AsArray2DFrom(0, n), out info);
             alpha = (alpha / orgnrm);
             beta = (beta / orgnrm);
-            O
+            DLASD7
             (
                 icompq, nl, nr, sqre, out k, d, z, work.From(iw), vf, work.From(ivfw), vl, work.From(ivlw),
                 alpha, beta, work.From(isigma), iwork.From(idx), iwork.From(idxp), idxq, perm, out givptr,
