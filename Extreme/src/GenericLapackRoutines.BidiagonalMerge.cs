@@ -254,7 +254,7 @@ namespace Extreme
         ///  calls to DLASD4, and stores, for each  element in D, the distance
         ///  to the closest root, in DSIGMA.
         /// </summary>
-        public static void V
+        public static void DLASD8
         (
             int icompq, int k, Array1D<A> d, Array1D<A> z, Array1D<A> vf, Array1D<A> vl, Array1D<A> difl,
             Array2D<A> difr, Array1D<A> dsigma, Array1D<A> work, out int info
@@ -464,7 +464,7 @@ namespace Extreme
                 alpha, beta, work.From(isigma), iwork.From(idx), iwork.From(idxp), idxq, perm, out givptr,
                 givcol, ldgcol, givnum, ldgnum, out c, out s, out info
             );
-            V(icompq, k, d, z, vf, vl, difl, difr.AsArray2DFrom(0, ldgnum), work.From(isigma),
+            DLASD8(icompq, k, d, z, vf, vl, difl, difr.AsArray2DFrom(0, ldgnum), work.From(isigma),
                 work.From(iw), out info);
             if (info != 0)
             {

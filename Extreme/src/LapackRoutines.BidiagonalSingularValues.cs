@@ -2399,7 +2399,7 @@ namespace Extreme
         ///  calls to DLASD4, and stores, for each  element in D, the distance
         ///  to the closest root, in DSIGMA.
         /// </summary>
-        public static void V
+        public static void DLASD8
         (
             int icompq, int k, Array1D<double> d, Array1D<double> z, Array1D<double> vf, Array1D<double> vl, Array1D<double> difl,
             Array2D<double> difr, Array1D<double> dsigma, Array1D<double> work, out int info
@@ -2599,7 +2599,7 @@ namespace Extreme
                 alpha, beta, work.From(isigma), iwork.From(idx), iwork.From(idxp), idxq, perm, out givptr,
                 givcol, ldgcol, givnum, ldgnum, out c, out s, out info
             );
-            V(icompq, k, d, z, vf, vl, difl, difr.AsArray2DFrom(0, ldgnum), work.From(isigma),
+            DLASD8(icompq, k, d, z, vf, vl, difl, difr.AsArray2DFrom(0, ldgnum), work.From(isigma),
                 work.From(iw), out info);
             if (info != 0)
             {
