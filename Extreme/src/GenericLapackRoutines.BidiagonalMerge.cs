@@ -399,7 +399,7 @@ namespace Extreme
         ///  The problem is scaled, deflated (DLASD7), the secular equation is
         ///  solved (DLASD8), and the singular values are scaled back and sorted.
         /// </summary>
-        public static void O
+        public static void DLASD6
         (
             int icompq, int nl, int nr, int sqre, Array1D<A> d, Array1D<A> vf, Array1D<A> vl, ref A alpha, ref A beta,
             Array1D<int> idxq, Array1D<int> perm, out int givptr, Array2D<int> givcol, int ldgcol, Array2D<A> givnum,

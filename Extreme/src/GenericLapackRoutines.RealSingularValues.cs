@@ -1478,7 +1478,7 @@ namespace Extreme
                     A cc, ss;
                     if (icompq == 0)
                     {
-                        O(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta, iwork.From(idxqi - 1), perm.Column(0), out gp, givcol, ldgcol, givnum, ldu, poles, difl.Column(0), difr.Column(0), z.Column(0), out kk, out cc, out ss, work.From(nwork1 - 1), iwork.From(iwk - 1), out info);
+                        DLASD6(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta, iwork.From(idxqi - 1), perm.Column(0), out gp, givcol, ldgcol, givnum, ldu, poles, difl.Column(0), difr.Column(0), z.Column(0), out kk, out cc, out ss, work.From(nwork1 - 1), iwork.From(iwk - 1), out info);
                         givptr[0] = gp;
                         k[0] = kk;
                         c[0] = cc;
@@ -1487,7 +1487,7 @@ namespace Extreme
                     else
                     {
                         jj = jj - 1;
-                        O(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta, iwork.From(idxqi - 1), perm.ColumnFrom(nlf - 1, lvl - 1), out gp, givcol.From(nlf - 1, lvl2 - 1), ldgcol, givnum.From(nlf - 1, lvl2 - 1), ldu, poles.From(nlf - 1, lvl2 - 1), difl.ColumnFrom(nlf - 1, lvl - 1), difr.ColumnFrom(nlf - 1, lvl2 - 1), z.ColumnFrom(nlf - 1, lvl - 1), out kk, out cc, out ss, work.From(nwork1 - 1), iwork.From(iwk - 1), out info);
+                        DLASD6(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta, iwork.From(idxqi - 1), perm.ColumnFrom(nlf - 1, lvl - 1), out gp, givcol.From(nlf - 1, lvl2 - 1), ldgcol, givnum.From(nlf - 1, lvl2 - 1), ldu, poles.From(nlf - 1, lvl2 - 1), difl.ColumnFrom(nlf - 1, lvl - 1), difr.ColumnFrom(nlf - 1, lvl2 - 1), z.ColumnFrom(nlf - 1, lvl - 1), out kk, out cc, out ss, work.From(nwork1 - 1), iwork.From(iwk - 1), out info);
                         givptr[jj - 1] = gp;
                         k[jj - 1] = kk;
                         c[jj - 1] = cc;

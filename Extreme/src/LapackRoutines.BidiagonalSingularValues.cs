@@ -1677,7 +1677,7 @@ namespace Extreme
                     double cc, ss;
                     if (icompq == 0)
                     {
-                        O(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta,
+                        DLASD6(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta,
                             iwork.From(idxqi - 1), perm.Column(0), out gp, givcol, ldgcol, givnum, ldu, poles,
                             difl.Column(0), difr.Column(0), z.Column(0), out kk, out cc, out ss, work.From(nwork1 - 1),
                             iwork.From(iwk - 1), out info);
@@ -1689,7 +1689,7 @@ namespace Extreme
                     else
                     {
                         jj = jj - 1;
-                        O(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta,
+                        DLASD6(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta,
                             iwork.From(idxqi - 1), perm.ColumnFrom(nlf - 1, lvl - 1), out gp, givcol.From(nlf - 1, lvl2 - 1), ldgcol,
                             givnum.From(nlf - 1, lvl2 - 1), ldu, poles.From(nlf - 1, lvl2 - 1), difl.ColumnFrom(nlf - 1, lvl - 1),
                             difr.ColumnFrom(nlf - 1, lvl2 - 1), z.ColumnFrom(nlf - 1, lvl - 1), out kk, out cc, out ss,
@@ -2534,7 +2534,7 @@ namespace Extreme
         ///  The problem is scaled, deflated (DLASD7), the secular equation is
         ///  solved (DLASD8), and the singular values are scaled back and sorted.
         /// </summary>
-        public static void O
+        public static void DLASD6
         (
             int icompq, int nl, int nr, int sqre, Array1D<double> d, Array1D<double> vf, Array1D<double> vl, ref double alpha, ref double beta,
             Array1D<int> idxq, Array1D<int> perm, out int givptr, Array2D<int> givcol, int ldgcol, Array2D<double> givnum,
