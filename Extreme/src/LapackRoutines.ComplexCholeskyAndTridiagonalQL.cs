@@ -308,7 +308,7 @@ namespace Extreme
 			}
 
 			// Form inv(U)*inv(U)^H or inv(L)^H*inv(L).
-			V(uplo, n, a, out info);
+			ZLAUUM(uplo, n, a, out info);
 			return;
 		}
 

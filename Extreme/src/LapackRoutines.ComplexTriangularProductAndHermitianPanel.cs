@@ -198,7 +198,7 @@ namespace Extreme
         /// = 0: successful exit
         /// &lt; 0: if INFO = -k, the k-th argument had an illegal value
         /// </param>
-        public static void V(MatrixTriangle  uplo,
+        public static void ZLAUUM(MatrixTriangle  uplo,
             int  n,
             Array2D<DoubleComplex>  a,
             out int  info)
