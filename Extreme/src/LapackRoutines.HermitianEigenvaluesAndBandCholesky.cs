@@ -188,7 +188,7 @@ namespace Extreme
                 // Apply the unitary reflectors from the tridiagonal reduction, stored in matrix
                 // and tau, to the tridiagonal eigenvectors. The order matters: this must follow
                 // the eigensolve and come before the copy into matrix.
-                LapackRoutines.O(MatrixOperationSide.Left, uplo,
+                LapackRoutines.ZUNMTR(MatrixOperationSide.Left, uplo,
                     TransposeOperation.None, order, order,
                     matrix,
                     work.From(tauIndex),

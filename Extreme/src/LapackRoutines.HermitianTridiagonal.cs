@@ -356,7 +356,7 @@ namespace Extreme
         /// Upper means reflectors of a QL form, Lower of a QR form). lwork -1 only returns the
         /// optimal workspace size in work[0].
         /// </summary>
-        public static void O(MatrixOperationSide side, MatrixTriangle uplo, TransposeOperation trans, int m, int n,
+        public static void ZUNMTR(MatrixOperationSide side, MatrixTriangle uplo, TransposeOperation trans, int m, int n,
             Array2D<DoubleComplex> a, Array1D<DoubleComplex> tau, Array2D<DoubleComplex> c, Array1D<DoubleComplex> work, int lwork, out int info)
         {
             info = 0;
