@@ -816,7 +816,7 @@ namespace Extreme
 			// Order eigenvalues and eigenvectors.
 			if (icompz == 0) {
 				// Sort eigenvalues in increasing order.
-				O('I', n, diag, out info);
+				DLASRT('I', n, diag, out info);
 			} else {
 				// Use Selection Sort to minimize swaps of eigenvectors
 				ii = 2;
