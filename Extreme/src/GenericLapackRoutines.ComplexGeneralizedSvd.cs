@@ -56,7 +56,7 @@ namespace Extreme
         /// ZUNMR2: c := op(Q) c or c op(Q), where Q = H(1)^H ... H(k)^H is stored in the rows of a
         /// as ZGERQ2 returns it. work holds n (left) or m (right) entries.
         /// </summary>
-        public static void FB(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k, Array2D<Complex<A>> a, Array1D<Complex<A>> tau, Array2D<Complex<A>> c, Array1D<Complex<A>> work, out int info)
+        public static void ZUNMR2(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k, Array2D<Complex<A>> a, Array1D<Complex<A>> tau, Array2D<Complex<A>> c, Array1D<Complex<A>> work, out int info)
         {
             info = 0;
             bool left = side == MatrixOperationSide.Left;
@@ -204,9 +204,9 @@ namespace Extreme
             {
                 // RQ factorization of [S11 S12]: [S11 S12] = [0 S12] Z, applied to a and q.
                 AB(l, n, b, tau, work, out info);
-                FB(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, m, n, l, b, tau, a, work, out info);
+                ZUNMR2(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, m, n, l, b, tau, a, work, out info);
                 if (wantq)
-                    FB(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, n, n, l, b, tau, q, work, out info);
+                    ZUNMR2(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, n, n, l, b, tau, q, work, out info);
                 // Clean up b.
                 O(MatrixTriangle.Both, l, n - l, czero, czero, b);
                 for (int j = n - l; j < n; j++)
@@ -241,7 +241,7 @@ namespace Extreme
                 // RQ factorization of [T11 T12] = [0 T12] Z1.
                 AB(k, n - l, a, tau, work, out info);
                 if (wantq)
-                    FB(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, n, n - l, k, a, tau, q, work, out info);
+                    ZUNMR2(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, n, n - l, k, a, tau, q, work, out info);
                 O(MatrixTriangle.Both, k, n - l - k, czero, czero, a);
                 for (int j = n - l - k; j < n - l; j++)
                     ArrayKernels.O(k - (j - n + l + k) - 1, czero, a.Column(j).From(j - n + l + k + 1));
