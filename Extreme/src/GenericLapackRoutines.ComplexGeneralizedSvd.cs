@@ -98,7 +98,7 @@ namespace Extreme
         /// ZLAPMT: permutes the columns of the complex m by n matrix x by the 1-based permutation
         /// k, forward (column k[j] moves to j) or backward (column j moves to k[j]). k is restored.
         /// </summary>
-        public static void O(bool forwrd, int m, int n, Array2D<Complex<A>> x, Array1D<int> k)
+        public static void ZLAPMT(bool forwrd, int m, int n, Array2D<Complex<A>> x, Array1D<int> k)
         {
             if (n <= 1) return;
             for (int i = 0; i < n; i++) k[i] = -k[i];
@@ -176,7 +176,7 @@ namespace Extreme
             ArrayKernels.O<int>(n, 0, iwork);
             O(p, n, b, iwork, tau, work, rwork, out info);
             // The same column order for a.
-            O(forwrd, m, n, a, iwork);
+            ZLAPMT(forwrd, m, n, a, iwork);
             // The rank of b.
             for (int i = 0; i < Math.Min(p, n); i++)
                 if (Operations<A>.GreaterThan(Complex<A>.Abs(b[i, i]), tolb))
@@ -198,7 +198,7 @@ namespace Extreme
             {
                 // Q starts as the column permutation P.
                 O(MatrixTriangle.Both, n, n, czero, cone, q);
-                O(forwrd, n, n, q, iwork);
+                ZLAPMT(forwrd, n, n, q, iwork);
             }
             if (p >= l && n != l)
             {
@@ -230,7 +230,7 @@ namespace Extreme
                 ZUNG2R(m, m, Math.Min(m, n - l), u, tau, work, out info);
             }
             if (wantq)
-                O(forwrd, n, n - l, q, iwork);
+                ZLAPMT(forwrd, n, n - l, q, iwork);
             // Clean up a.
             for (int j = 0; j <= k - 2; j++)
                 ArrayKernels.O(k - j - 1, czero, a.Column(j).From(j + 1));
