@@ -143,7 +143,7 @@ namespace Extreme
         /// unitary transformations when jobu 'U', jobv 'V' and jobq 'Q'. rwork holds 2n entries;
         /// tau and work must not overlap.
         /// </summary>
-        public static void O(char jobu, char jobv, char jobq, int m, int p, int n, Array2D<Complex<A>> a, Array2D<Complex<A>> b, A tola, A tolb,
+        public static void ZGGSVP(char jobu, char jobv, char jobq, int m, int p, int n, Array2D<Complex<A>> a, Array2D<Complex<A>> b, A tola, A tolb,
             out int k, out int l, Array2D<Complex<A>> u, Array2D<Complex<A>> v, Array2D<Complex<A>> q, Array1D<int> iwork, Array1D<A> rwork,
             Array1D<Complex<A>> tau, Array1D<Complex<A>> work, out int info)
         {

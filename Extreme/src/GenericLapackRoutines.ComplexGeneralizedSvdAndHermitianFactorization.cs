@@ -50,7 +50,7 @@ namespace Extreme {
             A toleranceB = Extreme.Mathematics.Operations<A>.Multiply.Invoke(Extreme.Mathematics.Operations<A>.Multiply.Invoke(Extreme.Mathematics.Operations<A>.FromInt32.Invoke(System.Math.Max(rowCountB, columnCount)), Extreme.Mathematics.Operations<A>.Max(normB, safeMinimum)), precision);
             // Preprocessing finds rankK and rankL and reduces A and B to triangular form. It uses
             // work from offset columnCount on as a second scratch area.
-            GenericLapackRoutines<A>.O(jobU, jobV, jobQ, rowCountA, rowCountB, columnCount, matrixA, matrixB, toleranceA, toleranceB, out rankK, out rankL, matrixU, matrixV, matrixQ, intWork, realWork, work, work.From(columnCount), out info);
+            GenericLapackRoutines<A>.ZGGSVP(jobU, jobV, jobQ, rowCountA, rowCountB, columnCount, matrixA, matrixB, toleranceA, toleranceB, out rankK, out rankL, matrixU, matrixV, matrixQ, intWork, realWork, work, work.From(columnCount), out info);
             // The Jacobi-type step computes alpha and beta from the reduced triangles. Its info
             // replaces the one from preprocessing.
             GenericLapackRoutines<A>.O(jobU, jobV, jobQ, rowCountA, rowCountB, columnCount, rankK, rankL, matrixA, matrixB, toleranceA, toleranceB, alpha, beta, matrixU, matrixV, matrixQ, work, out cycleCount, out info);
