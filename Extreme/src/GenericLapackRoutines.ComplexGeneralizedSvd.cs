@@ -264,7 +264,7 @@ namespace Extreme
         /// jobv, jobq: 'U'/'V'/'Q' update the given matrix, 'I' starts from the identity, 'N'
         /// leaves it. The diagonals of the blocks are kept real. work holds 2n entries.
         /// </summary>
-        public static void O(char jobu, char jobv, char jobq, int m, int p, int n, int k, int l, Array2D<Complex<A>> a, Array2D<Complex<A>> b,
+        public static void ZTGSJA(char jobu, char jobv, char jobq, int m, int p, int n, int k, int l, Array2D<Complex<A>> a, Array2D<Complex<A>> b,
             A tola, A tolb, Array1D<A> alpha, Array1D<A> beta, Array2D<Complex<A>> u, Array2D<Complex<A>> v, Array2D<Complex<A>> q,
             Array1D<Complex<A>> work, out int ncycle, out int info)
         {

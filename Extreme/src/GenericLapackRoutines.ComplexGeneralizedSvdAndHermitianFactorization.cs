@@ -53,7 +53,7 @@ namespace Extreme {
             GenericLapackRoutines<A>.ZGGSVP(jobU, jobV, jobQ, rowCountA, rowCountB, columnCount, matrixA, matrixB, toleranceA, toleranceB, out rankK, out rankL, matrixU, matrixV, matrixQ, intWork, realWork, work, work.From(columnCount), out info);
             // The Jacobi-type step computes alpha and beta from the reduced triangles. Its info
             // replaces the one from preprocessing.
-            GenericLapackRoutines<A>.O(jobU, jobV, jobQ, rowCountA, rowCountB, columnCount, rankK, rankL, matrixA, matrixB, toleranceA, toleranceB, alpha, beta, matrixU, matrixV, matrixQ, work, out cycleCount, out info);
+            GenericLapackRoutines<A>.ZTGSJA(jobU, jobV, jobQ, rowCountA, rowCountB, columnCount, rankK, rankL, matrixA, matrixB, toleranceA, toleranceB, alpha, beta, matrixU, matrixV, matrixQ, work, out cycleCount, out info);
             // The sort below runs on a copy of alpha, so alpha itself stays in its computed order.
             Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.Copy(columnCount, (Extreme.Collections.ArraySlice<A>)alpha, (Extreme.Collections.ArraySlice<A>)realWork);
             // Only entries rankK to rankK + bound - 1 are sorted, where bound = min(rankL, m -
