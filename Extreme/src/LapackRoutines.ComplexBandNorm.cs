@@ -12,7 +12,7 @@ namespace Extreme
         /// lower: in ab[i - j, j]); with a unit diagonal the stored diagonal is not read. work
         /// (n entries) is used for the infinity norm only.
         /// </summary>
-        public static double V(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int n, int k, Array2D<DoubleComplex> ab, Array1D<double> work)
+        public static double ZLANTB(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int n, int k, Array2D<DoubleComplex> ab, Array1D<double> work)
         {
             double value = 0.0;
             if (n == 0) return value;

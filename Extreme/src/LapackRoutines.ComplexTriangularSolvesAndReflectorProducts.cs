@@ -174,7 +174,7 @@ namespace Extreme
 				return;
 			}
 			var smallNumber = DLAMCH('S')*Math.Max(size, 1);
-			var matrixNorm = V(norm, triangle, diagonal, size, bandwidth, matrix, realWork);
+			var matrixNorm = ZLANTB(norm, triangle, diagonal, size, bandwidth, matrix, realWork);
 			if (!(matrixNorm > 0.0))
 				return;
 			var normalKase = oneNorm ? 1 : 2;
