@@ -1558,7 +1558,7 @@ namespace Extreme
             int vl = vf + m;
             int nwork1 = vl + m;
             int nwork2 = nwork1 + smlszp * smlszp;
-            O(n, out int nlvl, out int nd, iwork.From(inode - 1), iwork.From(ndiml - 1), iwork.From(ndimr - 1), smlsiz);
+            DLASDT(n, out int nlvl, out int nd, iwork.From(inode - 1), iwork.From(ndiml - 1), iwork.From(ndimr - 1), smlsiz);
 
             // The leaves are solved by DLASDQ.
             int ndb1 = (nd + 1) / 2;
@@ -1919,7 +1919,7 @@ namespace Extreme
         /// nodes; k is the largest leaf size. Example: a=10, k=3 gives b = trunc(log2(10/4))+1 = 2
         /// and c = 3.
         /// </summary>
-        public static void O(int a, out int b, out int c, Array1D<int> e, Array1D<int> f, Array1D<int> i, int k)
+        public static void DLASDT(int a, out int b, out int c, Array1D<int> e, Array1D<int> f, Array1D<int> i, int k)
         {
             b = 0;
             c = 0;
@@ -2062,7 +2062,7 @@ namespace Extreme
             t = db + a + 1;
             z = t + a - 1;
             //
-            O(a, out hi, out cx, m.From(x), m.From(da), m.From(db), k);
+            DLASDT(a, out hi, out cx, m.From(x), m.From(da), m.From(db), k);
             //
             //For the nodes on bottom level of the tree, solve
             //their subproblems by DLASDQ.
