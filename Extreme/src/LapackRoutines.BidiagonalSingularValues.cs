@@ -1971,7 +1971,7 @@ namespace Extreme
         /// DLASD0: drives divide and conquer: leaves are solved directly, then pairs are merged bottom-up,
         /// level by level. k is the leaf size and must be at least 3.
         /// </summary>
-        public static void V(int a, int b, Array1D<double> c, Array1D<double> e, Array2D<double> f, Array2D<double> i, int k, Array1D<int> m, Array1D<double> n, out int p)
+        public static void DLASD0(int a, int b, Array1D<double> c, Array1D<double> e, Array2D<double> f, Array2D<double> i, int k, Array1D<int> m, Array1D<double> n, out int p)
         {
             //  Test the input parameters.
             //

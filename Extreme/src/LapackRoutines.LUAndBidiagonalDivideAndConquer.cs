@@ -402,7 +402,7 @@ namespace Extreme
                                                                         // Explicit vectors go to V and the compact form to
                                                                         // O, with every output offset by start so that each
                                                                         // block writes into its own rows and columns.
-                                                                        if (compq == 2) V(subSize, sqre, e.From(start), f.From(start), i.From(start, start), k.From(start, start), smallSize, q, p.From(workStart), out r);
+                                                                        if (compq == 2) DLASD0(subSize, sqre, e.From(start), f.From(start), i.From(start, start), k.From(start, start), smallSize, q, p.From(workStart), out r);
                                                                         else
                                                                             DLASDA(
                                                                                 compq,
