@@ -668,7 +668,7 @@ namespace Extreme
             Ignore(ref smlnum, ref bignum);
             smlnum = Math.Sqrt(smlnum) / eps;
             bignum = 1.0 / smlnum;
-            double anrm = O(MatrixNorm.Maximum, n, n, a, rwork);
+            double anrm = ZLANGE(MatrixNorm.Maximum, n, n, a, rwork);
             bool scalea = false;
             double cscale = 1.0;
             int ierr;
@@ -993,7 +993,7 @@ namespace Extreme
             double eps = DLAMCH('P');
             double smlnum = Math.Sqrt(DLAMCH('S')) / eps;
             double bignum = 1.0 / smlnum;
-            double anrm = O(MatrixNorm.Maximum, m, n, a, new Array1D<double>(1));
+            double anrm = ZLANGE(MatrixNorm.Maximum, m, n, a, new Array1D<double>(1));
             int iscl = 0, ierr;
             if (anrm > 0.0 && anrm < smlnum)
             {

@@ -46,7 +46,7 @@ namespace Extreme
         /// ZLANGE: the max-abs, one, infinity or Frobenius norm of the m by n complex matrix a.
         /// work (m entries) is used for the infinity norm only.
         /// </summary>
-        public static double O(MatrixNorm norm, int m, int n, Array2D<DoubleComplex> a, Array1D<double> work)
+        public static double ZLANGE(MatrixNorm norm, int m, int n, Array2D<DoubleComplex> a, Array1D<double> work)
         {
             double value = 0.0;
             if (Math.Min(m, n) == 0) return value;

@@ -631,7 +631,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
       if (norm == MatrixNorm.InfinityNorm) 
         work = new Array1D<double>(Math.Max(m, 1));
 
-      return LapackRoutines.O(norm, m, n, a, work);
+      return LapackRoutines.ZLANGE(norm, m, n, a, work);
     }
 
     /// <summary>
