@@ -153,7 +153,7 @@ namespace Extreme
         /// whose uplo triangle is stored in a. work (n entries) is used for the one and infinity
         /// norms.
         /// </summary>
-        public static double O(MatrixNorm norm, MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, Array1D<double> work)
+        public static double ZLANSY(MatrixNorm norm, MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, Array1D<double> work)
         {
             return SymmetricOrHermitianNorm(norm, uplo, n, a, work, false);
         }

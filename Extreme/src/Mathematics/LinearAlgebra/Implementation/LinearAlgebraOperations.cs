@@ -695,7 +695,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
       if (norm == MatrixNorm.InfinityNorm) 
         work = new Array1D<double>(Math.Max(n, 1));
 
-      return LapackRoutines.O(norm, storageTriangle, n, a, work);
+      return LapackRoutines.ZLANSY(norm, storageTriangle, n, a, work);
     }
 
     /// <summary>
