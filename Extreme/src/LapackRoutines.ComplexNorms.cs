@@ -161,7 +161,7 @@ namespace Extreme
         /// <summary>
         /// ZLANHE: as ZLANSY for a Hermitian matrix, whose diagonal is taken as real.
         /// </summary>
-        public static double V(MatrixNorm norm, MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, Array1D<double> work)
+        public static double ZLANHE(MatrixNorm norm, MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, Array1D<double> work)
         {
             return SymmetricOrHermitianNorm(norm, uplo, n, a, work, true);
         }

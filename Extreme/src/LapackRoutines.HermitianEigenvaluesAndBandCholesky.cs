@@ -134,7 +134,7 @@ namespace Extreme
             minScale = Math.Sqrt(smallNumber);
             maxScale = Math.Sqrt(bigNumber);
             // Scale matrix to allowable range, if necessary.
-            matrixNorm = LapackRoutines.V(MatrixNorm.Maximum, uplo, order, matrix, realWork);
+            matrixNorm = LapackRoutines.ZLANHE(MatrixNorm.Maximum, uplo, order, matrix, realWork);
             scaled = 0;
             // Scale only when the largest entry is positive but below sqrt(safeMinimum/precision),
             // or above its reciprocal's square root. A zero matrix stays unscaled, which avoids a

@@ -724,7 +724,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
         work = new Array1D<double>(Math.Max(n, 1));
 
       // Hermitian storage is routed to a different helper from the symmetric case.
-      return LapackRoutines.V(norm, storageTriangle, n, a, work);
+      return LapackRoutines.ZLANHE(norm, storageTriangle, n, a, work);
     }
 
     #endregion // XLAM Generic
