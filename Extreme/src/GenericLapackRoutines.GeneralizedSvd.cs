@@ -50,7 +50,7 @@ namespace Extreme
         /// DGERQ2: unblocked RQ factorization A = R*Q; the reflectors stay in the rows of a left
         /// of the last k columns, with their scalars in tau. work holds m entries.
         /// </summary>
-        public static void AB(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, out int info)
+        public static void DGERQ2(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, out int info)
         {
             info = 0;
             if (m < 0) info = -1;

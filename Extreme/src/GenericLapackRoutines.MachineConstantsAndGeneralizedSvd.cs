@@ -421,7 +421,7 @@ namespace Extreme
         // applies the same transform to a and q.
         if (p >= l && n != l)
         {
-          GenericLapackRoutines<A>.AB(l, n, b, tau, work, out info);
+          GenericLapackRoutines<A>.DGERQ2(l, n, b, tau, work, out info);
           GenericLapackRoutines<A>.FB(MatrixOperationSide.Right, TransposeOperation.Transpose, m, n, l, b, tau, a, work, out info);
           if (wantq)
             GenericLapackRoutines<A>.FB(MatrixOperationSide.Right, TransposeOperation.Transpose, n, n, l, b, tau, q, work, out info);
@@ -455,7 +455,7 @@ namespace Extreme
           GenericLapackRoutines<A>.O(MatrixTriangle.Both, m - k, n - l, Mathematics.Operations<A>.Zero, Mathematics.Operations<A>.Zero, a.From(k, 0));
         if (n - l > k)
         {
-          GenericLapackRoutines<A>.AB(k, n - l, a, tau, work, out info);
+          GenericLapackRoutines<A>.DGERQ2(k, n - l, a, tau, work, out info);
           if (wantq)
             GenericLapackRoutines<A>.FB(MatrixOperationSide.Right, TransposeOperation.Transpose, n, n - l, k, a, tau, q, work, out info);
           GenericLapackRoutines<A>.O(MatrixTriangle.Both, k, n - l - k, Mathematics.Operations<A>.Zero, Mathematics.Operations<A>.Zero, a);
