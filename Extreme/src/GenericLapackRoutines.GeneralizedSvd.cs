@@ -83,7 +83,7 @@ namespace Extreme
         /// DORMR2: C := op(Q)*C or C*op(Q), where Q = H(1)...H(k) is stored in the rows of a as
         /// DGERQ2 returns it. work holds n (left) or m (right) entries.
         /// </summary>
-        public static void FB(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k, Array2D<A> a, Array1D<A> tau, Array2D<A> c, Array1D<A> work, out int info)
+        public static void DORMR2(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k, Array2D<A> a, Array1D<A> tau, Array2D<A> c, Array1D<A> work, out int info)
         {
             info = 0;
             bool left = side == MatrixOperationSide.Left;

@@ -422,9 +422,9 @@ namespace Extreme
         if (p >= l && n != l)
         {
           GenericLapackRoutines<A>.DGERQ2(l, n, b, tau, work, out info);
-          GenericLapackRoutines<A>.FB(MatrixOperationSide.Right, TransposeOperation.Transpose, m, n, l, b, tau, a, work, out info);
+          GenericLapackRoutines<A>.DORMR2(MatrixOperationSide.Right, TransposeOperation.Transpose, m, n, l, b, tau, a, work, out info);
           if (wantq)
-            GenericLapackRoutines<A>.FB(MatrixOperationSide.Right, TransposeOperation.Transpose, n, n, l, b, tau, q, work, out info);
+            GenericLapackRoutines<A>.DORMR2(MatrixOperationSide.Right, TransposeOperation.Transpose, n, n, l, b, tau, q, work, out info);
           GenericLapackRoutines<A>.O(MatrixTriangle.Both, l, n - l, Mathematics.Operations<A>.Zero, Mathematics.Operations<A>.Zero, b);
           for (int j = n - l; j < n; ++j)
             ArrayKernels.O<A>(l - (j - n + l) - 1, Mathematics.Operations<A>.Zero, b.Column(j).From(j - n + l + 1));
@@ -457,7 +457,7 @@ namespace Extreme
         {
           GenericLapackRoutines<A>.DGERQ2(k, n - l, a, tau, work, out info);
           if (wantq)
-            GenericLapackRoutines<A>.FB(MatrixOperationSide.Right, TransposeOperation.Transpose, n, n - l, k, a, tau, q, work, out info);
+            GenericLapackRoutines<A>.DORMR2(MatrixOperationSide.Right, TransposeOperation.Transpose, n, n - l, k, a, tau, q, work, out info);
           GenericLapackRoutines<A>.O(MatrixTriangle.Both, k, n - l - k, Mathematics.Operations<A>.Zero, Mathematics.Operations<A>.Zero, a);
           for (int j = n - l - k; j < n - l; ++j)
             ArrayKernels.O<A>(k - (j - n + l + k) - 1, Mathematics.Operations<A>.Zero, a.Column(j).From(j - n + l + k + 1));
