@@ -121,7 +121,7 @@ namespace Extreme
         /// DLAPMT: permutes the columns of the m by n matrix x by the 1-based permutation k,
         /// forward (column k[j] moves to j) or backward (column j moves to k[j]). k is restored.
         /// </summary>
-        public static void O(bool forwrd, int m, int n, Array2D<A> x, Array1D<int> k)
+        public static void DLAPMT(bool forwrd, int m, int n, Array2D<A> x, Array1D<int> k)
         {
             if (n <= 1) return;
             for (int i = 0; i < n; i++) k[i] = -k[i];

@@ -391,7 +391,7 @@ namespace Extreme
         GenericLapackRoutines<A>.Z(p, n, b, iwork, tau, work, out info);
         // The column order chosen while pivoting b must also be applied to a, so that both
         // matrices keep the same columns.
-        GenericLapackRoutines<A>.O(forwrd, m, n, a, iwork);
+        GenericLapackRoutines<A>.DLAPMT(forwrd, m, n, a, iwork);
         l = 0;
         for (int i = 0; i < Math.Min(p, n); ++i)
         {
@@ -415,7 +415,7 @@ namespace Extreme
         if (wantq)
         {
           GenericLapackRoutines<A>.O(MatrixTriangle.Both, n, n, Mathematics.Operations<A>.Zero, Mathematics.Operations<A>.One, q);
-          GenericLapackRoutines<A>.O(forwrd, n, n, q, iwork);
+          GenericLapackRoutines<A>.DLAPMT(forwrd, n, n, q, iwork);
         }
         // When b has rank below n, an RQ step pushes b's nonzero block into its last l columns and
         // applies the same transform to a and q.
@@ -448,7 +448,7 @@ namespace Extreme
           GenericLapackRoutines<A>.DORG2R(m, m, Math.Min(m, n - l), u, tau, work, out info);
         }
         if (wantq)
-          GenericLapackRoutines<A>.O(forwrd, n, n - l, q, iwork);
+          GenericLapackRoutines<A>.DLAPMT(forwrd, n, n - l, q, iwork);
         for (int j = 0; j <= k - 2; ++j)
           ArrayKernels.O<A>(k - j - 1, Mathematics.Operations<A>.Zero, a.Column(j).From(j + 1));
         if (m > k)
