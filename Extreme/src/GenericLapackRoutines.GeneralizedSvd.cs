@@ -164,7 +164,7 @@ namespace Extreme
         /// moved to the front and factored first; on return jpvt[i] = j (1-based) means column i
         /// of A*P was column j of A. work holds 3n entries.
         /// </summary>
-        public static void Z(int m, int n, Array2D<A> a, Array1D<int> jpvt, Array1D<A> tau, Array1D<A> work, out int info)
+        public static void DGEQPF(int m, int n, Array2D<A> a, Array1D<int> jpvt, Array1D<A> tau, Array1D<A> work, out int info)
         {
             info = 0;
             if (m < 0) info = -1;

@@ -388,7 +388,7 @@ namespace Extreme
       {
         // A zero in iwork marks every column as free to move during column-pivoted QR of b.
         ArrayKernels.O<int>(n, 0, iwork);
-        GenericLapackRoutines<A>.Z(p, n, b, iwork, tau, work, out info);
+        GenericLapackRoutines<A>.DGEQPF(p, n, b, iwork, tau, work, out info);
         // The column order chosen while pivoting b must also be applied to a, so that both
         // matrices keep the same columns.
         GenericLapackRoutines<A>.DLAPMT(forwrd, m, n, a, iwork);
@@ -431,7 +431,7 @@ namespace Extreme
         }
         // Clearing iwork again lets only the first n-l columns of a be pivoted in the second QR.
         ArrayKernels.O<int>(n - l, 0, iwork);
-        GenericLapackRoutines<A>.Z(m, n - l, a, iwork, tau, work, out info);
+        GenericLapackRoutines<A>.DGEQPF(m, n - l, a, iwork, tau, work, out info);
         k = 0;
         for (int i = 0; i < Math.Min(m, n - l); ++i)
         {
