@@ -391,7 +391,7 @@ namespace Extreme
         /// jobv, jobq: 'U'/'V'/'Q' update the given matrix, 'I' starts from the identity, 'N'
         /// leaves it. work holds 2n entries.
         /// </summary>
-        public static void O(char jobu, char jobv, char jobq, int m, int p, int n, int k, int l, Array2D<A> a, Array2D<A> b, A tola, A tolb, Array1D<A> alpha, Array1D<A> beta, Array2D<A> u, Array2D<A> v, Array2D<A> q, Array1D<A> work, out int ncycle, out int info)
+        public static void DTGSJA(char jobu, char jobv, char jobq, int m, int p, int n, int k, int l, Array2D<A> a, Array2D<A> b, A tola, A tolb, Array1D<A> alpha, Array1D<A> beta, Array2D<A> u, Array2D<A> v, Array2D<A> q, Array1D<A> work, out int ncycle, out int info)
         {
             const int maxit = 40;
             A zero = Operations<A>.Zero, one = Operations<A>.One;

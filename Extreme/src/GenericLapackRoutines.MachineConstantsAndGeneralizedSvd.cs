@@ -541,7 +541,7 @@ namespace Extreme
         // Passing work as tau and work.From(n) as workspace keeps the first n entries reserved for
         // tau.
         GenericLapackRoutines<A>.V(jobu, jobv, jobq, m, p, n, a, b, tola, tolb, out k, out l, u, v, q, iwork, work, work.From(n), out info);
-        GenericLapackRoutines<A>.O(jobu, jobv, jobq, m, p, n, k, l, a, b, tola, tolb, alpha, beta, u, v, q, work, out ncycle, out info);
+        GenericLapackRoutines<A>.DTGSJA(jobu, jobv, jobq, m, p, n, k, l, a, b, tola, tolb, alpha, beta, u, v, q, work, out ncycle, out info);
         // Sorts a copy of alpha, so alpha itself stays in its original order.
         Mathematics.Generic.CoreImplementations<A>.Blas.Copy(n, (ArraySlice<A>)alpha, (ArraySlice<A>)work);
         int count = Math.Min(l, m - k);
