@@ -361,7 +361,7 @@ namespace Extreme
         /// icompq 1 the columns of q (qsiz rows) are permuted and rotated alike through q2;
         /// with icompq 0 only perm, givptr, givcol and givnum record what was done.
         /// </summary>
-        public static void O(int icompq, out int k, int n, int qsiz, Array1D<double> d, Array2D<double> q,
+        public static void DLAED8(int icompq, out int k, int n, int qsiz, Array1D<double> d, Array2D<double> q,
             Array1D<int> indxq, ref double rho, int cutpnt, Array1D<double> z, Array1D<double> dlamda, Array2D<double> q2,
             Array1D<double> w, Array1D<int> perm, out int givptr, Array2D<int> givcol, Array2D<double> givnum,
             Array1D<int> indxp, Array1D<int> indx, out int info)
@@ -1095,7 +1095,7 @@ namespace Extreme
                 givptr[curr] = 1;
             }
 
-            O(icompq, out k, n, qsiz, d, q, indxq, ref rho, cutpnt, work.From(iz), work.From(idlmda),
+            DLAED8(icompq, out k, n, qsiz, d, q, indxq, ref rho, cutpnt, work.From(iz), work.From(idlmda),
                 work.AsArray2DFrom(iq2, ldq2), work.From(iw), perm.From(prmptr[curr] - 1),
                 out givptr.Values[givptr.GetIndex(curr + 1)], givcol.From(0, givptr[curr] - 1),
                 givnum.From(0, givptr[curr] - 1), iwork.From(indxp), iwork.From(indx), out info);
