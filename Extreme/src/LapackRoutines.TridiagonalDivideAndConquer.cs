@@ -133,7 +133,7 @@ namespace Extreme
                         O('G', 0, 0, orgnrm, 1.0, m, 1, d.AsArray2DFrom(start - 1, m), out info);
                         O('G', 0, 0, orgnrm, 1.0, m - 1, 1, e.AsArray2DFrom(start - 1, m - 1), out info);
                         int strtrw = icompz == 1 ? 1 : start;
-                        O(icompz, n, m, d.From(start - 1), e.From(start - 1), z.From(strtrw - 1, start - 1),
+                        DLAED0(icompz, n, m, d.From(start - 1), e.From(start - 1), z.From(strtrw - 1, start - 1),
                             work.AsArray2DFrom(0, n), n, work.From(storez - 1), iwork, out info);
                         if (info != 0)
                         {
@@ -573,7 +573,7 @@ namespace Extreme
         /// solves them by DSTEQR and merges them level by level (DLAED1 for icompq 2, DLAED7
         /// otherwise).
         /// </summary>
-        public static void O(int icompq, int qsiz, int n, Array1D<double> d, Array1D<double> e, Array2D<double> q, Array2D<double> qstore,
+        public static void DLAED0(int icompq, int qsiz, int n, Array1D<double> d, Array1D<double> e, Array2D<double> q, Array2D<double> qstore,
             int ldqs, Array1D<double> work, Array1D<int> iwork, out int info)
         {
             info = 0;
