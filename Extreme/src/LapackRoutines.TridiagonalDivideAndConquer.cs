@@ -237,7 +237,7 @@ namespace Extreme
                 work[iz + j] = q[cutpnt, j];
 
             // Deflate eigenvalues.
-            O(out int k, n, cutpnt, d, q, indxq, ref rho, work.From(iz), work.From(idlmda), work.From(iw), work.From(iq2),
+            DLAED2(out int k, n, cutpnt, d, q, indxq, ref rho, work.From(iz), work.From(idlmda), work.From(iw), work.From(iq2),
                 iwork.From(indx), iwork.From(indxc), iwork.From(indxp), iwork.From(coltyp), out info);
             if (info != 0) return;
 
@@ -777,7 +777,7 @@ namespace Extreme
         /// whose z entry is negligible or that a rotation can merge; eigenCount returns the number
         /// of non-deflated eigenvalues, and info is negative for a bad argument.
         /// </summary>
-        public static void O(out int eigenCount, int n, int n1, Array1D<double> d, Array2D<double> q, Array1D<int> indexQ, ref double rho, Array1D<double> z, Array1D<double> lambda, Array1D<double> weights, Array1D<double> q2, Array1D<int> index, Array1D<int> indexC, Array1D<int> indexP, Array1D<int> columnType, out int info)
+        public static void DLAED2(out int eigenCount, int n, int n1, Array1D<double> d, Array2D<double> q, Array1D<int> indexQ, ref double rho, Array1D<double> z, Array1D<double> lambda, Array1D<double> weights, Array1D<double> q2, Array1D<int> index, Array1D<int> indexC, Array1D<int> indexP, Array1D<int> columnType, out int info)
         {
             eigenCount = 0;
             info = 0;
