@@ -8,7 +8,7 @@ namespace Extreme
 {
     internal partial class GenericLapackRoutines<A>
     {
-        public static void O(int icompq, int qsiz, int n, Array1D<A> d, Array1D<A> e, Array2D<A> q, Array2D<A> qstore,
+        public static void DLAED0(int icompq, int qsiz, int n, Array1D<A> d, Array1D<A> e, Array2D<A> q, Array2D<A> qstore,
             int ldqs, Array1D<A> work, Array1D<int> iwork, out int info)
         {
             info = 0;

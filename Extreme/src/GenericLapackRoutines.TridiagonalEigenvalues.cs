@@ -917,7 +917,7 @@ namespace Extreme
                         O('G', 0, 0, orgnrm, one, m, 1, d.AsArray2DFrom(start - 1, m), out info);
                         O('G', 0, 0, orgnrm, one, m - 1, 1, e.AsArray2DFrom(start - 1, m - 1), out info);
                         int strtrw = icompz == 1 ? 1 : start;
-                            O(icompz, n, m, d.From(start - 1), e.From(start - 1), z.From(strtrw - 1, start - 1), work.AsArray2DFrom(0, n), n, work.From(storez - 1), iwork, out info);
+                            DLAED0(icompz, n, m, d.From(start - 1), e.From(start - 1), z.From(strtrw - 1, start - 1), work.AsArray2DFrom(0, n), n, work.From(storez - 1), iwork, out info);
                         if (info != 0)
                         {
                             info = (info / (m + 1) + start - 1) * (n + 1) + info % (m + 1) + start - 1;
