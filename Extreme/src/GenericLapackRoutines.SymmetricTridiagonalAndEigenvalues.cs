@@ -79,7 +79,7 @@ public static void Sycon(MatrixTriangle Uplo, int N,Array2D<A> Matrix,Array1D<in
                   Kk = N - ((N - Nx + Nb - 1) / Nb) * Nb;
                   for(I = N - Nb; I >= Kk; I -= Nb){
                // Reduce columns i:i+nb-1 to tridiagonal form and form the matrix W which is needed to update the unreduced part of the matrix
-               GenericLapackRoutines<A>.Z(Uplo,I + Nb, Nb, Matrix, E, Tau, Work.AsArray2DFrom(0, Ldwork));
+               GenericLapackRoutines<A>.DLATRD(Uplo,I + Nb, Nb, Matrix, E, Tau, Work.AsArray2DFrom(0, Ldwork));
                // update the unreduced submatrix a(1:i+ib-1,1:i+ib-1), using an update of the form:  a := a - v*w**T - w*v**T
                CoreImplementations<A>.Blas.SymmetricRankUpdate(Uplo,TransposeOperation.None,I,Nb,          Operations<A>.Negate.Invoke(Operations<A>.One), Matrix.From(0,I), Work.AsArray2DFrom(0,Ldwork), Operations<A>.One,Matrix);
                         // The blocked step leaves the off-diagonal positions holding reflector
@@ -90,7 +90,7 @@ public static void Sycon(MatrixTriangle Uplo, int N,Array2D<A> Matrix,Array1D<in
                GenericLapackRoutines<A>.V(Uplo, Kk,Matrix, D, E, Tau, out Iinfo);}else{// Reduce the lower triangle of A.
                   for(I = 0; I <= N - Nx - 1; I += Nb){
                // Reduce columns i:i+nb-1 to tridiagonal form and form the matrix W which is needed to update the unreduced part of the matrix
-               GenericLapackRoutines<A>.Z(Uplo,N - I,Nb, Matrix.From(I,I), E.From(I), Tau.From(I), Work.AsArray2DFrom(0,Ldwork));
+               GenericLapackRoutines<A>.DLATRD(Uplo,N - I,Nb, Matrix.From(I,I), E.From(I), Tau.From(I), Work.AsArray2DFrom(0,Ldwork));
                               // update the unreduced submatrix a(i+ib:n,i+ib:n), using an update of the form:  a := a - v*w**T - w*v**T
                CoreImplementations<A>.Blas.SymmetricRankUpdate(Uplo,TransposeOperation.None,N-I-Nb, Nb,          Operations<A>.Negate.Invoke(Operations<A>.One), Matrix.From(I+Nb,I), Work.AsArray2DFrom(Nb,Ldwork),    Operations<A>.One, Matrix.From(I+Nb,I+Nb));
                         // Same restoration as in the upper case, using the subdiagonal for the

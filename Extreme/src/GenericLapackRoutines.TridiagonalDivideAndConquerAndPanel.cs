@@ -212,7 +212,7 @@ namespace Extreme
         /// the panel needed for the later rank-2k update. It does nothing when the order n &lt;=
         /// 0.
         /// </summary>
-        public static void Z(MatrixTriangle uplo, int n, int nb, Array2D<A> a, Array1D<A> e, Array1D<A> tau, Array2D<A> w)
+        public static void DLATRD(MatrixTriangle uplo, int n, int nb, Array2D<A> a, Array1D<A> e, Array1D<A> tau, Array2D<A> w)
         {
             int i, iw;
             A alpha = Operations<A>.Zero;
