@@ -94,14 +94,14 @@ namespace Extreme
 
             if (wntqn)
             {
-                O(uplo, 'N', minmn, s, e, new Array2D<A>(1, 1), new Array2D<A>(1, 1), new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
+                DBDSDC(uplo, 'N', minmn, s, e, new Array2D<A>(1, 1), new Array2D<A>(1, 1), new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
             }
             else
             {
                 // The real singular vectors of the bidiagonal matrix.
                 var ub = new Array2D<A>(minmn, minmn);
                 var vtb = new Array2D<A>(minmn, minmn);
-                O(uplo, 'I', minmn, s, e, ub, vtb, new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
+                DBDSDC(uplo, 'I', minmn, s, e, ub, vtb, new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
                 if (info == 0)
                 {
                     int ucols = wntqa ? m : minmn;

@@ -100,14 +100,14 @@ namespace Extreme
 
             if (wntqn)
             {
-                O(uplo, 'N', minmn, s, e, new Array2D<A>(1, 1), new Array2D<A>(1, 1), new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
+                DBDSDC(uplo, 'N', minmn, s, e, new Array2D<A>(1, 1), new Array2D<A>(1, 1), new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
             }
             else
             {
                 // The singular vectors of the bidiagonal matrix.
                 var ub = new Array2D<A>(minmn, minmn);
                 var vtb = new Array2D<A>(minmn, minmn);
-                O(uplo, 'I', minmn, s, e, ub, vtb, new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
+                DBDSDC(uplo, 'I', minmn, s, e, ub, vtb, new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
                 if (info == 0)
                 {
                     int ucols = wntqa ? m : minmn;
@@ -687,7 +687,7 @@ namespace Extreme
         /// respectively. DBDSDC can be used to compute all singular values,
         /// and optionally, singular vectors or singular vectors in compact form.
         /// </summary>
-        public static void O( MatrixTriangle a, char b, int c, Array1D<A> e, Array1D<A> f, Array2D<A> i, Array2D<A> k, Array1D<A> m, Array1D<int> n, Array1D<A> p, Array1D<int> q, out int r)
+        public static void DBDSDC( MatrixTriangle a, char b, int c, Array1D<A> e, Array1D<A> f, Array2D<A> i, Array2D<A> k, Array1D<A> m, Array1D<int> n, Array1D<A> p, Array1D<int> q, out int r)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

@@ -19,7 +19,7 @@ namespace Extreme
         /// respectively. DBDSDC can be used to compute all singular values,
         /// and optionally, singular vectors or singular vectors in compact form. 
         /// </summary>
-        public static void O(
+        public static void DBDSDC(
             MatrixTriangle a,
             char b,
             int c,

@@ -160,7 +160,7 @@ namespace Extreme
 
             if (wntqn)
             {
-                O(uplo, 'N', minmn, s, e, new Array2D<double>(1, 1), new Array2D<double>(1, 1), new Array1D<double>(1),
+                DBDSDC(uplo, 'N', minmn, s, e, new Array2D<double>(1, 1), new Array2D<double>(1, 1), new Array1D<double>(1),
                     new Array1D<int>(1), bdwork, iwork, out info);
             }
             else
@@ -168,7 +168,7 @@ namespace Extreme
                 // The singular vectors of the bidiagonal matrix.
                 var ub = new Array2D<double>(minmn, minmn);
                 var vtb = new Array2D<double>(minmn, minmn);
-                O(uplo, 'I', minmn, s, e, ub, vtb, new Array1D<double>(1), new Array1D<int>(1), bdwork, iwork, out info);
+                DBDSDC(uplo, 'I', minmn, s, e, ub, vtb, new Array1D<double>(1), new Array1D<int>(1), bdwork, iwork, out info);
                 if (info == 0)
                 {
                     int ucols = wntqa ? m : minmn;

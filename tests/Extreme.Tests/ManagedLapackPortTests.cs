@@ -215,7 +215,7 @@ namespace Extreme.Tests
                 var e = new Array1D<double>((double[])e0.Clone());
                 var u = new Array2D<double>(n, n);
                 var vt = new Array2D<double>(n, n);
-                LapackRoutines.O(MatrixTriangle.Upper, 'I', n, d, e, u, vt, new Array1D<double>(1), new Array1D<int>(1),
+                LapackRoutines.DBDSDC(MatrixTriangle.Upper, 'I', n, d, e, u, vt, new Array1D<double>(1), new Array1D<int>(1),
                     new Array1D<double>(3 * n * n + 4 * n), new Array1D<int>(8 * n), out int info);
                 Assert.Equal(0, info);
                 for (int i = 0; i < n; i++)
