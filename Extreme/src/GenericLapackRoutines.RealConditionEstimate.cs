@@ -24,7 +24,7 @@ namespace Extreme
         /// overflow, the Level 2 BLAS routine DTRSV is called.  If the matrix A is singular (A(j,j) = 0 for some j), then s is set to 0 and a non-trivial solution to A*x = 0 is
         /// returned.
         /// </summary>
-        public static void O(MatrixTriangle uplo, TransposeOperation trans, MatrixDiagonal diag, MatrixNorm normin, int n, Array2D<A> a, Array1D<A> x, out A scale, Array1D<A> cnorm, out int info)
+        public static void DLATRS(MatrixTriangle uplo, TransposeOperation trans, MatrixDiagonal diag, MatrixNorm normin, int n, Array2D<A> a, Array1D<A> x, out A scale, Array1D<A> cnorm, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -693,9 +693,9 @@ namespace Extreme
                 O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
                 if (kase == 0) break;
                 if (kase == kase1)
-                    O(uplo, TransposeOperation.None, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
+                    DLATRS(uplo, TransposeOperation.None, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
                 else
-                    O(uplo, TransposeOperation.Transpose, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
+                    DLATRS(uplo, TransposeOperation.Transpose, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
                 if (Operations<A>.NotEqualTo(scale, one))
                 {
                     // Dividing by scale would overflow, or scale is zero: rcond stays 0.
@@ -748,14 +748,14 @@ namespace Extreme
                 if (uplo == MatrixTriangle.Upper)
                 {
                     // inv(U') then inv(U).
-                    O(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, work.From(2 * n), out info);
-                    O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, work.From(2 * n), out info);
+                    DLATRS(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, work.From(2 * n), out info);
+                    DLATRS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, work.From(2 * n), out info);
                 }
                 else
                 {
                     // inv(L) then inv(L').
-                    O(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, work.From(2 * n), out info);
-                    O(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, work.From(2 * n), out info);
+                    DLATRS(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, work.From(2 * n), out info);
+                    DLATRS(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, work.From(2 * n), out info);
                 }
                 A scale = mul(scalel, scaleu);
                 if (Operations<A>.NotEqualTo(scale, one))
@@ -812,14 +812,14 @@ namespace Extreme
                 if (kase == kase1)
                 {
                     // Multiply by inv(L), then by inv(U).
-                    O(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.UnitDiagonal, MatrixNorm.OneNorm, n, a, work, out sl, work.From(2 * n), out info);
-                    O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, MatrixNorm.OneNorm, n, a, work, out su, work.From(3 * n), out info);
+                    DLATRS(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.UnitDiagonal, MatrixNorm.OneNorm, n, a, work, out sl, work.From(2 * n), out info);
+                    DLATRS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, MatrixNorm.OneNorm, n, a, work, out su, work.From(3 * n), out info);
                 }
                 else
                 {
                     // Multiply by inv(U'), then by inv(L').
-                    O(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, MatrixNorm.OneNorm, n, a, work, out su, work.From(3 * n), out info);
-                    O(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.UnitDiagonal, MatrixNorm.OneNorm, n, a, work, out sl, work.From(2 * n), out info);
+                    DLATRS(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, MatrixNorm.OneNorm, n, a, work, out su, work.From(3 * n), out info);
+                    DLATRS(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.UnitDiagonal, MatrixNorm.OneNorm, n, a, work, out sl, work.From(2 * n), out info);
                 }
                 // Divide x by 1/scale if that does not overflow; otherwise rcond stays 0.
                 A scale = mul(sl, su);

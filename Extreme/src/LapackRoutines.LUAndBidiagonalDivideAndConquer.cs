@@ -619,7 +619,7 @@ namespace Extreme
                                                 // lower solve must come before the upper solve. The
                                                 // scaled solves return scale factors to avoid
                                                 // overflow.
-                                                O(
+                                                DLATRS(
                                                     MatrixTriangle.Lower,
                                                     TransposeOperation.None,
                                                     MatrixDiagonal.UnitDiagonal,
@@ -630,7 +630,7 @@ namespace Extreme
                                                     out lowerScale,
                                                     i.From(2 * b),
                                                     out m);
-                                                O(
+                                                DLATRS(
                                                     MatrixTriangle.Upper,
                                                     TransposeOperation.None,
                                                     MatrixDiagonal.NonUnitDiagonal,
@@ -647,7 +647,7 @@ namespace Extreme
                                                 {
                                                     // The transpose reverses the order:
                                                     // inv(L')*inv(U')*x.
-                                                    O(
+                                                    DLATRS(
                                                         MatrixTriangle.Upper,
                                                         TransposeOperation.Transpose,
                                                         MatrixDiagonal.NonUnitDiagonal,
@@ -658,7 +658,7 @@ namespace Extreme
                                                         out upperScale,
                                                         i.From(3 * b),
                                                         out m);
-                                                    O(
+                                                    DLATRS(
                                                         MatrixTriangle.Lower,
                                                         TransposeOperation.Transpose,
                                                         MatrixDiagonal.UnitDiagonal,

@@ -27,7 +27,7 @@ namespace Extreme
         /// overflow, the Level 2 BLAS routine DTRSV is called.  If the matrix A is singular (A(j,j) = 0 for some j), then s is set to 0 and a non-trivial solution to A*x = 0 is
         /// returned.
         /// </summary>
-        public static void O(Mathematics.MatrixTriangle uplo, Mathematics.TransposeOperation trans, Mathematics.MatrixDiagonal diag, Mathematics.MatrixNorm normin, int n, Collections.Array2D<double> a, Collections.Array1D<double> x, out double scale, Collections.Array1D<double> cnorm, out int info)
+        public static void DLATRS(Mathematics.MatrixTriangle uplo, Mathematics.TransposeOperation trans, Mathematics.MatrixDiagonal diag, Mathematics.MatrixNorm normin, int n, Collections.Array2D<double> a, Collections.Array1D<double> x, out double scale, Collections.Array1D<double> cnorm, out int info)
         {
             scale = 0;
             info = 0;

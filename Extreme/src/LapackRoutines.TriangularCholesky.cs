@@ -563,9 +563,9 @@ namespace Extreme
                 O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
                 if (kase == 0) break;
                 if (kase == kase1)
-                    O(uplo, TransposeOperation.None, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
+                    DLATRS(uplo, TransposeOperation.None, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
                 else
-                    O(uplo, TransposeOperation.Transpose, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
+                    DLATRS(uplo, TransposeOperation.Transpose, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
                 if (scale != 1.0)
                 {
                     // Dividing by scale would overflow, or scale is zero: rcond stays 0.
@@ -616,14 +616,14 @@ namespace Extreme
                 if (uplo == MatrixTriangle.Upper)
                 {
                     // inv(U') then inv(U).
-                    O(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, work.From(2 * n), out info);
-                    O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, work.From(2 * n), out info);
+                    DLATRS(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, work.From(2 * n), out info);
+                    DLATRS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, work.From(2 * n), out info);
                 }
                 else
                 {
                     // inv(L) then inv(L').
-                    O(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, work.From(2 * n), out info);
-                    O(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, work.From(2 * n), out info);
+                    DLATRS(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, work.From(2 * n), out info);
+                    DLATRS(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, work.From(2 * n), out info);
                 }
                 double scale = scalel * scaleu;
                 if (scale != 1.0)
