@@ -257,7 +257,7 @@ namespace Extreme
 				// this row is applied from the right to all rows above it, over the leading
 				// n-mn+k+1 columns.
 				a[m - mn + k, n - mn + k] = 1.0;
-				O(MatrixOperationSide.Right, m - mn + k, n - mn + k + 1, a.Row(m - mn + k), tau[k], a, work);
+				DLARF(MatrixOperationSide.Right, m - mn + k, n - mn + k + 1, a.Row(m - mn + k), tau[k], a, work);
 				a[m - mn + k, n - mn + k] = aii;
 			}
 		}

@@ -255,7 +255,7 @@ namespace Extreme {
                     //*           Apply H(i) to A(i:m,i+1:n) from the left
                     //*
                     if ((i + 1) < n) {
-                        O(Extreme.Mathematics.MatrixOperationSide.Left,
+                        DLARF(Extreme.Mathematics.MatrixOperationSide.Left,
                             (m - (i)),
                             ((n - (i)) - 1),
                             (Extreme.Collections.ArraySlice<double>)a.ColumnFrom(i, i),
@@ -276,7 +276,7 @@ namespace Extreme {
                         //*
                         //*              Apply G(i) to A(i+1:m,i+1:n) from the right
                         //*
-                        O(Extreme.Mathematics.MatrixOperationSide.Right,
+                        DLARF(Extreme.Mathematics.MatrixOperationSide.Right,
                             (m - (i)) - 1,
                             (n - (i)) - 1,
                             a.RowFrom(i, i + 1),
@@ -307,7 +307,7 @@ namespace Extreme {
                     //*           Apply G(i) to A(i+1:m,i:n) from the right
                     //*
                     if ((i + 1) < m) {
-                        O(Extreme.Mathematics.MatrixOperationSide.Right, (m - (i)) - 1,
+                        DLARF(Extreme.Mathematics.MatrixOperationSide.Right, (m - (i)) - 1,
                             (n - (i)),
                             a.RowFrom(i, i),
                             taup[i],
@@ -329,7 +329,7 @@ namespace Extreme {
                         //*
                         //*              Apply H(i) to A(i+1:m,i+1:n) from the left
                         //*
-                        O(
+                        DLARF(
                             Extreme.Mathematics.MatrixOperationSide.Left,
                             (m - (i)) - 1,
                             ((n - (i)) - 1),
@@ -534,7 +534,7 @@ namespace Extreme {
                     //*
                     //*           Apply H(i) to A(i+1:m,i:n) from the right
                     //*
-                    O(Extreme.Mathematics.MatrixOperationSide.Right, (m - (i)) - 1,
+                    DLARF(Extreme.Mathematics.MatrixOperationSide.Right, (m - (i)) - 1,
                         n - (i),
                         a.RowFrom(i, i),
                         tau[i],

@@ -205,7 +205,7 @@ namespace Extreme
 
                 // WORK takes N entries when applying from the left and M when applying from the
                 // right. That is the minimum size stated for WORK.
-                O(SIDE, MI, NI, (ArraySlice<double>)A.ColumnFrom(I, I), TAU[I], C.From(IC, JC), WORK);
+                DLARF(SIDE, MI, NI, (ArraySlice<double>)A.ColumnFrom(I, I), TAU[I], C.From(IC, JC), WORK);
 
                 // This restore must follow the call, or the R factor stored in A would be
                 // corrupted.
@@ -548,7 +548,7 @@ namespace Extreme
                     // multiply routine, there is no restore, because line 777 overwrites the
                     // entry.
                     A[I, I] = 1.0;
-                    O(MatrixOperationSide.Left, M - I, N - I - 1, (ArraySlice<double>)A.ColumnFrom(I, I), TAU[I], A.From(I, I + 1), WORK);
+                    DLARF(MatrixOperationSide.Left, M - I, N - I - 1, (ArraySlice<double>)A.ColumnFrom(I, I), TAU[I], A.From(I, I + 1), WORK);
                 }
                 if (I + 1 < M)
                     Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyInPlace(M - I - 1, -TAU[I], (ArraySlice<double>)A.ColumnFrom(I + 1, I));

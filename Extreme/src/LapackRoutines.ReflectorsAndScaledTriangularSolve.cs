@@ -755,7 +755,7 @@ namespace Extreme
         /// DLARF: applies an elementary reflector H = I - tau * v * v' to a matrix C,
         /// from either the left or the right.
         /// </summary>
-        public static void O(MatrixOperationSide side, int m, int n, Collections.ArraySlice<double> v, double tau, Collections.Array2D<double> c, Collections.Array1D<double> work)
+        public static void DLARF(MatrixOperationSide side, int m, int n, Collections.ArraySlice<double> v, double tau, Collections.Array2D<double> c, Collections.Array1D<double> work)
         {
             Extreme.Mathematics.Implementation.LinearAlgebraOperations<double, Extreme.Mathematics.DoubleComplex> la = Mathematics.CoreImplementations.LinearAlgebra;
             bool applyLeft = false;

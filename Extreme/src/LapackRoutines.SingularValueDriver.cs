@@ -265,7 +265,7 @@ namespace Extreme
                     if (I + 1 < M)
                     {
                         A[I, I] = 1.0;
-                        O(MatrixOperationSide.Right, M - I - 1, N - I, A.RowFrom(I, I), TAU[I], A.From(I + 1, I), WORK);
+                        DLARF(MatrixOperationSide.Right, M - I - 1, N - I, A.RowFrom(I, I), TAU[I], A.From(I + 1, I), WORK);
                     }
                     Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyInPlace(N - I - 1, (-TAU[I]), A.RowFrom(I, I + 1));
                 }

@@ -356,7 +356,7 @@ namespace Extreme
                 double taui = notran ? tau[i - 1] : tau[i - 1];
                 double aii = a[nq - k + i - 1, i - 1];
                 a[nq - k + i - 1, i - 1] = 1.0;
-                O(side, mi, ni, (ArraySlice<double>)a.Column(i - 1), taui, c, work);
+                DLARF(side, mi, ni, (ArraySlice<double>)a.Column(i - 1), taui, c, work);
                 a[nq - k + i - 1, i - 1] = aii;
             }
         }

@@ -155,7 +155,7 @@ namespace Extreme
                         index++;
                     }
                 }
-                else { O(side, rows, columns, (ArraySlice<double>)vector, tau, matrix, work); }
+                else { DLARF(side, rows, columns, (ArraySlice<double>)vector, tau, matrix, work); }
             }
             else
             {
@@ -283,7 +283,7 @@ namespace Extreme
                         index++;
                     }
                 }
-                else { O(side, rows, columns, (ArraySlice<double>)vector, tau, matrix, work); }
+                else { DLARF(side, rows, columns, (ArraySlice<double>)vector, tau, matrix, work); }
             }
         }
     }
