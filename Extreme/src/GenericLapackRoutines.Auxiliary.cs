@@ -52,7 +52,7 @@ namespace Extreme
         /// DLANGE: the max-abs, one, infinity or Frobenius norm of the m by n matrix a. work (m
         /// entries) is used for the infinity norm only.
         /// </summary>
-        public static A O(MatrixNorm norm, int m, int n, Array2D<A> a, Array1D<A> work)
+        public static A DLANGE(MatrixNorm norm, int m, int n, Array2D<A> a, Array1D<A> work)
         {
             A value = Operations<A>.Zero;
             if (Math.Min(m, n) == 0) return value;

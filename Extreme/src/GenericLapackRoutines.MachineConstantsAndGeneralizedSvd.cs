@@ -530,8 +530,8 @@ namespace Extreme
       }
       else
       {
-        anorm = GenericLapackRoutines<A>.O(MatrixNorm.OneNorm, m, n, a, work);
-        bnorm = GenericLapackRoutines<A>.O(MatrixNorm.OneNorm, p, n, b, work);
+        anorm = GenericLapackRoutines<A>.DLANGE(MatrixNorm.OneNorm, m, n, a, work);
+        bnorm = GenericLapackRoutines<A>.DLANGE(MatrixNorm.OneNorm, p, n, b, work);
         ulp = GenericLapackRoutines<A>.DLAMCH('P');
         unfl = GenericLapackRoutines<A>.DLAMCH('S');
         // Rank tolerance max(m,n)·max(‖A‖₁, 'S')·'P'. For example, m=3, n=4 and ‖A‖₁=2 give

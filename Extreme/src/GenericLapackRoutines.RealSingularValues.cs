@@ -80,7 +80,7 @@ namespace Extreme
             A eps = DLAMCH('P');
             A smlnum = div(Operations<A>.Sqrt(DLAMCH('S')), eps);
             A bignum = div(one, smlnum);
-            A anrm = O(MatrixNorm.Maximum, m, n, a, wrk);
+            A anrm = DLANGE(MatrixNorm.Maximum, m, n, a, wrk);
             int iscl = 0;
             if (gt(anrm, zero) && lt(anrm, smlnum))
             {

@@ -702,7 +702,7 @@ namespace Extreme
             bignum = 1 / smlnum;
 
             // Scale A if its largest element is outside the range [SMLNUM,BIGNUM].
-            anrm = O(MatrixNorm.Maximum, n, n, a, dum);
+            anrm = DLANGE(MatrixNorm.Maximum, n, n, a, dum);
             scalea = false;
 
             // A zero matrix (anrm = 0) is never scaled. Otherwise, entries are rescaled into

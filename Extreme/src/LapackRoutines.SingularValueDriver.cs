@@ -140,7 +140,7 @@ namespace Extreme
             double eps = DLAMCH('P');
             double smlnum = Math.Sqrt(DLAMCH('S')) / eps;
             double bignum = 1.0 / smlnum;
-            double anrm = O(MatrixNorm.Maximum, m, n, a, wrk);
+            double anrm = DLANGE(MatrixNorm.Maximum, m, n, a, wrk);
             int iscl = 0;
             if (anrm > 0.0 && anrm < smlnum)
             {

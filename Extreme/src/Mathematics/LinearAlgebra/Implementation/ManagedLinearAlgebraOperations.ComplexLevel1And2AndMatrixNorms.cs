@@ -308,7 +308,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (norm == MatrixNorm.InfinityNorm)
                 work = new Array1D<double>(Math.Max(m, 1));
 
-            return LapackRoutines.O(norm, m, n, a, work);
+            return LapackRoutines.DLANGE(norm, m, n, a, work);
         }
         #endregion
 
