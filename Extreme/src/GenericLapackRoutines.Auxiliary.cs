@@ -498,7 +498,7 @@ namespace Extreme
         /// DLANST: the max-abs, one, infinity or Frobenius norm of the symmetric tridiagonal matrix
         /// with diagonal d and off-diagonal e.
         /// </summary>
-        public static A O(MatrixNorm norm, int n, Array1D<A> d, Array1D<A> e)
+        public static A DLANST(MatrixNorm norm, int n, Array1D<A> d, Array1D<A> e)
         {
             A anorm = Operations<A>.Zero;
             if (n <= 0) return anorm;

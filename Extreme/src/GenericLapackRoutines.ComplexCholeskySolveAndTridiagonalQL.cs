@@ -129,7 +129,7 @@ namespace Extreme
 				// A 1x1 block is already an eigenvalue.
 				if (lend == l) continue;
 
-				A anorm = O(MatrixNorm.InfinityNorm, lend - l + 1, diag.From(l), offDiag.From(l));
+				A anorm = DLANST(MatrixNorm.InfinityNorm, lend - l + 1, diag.From(l), offDiag.From(l));
 				int iscale = 0;
 				if (Operations<A>.EqualTo.Invoke(anorm, Operations<A>.Zero)) continue;
 				// Blocks whose norm is too large or too small are scaled into range first, and

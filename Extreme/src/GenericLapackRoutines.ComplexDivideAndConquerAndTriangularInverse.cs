@@ -114,7 +114,7 @@ namespace Extreme
             } 
             else 
             { 
-                norm = GenericLapackRoutines<A>.O(MatrixNorm.Maximum, order, diagonal, offDiagonal); 
+                norm = GenericLapackRoutines<A>.DLANST(MatrixNorm.Maximum, order, diagonal, offDiagonal); 
                 // A zero matrix needs no work. Its eigenvalues are the zero diagonal, and the
                 // vectors are left as given.
                 if (!Operations<A>.EqualTo(norm, Operations<A>.Zero)) 
@@ -141,7 +141,7 @@ namespace Extreme
                         blockSize = end - start + 1; 
                         if (blockSize > smallSize) 
                         { 
-                            norm = GenericLapackRoutines<A>.O(MatrixNorm.Maximum, blockSize, diagonal.From(start), offDiagonal.From(start)); 
+                            norm = GenericLapackRoutines<A>.DLANST(MatrixNorm.Maximum, blockSize, diagonal.From(start), offDiagonal.From(start)); 
                             // The block is scaled to unit max-norm before the divide-and-conquer
                             // step and scaled back afterwards. Only the diagonal is restored,
                             // because the off-diagonal holds no output.

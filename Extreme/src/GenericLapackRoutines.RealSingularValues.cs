@@ -957,7 +957,7 @@ namespace Extreme
                                                             // norm means every singular value is 0, and the
                                                             // values are already in e, so the routine returns
                                                             // early.
-                                                            originalNorm = O(MatrixNorm.Maximum, c, e, f);
+                                                            originalNorm = DLANST(MatrixNorm.Maximum, c, e, f);
                                                             if (Operations<A>.EqualTo(originalNorm, zero)) return;
                                                             // The diagonal and off-diagonal are divided by
                                                             // originalNorm here; the diagonal alone is

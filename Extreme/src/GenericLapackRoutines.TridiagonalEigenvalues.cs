@@ -72,7 +72,7 @@ namespace Extreme
             if (lend == l) goto NextBlock;
 
             // Scale the submatrix in rows and columns l to lend.
-            anorm = O(Extreme.Mathematics.MatrixNorm.Maximum, lend - l + 1, d.From(l - 1), e.From(l - 1));
+            anorm = DLANST(Extreme.Mathematics.MatrixNorm.Maximum, lend - l + 1, d.From(l - 1), e.From(l - 1));
             iscale = 0;
             if (Operations<A>.EqualTo(anorm, zero)) goto NextBlock;
             if (gt(anorm, ssfmax))
@@ -446,7 +446,7 @@ namespace Extreme
 				}
 
 				// Scale submatrix in rows and columns L to LEND
-				anorm = O(MatrixNorm.InfinityNorm, lend - l + 1, diag.From(l), e.From(l));
+				anorm = DLANST(MatrixNorm.InfinityNorm, lend - l + 1, diag.From(l), e.From(l));
 				iscale = 0;
 				if (Operations<A>.EqualTo(anorm, zero))
 				{
@@ -885,7 +885,7 @@ namespace Extreme
                 if (icompz == 2)
                     O(MatrixTriangle.Both, n, n, zero, one, z);
 
-                A orgnrm = O(MatrixNorm.Maximum, n, d, e);
+                A orgnrm = DLANST(MatrixNorm.Maximum, n, d, e);
                 if (Operations<A>.EqualTo(orgnrm, zero)) goto Done;
                 A eps = DLAMCH('E');
 
@@ -913,7 +913,7 @@ namespace Extreme
                     if (m > smlsiz)
                     {
                         // Scale.
-                        orgnrm = O(MatrixNorm.Maximum, m, d.From(start - 1), e.From(start - 1));
+                        orgnrm = DLANST(MatrixNorm.Maximum, m, d.From(start - 1), e.From(start - 1));
                         O('G', 0, 0, orgnrm, one, m, 1, d.AsArray2DFrom(start - 1, m), out info);
                         O('G', 0, 0, orgnrm, one, m - 1, 1, e.AsArray2DFrom(start - 1, m - 1), out info);
                         int strtrw = icompz == 1 ? 1 : start;

@@ -549,7 +549,7 @@ namespace Extreme
 				}
 
 				// Scale submatrix in rows and columns L to LEND
-				anorm = O(MatrixNorm.InfinityNorm, lend - l + 1, diag.From(l), e.From(l));
+				anorm = DLANST(MatrixNorm.InfinityNorm, lend - l + 1, diag.From(l), e.From(l));
 				iscale = 0;
 				if (anorm == 0d) {
 					continue;

@@ -198,7 +198,7 @@ namespace Extreme
             else
             {
                 // .. Eigenvectors of the original matrix: split into independent blocks.
-                orgnrm = LapackRoutines.O(Extreme.Mathematics.MatrixNorm.Maximum, n, d, e);
+                orgnrm = LapackRoutines.DLANST(Extreme.Mathematics.MatrixNorm.Maximum, n, d, e);
                 // A zero matrix already holds its eigenvalues in d, and z is left as given.
                 if (orgnrm != 0d)
                 {
@@ -223,7 +223,7 @@ namespace Extreme
                         if (m > smlsiz)
                         {
                             // .. Scale, solve by divide and conquer, and scale back.
-                            orgnrm = LapackRoutines.O(Extreme.Mathematics.MatrixNorm.Maximum, m, d.From(start), e.From(start));
+                            orgnrm = LapackRoutines.DLANST(Extreme.Mathematics.MatrixNorm.Maximum, m, d.From(start), e.From(start));
                             // The block's d and e are divided by its largest magnitude so the
                             // solver sees entries of order one. Only d is multiplied back
                             // afterwards.

@@ -14,7 +14,7 @@ namespace Extreme
         /// DLANST: the max-abs, one, infinity or Frobenius norm of the symmetric tridiagonal matrix
         /// with diagonal d and off-diagonal e.
         /// </summary>
-        public static double O(MatrixNorm norm, int n, Array1D<double> d, Array1D<double> e)
+        public static double DLANST(MatrixNorm norm, int n, Array1D<double> d, Array1D<double> e)
         {
             double anorm = 0.0;
             if (n <= 0) return anorm;

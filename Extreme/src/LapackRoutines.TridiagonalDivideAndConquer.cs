@@ -101,7 +101,7 @@ namespace Extreme
                 if (icompz == 2)
                     O(MatrixTriangle.Both, n, n, 0.0, 1.0, z);
 
-                double orgnrm = O(MatrixNorm.Maximum, n, d, e);
+                double orgnrm = DLANST(MatrixNorm.Maximum, n, d, e);
                 if (orgnrm == 0.0) goto Done;
                 double eps = DLAMCH('E');
 
@@ -129,7 +129,7 @@ namespace Extreme
                     if (m > smlsiz)
                     {
                         // Scale.
-                        orgnrm = O(MatrixNorm.Maximum, m, d.From(start - 1), e.From(start - 1));
+                        orgnrm = DLANST(MatrixNorm.Maximum, m, d.From(start - 1), e.From(start - 1));
                         O('G', 0, 0, orgnrm, 1.0, m, 1, d.AsArray2DFrom(start - 1, m), out info);
                         O('G', 0, 0, orgnrm, 1.0, m - 1, 1, e.AsArray2DFrom(start - 1, m - 1), out info);
                         int strtrw = icompz == 1 ? 1 : start;

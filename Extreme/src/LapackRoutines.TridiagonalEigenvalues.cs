@@ -63,7 +63,7 @@ namespace Extreme
             if (lend == l) goto NextBlock;
 
             // Scale the submatrix in rows and columns l to lend.
-            anorm = O(Extreme.Mathematics.MatrixNorm.Maximum, lend - l + 1, d.From(l - 1), e.From(l - 1));
+            anorm = DLANST(Extreme.Mathematics.MatrixNorm.Maximum, lend - l + 1, d.From(l - 1), e.From(l - 1));
             iscale = 0;
             if (anorm == 0.0) goto NextBlock;
             if (anorm > ssfmax)
@@ -412,7 +412,7 @@ namespace Extreme
 				}
 
 				// Scale submatrix in rows and columns L to LEND
-				anorm = O(MatrixNorm.InfinityNorm, lend - l + 1, diag.From(l), e.From(l));
+				anorm = DLANST(MatrixNorm.InfinityNorm, lend - l + 1, diag.From(l), e.From(l));
 				iscale = 0;
 				if (anorm == 0d) {
 					continue;
