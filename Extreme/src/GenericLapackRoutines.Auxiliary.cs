@@ -595,7 +595,7 @@ namespace Extreme
         /// <summary>
         /// DLASRT: sorts d in increasing (id 'I') or decreasing (id 'D') order.
         /// </summary>
-        public static void O(char id, int n, Array1D<A> d, out int info)
+        public static void DLASRT(char id, int n, Array1D<A> d, out int info)
         {
             info = 0;
             int dir = id == 'D' || id == 'd' ? 0 : id == 'I' || id == 'i' ? 1 : -1;

@@ -337,7 +337,7 @@ namespace Extreme
 			if (icompz == 0)
 			{
 				// Without vectors, a plain sort suffices.
-				O('I', order, diag, out info);
+				DLASRT('I', order, diag, out info);
 			}
 			else
 			{

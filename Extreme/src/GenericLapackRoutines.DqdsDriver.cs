@@ -157,7 +157,7 @@ namespace Extreme {
             // Moves the q values, which sit at even slots, into the first N slots before sorting.
             Z[I] = Z[2 * (I + 1) - 2];
           }
-          GenericLapackRoutines<A>.O('D', N, Z, out IInfo);
+          GenericLapackRoutines<A>.DLASRT('D', N, Z, out IInfo);
           Z[2 * N - 2] = D;
           return;
         }
@@ -413,7 +413,7 @@ namespace Extreme {
           Z[I] = Z[4 * (I + 1) - 4];
         }
         // Sort and compute sum of eigenvalues.
-        GenericLapackRoutines<A>.O('D', N, Z, out IInfo);
+        GenericLapackRoutines<A>.DLASRT('D', N, Z, out IInfo);
         E = Operations<A>.Zero;
         for (I = N - 1; I >= 0; I--) {
           E = Operations<A>.Add.Invoke(E, Z[I]);

@@ -259,7 +259,7 @@ namespace Extreme
 
         // Sort the eigenvalues in increasing order.
         Sort:
-            O('I', n, d, out info);
+            DLASRT('I', n, d, out info);
         }
 
 		/// <summary>
@@ -761,7 +761,7 @@ namespace Extreme
 			if (icompz == 0)
 			{
 				// Sort eigenvalues in increasing order.
-				O('I', n, diag, out info);
+				DLASRT('I', n, diag, out info);
 			}
 			else
 			{
