@@ -655,7 +655,7 @@ namespace Extreme
         /// or descending (stride -1), fills index with the one-based permutation that merges them
         /// in ascending order.
         /// </summary>
-        public static void O(int n1, int n2, Array1D<A> a, int dtrd1, int dtrd2, Array1D<int> index)
+        public static void DLAMRG(int n1, int n2, Array1D<A> a, int dtrd1, int dtrd2, Array1D<int> index)
         {
             int n1sv = n1;
             int n2sv = n2;

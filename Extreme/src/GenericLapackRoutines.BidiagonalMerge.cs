@@ -87,7 +87,7 @@ namespace Extreme
             }
             // Sort the entries 1..last into one ascending list; each half is already ascending, so
             // only a merge of the two runs of nl and nr entries is needed.
-            O(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
+            DLAMRG(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
             for (i = 1; i <= last; i++)
             {
                 j = idx[i];
@@ -482,7 +482,7 @@ namespace Extreme
             n2 = n - k;
             // The computed values 0..k-1 and the deflated values k..n-1 are each sorted, so
             // merging them fills idxq with the permutation that sorts the whole d.
-            O(n1, n2, d, 1, -1, idxq);
+            DLAMRG(n1, n2, d, 1, -1, idxq);
         }
     }
 }

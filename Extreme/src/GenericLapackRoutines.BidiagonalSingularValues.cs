@@ -1072,7 +1072,7 @@ namespace Extreme
             O('G', 0, 0, one, orgnrm, n, 1, d.AsArray2DFrom(0, n), out info);
 
             // The permutation that sorts d.
-            O(k, n - k, d, 1, -1, idxq);
+            DLAMRG(k, n - k, d, 1, -1, idxq);
         }
 
         /// <summary>
@@ -1151,7 +1151,7 @@ namespace Extreme
                 u2[i - 1, 0] = z[idxq[i - 1] - 1];
                 idxc[i - 1] = coltyp[idxq[i - 1] - 1];
             }
-            O(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
+            DLAMRG(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
             for (int i = 2; i <= n; i++)
             {
                 int idxi = 1 + idx[i - 1];

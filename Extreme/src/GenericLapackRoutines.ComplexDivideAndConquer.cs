@@ -285,7 +285,7 @@ namespace Extreme
                 dlamda[i] = d[indxq[i] - 1];
                 w[i] = z[indxq[i] - 1];
             }
-            O(n1, n2, dlamda, 1, 1, indx);
+            DLAMRG(n1, n2, dlamda, 1, 1, indx);
             for (int i = 0; i < n; i++)
             {
                 d[i] = dlamda[indx[i] - 1];
@@ -504,7 +504,7 @@ namespace Extreme
                 if (info != 0) return;
 
                 // The permutation that sorts d.
-                O(k, n - k, d, 1, -1, indxq);
+                DLAMRG(k, n - k, d, 1, -1, indxq);
             }
             else
             {

@@ -1031,7 +1031,7 @@ namespace Extreme
                 if (info != 0) return;
 
                 // The permutation that sorts d.
-                O(k, n - k, d, 1, -1, indxq);
+                DLAMRG(k, n - k, d, 1, -1, indxq);
             }
             else
             {

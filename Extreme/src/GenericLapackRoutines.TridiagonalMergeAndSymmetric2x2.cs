@@ -204,7 +204,7 @@ namespace Extreme
                 qptr[curr + 1] = qptr[curr] + (int)Elementary.Pow(k, 2);
                 n1 = k;
                 n2 = n - k;
-                GenericLapackRoutines<A>.O(n1, n2, d, 1, -1, indxq);
+                GenericLapackRoutines<A>.DLAMRG(n1, n2, d, 1, -1, indxq);
             }
             else
             {

@@ -74,7 +74,7 @@ namespace Extreme {
             }
             // Merges the two already-sorted halves of lambda into one ascending permutation held
             // in indexC.
-            GenericLapackRoutines<A>.O(n1, n2, lambda, 1, 1, indexC);
+            GenericLapackRoutines<A>.DLAMRG(n1, n2, lambda, 1, 1, indexC);
             for (i = 0; i < n; ++i) {
                 index[i] = indexQ[indexC[i] - 1];
             }

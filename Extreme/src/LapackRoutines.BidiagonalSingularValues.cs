@@ -1065,7 +1065,7 @@ namespace Extreme
             O('G', 0, 0, 1.0, orgnrm, n, 1, d.AsArray2DFrom(0, n), out info);
 
             // The permutation that sorts d.
-            O(k, n - k, d, 1, -1, idxq);
+            DLAMRG(k, n - k, d, 1, -1, idxq);
         }
 
         /// <summary>
@@ -1143,7 +1143,7 @@ namespace Extreme
                 u2[i - 1, 0] = z[idxq[i - 1] - 1];
                 idxc[i - 1] = coltyp[idxq[i - 1] - 1];
             }
-            O(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
+            DLAMRG(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
             for (int i = 2; i <= n; i++)
             {
                 int idxi = 1 + idx[i - 1];
@@ -2237,7 +2237,7 @@ namespace Extreme
             }
             // Sort the entries 1..last into one ascending list; each half is already ascending, so
             // only a merge of the two runs of nl and nr entries is needed.
-            O(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
+            DLAMRG(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
             for (i = 1; i <= last; i++)
             {
                 j = idx[i];
@@ -2617,7 +2617,7 @@ namespace Extreme
             n2 = n - k;
             // The computed values 0..k-1 and the deflated values k..n-1 are each sorted, so
             // merging them fills idxq with the permutation that sorts the whole d.
-            O(n1, n2, d, 1, -1, idxq);
+            DLAMRG(n1, n2, d, 1, -1, idxq);
         }
     }
 }

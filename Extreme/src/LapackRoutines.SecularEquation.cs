@@ -997,7 +997,7 @@ namespace Extreme
                 dlamda[i] = d[indxq[i] - 1];
                 w[i] = z[indxq[i] - 1];
             }
-            O(n1, n2, dlamda, 1, 1, indx);
+            DLAMRG(n1, n2, dlamda, 1, 1, indx);
             for (int i = 0; i < n; i++)
             {
                 d[i] = dlamda[indx[i] - 1];
@@ -1220,7 +1220,7 @@ namespace Extreme
                 if (info != 0) return;
 
                 // The permutation that sorts d.
-                O(k, n - k, d, 1, -1, indxq);
+                DLAMRG(k, n - k, d, 1, -1, indxq);
             }
             else
             {
@@ -1303,7 +1303,7 @@ namespace Extreme
         /// or descending (stride -1), fills index with the one-based permutation that merges them
         /// in ascending order.
         /// </summary>
-        public static void O(int n1, int n2, Array1D<double> a, int dtrd1, int dtrd2, Array1D<int> index)
+        public static void DLAMRG(int n1, int n2, Array1D<double> a, int dtrd1, int dtrd2, Array1D<int> index)
         {
             int n1sv = n1;
             int n2sv = n2;

@@ -250,7 +250,7 @@ namespace Extreme
                 if (info != 0) return;
 
                 // The permutation that sorts d.
-                O(k, n - k, d, 1, -1, indxq);
+                DLAMRG(k, n - k, d, 1, -1, indxq);
             }
             else
             {
@@ -413,7 +413,7 @@ namespace Extreme
                 dlamda[i] = d[indxq[i] - 1];
                 w[i] = z[indxq[i] - 1];
             }
-            O(n1, n2, dlamda, 1, 1, indx);
+            DLAMRG(n1, n2, dlamda, 1, 1, indx);
             for (int i = 0; i < n; i++)
             {
                 d[i] = dlamda[indx[i] - 1];
@@ -841,7 +841,7 @@ namespace Extreme
             }
             // Merges the two already-sorted halves of lambda into one ascending permutation held
             // in indexC.
-            O(n1, n2, lambda, 1, 1, indexC);
+            DLAMRG(n1, n2, lambda, 1, 1, indexC);
             for (i = 0; i < n; ++i) {
                 index[i] = indexQ[indexC[i] - 1];
             }
@@ -1119,7 +1119,7 @@ namespace Extreme
                 qptr[curr + 1] = qptr[curr] + (int)Elementary.Pow(k, 2);
                 n1 = k;
                 n2 = n - k;
-                O(n1, n2, d, 1, -1, indxq);
+                DLAMRG(n1, n2, d, 1, -1, indxq);
             }
             else
             {
