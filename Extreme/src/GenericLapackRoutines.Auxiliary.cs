@@ -797,7 +797,7 @@ namespace Extreme
         /// ZROT: applies the plane rotation with real cosine c and complex sine s to the pairs
         /// (x[i], y[i]): x := c x + s y, y := c y - conj(s) x.
         /// </summary>
-        public static void O(int n, ArraySlice<Complex<A>> x, ArraySlice<Complex<A>> y, A c, Complex<A> s)
+        public static void ZROT(int n, ArraySlice<Complex<A>> x, ArraySlice<Complex<A>> y, A c, Complex<A> s)
         {
             for (int i = 0; i < n; i++)
             {

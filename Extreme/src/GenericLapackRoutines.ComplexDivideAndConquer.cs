@@ -366,7 +366,7 @@ namespace Extreme
                         givcol[1, givptr - 1] = indxq[indx[jj - 1] - 1];
                         givnum[0, givptr - 1] = c;
                         givnum[1, givptr - 1] = s;
-                        O(qsiz, q.Column(indxq[indx[jlam - 1] - 1] - 1), q.Column(indxq[indx[jj - 1] - 1] - 1), c, new Complex<A>(s));
+                        ZROT(qsiz, q.Column(indxq[indx[jlam - 1] - 1] - 1), q.Column(indxq[indx[jj - 1] - 1] - 1), c, new Complex<A>(s));
                         t = add(mul(mul(d[jlam - 1], c), c), mul(mul(d[jj - 1], s), s));
                         d[jj - 1] = add(mul(mul(d[jlam - 1], s), s), mul(mul(d[jj - 1], c), c));
                         d[jlam - 1] = t;

@@ -418,15 +418,15 @@ namespace Extreme
                 // above it. The block's own diagonal is then swapped directly, so the matrix stays
                 // upper triangular.
                 if (j + 3 <= order) 
-                    GenericLapackRoutines<A>.O(order - j - 2, schur.RowFrom(j, j + 2), schur.RowFrom(j + 1, j + 2), cosine, sine); 
+                    GenericLapackRoutines<A>.ZROT(order - j - 2, schur.RowFrom(j, j + 2), schur.RowFrom(j + 1, j + 2), cosine, sine); 
                 // Columns use the conjugated sine, so the rows and columns together form a unitary
                 // similarity transform.
-                GenericLapackRoutines<A>.O(j, schur.Column(j), schur.Column(j + 1), cosine, Complex<A>.Conjugate(sine)); 
+                GenericLapackRoutines<A>.ZROT(j, schur.Column(j), schur.Column(j + 1), cosine, Complex<A>.Conjugate(sine)); 
                 schur[j, j] = t22; 
                 schur[j + 1, j + 1] = t11; 
                 if (updateVectors) 
                 { 
-                    GenericLapackRoutines<A>.O(order, vectors.Column(j), vectors.Column(j + 1), cosine, Complex<A>.Conjugate(sine)); 
+                    GenericLapackRoutines<A>.ZROT(order, vectors.Column(j), vectors.Column(j + 1), cosine, Complex<A>.Conjugate(sine)); 
                 } 
             } 
         }

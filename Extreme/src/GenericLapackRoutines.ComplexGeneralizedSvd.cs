@@ -329,10 +329,10 @@ namespace Extreme
                         O(upper, a1, a2, a3, b1, b2, b3, out A csu, out Complex<A> snu, out A csv, out Complex<A> snv, out A csq, out Complex<A> snq);
                         // Rows k+i, k+j of a (U^H A) and i, j of b (V^H B), then columns n-l+i,
                         // n-l+j of both (A Q, B Q).
-                        if (rowJ) O(l, a.RowFrom(k + j, c0), a.RowFrom(k + i, c0), csu, Complex<A>.Conjugate(snu));
-                        O(l, b.RowFrom(j, c0), b.RowFrom(i, c0), csv, Complex<A>.Conjugate(snv));
-                        O(Math.Min(k + l, m), a.Column(c0 + j), a.Column(c0 + i), csq, snq);
-                        O(l, b.Column(c0 + j), b.Column(c0 + i), csq, snq);
+                        if (rowJ) ZROT(l, a.RowFrom(k + j, c0), a.RowFrom(k + i, c0), csu, Complex<A>.Conjugate(snu));
+                        ZROT(l, b.RowFrom(j, c0), b.RowFrom(i, c0), csv, Complex<A>.Conjugate(snv));
+                        ZROT(Math.Min(k + l, m), a.Column(c0 + j), a.Column(c0 + i), csq, snq);
+                        ZROT(l, b.Column(c0 + j), b.Column(c0 + i), csq, snq);
                         if (upper)
                         {
                             if (rowI) a[k + i, c0 + j] = czero;
@@ -348,9 +348,9 @@ namespace Extreme
                         if (rowJ) a[k + j, c0 + j] = new Complex<A>(a[k + j, c0 + j].Re);
                         b[i, c0 + i] = new Complex<A>(b[i, c0 + i].Re);
                         b[j, c0 + j] = new Complex<A>(b[j, c0 + j].Re);
-                        if (wantu && rowJ) O(m, u.Column(k + j), u.Column(k + i), csu, snu);
-                        if (wantv) O(p, v.Column(j), v.Column(i), csv, snv);
-                        if (wantq) O(n, q.Column(c0 + j), q.Column(c0 + i), csq, snq);
+                        if (wantu && rowJ) ZROT(m, u.Column(k + j), u.Column(k + i), csu, snu);
+                        if (wantv) ZROT(p, v.Column(j), v.Column(i), csv, snv);
+                        if (wantq) ZROT(n, q.Column(c0 + j), q.Column(c0 + i), csq, snq);
                     }
                 }
                 if (!upper)

@@ -588,8 +588,8 @@ namespace Extreme
                 LapackRoutines.O(t[k, k + 1], OP.Subtract(t22, t11), out cs, out sn, out temp);
 
                 // .. Apply transformation to the matrix T.
-                if (k + 3 <= n) LapackRoutines.O(n - k - 2, t.RowFrom(k, k + 2), t.RowFrom(k + 1, k + 2), cs, sn);
-                LapackRoutines.O(k, t.Column(k), t.Column(k + 1), cs, VEC.Conjugate(sn));
+                if (k + 3 <= n) LapackRoutines.ZROT(n - k - 2, t.RowFrom(k, k + 2), t.RowFrom(k + 1, k + 2), cs, sn);
+                LapackRoutines.ZROT(k, t.Column(k), t.Column(k + 1), cs, VEC.Conjugate(sn));
 
                 // The diagonal entries are exchanged directly instead of through the rotation,
                 // which keeps their values exact.
@@ -599,7 +599,7 @@ namespace Extreme
                 if (wantq)
                 {
                     // .. Accumulate transformation in the matrix Q.
-                    LapackRoutines.O(n, q.Column(k), q.Column(k + 1), cs, VEC.Conjugate(sn));
+                    LapackRoutines.ZROT(n, q.Column(k), q.Column(k + 1), cs, VEC.Conjugate(sn));
                 }
             }
         }

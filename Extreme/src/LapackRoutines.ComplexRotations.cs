@@ -100,7 +100,7 @@ namespace Extreme
         /// ZROT: applies the plane rotation with real cosine c and complex sine s to the pairs
         /// (x[i], y[i]): x := c x + s y, y := c y - conj(s) x.
         /// </summary>
-        public static void O(int n, ArraySlice<DoubleComplex> x, ArraySlice<DoubleComplex> y, double c, DoubleComplex s)
+        public static void ZROT(int n, ArraySlice<DoubleComplex> x, ArraySlice<DoubleComplex> y, double c, DoubleComplex s)
         {
             for (int i = 0; i < n; i++)
             {
