@@ -810,7 +810,7 @@ namespace Extreme
         /// DLAS2: the singular values ssmin &lt;= ssmax of the 2 by 2 upper triangular matrix
         /// [f g; 0 h], computed without overflow.
         /// </summary>
-        public static void O(A f, A g, A h, out A ssmin, out A ssmax)
+        public static void DLAS2(A f, A g, A h, out A ssmin, out A ssmax)
         {
             A zero = Operations<A>.Zero;
             A one = Operations<A>.One;

@@ -264,7 +264,7 @@ namespace Extreme
                 // Only moduli are passed. A 2x2 complex triangle has the same singular values as
                 // the real triangle of its moduli, because diagonal unitary scalings remove the
                 // phases.
-                O(Complex<A>.Abs(a11), Complex<A>.Abs(a12), Complex<A>.Abs(a22), out ssmin, out ssmax);
+                DLAS2(Complex<A>.Abs(a11), Complex<A>.Abs(a12), Complex<A>.Abs(a22), out ssmin, out ssmax);
             }
         }
     }

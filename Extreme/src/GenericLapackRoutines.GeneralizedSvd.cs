@@ -382,7 +382,7 @@ namespace Extreme
             A y1 = y[1];
             GenericLapackRoutines<A>.O(n - 1, ref y1, y.From(2), out tau);
             y[1] = y1;
-            GenericLapackRoutines<A>.O(a11, y[0], y[1], out ssmin, out ssmax);
+            GenericLapackRoutines<A>.DLAS2(a11, y[0], y[1], out ssmin, out ssmax);
         }
 
         /// <summary>

@@ -226,12 +226,12 @@ namespace Extreme
                 if (idir == 1)
                 {
                     sll = Math.Abs(d[ll - 1]);
-                    O(d[m - 2], e[m - 2], d[m - 1], out shift, out r);
+                    DLAS2(d[m - 2], e[m - 2], d[m - 1], out shift, out r);
                 }
                 else
                 {
                     sll = Math.Abs(d[m - 1]);
-                    O(d[ll - 1], e[ll - 1], d[ll], out shift, out r);
+                    DLAS2(d[ll - 1], e[ll - 1], d[ll], out shift, out r);
                 }
                 // A negligible shift is set to zero.
                 if (sll > 0.0)

@@ -365,7 +365,7 @@ namespace Extreme
             ZLARFG(count - 1, ref yValues.Values[y.GetIndex(incy)], yValues.From(2 * incy, incy), out tau);
             a12 = yValues[0];
             a22 = yValues[incy];
-            O(
+            DLAS2(
                 DoubleComplex.Abs(a11), DoubleComplex.Abs(a12), DoubleComplex.Abs(a22), out ssmin, out ssmax);
         }
     }
