@@ -950,7 +950,7 @@ namespace Extreme
         /// <summary>
         /// ZLASR: as DLASR, for a complex matrix a and real rotations (c(k), s(k)).
         /// </summary>
-        public static void O(MatrixOperationSide side, char pivot, char direct, int m, int n, Array1D<A> c, Array1D<A> s, Array2D<Complex<A>> a)
+        public static void ZLASR(MatrixOperationSide side, char pivot, char direct, int m, int n, Array1D<A> c, Array1D<A> s, Array2D<Complex<A>> a)
         {
             if (m == 0 || n == 0) return;
             bool forward = direct == 'F';

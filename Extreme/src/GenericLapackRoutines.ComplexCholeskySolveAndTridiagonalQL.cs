@@ -184,7 +184,7 @@ namespace Extreme
 								AB(diag[l], offDiag[l], diag[l + 1], out rt1, out rt2, out cs, out sn);
 								work[l] = cs;
 								work[order + l - 1] = sn;
-								O(MatrixOperationSide.Right, 'V', 'B', order, 2, work.From(l), work.From(order + l - 1), z.From(0, l));
+								ZLASR(MatrixOperationSide.Right, 'V', 'B', order, 2, work.From(l), work.From(order + l - 1), z.From(0, l));
 							}
 							else Z(diag[l], offDiag[l], diag[l + 1], out rt1, out rt2);
 							diag[l] = rt1;
@@ -231,7 +231,7 @@ namespace Extreme
 						if (icompz > 0)
 						{
 							int mm = m - l + 1;
-							O(MatrixOperationSide.Right, 'V', 'B', order, mm, work.From(l), work.From(order + l - 1), z.From(0, l));
+							ZLASR(MatrixOperationSide.Right, 'V', 'B', order, mm, work.From(l), work.From(order + l - 1), z.From(0, l));
 						}
 						diag[l] = Operations<A>.Subtract.Invoke(diag[l], p);
 						offDiag[l] = g;
@@ -263,7 +263,7 @@ namespace Extreme
 								AB(diag[l - 1], offDiag[l - 1], diag[l], out rt1, out rt2, out cs, out sn);
 								work[m] = cs;
 								work[order + m - 1] = sn;
-								O(MatrixOperationSide.Right, 'V', 'F', order, 2, work.From(m), work.From(order + m - 1), z.From(0, l - 1));
+								ZLASR(MatrixOperationSide.Right, 'V', 'F', order, 2, work.From(m), work.From(order + m - 1), z.From(0, l - 1));
 							}
 							else Z(diag[l - 1], offDiag[l - 1], diag[l], out rt1, out rt2);
 							diag[l - 1] = rt1;
@@ -302,7 +302,7 @@ namespace Extreme
 						if (icompz > 0)
 						{
 							int mm = l - m + 1;
-							O(MatrixOperationSide.Right, 'V', 'F', order, mm, work.From(m), work.From(order + m - 1), z.From(0, m));
+							ZLASR(MatrixOperationSide.Right, 'V', 'F', order, mm, work.From(m), work.From(order + m - 1), z.From(0, m));
 						}
 						diag[l] = Operations<A>.Subtract.Invoke(diag[l], p);
 						offDiag[lm1] = g;
