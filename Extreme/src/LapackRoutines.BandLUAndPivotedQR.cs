@@ -412,12 +412,12 @@ namespace Extreme
 					}
 
 					// Multiply by inv(U).
-					O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kl + ku, a, work, out scale, work.From(2 * n), out innerInfo);
+					DLATBS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kl + ku, a, work, out scale, work.From(2 * n), out innerInfo);
 				}
 				else
 				{
 					// Multiply by inv(U').
-					O(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kl + ku, a, work, out scale, work.From(2 * n), out innerInfo);
+					DLATBS(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kl + ku, a, work, out scale, work.From(2 * n), out innerInfo);
 
 					// Multiply by inv(L').
 					if (lnoti)

@@ -15,7 +15,7 @@ namespace Extreme
         /// MatrixNorm.OneNorm (as ZLATBS), else given. A zero pivot gives a solution of
         /// A * x = 0 with scale = 0.
         /// </summary>
-        public static void O(MatrixTriangle uplo, TransposeOperation trans, MatrixDiagonal diag, MatrixNorm normin, int n, int kd, Array2D<double> ab, Array1D<double> x, out double scale, Array1D<double> cnorm, out int info)
+        public static void DLATBS(MatrixTriangle uplo, TransposeOperation trans, MatrixDiagonal diag, MatrixNorm normin, int n, int kd, Array2D<double> ab, Array1D<double> x, out double scale, Array1D<double> cnorm, out int info)
         {
             var LinearAlgebra = Mathematics.CoreImplementations.LinearAlgebra;
             scale = 0.0;

@@ -674,13 +674,13 @@ namespace Extreme
                 if (kase == 0) break;
                 if (uplo == MatrixTriangle.Upper)
                 {
-                    O(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scalel, work.From(2 * n), out info);
-                    O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scaleu, work.From(2 * n), out info);
+                    DLATBS(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scalel, work.From(2 * n), out info);
+                    DLATBS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scaleu, work.From(2 * n), out info);
                 }
                 else
                 {
-                    O(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scalel, work.From(2 * n), out info);
-                    O(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scaleu, work.From(2 * n), out info);
+                    DLATBS(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scalel, work.From(2 * n), out info);
+                    DLATBS(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scaleu, work.From(2 * n), out info);
                 }
                 double scale = scalel * scaleu;
                 if (scale != 1.0)
