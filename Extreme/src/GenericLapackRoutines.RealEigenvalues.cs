@@ -106,7 +106,7 @@ namespace Extreme
                         // This workspace query runs the QR-iteration routine with lwork = -1 just
                         // to read its work[0]. info is set here, but it is overwritten only within
                         // this block before lwork is checked.
-                        AB('S', 'V', n, 1, n, a, wr, wi, vl, work, -1, out info);
+                        DHSEQR('S', 'V', n, 1, n, a, wr, wi, vl, work, -1, out info);
 
                         hswork = Operations<A>.ToInt32(work[0]);
 
@@ -119,7 +119,7 @@ namespace Extreme
                         minwrk = 4 * n;
                         maxwrk = Math.Max(maxwrk, 2 * n + (n - 1) * Ilaenv(1, "DORGHR", " ", n, 1, n, -1));
 
-                        AB('S', 'V', n, 1, n, a, wr, wi, vr, work, -1, out info);
+                        DHSEQR('S', 'V', n, 1, n, a, wr, wi, vr, work, -1, out info);
 
                         hswork = Operations<A>.ToInt32(work[0]);
 
@@ -131,7 +131,7 @@ namespace Extreme
                     {
                         minwrk = 3 * n;
 
-                        AB('E', 'N', n, 1, n, a, wr, wi, vr, work, -1, out info);
+                        DHSEQR('E', 'N', n, 1, n, a, wr, wi, vr, work, -1, out info);
 
                         hswork = Operations<A>.ToInt32(work[0]);
 
@@ -216,7 +216,7 @@ namespace Extreme
                 iwrk = itau;
 
                 // Perform QR iteration, accumulating Schur vectors in VL
-                AB('S', 'V', n, ilo, ihi, a, wr, wi, vl, work.From(iwrk), lwork - iwrk, out info);
+                DHSEQR('S', 'V', n, ilo, ihi, a, wr, wi, vl, work.From(iwrk), lwork - iwrk, out info);
 
                 if (wantvr)
                 {
@@ -240,7 +240,7 @@ namespace Extreme
                 iwrk = itau;
 
                 // Perform QR iteration, accumulating Schur vectors in VR
-                AB('S', 'V', n, ilo, ihi, a, wr, wi, vr, work.From(iwrk), lwork - iwrk, out info);
+                DHSEQR('S', 'V', n, ilo, ihi, a, wr, wi, vr, work.From(iwrk), lwork - iwrk, out info);
             }
             else
             {
@@ -248,7 +248,7 @@ namespace Extreme
                 iwrk = itau;
 
                 // Perform QR iteration, computing eigenvalues only
-                AB('E', 'N', n, ilo, ihi, a, wr, wi, vr, work.From(iwrk), lwork - iwrk, out info);
+                DHSEQR('E', 'N', n, ilo, ihi, a, wr, wi, vr, work.From(iwrk), lwork - iwrk, out info);
             }
 
             // The eigenvectors are only computed if the QR iteration succeeded.
@@ -929,7 +929,7 @@ namespace Extreme
         /// lwork -1 only returns the workspace size in work[0]. info &gt; 0: the eigenvalues
         /// info+1..ihi converged, the others did not.
         /// </summary>
-        public static void AB(char job, char compz, int n, int ilo, int ihi, Array2D<A> h, Array1D<A> wr, Array1D<A> wi, Array2D<A> z, Array1D<A> work, int lwork, out int info)
+        public static void DHSEQR(char job, char compz, int n, int ilo, int ihi, Array2D<A> h, Array1D<A> wr, Array1D<A> wi, Array2D<A> z, Array1D<A> work, int lwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;

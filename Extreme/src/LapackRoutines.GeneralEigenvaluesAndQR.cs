@@ -635,7 +635,7 @@ namespace Extreme
                         // This workspace query runs the QR-iteration routine with lwork = -1 just
                         // to read its work[0]. info is set here, but it is overwritten only within
                         // this block before lwork is checked.
-                        AB('S', 'V', n, 1, n, a, wr, wi, vl, work, -1, out info);
+                        DHSEQR('S', 'V', n, 1, n, a, wr, wi, vl, work, -1, out info);
 
                         hswork = (int)work[0];
 
@@ -648,7 +648,7 @@ namespace Extreme
                         minwrk = 4 * n;
                         maxwrk = Math.Max(maxwrk, 2 * n + (n - 1) * Ilaenv(1, "DORGHR", " ", n, 1, n, -1));
 
-                        AB('S', 'V', n, 1, n, a, wr, wi, vr, work, -1, out info);
+                        DHSEQR('S', 'V', n, 1, n, a, wr, wi, vr, work, -1, out info);
 
                         hswork = (int)work[0];
 
@@ -660,7 +660,7 @@ namespace Extreme
                     {
                         minwrk = 3 * n;
 
-                        AB('E', 'N', n, 1, n, a, wr, wi, vr, work, -1, out info);
+                        DHSEQR('E', 'N', n, 1, n, a, wr, wi, vr, work, -1, out info);
 
                         hswork = (int)work[0];
 
@@ -745,7 +745,7 @@ namespace Extreme
                 iwrk = itau;
 
                 // Perform QR iteration, accumulating Schur vectors in VL
-                AB('S', 'V', n, ilo, ihi, a, wr, wi, vl, work.From(iwrk), lwork - iwrk, out info);
+                DHSEQR('S', 'V', n, ilo, ihi, a, wr, wi, vl, work.From(iwrk), lwork - iwrk, out info);
 
                 if (wantvr)
                 {
@@ -769,7 +769,7 @@ namespace Extreme
                 iwrk = itau;
 
                 // Perform QR iteration, accumulating Schur vectors in VR
-                AB('S', 'V', n, ilo, ihi, a, wr, wi, vr, work.From(iwrk), lwork - iwrk, out info);
+                DHSEQR('S', 'V', n, ilo, ihi, a, wr, wi, vr, work.From(iwrk), lwork - iwrk, out info);
             }
             else
             {
@@ -777,7 +777,7 @@ namespace Extreme
                 iwrk = itau;
 
                 // Perform QR iteration, computing eigenvalues only
-                AB('E', 'N', n, ilo, ihi, a, wr, wi, vr, work.From(iwrk), lwork - iwrk, out info);
+                DHSEQR('E', 'N', n, ilo, ihi, a, wr, wi, vr, work.From(iwrk), lwork - iwrk, out info);
             }
 
             // The eigenvectors are only computed if the QR iteration succeeded.

@@ -19,7 +19,7 @@ namespace Extreme
         /// lwork -1 only returns the workspace size in work[0]. info &gt; 0: the eigenvalues
         /// info+1..ihi converged, the others did not.
         /// </summary>
-        public static void AB(char job, char compz, int n, int ilo, int ihi, Array2D<double> h, Array1D<double> wr,
+        public static void DHSEQR(char job, char compz, int n, int ilo, int ihi, Array2D<double> h, Array1D<double> wr,
             Array1D<double> wi, Array2D<double> z, Array1D<double> work, int lwork, out int info)
         {
             bool wantt = job == 'S';
