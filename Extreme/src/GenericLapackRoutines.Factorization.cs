@@ -144,7 +144,7 @@ namespace Extreme
         /// their scalars tau; direct 'F' gives H = H(1)...H(k) with t upper triangular, 'B' gives
         /// H = H(k)...H(1) with t lower triangular.
         /// </summary>
-        public static void O(char direct, char storev, int n, int k, Array2D<A> v, Array1D<A> tau, Array2D<A> t)
+        public static void DLARFT(char direct, char storev, int n, int k, Array2D<A> v, Array1D<A> tau, Array2D<A> t)
         {
             if (n == 0) return;
             var blas = Mathematics.Generic.CoreImplementations<A>.Blas;

@@ -579,7 +579,7 @@ namespace Extreme
 
                         // Form the triangular factor of the block reflector
                         // H = H(i) H(i+1) . . . H(i+ib-1)
-                        O('F', 'C', NQ - I, IB, A.From(I, I), TAU.From(I), TMATRIX);
+                        DLARFT('F', 'C', NQ - I, IB, A.From(I, I), TAU.From(I), TMATRIX);
 
                         if (APPLYLEFT == true)
                         {
@@ -968,7 +968,7 @@ namespace Extreme
                     if (I + IB < N)
                     {
                         // Form the triangular factor of the block reflector
-                        O('F', 'C', M - I, IB, A.From(I, I), TAU.From(I), WORK.AsArray2DFrom(0, LDWORK));
+                        DLARFT('F', 'C', M - I, IB, A.From(I, I), TAU.From(I), WORK.AsArray2DFrom(0, LDWORK));
 
                         // Apply H to A(i:m,i+ib:n) from the left
                         V(MatrixOperationSide.Left, TransposeOperation.None, 'F', 'C', M - I, N - I - IB, IB, A.From(I, I),
@@ -1280,7 +1280,7 @@ namespace Extreme
                     if (I + IB < M)
                     {
                         // Form the triangular factor of the block reflector
-                        O('F', 'R', N - I, IB, A.From(I, I), TAU.From(I), WORK.AsArray2DFrom(0, LDWORK));
+                        DLARFT('F', 'R', N - I, IB, A.From(I, I), TAU.From(I), WORK.AsArray2DFrom(0, LDWORK));
 
                         // Apply H' to A(i+ib:m,i:n) from the right
                         V(MatrixOperationSide.Right, TransposeOperation.Transpose, 'F', 'R', M - I - IB, N - I, IB, A.From(I, I),

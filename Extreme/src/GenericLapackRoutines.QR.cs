@@ -60,7 +60,7 @@ namespace Extreme
                     GenericLapackRoutines<A>.V(m - i, ib, a.From(i, i), tau.From(i), work, out iinfo);
                     if (i + ib < n)
                     {
-                        GenericLapackRoutines<A>.O('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        GenericLapackRoutines<A>.DLARFT('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
                         GenericLapackRoutines<A>.V(MatrixOperationSide.Left, TransposeOperation.Transpose, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
                     }
                 }

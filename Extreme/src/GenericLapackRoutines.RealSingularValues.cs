@@ -655,7 +655,7 @@ namespace Extreme
                         //*              Form the triangular factor of the block reflector
                         //*              H = H(i) H(i+1) . . . H(i+ib-1)
                         //*
-                        O('F', 'R', (n - i), ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        DLARFT('F', 'R', (n - i), ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
                         //*
                         //*              Apply H to A(i+ib:m,i:n) from the right
                         //*

@@ -627,7 +627,7 @@ namespace Extreme {
                         //*              Form the triangular factor of the block reflector
                         //*              H = H(i) H(i+1) . . . H(i+ib-1)
                         //*
-                        O('F', 'R',
+                        DLARFT('F', 'R',
                             (n - i), ib,
                             a.From(i, i),
                             tau.From(i),

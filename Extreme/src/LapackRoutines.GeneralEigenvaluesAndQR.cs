@@ -1040,7 +1040,7 @@ namespace Extreme
                     if (i + ib < n)
                     {
                         // Form the triangular factor of the block reflector
-                        O('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        DLARFT('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
 
                         // Apply the block reflector to the rest of the matrix from the left
                         V(MatrixOperationSide.Left, TransposeOperation.Transpose, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));

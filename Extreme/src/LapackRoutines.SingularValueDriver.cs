@@ -391,7 +391,7 @@ namespace Extreme
                     if (I + IB < M)
                     {
                         // Form the triangular factor of the block reflector
-                        O('F', 'R', N - I, IB, A.From(I, I), TAU.From(I), WORK.AsArray2DFrom(0, LDWORK));
+                        DLARFT('F', 'R', N - I, IB, A.From(I, I), TAU.From(I), WORK.AsArray2DFrom(0, LDWORK));
 
                         // Apply H' to A(i+ib:m,i:n) from the right
                         V(MatrixOperationSide.Right, TransposeOperation.Transpose, 'F', 'R', M - I - IB, N - I, IB, A.From(I, I),

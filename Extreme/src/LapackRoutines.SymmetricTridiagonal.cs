@@ -446,7 +446,7 @@ namespace Extreme
                 {
                     int ib = Math.Min(nb, k - i + 1);
                     // The triangular factor of the block reflector H = H(i+ib-1) ... H(i+1) H(i).
-                    O('B', 'C', nq - k + i + ib - 1, ib, a.From(0, i - 1), tau.From(i - 1), t);
+                    DLARFT('B', 'C', nq - k + i + ib - 1, ib, a.From(0, i - 1), tau.From(i - 1), t);
                     // H or H^H is applied to c(1:m-k+i+ib-1, 1:n) or c(1:m, 1:n-k+i+ib-1).
                     if (left)
                         mi = m - k + i + ib - 1;
@@ -674,7 +674,7 @@ namespace Extreme
         /// their scalars tau; direct 'F' gives H = H(1)...H(k) with t upper triangular, 'B' gives
         /// H = H(k)...H(1) with t lower triangular.
         /// </summary>
-        public static void O(char direct, char storev, int n, int k, Array2D<double> v, Array1D<double> tau, Array2D<double> t)
+        public static void DLARFT(char direct, char storev, int n, int k, Array2D<double> v, Array1D<double> tau, Array2D<double> t)
         {
             if (n == 0) return;
             var blas = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
