@@ -88,7 +88,7 @@ namespace Extreme
             } 
             if (vectorMode == 0) 
             { 
-                GenericLapackRoutines<A>.AB(order, diagonal, offDiagonal, out info); 
+                GenericLapackRoutines<A>.DSTERF(order, diagonal, offDiagonal, out info); 
             } 
             else if (order <= smallSize) 
             { 

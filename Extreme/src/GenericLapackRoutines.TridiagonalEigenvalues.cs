@@ -20,7 +20,7 @@ namespace Extreme
         /// destroyed; info &gt; 0 is the number of off-diagonal entries that did not converge
         /// to zero after 30 n sweeps.
         /// </summary>
-        public static void AB(int n, Array1D<A> d, Array1D<A> e, out int info)
+        public static void DSTERF(int n, Array1D<A> d, Array1D<A> e, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -871,7 +871,7 @@ namespace Extreme
             if (icompz == 0)
             {
                 // Eigenvalues only: DSTERF.
-                AB(n, d, e, out info);
+                DSTERF(n, d, e, out info);
             }
             else if (n <= smlsiz)
             {
@@ -939,7 +939,7 @@ namespace Extreme
                         else if (icompz == 2)
                             V('I', m, d.From(start - 1), e.From(start - 1), z.From(start - 1, start - 1), work, out info);
                         else
-                            AB(m, d.From(start - 1), e.From(start - 1), out info);
+                            DSTERF(m, d.From(start - 1), e.From(start - 1), out info);
                         if (info != 0)
                         {
                             info = start * (n + 1) + finish;

@@ -169,7 +169,7 @@ namespace Extreme
             if (icompz == 0)
             {
                 // .. No eigenvectors.
-                LapackRoutines.AB(n, d, e, out info);
+                LapackRoutines.DSTERF(n, d, e, out info);
             }
             else if (n <= smlsiz)
             {

@@ -177,7 +177,7 @@ namespace Extreme
             // and copy the result into the matrix.
             if (!wantVectors)
             {
-                AB(order, eigenvalues, realWork.From(offDiagonalIndex), out info);
+                DSTERF(order, eigenvalues, realWork.From(offDiagonalIndex), out info);
             }
             else
             {

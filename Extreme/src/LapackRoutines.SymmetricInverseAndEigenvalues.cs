@@ -690,7 +690,7 @@ namespace Extreme
 			/* For eigenvalues only, call DSTERF. */
 			if (!wantz)
 			{
-				AB(n, w, work.From(inde), out info);
+				DSTERF(n, w, work.From(inde), out info);
 			}
 			else
 			{

@@ -87,7 +87,7 @@ namespace Extreme
             if (icompz == 0)
             {
                 // Eigenvalues only: DSTERF.
-                AB(n, d, e, out info);
+                DSTERF(n, d, e, out info);
             }
             else if (n <= smlsiz)
             {
@@ -158,7 +158,7 @@ namespace Extreme
                         else if (icompz == 2)
                             V('I', m, d.From(start - 1), e.From(start - 1), z.From(start - 1, start - 1), work, out info);
                         else
-                            AB(m, d.From(start - 1), e.From(start - 1), out info);
+                            DSTERF(m, d.From(start - 1), e.From(start - 1), out info);
                         if (info != 0)
                         {
                             info = start * (n + 1) + finish;

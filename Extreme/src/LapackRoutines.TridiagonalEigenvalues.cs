@@ -14,7 +14,7 @@ namespace Extreme
         /// destroyed; info &gt; 0 is the number of off-diagonal entries that did not converge
         /// to zero after 30 n sweeps.
         /// </summary>
-        public static void AB(int n, Array1D<double> d, Array1D<double> e, out int info)
+        public static void DSTERF(int n, Array1D<double> d, Array1D<double> e, out int info)
         {
             const int maxit = 30;
             info = 0;
