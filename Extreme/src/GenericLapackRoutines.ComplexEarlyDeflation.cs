@@ -73,7 +73,7 @@ Array1D<Complex<A>> eigenvalues, int iloz, int ihiz, Array2D<Complex<A>> z, Arra
             if (n <= 11) {
                 optimalWork = 1;
                 if (lwork != -1) {
-                    O(computeSchur, computeVectors, n, ilo, ihi, h, eigenvalues, iloz, ihiz, z, out info);
+                    ZLAHQR(computeSchur, computeVectors, n, ilo, ihi, h, eigenvalues, iloz, ihiz, z, out info);
                 }
             } else {
                 info = 0;
@@ -207,7 +207,7 @@ eigenvalues, h.From(kv, 0), nho, h.From(kv, kt), nve, h.From(kwv, 0), work, lwor
                                 ks = bottom - ns + 1;
                                 kt = n - ns;
                                 O(MatrixTriangle.Both, ns, ns, h.From(ks, ks), h.From(kt, 0));
-                                O(false, false, ns, 1, ns, h.From(kt, 0), eigenvalues.From(ks), 1, 1, dummy, out smallInfo);
+                                ZLAHQR(false, false, ns, 1, ns, h.From(kt, 0), eigenvalues.From(ks), 1, 1, dummy, out smallInfo);
                                 ks = ks + smallInfo;
                                 // If that also fails, the two eigenvalues of the trailing 2-by-2
                                 // block are used. Scaling by the sum of entry sizes keeps the
@@ -390,7 +390,7 @@ cabs1(h[kwtop, kwtop]))))) {
             if (jw > nmin) {
                 O(true, true, jw, 1, jw, t, shifts.From(kwtop), 1, jw, v, work, lwork, out infoQR);
             } else {
-                O(true, true, jw, 1, jw, t, shifts.From(kwtop), 1, jw, v, out infoQR);
+                ZLAHQR(true, true, jw, 1, jw, t, shifts.From(kwtop), 1, jw, v, out infoQR);
             }
             shiftCount = jw;
             // Working from the bottom of t, an eigenvalue deflates if its spike entry s*v[0,k] is

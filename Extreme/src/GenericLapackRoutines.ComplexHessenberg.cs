@@ -22,7 +22,7 @@ namespace Extreme
         /// transformations are applied to rows iloz..ihiz of z when wantz. info &gt; 0: the
         /// eigenvalues info+1..ihi converged, iterations ran out for the others.
         /// </summary>
-        public static void O(bool wantt, bool wantz, int n, int ilo, int ihi, Array2D<Complex<A>> h, Array1D<Complex<A>> w, int iloz, int ihiz, Array2D<Complex<A>> z, out int info)
+        public static void ZLAHQR(bool wantt, bool wantz, int n, int ilo, int ihi, Array2D<Complex<A>> h, Array1D<Complex<A>> w, int iloz, int ihiz, Array2D<Complex<A>> z, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -985,7 +985,7 @@ cabs1(h[kwtop, kwtop]))))) {
             O(MatrixTriangle.Upper, jw, jw, h.From(kwtop, kwtop), t);
             CoreImplementations<A>.Blas.Copy(jw - 1, h.VectorFrom(kwtop + 1, kwtop, ldh + 1), t.VectorFrom(1, 0, ldt + 1));
             O(MatrixTriangle.Both, jw, jw, Complex<A>.Zero, Complex<A>.One, v);
-            O(true, true, jw, 1, jw, t, shifts.From(kwtop), 1, jw, v, out infoQR);
+            ZLAHQR(true, true, jw, 1, jw, t, shifts.From(kwtop), 1, jw, v, out infoQR);
             shiftCount = jw;
             // Working from the bottom of t, an eigenvalue deflates if its spike entry s*v[0,k] is
             // negligible. Otherwise it is moved by a swap to the top of the undeflated group at

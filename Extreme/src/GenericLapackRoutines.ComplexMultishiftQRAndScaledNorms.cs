@@ -109,7 +109,7 @@ namespace Extreme
                     // small matrix
                     lWkOpt = 1;
                     if (lWork != -1)
-                        O(wantT, wantZ, n, ilo, ihi, h, w, iLoZ, iHiZ, z, out info);
+                        ZLAHQR(wantT, wantZ, n, ilo, ihi, h, w, iLoZ, iHiZ, z, out info);
                 }
                 else
                 {
@@ -279,7 +279,7 @@ namespace Extreme
                                     if (ns > nMin)
                                         O(false, false, ns, 1, ns, h.From(kt, 0), w.From(ks), 1, 1, H1, work, lWork, out inf);
                                     else
-                                        O(false, false, ns, 1, ns, h.From(kt, 0), w.From(ks), 1, 1, H1, out inf);
+                                        ZLAHQR(false, false, ns, 1, ns, h.From(kt, 0), w.From(ks), 1, 1, H1, out inf);
                                     // inf counts leading eigenvalues that did not converge. Those
                                     // entries of w are skipped.
                                     ks += inf;

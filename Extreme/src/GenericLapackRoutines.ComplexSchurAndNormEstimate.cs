@@ -181,7 +181,7 @@ namespace Extreme
                         V(wantt, wantz, order, ilo, ihi, h, eigenvalues, ilo, ihi, z, work, lwork, out info);
                     else
                     {
-                        O(wantt, wantz, order, ilo, ihi, h, eigenvalues, ilo, ihi, z, out info);
+                        ZLAHQR(wantt, wantz, order, ilo, ihi, h, eigenvalues, ilo, ihi, z, out info);
                         if (info > 0)
                         {
                             // A positive info from the small-matrix routine is the row at which it
