@@ -332,7 +332,7 @@ int nv, Array2D<Complex<A>> wv, Array1D<Complex<A>> work, int lwork) {
             if (jw <= 2) {
                 optimalWork = 1;
             } else {
-                O(jw, 1, jw - 1, t, work, work, -1, out info);
+                ZGEHRD(jw, 1, jw - 1, t, work, work, -1, out info);
                 lwk1 = Operations<A>.ToInt32(work[0].Re);
                 DORMHR(MatrixOperationSide.Right, TransposeOperation.None, jw, jw, 1, jw - 1, t, work, v, work, -1, out info);
                 lwk2 = Operations<A>.ToInt32(work[0].Re);
@@ -451,7 +451,7 @@ Operations<A>.Max(smallNum, Operations<A>.Multiply(ulp, foo)))) {
                     O(MatrixOperationSide.Left, shiftCount, jw, (ArraySlice<Complex<A>>)work, Complex<A>.Conjugate(tau), t, work.From(jw));
                     O(MatrixOperationSide.Right, shiftCount, shiftCount, (ArraySlice<Complex<A>>)work, tau, t, work.From(jw));
                     O(MatrixOperationSide.Right, jw, shiftCount, (ArraySlice<Complex<A>>)work, tau, v, work.From(jw));
-                    O(jw, 1, shiftCount, t, work, work.From(jw), lwork - jw, out info);
+                    ZGEHRD(jw, 1, shiftCount, t, work, work.From(jw), lwork - jw, out info);
                 }
                 if (kwtop + 1 > 1) {
                     // The new subdiagonal entry at the window edge is the spike rotated by the

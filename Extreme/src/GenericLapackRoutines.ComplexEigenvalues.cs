@@ -91,7 +91,7 @@ namespace Extreme
             var tau = new Array1D<Complex<A>>(n);
             int lwrk = Math.Max(1, n * 64);
             var wrk = new Array1D<Complex<A>>(lwrk);
-            O(n, ilo, ihi, a, tau, wrk, lwrk, out ierr);
+            ZGEHRD(n, ilo, ihi, a, tau, wrk, lwrk, out ierr);
 
             // The Schur vectors go to vl (left wanted) or vr (right only).
             if (wantvl || wantvr)

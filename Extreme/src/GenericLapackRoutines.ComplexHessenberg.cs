@@ -295,7 +295,7 @@ namespace Extreme
         /// Hessenberg form Q^H A Q, Q stored as reflectors below the subdiagonal with tau. The
         /// reduction is done column by column (ZGEHD2).
         /// </summary>
-        public static void O(int n, int ilo, int ihi, Array2D<Complex<A>> a, Array1D<Complex<A>> tau, Array1D<Complex<A>> work, int lwork, out int info)
+        public static void ZGEHRD(int n, int ilo, int ihi, Array2D<Complex<A>> a, Array1D<Complex<A>> tau, Array1D<Complex<A>> work, int lwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -933,7 +933,7 @@ int nv, Array2D<Complex<A>> wv, Array1D<Complex<A>> work, int lwork) {
             if (jw <= 2) {
                 optimalWork = 1;
             } else {
-                O(jw, 1, jw - 1, t, work, work, -1, out info);
+                ZGEHRD(jw, 1, jw - 1, t, work, work, -1, out info);
                 lwk1 = Operations<A>.ToInt32(work[0].Re);
                 DORMHR(MatrixOperationSide.Right, TransposeOperation.None, jw, jw, 1, jw - 1, t, work, v, work, -1, out info);
                 lwk2 = Operations<A>.ToInt32(work[0].Re);
@@ -1045,7 +1045,7 @@ Operations<A>.Max(smallNum, Operations<A>.Multiply(ulp, foo)))) {
                     O(MatrixOperationSide.Left, shiftCount, jw, (ArraySlice<Complex<A>>)work, Complex<A>.Conjugate(tau), t, work.From(jw));
                     O(MatrixOperationSide.Right, shiftCount, shiftCount, (ArraySlice<Complex<A>>)work, tau, t, work.From(jw));
                     O(MatrixOperationSide.Right, jw, shiftCount, (ArraySlice<Complex<A>>)work, tau, v, work.From(jw));
-                    O(jw, 1, shiftCount, t, work, work.From(jw), lwork - jw, out info);
+                    ZGEHRD(jw, 1, shiftCount, t, work, work.From(jw), lwork - jw, out info);
                 }
                 if (kwtop + 1 > 1) {
                     // The new subdiagonal entry at the window edge is the spike rotated by the
