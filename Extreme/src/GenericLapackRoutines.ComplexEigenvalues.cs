@@ -658,7 +658,7 @@ namespace Extreme
 
                         // Form the triangular factor of the block reflector
                         // H = H(i) H(i+1) . . . H(i+ib-1)
-                        O('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        ZLARFT('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
 
                         // Apply H to A(i:m,i+ib:n) from the left
                         O(MatrixOperationSide.Left, TransposeOperation.None, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));

@@ -462,7 +462,7 @@ namespace Extreme
 				{
 					// The final block may hold fewer reflectors than blockSize.
 					var currentBlockSize = Math.Min(blockSize, reflectors - index);
-					O('F', 'C', order - index, currentBlockSize, matrix.From(index, index), tau.From(index), triangularFactor);
+					ZLARFT('F', 'C', order - index, currentBlockSize, matrix.From(index, index), tau.From(index), triangularFactor);
 					if (left)
 					{
 						rowCount = rows - index;
@@ -578,7 +578,7 @@ namespace Extreme
         /// for 'R') and their scalars tau; direct 'F' gives H = H(1)...H(k) with t upper
         /// triangular, 'B' gives H = H(k)...H(1) with t lower triangular.
         /// </summary>
-        public static void O(char direct, char storev, int n, int k, Array2D<Complex<A>> v, Array1D<Complex<A>> tau, Array2D<Complex<A>> t)
+        public static void ZLARFT(char direct, char storev, int n, int k, Array2D<Complex<A>> v, Array1D<Complex<A>> tau, Array2D<Complex<A>> t)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -876,7 +876,7 @@ namespace Extreme
                 {
                     int ib = Math.Min(nb, k - i + 1);
                     // The triangular factor of the block reflector H = H(i+ib-1) ... H(i+1) H(i).
-                    O('B', 'C', nq - k + i + ib - 1, ib, a.From(0, i - 1), tau.From(i - 1), t);
+                    ZLARFT('B', 'C', nq - k + i + ib - 1, ib, a.From(0, i - 1), tau.From(i - 1), t);
                     // H or H^H is applied to c(1:m-k+i+ib-1, 1:n) or c(1:m, 1:n-k+i+ib-1).
                     if (left)
                         mi = m - k + i + ib - 1;

@@ -666,7 +666,7 @@ namespace Extreme
                     {
 
                         // Form the triangular factor of the block reflector H = H(i) H(i+1) . . . H(i+ib-1)
-                        O('F', 'R', n - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        ZLARFT('F', 'R', n - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
 
                         // Apply H' to A(i+ib:m,i:n) from the right
                         O(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, 'F', 'R', m - i - ib, n - i, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i + ib, i), work.AsArray2DFrom(ib, ldwork));

@@ -14,7 +14,7 @@ namespace Extreme
         /// for 'R') and their scalars tau; direct 'F' gives H = H(1)...H(k) with t upper
         /// triangular, 'B' gives H = H(k)...H(1) with t lower triangular.
         /// </summary>
-        public static void O(char direct, char storev, int n, int k, Array2D<DoubleComplex> v, Array1D<DoubleComplex> tau, Array2D<DoubleComplex> t)
+        public static void ZLARFT(char direct, char storev, int n, int k, Array2D<DoubleComplex> v, Array1D<DoubleComplex> tau, Array2D<DoubleComplex> t)
         {
             if (n == 0) return;
             LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
@@ -242,7 +242,7 @@ namespace Extreme
                     {
                         // Form the triangular factor of the block reflector and apply its
                         // conjugate transpose to the trailing columns.
-                        O('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        ZLARFT('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
                         O(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
                     }
                 }

@@ -450,7 +450,7 @@ namespace Extreme
 				{
 					// The final block may hold fewer reflectors than blockSize.
 					var currentBlockSize = Math.Min(blockSize, reflectors - index);
-					O('F', 'C', order - index, currentBlockSize, matrix.From(index, index), tau.From(index), triangularFactor);
+					ZLARFT('F', 'C', order - index, currentBlockSize, matrix.From(index, index), tau.From(index), triangularFactor);
 					if (left)
 					{
 						rowCount = rows - index;

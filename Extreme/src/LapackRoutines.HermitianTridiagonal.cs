@@ -338,7 +338,7 @@ namespace Extreme
                 {
                     int ib = Math.Min(nb, k - i + 1);
                     // The triangular factor of the block reflector H = H(i+ib-1) ... H(i+1) H(i).
-                    O('B', 'C', nq - k + i + ib - 1, ib, a.From(0, i - 1), tau.From(i - 1), t);
+                    ZLARFT('B', 'C', nq - k + i + ib - 1, ib, a.From(0, i - 1), tau.From(i - 1), t);
                     // H or H^H is applied to c(1:m-k+i+ib-1, 1:n) or c(1:m, 1:n-k+i+ib-1).
                     if (left)
                         mi = m - k + i + ib - 1;

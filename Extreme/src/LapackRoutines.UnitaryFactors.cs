@@ -163,7 +163,7 @@ namespace Extreme
 
                         // Form the triangular factor of the block reflector
                         // H = H(i) H(i+1) . . . H(i+ib-1)
-                        O('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        ZLARFT('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
 
                         // Apply H to A(i:m,i+ib:n) from the left
                         O(MatrixOperationSide.Left, TransposeOperation.None, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
@@ -555,7 +555,7 @@ namespace Extreme
                     {
 
                         // Form the triangular factor of the block reflector H = H(i) H(i+1) . . . H(i+ib-1)
-                        O('F', 'R', n - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        ZLARFT('F', 'R', n - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
 
                         // Apply H' to A(i+ib:m,i:n) from the right
                         O(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, 'F', 'R', m - i - ib, n - i, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i + ib, i), work.AsArray2DFrom(ib, ldwork));
@@ -1147,7 +1147,7 @@ namespace Extreme
                     ib = Math.Min(nb, k - i);
 
                     // Form the triangular factor of the block reflector H = H(i) H(i+1) ... H(i+ib-1)
-                    O('F', 'R', nq - i, ib, a.From(i, i), tau.From(i), t_);
+                    ZLARFT('F', 'R', nq - i, ib, a.From(i, i), tau.From(i), t_);
 
                     if (left)
                     {
