@@ -661,7 +661,7 @@ namespace Extreme
                         ZLARFT('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
 
                         // Apply H to A(i:m,i+ib:n) from the left
-                        O(MatrixOperationSide.Left, TransposeOperation.None, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
+                        ZLARFB(MatrixOperationSide.Left, TransposeOperation.None, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
                     }
 
                     // Apply H to rows i:m of current block

@@ -2215,7 +2215,7 @@ namespace Extreme
                         // Form the triangular factor of the block reflector and apply its
                         // conjugate transpose to the trailing columns.
                         ZLARFT('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
-                        O(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
+                        ZLARFB(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
                     }
                 }
             }

@@ -473,7 +473,7 @@ namespace Extreme
 						columnCount = columns - index;
 						columnOffset = index;
 					}
-					O(side, transpose, 'F', 'C', rowCount, columnCount, currentBlockSize, matrix.From(index, index), triangularFactor, target.From(rowOffset, columnOffset), work.AsArray2DFrom(0, workLeadingDimension));
+					ZLARFB(side, transpose, 'F', 'C', rowCount, columnCount, currentBlockSize, matrix.From(index, index), triangularFactor, target.From(rowOffset, columnOffset), work.AsArray2DFrom(0, workLeadingDimension));
 				}
 			}
 			// work served as scratch during the update, so the optimal size is written back at the
@@ -655,7 +655,7 @@ namespace Extreme
         /// stored by columns (storev 'C') or by rows ('R'). work holds at least n (left) or m
         /// (right) rows of k columns.
         /// </summary>
-        public static void O(MatrixOperationSide side, TransposeOperation trans, char direct, char storev, int m, int n, int k, Array2D<Complex<A>> v, Array2D<Complex<A>> t, Array2D<Complex<A>> c, Array2D<Complex<A>> work)
+        public static void ZLARFB(MatrixOperationSide side, TransposeOperation trans, char direct, char storev, int m, int n, int k, Array2D<Complex<A>> v, Array2D<Complex<A>> t, Array2D<Complex<A>> c, Array2D<Complex<A>> work)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -882,7 +882,7 @@ namespace Extreme
                         mi = m - k + i + ib - 1;
                     else
                         ni = n - k + i + ib - 1;
-                    O(side, trans, 'B', 'C', mi, ni, ib, a.From(0, i - 1), t, c, work.AsArray2DFrom(0, ldwork));
+                    ZLARFB(side, trans, 'B', 'C', mi, ni, ib, a.From(0, i - 1), t, c, work.AsArray2DFrom(0, ldwork));
                 }
             }
             work[0] = new Complex<A>(Operations<A>.FromInt32(lwkopt));

@@ -669,7 +669,7 @@ namespace Extreme
                         ZLARFT('F', 'R', n - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
 
                         // Apply H' to A(i+ib:m,i:n) from the right
-                        O(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, 'F', 'R', m - i - ib, n - i, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i + ib, i), work.AsArray2DFrom(ib, ldwork));
+                        ZLARFB(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, 'F', 'R', m - i - ib, n - i, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i + ib, i), work.AsArray2DFrom(ib, ldwork));
                     }
 
                     // Apply H' to columns i:n of current block

@@ -88,7 +88,7 @@ namespace Extreme
         /// stored by columns (storev 'C') or by rows ('R'). work holds at least n (left) or m
         /// (right) rows of k columns.
         /// </summary>
-        public static void O(MatrixOperationSide side, TransposeOperation trans, char direct, char storev, int m, int n, int k, Array2D<DoubleComplex> v, Array2D<DoubleComplex> t, Array2D<DoubleComplex> c, Array2D<DoubleComplex> work)
+        public static void ZLARFB(MatrixOperationSide side, TransposeOperation trans, char direct, char storev, int m, int n, int k, Array2D<DoubleComplex> v, Array2D<DoubleComplex> t, Array2D<DoubleComplex> c, Array2D<DoubleComplex> work)
         {
             if (m <= 0 || n <= 0) return;
             LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
@@ -243,7 +243,7 @@ namespace Extreme
                         // Form the triangular factor of the block reflector and apply its
                         // conjugate transpose to the trailing columns.
                         ZLARFT('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
-                        O(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
+                        ZLARFB(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
                     }
                 }
             }

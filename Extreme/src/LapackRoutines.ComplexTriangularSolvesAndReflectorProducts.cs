@@ -461,7 +461,7 @@ namespace Extreme
 						columnCount = columns - index;
 						columnOffset = index;
 					}
-					O(side, transpose, 'F', 'C', rowCount, columnCount, currentBlockSize, matrix.From(index, index), triangularFactor, target.From(rowOffset, columnOffset), work.AsArray2DFrom(0, workLeadingDimension));
+					ZLARFB(side, transpose, 'F', 'C', rowCount, columnCount, currentBlockSize, matrix.From(index, index), triangularFactor, target.From(rowOffset, columnOffset), work.AsArray2DFrom(0, workLeadingDimension));
 				}
 			}
 			// work served as scratch during the update, so the optimal size is written back at the

@@ -344,7 +344,7 @@ namespace Extreme
                         mi = m - k + i + ib - 1;
                     else
                         ni = n - k + i + ib - 1;
-                    O(side, trans, 'B', 'C', mi, ni, ib, a.From(0, i - 1), t, c, work.AsArray2DFrom(0, ldwork));
+                    ZLARFB(side, trans, 'B', 'C', mi, ni, ib, a.From(0, i - 1), t, c, work.AsArray2DFrom(0, ldwork));
                 }
             }
             work[0] = new DoubleComplex(lwkopt);

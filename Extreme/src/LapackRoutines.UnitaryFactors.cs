@@ -166,7 +166,7 @@ namespace Extreme
                         ZLARFT('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
 
                         // Apply H to A(i:m,i+ib:n) from the left
-                        O(MatrixOperationSide.Left, TransposeOperation.None, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
+                        ZLARFB(MatrixOperationSide.Left, TransposeOperation.None, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
                     }
 
                     // Apply H to rows i:m of current block
@@ -558,7 +558,7 @@ namespace Extreme
                         ZLARFT('F', 'R', n - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
 
                         // Apply H' to A(i+ib:m,i:n) from the right
-                        O(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, 'F', 'R', m - i - ib, n - i, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i + ib, i), work.AsArray2DFrom(ib, ldwork));
+                        ZLARFB(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, 'F', 'R', m - i - ib, n - i, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i + ib, i), work.AsArray2DFrom(ib, ldwork));
                     }
 
                     // Apply H' to columns i:n of current block
@@ -1163,7 +1163,7 @@ namespace Extreme
                     }
 
                     // Apply H or H'
-                    O(side, transt, 'F', 'R', mi, ni, ib, a.From(i, i), t_, c.From(ic, jc), work.AsArray2DFrom(0, ldwork));
+                    ZLARFB(side, transt, 'F', 'R', mi, ni, ib, a.From(i, i), t_, c.From(ic, jc), work.AsArray2DFrom(0, ldwork));
                 }
             }
 
