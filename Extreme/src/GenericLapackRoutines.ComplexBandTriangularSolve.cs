@@ -19,7 +19,7 @@ namespace Extreme
         /// here. On return scale (at most 1) is the factor s; a zero diagonal gives scale 0 and a
         /// solution of A*x = 0.
         /// </summary>
-        public static void O(MatrixTriangle uplo, TransposeOperation trans, MatrixDiagonal diag, MatrixNorm normin, int n, int kd,
+        public static void ZLATBS(MatrixTriangle uplo, TransposeOperation trans, MatrixDiagonal diag, MatrixNorm normin, int n, int kd,
             Array2D<Complex<A>> ab, Array1D<Complex<A>> x, out A scale, Array1D<A> cnorm, out int info)
         {
             var blas = CoreImplementations<A>.Blas;

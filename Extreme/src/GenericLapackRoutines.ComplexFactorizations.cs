@@ -1772,17 +1772,17 @@ namespace Extreme
                 // that the estimator sees A^{-1}·x.
                 if (upper)
                 {
-                        O(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleL, realWork, out info);
+                        ZLATBS(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleL, realWork, out info);
                     // The first solve may use the caller's norm type to set up column norms in
                     // realWork. Later solves reuse them by passing OneNorm.
                     normType = MatrixNorm.OneNorm;
-                        O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleU, realWork, out info);
+                        ZLATBS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleU, realWork, out info);
                 }
                 else
                 {
-                        O(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleL, realWork, out info);
+                        ZLATBS(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleL, realWork, out info);
                     normType = MatrixNorm.OneNorm;
-                        O(MatrixTriangle.Lower, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleU, realWork, out info);
+                        ZLATBS(MatrixTriangle.Lower, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleU, realWork, out info);
                 }
                 scale = mul(scaleL, scaleU);
                 if (Operations<A>.NotEqualTo(scale, one))

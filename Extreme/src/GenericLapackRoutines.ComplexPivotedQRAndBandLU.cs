@@ -363,13 +363,13 @@ internal partial class GenericLapackRoutines<A>
                 }
 
                 //* Multiply by inv(U).
-                GenericLapackRoutines<A>.O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin,
+                GenericLapackRoutines<A>.ZLATBS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin,
                     n, kl + ku, ab, work, out scale, rwork, out info);
             }
             else
             {
                 //* Multiply by inv(U**H).
-                GenericLapackRoutines<A>.O(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normin,
+                GenericLapackRoutines<A>.ZLATBS(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normin,
                     n, kl + ku, ab, work, out scale, rwork, out info);
 
                 //* Multiply by inv(L**H).
