@@ -501,7 +501,7 @@ namespace Extreme
 
 			// Compute the eigenvalues and eigenvectors of the tridiagonal
 			// matrix.
-			if (icompz == 2) O(MatrixTriangle.Both, n, n, DoubleComplex.Zero, DoubleComplex.One, z);
+			if (icompz == 2) ZLASET(MatrixTriangle.Both, n, n, DoubleComplex.Zero, DoubleComplex.One, z);
 
 			nmaxit = n * 30;
 			jtot = 0;

@@ -332,7 +332,7 @@ namespace Extreme
                 w[i - 1] = h[i - 1, i - 1];
             for (int i = ihi + 1; i <= n; i++)
                 w[i - 1] = h[i - 1, i - 1];
-            if (initz) O(MatrixTriangle.Both, n, n, DoubleComplex.Zero, DoubleComplex.One, z);
+            if (initz) ZLASET(MatrixTriangle.Both, n, n, DoubleComplex.Zero, DoubleComplex.One, z);
             if (ilo == ihi)
             {
                 w[ilo - 1] = h[ilo - 1, ilo - 1];
@@ -341,7 +341,7 @@ namespace Extreme
             ZLAHQR(wantt, wantz, n, ilo, ihi, h, w, ilo, ihi, z, out info);
             // Clear out the entries below the subdiagonal.
             if ((wantt || info != 0) && n > 2)
-                O(MatrixTriangle.Lower, n - 2, n - 2, DoubleComplex.Zero, DoubleComplex.Zero, h.From(2, 0));
+                ZLASET(MatrixTriangle.Lower, n - 2, n - 2, DoubleComplex.Zero, DoubleComplex.Zero, h.From(2, 0));
         }
 
         /// <summary>

@@ -100,7 +100,7 @@ namespace Extreme
             for (int incol = 3 * (1 - nbmps) + ktop - 1; incol <= kbot - 2; incol += 3 * nbmps - 2)
             {
                 int ndcol = incol + kdu;
-                if (accum) O(MatrixTriangle.Both, kdu, kdu, zero, one, u);
+                if (accum) ZLASET(MatrixTriangle.Both, kdu, kdu, zero, one, u);
 
                 // Near-the-diagonal bulge chase: krcol is the column where the top bulge starts.
                 int krcolEnd = Math.Min(incol + 3 * nbmps - 3, kbot - 2);

@@ -276,7 +276,7 @@ namespace Extreme
         /// ZLASET: DLASET for a complex matrix: sets the strictly upper (uplo Upper), strictly lower (uplo Lower) or all
         /// (otherwise) off-diagonal entries of the m by n matrix a to alpha and its diagonal to beta.
         /// </summary>
-        public static void O(MatrixTriangle uplo, int m, int n, DoubleComplex alpha, DoubleComplex beta, Array2D<DoubleComplex> a)
+        public static void ZLASET(MatrixTriangle uplo, int m, int n, DoubleComplex alpha, DoubleComplex beta, Array2D<DoubleComplex> a)
         {
             if (uplo == MatrixTriangle.Upper)
             {

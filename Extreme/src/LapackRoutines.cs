@@ -603,7 +603,7 @@ namespace Extreme
             linearAlgebra.Copy(jw - 1, h.VectorFrom(kwtop + 1, kwtop, ldh + 1), t.VectorFrom(1, 0, ldt + 1));
 
             // ==== Initialize V to the identity ====
-            O(MatrixTriangle.Both, jw, jw, DoubleComplex.Zero, DoubleComplex.One, v);
+            ZLASET(MatrixTriangle.Both, jw, jw, DoubleComplex.Zero, DoubleComplex.One, v);
 
             // ==== Schur factorization of the window ====
             nmin = LapackRoutines.Ilaenv(12, "ZLAQR3", "SV", jw, 1, jw, lwork);
@@ -713,7 +713,7 @@ namespace Extreme
 
                     // Clear the stale lower part of T below the subdiagonal before applying the
                     // reflector and reducing back to Hessenberg form.
-                    O(MatrixTriangle.Lower, jw - 2, jw - 2, DoubleComplex.Zero, DoubleComplex.Zero, t.From(2, 0));
+                    ZLASET(MatrixTriangle.Lower, jw - 2, jw - 2, DoubleComplex.Zero, DoubleComplex.Zero, t.From(2, 0));
 
                     ZLARF(MatrixOperationSide.Left, ns, jw, (ArraySlice<DoubleComplex>)work, DoubleComplex.Conjugate(tau), t, work.From(jw));
                     ZLARF(MatrixOperationSide.Right, ns, ns, (ArraySlice<DoubleComplex>)work, tau, t, work.From(jw));
