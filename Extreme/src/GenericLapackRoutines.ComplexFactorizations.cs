@@ -2209,7 +2209,7 @@ namespace Extreme
                 for (i = 0; i < k - nx; i += nb)
                 {
                     int ib = Math.Min(k - i, nb);
-                    V(m - i, ib, a.From(i, i), tau.From(i), work, out iinfo);
+                    ZGEQR2(m - i, ib, a.From(i, i), tau.From(i), work, out iinfo);
                     if (i + ib < n)
                     {
                         // Form the triangular factor of the block reflector and apply its
@@ -2220,7 +2220,7 @@ namespace Extreme
                 }
             }
             if (i < k)
-                V(m - i, n - i, a.From(i, i), tau.From(i), work, out iinfo);
+                ZGEQR2(m - i, n - i, a.From(i, i), tau.From(i), work, out iinfo);
             work[0] = new Complex<A>(Operations<A>.FromInt32(iws), zero);
         }
     }

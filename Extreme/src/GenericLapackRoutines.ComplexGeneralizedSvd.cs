@@ -249,7 +249,7 @@ namespace Extreme
             if (m > k)
             {
                 // QR factorization of a(k:m, n-l:n), applied to u.
-                V(m - k, l, a.From(k, n - l), tau, work, out info);
+                ZGEQR2(m - k, l, a.From(k, n - l), tau, work, out info);
                 if (wantu)
                     O(MatrixOperationSide.Right, TransposeOperation.None, m, m - k, Math.Min(m - k, l), a.From(k, n - l), tau, u.From(0, k), work, out info);
                 // Clean up.

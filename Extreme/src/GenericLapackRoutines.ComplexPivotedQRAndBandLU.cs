@@ -86,7 +86,7 @@ internal partial class GenericLapackRoutines<A>
         if (itemp >= 0)
         {
             ma = Math.Min(itemp + 1, m);
-            GenericLapackRoutines<A>.V(m, ma, a, tau, work, out info);
+            GenericLapackRoutines<A>.ZGEQR2(m, ma, a, tau, work, out info);
             if (ma < n)
             {
                 GenericLapackRoutines<A>.O(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose,

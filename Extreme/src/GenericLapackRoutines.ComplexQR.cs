@@ -17,7 +17,7 @@ namespace Extreme
         /// in the upper triangle; Q is the product of the reflectors stored below the diagonal
         /// with scalars tau. work needs n entries.
         /// </summary>
-        public static void V(int m, int n, Array2D<Complex<A>> a, Array1D<Complex<A>> tau, Array1D<Complex<A>> work, out int info)
+        public static void ZGEQR2(int m, int n, Array2D<Complex<A>> a, Array1D<Complex<A>> tau, Array1D<Complex<A>> work, out int info)
         {
             info = 0;
             if (m < 0) info = -1;
