@@ -221,7 +221,7 @@ namespace Extreme
                 if (Operations<A>.GreaterThan(Complex<A>.Abs(a[i, i]), tola))
                     k++;
             // The same Q^H on the last l columns of a.
-            O(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose, m, l, Math.Min(m, n - l), a, tau, a.From(0, n - l), work, out info);
+            ZUNM2R(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose, m, l, Math.Min(m, n - l), a, tau, a.From(0, n - l), work, out info);
             if (wantu)
             {
                 O(MatrixTriangle.Both, m, m, czero, czero, u);
@@ -251,7 +251,7 @@ namespace Extreme
                 // QR factorization of a(k:m, n-l:n), applied to u.
                 ZGEQR2(m - k, l, a.From(k, n - l), tau, work, out info);
                 if (wantu)
-                    O(MatrixOperationSide.Right, TransposeOperation.None, m, m - k, Math.Min(m - k, l), a.From(k, n - l), tau, u.From(0, k), work, out info);
+                    ZUNM2R(MatrixOperationSide.Right, TransposeOperation.None, m, m - k, Math.Min(m - k, l), a.From(k, n - l), tau, u.From(0, k), work, out info);
                 // Clean up.
                 for (int j = n - l; j < n; j++)
                     ArrayKernels.O(m - (j - n + k + l) - 1, czero, a.Column(j).From(j - n + k + l + 1));

@@ -429,7 +429,7 @@ namespace Extreme
 			if (blockSize < minimumBlockSize || blockSize >= reflectors)
 			{
 				int unblockedInfo;
-				O(side, transpose, rows, columns, reflectors, matrix, tau, target, work, out unblockedInfo);
+				ZUNM2R(side, transpose, rows, columns, reflectors, matrix, tau, target, work, out unblockedInfo);
 			}
 			else
 			{

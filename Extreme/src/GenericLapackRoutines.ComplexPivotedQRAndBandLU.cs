@@ -89,7 +89,7 @@ internal partial class GenericLapackRoutines<A>
             GenericLapackRoutines<A>.ZGEQR2(m, ma, a, tau, work, out info);
             if (ma < n)
             {
-                GenericLapackRoutines<A>.O(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose,
+                GenericLapackRoutines<A>.ZUNM2R(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose,
                     m, n - ma, ma, a, tau, a.From(0, ma), work, out info);
             }
         }

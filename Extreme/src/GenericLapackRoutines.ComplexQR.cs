@@ -52,7 +52,7 @@ namespace Extreme
         /// ZUNM2R: overwrites c with Q*c, Q^H*c, c*Q or c*Q^H, where Q is the product of the k
         /// reflectors that ZGEQR2 left in a and tau (unblocked).
         /// </summary>
-        public static void O(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k, Array2D<Complex<A>> a, Array1D<Complex<A>> tau,
+        public static void ZUNM2R(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k, Array2D<Complex<A>> a, Array1D<Complex<A>> tau,
             Array2D<Complex<A>> c, Array1D<Complex<A>> work, out int info)
         {
             info = 0;
