@@ -184,7 +184,7 @@ namespace Extreme
 						jnxt = j - 1;
 					  }
 					  if (j1 == j2) {
-						O(false, 1, 1, smin, 1d, t.From(j, j), 1d, 1d, work.AsArray2DFrom(j + n, n), wr, 0d,
+						DLALN2(false, 1, 1, smin, 1d, t.From(j, j), 1d, 1d, work.AsArray2DFrom(j + n, n), wr, 0d,
 						  x, out scale, out xnorm, out ierr);
 						// If adding x times the column could exceed bignum, x is scaled down
 						// first, and scale records the factor so the whole vector stays
@@ -201,7 +201,7 @@ namespace Extreme
 						  (Extreme.Collections.ArraySlice<double>)work.From(n));
 					  }
 					  else {
-						O(false, 2, 1, smin, 1d, t.From(j - 1, j - 1), 1d, 1d, work.AsArray2DFrom(j + n - 1,
+						DLALN2(false, 2, 1, smin, 1d, t.From(j - 1, j - 1), 1d, 1d, work.AsArray2DFrom(j + n - 1,
 						  n), wr, 0d, x, out scale, out xnorm, out ierr);
 						if (xnorm > 1d) {
 						  beta = System.Math.Max(work[j - 1], work[j]);
@@ -271,7 +271,7 @@ namespace Extreme
 						jnxt = j - 1;
 					  }
 					  if (j1 == j2) {
-						O(false, 1, 2, smin, 1d, t.From(j, j), 1d, 1d, work.AsArray2DFrom(j + n, n), wr, wi,
+						DLALN2(false, 1, 2, smin, 1d, t.From(j, j), 1d, 1d, work.AsArray2DFrom(j + n, n), wr, wi,
 						  x, out scale, out xnorm, out ierr);
 						if (xnorm > 1d && work[j] > bignum / xnorm) {
 						  x[0, 0] /= xnorm;
@@ -290,7 +290,7 @@ namespace Extreme
 						  j), (Extreme.Collections.ArraySlice<double>)work.From(n2));
 					  }
 					  else {
-						O(false, 2, 2, smin, 1d, t.From(j - 1, j - 1), 1d, 1d, work.AsArray2DFrom(j + n - 1,
+						DLALN2(false, 2, 2, smin, 1d, t.From(j - 1, j - 1), 1d, 1d, work.AsArray2DFrom(j + n - 1,
 						  n), wr, wi, x, out scale, out xnorm, out ierr);
 						if (xnorm > 1d) {
 						  beta = System.Math.Max(work[j - 1], work[j]);
@@ -421,7 +421,7 @@ namespace Extreme
 						work[j + n] -= lapack.DotProduct(j - ki - 1, (Extreme.Collections.ArraySlice<
 						  double>)t.ColumnFrom(ki + 1, j), (Extreme.Collections.ArraySlice<double>)work.From(ki +
 						  n + 1));
-						O(false, 1, 1, smin, 1d, t.From(j, j), 1d, 1d, work.AsArray2DFrom(j + n, n), wr,
+						DLALN2(false, 1, 1, smin, 1d, t.From(j, j), 1d, 1d, work.AsArray2DFrom(j + n, n), wr,
 						  0d, x, out scale, out xnorm, out ierr);
 						if (scale != 1d) lapack.MultiplyInPlace(n - ki, scale, (Extreme.Collections.ArraySlice<double>)work.From(
 						  ki + n));
@@ -446,7 +446,7 @@ namespace Extreme
 						  ki + n + 1));
 						// The first argument true solves with the transposed 2x2 block, since left
 						// vectors satisfy the transposed equation.
-						O(true, 2, 1, smin, 1d, t.From(j, j), 1d, 1d, work.AsArray2DFrom(j + n, n), wr,
+						DLALN2(true, 2, 1, smin, 1d, t.From(j, j), 1d, 1d, work.AsArray2DFrom(j + n, n), wr,
 						  0d, x, out scale, out xnorm, out ierr);
 						if (scale != 1d) lapack.MultiplyInPlace(n - ki, scale, (Extreme.Collections.ArraySlice<double>)work.From(
 						  ki + n));
@@ -525,7 +525,7 @@ namespace Extreme
 						  n2 + 2));
 						// -wi is passed because the left vector of a pair goes with the conjugate
 						// eigenvalue in this formulation.
-						O(false, 1, 2, smin, 1d, t.From(j, j), 1d, 1d, work.AsArray2DFrom(j + n, n), wr,
+						DLALN2(false, 1, 2, smin, 1d, t.From(j, j), 1d, 1d, work.AsArray2DFrom(j + n, n), wr,
 						  -wi, x, out scale, out xnorm, out ierr);
 						if (scale != 1d) {
 						  lapack.MultiplyInPlace(n - ki, scale, (Extreme.Collections.ArraySlice<double>)work.From(ki +
@@ -562,7 +562,7 @@ namespace Extreme
 						work[j + n2 + 1] -= lapack.DotProduct(j - ki - 2, (Extreme.Collections.ArraySlice<
 						  double>)t.ColumnFrom(ki + 2, j + 1), (Extreme.Collections.ArraySlice<double>)work.From(
 						  ki + n2 + 2));
-						O(true, 2, 2, smin, 1d, t.From(j, j), 1d, 1d, work.AsArray2DFrom(j + n, n), wr, -
+						DLALN2(true, 2, 2, smin, 1d, t.From(j, j), 1d, 1d, work.AsArray2DFrom(j + n, n), wr, -
 						  wi, x, out scale, out xnorm, out ierr);
 						if (scale != 1d) {
 						  lapack.MultiplyInPlace(n - ki, scale, (Extreme.Collections.ArraySlice<double>)work.From(ki +

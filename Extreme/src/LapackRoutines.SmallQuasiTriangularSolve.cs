@@ -23,7 +23,7 @@ namespace Extreme
         /// scale s &lt;= 1 keeps X from overflowing; a pivot below smin is replaced by smin and
         /// info is set to 1.
         /// </summary>
-        public static void O(bool ltrans, int na, int nw, double smin, double ca, Array2D<double> a,
+        public static void DLALN2(bool ltrans, int na, int nw, double smin, double ca, Array2D<double> a,
             double d1, double d2, Array2D<double> b, double wr, double wi, Array2D<double> x,
             out double scale, out double xnorm, out int info)
         {
