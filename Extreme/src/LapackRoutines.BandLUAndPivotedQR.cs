@@ -383,7 +383,7 @@ namespace Extreme
 				// product of work with inv(A) or inv(A'), or as 0 when ainvnm holds the final
 				// estimate. isave carries the estimator's state between calls and must not be
 				// touched in between.
-				O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+				DLACN2(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
 				if (kase == 0)
 					break;
 

@@ -609,7 +609,7 @@ namespace Extreme
                                         // and the vector in i, this loop applies inv(A) or its
                                         // transpose to i, and the estimator is called again until
                                         // kase returns 0.
-                                        O(b, i.From(b), i, k, ref estimate, ref kase, isave);
+                                        DLACN2(b, i.From(b), i, k, ref estimate, ref kase, isave);
                                         if (kase == 0) break;
                                         do
                                         {

@@ -13,7 +13,7 @@ namespace Extreme
         /// vector with est = norm(A * v) / norm(v). isgn holds the sign pattern and isave the
         /// state between calls (one-based indices, as ZLACN2).
         /// </summary>
-        public static void O(int n, Array1D<double> v, Array1D<double> x, Array1D<int> isgn, ref double est, ref int kase, Array1D<int> isave)
+        public static void DLACN2(int n, Array1D<double> v, Array1D<double> x, Array1D<int> isgn, ref double est, ref int kase, Array1D<int> isave)
         {
             const int itmax = 5;
             if (kase == 0)

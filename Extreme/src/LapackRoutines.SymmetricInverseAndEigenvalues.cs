@@ -309,7 +309,7 @@ namespace Extreme
 			while (true)
 			{
 				/* Estimate the 1-norm of inv(A). */
-				O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+				DLACN2(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
 				if (kase == 0)
 				{
 					break;

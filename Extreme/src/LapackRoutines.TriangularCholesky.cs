@@ -560,7 +560,7 @@ namespace Extreme
             {
                 // Reverse communication: kase 1 or 2 asks for work to be multiplied by inv(A) or
                 // inv(A'); kase 0 means ainvnm holds the estimate.
-                O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+                DLACN2(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
                 if (kase == 0) break;
                 if (kase == kase1)
                     DLATRS(uplo, TransposeOperation.None, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
@@ -611,7 +611,7 @@ namespace Extreme
             Array1D<int> isave = new Array1D<int>(3);
             while (true)
             {
-                O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+                DLACN2(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
                 if (kase == 0) break;
                 if (uplo == MatrixTriangle.Upper)
                 {
@@ -670,7 +670,7 @@ namespace Extreme
             Array1D<int> isave = new Array1D<int>(3);
             while (true)
             {
-                O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+                DLACN2(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
                 if (kase == 0) break;
                 if (uplo == MatrixTriangle.Upper)
                 {

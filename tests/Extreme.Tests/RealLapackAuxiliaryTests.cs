@@ -32,7 +32,7 @@ namespace Extreme.Tests
             int kase = 0;
             do
             {
-                LapackRoutines.O(2, v, x, isgn, ref est, ref kase, isave);
+                LapackRoutines.DLACN2(2, v, x, isgn, ref est, ref kase, isave);
                 if (kase == 0) break;
                 // kase 1: x := A * x, kase 2: x := A' * x.
                 double x0 = x[0], x1 = x[1];
