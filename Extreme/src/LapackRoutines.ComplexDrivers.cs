@@ -682,7 +682,7 @@ namespace Extreme
                 scalea = true;
                 cscale = bignum;
             }
-            if (scalea) O('G', 0, 0, anrm, cscale, n, n, a, out ierr);
+            if (scalea) ZLASCL('G', 0, 0, anrm, cscale, n, n, a, out ierr);
 
             // Balance, then reduce to Hessenberg form.
             var scale = rwork.From(0);
@@ -737,9 +737,9 @@ namespace Extreme
             // Undo the scaling.
             if (scalea)
             {
-                O('G', 0, 0, cscale, anrm, n - info, 1, w.From(info).AsArray2DFrom(0, Math.Max(n - info, 1)), out ierr);
+                ZLASCL('G', 0, 0, cscale, anrm, n - info, 1, w.From(info).AsArray2DFrom(0, Math.Max(n - info, 1)), out ierr);
                 if (info > 0)
-                    O('G', 0, 0, cscale, anrm, ilo - 1, 1, w.AsArray2DFrom(0, n), out ierr);
+                    ZLASCL('G', 0, 0, cscale, anrm, ilo - 1, 1, w.AsArray2DFrom(0, n), out ierr);
             }
             work[0] = new DoubleComplex(maxwrk);
         }
@@ -998,12 +998,12 @@ namespace Extreme
             if (anrm > 0.0 && anrm < smlnum)
             {
                 iscl = 1;
-                O('G', 0, 0, anrm, smlnum, m, n, a, out ierr);
+                ZLASCL('G', 0, 0, anrm, smlnum, m, n, a, out ierr);
             }
             else if (anrm > bignum)
             {
                 iscl = 1;
-                O('G', 0, 0, anrm, bignum, m, n, a, out ierr);
+                ZLASCL('G', 0, 0, anrm, bignum, m, n, a, out ierr);
             }
 
             // Reduce to real bidiagonal form: upper for m &gt;= n, lower otherwise.

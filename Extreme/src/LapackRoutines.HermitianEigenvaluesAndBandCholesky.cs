@@ -152,7 +152,7 @@ namespace Extreme
                 }
             if (scaled == 1)
             {
-                LapackRoutines.O(ManagedLapack.ToLapackChar(uplo),
+                LapackRoutines.ZLASCL(ManagedLapack.ToLapackChar(uplo),
                     0, 0, 1.0, sigma, order,
                     order, matrix, out info);
             }

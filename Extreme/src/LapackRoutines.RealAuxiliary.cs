@@ -219,7 +219,7 @@ namespace Extreme
         /// <summary>
         /// ZLASCL: DLASCL for a complex matrix.
         /// </summary>
-        public static void O(char type, int kl, int ku, double cfrom, double cto, int m, int n, Array2D<DoubleComplex> a, out int info)
+        public static void ZLASCL(char type, int kl, int ku, double cfrom, double cto, int m, int n, Array2D<DoubleComplex> a, out int info)
         {
             type = char.ToUpperInvariant(type);
             info = CheckScaleArguments(type, cfrom, cto);
