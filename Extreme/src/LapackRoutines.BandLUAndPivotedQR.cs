@@ -448,7 +448,7 @@ namespace Extreme
 					// and leaves rcond at 0, treating the matrix as numerically singular.
 					if (scale < Math.Abs(work[isamax]) * smlnum || scale == 0.0)
 						return;
-					O(n, scale, work);
+					DRSCL(n, scale, work);
 				}
 
 			} while (true);

@@ -690,7 +690,7 @@ namespace Extreme
                                                     if ((scale < (System.Math.Abs(i[maxIndex]) * safeMinimum)) || (scale == 0)) return;
                                                     // Dividing i by the combined scale restores the true
                                                     // product before it goes back to the estimator.
-                                                    O(b, scale, i);
+                                                    DRSCL(b, scale, i);
                                                 } while (false);
                                             }
                                         } while (false);

@@ -241,7 +241,7 @@ namespace Extreme
         /// DRSCL: multiplies the first n entries of x by 1/a without overflow or underflow in
         /// forming the reciprocal.
         /// </summary>
-        public static void O(int n, double a, ArraySlice<double> x)
+        public static void DRSCL(int n, double a, ArraySlice<double> x)
         {
             if (n <= 0) return;
             double smlnum = DLAMCH('S');

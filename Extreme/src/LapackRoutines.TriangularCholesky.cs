@@ -571,7 +571,7 @@ namespace Extreme
                     // Dividing by scale would overflow, or scale is zero: rcond stays 0.
                     int ix = ops.AbsoluteMaxIndex(n, work);
                     if (scale < Math.Abs(work[ix]) * smlnum || scale == 0.0) return;
-                    O(n, scale, work);
+                    DRSCL(n, scale, work);
                 }
             }
             if (ainvnm != 0.0)
@@ -630,7 +630,7 @@ namespace Extreme
                 {
                     int ix = ops.AbsoluteMaxIndex(n, work);
                     if (scale < Math.Abs(work[ix]) * smlnum || scale == 0.0) return;
-                    O(n, scale, work);
+                    DRSCL(n, scale, work);
                 }
             }
             if (ainvnm != 0.0)
@@ -687,7 +687,7 @@ namespace Extreme
                 {
                     int ix = ops.AbsoluteMaxIndex(n, work);
                     if (scale < Math.Abs(work[ix]) * smlnum || scale == 0.0) return;
-                    O(n, scale, work);
+                    DRSCL(n, scale, work);
                 }
             }
             if (ainvnm != 0.0)
