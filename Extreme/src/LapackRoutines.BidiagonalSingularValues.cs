@@ -1539,9 +1539,9 @@ namespace Extreme
             if (n <= smlsiz)
             {
                 if (icompq == 0)
-                    O(MatrixTriangle.Upper, sqre, n, 0, 0, 0, d, e, vt, u, u, work, out info);
+                    DLASDQ(MatrixTriangle.Upper, sqre, n, 0, 0, 0, d, e, vt, u, u, work, out info);
                 else
-                    O(MatrixTriangle.Upper, sqre, n, m, n, 0, d, e, vt, u, u, work, out info);
+                    DLASDQ(MatrixTriangle.Upper, sqre, n, m, n, 0, d, e, vt, u, u, work, out info);
                 return;
             }
 
@@ -1580,7 +1580,7 @@ namespace Extreme
                 if (icompq == 0)
                 {
                     O(MatrixTriangle.Both, nlp1, nlp1, 0.0, 1.0, work.AsArray2DFrom(nwork1 - 1, smlszp));
-                    O(MatrixTriangle.Upper, sqrei, nl, nlp1, nru, ncc, d.From(nlf - 1), e.From(nlf - 1),
+                    DLASDQ(MatrixTriangle.Upper, sqrei, nl, nlp1, nru, ncc, d.From(nlf - 1), e.From(nlf - 1),
                         work.AsArray2DFrom(nwork1 - 1, smlszp), work.AsArray2DFrom(nwork2 - 1, nl),
                         work.AsArray2DFrom(nwork2 - 1, nl), work.From(nwork2 - 1), out info);
                     int itemp = nwork1 + nl * smlszp;
@@ -1594,7 +1594,7 @@ namespace Extreme
                 {
                     O(MatrixTriangle.Both, nl, nl, 0.0, 1.0, u.From(nlf - 1, 0));
                     O(MatrixTriangle.Both, nlp1, nlp1, 0.0, 1.0, vt.From(nlf - 1, 0));
-                    O(MatrixTriangle.Upper, sqrei, nl, nlp1, nl, ncc, d.From(nlf - 1), e.From(nlf - 1), vt.From(nlf - 1, 0),
+                    DLASDQ(MatrixTriangle.Upper, sqrei, nl, nlp1, nl, ncc, d.From(nlf - 1), e.From(nlf - 1), vt.From(nlf - 1, 0),
                         u.From(nlf - 1, 0), u.From(nlf - 1, 0), work.From(nwork1 - 1), out info);
                     for (int j = 0; j < nlp1; j++)
                     {
@@ -1616,7 +1616,7 @@ namespace Extreme
                 if (icompq == 0)
                 {
                     O(MatrixTriangle.Both, nrp1, nrp1, 0.0, 1.0, work.AsArray2DFrom(nwork1 - 1, smlszp));
-                    O(MatrixTriangle.Upper, sqrei, nr, nrp1, nru, ncc, d.From(nrf - 1), e.From(nrf - 1),
+                    DLASDQ(MatrixTriangle.Upper, sqrei, nr, nrp1, nru, ncc, d.From(nrf - 1), e.From(nrf - 1),
                         work.AsArray2DFrom(nwork1 - 1, smlszp), work.AsArray2DFrom(nwork2 - 1, nr),
                         work.AsArray2DFrom(nwork2 - 1, nr), work.From(nwork2 - 1), out info);
                     int itemp = nwork1 + (nrp1 - 1) * smlszp;
@@ -1630,7 +1630,7 @@ namespace Extreme
                 {
                     O(MatrixTriangle.Both, nr, nr, 0.0, 1.0, u.From(nrf - 1, 0));
                     O(MatrixTriangle.Both, nrp1, nrp1, 0.0, 1.0, vt.From(nrf - 1, 0));
-                    O(MatrixTriangle.Upper, sqrei, nr, nrp1, nr, ncc, d.From(nrf - 1), e.From(nrf - 1), vt.From(nrf - 1, 0),
+                    DLASDQ(MatrixTriangle.Upper, sqrei, nr, nrp1, nr, ncc, d.From(nrf - 1), e.From(nrf - 1), vt.From(nrf - 1, 0),
                         u.From(nrf - 1, 0), u.From(nrf - 1, 0), work.From(nwork1 - 1), out info);
                     for (int j = 0; j < nrp1; j++)
                     {
@@ -1709,7 +1709,7 @@ namespace Extreme
         /// optionally updating n, p and q; results are sorted into increasing order. s reports the
         /// first bad argument as a negative position.
         /// </summary>
-        public static void O(MatrixTriangle a, int b, int c, int e, int f, int i, Array1D<double> k, Array1D<double> m, Array2D<double> n, Array2D<double> p, Array2D<double> q, Array1D<double> r, out int s)
+        public static void DLASDQ(MatrixTriangle a, int b, int c, int e, int f, int i, Array1D<double> k, Array1D<double> m, Array2D<double> n, Array2D<double> p, Array2D<double> q, Array1D<double> r, out int s)
         {
             //  Test the input parameters.
             s = 0;
@@ -2050,7 +2050,7 @@ namespace Extreme
             //If the input matrix is too small, call DLASDQ to find the SVD.
             if (a <= k)
             {
-                O(MatrixTriangle.Upper, b, a, ca, a, 0, c, e, i, f, f, n, out p);
+                DLASDQ(MatrixTriangle.Upper, b, a, ca, a, 0, c, e, i, f, f, n, out p);
                 return;
             }
             // Set up the computation tree.
@@ -2079,7 +2079,7 @@ namespace Extreme
                 dx = s - @do;
                 im = s + 1;
                 @is = 1;
-                O(MatrixTriangle.Upper, @is, @do, dy, @do, cb, c.From(dx), e.From(dx), i.From(dx, dx), f.From(dx, dx), f.From(dx, dx), n, out p);
+                DLASDQ(MatrixTriangle.Upper, @is, @do, dy, @do, cb, c.From(dx), e.From(dx), i.From(dx, dx), f.From(dx, dx), f.From(dx, dx), n, out p);
                 if (p != 0)
                 {
                     return;
@@ -2101,7 +2101,7 @@ namespace Extreme
                     @is = 1;
                 }
                 @in = @if + @is;
-                O(MatrixTriangle.Upper, @is, @if, @in, @if, cb, c.From(im), e.From(im), i.From(im, im), f.From(im, im), f.From(im, im), n, out p);
+                DLASDQ(MatrixTriangle.Upper, @is, @if, @in, @if, cb, c.From(im), e.From(im), i.From(im, im), f.From(im, im), f.From(im, im), n, out p);
                 if (p != 0)
                 {
                     return;

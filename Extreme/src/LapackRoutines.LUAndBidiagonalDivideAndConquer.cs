@@ -222,7 +222,7 @@ namespace Extreme
                                             // whatever the size.
                                             if (compq == 0)
                                             {
-                                                O(MatrixTriangle.Upper, 0, c, 0, 0, 0, e, f, k, i, i, p.From(workStart), out r);
+                                                DLASDQ(MatrixTriangle.Upper, 0, c, 0, 0, 0, e, f, k, i, i, p.From(workStart), out r);
                                             }
                                             else
                                                 do
@@ -240,7 +240,7 @@ namespace Extreme
                                                                 // accumulating its rotations into them.
                                                                 O(MatrixTriangle.Both, c, c, 0, 1, i);
                                                                 O(MatrixTriangle.Both, c, c, 0, 1, k);
-                                                                O(MatrixTriangle.Upper, 0, c, c, c, 0, e, f, k, i, i, p.From(workStart), out r);
+                                                                DLASDQ(MatrixTriangle.Upper, 0, c, c, c, 0, e, f, k, i, i, p.From(workStart), out r);
                                                             }
                                                             else
                                                                 do
@@ -256,7 +256,7 @@ namespace Extreme
                                                                         vtStart = (uStart + c);
                                                                         O(MatrixTriangle.Both, c, c, 0, 1, m.AsArray2DFrom(uStart + ((qStart - 1) * c) - 1, c));
                                                                         O(MatrixTriangle.Both, c, c, 0, 1, m.AsArray2DFrom(vtStart + ((qStart - 1) * c) - 1, c));
-                                                                        O(
+                                                                        DLASDQ(
                                                                             MatrixTriangle.Upper,
                                                                             0,
                                                                             c,
