@@ -17,7 +17,7 @@ namespace Extreme
         /// DGEQR2: unblocked QR factorization A = Q*R; the reflectors stay below the diagonal of a
         /// with their scalars in tau. work holds n entries.
         /// </summary>
-        public static void V(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, out int info)
+        public static void DGEQR2(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, out int info)
         {
             info = 0;
             if (m < 0) info = -1;
@@ -200,7 +200,7 @@ namespace Extreme
             if (fixedCount > 0)
             {
                 int ma = Math.Min(fixedCount, m);
-                GenericLapackRoutines<A>.V(m, ma, a, tau, work, out info2);
+                GenericLapackRoutines<A>.DGEQR2(m, ma, a, tau, work, out info2);
                 if (ma < n)
                     GenericLapackRoutines<A>.DORM2R(MatrixOperationSide.Left, TransposeOperation.Transpose, m, n - ma, ma, a, tau, a.From(0, ma), work, out info2);
             }

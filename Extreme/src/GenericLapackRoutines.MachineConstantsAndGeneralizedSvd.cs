@@ -466,7 +466,7 @@ namespace Extreme
         // u.
         if (m > k)
         {
-          GenericLapackRoutines<A>.V(m - k, l, a.From(k, n - l), tau, work, out info);
+          GenericLapackRoutines<A>.DGEQR2(m - k, l, a.From(k, n - l), tau, work, out info);
           if (wantu)
             GenericLapackRoutines<A>.DORM2R(MatrixOperationSide.Right, TransposeOperation.None, m, m - k, Math.Min(m - k, l), a.From(k, n - l), tau, u.From(0, k), work, out info);
           for (int j = n - l; j < n; ++j)

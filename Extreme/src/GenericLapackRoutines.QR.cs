@@ -57,7 +57,7 @@ namespace Extreme
                 for (i = 0; i <= k - nx - 1; i += nb)
                 {
                     int ib = Math.Min(k - i, nb);
-                    GenericLapackRoutines<A>.V(m - i, ib, a.From(i, i), tau.From(i), work, out iinfo);
+                    GenericLapackRoutines<A>.DGEQR2(m - i, ib, a.From(i, i), tau.From(i), work, out iinfo);
                     if (i + ib < n)
                     {
                         GenericLapackRoutines<A>.DLARFT('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
@@ -66,7 +66,7 @@ namespace Extreme
                 }
             }
             if (i < k)
-                GenericLapackRoutines<A>.V(m - i, n - i, a.From(i, i), tau.From(i), work, out iinfo);
+                GenericLapackRoutines<A>.DGEQR2(m - i, n - i, a.From(i, i), tau.From(i), work, out iinfo);
             work[0] = Operations<A>.FromInt32(iws);
         }
     }
