@@ -30,7 +30,7 @@ namespace Extreme
         /// <summary>
         /// Takes over the basic variables, states and weights of another basis.
         /// </summary>
-        public virtual void O(SimplexBasis oldBasis)
+        public virtual void CopyFrom(SimplexBasis oldBasis)
         {
             head = (int[])oldBasis.head.Clone();
             ((BasisVariableStates)this).O = (SimplexVariableStatus[])((BasisVariableStates)oldBasis).O.Clone();

@@ -27,8 +27,8 @@ namespace Extreme {
             P = new int[linearProgram.get_O()];
         }
 
-        public override void O(SimplexBasis oldBasis) {
-            base.O(oldBasis);
+        public override void CopyFrom(SimplexBasis oldBasis) {
+            base.CopyFrom(oldBasis);
 
             P = new int[oldBasis.get_FB()];
         }
