@@ -54,7 +54,7 @@ namespace Extreme
         /// Reorders the basic positions after a factorization whose column permutation is
         /// <paramref name="columnPermutation"/>: the variable at position k moves to position q[k].
         /// </summary>
-        protected void FB(Permutation columnPermutation)
+        protected void PermutePositions(Permutation columnPermutation)
         {
             int[] oldHead = (int[])head.Clone();
             double[] w = weights.StorageArray;

@@ -109,7 +109,7 @@ namespace Extreme {
 
             basisMatrixLU.Decompose(etaTolerance);
 
-            FB(basisMatrixLU.ColumnPermutation);
+            PermutePositions(basisMatrixLU.ColumnPermutation);
 
             int numLZ = ((SparseMatrix)basisMatrixLU.LowerTriangularFactor).NonzeroCount + ((SparseMatrix)basisMatrixLU.UpperTriangularFactor).NonzeroCount;
             averageNumberOfNonZerosPerColumn = numLZ / basisMatrixLU.BaseMatrix.ColumnCount;
