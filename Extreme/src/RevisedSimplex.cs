@@ -244,7 +244,7 @@ namespace Extreme
                 basis.Refactor();
             if (m > 0 && basis.get_V())
             {
-                basis.AB();
+                basis.RepairWithSlacks();
                 for (int j = 0; j < states.Length; j++)
                 {
                     if (states[j] != SimplexVariableStatus.AB)

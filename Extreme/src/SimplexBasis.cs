@@ -84,7 +84,7 @@ namespace Extreme
         /// Repairs a singular basis: the slacks become the basis; the structural variables that
         /// were basic become nonbasic (the simplex method then places them at a bound).
         /// </summary>
-        public virtual void AB()
+        public virtual void RepairWithSlacks()
         {
             SimplexVariableStatus[] states = ((BasisVariableStates)this).O;
             int n = states.Length - head.Length;

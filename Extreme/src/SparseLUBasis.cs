@@ -43,8 +43,8 @@ namespace Extreme {
         /// Each singular basis lowers the eta-file limit in proportion to 1/(1+count), which forces
         /// earlier refactorization. For example, a limit of 100 with count 1 moves 50 entries.
         /// </summary>
-        public override void AB() {
-            base.AB();
+        public override void RepairWithSlacks() {
+            base.RepairWithSlacks();
             singularityCounter++;
             // decrease memlimit by additional columns
             int imSparse = get_HB() / (1 + singularityCounter);
