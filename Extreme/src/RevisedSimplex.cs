@@ -359,7 +359,7 @@ namespace Extreme
             brl[r] = enteringValue;
             brs[r] = brh[q];
             brt[r] = brg[q];
-            if (basis.EB(r, column))
+            if (basis.Update(r, column))
                 basis.KB();
         }
 

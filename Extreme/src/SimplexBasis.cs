@@ -107,7 +107,7 @@ namespace Extreme
         /// the column whose transformed column is <paramref name="a"/>; returns true when the
         /// factorization must be computed anew instead.
         /// </summary>
-        public abstract bool EB(int position, Vector a);
+        public abstract bool Update(int position, Vector a);
 
         /// <summary>Factorizes the basis matrix.</summary>
         protected abstract void DB();

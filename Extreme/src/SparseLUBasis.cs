@@ -61,7 +61,7 @@ namespace Extreme {
         /// Returns true when the eta file is full, meaning the caller must refactorize instead of
         /// appending the new column.
         /// </summary>
-        public override bool EB(int failedColumnInA, Vector a) {
+        public override bool Update(int failedColumnInA, Vector a) {
             JB();
             if (get_GB() >= get_HB())
                 return true;
