@@ -110,7 +110,7 @@ namespace Extreme
         public abstract bool Update(int position, Vector a);
 
         /// <summary>Factorizes the basis matrix.</summary>
-        protected abstract void DB();
+        protected abstract void Factorize();
 
         /// <summary>FTRAN: solves B u = a.</summary>
         public abstract void BB(Vector a, Vector u);
@@ -196,7 +196,7 @@ namespace Extreme
         /// <summary>Factorizes the basis matrix.</summary>
         internal void Refactor()
         {
-            DB();
+            Factorize();
             stale = false;
         }
     }

@@ -97,7 +97,7 @@ namespace Extreme {
             return T;
         }
 
-        protected override void DB() {
+        protected override void Factorize() {
             // REFACTORIZE
             var sparseBasis = FB();
             basisMatrixLU = (SparseSingularLUDecomposition)sparseBasis.GetLUDecomposition(true);
