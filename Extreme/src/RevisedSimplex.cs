@@ -299,7 +299,7 @@ namespace Extreme
                     rhs[entry.Index] -= entry.Value * value;
             }
             if (m > 0)
-                basis.BB(rhs, brl);
+                basis.Ftran(rhs, brl);
             for (int k = 0; k < m; k++)
             {
                 int j = basis.FB(k);
@@ -341,7 +341,7 @@ namespace Extreme
         DenseVector TransformedColumn(int q)
         {
             DenseVector column = Vector.Create(m);
-            basis.BB(brd[q], column);
+            basis.Ftran(brd[q], column);
             brm = column;
             return column;
         }

@@ -113,7 +113,7 @@ namespace Extreme
         protected abstract void Factorize();
 
         /// <summary>FTRAN: solves B u = a.</summary>
-        public abstract void BB(Vector a, Vector u);
+        public abstract void Ftran(Vector a, Vector u);
 
         /// <summary>BTRAN: solves B' v2 = v.</summary>
         public abstract void CB(Vector v, Vector v2);

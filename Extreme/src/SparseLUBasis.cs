@@ -150,7 +150,7 @@ namespace Extreme {
         /// sparse solve is used only for very sparse A on bases averaging fewer than 15 nonzeros
         /// per column.
         /// </summary>
-        public override void BB(Vector A, Vector U) {
+        public override void Ftran(Vector A, Vector U) {
             SparseVector U2 = U as SparseVector;
             DenseVector denseu = U as DenseVector;
             int method = 0;
