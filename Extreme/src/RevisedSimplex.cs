@@ -221,7 +221,7 @@ namespace Extreme
                 for (int k = 0; k < m; k++)
                     y[k] = model.amn.Length > basis.FB(k) ? model.amn[basis.FB(k)] : 0.0;
                 if (m > 0)
-                    basis.CB(y, y);
+                    basis.Btran(y, y);
                 model.amx = x;
                 model.AB = y;
                 report.Result = x;
@@ -315,7 +315,7 @@ namespace Extreme
             for (int k = 0; k < m; k++)
                 y[k] = cost[basis.FB(k)];
             if (m > 0)
-                basis.CB(y, y);
+                basis.Btran(y, y);
             for (int j = 0; j < states.Length; j++)
                 reducedCosts[j] = states[j] == SimplexVariableStatus.O ? 0.0 : cost[j] - brd[j].DotProduct(y);
         }
@@ -325,7 +325,7 @@ namespace Extreme
         {
             DenseVector rho = Vector.Create(m);
             rho[r] = 1.0;
-            basis.CB(rho, rho);
+            basis.Btran(rho, rho);
             SparseVector row = new SparseVector(states.Length);
             for (int j = 0; j < states.Length; j++)
             {

@@ -116,7 +116,7 @@ namespace Extreme
         public abstract void Ftran(Vector a, Vector u);
 
         /// <summary>BTRAN: solves B' v2 = v.</summary>
-        public abstract void CB(Vector v, Vector v2);
+        public abstract void Btran(Vector v, Vector v2);
 
         /// <summary>The number of updates allowed before the basis is factorized anew.</summary>
         public int get_HB()

@@ -218,7 +218,7 @@ namespace Extreme {
         /// Backward transformation for the transposed basis: applies the eta file in reverse first,
         /// then the transposed triangular solves, then undoes the row permutation.
         /// </summary>
-        public override void CB(Vector V, Vector V2) {
+        public override void Btran(Vector V, Vector V2) {
             DenseVector v = V2 as DenseVector;
             if (object.ReferenceEquals(v, null)) {
                 v = dqa();
