@@ -132,7 +132,7 @@ namespace Extreme
         /// <summary>
         /// Lowers the update limit to <paramref name="limit"/> when that is smaller.
         /// </summary>
-        public void HB(int limit)
+        public void LowerUpdateLimit(int limit)
         {
             if (limit < updateLimit)
                 updateLimit = limit;

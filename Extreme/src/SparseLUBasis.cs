@@ -50,7 +50,7 @@ namespace Extreme {
             int imSparse = get_HB() / (1 + singularityCounter);
             int etaCount = get_GB();
             set_HB(get_HB() - imSparse);
-            HB(etaCount + imSparse);
+            LowerUpdateLimit(etaCount + imSparse);
         }
 
         public override int Z() {
