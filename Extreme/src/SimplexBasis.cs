@@ -145,7 +145,7 @@ namespace Extreme
         }
 
         /// <summary>Counts an update.</summary>
-        protected void JB()
+        protected void CountUpdate()
         {
             updateCount++;
         }

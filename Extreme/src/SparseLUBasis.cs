@@ -62,7 +62,7 @@ namespace Extreme {
         /// appending the new column.
         /// </summary>
         public override bool Update(int failedColumnInA, Vector a) {
-            JB();
+            CountUpdate();
             if (get_GB() >= get_HB())
                 return true;
 
