@@ -151,7 +151,7 @@ namespace Extreme
         }
 
         /// <summary>Starts counting the updates anew (after a factorization).</summary>
-        protected void IB()
+        protected void ResetUpdateCount()
         {
             updateCount = 0;
         }

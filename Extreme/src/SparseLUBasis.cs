@@ -136,7 +136,7 @@ namespace Extreme {
             else
                 E.O();
 
-            IB();
+            ResetUpdateCount();
         }
 
         private DenseVector dqa() {
