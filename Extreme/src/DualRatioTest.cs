@@ -68,7 +68,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                     // Shouldn't happen, but it likely means that we suffer from
                     // numerical instability, in any case: retry.
                     if (amg.get_Basis().get_GB() > 100)
-                        amg.get_Basis().KB();
+                        amg.get_Basis().MarkStale();
                     continue;
                 }
                 else if (argument <= minArgument)

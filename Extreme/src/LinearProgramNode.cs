@@ -120,7 +120,7 @@ namespace Extreme
             // replaced with EmptyLinearProgram.Instance.
             if (!optimizer.bql)
             {
-                optimizer.get_Basis().KB();
+                optimizer.get_Basis().MarkStale();
                 optimizer.set_O(EmptyLinearProgram.Instance);
                 optimizer.bql = true;
             }

@@ -360,7 +360,7 @@ namespace Extreme
             brs[r] = brh[q];
             brt[r] = brg[q];
             if (basis.Update(r, column))
-                basis.KB();
+                basis.MarkStale();
         }
 
         int IterationLimit
@@ -388,7 +388,7 @@ namespace Extreme
                 if (q == -2)
                 {
                     skipDualCheck = true;
-                    basis.KB();
+                    basis.MarkStale();
                     continue;
                 }
                 if (q < 0)
@@ -398,7 +398,7 @@ namespace Extreme
                 double pivot = column[r];
                 if (Math.Abs(pivot) < PivotTolerance)
                 {
-                    basis.KB();
+                    basis.MarkStale();
                     continue;
                 }
                 int p = basis.FB(r);

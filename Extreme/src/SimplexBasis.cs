@@ -159,7 +159,7 @@ namespace Extreme
         /// <summary>
         /// Drops the factorization: it is computed anew before the basis is next used.
         /// </summary>
-        public void KB()
+        public void MarkStale()
         {
             stale = true;
         }
