@@ -134,7 +134,7 @@ namespace Extreme {
             if (E == null)
                 E = new EtaFile(get_HB() + 2, (double)sparseBasis.NonzeroCount / (double)sparseBasis.ColumnCount);
             else
-                E.O();
+                E.Clear();
 
             ResetUpdateCount();
         }
@@ -277,7 +277,7 @@ namespace Extreme {
                 C = new int[basisDimension];
             }
 
-            public void O() {
+            public void Clear() {
                 numberOfColumns = 0;
             }
 
