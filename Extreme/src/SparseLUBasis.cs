@@ -71,7 +71,7 @@ namespace Extreme {
             if (a is SparseVector == false)
                 newColE = a.ToSparseVector();
 
-            E.O(newColE, failedColumnInA);
+            E.Append(newColE, failedColumnInA);
             return false;
         }
 
@@ -281,7 +281,7 @@ namespace Extreme {
                 numberOfColumns = 0;
             }
 
-            public void O(SparseVector x, int pivotIndex) {
+            public void Append(SparseVector x, int pivotIndex) {
                 // C[0] is never written and stays 0, so the first column starts at offset 0.
                 int len = C[numberOfColumns];
                 int num = x.NonzeroCount;
