@@ -188,7 +188,7 @@ namespace Extreme {
             double[] x = denseu.StorageArray;
 
             // Apply eta-file transformations from oldest to newest.
-            E.O(x);
+            E.Apply(x);
 
             // When U is itself the dense work vector, the result is already in place.
             if (object.ReferenceEquals(denseu, U))
@@ -319,7 +319,7 @@ namespace Extreme {
             /// Applies the etas oldest first. Each reads the current pivot value before its own
             /// column updates it.
             /// </summary>
-            public void O(double[] v) {
+            public void Apply(double[] v) {
                 double[] d = etaValues;
                 int[] c = etaIndices;
                 int[] r = R;
