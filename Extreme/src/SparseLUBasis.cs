@@ -230,7 +230,7 @@ namespace Extreme {
             double[] x = v.StorageArray;
 
             // Apply the updating operator
-            E.V(x);
+            E.ApplyTransposed(x);
 
             // Solve the two triangular systems to apply the inverse of the basis matrix.
             DenseVector z = basisMatrix.Solve(v, true);
@@ -342,7 +342,7 @@ namespace Extreme {
             /// Transposed application, newest first. Each pivot entry receives the dot product of
             /// its eta column with w.
             /// </summary>
-            public void V(double[] w) {
+            public void ApplyTransposed(double[] w) {
                 int next = C[numberOfColumns];
                 int j = numberOfColumns - 1;
 
