@@ -6,8 +6,8 @@ namespace Extreme
 
     /// <summary>
     /// A basis of the simplex method: which variable is basic at each position, the states of
-    /// the others, and a factorization that solves with the basis matrix (FTRAN, BB) and its
-    /// transpose (BTRAN, CB), updated column by column (EB) and refactorized when the updates
+    /// the others, and a factorization that solves with the basis matrix (FTRAN, Ftran) and its
+    /// transpose (BTRAN, Btran), updated column by column (Update) and refactorized when the updates
     /// reach their limit.
     /// </summary>
     internal abstract class SimplexBasis : BasisVariableStates
