@@ -14,7 +14,7 @@ namespace Extreme
         /// Requires data already sorted ascending and non-empty; probability 0 and 1 return the
         /// extremes exactly, without interpolation.
         /// </summary>
-        internal static double O(double[] sortedData, double probability)
+        internal static double Quantile(double[] sortedData, double probability)
         {
             if (probability == 0) {
                 return sortedData[0];
@@ -51,7 +51,7 @@ namespace Extreme
         /// Empty input gives NaN rather than throwing; a single value is returned for every
         /// probability. The input list is copied before sorting and is never reordered.
         /// </summary>
-        public static double O(this IList<double> data, double probability)
+        public static double Quantile(this IList<double> data, double probability)
         {
             if (data.Count == 0) {
                 return double.NaN;
@@ -62,14 +62,14 @@ namespace Extreme
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return O(sorted, probability);
+            return Quantile(sorted, probability);
         }
 
         /// <summary>
         /// Sorts once and evaluates every requested probability against the same sorted copy; the
         /// result has one entry per probability, in the order given.
         /// </summary>
-        public static double[] V(this IList<double> data, double[] probabilities)
+        public static double[] Quantile(this IList<double> data, double[] probabilities)
         {
             if (data.Count == 0) {
                 return ArrayHelpers.Create<double>(probabilities.Length, DoubleMissingValue);
@@ -80,14 +80,14 @@ namespace Extreme
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return ArrayHelpers.Map<double, double>(probabilities, p => O(sorted, p));
+            return ArrayHelpers.Map<double, double>(probabilities, p => Quantile(sorted, p));
         }
 
         /// <summary>
         /// Same interpolation as the double version; the result is a double, so quantiles of
         /// integers can fall between two values.
         /// </summary>
-        internal static double O(int[] sortedData, double probability)
+        internal static double Quantile(int[] sortedData, double probability)
         {
             if (probability == 0) {
                 return sortedData[0];
@@ -109,7 +109,7 @@ namespace Extreme
             }
         }
 
-        public static double O(this IList<int> data, double probability)
+        public static double Quantile(this IList<int> data, double probability)
         {
             if (data.Count == 0) {
                 return double.NaN;
@@ -120,10 +120,10 @@ namespace Extreme
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return O(sorted, probability);
+            return Quantile(sorted, probability);
         }
 
-        public static double[] V(this IList<int> data, double[] probabilities)
+        public static double[] Quantile(this IList<int> data, double[] probabilities)
         {
             if (data.Count == 0) {
                 return ArrayHelpers.Create<double>(probabilities.Length, IntMissingValue);
@@ -134,14 +134,14 @@ namespace Extreme
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return ArrayHelpers.Map<double, double>(probabilities, p => O(sorted, p));
+            return ArrayHelpers.Map<double, double>(probabilities, p => Quantile(sorted, p));
         }
         
         /// <summary>
         /// Interpolates on Ticks and truncates back to a whole tick count when building the
         /// DateTime.
         /// </summary>
-        internal static DateTime O(DateTime[] sortedData, double probability)
+        internal static DateTime Quantile(DateTime[] sortedData, double probability)
         {
             if (probability == 0) {
                 return sortedData[0];
@@ -163,7 +163,7 @@ namespace Extreme
             }
         }
 
-        public static DateTime O(this IList<DateTime> data, double probability)
+        public static DateTime Quantile(this IList<DateTime> data, double probability)
         {
             // Empty input yields the DateTime missing value, the counterpart of NaN in the numeric
             // overloads.
@@ -176,10 +176,10 @@ namespace Extreme
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return O(sorted, probability);
+            return Quantile(sorted, probability);
         }
 
-        public static DateTime[] O(this IList<DateTime> data, double[] probabilities)
+        public static DateTime[] Quantile(this IList<DateTime> data, double[] probabilities)
         {
             if (data.Count == 0) {
                 return ArrayHelpers.Create<DateTime>(probabilities.Length, DateTimeMissingValue);
@@ -190,7 +190,7 @@ namespace Extreme
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return ArrayHelpers.Map<double, DateTime>(probabilities, p => O(sorted, p));
+            return ArrayHelpers.Map<double, DateTime>(probabilities, p => Quantile(sorted, p));
         }
         private static double DoubleMissingValue(int index) => double.NaN;
         private static double IntMissingValue(int index) => double.NaN;

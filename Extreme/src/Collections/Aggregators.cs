@@ -2219,7 +2219,7 @@ namespace Extreme.Collections
                     // The vector is passed as an IList<double> together with the stored
                     // probability. Median, FirstQuartile and ThirdQuartile are this aggregator
                     // with 0.5, 0.25 and 0.75.
-                    result = Quantiles.O((IList<double>) values, _probability);
+                    result = Quantiles.Quantile((IList<double>) values, _probability);
                     return true;
                 }
 
@@ -2246,7 +2246,7 @@ namespace Extreme.Collections
                         result = double.NaN;
                         return false;
                     }
-                    result = Quantiles.O((IList<int>) values, _probability);
+                    result = Quantiles.Quantile((IList<int>) values, _probability);
                     return true;
                 }
 
@@ -2273,7 +2273,7 @@ namespace Extreme.Collections
                         result = ElementType<DateTime>.MissingValue;
                         return false;
                     }
-                    result = Quantiles.O((IList<DateTime>) values, _probability);
+                    result = Quantiles.Quantile((IList<DateTime>) values, _probability);
                     return true;
                 }
             }
