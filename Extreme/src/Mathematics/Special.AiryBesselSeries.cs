@@ -196,7 +196,7 @@ namespace Extreme.Mathematics
         /// <summary>
         /// For x &gt; 4, the modulus and phase of J0: J0(x) = (3/4 + fx)/sqrt(x) cos(x - pi/4 + bx/x).
         /// </summary>
-        private static void Z(double x, out double fx, out double bx)
+        private static void BesselJ0Asymptotic(double x, out double fx, out double bx)
         {
             double t = 32.0 / (x * x) - 1.0;
             fx = BesselSeries(0, false).ValueAt(t);

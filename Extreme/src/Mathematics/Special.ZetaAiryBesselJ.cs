@@ -761,7 +761,7 @@ namespace Extreme.Mathematics
             }
 
             double fx, bx;
-            Z(x, out fx, out bx);
+            BesselJ0Asymptotic(x, out fx, out bx);
 
             // Large-argument form: amplitude (0.75 + fx)/sqrt(x) times a phase-dependent factor.
             // Here x > 4.
