@@ -206,7 +206,7 @@ namespace Extreme.Mathematics
         /// <summary>
         /// The phase factor of J0: cos(x - pi/4 + d).
         /// </summary>
-        private static double FB(double x, double d)
+        private static double BesselJ0Phase(double x, double d)
         {
             return Math.Cos(x - 0.25 * Math.PI + d);
         }

@@ -765,7 +765,7 @@ namespace Extreme.Mathematics
 
             // Large-argument form: amplitude (0.75 + fx)/sqrt(x) times a phase-dependent factor.
             // Here x > 4.
-            return (0.75 + fx) / Math.Sqrt(x) * FB(x, bx / x);
+            return (0.75 + fx) / Math.Sqrt(x) * BesselJ0Phase(x, bx / x);
         }
 
         /// <summary>
