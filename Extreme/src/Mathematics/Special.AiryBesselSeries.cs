@@ -215,7 +215,7 @@ namespace Extreme.Mathematics
         /// For |x| &gt; 4, the modulus and phase of J1 at |x|:
         /// J1(|x|) = (3/4 + fx)/sqrt(|x|) cos(|x| - 3pi/4 + bx/|x|).
         /// </summary>
-        private static void AB(double x, out double fx, out double bx)
+        private static void BesselJ1Asymptotic(double x, out double fx, out double bx)
         {
             x = Math.Abs(x);
             double t = 32.0 / (x * x) - 1.0;
