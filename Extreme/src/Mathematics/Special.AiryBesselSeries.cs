@@ -226,7 +226,7 @@ namespace Extreme.Mathematics
         /// <summary>
         /// The phase factor of J1: cos(x - 3pi/4 + d).
         /// </summary>
-        private static double GB(double x, double d)
+        private static double BesselJ1Phase(double x, double d)
         {
             return Math.Cos(x - 0.75 * Math.PI + d);
         }

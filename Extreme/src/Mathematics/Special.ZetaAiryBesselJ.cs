@@ -983,7 +983,7 @@ namespace Extreme.Mathematics
 
             double fx, bx;
             BesselJ1Asymptotic(x, out fx, out bx);
-            double v = (0.75 + fx) / Math.Sqrt(ax) * GB(ax, bx / ax);
+            double v = (0.75 + fx) / Math.Sqrt(ax) * BesselJ1Phase(ax, bx / ax);
             // The asymptotic part is computed at |x|, and the sign is restored afterward because
             // J1 is odd.
             return x < 0 ? -v : v;
