@@ -235,7 +235,7 @@ namespace Extreme.Mathematics
         /// The Bessel function of the first kind (<paramref name="kind"/> -1) of real order
         /// <paramref name="nu"/> at 0 &lt; x &lt;= 25, from its power series summed in fixed point.
         /// </summary>
-        private static double V(double nu, double x, int kind)
+        private static double BesselJSeries(double nu, double x, int kind)
         {
             BigInteger half = ToFixed(0.5 * x);
             BigInteger step = -Multiply(half, half);

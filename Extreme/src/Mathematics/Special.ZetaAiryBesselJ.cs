@@ -911,7 +911,7 @@ namespace Extreme.Mathematics
             if (x > 25.0)
                 return signFactor * BesselJLd(n, x);
 
-            return signFactor * V(n, x, -1);
+            return signFactor * BesselJSeries(n, x, -1);
         }
 
         /// <summary>
@@ -940,7 +940,7 @@ namespace Extreme.Mathematics
             if (Math.Abs(x) > 25.0)
                 return BesselJLd(nu, x);
 
-            return V(nu, x, -1);
+            return BesselJSeries(nu, x, -1);
         }
         #endregion
 
