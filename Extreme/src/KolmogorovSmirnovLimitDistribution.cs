@@ -44,7 +44,7 @@ namespace Extreme
         /// three terms. Otherwise, the alternating series is summed until its
         /// terms become negligible.</para>
         /// </remarks>
-        private static double PT(double a)
+        private static double UpperTailProbability(double a)
         {
             const double smallTerminationValue = 1e-16;
             double p;
@@ -92,7 +92,7 @@ namespace Extreme
         {
             // The statistic is scaled by the square root of the effective size before the limiting
             // tail function is evaluated.
-            return 1.0 - PT(squareRootOfLambda * x);
+            return 1.0 - UpperTailProbability(squareRootOfLambda * x);
         }
 
 
