@@ -16,7 +16,7 @@ namespace Extreme {
         /// bit is set (mantissa at least 1.5), the result is doubled, so 3.0 becomes 4 and 2.5
         /// becomes 2. Power-of-two scale factors multiply and divide without rounding error.
         /// </summary>
-        private static double Z(double x) {
+        private static double RoundToPowerOfTwo(double x) {
             long xi = BitConverter.DoubleToInt64Bits(x);
             //Extract the exponent  
             if ((xi & 0x0008000000000000) != 0)
@@ -89,10 +89,10 @@ namespace Extreme {
             }
 
             for (int index = 0; index < n; index++)
-                colscale.SetValue(Z(colscale.GetValue(index)), index);
+                colscale.SetValue(RoundToPowerOfTwo(colscale.GetValue(index)), index);
 
             for (int index = 0; index < dimension; index++)
-                rowmax.SetValue(Z(rowmax.GetValue(index)), index);
+                rowmax.SetValue(RoundToPowerOfTwo(rowmax.GetValue(index)), index);
 
             DenseVector colmin2 = Vector.Create(n, anq.amn, true);
             DenseVector colmax2 = Vector.Create(n, anq.amo, true);
@@ -164,7 +164,7 @@ namespace Extreme {
             columnScale = colscale;
             // The bound scale is the power of two nearest the largest absolute entry of the third
             // vector created above.
-            boundScale = Z(colmin2.AbsoluteMax());
+            boundScale = RoundToPowerOfTwo(colmin2.AbsoluteMax());
             return this;
         }
 
