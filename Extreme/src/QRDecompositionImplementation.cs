@@ -58,7 +58,7 @@ namespace Extreme
                 // permutation is built.
                 for (int i = 0; i < pivots.Length; i++)
                     pivots[i]--;
-                ColumnPermutation = Permutation.O(pivots);
+                ColumnPermutation = Permutation.FromColumnPivots(pivots);
             }
             else
             {

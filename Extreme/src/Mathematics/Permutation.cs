@@ -61,7 +61,7 @@ namespace Extreme.Mathematics
         /// The permutation whose element at index k is taken from <paramref name="sources"/>[k],
         /// as the column pivots of a QR decomposition list them.
         /// </summary>
-        internal static Permutation O(int[] sources)
+        internal static Permutation FromColumnPivots(int[] sources)
         {
             return new Permutation(sources).GetInverse();
         }

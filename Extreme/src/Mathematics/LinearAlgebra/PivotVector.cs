@@ -53,7 +53,7 @@ namespace Extreme.Mathematics.LinearAlgebra
                 source[i] = source[j];
                 source[j] = t;
             }
-            return Permutation.O(source);
+            return Permutation.FromColumnPivots(source);
         }
     }
 }
