@@ -132,7 +132,7 @@ namespace Extreme
                     if (lowerStored ? r < c : r > c) continue;
                     counts[Math.Max(inverse[r], inverse[c])]++;
                 }
-            CompressedColumnPattern cPattern = CompressedColumnPattern.O(counts);
+            CompressedColumnPattern cPattern = CompressedColumnPattern.FromColumnCounts(counts);
             var cValues = new A[cPattern.RowIndexes.Length];
             var next = (int[])cPattern.PointerB.Clone();
             for (int c = 0; c < n; c++)

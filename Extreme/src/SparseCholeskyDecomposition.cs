@@ -52,7 +52,7 @@ namespace Extreme
             // The factor's sparsity pattern is fixed here with the column counts from the
             // elimination analysis, and the numeric step only fills in the values.
             LowerTriangularFactor = aaq = new SparseCompressedColumnMatrix<A>(rc, rc,
-                CompressedColumnPattern.O(array), MatrixStructure.LowerTriangular, 
+                CompressedColumnPattern.FromColumnCounts(array), MatrixStructure.LowerTriangular, 
                 MatrixTriangle.Lower, MatrixDiagonal.NonUnitDiagonal);
         }
     }

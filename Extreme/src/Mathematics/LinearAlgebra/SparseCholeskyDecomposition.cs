@@ -59,7 +59,7 @@ namespace Extreme.Mathematics.LinearAlgebra {
             LowerTriangularFactor = L = new SparseCompressedColumnMatrix(
             n,
             n,
-            CompressedColumnSparsityPattern.O(newColumnPointers),
+            CompressedColumnSparsityPattern.FromColumnCounts(newColumnPointers),
             MatrixStructure.LowerTriangular,
             MatrixTriangle.Lower,
             MatrixDiagonal.NonUnitDiagonal);

@@ -41,7 +41,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// The pattern with room for <paramref name="columnCounts"/>[c] elements in column c, in
         /// one array; the row indexes are still to be filled.
         /// </summary>
-        public static CompressedColumnPattern O(int[] columnCounts)
+        public static CompressedColumnPattern FromColumnCounts(int[] columnCounts)
         {
             int n = columnCounts.Length;
             var pointerB = new int[n + 1];
@@ -64,7 +64,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             for (int c = 0; c < columnCount; c++)
                 for (int p = pointerB[c]; p < pointerE[c]; p++)
                     counts[rowIndexes[p]]++;
-            var result = O(counts);
+            var result = FromColumnCounts(counts);
             var next = (int[])result.PointerB.Clone();
             for (int c = 0; c < columnCount; c++)
                 for (int p = pointerB[c]; p < pointerE[c]; p++)
@@ -87,7 +87,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     if (r > c) continue;
                     counts[Math.Max(inverse[r], inverse[c])]++;
                 }
-            var result = O(counts);
+            var result = FromColumnCounts(counts);
             var next = (int[])result.PointerB.Clone();
             for (int c = 0; c < n; c++)
                 for (int p = pointerB[c]; p < pointerE[c]; p++)
