@@ -27,7 +27,7 @@ namespace Extreme
         /// <summary>
         /// Pops..
         /// </summary>
-        public RevisedSimplex O()
+        public RevisedSimplex Take()
         {
             lock (available)
             {

@@ -105,7 +105,7 @@ namespace Extreme
                 solution = null;
                 return double.NaN;
             }
-            RevisedSimplex optimizer = optimizerPool.O();
+            RevisedSimplex optimizer = optimizerPool.Take();
             optimizer.set_O(ano);
             try
             {

@@ -101,8 +101,8 @@ namespace Extreme.Tests
             // Two branch-and-bound nodes solved at once: the second gets a copy.
             var initial = new RevisedSimplex();
             var pool = new FactorizationPool(initial);
-            Assert.Same(initial, pool.O());
-            var second = pool.O();
+            Assert.Same(initial, pool.Take());
+            var second = pool.Take();
             Assert.NotSame(initial, second);
         }
     }
