@@ -60,7 +60,7 @@ namespace Extreme
         /// <summary>
         /// Returns a factorization to the pool; the same one must not be returned twice.
         /// </summary>
-        public void O(RevisedSimplex op2)
+        public void Return(RevisedSimplex op2)
         {
             lock (available)
             {

@@ -124,7 +124,7 @@ namespace Extreme
                 optimizer.set_O(EmptyLinearProgram.Instance);
                 optimizer.bql = true;
             }
-            optimizerPool.O(optimizer);
+            optimizerPool.Return(optimizer);
             return solution.OptimalValue;
         }
 
