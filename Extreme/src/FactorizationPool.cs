@@ -43,12 +43,12 @@ namespace Extreme
                     return available.Pop();
                 if (available.Count == 0)
                 {
-                    var initialCopy = initialFactorization.O();
+                    var initialCopy = initialFactorization.CopySettings();
                     allFactorizations.Add(initialCopy);
                     return initialCopy;
                 }
                 var top = available.Pop();
-                var copy = top.O();
+                var copy = top.CopySettings();
                 // Every copy is recorded in allFactorizations, so that list holds all the
                 // factorizations this pool has created.
                 allFactorizations.Add(copy);

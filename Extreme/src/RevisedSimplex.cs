@@ -47,7 +47,7 @@ namespace Extreme
         internal DenseVector brl, brs, brt;
 
         /// <summary>A simplex method with the same settings, for another program.</summary>
-        public RevisedSimplex O()
+        public RevisedSimplex CopySettings()
         {
             RevisedSimplex copy = new RevisedSimplex();
             copy.bsm = bsm;
