@@ -775,7 +775,7 @@ namespace Extreme.Statistics
             Vector<double> responseData = null;
             Matrix<double> featureData = null;
             Vector<double> weightData = null;
-            YF.O(dataFrame, ref responseData, ref featureData, ref weightData);
+            YF.ReadColumns(dataFrame, ref responseData, ref featureData, ref weightData);
 
             observations = featureData.AsDoubleMatrix().AsDenseMatrix();
 

@@ -54,7 +54,7 @@ namespace Extreme.Statistics
         /// Reads the response, the feature matrix (one column for each feature) and the weights
         /// (<see langword="null"/> without a weight column) from <paramref name="data"/>.
         /// </summary>
-        public void O(IDataFrame data, ref Vector<double> responseData, ref Matrix<double> featureData, ref Vector<double> weightData)
+        public void ReadColumns(IDataFrame data, ref Vector<double> responseData, ref Matrix<double> featureData, ref Vector<double> weightData)
         {
             int n = data.RowCount;
             responseData = data.GetColumn(response).As<double>();
