@@ -141,7 +141,7 @@ namespace Extreme.Mathematics
         /// <summary>
         /// Returns these attributes with missing-value checking turned on or off.
         /// </summary>
-        internal ArrayAttributes O(bool checkForMissingValues)
+        internal ArrayAttributes WithMissingValueCheck(bool checkForMissingValues)
         {
             return new ArrayAttributes(checkForMissingValues ? bits | Bits.MissingValues : bits & ~Bits.MissingValues);
         }

@@ -536,7 +536,7 @@ namespace Extreme.Mathematics.Generic
 
             // After filling, the result is marked as not needing missing-value checks, so later
             // calls on it skip the scan.
-            result.Attributes = result.Attributes.O(false);
+            result.Attributes = result.Attributes.WithMissingValueCheck(false);
 
             return result;
         }

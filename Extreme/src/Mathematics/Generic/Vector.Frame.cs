@@ -56,7 +56,7 @@ namespace Extreme.Mathematics.Generic
         private static DenseVector<T> WithMissingValuesChecked(DenseVector<T> result, bool check)
         {
             if (check)
-                result.Attributes = result.Attributes.O(true);
+                result.Attributes = result.Attributes.WithMissingValueCheck(true);
             return result;
         }
 
