@@ -3,7 +3,7 @@ namespace Extreme
     /// <summary>
     /// A sparse vector that works with dense arrays without making a vector of them.
     /// </summary>
-    internal interface JO<A>
+    internal interface IDenseArrayOperations<A>
     {
         /// <summary>
         /// Adds factor times this vector to the dense array y.

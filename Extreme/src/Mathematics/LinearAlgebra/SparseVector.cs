@@ -24,7 +24,7 @@ namespace Extreme.Mathematics.LinearAlgebra
     /// its inputs.</para>
     /// </remarks>
     [System.Diagnostics.DebuggerTypeProxy(typeof(SparseVector.SparseVectorDebugView))]
-    public sealed class SparseVector : Vector, JO<double>, ISparseVector<double>
+    public sealed class SparseVector : Vector, IDenseArrayOperations<double>, ISparseVector<double>
     {
         /// <summary>
         /// Parallel arrays: data[j] is the value stored at position indexes[j]. Only the first
@@ -916,7 +916,7 @@ namespace Extreme.Mathematics.LinearAlgebra
                 denseArray[arrayIndexes[j]] += value * arrayValues[j];
         }
 
-        void JO<double>.DE(double[] denseArray, double value)
+        void IDenseArrayOperations<double>.DE(double[] denseArray, double value)
         {
             AddScaledTo(denseArray, value);
         }
@@ -937,7 +937,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             return sum;
         }
 
-        double JO<double>.EE(double[] denseArray)
+        double IDenseArrayOperations<double>.EE(double[] denseArray)
         {
             return DotProduct(denseArray);
         }

@@ -3444,7 +3444,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// stays valid after inserts shift the column.
         /// </summary>
         [System.Diagnostics.DebuggerTypeProxy(typeof(Vector<>.DebugView))]
-        private sealed class SparseColumn : Vector<T>, ISparseVector<T>, JO<T>
+        private sealed class SparseColumn : Vector<T>, ISparseVector<T>, IDenseArrayOperations<T>
         {
             private SparseCompressedColumnMatrix<T> matrix;
             private int column;
@@ -3836,7 +3836,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 return target;
             }
 
-            void JO<T>.DE(T[] target, T factor)
+            void IDenseArrayOperations<T>.DE(T[] target, T factor)
             {
                 int start = matrix.pointerB[column];
                 int end = matrix.pointerE[column];
@@ -3846,7 +3846,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     target[rows[i]] = Operations<T>.Add.Invoke(target[rows[i]], Operations<T>.Multiply.Invoke(factor, values[i]));
             }
 
-            T JO<T>.EE(T[] array)
+            T IDenseArrayOperations<T>.EE(T[] array)
             {
                 int start = matrix.pointerB[column];
                 int end = matrix.pointerE[column];

@@ -13,7 +13,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 	/// </summary>
 	/// <typeparam name="T">Type of the components of the vector.</typeparam>
 	[DebuggerTypeProxy(typeof(SparseVector<>.DebugView))]
-	public sealed class SparseVector<T> : Vector<T>, ISparseVector<T>, JO<T>
+	public sealed class SparseVector<T> : Vector<T>, ISparseVector<T>, IDenseArrayOperations<T>
 	{
 		#region Private fields
 
@@ -880,7 +880,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			CoreImplementations<T>.SparseBlas.ScaleAndAddInPlace(this.storedCount, factor, this.storedValues, this.storedIndexes, ArrayHelpers.AsSlice<T>(y));
 		}
 
-		void JO<T>.DE(T[] y, T factor)
+		void IDenseArrayOperations<T>.DE(T[] y, T factor)
 		{
 			this.DE(y, factor);
 		}
@@ -903,7 +903,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			return result;
 		}
 
-		T JO<T>.EE(T[] x)
+		T IDenseArrayOperations<T>.EE(T[] x)
 		{
 			return this.EE(x);
 		}
