@@ -8,7 +8,7 @@ namespace Extreme
         /// <summary>
         /// Adds factor times this vector to the dense array y.
         /// </summary>
-        void DE(A[] y, A factor);
+        void AddScaledToArray(A[] y, A factor);
 
         /// <summary>
         /// The dot product of this vector with the dense array x.

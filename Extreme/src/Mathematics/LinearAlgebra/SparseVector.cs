@@ -916,7 +916,7 @@ namespace Extreme.Mathematics.LinearAlgebra
                 denseArray[arrayIndexes[j]] += value * arrayValues[j];
         }
 
-        void IDenseArrayOperations<double>.DE(double[] denseArray, double value)
+        void IDenseArrayOperations<double>.AddScaledToArray(double[] denseArray, double value)
         {
             AddScaledTo(denseArray, value);
         }

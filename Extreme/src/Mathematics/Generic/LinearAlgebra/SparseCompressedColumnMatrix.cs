@@ -3836,7 +3836,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 return target;
             }
 
-            void IDenseArrayOperations<T>.DE(T[] target, T factor)
+            void IDenseArrayOperations<T>.AddScaledToArray(T[] target, T factor)
             {
                 int start = matrix.pointerB[column];
                 int end = matrix.pointerE[column];

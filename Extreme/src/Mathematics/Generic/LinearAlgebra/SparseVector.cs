@@ -871,7 +871,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// <summary>
 		/// Adds factor times this vector into the dense array y, touching only the stored indexes.
 		/// </summary>
-		internal void DE(T[] y, T factor)
+		internal void AddScaledToArray(T[] y, T factor)
 		{
 			if (Operations<T>.IsZero(factor))
 				// Optimization
@@ -880,9 +880,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			CoreImplementations<T>.SparseBlas.ScaleAndAddInPlace(this.storedCount, factor, this.storedValues, this.storedIndexes, ArrayHelpers.AsSlice<T>(y));
 		}
 
-		void IDenseArrayOperations<T>.DE(T[] y, T factor)
+		void IDenseArrayOperations<T>.AddScaledToArray(T[] y, T factor)
 		{
-			this.DE(y, factor);
+			this.AddScaledToArray(y, factor);
 		}
 
 
