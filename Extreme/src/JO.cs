@@ -13,6 +13,6 @@ namespace Extreme
         /// <summary>
         /// The dot product of this vector with the dense array x.
         /// </summary>
-        A EE(A[] x);
+        A DotWithArray(A[] x);
     }
 }

@@ -937,7 +937,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             return sum;
         }
 
-        double IDenseArrayOperations<double>.EE(double[] denseArray)
+        double IDenseArrayOperations<double>.DotWithArray(double[] denseArray)
         {
             return DotProduct(denseArray);
         }

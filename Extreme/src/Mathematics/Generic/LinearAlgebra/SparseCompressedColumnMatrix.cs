@@ -3846,7 +3846,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     target[rows[i]] = Operations<T>.Add.Invoke(target[rows[i]], Operations<T>.Multiply.Invoke(factor, values[i]));
             }
 
-            T IDenseArrayOperations<T>.EE(T[] array)
+            T IDenseArrayOperations<T>.DotWithArray(T[] array)
             {
                 int start = matrix.pointerB[column];
                 int end = matrix.pointerE[column];

@@ -890,7 +890,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// Dot product with a dense array. x must have at least Length elements, or at least cover
 		/// every stored index.
 		/// </summary>
-		internal T EE(T[] x)
+		internal T DotWithArray(T[] x)
 		{
 			var indices = storedIndexes;
 			var values = storedValues;
@@ -903,9 +903,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			return result;
 		}
 
-		T IDenseArrayOperations<T>.EE(T[] x)
+		T IDenseArrayOperations<T>.DotWithArray(T[] x)
 		{
-			return this.EE(x);
+			return this.DotWithArray(x);
 		}
 
 		/// <summary>Multiplies this vector with a scalar and stores the result
