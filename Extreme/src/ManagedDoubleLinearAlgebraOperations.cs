@@ -739,11 +739,11 @@ namespace Extreme
 					ArrayKernels.O(m, beta, y);
 				else if (alpha == 1)
 				{
-					DG.MultiplyAndAddInPlace(m, n, a, x, beta, y);
+					GeneralMatrixVectorKernels.MultiplyAndAddInPlace(m, n, a, x, beta, y);
 				}
 				else
 				{
-					DG.MultiplyAndAddInPlace(m, n, alpha, a, x, beta, y);
+					GeneralMatrixVectorKernels.MultiplyAndAddInPlace(m, n, alpha, a, x, beta, y);
 				}
 			}
 			else
@@ -752,11 +752,11 @@ namespace Extreme
 					ArrayKernels.O(n, beta, y);
 				else if (alpha == 1)
 				{
-					DG.TransposeMultiplyAndAddInPlace(m, n, a, x, beta, y);
+					GeneralMatrixVectorKernels.TransposeMultiplyAndAddInPlace(m, n, a, x, beta, y);
 				}
 				else
 				{
-					DG.TransposeMultiplyAndAddInPlace(m, n, alpha, a, x, beta, y);
+					GeneralMatrixVectorKernels.TransposeMultiplyAndAddInPlace(m, n, alpha, a, x, beta, y);
 				}
 			}
 		}
@@ -1795,12 +1795,12 @@ namespace Extreme
 				if (transA == TransposeOperation.None || transA == TransposeOperation.Conjugate)
 				{
 					for (int j = 0; j < n; ++j)
-						DG.MultiplyAndAddInPlace(m, k, alpha, a, b.Column(j), beta, c.Column(j));
+						GeneralMatrixVectorKernels.MultiplyAndAddInPlace(m, k, alpha, a, b.Column(j), beta, c.Column(j));
 				}
 				else
 				{
 					for (int j = 0; j < n; ++j)
-						DG.TransposeMultiplyAndAddInPlace(k, m, alpha, a, b.Column(j), beta, c.Column(j));
+						GeneralMatrixVectorKernels.TransposeMultiplyAndAddInPlace(k, m, alpha, a, b.Column(j), beta, c.Column(j));
 				}
 			}
 			else
@@ -1808,12 +1808,12 @@ namespace Extreme
 				if (transA == TransposeOperation.None || transA == TransposeOperation.Conjugate)
 				{
 					for (int j = 0; j < n; ++j)
-						DG.MultiplyAndAddInPlace(m, k, alpha, a, b.Row(j), beta, c.Column(j));
+						GeneralMatrixVectorKernels.MultiplyAndAddInPlace(m, k, alpha, a, b.Row(j), beta, c.Column(j));
 				}
 				else
 				{
 					for (int j = 0; j < n; ++j)
-						DG.TransposeMultiplyAndAddInPlace(k, m, alpha, a, b.Row(j), beta, c.Column(j));
+						GeneralMatrixVectorKernels.TransposeMultiplyAndAddInPlace(k, m, alpha, a, b.Row(j), beta, c.Column(j));
 				}
 			}
 		}

@@ -728,9 +728,9 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         if (alpha == 0.0)
           BlasKernels<double>.Scale(m, beta, y);
         else if (alpha == One)
-          DG.MultiplyAndAddInPlace(m, n, a, x, beta, y);
+          GeneralMatrixVectorKernels.MultiplyAndAddInPlace(m, n, a, x, beta, y);
         else
-          DG.MultiplyAndAddInPlace(m, n, alpha, a, x, beta, y);
+          GeneralMatrixVectorKernels.MultiplyAndAddInPlace(m, n, alpha, a, x, beta, y);
 
       }
       else
@@ -738,9 +738,9 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         if (alpha == 0.0)
           BlasKernels<double>.Scale(n, beta, y);
         else if (alpha == One)
-          DG.TransposeMultiplyAndAddInPlace(m, n, a, x, beta, y);
+          GeneralMatrixVectorKernels.TransposeMultiplyAndAddInPlace(m, n, a, x, beta, y);
         else
-          DG.TransposeMultiplyAndAddInPlace(m, n, alpha, a, x, beta, y);
+          GeneralMatrixVectorKernels.TransposeMultiplyAndAddInPlace(m, n, alpha, a, x, beta, y);
       }
     }
 

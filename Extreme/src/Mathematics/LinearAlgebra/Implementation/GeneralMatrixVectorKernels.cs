@@ -7,7 +7,7 @@ namespace Extreme
     /// beta*y and y := alpha*A'*x + beta*y, where A is m by n. A beta of zero sets y to zero first,
     /// so whatever y held is not read.
     /// </summary>
-    internal static class DG
+    internal static class GeneralMatrixVectorKernels
     {
         public static void MultiplyAndAddInPlace(int m, int n, Array2D<double> a, ArraySlice<double> x, double beta, ArraySlice<double> y)
         {
