@@ -23,7 +23,7 @@ namespace Extreme.Mathematics.LinearAlgebra;
 /// </remarks>
 [Serializable]
 [System.Diagnostics.DebuggerTypeProxy(typeof(TriangularMatrix.DebugView))]
-public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, System.Runtime.Serialization.ISerializable
+public sealed partial class TriangularMatrix : Matrix, ITriangularStorage, IDoubleStorage, System.Runtime.Serialization.ISerializable
 {
 	// Declare storage array and the triangular type.
 
@@ -804,7 +804,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 				norm = MatrixNorm.OneNorm;
 		}
 
-		return CoreImplementations.LinearAlgebra.TriangularMatrixNorm(norm, ((DAB)this).QF,
+		return CoreImplementations.LinearAlgebra.TriangularMatrixNorm(norm, ((ITriangularStorage)this).QF,
 			unitDiagonal, rowCount, columnCount, storage);
 	}
 
@@ -1622,7 +1622,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 		int info;
 		// Passes the storage triangle, which accounts for row-major views, rather than the
 		// matrix's own triangle.
-		CoreImplementations.Decompositions.TriangularInvert(((DAB)mat).QF,
+		CoreImplementations.Decompositions.TriangularInvert(((ITriangularStorage)mat).QF,
 			unitDiagonal, this.RowCount, mat.storage, out info);
 
 		// A positive info reports a zero diagonal entry, meaning the matrix is singular.
@@ -1644,7 +1644,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 		int info;
 		double result;
 		// The triangle passed here is adjusted for row-major storage.
-		CoreImplementations.Decompositions.TriangularEstimateCondition(MatrixNorm.OneNorm, ((DAB)this).QF,
+		CoreImplementations.Decompositions.TriangularEstimateCondition(MatrixNorm.OneNorm, ((ITriangularStorage)this).QF,
 			unitDiagonal, RowCount, storage, out result, out info);
 
 		// The kernel yields the reciprocal condition estimate, so this inverts it; a result of 0
@@ -1676,7 +1676,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 		{
 			// Same order: copy just the triangle; the elements outside it stay zero in the new
 			// array.
-			CoreImplementations.LinearAlgebra.Copy(((DAB)this).QF,
+			CoreImplementations.LinearAlgebra.Copy(((ITriangularStorage)this).QF,
 				elementOrder == MatrixElementOrder.ColumnMajor ? RowCount : ColumnCount,
 				elementOrder == MatrixElementOrder.ColumnMajor ? ColumnCount : RowCount,
 				storage, newStorage);
@@ -1776,7 +1776,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 	/// <summary>
 	/// The triangle as seen by the storage kernels: a row-major view swaps it.
 	/// </summary>
-	MatrixTriangle DAB.QF
+	MatrixTriangle ITriangularStorage.QF
 	{
 		get
 		{

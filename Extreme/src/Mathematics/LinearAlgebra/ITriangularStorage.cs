@@ -3,7 +3,7 @@ namespace Extreme.Mathematics.LinearAlgebra
     /// <summary>
     /// A triangular matrix as the storage kernels see it.
     /// </summary>
-    internal interface DAB
+    internal interface ITriangularStorage
     {
         /// <summary>
         /// The triangle that holds the elements in storage order: for a row-major view it is
