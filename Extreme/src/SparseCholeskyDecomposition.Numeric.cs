@@ -74,7 +74,7 @@ namespace Extreme
     }
 
     /// <summary>A resizable array that the sparse Cholesky decomposition can keep as work space.</summary>
-    internal sealed class VCB<T>
+    internal sealed class WorkBuffer<T>
     {
     }
 

@@ -11,7 +11,7 @@ namespace Extreme
         private A O;
         private SparseCompressedColumnMatrix<A> aaq;
         private EliminationTree aar;
-        private VCB<int> aas;
+        private WorkBuffer<int> aas;
         private bool[] aat;
 
         public SparseCholeskyDecomposition(SparseCompressedColumnMatrix<A> matrix, bool overwrite)

@@ -6,7 +6,7 @@ namespace Extreme.Mathematics.LinearAlgebra {
         private double norm;
         private SparseCompressedColumnMatrix L;
         private Eliminator eliminator;
-        private VCB<int> indexBuffer;
+        private WorkBuffer<int> indexBuffer;
         private bool[] includeDiagonal;
 
         public SparseCholeskyDecomposition(SparseCompressedColumnMatrix matrix, bool overwrite)
