@@ -84,7 +84,7 @@ namespace Extreme
         /// The number of nonzeros in each column of the Cholesky factor of the matrix of order
         /// <paramref name="n"/> whose lower triangle has the pattern <paramref name="lower"/>.
         /// </summary>
-        internal static int[] YF(int n, int m, CompressedColumnPattern lower, EliminationTree tree)
+        internal static int[] FactorColumnCounts(int n, int m, CompressedColumnPattern lower, EliminationTree tree)
         {
             // Column k of the upper triangle is row k of the lower one.
             CompressedColumnPattern upper = lower.dpj(n, m);

@@ -47,7 +47,7 @@ namespace Extreme
             // order.
             CompressedColumnPattern permuted = pattern.dpk(rc, Permutation.GetInverse());
             aar = new EliminationTree(rc, permuted);
-            int[] array = YF(rc, rc, 
+            int[] array = FactorColumnCounts(rc, rc, 
                 permuted.dpj(rc, rc), aar);
             // The factor's sparsity pattern is fixed here with the column counts from the
             // elimination analysis, and the numeric step only fills in the values.

@@ -9,7 +9,7 @@ namespace Extreme.Mathematics.LinearAlgebra {
         /// </summary>
         private int[] SymbolicL(int n, int m, CompressedColumnPattern lower, Eliminator eliminator) {
             tree = new EliminationTree(n, lower.dpj(n, m));
-            return SparseCholeskyDecomposition<double>.YF(n, m, lower, tree);
+            return SparseCholeskyDecomposition<double>.FactorColumnCounts(n, m, lower, tree);
         }
 
         /// <summary>
