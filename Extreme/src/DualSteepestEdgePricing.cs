@@ -23,7 +23,7 @@ namespace Extreme {
         /// Unlike the base class, the returned value is the signed residual and is never negated.
         /// </summary>
         public override int Z(Vector A, DenseVector w, DenseVector b, bool devex, out double value, out SimplexVariableStatus newState) {
-            var solution = new GS() { index = -1 };
+            var solution = new PricingCandidate() { index = -1 };
             int n = A.Length;
 
             ISparseVector<double> aSparse = A as ISparseVector<double>;
@@ -45,7 +45,7 @@ namespace Extreme {
         /// Scores the stored entries of a sparse vector of residuals. Ties go to the later row
         /// because of the &gt;=.
         /// </summary>
-        private void AB(int[] indices, double[] values, double[] w, double[] cb, bool devex, int index, int count, GS solution) {
+        private void AB(int[] indices, double[] values, double[] w, double[] cb, bool devex, int index, int count, PricingCandidate solution) {
             while (index < count) {
                 int j = indices[index];
 
@@ -61,7 +61,7 @@ namespace Extreme {
             }
         }
 
-        private void AB(double[] A, double[] w, double[] cb, bool devex, int j, int n, Pricing.GS solution) {
+        private void AB(double[] A, double[] w, double[] cb, bool devex, int j, int n, Pricing.PricingCandidate solution) {
             // Overflows can occur if A[j] is large and w[j] is huge.
             // Overflows also occur if A[j] is close to zero, since
             // then the values of alpha will be near epsilon.               

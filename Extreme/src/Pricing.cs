@@ -118,7 +118,7 @@ namespace Extreme {
         /// violation is of a lower bound, the returned value is negated.
         /// </summary>
         public virtual int Z(Vector A, DenseVector w, DenseVector b, bool devex, out double value, out SimplexVariableStatus newState) {
-            var solution = new GS() { index = -1, state = SimplexVariableStatus.O };
+            var solution = new PricingCandidate() { index = -1, state = SimplexVariableStatus.O };
             int n = A.Length;
             AB(A, w.StorageArray, b.StorageArray, devex, 0, n, solution);
             newState = solution.state;
@@ -133,7 +133,7 @@ namespace Extreme {
         /// non-finite bound can never be violated, so it is skipped. For example, x=5 and w=3 give
         /// an upper violation of 2.
         /// </summary>
-        private void AB(Vector A, double[] w, double[] cb, bool devex, int j, int n, GS solution) {
+        private void AB(Vector A, double[] w, double[] cb, bool devex, int j, int n, PricingCandidate solution) {
             // Overflows occur if A[j] is large and w[j] is huge.
             // Overflows also occur if A[j] is close to zero, since
             // then the value of alpha will be near epsilon.
@@ -179,9 +179,9 @@ namespace Extreme {
                 }
             }
         }
-        #region Nested type: GS
+        #region Nested type: PricingCandidate
 
-        internal class GS {
+        internal class PricingCandidate {
             public double weightedInf;
             public double inf;
             public int index;
