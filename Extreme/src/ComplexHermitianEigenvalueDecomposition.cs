@@ -102,7 +102,7 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 	public override Vector<Complex<T>> SolveInto(TransposeOperation operation, Vector<Complex<T>> rightHandSide, Vector<Complex<T>> result)
 	{
 		Decompose();
-		LinearOperator<Complex<T>>.YF(rightHandSide, "rightHandSide");
+		LinearOperator<Complex<T>>.CheckNotNull(rightHandSide, "rightHandSide");
 		if (BaseMatrix.RowCount != rightHandSide.Length)
 			throw new DimensionMismatchException(
 				DimensionType.Length, "rightHandSide", DimensionType.Row);
@@ -123,7 +123,7 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 	public override Matrix<Complex<T>> SolveInto(TransposeOperation operation, Matrix<Complex<T>> rightHandSide, Matrix<Complex<T>> result)
 	{
 		Decompose();
-		LinearOperator<Complex<T>>.YF(rightHandSide, "rightHandSide");
+		LinearOperator<Complex<T>>.CheckNotNull(rightHandSide, "rightHandSide");
 		if (BaseMatrix.RowCount != rightHandSide.RowCount)
 			throw new ArgumentException(StringResources.GetString("operationDimensionMismatch"),
 				"rightHandSide");

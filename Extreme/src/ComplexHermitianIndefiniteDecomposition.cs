@@ -81,7 +81,7 @@ namespace Extreme
       TransposeOperation operation,
       Vector<Complex<A>> rightHandSide, Vector<Complex<A>> result)
     {
-      LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
+      LinearOperator<Complex<A>>.CheckNotNull(rightHandSide, "rightHandSide");
 
       // The system is square, so the right-hand side length must match the column count.
       if (BaseMatrix.ColumnCount != rightHandSide.Length)
@@ -120,7 +120,7 @@ namespace Extreme
       TransposeOperation operation,
       Matrix<Complex<A>> rightHandSide, Matrix<Complex<A>> result)
     {
-      LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
+      LinearOperator<Complex<A>>.CheckNotNull(rightHandSide, "rightHandSide");
 
       if (BaseMatrix.ColumnCount != rightHandSide.RowCount)
         throw new DimensionMismatchException(

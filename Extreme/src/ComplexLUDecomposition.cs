@@ -107,7 +107,7 @@ namespace Extreme
     {
       Decompose();
 
-      LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
+      LinearOperator<Complex<A>>.CheckNotNull(rightHandSide, "rightHandSide");
 
       if(BaseMatrix.RowCount != rightHandSide.Length)
         throw new DimensionMismatchException(DimensionType.Length,
@@ -154,7 +154,7 @@ namespace Extreme
     {
       Decompose();
 
-      LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
+      LinearOperator<Complex<A>>.CheckNotNull(rightHandSide, "rightHandSide");
 
       if(BaseMatrix.RowCount != rightHandSide.RowCount)
         throw ThrowHelper.RowCountMismatch("rightHandSide");

@@ -67,7 +67,7 @@ namespace Extreme
         public override Vector<A> SolveInto(TransposeOperation operation, Vector<A> rightHandSide,
                                         Vector<A> result)
         {
-            LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
             if (BaseMatrix.ColumnCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide",
                     DimensionType.Column);
@@ -92,7 +92,7 @@ namespace Extreme
         public override Matrix<A> SolveInto(TransposeOperation operation, Matrix<A> rightHandSide,
                                            Matrix<A> result)
         {
-            LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
             if (BaseMatrix.ColumnCount != rightHandSide.RowCount)
                 throw new DimensionMismatchException(DimensionType.Row, "rightHandSide",
                     DimensionType.Column);

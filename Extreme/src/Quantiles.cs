@@ -247,7 +247,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         internal static IRingOperations<T> O = (IRingOperations<T>)TypeAssociationRegistry.GetInstance(typeof(T), "Arithmetic");
 
-        internal static void YF(object value, string name)
+        internal static void CheckNotNull(object value, string name)
         {
             if (value == null) {
                 throw new ArgumentNullException(name);
@@ -484,7 +484,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public virtual Matrix<T> SolveInto(
             TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            YF((object)rightHandSide, "rightHandSide");
+            CheckNotNull((object)rightHandSide, "rightHandSide");
             // A transposed solve needs the right-hand side to have as many columns as this
             // operator, a plain solve as many rows. Result, if given, must match the right-hand
             // side in both dimensions.

@@ -161,7 +161,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
             // rightHandSide is checked before the base matrix is read.
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 
             // The length of the right-hand side must equal the column count.
             if (BaseMatrix.ColumnCount != rightHandSide.Length)
@@ -254,7 +254,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
             // rightHandSide is checked before the base matrix is read.
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 
             // The row count of the right-hand side must equal the column count.
             if (BaseMatrix.ColumnCount != rightHandSide.RowCount)

@@ -176,7 +176,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       
       Decompose();
       
-      LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+      LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
       if (BaseMatrix.RowCount != rightHandSide.Length)
         throw new DimensionMismatchException(DimensionType.Length,
           "rightHandSide", DimensionType.Row);
@@ -249,7 +249,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       
       Decompose();
       
-      LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+      LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
       ZF(rightHandSide, "rightHandSide");
       Decompose();
       if (IsSingular())

@@ -1435,7 +1435,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
 		{
 			YF();
-			LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+			LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 
 			if (ColumnCount != rightHandSide.Length)
 				throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Column);
@@ -1498,7 +1498,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
 		{
 			YF();
-			LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+			LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 			ZF(rightHandSide, "rightHandSide");
 
 			DenseMatrix<T> inPlaceMatrix;

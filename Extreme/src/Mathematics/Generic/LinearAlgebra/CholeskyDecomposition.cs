@@ -184,7 +184,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
             // The right-hand side must have one entry per column of the factored matrix.
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             if (BaseMatrix.ColumnCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Column);
 
@@ -226,7 +226,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </exception>
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             if (BaseMatrix.ColumnCount != rightHandSide.RowCount)
                 throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Column);
 

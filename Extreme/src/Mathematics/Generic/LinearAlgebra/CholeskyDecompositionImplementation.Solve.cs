@@ -14,7 +14,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Vector<A> SolveInto(TransposeOperation operation,
             Vector<A> rightHandSide, Vector<A> result)
         {
-            LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
 
             // Check for dimension consistency
             if (BaseMatrix.ColumnCount != rightHandSide.Length)
@@ -71,7 +71,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<A> SolveInto(TransposeOperation operation,
             Matrix<A> rightHandSide, Matrix<A> result)
         {
-            LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
 
             // Check for dimension consistency
             if (BaseMatrix.ColumnCount != rightHandSide.RowCount)

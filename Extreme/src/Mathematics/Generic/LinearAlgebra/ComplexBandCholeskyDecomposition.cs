@@ -110,7 +110,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     {
       
 
-      LinearOperator<Complex<T>>.YF(rightHandSide, "rightHandSide");
+      LinearOperator<Complex<T>>.CheckNotNull(rightHandSide, "rightHandSide");
       if (BaseMatrix.ColumnCount != rightHandSide.Length)
         throw new DimensionMismatchException(DimensionType.Length,
           "rightHandSide", DimensionType.Column);
@@ -142,7 +142,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     public override Matrix<Complex<T>> SolveInto(TransposeOperation operation,
       Matrix<Complex<T>> rightHandSide, Matrix<Complex<T>> result)
     {
-      LinearOperator<Complex<T>>.YF(rightHandSide, "rightHandSide");
+      LinearOperator<Complex<T>>.CheckNotNull(rightHandSide, "rightHandSide");
       if (BaseMatrix.ColumnCount != rightHandSide.RowCount)
         throw new DimensionMismatchException(DimensionType.Row, "rightHandSide",
           DimensionType.Column);

@@ -92,7 +92,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             Vector<Complex<A>> rightHandSide, Vector<Complex<A>> result)
         {
             this.YF();
-            LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<Complex<A>>.CheckNotNull(rightHandSide, "rightHandSide");
 
             if (BaseMatrix.RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length,
@@ -131,7 +131,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             Matrix<Complex<A>> rightHandSide, Matrix<Complex<A>> result)
         {
             this.YF();
-            LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<Complex<A>>.CheckNotNull(rightHandSide, "rightHandSide");
 
             if (BaseMatrix.RowCount != rightHandSide.RowCount)
                 throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);

@@ -102,7 +102,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Vector<Complex<A>> SolveInto(TransposeOperation operation, 
             Vector<Complex<A>> rightHandSide, Vector<Complex<A>> result)
         {
-            LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<Complex<A>>.CheckNotNull(rightHandSide, "rightHandSide");
 
             if (BaseMatrix.ColumnCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length,
@@ -140,7 +140,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<Complex<A>> SolveInto(TransposeOperation operation,
             Matrix<Complex<A>> rightHandSide, Matrix<Complex<A>> result)
         {
-            LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<Complex<A>>.CheckNotNull(rightHandSide, "rightHandSide");
 
             if (BaseMatrix.ColumnCount != rightHandSide.RowCount)
                 throw new DimensionMismatchException(DimensionType.Row,

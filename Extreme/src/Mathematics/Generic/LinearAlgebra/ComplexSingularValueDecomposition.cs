@@ -218,7 +218,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             Matrix<Complex<T>> rightHandSide, Matrix<Complex<T>> result)
         {
             Decompose();
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             ZF(rightHandSide, "rightHandSide");
             requestedFactors = SingularValueDecompositionFactors.All;
 
@@ -249,7 +249,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             Vector<Complex<T>> rightHandSide, Vector<Complex<T>> result)
         {
             Decompose();
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             if (BaseMatrix.RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Row);
             requestedFactors = SingularValueDecompositionFactors.All;

@@ -178,7 +178,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             YF();
 
             // The right-hand side is checked before the matrix size.
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 
             // A constant matrix larger than 1×1 has identical rows, so it is always singular.
             if (RowCount > 1)
@@ -197,7 +197,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             YF();
 
             // The right-hand side is checked before the matrix size.
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 
             // A constant matrix larger than 1×1 has identical rows, so it is always singular.
             if (RowCount > 1)

@@ -439,7 +439,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
             this.YF();
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length,
                     "rightHandSide", DimensionType.Row);
@@ -492,7 +492,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
             this.YF();
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.RowCount)
                 throw ThrowHelper.RowCountMismatch("rightHandSide");
             if (IsSingular())

@@ -1471,7 +1471,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             var chol = GetCholeskyDecomposition();
             if (chol.TryDecompose())
                 return chol.SolveInto(operation, rightHandSide, result);
@@ -1485,7 +1485,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             var chol = GetCholeskyDecomposition();
             if (chol.TryDecompose())
                 return chol.SolveInto(operation, rightHandSide, result);

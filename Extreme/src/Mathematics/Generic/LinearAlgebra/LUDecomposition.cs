@@ -365,7 +365,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       // right-hand side is examined.
       Decompose();
       
-      LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+      LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
       if (BaseMatrix.RowCount != rightHandSide.Length)
         throw new DimensionMismatchException(DimensionType.Length, "rightHandSide",
           DimensionType.Row);
@@ -447,7 +447,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       
       Decompose();
       
-      LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+      LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
       if (BaseMatrix.RowCount != rightHandSide.RowCount)
         throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
 

@@ -14,7 +14,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Vector<A> SolveInto(TransposeOperation operation, Vector<A> rightHandSide, Vector<A> result)
         {
             YF();
-            LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
 
             //
             // Check for dimension consistency
@@ -81,7 +81,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<A> SolveInto(TransposeOperation operation, Matrix<A> rightHandSide, Matrix<A> result)
         {
             YF();
-            LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
             //
             // Check for dimension consistency
             //

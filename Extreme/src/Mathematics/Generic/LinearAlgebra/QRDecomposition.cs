@@ -418,7 +418,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
             Decompose();
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             
             if (BaseMatrix.RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(
@@ -486,7 +486,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
             Decompose();
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 
             if (this.BaseMatrix.RowCount != rightHandSide.RowCount)
                 throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
@@ -610,7 +610,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </returns>
         public DenseVector<T> LeastSquaresSolve(Vector<T> rightHandSide)
         {
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 
             if (rightHandSide.Length != BaseMatrix.RowCount)
                 throw new DimensionMismatchException(
@@ -636,7 +636,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </returns>
         public DenseVector<T> LeastSquaresSolve(DenseVector<T> rightHandSide, bool overwrite)
         {
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             DenseVector<T> result;
             if (rightHandSide.Length != BaseMatrix.RowCount)
                 throw new DimensionMismatchException(

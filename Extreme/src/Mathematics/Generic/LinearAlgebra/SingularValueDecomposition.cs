@@ -182,7 +182,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
 		{
 			Decompose();
-			LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+			LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 			if (BaseMatrix.RowCount != rightHandSide.RowCount)
 				throw new ArgumentException(StringResources.GetString("operationDimensionMismatch"), "rightHandSide");
 			requestedFactors = SingularValueDecompositionFactors.All;
@@ -213,7 +213,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
 		{
 			Decompose();
-			LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+			LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 			if (BaseMatrix.RowCount != rightHandSide.Length)
 				throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Row);
 			requestedFactors = SingularValueDecompositionFactors.All;

@@ -155,7 +155,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // back with the conjugate-transposed operation. Using result as both input and output
             // of the last multiply assumes MultiplyInto allows that aliasing.
             this.YF();
-            LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
             if (this.BaseMatrix.RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Row);
             // Dimensions are checked before decomposing, so a mismatch throws without the cost of
@@ -181,7 +181,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<A> SolveInto(TransposeOperation operation, Matrix<A> rightHandSide, Matrix<A> result)
         {
             this.YF();
-            LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
             if (this.BaseMatrix.RowCount != rightHandSide.RowCount)
                 throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
             Decompose();

@@ -1144,7 +1144,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
     }
 
     public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result) {
-      LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+      LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 
       // Cholesky is tried first; when it fails, as for a matrix that is not positive definite, the
       // indefinite decomposition is used instead.
@@ -1156,7 +1156,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
     }
 
     public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result) {
-      LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+      LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 
       CholeskyDecomposition<T> choleskyDecomposition = GetCholeskyDecomposition();
       if (choleskyDecomposition.TryDecompose())

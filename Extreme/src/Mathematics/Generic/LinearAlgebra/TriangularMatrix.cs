@@ -737,7 +737,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             if (ColumnCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Column);
             // A solve needs the triangle to be square on the stored side. An upper matrix with
@@ -770,7 +770,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             if (ColumnCount != rightHandSide.RowCount)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Column);
             if (RowCount < ColumnCount && IsUpperTriangular)
