@@ -89,7 +89,7 @@ namespace Extreme
 
         public override A GetDeterminant()
         {
-            YF();
+            CheckSquare();
             Decompose();
             var res = O.GetDiagonal(0).Product();
             var count = Math.Min(O.RowCount, O.ColumnCount);

@@ -257,7 +257,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <summary>
         /// Throws unless the operator is square.
         /// </summary>
-        internal void YF()
+        internal void CheckSquare()
         {
             if (!(RowCount == ColumnCount)) {
                 throw new MatrixNotSquareException();

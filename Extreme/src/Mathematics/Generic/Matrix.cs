@@ -975,7 +975,7 @@ namespace Extreme.Mathematics.Generic
         {
             // A determinant exists only for square matrices, so this check runs before any
             // factorization work.
-            YF();
+            CheckSquare();
             LUDecomposition<T> solver = GetLUDecomposition();
             return solver.GetDeterminant();
         }
@@ -1036,7 +1036,7 @@ namespace Extreme.Mathematics.Generic
         public override Matrix<T> GetInverse(bool overwrite)
         {
             // Only square matrices have an inverse, so this check comes first.
-            YF();
+            CheckSquare();
             LUDecomposition<T> solver = GetLUDecomposition(overwrite);
             // Passing true lets the decomposition reuse its own factor storage for the inverse.
             return solver.GetInverse(true);

@@ -1434,7 +1434,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// </remarks>
 		public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
 		{
-			YF();
+			CheckSquare();
 			LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 
 			if (ColumnCount != rightHandSide.Length)
@@ -1497,7 +1497,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// </remarks>
 		public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
 		{
-			YF();
+			CheckSquare();
 			LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 			ZF(rightHandSide, "rightHandSide");
 
@@ -1549,7 +1549,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// </remarks>
 		public override T GetDeterminant()
 		{
-			YF();
+			CheckSquare();
 			T determinant;
 
 			switch (Structure)
@@ -1589,7 +1589,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// <exception cref="MatrixSingularException">The inverse of this matrix does not exist.</exception>
 		public override Matrix<T> GetInverse(bool overwrite)
 		{
-			YF();
+			CheckSquare();
 			switch (Structure)
 			{
 				case MatrixStructure.General:

@@ -91,7 +91,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Vector<Complex<A>> SolveInto(TransposeOperation operation, 
             Vector<Complex<A>> rightHandSide, Vector<Complex<A>> result)
         {
-            this.YF();
+            this.CheckSquare();
             LinearOperator<Complex<A>>.CheckNotNull(rightHandSide, "rightHandSide");
 
             if (BaseMatrix.RowCount != rightHandSide.Length)
@@ -130,7 +130,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<Complex<A>> SolveInto(TransposeOperation operation,
             Matrix<Complex<A>> rightHandSide, Matrix<Complex<A>> result)
         {
-            this.YF();
+            this.CheckSquare();
             LinearOperator<Complex<A>>.CheckNotNull(rightHandSide, "rightHandSide");
 
             if (BaseMatrix.RowCount != rightHandSide.RowCount)

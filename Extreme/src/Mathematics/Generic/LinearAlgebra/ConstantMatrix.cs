@@ -175,7 +175,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
             // Validate is called before the size checks that follow.
-            YF();
+            CheckSquare();
 
             // The right-hand side is checked before the matrix size.
             LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
@@ -194,7 +194,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
             // Validate is called before the size checks that follow.
-            YF();
+            CheckSquare();
 
             // The right-hand side is checked before the matrix size.
             LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
@@ -219,7 +219,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override T GetDeterminant()
         {
             // Validate is called before the row count is read.
-            YF();
+            CheckSquare();
 
             // The result depends only on the row count; with one row it is the value itself.
             if (RowCount == 1)
@@ -362,7 +362,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<T> GetInverse(Boolean overwrite)
         {
             // Validate is called before the checks that follow.
-            YF();
+            CheckSquare();
 
             // A nonzero value is checked here, so Reciprocal never receives zero.
             if (RowCount > 1 || Operations<T>.IsZero(value))

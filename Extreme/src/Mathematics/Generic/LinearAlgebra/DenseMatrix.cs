@@ -228,7 +228,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         }
 
         /// <summary>The same as <see cref="GetRawStorage"/>.</summary>
-        internal new Array2D<T> YF()
+        internal Array2D<T> YF()
         {
             return GetRawStorage();
         }

@@ -438,7 +438,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </exception>
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
-            this.YF();
+            this.CheckSquare();
             LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length,
@@ -491,7 +491,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </exception>
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            this.YF();
+            this.CheckSquare();
             LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.RowCount)
                 throw ThrowHelper.RowCountMismatch("rightHandSide");
@@ -510,7 +510,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <returns>Product of all diagonal elements.</returns>
         public override T GetDeterminant()
         {
-            this.YF();
+            this.CheckSquare();
             // A matrix whose only stored diagonal is off the main diagonal has a zero main
             // diagonal, so its determinant is zero.
             if (index != 0) return Operations<T>.Zero;
@@ -604,7 +604,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </exception>
         public override Matrix<T> GetInverse(bool overwrite)
         {
-            this.YF();
+            this.CheckSquare();
             if (IsSingular())
                 throw new MatrixSingularException();
 

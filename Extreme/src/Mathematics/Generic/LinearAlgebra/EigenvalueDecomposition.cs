@@ -17,7 +17,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			if (object.ReferenceEquals(matrix, null))
 				throw new ArgumentNullException("matrix");
 			// Validates the matrix before any work is deferred to Decompose.
-			matrix.YF();
+			matrix.CheckSquare();
 		}
 
 		bool hasComplexEigenvalues = false;

@@ -13,7 +13,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override Vector<A> SolveInto(TransposeOperation operation, Vector<A> rightHandSide, Vector<A> result)
         {
-            YF();
+            CheckSquare();
             LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
 
             //
@@ -80,7 +80,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override Matrix<A> SolveInto(TransposeOperation operation, Matrix<A> rightHandSide, Matrix<A> result)
         {
-            YF();
+            CheckSquare();
             LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
             //
             // Check for dimension consistency

@@ -23,7 +23,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (Object.ReferenceEquals(matrix, null))
                 throw new ArgumentNullException("matrix");
 
-            ((LinearOperator<T>)matrix).YF();
+            ((LinearOperator<T>)matrix).CheckSquare();
             this.denseMatrix = matrix;
         }
     }

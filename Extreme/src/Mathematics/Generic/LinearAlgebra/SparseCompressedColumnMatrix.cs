@@ -2650,7 +2650,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
-            base.YF();
+            base.CheckSquare();
             LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Row);
@@ -2688,7 +2688,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            base.YF();
+            base.CheckSquare();
             LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.RowCount)
                 throw ThrowHelper.RowCountMismatch("rightHandSide");

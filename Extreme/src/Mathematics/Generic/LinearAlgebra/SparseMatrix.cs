@@ -508,7 +508,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             // The determinant is defined only for square matrices, so the check runs before any
             // factorization work.
-            YF();
+            CheckSquare();
 
             // Use an LU factorization to compute the determinant of the matrix
             LUDecomposition<T> factorization = DecompositionFactory<T>.Instance.CreateSparseLU(this, false);

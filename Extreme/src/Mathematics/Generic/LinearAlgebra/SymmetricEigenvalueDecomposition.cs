@@ -154,7 +154,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // The input is projected onto the eigenvectors, divided by each eigenvalue, and mapped
             // back with the conjugate-transposed operation. Using result as both input and output
             // of the last multiply assumes MultiplyInto allows that aliasing.
-            this.YF();
+            this.CheckSquare();
             LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
             if (this.BaseMatrix.RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Row);
@@ -180,7 +180,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <returns>A matrix containing the solution of the problem.</returns>
         public override Matrix<A> SolveInto(TransposeOperation operation, Matrix<A> rightHandSide, Matrix<A> result)
         {
-            this.YF();
+            this.CheckSquare();
             LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
             if (this.BaseMatrix.RowCount != rightHandSide.RowCount)
                 throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);

@@ -1349,7 +1349,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override T GetDeterminant()
         {
-			this.YF();
+			this.CheckSquare();
 			// A unit diagonal triangular matrix always has determinant one.
 			if (Attributes.IsUnitDiagonal) return Operations<T>.One;
             int c0 = storage.Offset;
