@@ -264,12 +264,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
         }
 
-        internal void YF(int index)
+        internal void CheckRowIndex(int index)
         {
-            YF(index, "row");
+            CheckRowIndex(index, "row");
         }
 
-        internal void YF(int index, string name)
+        internal void CheckRowIndex(int index, string name)
         {
             if (!(index >= 0 && index < RowCount)) {
                 throw new ArgumentOutOfRangeException(name);

@@ -398,13 +398,13 @@ namespace Extreme.Mathematics.Generic
         {
             get
             {
-                YF(row);
+                CheckRowIndex(row);
                 ZF(column);
                 return GetValue(row, column);
             }
             set
             {
-                YF(row);
+                CheckRowIndex(row);
                 ZF(column);
                 SetValue(value, row, column);
             }
@@ -620,7 +620,7 @@ namespace Extreme.Mathematics.Generic
 
         public virtual Vector<T> GetRow(int row, int startColumn, int endColumn, int columnStride, Intent intent)
         {
-            YF(row);
+            CheckRowIndex(row);
             CheckRange(startColumn, endColumn, columnStride, ColumnCount, "startColumn", "endColumn");
             if (intent == Intent.Copy)
             {
@@ -899,8 +899,8 @@ namespace Extreme.Mathematics.Generic
 
         public virtual Matrix<T> SwapRows(int row1, int row2)
         {
-            YF(row1, "row1");
-            YF(row2, "row2");
+            CheckRowIndex(row1, "row1");
+            CheckRowIndex(row2, "row2");
             for (int j = 0; j < ColumnCount; j++)
             {
                 T value = GetValue(row1, j);

@@ -113,7 +113,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </remarks>
         public override bool IsElementWritable(int row, int column)
         {
-            YF(row);
+            CheckRowIndex(row);
             ZF(column);
 
             // An element is writable only if both parts accept writes at that position.

@@ -177,7 +177,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override Vector<T> GetRow(int row, int startColumn, int endColumn, int columnStride, Intent intent)
         {
-            YF(row);
+            CheckRowIndex(row);
             if (intent == Intent.Copy)
                 return base.GetRow(row, startColumn, endColumn, columnStride, intent);
             int step = elementOrder == MatrixElementOrder.RowMajor ? 1 : storage.LeadingDimension;
