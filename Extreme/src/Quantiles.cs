@@ -276,12 +276,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
         }
 
-        internal void ZF(int index)
+        internal void CheckColumnIndex(int index)
         {
-            ZF(index, "column");
+            CheckColumnIndex(index, "column");
         }
 
-        internal void ZF(int index, string name)
+        internal void CheckColumnIndex(int index, string name)
         {
             if (!(index >= 0 && index < ColumnCount)) {
                 throw new ArgumentOutOfRangeException(name);

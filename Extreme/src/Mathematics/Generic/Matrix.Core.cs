@@ -399,13 +399,13 @@ namespace Extreme.Mathematics.Generic
             get
             {
                 CheckRowIndex(row);
-                ZF(column);
+                CheckColumnIndex(column);
                 return GetValue(row, column);
             }
             set
             {
                 CheckRowIndex(row);
-                ZF(column);
+                CheckColumnIndex(column);
                 SetValue(value, row, column);
             }
         }
@@ -586,7 +586,7 @@ namespace Extreme.Mathematics.Generic
         /// </summary>
         public virtual Vector<T> GetColumn(int column, int startRow, int endRow, int rowStride, Intent intent)
         {
-            ZF(column);
+            CheckColumnIndex(column);
             CheckRange(startRow, endRow, rowStride, RowCount, "startRow", "endRow");
             if (intent == Intent.Copy)
             {
@@ -912,8 +912,8 @@ namespace Extreme.Mathematics.Generic
 
         public virtual Matrix<T> SwapColumns(int column1, int column2)
         {
-            ZF(column1, "column1");
-            ZF(column2, "column2");
+            CheckColumnIndex(column1, "column1");
+            CheckColumnIndex(column2, "column2");
             for (int i = 0; i < RowCount; i++)
             {
                 T value = GetValue(i, column1);

@@ -114,7 +114,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override bool IsElementWritable(int row, int column)
         {
             CheckRowIndex(row);
-            ZF(column);
+            CheckColumnIndex(column);
 
             // An element is writable only if both parts accept writes at that position.
             return re.IsElementWritable(row, column) && (ReferenceEquals(im, null) || im.IsElementWritable(row, column));

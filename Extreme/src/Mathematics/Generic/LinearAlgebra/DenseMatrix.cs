@@ -164,7 +164,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override Vector<T> GetColumn(int column, int startRow, int endRow, int rowStride, Intent intent)
         {
-            ZF(column);
+            CheckColumnIndex(column);
             if (intent == Intent.Copy)
                 return base.GetColumn(column, startRow, endRow, rowStride, intent);
             int step = elementOrder == MatrixElementOrder.RowMajor ? storage.LeadingDimension : 1;
