@@ -292,7 +292,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// Requires both dimensions to match; the row count is checked first, so a mismatch in both
         /// reports the row.
         /// </summary>
-        internal void YF<A>(LinearOperator<A> other, string name)
+        internal void CheckSameDimensions<A>(LinearOperator<A> other, string name)
         {
             if (rowCount != other.rowCount) {
                 throw new DimensionMismatchException(DimensionType.Row, name, DimensionType.Row);
@@ -302,7 +302,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
         }
 
-        internal void YF<A>(string name, LinearOperator<A> other, string otherName)
+        internal void CheckSameDimensions<A>(string name, LinearOperator<A> other, string otherName)
         {
             if (rowCount != other.rowCount) {
                 throw new DimensionMismatchException(DimensionType.Row, name, DimensionType.Row, otherName);
@@ -496,7 +496,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (result == null) {
                 result = Matrix<T>.Create(rightHandSide.RowCount, rightHandSide.ColumnCount);
             } else {
-                rightHandSide.YF("rightHandSide", result, "result");
+                rightHandSide.CheckSameDimensions("rightHandSide", result, "result");
             }
 
             // Solves one column at a time. When result is the right-hand side, each column is

@@ -1032,7 +1032,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(result, null))
                 result = Create(RowCount, ColumnCount);
             else
-                YF("this", result, "result");
+                CheckSameDimensions("this", result, "result");
             for (int j = 0; j < ColumnCount; j++)
                 for (int i = 0; i < RowCount; i++)
                     result.SetValue(Operations<T>.Multiply(factors.GetValue(i), GetValue(i, j)), i, j);
@@ -1049,7 +1049,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(result, null))
                 result = Create(RowCount, ColumnCount);
             else
-                YF("this", result, "result");
+                CheckSameDimensions("this", result, "result");
             for (int j = 0; j < ColumnCount; j++)
                 for (int i = 0; i < RowCount; i++)
                     result.SetValue(Operations<T>.Multiply(factors.GetValue(j), GetValue(i, j)), i, j);
@@ -1194,7 +1194,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(result, null))
                 result = Create(RowCount, ColumnCount);
             else
-                YF("this", result, "result");
+                CheckSameDimensions("this", result, "result");
             for (int j = 0; j < ColumnCount; j++)
                 for (int i = 0; i < RowCount; i++)
                     result.SetValue(function(GetValue(i, j)), i, j);
@@ -1215,11 +1215,11 @@ namespace Extreme.Mathematics.Generic
         /// </summary>
         internal static Matrix<T> MapInto(Func<T, T, T> function, Matrix<T> first, Matrix<T> second, Matrix<T> result)
         {
-            first.YF("first", second, "second");
+            first.CheckSameDimensions("first", second, "second");
             if (ReferenceEquals(result, null))
                 result = Create(first.RowCount, first.ColumnCount);
             else
-                first.YF("first", result, "result");
+                first.CheckSameDimensions("first", result, "result");
             for (int j = 0; j < first.ColumnCount; j++)
                 for (int i = 0; i < first.RowCount; i++)
                     result.SetValue(function(first.GetValue(i, j), second.GetValue(i, j)), i, j);
@@ -1274,11 +1274,11 @@ namespace Extreme.Mathematics.Generic
         /// </summary>
         internal static Matrix<T> MapInto(Func<T, int, T> function, Matrix<T> first, Matrix<int> exponents, Matrix<T> result)
         {
-            first.YF("first", exponents, "exponents");
+            first.CheckSameDimensions("first", exponents, "exponents");
             if (ReferenceEquals(result, null))
                 result = Create(first.RowCount, first.ColumnCount);
             else
-                first.YF("first", result, "result");
+                first.CheckSameDimensions("first", result, "result");
             for (int j = 0; j < first.ColumnCount; j++)
                 for (int i = 0; i < first.RowCount; i++)
                     result.SetValue(function(first.GetValue(i, j), exponents.GetValue(i, j)), i, j);
@@ -1292,7 +1292,7 @@ namespace Extreme.Mathematics.Generic
         internal static OperatorLabels<T> PrepareResult<T1, T2>(ref Matrix<T> matrix, ref Vector<T2> vector, ResultKind kind, ref Matrix<T> result)
         {
             if (!ReferenceEquals(result, null))
-                matrix.YF("matrix", result, "result");
+                matrix.CheckSameDimensions("matrix", result, "result");
             return matrix.metaData;
         }
 
@@ -1302,7 +1302,7 @@ namespace Extreme.Mathematics.Generic
         internal static OperatorLabels<T> YF(ref Matrix<T> matrix, ref Matrix<T> result)
         {
             if (!ReferenceEquals(result, null))
-                matrix.YF("matrix", result, "result");
+                matrix.CheckSameDimensions("matrix", result, "result");
             return matrix.metaData;
         }
 
@@ -1372,7 +1372,7 @@ namespace Extreme.Mathematics.Generic
         /// </summary>
         internal void ValidateResult(Matrix<T> result, string name)
         {
-            YF("this", result, name);
+            CheckSameDimensions("this", result, name);
             result.EnsureWritable();
         }
 

@@ -1510,9 +1510,9 @@ namespace Extreme.Mathematics.Generic
                 throw new ArgumentNullException("second");
             // Checks that first and second have compatible dimensions, and also result when one is
             // given, before any work is done.
-            first.YF("first", second, "second");
+            first.CheckSameDimensions("first", second, "second");
             if (!ReferenceEquals(result, null))
-                first.YF("first", result, "result");
+                first.CheckSameDimensions("first", result, "result");
 
             // The operation is symmetric, so the higher-precedence operand can do the work without
             // changing the result.

@@ -376,8 +376,8 @@ namespace Extreme.Mathematics.Generic
         {
             if (x == null) throw new ArgumentNullException("x");
             if (y == null) throw new ArgumentNullException("y");
-            x.YF("x", y, "y");
-            if (result != null) x.YF("x", result, "result");
+            x.CheckSameDimensions("x", y, "y");
+            if (result != null) x.CheckSameDimensions("x", result, "result");
 
             if (x.Precedence >= y.Precedence)
                 return x.Atan2AsXCore(y, result);

@@ -889,7 +889,7 @@ namespace Extreme.Mathematics.Generic
             if (object.ReferenceEquals(result, null))
                 result = Matrix<T>.Create(rowCount, rightColumnCount);
             else
-                left.YF("left", result, "result");
+                left.CheckSameDimensions("left", result, "result");
 
             // Determine the indices for the result.
             var rowIndex = result.RowIndex ?? left.RowIndex ??
@@ -940,7 +940,7 @@ namespace Extreme.Mathematics.Generic
             if (object.ReferenceEquals(result, null))
                 result = Matrix<T>.Create(rowCount, rightColumnCount);
             else
-                left.YF("left", result, "result");
+                left.CheckSameDimensions("left", result, "result");
 
             // Determine the indices for the result.
             var rowIndex = result.RowIndex ?? left.RowIndex ??

@@ -272,7 +272,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (result == null)
                 result = Matrix<T>.Create(rightHandSide.RowCount, rightHandSide.ColumnCount);
             else
-                rightHandSide.YF("rightHandSide", result, "result");
+                rightHandSide.CheckSameDimensions("rightHandSide", result, "result");
 
             // Construct a dense matrix for B
             DenseMatrix<T> b = result.AsDenseMatrix();

@@ -258,7 +258,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       if (result == null)
         result = Matrix<A>.Create(rightHandSide.RowCount, rightHandSide.ColumnCount);
       else
-        rightHandSide.YF("rightHandSide", result, "result");
+        rightHandSide.CheckSameDimensions("rightHandSide", result, "result");
 
       DenseMatrix<A> denseResult = result.AsDenseMatrix();
       rightHandSide.CopyTo(denseResult);

@@ -1516,7 +1516,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 					if (ReferenceEquals(result, null))
 						result = Matrix<T>.Create(rightHandSide.RowCount, rightHandSide.ColumnCount);
 					else
-						rightHandSide.YF("rightHandSide", result, "result");
+						rightHandSide.CheckSameDimensions("rightHandSide", result, "result");
 
 					if (Operations<T>.IsZero(GetDiagonal().AbsoluteMin()))
 						throw new MatrixSingularException();

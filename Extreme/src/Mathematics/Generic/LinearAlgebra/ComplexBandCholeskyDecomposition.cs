@@ -154,7 +154,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       if (result == null)
         result = Matrix<Complex<T>>.Create(rightHandSide.RowCount, rightHandSide.ColumnCount);
       else
-        rightHandSide.YF("rightHandSide", result, "result");
+        rightHandSide.CheckSameDimensions("rightHandSide", result, "result");
 
       DenseMatrix<Complex<T>> denseResult = result.AsDenseMatrix();
       rightHandSide.CopyTo(denseResult);

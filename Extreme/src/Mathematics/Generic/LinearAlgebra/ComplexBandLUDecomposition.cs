@@ -145,7 +145,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 result = Matrix<Complex<A>>.Create(
                     rightHandSide.RowCount, rightHandSide.ColumnCount);
             else
-                rightHandSide.YF("rightHandSide", result, "result");
+                rightHandSide.CheckSameDimensions("rightHandSide", result, "result");
 
             DenseMatrix<Complex<A>> resultMatrix = result.AsDenseMatrix();
             int n;

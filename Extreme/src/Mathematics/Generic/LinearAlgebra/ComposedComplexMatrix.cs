@@ -57,7 +57,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (ReferenceEquals(realPart, null))
                 throw new ArgumentNullException("realPart");
             if (!ReferenceEquals(imaginaryPart, null))
-                realPart.YF("realPart", imaginaryPart, "imaginaryPart");
+                realPart.CheckSameDimensions("realPart", imaginaryPart, "imaginaryPart");
 
             re = realPart;
             im = imaginaryPart;
