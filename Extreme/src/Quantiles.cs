@@ -312,7 +312,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
         }
 
-        internal void ZF<A>(LinearOperator<A> other, string name)
+        internal void CheckSameRowCount<A>(LinearOperator<A> other, string name)
         {
             if (rowCount != other.rowCount) {
                 throw new DimensionMismatchException(DimensionType.Row, name, DimensionType.Row);
@@ -363,7 +363,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 // Without transposition the result must have this operator's rows; with it, this
                 // operator's columns. In both cases it needs the columns of right.
                 if ((transpose & TransposeOperation.Transpose) == 0) {
-                    ZF<T>(result, "result");
+                    CheckSameRowCount<T>(result, "result");
                     if (right.ColumnCount != result.ColumnCount) {
                         throw new DimensionMismatchException(
                             DimensionType.Column, "result", DimensionType.Column, "right");
@@ -491,7 +491,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (operation.IsTransposed()) {
                 AG(rightHandSide, "rightHandSide");
             } else {
-                ZF(rightHandSide, "rightHandSide");
+                CheckSameRowCount(rightHandSide, "rightHandSide");
             }
             if (result == null) {
                 result = Matrix<T>.Create(rightHandSide.RowCount, rightHandSide.ColumnCount);

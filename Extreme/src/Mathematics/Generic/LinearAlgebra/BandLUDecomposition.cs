@@ -250,7 +250,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       Decompose();
       
       LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
-      ZF(rightHandSide, "rightHandSide");
+      CheckSameRowCount(rightHandSide, "rightHandSide");
       Decompose();
       if (IsSingular())
         throw new MatrixSingularException();

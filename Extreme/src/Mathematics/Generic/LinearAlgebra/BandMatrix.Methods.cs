@@ -1499,7 +1499,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		{
 			CheckSquare();
 			LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
-			ZF(rightHandSide, "rightHandSide");
+			CheckSameRowCount(rightHandSide, "rightHandSide");
 
 			DenseMatrix<T> inPlaceMatrix;
 

@@ -219,7 +219,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             Decompose();
             LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
-            ZF(rightHandSide, "rightHandSide");
+            CheckSameRowCount(rightHandSide, "rightHandSide");
             requestedFactors = SingularValueDecompositionFactors.All;
 
             Decompose();
