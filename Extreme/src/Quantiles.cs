@@ -319,7 +319,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
         }
 
-        internal void AG<A>(LinearOperator<A> other, string name)
+        internal void CheckSameColumnCount<A>(LinearOperator<A> other, string name)
         {
             if (columnCount != other.columnCount) {
                 throw new DimensionMismatchException(DimensionType.Column, name, DimensionType.Column);
@@ -489,7 +489,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // operator, a plain solve as many rows. Result, if given, must match the right-hand
             // side in both dimensions.
             if (operation.IsTransposed()) {
-                AG(rightHandSide, "rightHandSide");
+                CheckSameColumnCount(rightHandSide, "rightHandSide");
             } else {
                 CheckSameRowCount(rightHandSide, "rightHandSide");
             }
