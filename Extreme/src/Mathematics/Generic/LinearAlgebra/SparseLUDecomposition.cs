@@ -217,7 +217,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // Sorts the first length indices so the sparse result is filled in index order.
             Array.Sort(indices, 0, length);
 
-            result.YF(length);
+            result.EnsureCapacity(length);
             // Clears the destination before the nonzero entries are copied in.
             var resultValues = result.SetValue(Operations<A>.Zero);
             for (int i = 0; i < length; i++)

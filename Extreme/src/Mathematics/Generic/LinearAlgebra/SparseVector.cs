@@ -172,7 +172,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// is already at least minCapacity, nothing is reallocated. Otherwise growth starts from at
 		/// least 4 and multiplies by 1.5. Example: capacity 4 with minCapacity 9 goes 4, 6, 9.
 		/// </summary>
-		internal void YF(int minCapacity)
+		internal void EnsureCapacity(int minCapacity)
 		{
 			var newCapacity = storedValues.Length;
 
@@ -214,7 +214,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		{
 			var position = storedCount;
 			if (position == storedIndexes.Length)
-			    this.YF(this.GetGrowthCapacity());
+			    this.EnsureCapacity(this.GetGrowthCapacity());
 
 			storedIndexes[position] = index;
 			storedValues[position] = value;
@@ -233,7 +233,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
 			var requiredCapacity = storedCount + slice.Size;
 			if (requiredCapacity > storedIndexes.Length)
-			    this.YF(Math.Max(2 * storedIndexes.Length, requiredCapacity));
+			    this.EnsureCapacity(Math.Max(2 * storedIndexes.Length, requiredCapacity));
 
 			System.Array.Copy(slice.Indexes, slice.Beg, storedIndexes, storedCount, slice.Size);
 			System.Array.Copy(slice.Values, slice.Beg, storedValues, storedCount, slice.Size);
@@ -256,7 +256,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			    return;
 
 			if (storedCount == storedValues.Length)
-			    this.YF(this.GetGrowthCapacity());
+			    this.EnsureCapacity(this.GetGrowthCapacity());
 
 			// Shift the tail up by one before writing, so the new entry can go at position without
 			// losing the entry already there.
@@ -1393,7 +1393,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		{
 			var position = storedCount;
 			if (position == storedIndexes.Length)
-			    this.YF(this.GetIncrementalCapacity());
+			    this.EnsureCapacity(this.GetIncrementalCapacity());
 
 			storedIndexes[position] = index;
 			storedCount++;
