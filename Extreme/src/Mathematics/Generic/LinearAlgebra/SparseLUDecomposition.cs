@@ -223,7 +223,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             for (int i = 0; i < length; i++)
             {
                 var k = indices[i];
-                result.YF(values[k], k);
+                result.AppendEntry(values[k], k);
             }
 
             return result;

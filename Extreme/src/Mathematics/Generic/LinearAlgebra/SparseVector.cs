@@ -210,7 +210,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// Appends without searching or sorting. The caller must add indexes in increasing order,
 		/// or restore the order later, because every lookup assumes sorted indexes.
 		/// </summary>
-		internal void YF(T value, int index)
+		internal void AppendEntry(T value, int index)
 		{
 			var position = storedCount;
 			if (position == storedIndexes.Length)

@@ -427,7 +427,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     T value = values[i];
                     // Zero components are skipped so the sparse vector stores only nonzeros.
                     if (!Operations<T>.IsZero(value))
-                        sparse.YF(value, i + index);
+                        sparse.AppendEntry(value, i + index);
                 }
             }
             else
@@ -436,7 +436,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 {
                     T value = storage[i];
                     if (!Operations<T>.IsZero(value))
-                        sparse.YF(value, i + index);
+                        sparse.AppendEntry(value, i + index);
                 }
             }
             return vector;
