@@ -227,7 +227,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// The result stays sorted only if all of the incoming indexes are greater than the
 		/// existing ones.
 		/// </summary>
-		internal void YF(ISparseVector<T> vector)
+		internal void AppendEntries(ISparseVector<T> vector)
 		{
 			var slice = vector.FE();
 
