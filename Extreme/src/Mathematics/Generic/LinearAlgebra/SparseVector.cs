@@ -425,7 +425,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// Like SetValue, but takes a cursor from the previous call so sequential writes avoid a
 		/// full search. Unlike SetValue, it removes zeros even when keepZeros is set.
 		/// </summary>
-		internal void YF(T value, int index, ref int position)
+		internal void SetValueWithCursor(T value, int index, ref int position)
 		{
 
 			var isZero = Operations<T>.IsZero(value);
