@@ -775,7 +775,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// Drops every entry whose absolute value is below threshold, compacting in place in one
 		/// pass. Entries exactly equal to threshold are kept.
 		/// </summary>
-		internal SparseVector<T> YF(T threshold)
+		internal SparseVector<T> DropSmall(T threshold)
 		{
 			int numRemovals = 0;
 			for (int i = 0; i < this.storedCount; ++i)
