@@ -1361,7 +1361,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// Relabels the stored indexes through map without sorting them again. map must be
 		/// order-preserving and send each index into [0, length) for lookups to stay valid.
 		/// </summary>
-		internal void YF(int[] map, int length)
+		internal void Relabel(int[] map, int length)
 		{
 			Length = length;
 
