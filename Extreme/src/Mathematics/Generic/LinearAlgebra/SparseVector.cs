@@ -1389,7 +1389,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// <summary>
 		/// Appends an index only. The value slot is left as whatever was there, to be filled later.
 		/// </summary>
-		internal void AG(int index)
+		internal void AppendIndex(int index)
 		{
 			var position = storedCount;
 			if (position == storedIndexes.Length)
