@@ -1403,7 +1403,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// Gathers the values at the stored indexes from source and zeroes those slots in source.
 		/// This leaves source all zero wherever this vector has structure.
 		/// </summary>
-		internal void YF(T[] source)
+		internal void GatherAndClear(T[] source)
 		{
 			var length = storedCount;
 			var values = storedValues;
