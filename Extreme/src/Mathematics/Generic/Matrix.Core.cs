@@ -1299,7 +1299,7 @@ namespace Extreme.Mathematics.Generic
         /// <summary>
         /// The one-operand form of <see cref="PrepareResult"/>.
         /// </summary>
-        internal static OperatorLabels<T> YF(ref Matrix<T> matrix, ref Matrix<T> result)
+        internal static OperatorLabels<T> PrepareResult(ref Matrix<T> matrix, ref Matrix<T> result)
         {
             if (!ReferenceEquals(result, null))
                 matrix.CheckSameDimensions("matrix", result, "result");

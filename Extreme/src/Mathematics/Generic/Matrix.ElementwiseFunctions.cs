@@ -813,7 +813,7 @@ namespace Extreme.Mathematics.Generic
 
 			// YF may swap matrix and result for other instances, and it returns a value that is
 			// handed to the second YF call on the core result.
-			var mm = YF(ref matrix, ref result);
+			var mm = PrepareResult(ref matrix, ref result);
 			// The core operation runs on the possibly replaced matrix, and its result is passed
 			// through YF(mm) before being returned.
 			return matrix.ExpCore(result).YF(mm);
@@ -877,7 +877,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(matrix, null))
                 throw new ArgumentNullException("matrix");
 
-			var mm = YF(ref matrix, ref result);
+			var mm = PrepareResult(ref matrix, ref result);
 			return matrix.LogCore(result).YF(mm);
         }
 
@@ -937,7 +937,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(matrix, null))
                 throw new ArgumentNullException("matrix");
 
-			var mm = YF(ref matrix, ref result);
+			var mm = PrepareResult(ref matrix, ref result);
 			return matrix.Log10Core(result).YF(mm);
         }
 
@@ -1009,7 +1009,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(matrix, null))
                 throw new ArgumentNullException("matrix");
 
-			var mm = YF(ref matrix, ref result);
+			var mm = PrepareResult(ref matrix, ref result);
 			return matrix.LogCore(newBase, result).YF(mm);
         }
 
@@ -1204,7 +1204,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(matrix, null))
                 throw new ArgumentNullException("matrix");
 
-			var mm = YF(ref matrix, ref result);
+			var mm = PrepareResult(ref matrix, ref result);
 			return matrix.ElementwisePowCore(exponent, result).YF(mm);
         }
 
@@ -1379,7 +1379,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(matrix, null))
                 throw new ArgumentNullException("matrix");
 
-			var mm = YF(ref matrix, ref result);
+			var mm = PrepareResult(ref matrix, ref result);
 			return matrix.ElementwisePowCore(exponent, result).YF(mm);
         }
 
@@ -1458,7 +1458,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(matrix, null))
                 throw new ArgumentNullException("matrix");
 
-			var mm = YF(ref matrix, ref result);
+			var mm = PrepareResult(ref matrix, ref result);
 			// Unlike the Exp and Log wrappers, the result here is not passed through YF(mm).
 			return matrix.SqrtCore(result);
         }
@@ -1576,7 +1576,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(matrix, null))
                 throw new ArgumentNullException("matrix");
 
-			var mm = YF(ref matrix, ref result);
+			var mm = PrepareResult(ref matrix, ref result);
 			// The core result is returned directly, without the YF(mm) step used by Exp and Log.
 			return matrix.SinCore(result);
         }
@@ -1633,7 +1633,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(matrix, null))
                 throw new ArgumentNullException("matrix");
 
-			var mm = YF(ref matrix, ref result);
+			var mm = PrepareResult(ref matrix, ref result);
 			// As with Sin, the value returned by YF is not applied to the result.
 			return matrix.CosCore(result);
         }
@@ -1690,7 +1690,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(matrix, null))
                 throw new ArgumentNullException("matrix");
 
-			var mm = YF(ref matrix, ref result);
+			var mm = PrepareResult(ref matrix, ref result);
 			// As with Sin and Cos, the core result is returned without a YF(mm) step.
 			return matrix.TanCore(result);
         }

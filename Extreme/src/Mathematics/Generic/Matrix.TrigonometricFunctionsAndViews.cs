@@ -92,7 +92,7 @@ namespace Extreme.Mathematics.Generic
         public static Matrix<T> AsinInto(Matrix<T> matrix, Matrix<T> result)
         {
             if (matrix == null) throw new ArgumentNullException("matrix");
-            var i = YF(ref matrix, ref result);
+            var i = PrepareResult(ref matrix, ref result);
             return matrix.AsinCore(result);
         }
 
@@ -184,7 +184,7 @@ namespace Extreme.Mathematics.Generic
         public static Matrix<T> AcosInto(Matrix<T> matrix, Matrix<T> result)
         {
             if (matrix == null) throw new ArgumentNullException("matrix");
-            var i = YF(ref matrix, ref result);
+            var i = PrepareResult(ref matrix, ref result);
             return matrix.AcosCore(result).YF(i);
         }
 
@@ -276,7 +276,7 @@ namespace Extreme.Mathematics.Generic
         public static Matrix<T> AtanInto(Matrix<T> matrix, Matrix<T> result)
         {
             if (matrix == null) throw new ArgumentNullException("matrix");
-            var i = YF(ref matrix, ref result);
+            var i = PrepareResult(ref matrix, ref result);
             return matrix.AtanCore(result);
         }
 
@@ -500,7 +500,7 @@ namespace Extreme.Mathematics.Generic
         public static Matrix<T> SinhInto(Matrix<T> matrix, Matrix<T> result)
         {
             if (matrix == null) throw new ArgumentNullException("matrix");
-            var i = YF(ref matrix, ref result);
+            var i = PrepareResult(ref matrix, ref result);
             return matrix.SinhCore(result);
         }
 
@@ -598,7 +598,7 @@ namespace Extreme.Mathematics.Generic
         public static Matrix<T> CoshInto(Matrix<T> matrix, Matrix<T> result)
         {
             if (matrix == null) throw new ArgumentNullException("matrix");
-            var i = YF(ref matrix, ref result);
+            var i = PrepareResult(ref matrix, ref result);
             return matrix.CoshCore(result);
         }
 
@@ -696,7 +696,7 @@ namespace Extreme.Mathematics.Generic
         public static Matrix<T> TanhInto(Matrix<T> matrix, Matrix<T> result)
         {
             if (matrix == null) throw new ArgumentNullException("matrix");
-            var i = YF(ref matrix, ref result);
+            var i = PrepareResult(ref matrix, ref result);
             return matrix.TanhCore(result);
         }
 
@@ -785,7 +785,7 @@ namespace Extreme.Mathematics.Generic
         public static Matrix<T> AsinhInto(Matrix<T> matrix, Matrix<T> result)
         {
             if (matrix == null) throw new ArgumentNullException("matrix");
-            var i = YF(ref matrix, ref result);
+            var i = PrepareResult(ref matrix, ref result);
             return matrix.AsinhCore(result);
         }
 
@@ -870,7 +870,7 @@ namespace Extreme.Mathematics.Generic
         public static Matrix<T> AcoshInto(Matrix<T> matrix, Matrix<T> result)
         {
             if (matrix == null) throw new ArgumentNullException("matrix");
-            var i = YF(ref matrix, ref result);
+            var i = PrepareResult(ref matrix, ref result);
             return matrix.AcoshCore(result);
         }
 
@@ -955,7 +955,7 @@ namespace Extreme.Mathematics.Generic
         public static Matrix<T> AtanhInto(Matrix<T> matrix, Matrix<T> result)
         {
             if (matrix == null) throw new ArgumentNullException("matrix");
-            var i = YF(ref matrix, ref result);
+            var i = PrepareResult(ref matrix, ref result);
             return matrix.AtanhCore(result);
         }
 
