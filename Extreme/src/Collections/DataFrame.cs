@@ -875,7 +875,7 @@ namespace Extreme.Collections {
 			var matrix = currentData.ToMatrix<T>();
 			// The row and column indexes are attached as labels, so the matrix keeps the frame's
 			// keys.
-			matrix.YF(rowIndex, columnIndex);
+			matrix.FinishResultWithLabels(rowIndex, columnIndex);
 			return matrix;
 		}
 

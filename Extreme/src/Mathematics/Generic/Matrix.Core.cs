@@ -1351,7 +1351,7 @@ namespace Extreme.Mathematics.Generic
         /// <summary>
         /// Gives the matrix the given row and column labels.
         /// </summary>
-        internal Matrix<T> YF(IIndex rowIndex, IIndex columnIndex)
+        internal Matrix<T> FinishResultWithLabels(IIndex rowIndex, IIndex columnIndex)
         {
             return FinishResult(metaData.ReplaceIndices(rowIndex, columnIndex));
         }

@@ -424,7 +424,7 @@ namespace Extreme.Mathematics.Generic
 
             // Labels the result: group keys become the row index, and the source column index is
             // carried over unchanged.
-            result.YF(grouping.Index, ColumnIndex);
+            result.FinishResultWithLabels(grouping.Index, ColumnIndex);
 
             return result;
         }
@@ -492,7 +492,7 @@ namespace Extreme.Mathematics.Generic
 
             // This matrix's row index is carried over, and the group keys become the column
             // index.
-            result.YF(RowIndex, grouping.Index);
+            result.FinishResultWithLabels(RowIndex, grouping.Index);
 
             return result;
         }
