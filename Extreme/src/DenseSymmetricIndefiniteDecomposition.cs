@@ -134,7 +134,7 @@ namespace Extreme
 
             if (!overwrite) result = result.ToDenseMatrix();
 
-            var rhsData = result.YF();
+            var rhsData = result.GetColumnMajorStorage();
 
             int info;
             CI.Decompositions.SymmetricSolve(factoredMatrix.triangleMode, factoredMatrix.rowCount, result.columnCount, factoredMatrix.Storage,

@@ -106,7 +106,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// The storage, in column-major order, for a routine that works on it in place; hand it
         /// back with <see cref="YF(Array2D{double})"/>.
         /// </summary>
-        internal Array2D<double> YF()
+        internal Array2D<double> GetColumnMajorStorage()
         {
             if (elementOrder == MatrixElementOrder.RowMajor)
                 CloneData();

@@ -38,10 +38,10 @@ namespace Extreme.Mathematics.LinearAlgebra
                 return;
             int n = BaseMatrix.RowCount;
             DenseMatrix work = Overwrite ? BaseMatrix.AsDenseMatrix() : BaseMatrix.ToDenseMatrix();
-            Array2D<double> a = work.YF();
+            Array2D<double> a = work.GetColumnMajorStorage();
             double[] wr = new double[n], wi = new double[n];
             DenseMatrix vr = Matrix.Create(n, n);
-            Array2D<double> vrStorage = vr.YF();
+            Array2D<double> vrStorage = vr.GetColumnMajorStorage();
             int info;
             CI.Decompositions.EigenvalueDecompose('N', 'V', n, a, new Array1D<double>(wr), new Array1D<double>(wi), vrStorage, vrStorage, out info);
             vr.YF(vrStorage);
@@ -230,7 +230,7 @@ namespace Extreme.Mathematics.LinearAlgebra
                 symmetric.CloneData();
             }
             DenseMatrix work = symmetric.ToDenseMatrix();
-            Array2D<double> a = work.YF();
+            Array2D<double> a = work.GetColumnMajorStorage();
             double[] w = new double[n];
             int info;
             CI.Decompositions.SymmetricEigenvalueDecompose('V', MatrixTriangle.Lower, n, a, new Array1D<double>(w), out info);

@@ -76,7 +76,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (n != BaseMatrix.ColumnCount)
                 throw new MatrixNotSquareException();
             DenseMatrix factored = Overwrite ? BaseMatrix.AsDenseMatrix() : BaseMatrix.ToDenseMatrix();
-            Array2D<double> storage = factored.YF();
+            Array2D<double> storage = factored.GetColumnMajorStorage();
             int[] pivots = new int[n];
             int info;
             CI.Decompositions.LUDecompose(n, n, storage, new Array1D<int>(pivots), out info);

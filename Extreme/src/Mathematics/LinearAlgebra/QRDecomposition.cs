@@ -65,7 +65,7 @@ namespace Extreme.Mathematics.LinearAlgebra
                 return;
             int m = BaseMatrix.RowCount, n = BaseMatrix.ColumnCount;
             DenseMatrix factored = Overwrite ? BaseMatrix.AsDenseMatrix() : BaseMatrix.ToDenseMatrix();
-            Array2D<double> a = factored.YF();
+            Array2D<double> a = factored.GetColumnMajorStorage();
             int k = Math.Min(m, n);
             double[] tau = new double[Math.Max(1, k)];
             int info;
@@ -73,7 +73,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             DenseMatrix q = Matrix.Create(m, m);
             for (int i = 0; i < m; i++)
                 q[i, i] = 1.0;
-            Array2D<double> qStorage = q.YF();
+            Array2D<double> qStorage = q.GetColumnMajorStorage();
             CI.Decompositions.QROrthogonalMultiply(MatrixOperationSide.Left, TransposeOperation.None, m, m, k, a, new Array1D<double>(tau), qStorage, out info);
             q.YF(qStorage);
             factored.YF(a);

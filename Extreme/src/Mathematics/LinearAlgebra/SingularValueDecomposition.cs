@@ -48,12 +48,12 @@ namespace Extreme.Mathematics.LinearAlgebra
                 return;
             int m = BaseMatrix.RowCount, n = BaseMatrix.ColumnCount, k = Math.Min(m, n);
             DenseMatrix factored = Overwrite ? BaseMatrix.AsDenseMatrix() : BaseMatrix.ToDenseMatrix();
-            Array2D<double> a = factored.YF();
+            Array2D<double> a = factored.GetColumnMajorStorage();
             char jobz = requestedFactors == SingularValueDecompositionFactors.SingularValues ? 'N' : 'A';
             double[] s = new double[Math.Max(1, k)];
             DenseMatrix u = Matrix.Create(m, m);
             DenseMatrix vt = Matrix.Create(n, n);
-            Array2D<double> uStorage = u.YF(), vtStorage = vt.YF();
+            Array2D<double> uStorage = u.GetColumnMajorStorage(), vtStorage = vt.GetColumnMajorStorage();
             int info;
             CI.Decompositions.SingularValueDecompose(jobz, m, n, a, new Array1D<double>(s), uStorage, vtStorage, out info);
             if (info > 0)

@@ -108,7 +108,7 @@ partial class TriangularMatrix {
 		}
 
 		// The solve works on the array and copies it back afterwards.
-		Array2D<double> array = matrix.YF();
+		Array2D<double> array = matrix.GetColumnMajorStorage();
 		int info;
 
 		CoreImplementations.Decompositions.TriangularSolve(triangleMode, trans,
@@ -162,7 +162,7 @@ partial class TriangularMatrix {
 			trans = TransposeOperation.None;
 		}
 
-		Array2D<double> array = matrix.YF();
+		Array2D<double> array = matrix.GetColumnMajorStorage();
 		int info;
 
 		CoreImplementations.Decompositions.TriangularSolve(triangleMode, trans,
