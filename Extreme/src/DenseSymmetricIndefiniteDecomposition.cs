@@ -140,7 +140,7 @@ namespace Extreme
             CI.Decompositions.SymmetricSolve(factoredMatrix.triangleMode, factoredMatrix.rowCount, result.columnCount, factoredMatrix.Storage,
                 pivots, rhsData, out info);
 
-            result.YF(rhsData);
+            result.SetColumnMajorStorage(rhsData);
 
             return result;
         }

@@ -104,7 +104,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 
         /// <summary>
         /// The storage, in column-major order, for a routine that works on it in place; hand it
-        /// back with <see cref="YF(Array2D{double})"/>.
+        /// back with <see cref="SetColumnMajorStorage(Array2D{double})"/>.
         /// </summary>
         internal Array2D<double> GetColumnMajorStorage()
         {
@@ -116,7 +116,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// <summary>
         /// Makes <paramref name="values"/> the column-major storage of the matrix.
         /// </summary>
-        internal void YF(Array2D<double> values)
+        internal void SetColumnMajorStorage(Array2D<double> values)
         {
             storage = values;
             elementOrder = MatrixElementOrder.ColumnMajor;

@@ -44,7 +44,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             Array2D<double> vrStorage = vr.GetColumnMajorStorage();
             int info;
             CI.Decompositions.EigenvalueDecompose('N', 'V', n, a, new Array1D<double>(wr), new Array1D<double>(wi), vrStorage, vrStorage, out info);
-            vr.YF(vrStorage);
+            vr.SetColumnMajorStorage(vrStorage);
             SetEigenvalues(Vector.Create(wr), Vector.Create(wi), vr);
             Done = true;
         }
@@ -234,7 +234,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             double[] w = new double[n];
             int info;
             CI.Decompositions.SymmetricEigenvalueDecompose('V', MatrixTriangle.Lower, n, a, new Array1D<double>(w), out info);
-            work.YF(a);
+            work.SetColumnMajorStorage(a);
             SetEigenvalues(Vector.Create(w), null, work);
             Done = true;
         }

@@ -80,7 +80,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             int[] pivots = new int[n];
             int info;
             CI.Decompositions.LUDecompose(n, n, storage, new Array1D<int>(pivots), out info);
-            factored.YF(storage);
+            factored.SetColumnMajorStorage(storage);
             // info > 0: U(info-1, info-1) is exactly zero.
             if (info > 0)
                 SetSingular();

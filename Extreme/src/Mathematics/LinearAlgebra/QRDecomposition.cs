@@ -75,8 +75,8 @@ namespace Extreme.Mathematics.LinearAlgebra
                 q[i, i] = 1.0;
             Array2D<double> qStorage = q.GetColumnMajorStorage();
             CI.Decompositions.QROrthogonalMultiply(MatrixOperationSide.Left, TransposeOperation.None, m, m, k, a, new Array1D<double>(tau), qStorage, out info);
-            q.YF(qStorage);
-            factored.YF(a);
+            q.SetColumnMajorStorage(qStorage);
+            factored.SetColumnMajorStorage(a);
             orthogonalFactor = q;
             upperTriangularFactor = TriangularMatrix.ExtractUpperTriangle(factored, MatrixDiagonal.NonUnitDiagonal);
             columnPermutation = new Permutation(n);

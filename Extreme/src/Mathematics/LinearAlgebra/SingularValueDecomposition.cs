@@ -58,8 +58,8 @@ namespace Extreme.Mathematics.LinearAlgebra
             CI.Decompositions.SingularValueDecompose(jobz, m, n, a, new Array1D<double>(s), uStorage, vtStorage, out info);
             if (info > 0)
                 throw new Algorithms.ConvergenceException();
-            u.YF(uStorage);
-            vt.YF(vtStorage);
+            u.SetColumnMajorStorage(uStorage);
+            vt.SetColumnMajorStorage(vtStorage);
             singularValues = Vector.Create(k, s, false);
             if (jobz != 'N')
             {

@@ -118,7 +118,7 @@ partial class TriangularMatrix {
 
 		// The result is copied back before the singularity check, so on failure the right-hand
 		// side may already be partly overwritten.
-		matrix.YF(array);
+		matrix.SetColumnMajorStorage(array);
 
 		if (info > 0)
 			throw new MatrixSingularException();
@@ -170,7 +170,7 @@ partial class TriangularMatrix {
 			matrix.RowCount, matrix.ColumnCount,
 			storage, array, out info);
 
-		matrix.YF(array);
+		matrix.SetColumnMajorStorage(array);
 
 		if (info > 0)
 			throw new MatrixSingularException();
