@@ -107,7 +107,7 @@ namespace Extreme
             // Cloned so that the caller's vector is left unchanged when overwrite is false.
             if (!overwrite) result = (DenseVector)result.Clone();
 
-            var rhsData = result.YF();
+            var rhsData = result.GetContiguousStorage();
 
             int info;
             // The vector is passed as an n-by-1 array, a single right-hand side.

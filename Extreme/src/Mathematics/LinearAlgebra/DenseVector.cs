@@ -85,7 +85,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// The elements as contiguous storage, for a routine that works on it in place (a strided
         /// vector is copied first); hand it back with <see cref="YF(Array1D{double})"/>.
         /// </summary>
-        internal Array1D<double> YF()
+        internal Array1D<double> GetContiguousStorage()
         {
             if (storage.Stride != 1)
                 storage = new ArraySlice<double>(storage.ToArray(length));
