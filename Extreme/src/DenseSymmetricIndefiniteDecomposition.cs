@@ -114,7 +114,7 @@ namespace Extreme
             CI.Decompositions.SymmetricSolve(factoredMatrix.triangleMode, factoredMatrix.rowCount, 1, factoredMatrix.Storage,
                 pivots, rhsData.AsArray2DFrom(0, result.length), out info);
 
-            result.YF(rhsData);
+            result.SetContiguousStorage(rhsData);
 
             return result;
         }

@@ -83,7 +83,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 
         /// <summary>
         /// The elements as contiguous storage, for a routine that works on it in place (a strided
-        /// vector is copied first); hand it back with <see cref="YF(Array1D{double})"/>.
+        /// vector is copied first); hand it back with <see cref="SetContiguousStorage(Array1D{double})"/>.
         /// </summary>
         internal Array1D<double> GetContiguousStorage()
         {
@@ -95,7 +95,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// <summary>
         /// Makes <paramref name="values"/> the contiguous storage of the vector.
         /// </summary>
-        internal void YF(Array1D<double> values)
+        internal void SetContiguousStorage(Array1D<double> values)
         {
             storage = new ArraySlice<double>(values.Values, values.Offset, 1);
         }
