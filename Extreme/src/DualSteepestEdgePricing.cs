@@ -12,7 +12,7 @@ namespace Extreme {
 
         public DualSteepestEdgePricing() { }
 
-        public override void O(SimplexBasis basis) {
+        public override void UseBasis(SimplexBasis basis) {
             // The weights array is taken by reference, so updates made by the basis are seen
             // without copying.
             deweights = basis.get_DualWeights().StorageArray;

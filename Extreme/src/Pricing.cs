@@ -20,7 +20,7 @@ namespace Extreme {
             }
         }
 
-        public virtual void O(SimplexBasis basis) {
+        public virtual void UseBasis(SimplexBasis basis) {
         }
 
         /// <summary>
