@@ -28,7 +28,7 @@ namespace Extreme {
         /// when none passes the tolerance. On return, value holds the negated magnitude for a
         /// column at its lower bound and the positive magnitude for one at its upper bound.
         /// </summary>
-        public virtual int V(SimplexBasis basis, DenseVector u, bool devex, out double value) {
+        public virtual int SelectEnteringColumn(SimplexBasis basis, DenseVector u, bool devex, out double value) {
             int index = -1;
             value = double.MaxValue;
             SimplexVariableStatus[] states = ((BasisVariableStates)basis).O;

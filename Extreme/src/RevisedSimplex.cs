@@ -424,7 +424,7 @@ namespace Extreme
                     ComputeBasicValues();
                 }
                 double value;
-                int q = pricing.V(basis, reducedCosts, false, out value);
+                int q = pricing.SelectEnteringColumn(basis, reducedCosts, false, out value);
                 if (q < 0)
                     return OptimizationModelStatus.Optimal;
                 DenseVector column = TransformedColumn(q);
