@@ -22,7 +22,7 @@ namespace Extreme {
         /// <summary>
         /// Unlike the base class, the returned value is the signed residual and is never negated.
         /// </summary>
-        public override int Z(Vector A, DenseVector w, DenseVector b, bool devex, out double value, out SimplexVariableStatus newState) {
+        public override int SelectLeavingRow(Vector A, DenseVector w, DenseVector b, bool devex, out double value, out SimplexVariableStatus newState) {
             var solution = new PricingCandidate() { index = -1 };
             int n = A.Length;
 

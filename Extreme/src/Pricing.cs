@@ -117,7 +117,7 @@ namespace Extreme {
         /// Primal leaving-row choice: picks the row with the largest bound violation. When the
         /// violation is of a lower bound, the returned value is negated.
         /// </summary>
-        public virtual int Z(Vector A, DenseVector w, DenseVector b, bool devex, out double value, out SimplexVariableStatus newState) {
+        public virtual int SelectLeavingRow(Vector A, DenseVector w, DenseVector b, bool devex, out double value, out SimplexVariableStatus newState) {
             var solution = new PricingCandidate() { index = -1, state = SimplexVariableStatus.O };
             int n = A.Length;
             AB(A, w.StorageArray, b.StorageArray, devex, 0, n, solution);

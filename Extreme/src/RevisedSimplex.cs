@@ -378,7 +378,7 @@ namespace Extreme
                     return OptimizationModelStatus.Optimal;
                 double residual;
                 SimplexVariableStatus leavingState;
-                int r = pricing.Z(brl, brs, brt, false, out residual, out leavingState);
+                int r = pricing.SelectLeavingRow(brl, brs, brt, false, out residual, out leavingState);
                 if (r < 0 || Math.Abs(residual) <= PrimalTolerance * (1 + Math.Abs(leavingState == SimplexVariableStatus.BB ? brs[r] : brt[r])))
                     return OptimizationModelStatus.Optimal;
 
