@@ -120,7 +120,7 @@ namespace Extreme {
         public virtual int SelectLeavingRow(Vector A, DenseVector w, DenseVector b, bool devex, out double value, out SimplexVariableStatus newState) {
             var solution = new PricingCandidate() { index = -1, state = SimplexVariableStatus.O };
             int n = A.Length;
-            AB(A, w.StorageArray, b.StorageArray, devex, 0, n, solution);
+            ScanViolations(A, w.StorageArray, b.StorageArray, devex, 0, n, solution);
             newState = solution.state;
             value = solution.inf;
             if (newState == SimplexVariableStatus.AB)
@@ -133,7 +133,7 @@ namespace Extreme {
         /// non-finite bound can never be violated, so it is skipped. For example, x=5 and w=3 give
         /// an upper violation of 2.
         /// </summary>
-        private void AB(Vector A, double[] w, double[] cb, bool devex, int j, int n, PricingCandidate solution) {
+        private void ScanViolations(Vector A, double[] w, double[] cb, bool devex, int j, int n, PricingCandidate solution) {
             // Overflows occur if A[j] is large and w[j] is huge.
             // Overflows also occur if A[j] is close to zero, since
             // then the value of alpha will be near epsilon.
