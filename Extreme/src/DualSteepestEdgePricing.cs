@@ -29,11 +29,11 @@ namespace Extreme {
             ISparseVector<double> aSparse = A as ISparseVector<double>;
             if (!ReferenceEquals(aSparse, null)) {
                 var aS = aSparse.FE();
-                AB(aS.Indexes, aS.Values, w.StorageArray, b.StorageArray, devex, aS.Beg, aS.End, solution);
+                ScoreRows(aS.Indexes, aS.Values, w.StorageArray, b.StorageArray, devex, aS.Beg, aS.End, solution);
             }
             else {
                 double[] Ad = A.AsDenseVector().StorageArray;
-                AB(Ad, w.StorageArray, b.StorageArray, devex, 0, n, solution);
+                ScoreRows(Ad, w.StorageArray, b.StorageArray, devex, 0, n, solution);
             }
 
             newState = solution.state;
@@ -45,7 +45,7 @@ namespace Extreme {
         /// Scores the stored entries of a sparse vector of residuals. Ties go to the later row
         /// because of the &gt;=.
         /// </summary>
-        private void AB(int[] indices, double[] values, double[] w, double[] cb, bool devex, int index, int count, PricingCandidate solution) {
+        private void ScoreRows(int[] indices, double[] values, double[] w, double[] cb, bool devex, int index, int count, PricingCandidate solution) {
             while (index < count) {
                 int j = indices[index];
 
@@ -61,7 +61,7 @@ namespace Extreme {
             }
         }
 
-        private void AB(double[] A, double[] w, double[] cb, bool devex, int j, int n, Pricing.PricingCandidate solution) {
+        private void ScoreRows(double[] A, double[] w, double[] cb, bool devex, int j, int n, Pricing.PricingCandidate solution) {
             // Overflows can occur if A[j] is large and w[j] is huge.
             // Overflows also occur if A[j] is close to zero, since
             // then the values of alpha will be near epsilon.               
