@@ -33,7 +33,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
         /// second picks the largest pivot among entries whose unshifted ratio does not exceed that
         /// minimum.
         /// </summary>
-        public override int V(SimplexBasis state, int normalIndex, out SimplexVariableStatus nonbasicStatus)
+        public override int PrimalTest(SimplexBasis state, int normalIndex, out SimplexVariableStatus nonbasicStatus)
         {
             int indexOfBasicVariableToLeave = -1;
             int count = state.get_FB();

@@ -10,7 +10,7 @@ namespace Extreme {
         /// Bound-flip ratio test: returns the row whose step limit is tighter than the variable's
         /// own range, or -1 if flipping to the other bound is the binding move.
         /// </summary>
-        public override int V(SimplexBasis basis, int i, out SimplexVariableStatus newState) {
+        public override int PrimalTest(SimplexBasis basis, int i, out SimplexVariableStatus newState) {
             int rowWithMinimumUpperBound = -1;
             var rowCount = basis.get_FB();
 

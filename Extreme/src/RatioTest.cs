@@ -25,7 +25,7 @@ namespace Extreme
         /// the program's brm): the position of the leaving basic variable, or -1 when the column
         /// reaches its other bound first.
         /// </summary>
-        public abstract int V(SimplexBasis basis, int i, out SimplexVariableStatus newState);
+        public abstract int PrimalTest(SimplexBasis basis, int i, out SimplexVariableStatus newState);
 
         /// <summary>
         /// Dual ratio test for a row leaving towards bound <paramref name="orientation"/>: the

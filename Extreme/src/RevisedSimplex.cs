@@ -429,7 +429,7 @@ namespace Extreme
                     return OptimizationModelStatus.Optimal;
                 DenseVector column = TransformedColumn(q);
                 SimplexVariableStatus newState;
-                int r = ratioTest.V(basis, q, out newState);
+                int r = ratioTest.PrimalTest(basis, q, out newState);
                 double sign = states[q] == SimplexVariableStatus.BB ? -1 : 1;
                 if (r < 0)
                 {
