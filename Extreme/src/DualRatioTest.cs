@@ -199,7 +199,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
         /// Textbook ratio test with a Harris-style two-pass tolerance; the index returned is a
         /// column index, not a position in the sparse storage.
         /// </summary>
-        public override int Z(
+        public override int DualTest(
             SimplexBasis state,
             SimplexVariableStatus variableBound,
             double residual,

@@ -39,7 +39,7 @@ namespace Extreme {
         /// Dual ratio test over the nonzeros of the pivot row. Columns at a bound whose slope has
         /// the wrong sign, or is below 1e-7, cannot limit the step.
         /// </summary>
-        public override int Z(SimplexBasis basis, SimplexVariableStatus orientation, double tolerance, DenseVector B, SparseVector A, out double minUpper) {
+        public override int DualTest(SimplexBasis basis, SimplexVariableStatus orientation, double tolerance, DenseVector B, SparseVector A, out double minUpper) {
             SimplexVariableStatus[] states = ((BasisVariableStates)basis).O;
             int rowWithMinimumIneligibility = -1;
             double sigma = orientation == SimplexVariableStatus.BB ? 1 : -1;

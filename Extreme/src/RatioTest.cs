@@ -32,6 +32,6 @@ namespace Extreme
         /// entering column, -1 when none limits the dual step (the program is infeasible), -2 on
         /// reduced costs of the wrong sign; <paramref name="ratio"/> is the dual step.
         /// </summary>
-        public abstract int Z(SimplexBasis basis, SimplexVariableStatus orientation, double residual, DenseVector reducedCosts, SparseVector pivotRow, out double ratio);
+        public abstract int DualTest(SimplexBasis basis, SimplexVariableStatus orientation, double residual, DenseVector reducedCosts, SparseVector pivotRow, out double ratio);
     }
 }

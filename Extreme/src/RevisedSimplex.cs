@@ -384,7 +384,7 @@ namespace Extreme
 
                 SparseVector row = PivotRow(r);
                 double ratio;
-                int q = ratioTest.Z(basis, leavingState, residual, reducedCosts, row, out ratio);
+                int q = ratioTest.DualTest(basis, leavingState, residual, reducedCosts, row, out ratio);
                 if (q == -2)
                 {
                     skipDualCheck = true;
