@@ -110,7 +110,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
         /// coefficient. The last breakpoint taken while the residual was still non-negative gives
         /// the leaving index.
         /// </summary>
-        public int AB(
+        public int BoundFlippingTest(
         SimplexBasis state,
         SimplexVariableStatus variableBound,
         double residual,
@@ -208,7 +208,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
             out double ratio)
         {
             if (amg.bsm)
-                return AB(
+                return BoundFlippingTest(
         state,
         variableBound,
         residual,
