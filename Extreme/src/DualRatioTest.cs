@@ -40,11 +40,11 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
             nonbasicStatus = SimplexVariableStatus.O;
             // Starts at the entering variable's own bound range, so -1 is returned when no basic
             // variable limits the step before that range is used up.
-            double minArgument = amg.brh[normalIndex] - amg.brg[normalIndex];
+            double minArgument = simplexMethod.brh[normalIndex] - simplexMethod.brg[normalIndex];
             double sign = (((BasisVariableStates)state).FB(normalIndex) == SimplexVariableStatus.BB ? -1 : +1);
-            double normSquared = amg.brl.Norm();
+            double normSquared = simplexMethod.brl.Norm();
 
-            foreach (var pair in amg.brm.NonzeroComponents)
+            foreach (var pair in simplexMethod.brm.NonzeroComponents)
             {
                 int basicIndex = pair.Index;
                 double delta = pair.Value * sign;
@@ -57,18 +57,18 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                 // The tolerance and relative terms widen each bound slightly, which gives a larger
                 // ratio and some room for rounding error.
                 double argument = delta < 0
-                    ? (amg.brl.GetValue(basicIndex) - amg.brs.GetValue(basicIndex) - amh -
-                        ami * Math.Abs(amg.brs.GetValue(basicIndex))) / delta
-                    : (amg.brl.GetValue(basicIndex) - amg.brt.GetValue(basicIndex) + amh +
-                        ami * Math.Abs(amg.brt.GetValue(basicIndex))) / delta;
+                    ? (simplexMethod.brl.GetValue(basicIndex) - simplexMethod.brs.GetValue(basicIndex) - amh -
+                        ami * Math.Abs(simplexMethod.brs.GetValue(basicIndex))) / delta
+                    : (simplexMethod.brl.GetValue(basicIndex) - simplexMethod.brt.GetValue(basicIndex) + amh +
+                        ami * Math.Abs(simplexMethod.brt.GetValue(basicIndex))) / delta;
                 // A clearly negative ratio means a basic value already lies outside its bound; it
                 // is skipped, and the factorization is refreshed once its counter passes 100.
                 if (argument < -normSquared * amh)
                 {
                     // Shouldn't happen, but it likely means that we suffer from
                     // numerical instability, in any case: retry.
-                    if (amg.get_Basis().get_GB() > 100)
-                        amg.get_Basis().MarkStale();
+                    if (simplexMethod.get_Basis().get_GB() > 100)
+                        simplexMethod.get_Basis().MarkStale();
                     continue;
                 }
                 else if (argument <= minArgument)
@@ -81,7 +81,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
             // Among the candidates that reach the minimum ratio, prefer the one
             // with the largest pivot element.
             double maxDelta = 0.0;
-            foreach (var pair in amg.brm.NonzeroComponents)
+            foreach (var pair in simplexMethod.brm.NonzeroComponents)
             {
                 int basicIndex = pair.Index;
                 double delta = pair.Value * sign;
@@ -90,8 +90,8 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                 // The ratio is recomputed here without the widening, so rows tied within the
                 // tolerance compete only on pivot size.
                 double argument = delta < 0
-                    ? (amg.brl.GetValue(basicIndex) - amg.brs.GetValue(basicIndex)) / delta
-                    : (amg.brl.GetValue(basicIndex) - amg.brt.GetValue(basicIndex)) / delta;
+                    ? (simplexMethod.brl.GetValue(basicIndex) - simplexMethod.brs.GetValue(basicIndex)) / delta
+                    : (simplexMethod.brl.GetValue(basicIndex) - simplexMethod.brt.GetValue(basicIndex)) / delta;
 
                 // This pass starts from the first pass's result and only replaces it with a larger
                 // pivot; if nothing qualifies, the first pass's choice stands.
@@ -120,7 +120,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
         {
             ratio = 0.0;
 
-            double tolerance = amg.get_Z();
+            double tolerance = simplexMethod.get_Z();
 
             SimplexVariableStatus[] varToBounds = ((BasisVariableStates)state).O;
             int leaving = -1;
@@ -181,7 +181,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                 var pair = ratioQueue.Dequeue();
                 leaving = pair.Value;
                 // For example, a range of 4 with coefficient -0.5 lowers the residual by 2.
-                residual -= (amg.brh[leaving] - amg.brg[leaving]) * Math.Abs(normalVector.GetValue(leaving));
+                residual -= (simplexMethod.brh[leaving] - simplexMethod.brg[leaving]) * Math.Abs(normalVector.GetValue(leaving));
             }
 
             if (leaving >= 0)
@@ -190,7 +190,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                 // Ratios below 1e-14 are passed to amg.O, with the bound at 1.0 as its first
                 // argument.
                 if (ratio < 1e-14)
-                    ratio = amg.O(1.0, leaving, ratio);
+                    ratio = simplexMethod.O(1.0, leaving, ratio);
             }
             return leaving;
         }
@@ -207,7 +207,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
             Extreme.Mathematics.LinearAlgebra.SparseVector normalVector,
             out double ratio)
         {
-            if (amg.bsm)
+            if (simplexMethod.bsm)
                 return BoundFlippingTest(
         state,
         variableBound,
@@ -218,9 +218,9 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
 
             SimplexVariableStatus[] varToBounds = ((BasisVariableStates)state).O;
 
-            double besc = amg.get_AB();
-            double tau = amg.get_BB();
-            double tolerance = amg.get_Z();
+            double besc = simplexMethod.get_AB();
+            double tau = simplexMethod.get_BB();
+            double tolerance = simplexMethod.get_Z();
 
             int leaving = -1;
             double sign = (variableBound == SimplexVariableStatus.BB ? 1 : -1);
@@ -234,7 +234,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
 
             // When this is set, the dual sign checks against the bound status are skipped;
             // otherwise a wrong sign makes the method return -2.
-            bool skipStatusCheck = amg.get_SkipDualCheck();
+            bool skipStatusCheck = simplexMethod.get_SkipDualCheck();
             SparseArray<double> storage = ((ISparseVector<double>)normalVector).FE();
             // Only the storage slots from start to count are used; values and indices share these
             // positions.
@@ -368,7 +368,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
             // before the sign is put back.
             if (ratio < -tau)
             {
-                ratio = amg.O(sign, leaving, ratio);
+                ratio = simplexMethod.O(sign, leaving, ratio);
             }
             // The sign is applied again so the caller gets the ratio in the direction of the
             // original bound.

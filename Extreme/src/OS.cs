@@ -16,16 +16,16 @@ namespace Extreme {
 
             // Compute the quotient test
             newState = SimplexVariableStatus.O;
-            var upperMinusLower = amg.brh[i] - amg.brg[i];
+            var upperMinusLower = simplexMethod.brh[i] - simplexMethod.brg[i];
             var boundMultiplier = (((BasisVariableStates)basis).FB(i) == SimplexVariableStatus.BB) ? -1 : 1;
             var minimumUpperBound = upperMinusLower;
             for (var k = 0; k < rowCount; k++) {
-                var denominator = amg.brm.GetValue(k) * boundMultiplier;
+                var denominator = simplexMethod.brm.GetValue(k) * boundMultiplier;
                 // Pivots with magnitude below 1e-3 are skipped to avoid unstable tiny divisors.
                 if (Math.Abs(denominator) < 1e-3)
                     continue;
 
-                var newUpperLimit = (denominator < 0.0) ? (amg.brl.GetValue(k) - amg.brs.GetValue(k)) / denominator : (amg.brl.GetValue(k) - amg.brt.GetValue(k)) / denominator;
+                var newUpperLimit = (denominator < 0.0) ? (simplexMethod.brl.GetValue(k) - simplexMethod.brs.GetValue(k)) / denominator : (simplexMethod.brl.GetValue(k) - simplexMethod.brt.GetValue(k)) / denominator;
                 if (newUpperLimit < minimumUpperBound) {
                     rowWithMinimumUpperBound = k;
                     minimumUpperBound = newUpperLimit;

@@ -9,7 +9,7 @@ namespace Extreme
     internal abstract class RatioTest
     {
         /// <summary>The simplex method whose vectors the tests read.</summary>
-        protected RevisedSimplex amg;
+        protected RevisedSimplex simplexMethod;
         /// <summary>The smallest pivot used, and the absolute widening of the bounds.</summary>
         protected double amh = 1e-9;
         /// <summary>The widening of the bounds relative to their size.</summary>
@@ -17,7 +17,7 @@ namespace Extreme
 
         protected RatioTest(RevisedSimplex linearProgram)
         {
-            amg = linearProgram;
+            simplexMethod = linearProgram;
         }
 
         /// <summary>
