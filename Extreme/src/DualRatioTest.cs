@@ -51,19 +51,19 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
 
                 // Entries smaller than the tolerance are skipped; dividing by them would give
                 // unstable ratios.
-                if (Math.Abs(delta) < amh)
+                if (Math.Abs(delta) < absoluteTolerance)
                     continue;
 
                 // The tolerance and relative terms widen each bound slightly, which gives a larger
                 // ratio and some room for rounding error.
                 double argument = delta < 0
-                    ? (simplexMethod.brl.GetValue(basicIndex) - simplexMethod.brs.GetValue(basicIndex) - amh -
+                    ? (simplexMethod.brl.GetValue(basicIndex) - simplexMethod.brs.GetValue(basicIndex) - absoluteTolerance -
                         ami * Math.Abs(simplexMethod.brs.GetValue(basicIndex))) / delta
-                    : (simplexMethod.brl.GetValue(basicIndex) - simplexMethod.brt.GetValue(basicIndex) + amh +
+                    : (simplexMethod.brl.GetValue(basicIndex) - simplexMethod.brt.GetValue(basicIndex) + absoluteTolerance +
                         ami * Math.Abs(simplexMethod.brt.GetValue(basicIndex))) / delta;
                 // A clearly negative ratio means a basic value already lies outside its bound; it
                 // is skipped, and the factorization is refreshed once its counter passes 100.
-                if (argument < -normSquared * amh)
+                if (argument < -normSquared * absoluteTolerance)
                 {
                     // Shouldn't happen, but it likely means that we suffer from
                     // numerical instability, in any case: retry.
@@ -85,7 +85,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
             {
                 int basicIndex = pair.Index;
                 double delta = pair.Value * sign;
-                if (Math.Abs(delta) < amh)
+                if (Math.Abs(delta) < absoluteTolerance)
                     continue;
                 // The ratio is recomputed here without the widening, so rows tied within the
                 // tolerance compete only on pivot size.

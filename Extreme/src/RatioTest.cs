@@ -11,7 +11,7 @@ namespace Extreme
         /// <summary>The simplex method whose vectors the tests read.</summary>
         protected RevisedSimplex simplexMethod;
         /// <summary>The smallest pivot used, and the absolute widening of the bounds.</summary>
-        protected double amh = 1e-9;
+        protected double absoluteTolerance = 1e-9;
         /// <summary>The widening of the bounds relative to their size.</summary>
         protected double ami = 1e-9;
 
