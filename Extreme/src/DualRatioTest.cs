@@ -58,9 +58,9 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                 // ratio and some room for rounding error.
                 double argument = delta < 0
                     ? (simplexMethod.brl.GetValue(basicIndex) - simplexMethod.brs.GetValue(basicIndex) - absoluteTolerance -
-                        ami * Math.Abs(simplexMethod.brs.GetValue(basicIndex))) / delta
+                        relativeTolerance * Math.Abs(simplexMethod.brs.GetValue(basicIndex))) / delta
                     : (simplexMethod.brl.GetValue(basicIndex) - simplexMethod.brt.GetValue(basicIndex) + absoluteTolerance +
-                        ami * Math.Abs(simplexMethod.brt.GetValue(basicIndex))) / delta;
+                        relativeTolerance * Math.Abs(simplexMethod.brt.GetValue(basicIndex))) / delta;
                 // A clearly negative ratio means a basic value already lies outside its bound; it
                 // is skipped, and the factorization is refreshed once its counter passes 100.
                 if (argument < -normSquared * absoluteTolerance)

@@ -13,7 +13,7 @@ namespace Extreme
         /// <summary>The smallest pivot used, and the absolute widening of the bounds.</summary>
         protected double absoluteTolerance = 1e-9;
         /// <summary>The widening of the bounds relative to their size.</summary>
-        protected double ami = 1e-9;
+        protected double relativeTolerance = 1e-9;
 
         protected RatioTest(RevisedSimplex linearProgram)
         {
