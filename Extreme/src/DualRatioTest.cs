@@ -235,7 +235,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
             // When this is set, the dual sign checks against the bound status are skipped;
             // otherwise a wrong sign makes the method return -2.
             bool skipStatusCheck = simplexMethod.get_SkipDualCheck();
-            SparseArray<double> storage = ((ISparseVector<double>)normalVector).FE();
+            SparseArray<double> storage = ((ISparseVector<double>)normalVector).GetStoredEntries();
             // Only the storage slots from start to count are used; values and indices share these
             // positions.
             int start = storage.Beg;

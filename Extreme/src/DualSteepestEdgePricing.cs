@@ -28,7 +28,7 @@ namespace Extreme {
 
             ISparseVector<double> aSparse = A as ISparseVector<double>;
             if (!ReferenceEquals(aSparse, null)) {
-                var aS = aSparse.FE();
+                var aS = aSparse.GetStoredEntries();
                 ScoreRows(aS.Indexes, aS.Values, w.StorageArray, b.StorageArray, devex, aS.Beg, aS.End, solution);
             }
             else {

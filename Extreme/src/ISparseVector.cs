@@ -8,6 +8,6 @@ namespace Extreme
         /// <summary>
         /// The stored entries, sharing the vector's arrays.
         /// </summary>
-        SparseArray<A> FE();
+        SparseArray<A> GetStoredEntries();
     }
 }

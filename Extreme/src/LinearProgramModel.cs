@@ -213,7 +213,7 @@ namespace Extreme
             foreach (var column in amt.Columns)
             {
                 var mcb = (ISparseVector<double>)column;
-                var mcbro = mcb.FE();
+                var mcbro = mcb.GetStoredEntries();
                 for (int k = mcbro.Beg; k < mcbro.End; ++k)
                 {
                     int nrf = columnReplacements[mcbro.Indexes[k]];
@@ -226,7 +226,7 @@ namespace Extreme
             foreach (var column in amt.Columns)
             {
                 var mcb = (ISparseVector<double>)column;
-                var mcbro = mcb.FE();
+                var mcbro = mcb.GetStoredEntries();
                 for (int k = mcbro.Beg; k < mcbro.End; ++k)
                 {
                     int nrf = columnReplacements[mcbro.Indexes[k]];
@@ -479,7 +479,7 @@ namespace Extreme
 
         private static SparseArray<double> ToStorage(Extreme.Mathematics.Vector vector)
         {
-            return (vector as ISparseVector<double>).FE();
+            return (vector as ISparseVector<double>).GetStoredEntries();
         }
 
         #region Object Model

@@ -229,13 +229,13 @@ namespace Extreme
                 int count = nonzeroRowCounts[i];
                 if (count == 0) continue;
 
-                var row = ((ISparseVector<double>)rowTuples[i]).FE();
+                var row = ((ISparseVector<double>)rowTuples[i]).GetStoredEntries();
                 for (int i2 = i + 1; i2 < nonzeroRowCounts.Length; i2++)
                 {
                     if (removedRows[i2]) continue;
                     if (nonzeroRowCounts[i2] != count) continue;
 
-                    var other = ((ISparseVector<double>)rowTuples[i2]).FE();
+                    var other = ((ISparseVector<double>)rowTuples[i2]).GetStoredEntries();
                     bool proportional = true;
                     double minRatio = double.MaxValue;
                     double maxRatio = double.MinValue;
@@ -312,13 +312,13 @@ namespace Extreme
                 int count = nonzeroColumnCounts[j];
                 if (count == 0) continue;
 
-                var column = ((ISparseVector<double>)model.ConstraintMatrix.GetColumn(j)).FE();
+                var column = ((ISparseVector<double>)model.ConstraintMatrix.GetColumn(j)).GetStoredEntries();
                 for (int j2 = j + 1; j2 < nonzeroColumnCounts.Length; j2++)
                 {
                     if (removedColumns[j2]) continue;
                     if (nonzeroColumnCounts[j2] != count) continue;
 
-                    var other = ((ISparseVector<double>)model.ConstraintMatrix.GetColumn(j2)).FE();
+                    var other = ((ISparseVector<double>)model.ConstraintMatrix.GetColumn(j2)).GetStoredEntries();
                     bool proportional = true;
                     double minRatio = double.MaxValue;
                     double maxRatio = double.MinValue;
@@ -540,7 +540,7 @@ namespace Extreme
                     result = true;
                     int k = -1;
                     double a = 0.0;
-                    var rowTuple = ((ISparseVector<double>)rowTuples[i]).FE();
+                    var rowTuple = ((ISparseVector<double>)rowTuples[i]).GetStoredEntries();
                     for (int k1 = rowTuple.Beg; k1 < rowTuple.End; k1++)
                     {
                         if (!removedColumns[rowTuple.Indexes[k1]])
@@ -684,7 +684,7 @@ namespace Extreme
 
                 double low = 0.0;
                 double up = 0.0;
-                var rowTuple = ((ISparseVector<double>)rowTuples[i]).FE();
+                var rowTuple = ((ISparseVector<double>)rowTuples[i]).GetStoredEntries();
                 int start = rowTuple.Beg;
                 int end = rowTuple.End;
                 int[] indices = rowTuple.Indexes;
@@ -746,7 +746,7 @@ namespace Extreme
                     {
                         // Forcing constraint, the variables need to attain the bounds
                         // that minimize the row. Fix them there and eliminate the row.
-                        var rowTuple = ((ISparseVector<double>)rowTuples[i]).FE();
+                        var rowTuple = ((ISparseVector<double>)rowTuples[i]).GetStoredEntries();
                         for (int k = rowTuple.Beg; k < rowTuple.End; k++)
                         {
                             int column = rowTuple.Indexes[k];
@@ -782,7 +782,7 @@ namespace Extreme
                     {
                         // Forcing constraint, the variables need to attain the bounds
                         // that maximize the row. Fix them there and eliminate the row.
-                        var rowTuple = ((ISparseVector<double>)rowTuples[i]).FE();
+                        var rowTuple = ((ISparseVector<double>)rowTuples[i]).GetStoredEntries();
                         for (int k = rowTuple.Beg; k < rowTuple.End; k++)
                         {
                             int column = rowTuple.Indexes[k];
@@ -822,7 +822,7 @@ namespace Extreme
                     else if (tightenBounds)
                     {
                         // Try to tighten variable bounds.
-                        var rowTuple = ((ISparseVector<double>)rowTuples[i]).FE();
+                        var rowTuple = ((ISparseVector<double>)rowTuples[i]).GetStoredEntries();
                         for (int k = rowTuple.Beg; k < rowTuple.End; k++)
                         {
                             int column = rowTuple.Indexes[k];
@@ -898,7 +898,7 @@ namespace Extreme
                 double l = model.GetRowLowerBound(i) - upper[i];
                 if (Elementary.IsInfinite(u) && Elementary.IsInfinite(l)) continue;
 
-                var rowTuple = ((ISparseVector<double>)rowTuples[i]).FE();
+                var rowTuple = ((ISparseVector<double>)rowTuples[i]).GetStoredEntries();
                 for (int k = rowTuple.Beg; k < rowTuple.End; k++)
                 {
                     int column = rowTuple.Indexes[k];

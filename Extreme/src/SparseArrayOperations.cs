@@ -15,8 +15,8 @@ internal static class SparseArrayOperations
   /// <returns>The dot product.</returns>
   public static double DotProduct(ISparseVector<double> a, ISparseVector<double> b)
   {
-    var aa = a.FE();
-    var bb = b.FE();
+    var aa = a.GetStoredEntries();
+    var bb = b.GetStoredEntries();
 
     int ai = aa.Beg;
     int ae = aa.End;
@@ -82,8 +82,8 @@ internal static class SparseArrayOperations
 
   private static double DotProductInner(ISparseVector<double> a, ISparseVector<double> b)
   {
-    var aa = a.FE();
-    var bb = b.FE();
+    var aa = a.GetStoredEntries();
+    var bb = b.GetStoredEntries();
 
     double dotProduct = 0;
 

@@ -293,7 +293,7 @@ namespace Extreme {
                     Array.Resize<int>(ref etaIndices, Math.Max(len + num, 2 * etaValues.Length));
                 }
 
-                SparseArray<double> pos = ((ISparseVector<double>)x).FE();
+                SparseArray<double> pos = ((ISparseVector<double>)x).GetStoredEntries();
                 Array.Copy(pos.Indexes, pos.Beg, etaIndices, len, num);
                 Array.Copy(pos.Values, pos.Beg, etaValues, len, num);
                 int last = len + num;

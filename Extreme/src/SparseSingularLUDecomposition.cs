@@ -222,7 +222,7 @@ namespace Extreme
                 throw new MatrixSingularException();
 
             // Permute the RHS into the solution array in the correct order
-            var rhsMem = rightHandSide.FE();
+            var rhsMem = rightHandSide.GetStoredEntries();
             double[] data = rhsMem.Values;
             int rhsStart = rhsMem.Beg;
             int rhsCount = rhsMem.Size;

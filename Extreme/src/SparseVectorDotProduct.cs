@@ -15,8 +15,8 @@ namespace Extreme
         /// <param name="b">The second vector.</param>
         public static A DotProduct(ISparseVector<A> a, ISparseVector<A> b)
         {
-            SparseArray<A> aData = a.FE();
-            SparseArray<A> bData = b.FE();
+            SparseArray<A> aData = a.GetStoredEntries();
+            SparseArray<A> bData = b.GetStoredEntries();
             int vind1 = aData.Beg;
             int vind2 = aData.End;
             int uind1 = bData.Beg;
@@ -82,8 +82,8 @@ namespace Extreme
 
         private static A DotProductBySearch(ISparseVector<A> a, ISparseVector<A> b)
         {
-            SparseArray<A> aData = a.FE();
-            SparseArray<A> bData = b.FE();
+            SparseArray<A> aData = a.GetStoredEntries();
+            SparseArray<A> bData = b.GetStoredEntries();
             A sum = Extreme.Mathematics.Operations<A>.Zero;
 
             int vind2 = aData.End;

@@ -21,7 +21,7 @@ namespace Extreme.Tests
             private readonly int[] indexes;
             private readonly double[] values;
             public Sparse(int[] indexes, double[] values) { this.indexes = indexes; this.values = values; }
-            public SparseArray<double> FE() { return new SparseArray<double>(indexes.Length, indexes, values); }
+            public SparseArray<double> GetStoredEntries() { return new SparseArray<double>(indexes.Length, indexes, values); }
         }
 
         [Fact]

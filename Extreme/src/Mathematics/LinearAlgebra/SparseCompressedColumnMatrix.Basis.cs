@@ -8,7 +8,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// </summary>
         internal void YF(int column, ISparseVector<double> values)
         {
-            SparseArray<double> storage = values.FE();
+            SparseArray<double> storage = values.GetStoredEntries();
             for (int k = storage.Beg; k < storage.End; k++)
                 SetValueAtFilling(storage.Values[k], storage.Indexes[k], column);
         }

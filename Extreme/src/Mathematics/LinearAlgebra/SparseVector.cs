@@ -277,7 +277,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// </summary>
         internal void AppendRange(ISparseVector<double> source)
         {
-            SparseArray<double> storage = source.FE();
+            SparseArray<double> storage = source.GetStoredEntries();
             int newCount = nonZeroCount + storage.Size;
             if (newCount > indexes.Length)
                 Resize(Math.Max(2 * indexes.Length, newCount));
@@ -989,7 +989,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             {
                 // When the other operand has sparse storage of its own, it is asked for it, and
                 // its count can shortcut the result.
-                SparseArray<double> qv_storage = qv.FE();
+                SparseArray<double> qv_storage = qv.GetStoredEntries();
                 switch (qv_storage.Size)
                 {
                     case 0:
@@ -1449,7 +1449,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// Exposes the live arrays without copying; the returned storage shares them with this
         /// vector.
         /// </summary>
-        SparseArray<double> ISparseVector<double>.FE()
+        SparseArray<double> ISparseVector<double>.GetStoredEntries()
         {
             return new SparseArray<double>(nonZeroCount, indexes, data);
         }

@@ -2323,7 +2323,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 pointerE[j] = pointerB[j];
             }
 
-            var data = vector.FE();
+            var data = vector.GetStoredEntries();
 
             int n = data.Size;
             Array.Copy(data.Indexes, data.Beg, rows, pointerB[column], n);
@@ -3792,7 +3792,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 }
             }
 
-            SparseArray<T> ISparseVector<T>.FE()
+            SparseArray<T> ISparseVector<T>.GetStoredEntries()
             {
                 return new SparseArray<T>(
                     matrix.pointerE[column] - matrix.pointerB[column],

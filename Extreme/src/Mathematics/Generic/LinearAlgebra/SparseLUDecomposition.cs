@@ -248,7 +248,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (this.IsSingular())
                 throw new MatrixSingularException();
 
-            var rhsStorage = rightHandSide.FE();
+            var rhsStorage = rightHandSide.GetStoredEntries();
 
             var rhsValues = rhsStorage.Values;
             var rhsCount = rhsStorage.Size;

@@ -229,7 +229,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// </summary>
 		internal void AppendEntries(ISparseVector<T> vector)
 		{
-			var slice = vector.FE();
+			var slice = vector.GetStoredEntries();
 
 			var requiredCapacity = storedCount + slice.Size;
 			if (requiredCapacity > storedIndexes.Length)
@@ -942,7 +942,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			var rvec = vector as ISparseVector<T>;
 			if (rvec != null)
 			{
-				var rslice = rvec.FE();
+				var rslice = rvec.GetStoredEntries();
 				switch (rslice.Size)
 				{
 					case 0: return Operations<T>.Zero;
@@ -1381,7 +1381,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			}
 		}
 
-		SparseArray<T> ISparseVector<T>.FE()
+		SparseArray<T> ISparseVector<T>.GetStoredEntries()
 		{
 			return new SparseArray<T>(storedCount, storedIndexes, storedValues);
 		}
