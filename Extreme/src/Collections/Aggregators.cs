@@ -1918,7 +1918,7 @@ namespace Extreme.Collections
                     // and divided once by its length. A zero length makes the division yield NaN,
                     // which the check below turns into false.
                     if (!values.Attributes.CheckForMissingValues)
-                        result = (double) (decimal) values.Sum()/values.Length;
+                        result = (double) values.Sum()/values.Length;
                     else
                     {
                         // Missing values may be present, so this delegates to the range overload
@@ -1954,14 +1954,14 @@ namespace Extreme.Collections
                     itemCount = 1;
                     // The first non-missing value seeds the running mean with a count of 1, so the
                     // update formula below never divides by zero.
-                    double sum = (double) (decimal) values[indexes[i++]];
+                    double sum = (double) values[indexes[i++]];
                     while (i < length)
                     {
                         int index = indexes[i];
                         if (!values.IsMissing(index))
                         {
                             itemCount++;
-                            double nextValue = (double) (decimal) values.GetValue(index);
+                            double nextValue = (double) values.GetValue(index);
                             // Running mean: each new value is folded into the previous mean,
                             // weighted by the number of values seen so far. For the values 2, 4, 9
                             // the mean goes 2, then (4 + 1*2)/2 = 3, then (9 + 2*3)/3 = 5. The

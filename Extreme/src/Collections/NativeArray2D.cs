@@ -102,7 +102,7 @@ namespace Extreme.Collections
         public static bool operator ==(NativeArray2D<T> left, NativeArray2D<T> right)
         {
             return
-                (IntPtr)left.values == (IntPtr)right.values &&
+                left.values == right.values &&
                 left.offset == right.offset &&
                 left.leadingDimension == right.leadingDimension;
         }
@@ -116,7 +116,7 @@ namespace Extreme.Collections
         public static bool operator !=(NativeArray2D<T> left, NativeArray2D<T> right)
         {
             return
-                ((IntPtr)left.values != (IntPtr)right.values) ||
+                (left.values != right.values) ||
                 (left.offset != right.offset) ||
                 (left.leadingDimension != right.leadingDimension);
         }

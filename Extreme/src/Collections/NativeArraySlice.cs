@@ -74,7 +74,7 @@ namespace Extreme.Collections
 
         public static bool operator==(NativeArraySlice<T> left, NativeArraySlice<T> right)
         {
-            return (IntPtr)left.values == (IntPtr)right.values && 
+            return left.values == right.values && 
                 left.offset == right.offset && left.stride == right.stride;
         }
 
@@ -95,7 +95,7 @@ namespace Extreme.Collections
 
         public static bool operator !=(NativeArraySlice<T> left, NativeArraySlice<T> right)
         {
-            return ((IntPtr)left.values != (IntPtr)right.values) ||
+            return (left.values != right.values) ||
                 (left.offset != right.offset) || (left.stride != right.stride);
         }
 

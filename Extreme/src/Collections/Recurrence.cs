@@ -481,9 +481,9 @@ namespace Extreme.Collections
                             // period start. A negative n counts back from the next period start
                             // set by Close; -1 moves back 7 days to reach the last occurrence.
                             if (timeSpanNumber > 0)
-                                nextDate = nextDate.AddDays(((int)timeSpanNumber - 1) * 7);
+                                nextDate = nextDate.AddDays((timeSpanNumber - 1) * 7);
                             else
-                                nextDate = nextDate.AddDays((int)timeSpanNumber * 7);
+                                nextDate = nextDate.AddDays(timeSpanNumber * 7);
                             // Move forward 0..6 days to the target weekday. Example: a Wednesday
                             // start with a Monday target gives 1-3 = -2, plus 7 = 5 days.
                             int daysDiff = (int)firstWeekday - (int)nextDate.DayOfWeek;
@@ -500,9 +500,9 @@ namespace Extreme.Collections
                         while (nextDate <= endDate) {
                             nextDate = startTime.AddMonths(step * monthStepSize);
                             if (timeSpanNumber > 0)
-                                nextDate = nextDate.AddDays(((int)timeSpanNumber - 1) * 7);
+                                nextDate = nextDate.AddDays((timeSpanNumber - 1) * 7);
                             else
-                                nextDate = nextDate.AddDays((int)timeSpanNumber * 7);
+                                nextDate = nextDate.AddDays(timeSpanNumber * 7);
                             int daysDiff = (int)firstWeekday - (int)nextDate.DayOfWeek;
                             if (daysDiff < 0) daysDiff += 7;
                             nextDate = nextDate.AddDays(daysDiff);
@@ -563,9 +563,9 @@ namespace Extreme.Collections
                     for (int i = 0; i < length; i++) {
                         DateTime date = startDate.AddMonths(i * monthsStep * monthStepSize);
                         if (timeSpanNumber > 0)
-                            date = date.AddDays(((int)timeSpanNumber - 1) * 7);
+                            date = date.AddDays((timeSpanNumber - 1) * 7);
                         else
-                            date = date.AddDays((int)timeSpanNumber * 7);
+                            date = date.AddDays(timeSpanNumber * 7);
                         int daysDiff = (int)firstWeekday - (int)date.DayOfWeek;
                         if (daysDiff < 0) daysDiff += 7;
                         dates[i] = date.AddDays(daysDiff);
