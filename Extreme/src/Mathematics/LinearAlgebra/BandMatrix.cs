@@ -351,7 +351,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 				return new BandMatrix(matrix.rowCount, matrix.columnCount,
 					lowerBandwidth, upperBandwidth, denseMatrix.Storage);
 
-			BandMatrix result = (BandMatrix)Matrix.CreateBanded(matrix.rowCount,
+			BandMatrix result = Matrix.CreateBanded(matrix.rowCount,
 				matrix.columnCount, lowerBandwidth, upperBandwidth);
 
 			// Copy path: copies diagonal by diagonal, the main diagonal and the superdiagonals
@@ -418,10 +418,10 @@ namespace Extreme.Mathematics.LinearAlgebra
 			BandMatrix result;
 
 			if (triangleMode == MatrixTriangle.Upper)
-				result = (BandMatrix)Matrix.CreateUpperBanded(matrix.rowCount,
+				result = Matrix.CreateUpperBanded(matrix.rowCount,
 					matrix.columnCount, bandwidth, unitDiagonal);
 			else
-				result = (BandMatrix)Matrix.CreateLowerBanded(matrix.rowCount,
+				result = Matrix.CreateLowerBanded(matrix.rowCount,
 					matrix.columnCount, bandwidth, unitDiagonal);
 
 
@@ -488,7 +488,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 
 			// Symmetric result: only superdiagonals 0..bandwidth are written. The stored upper
 			// half represents both halves.
-			BandMatrix result = (BandMatrix)Matrix.CreateSymmetricBanded(matrix.rowCount, bandwidth);
+			BandMatrix result = Matrix.CreateSymmetricBanded(matrix.rowCount, bandwidth);
 
 			// Lower mode reads subdiagonal -i into stored superdiagonal i. This is valid because
 			// the two are equal in a symmetric matrix, and the upper triangle of the source is

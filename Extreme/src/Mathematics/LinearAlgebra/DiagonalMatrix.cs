@@ -229,7 +229,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 
             // Clone followed by CloneData gives a result with its own storage, so scaling rows
             // does not write into the argument.
-            var result = (Matrix)matrix.Clone();
+            var result = matrix.Clone();
             result.CloneData();
 
             for (int i = 0; i < matrix.RowCount; i++)
@@ -258,7 +258,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             ThrowHelper.CheckProductDimensions(matrix, TransposeOperation.None, diagonalMatrix, TransposeOperation.None);
 
             // A private copy is made so the column scaling does not touch the argument.
-            var result = (Matrix)matrix.Clone();
+            var result = matrix.Clone();
             result.CloneData();
 
             for (int i = 0; i < matrix.ColumnCount; i++)

@@ -53,11 +53,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (this.BaseMatrix is DenseMatrix<Complex<A>> && Overwrite)
                     this.leftFactor = (DenseMatrix<Complex<A>>)this.BaseMatrix;
                 else
-                    this.leftFactor = (DenseMatrix<Complex<A>>)this.BaseMatrix.ToDenseMatrix();
+                    this.leftFactor = this.BaseMatrix.ToDenseMatrix();
             }
             Array2D<Complex<A>> matrix = leftFactor.GetRawStorage();
 
-            tau = (DenseVector<Complex<A>>)Vector<Complex<A>>
+            tau = Vector<Complex<A>>
                 .Create(Math.Min(leftFactor.RowCount, leftFactor.ColumnCount));
             int info;
             // On return, the upper triangle of the array holds R and the part below the diagonal

@@ -2180,7 +2180,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 {
                     destinationEnumerator.MoveNext();
                     Vector<T> columnCopy = column.CopyTo(
-                        (Vector<T>)destinationEnumerator.Current);
+                        destinationEnumerator.Current);
                 }
             }
             else
@@ -2192,7 +2192,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 {
                     destinationEnumerator.MoveNext();
                     Vector<T> columnCopy = column.CopyTo(
-                        (Vector<T>)destinationEnumerator.Current);
+                        destinationEnumerator.Current);
                 }
             }
             return destination;

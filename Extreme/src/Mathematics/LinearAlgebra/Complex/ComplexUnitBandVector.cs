@@ -579,7 +579,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
     {
       // The target slice is rebased at index, so all later positions are relative to the start of
       // the copy.
-      var target = (ArraySlice<DoubleComplex>)a.Storage.From(index);
+      var target = a.Storage.From(index);
       // Scaling by zero clears the positions before the band, then the band is copied, then the
       // positions after it are cleared. Together these three steps cover all Dimension positions
       // of the target range.
@@ -881,7 +881,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
       // The unit element contributes a magnitude of exactly 1, and 1 raised to any power is 1. It
       // counts only when its position lies inside the vector.
       if ((this.unit == UnitPosition.Start && this.startIndex > 0) || 
-        (this.unit == UnitPosition.End && this.endIndex < (int)Dimension))
+        (this.unit == UnitPosition.End && this.endIndex < Dimension))
           bsum = 1;
       if (order == 2)
       {
@@ -926,7 +926,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
       var bsum = 0.0;
       // Same unit rule as the integer overload. Its magnitude of 1 to any power adds 1.
       if ((this.unit == UnitPosition.Start && this.startIndex > 0) || 
-        (this.unit == UnitPosition.End && this.endIndex < (int)Dimension))
+        (this.unit == UnitPosition.End && this.endIndex < Dimension))
           bsum = 1;
       // The two-norm branch uses the scaled routine instead of summing powers.
       if (order == 2.0)
@@ -1003,7 +1003,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
       var result = 0.0;
       // The unit adds 1 to the sum of magnitudes when its position is inside the vector.
       if ((this.unit == UnitPosition.Start && this.startIndex > 0) || 
-        (this.unit == UnitPosition.End && this.endIndex < (int)Dimension))
+        (this.unit == UnitPosition.End && this.endIndex < Dimension))
           result = 1;
       for (int n = 0; n < endIndex - startIndex; n++)
       {
@@ -1041,9 +1041,9 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
     {
       // Here endIndex is inclusive, so the subvector holds 1 + endIndex - startIndex elements. For
       // example, 2..5 gives 4 elements.
-      if (startIndex < 0 || startIndex > (int)Dimension)
+      if (startIndex < 0 || startIndex > Dimension)
         throw new ArgumentOutOfRangeException("startIndex");
-      if (endIndex > (int)Dimension || endIndex < 0)
+      if (endIndex > Dimension || endIndex < 0)
         throw new ArgumentOutOfRangeException("endIndex");
 
       ComplexVector vec;
