@@ -680,7 +680,7 @@ namespace Extreme
 
 					if (M2.IsSparse)
 					{
-						QuasiMinimalResidualSolver solver = new QuasiMinimalResidualSolver((Matrix)M2);
+						QuasiMinimalResidualSolver solver = new QuasiMinimalResidualSolver(M2);
 						solver.RightHandSide = Button_FT;
 						Button_FT = solver.Solve();
 					}

@@ -587,7 +587,7 @@ namespace Extreme.Statistics {
             SymmetricMatrix symmetric_result = result as SymmetricMatrix;
             if (symmetric_result == null) {
                 symmetric_result =
-                    (SymmetricMatrix)Matrix.CreateSymmetric(nparams * nequations);
+                    Matrix.CreateSymmetric(nparams * nequations);
             } else {
                 symmetric_result.SetToZero();
             }

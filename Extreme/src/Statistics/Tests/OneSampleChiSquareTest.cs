@@ -107,7 +107,7 @@ namespace Extreme.Statistics.Tests
             }
             // degreesOfFreedom is only set here, so DegreesOfFreedom reads 0 until the statistic
             // has been calculated.
-            degreesOfFreedom = (int)sampleSize - 1;
+            degreesOfFreedom = sampleSize - 1;
             Distribution = new ChiSquareDistribution(sampleSize - 1);
             // X2 = (n-1) s^2 / v. For n = 11, s^2 = 4 and v = 2 this gives 20, which is compared
             // with chi-square(10). A variance of 0 gives infinity.

@@ -129,7 +129,7 @@ namespace Extreme.Statistics.Tests
             int a = length;
             int b = length / 2;
 
-            double[] sortedData = (double[])Sample.ToArray();
+            double[] sortedData = Sample.ToArray();
             Array.Sort<double>(sortedData);
 
             int n = length;

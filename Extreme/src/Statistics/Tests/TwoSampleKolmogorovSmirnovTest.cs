@@ -46,9 +46,9 @@ namespace Extreme.Statistics.Tests
             double sampleStep1 = 1.0 / Sample1.Length;
             double sampleStep2 = 1.0 / Sample2.Length;
             // The copies are sorted so that the original variables are not reordered.
-            double[] s1 = (double[])Sample1.ToArray();
+            double[] s1 = Sample1.ToArray();
             Array.Sort(s1);
-            double[] s2 = (double[])Sample2.ToArray();
+            double[] s2 = Sample2.ToArray();
             Array.Sort(s2);
             int j = 0;
             // d1 tracks F2(x) - F1(x) as the merge walks through both sorted samples; the

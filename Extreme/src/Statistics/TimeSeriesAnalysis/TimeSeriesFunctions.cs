@@ -30,7 +30,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
 
             int n = variable.Length;
             // Get the variable's values and subtract the mean.
-            var ts = (DenseVector)(variable.ToVector() - variable.Mean);
+            var ts = variable.ToVector() - variable.Mean;
             var array = ts.Storage;
 
             // acv[k] collects the sum over i of x[i] * x[i + k] for the centered series. The sums
@@ -69,7 +69,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
 
             int n = variable.Length;
             // Get the variable's values and subtract the mean.
-            var ts = (DenseVector)(variable - Stats.Mean(variable));
+            var ts = variable - Stats.Mean(variable);
             var array = ts.Storage;
 
             var acv = new double[order + 1];
