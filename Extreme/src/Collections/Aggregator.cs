@@ -141,8 +141,7 @@ namespace Extreme.Collections
 
 		Vector<U> IAggregator<U>.AggregateInto(IVector values, IGrouping grouping, Vector<U> result)
 		{
-			var result2 = AggregateInto(values.As<T>(), grouping, result);
-			return result2;
+			return AggregateInto(values.As<T>(), grouping, result);
 		}
 		#endregion // IAggregator<T> Members
 

@@ -132,8 +132,7 @@ namespace Extreme.Collections
 		IVector IAggregator2.AggregateInto(IVector values1, IVector values2, IGrouping grouping, IVector result)
 		{
 			// A null result is passed through as null so the grouping can allocate the output.
-			var result2 = AggregateInto(values1.As<T>(), values2.As<T>(), grouping, result == null ? null : result.As<U>());
-			return result2;
+			return AggregateInto(values1.As<T>(), values2.As<T>(), grouping, result == null ? null : result.As<U>());
 		}
 
 		Vector<U> IAggregator2<U>.AggregateInto(IVector values1, IVector values2, IGrouping grouping, Vector<U> result)

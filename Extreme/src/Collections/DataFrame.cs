@@ -323,8 +323,7 @@ namespace Extreme.Collections {
 		public DataFrame<R, C1> WithColumnIndex<C1>(IEnumerable<C1> newIndex) {
 			// The stored columns are passed straight into the union constructor, so their existing
 			// row indexes are kept and only the keys change.
-			var newFrame = new DataFrame<R, C1>(currentData, newIndex);
-			return newFrame;
+			return new DataFrame<R, C1>(currentData, newIndex);
 		}
 
 		/// <summary>
