@@ -3762,8 +3762,7 @@ namespace Extreme.Statistics
             Matrix qk = eigenValueDecomposition.RealEigenvectors;
 
             Matrix qkd = qk.ToDenseMatrix().ScaleColumns(d);
-            SymmetricMatrix result = SymmetricMatrix.FromOuterProduct(qkd, MatrixOperationSide.Right);
-            return result;
+            return SymmetricMatrix.FromOuterProduct(qkd, MatrixOperationSide.Right);
         }
 
         private static SymmetricMatrix PerformScaledProjection(SymmetricMatrix matrixA)
