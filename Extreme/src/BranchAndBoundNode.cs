@@ -19,7 +19,7 @@ namespace Extreme
         }
 
         /// <summary>The depth of the node in the search tree.</summary>
-        public int get_DB()
+        public int get_Depth()
         {
             return depth;
         }
