@@ -25,7 +25,7 @@ namespace Extreme
         }
 
         /// <summary>The node's objective value; before it is solved, its bound.</summary>
-        public virtual double get_O()
+        public virtual double get_ObjectiveValue()
         {
             return bound;
         }

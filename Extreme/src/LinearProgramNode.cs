@@ -87,7 +87,7 @@ namespace Extreme
 
         #region Methods
 
-        public override double get_O()
+        public override double get_ObjectiveValue()
         {
             return solution == null ? double.NaN : solution.OptimalValue;
         }
