@@ -78,7 +78,7 @@ namespace Extreme
             return maxFraction;
         }
 
-        public LinearProgramSolutionReport get_DB()
+        public LinearProgramSolutionReport get_Solution()
         {
             return solution;
         }
