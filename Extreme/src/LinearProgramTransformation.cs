@@ -14,7 +14,7 @@ namespace Extreme
         {
             anq = model;
         }
-        public LinearProgramModel get_Z()
+        public LinearProgramModel get_Model()
         {
             return anq;
         }
