@@ -99,7 +99,7 @@ namespace Extreme
             }
             // Only one orientation of the matrix is kept; the other is built from it on demand by
             // transposing.
-            if (linearProgram.Constraints.get_IB())
+            if (linearProgram.Constraints.get_ByRow())
                 amu = linearProgram.Constraints.dpm();
             else
                 amt = (SparseCompressedColumnMatrix)linearProgram.Constraints.IB();

@@ -22,7 +22,7 @@ namespace Extreme.Mathematics.Optimization
         /// Whether the coefficients are held by row, so that <see cref="dpm"/> gives the matrix
         /// directly; always so here.
         /// </summary>
-        internal bool get_IB()
+        internal bool get_ByRow()
         {
             return true;
         }
