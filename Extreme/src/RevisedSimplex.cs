@@ -55,7 +55,7 @@ namespace Extreme
         }
 
         /// <summary>The number of rows.</summary>
-        public int get_O()
+        public int get_RowCount()
         {
             return m;
         }

@@ -22,7 +22,7 @@ namespace Extreme
         protected SimplexBasis(RevisedSimplex linearProgram)
         {
             ama = linearProgram;
-            int m = linearProgram.get_O();
+            int m = linearProgram.get_RowCount();
             head = new int[m];
             weights = Vector.Create(m, i => 1.0);
         }

@@ -24,7 +24,7 @@ namespace Extreme {
 
         public SparseLUBasis(RevisedSimplex linearProgram) : base(linearProgram) {
             luU = null;
-            P = new int[linearProgram.get_O()];
+            P = new int[linearProgram.get_RowCount()];
         }
 
         public override void CopyFrom(SimplexBasis oldBasis) {
@@ -80,7 +80,7 @@ namespace Extreme {
         /// the storage is allocated exactly once.
         /// </summary>
         SparseCompressedColumnMatrix FB() {
-            int m = ama.get_O();
+            int m = ama.get_RowCount();
             int k = 0, j = 0;
             while (j < m) {
                 k += ama.brd[FB(j)].NonzeroCount;
@@ -127,7 +127,7 @@ namespace Extreme {
             // determines at which point linear programming will factorize
             // the basis anew.            
 
-            int basisDimension = ama.get_O();
+            int basisDimension = ama.get_RowCount();
             // The eta limit is capped at 1800 and divided by 1 plus the singularity count, with
             // the count capped at 10. For example, a count of 2 divides the limit by 3.
             set_HB(Math.Min(LinearProgram.alj + basisDimension / LinearProgram.alk, 1800) / (1 + Math.Min(10, singularityCounter)));
@@ -141,7 +141,7 @@ namespace Extreme {
 
         private DenseVector dqa() {
             if (luU == null)
-                luU = Vector.Create(ama.get_O());
+                luU = Vector.Create(ama.get_RowCount());
             return luU;
         }
 
