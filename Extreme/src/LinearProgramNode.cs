@@ -106,7 +106,7 @@ namespace Extreme
                 return double.NaN;
             }
             RevisedSimplex optimizer = optimizerPool.Take();
-            optimizer.set_O(ano);
+            optimizer.set_Model(ano);
             try
             {
                 OptimizationModelStatus modelStatus = optimizer.dtd();
@@ -121,7 +121,7 @@ namespace Extreme
             if (!optimizer.bql)
             {
                 optimizer.get_Basis().MarkStale();
-                optimizer.set_O(EmptyLinearProgram.Instance);
+                optimizer.set_Model(EmptyLinearProgram.Instance);
                 optimizer.bql = true;
             }
             optimizerPool.Return(optimizer);

@@ -78,7 +78,7 @@ namespace Extreme
             return model;
         }
 
-        public void set_O(LinearProgramModel value)
+        public void set_Model(LinearProgramModel value)
         {
             model = value;
             bql = false;

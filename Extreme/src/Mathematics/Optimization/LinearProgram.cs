@@ -154,7 +154,7 @@ namespace Extreme.Mathematics.Optimization
             if (status == OptimizationModelStatus.Unknown)
             {
                 RevisedSimplex simplex = new RevisedSimplex();
-                simplex.set_O(model);
+                simplex.set_Model(model);
                 status = simplex.dtd();
                 if (status == OptimizationModelStatus.Optimal)
                 {
