@@ -120,7 +120,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
         {
             ratio = 0.0;
 
-            double tolerance = simplexMethod.get_Z();
+            double tolerance = simplexMethod.get_DualTolerance();
 
             SimplexVariableStatus[] varToBounds = ((BasisVariableStates)state).O;
             int leaving = -1;
@@ -220,7 +220,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
 
             double besc = simplexMethod.get_AB();
             double tau = simplexMethod.get_BB();
-            double tolerance = simplexMethod.get_Z();
+            double tolerance = simplexMethod.get_DualTolerance();
 
             int leaving = -1;
             double sign = (variableBound == SimplexVariableStatus.BB ? 1 : -1);

@@ -86,7 +86,7 @@ namespace Extreme
         }
 
         /// <summary>The dual feasibility tolerance.</summary>
-        public double get_Z()
+        public double get_DualTolerance()
         {
             return DualTolerance;
         }
