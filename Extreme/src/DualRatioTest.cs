@@ -218,7 +218,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
 
             SimplexVariableStatus[] varToBounds = ((BasisVariableStates)state).O;
 
-            double besc = simplexMethod.get_AB();
+            double besc = simplexMethod.get_PivotTolerance();
             double tau = simplexMethod.get_BB();
             double tolerance = simplexMethod.get_DualTolerance();
 

@@ -92,7 +92,7 @@ namespace Extreme
         }
 
         /// <summary>The smallest pivot the dual ratio test takes.</summary>
-        public double get_AB()
+        public double get_PivotTolerance()
         {
             return PivotTolerance;
         }
