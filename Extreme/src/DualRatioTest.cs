@@ -219,7 +219,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
             SimplexVariableStatus[] varToBounds = ((BasisVariableStates)state).O;
 
             double besc = simplexMethod.get_PivotTolerance();
-            double tau = simplexMethod.get_BB();
+            double tau = simplexMethod.get_RelativeSlack();
             double tolerance = simplexMethod.get_DualTolerance();
 
             int leaving = -1;

@@ -98,7 +98,7 @@ namespace Extreme
         }
 
         /// <summary>The relative slack of the dual ratio test.</summary>
-        public double get_BB()
+        public double get_RelativeSlack()
         {
             return 1e-9;
         }
