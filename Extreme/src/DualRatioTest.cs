@@ -36,7 +36,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
         public override int PrimalTest(SimplexBasis state, int normalIndex, out SimplexVariableStatus nonbasicStatus)
         {
             int indexOfBasicVariableToLeave = -1;
-            int count = state.get_FB();
+            int count = state.get_RowCount();
             nonbasicStatus = SimplexVariableStatus.O;
             // Starts at the entering variable's own bound range, so -1 is returned when no basic
             // variable limits the step before that range is used up.

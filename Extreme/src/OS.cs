@@ -12,7 +12,7 @@ namespace Extreme {
         /// </summary>
         public override int PrimalTest(SimplexBasis basis, int i, out SimplexVariableStatus newState) {
             int rowWithMinimumUpperBound = -1;
-            var rowCount = basis.get_FB();
+            var rowCount = basis.get_RowCount();
 
             // Compute the quotient test
             newState = SimplexVariableStatus.O;

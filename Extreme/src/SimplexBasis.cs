@@ -39,7 +39,7 @@ namespace Extreme
         }
 
         /// <summary>The number of basic variables (rows).</summary>
-        public int get_FB()
+        public int get_RowCount()
         {
             return head.Length;
         }

@@ -30,7 +30,7 @@ namespace Extreme {
         public override void CopyFrom(SimplexBasis oldBasis) {
             base.CopyFrom(oldBasis);
 
-            P = new int[oldBasis.get_FB()];
+            P = new int[oldBasis.get_RowCount()];
         }
 
         public override bool get_V() {
