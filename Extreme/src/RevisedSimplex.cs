@@ -242,7 +242,7 @@ namespace Extreme
         {
             if (m > 0)
                 basis.Refactor();
-            if (m > 0 && basis.get_V())
+            if (m > 0 && basis.get_IsSingular())
             {
                 basis.RepairWithSlacks();
                 for (int j = 0; j < states.Length; j++)

@@ -78,7 +78,7 @@ namespace Extreme
         }
 
         /// <summary>Whether the last factorization found the basis matrix singular.</summary>
-        public abstract bool get_V();
+        public abstract bool get_IsSingular();
 
         /// <summary>
         /// Repairs a singular basis: the slacks become the basis; the structural variables that

@@ -33,7 +33,7 @@ namespace Extreme {
             P = new int[oldBasis.get_RowCount()];
         }
 
-        public override bool get_V() {
+        public override bool get_IsSingular() {
             if (basisMatrixLU == null)
                 throw new InvalidOperationException();
             return basisMatrixLU.IsSingular();
