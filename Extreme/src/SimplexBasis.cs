@@ -119,7 +119,7 @@ namespace Extreme
         public abstract void Btran(Vector v, Vector v2);
 
         /// <summary>The number of updates allowed before the basis is factorized anew.</summary>
-        public int get_HB()
+        public int get_UpdateLimit()
         {
             return updateLimit;
         }

@@ -47,9 +47,9 @@ namespace Extreme {
             base.RepairWithSlacks();
             singularityCounter++;
             // decrease memlimit by additional columns
-            int imSparse = get_HB() / (1 + singularityCounter);
+            int imSparse = get_UpdateLimit() / (1 + singularityCounter);
             int etaCount = get_GB();
-            set_HB(get_HB() - imSparse);
+            set_HB(get_UpdateLimit() - imSparse);
             LowerUpdateLimit(etaCount + imSparse);
         }
 
@@ -63,7 +63,7 @@ namespace Extreme {
         /// </summary>
         public override bool Update(int failedColumnInA, Vector a) {
             CountUpdate();
-            if (get_GB() >= get_HB())
+            if (get_GB() >= get_UpdateLimit())
                 return true;
 
             // generate a sparse column and add it
@@ -132,7 +132,7 @@ namespace Extreme {
             // the count capped at 10. For example, a count of 2 divides the limit by 3.
             set_HB(Math.Min(LinearProgram.alj + basisDimension / LinearProgram.alk, 1800) / (1 + Math.Min(10, singularityCounter)));
             if (E == null)
-                E = new EtaFile(get_HB() + 2, (double)sparseBasis.NonzeroCount / (double)sparseBasis.ColumnCount);
+                E = new EtaFile(get_UpdateLimit() + 2, (double)sparseBasis.NonzeroCount / (double)sparseBasis.ColumnCount);
             else
                 E.Clear();
 
