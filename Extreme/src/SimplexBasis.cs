@@ -124,7 +124,7 @@ namespace Extreme
             return updateLimit;
         }
 
-        public void set_HB(int value)
+        public void set_UpdateLimit(int value)
         {
             updateLimit = value;
         }

@@ -49,7 +49,7 @@ namespace Extreme {
             // decrease memlimit by additional columns
             int imSparse = get_UpdateLimit() / (1 + singularityCounter);
             int etaCount = get_GB();
-            set_HB(get_UpdateLimit() - imSparse);
+            set_UpdateLimit(get_UpdateLimit() - imSparse);
             LowerUpdateLimit(etaCount + imSparse);
         }
 
@@ -130,7 +130,7 @@ namespace Extreme {
             int basisDimension = ama.get_RowCount();
             // The eta limit is capped at 1800 and divided by 1 plus the singularity count, with
             // the count capped at 10. For example, a count of 2 divides the limit by 3.
-            set_HB(Math.Min(LinearProgram.alj + basisDimension / LinearProgram.alk, 1800) / (1 + Math.Min(10, singularityCounter)));
+            set_UpdateLimit(Math.Min(LinearProgram.alj + basisDimension / LinearProgram.alk, 1800) / (1 + Math.Min(10, singularityCounter)));
             if (E == null)
                 E = new EtaFile(get_UpdateLimit() + 2, (double)sparseBasis.NonzeroCount / (double)sparseBasis.ColumnCount);
             else
