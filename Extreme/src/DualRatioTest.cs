@@ -67,7 +67,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                 {
                     // Shouldn't happen, but it likely means that we suffer from
                     // numerical instability, in any case: retry.
-                    if (simplexMethod.get_Basis().get_GB() > 100)
+                    if (simplexMethod.get_Basis().get_UpdateCount() > 100)
                         simplexMethod.get_Basis().MarkStale();
                     continue;
                 }

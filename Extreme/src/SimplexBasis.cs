@@ -139,7 +139,7 @@ namespace Extreme
         }
 
         /// <summary>The number of updates since the last factorization.</summary>
-        public int get_GB()
+        public int get_UpdateCount()
         {
             return updateCount;
         }

@@ -48,7 +48,7 @@ namespace Extreme {
             singularityCounter++;
             // decrease memlimit by additional columns
             int imSparse = get_UpdateLimit() / (1 + singularityCounter);
-            int etaCount = get_GB();
+            int etaCount = get_UpdateCount();
             set_UpdateLimit(get_UpdateLimit() - imSparse);
             LowerUpdateLimit(etaCount + imSparse);
         }
@@ -63,7 +63,7 @@ namespace Extreme {
         /// </summary>
         public override bool Update(int failedColumnInA, Vector a) {
             CountUpdate();
-            if (get_GB() >= get_UpdateLimit())
+            if (get_UpdateCount() >= get_UpdateLimit())
                 return true;
 
             // generate a sparse column and add it
