@@ -54,7 +54,7 @@ namespace Extreme {
         }
 
         public override int Z() {
-            return basisMatrixLU.get_YF();
+            return basisMatrixLU.get_MinimumOrderedSize();
         }
 
         /// <summary>

@@ -8,7 +8,7 @@ namespace Extreme
         /// The smallest column count for which the fill-reducing column ordering is computed;
         /// smaller matrices are factorized in their natural column order.
         /// </summary>
-        internal int get_YF()
+        internal int get_MinimumOrderedSize()
         {
             return minimumOrderedSize;
         }
