@@ -105,7 +105,7 @@ namespace Extreme {
             // Integer division: fewer than 3 nonzeros per column on average marks the basis as
             // very sparse.
             if (sparseBasis.NonzeroCount / sparseBasis.ColumnCount < 3)
-                basisMatrixLU.set_YF(10);
+                basisMatrixLU.set_MinimumOrderedSize(10);
 
             basisMatrixLU.Decompose(etaTolerance);
 

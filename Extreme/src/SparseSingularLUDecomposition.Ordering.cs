@@ -13,7 +13,7 @@ namespace Extreme
             return minimumOrderedSize;
         }
 
-        internal void set_YF(int value)
+        internal void set_MinimumOrderedSize(int value)
         {
             minimumOrderedSize = value;
         }
