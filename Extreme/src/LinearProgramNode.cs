@@ -152,8 +152,8 @@ namespace Extreme
             bool branchDown;
             // Both children share the parent's branch variable; the first child's direction comes
             // from the sign of that variable's amn entry.
-            yield return new LinearProgramNode(this, ((BranchAndBoundNode)this).get_Depth() + 1, fractionalCount, branchIndex, branchDown = ano.amn[branchIndex] <= 0d);
-            yield return new LinearProgramNode(this, ((BranchAndBoundNode)this).get_Depth() + 1, fractionalCount, branchIndex, !branchDown);
+            yield return new LinearProgramNode(this, get_Depth() + 1, fractionalCount, branchIndex, branchDown = ano.amn[branchIndex] <= 0d);
+            yield return new LinearProgramNode(this, get_Depth() + 1, fractionalCount, branchIndex, !branchDown);
         }
 
         #endregion
@@ -164,14 +164,14 @@ namespace Extreme
             LinearProgramNode os = (LinearProgramNode)other;
             // Ranks nodes by depth minus twice the fractional count, so a deep node with few
             // fractional variables comes first.
-            if (((BranchAndBoundNode)this).get_Depth() - 2 * fractionalCount > other.get_Depth() - 2 * os.fractionalCount)
+            if (get_Depth() - 2 * fractionalCount > other.get_Depth() - 2 * os.fractionalCount)
                 return -1;
-            if (((BranchAndBoundNode)this).get_Depth() - 2 * fractionalCount < other.get_Depth() - 2 * os.fractionalCount)
+            if (get_Depth() - 2 * fractionalCount < other.get_Depth() - 2 * os.fractionalCount)
                 return 1;
             // Depth alone decides only when the depths differ by more than 2.
-            if (((BranchAndBoundNode)this).get_Depth() > other.get_Depth() + 2)
+            if (get_Depth() > other.get_Depth() + 2)
                 return -1;
-            if (((BranchAndBoundNode)this).get_Depth() + 2 < other.get_Depth())
+            if (get_Depth() + 2 < other.get_Depth())
                 return 1;
             int k = base.CompareTo(other);
             if (k != 0)
