@@ -11,7 +11,7 @@ namespace Extreme
         /// <summary>
         /// The state of variable <paramref name="variable"/>.
         /// </summary>
-        public SimplexVariableStatus FB(int variable)
+        public SimplexVariableStatus GetState(int variable)
         {
             return O[variable];
         }
