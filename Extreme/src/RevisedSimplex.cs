@@ -212,14 +212,14 @@ namespace Extreme
                     if (states[j] != SimplexVariableStatus.O)
                         x[j] = NonbasicValue(j);
                 for (int k = 0; k < m; k++)
-                    x[basis.FB(k)] = brl[k];
+                    x[basis.GetBasicVariable(k)] = brl[k];
                 double value = model.amm;
                 for (int j = 0; j < size; j++)
                     if (j < model.amn.Length && model.amn[j] != 0)
                         value += model.amn[j] * x[j];
                 DenseVector y = Vector.Create(m);
                 for (int k = 0; k < m; k++)
-                    y[k] = model.amn.Length > basis.FB(k) ? model.amn[basis.FB(k)] : 0.0;
+                    y[k] = model.amn.Length > basis.GetBasicVariable(k) ? model.amn[basis.GetBasicVariable(k)] : 0.0;
                 if (m > 0)
                     basis.Btran(y, y);
                 model.amx = x;
@@ -302,7 +302,7 @@ namespace Extreme
                 basis.Ftran(rhs, brl);
             for (int k = 0; k < m; k++)
             {
-                int j = basis.FB(k);
+                int j = basis.GetBasicVariable(k);
                 brs[k] = brh[j];
                 brt[k] = brg[j];
             }
@@ -313,7 +313,7 @@ namespace Extreme
         {
             DenseVector y = Vector.Create(m);
             for (int k = 0; k < m; k++)
-                y[k] = cost[basis.FB(k)];
+                y[k] = cost[basis.GetBasicVariable(k)];
             if (m > 0)
                 basis.Btran(y, y);
             for (int j = 0; j < states.Length; j++)
@@ -350,7 +350,7 @@ namespace Extreme
         // -step times the transformed column; the leaving variable takes state leavingState.
         void Pivot(int r, int q, DenseVector column, double step, double enteringValue, SimplexVariableStatus leavingState)
         {
-            int p = basis.FB(r);
+            int p = basis.GetBasicVariable(r);
             for (int k = 0; k < m; k++)
                 brl[k] -= step * column[k];
             states[p] = brg[p] == brh[p] ? SimplexVariableStatus.Z : leavingState;
@@ -401,7 +401,7 @@ namespace Extreme
                     basis.MarkStale();
                     continue;
                 }
-                int p = basis.FB(r);
+                int p = basis.GetBasicVariable(r);
                 double target = leavingState == SimplexVariableStatus.BB ? brs[r] : brt[r];
                 double step = (brl[r] - target) / pivot;
                 foreach (IndexValuePair entry in row.NonzeroComponents)
@@ -448,7 +448,7 @@ namespace Extreme
                 double enteringValue = NonbasicValue(q) + sign * t;
                 SparseVector row = PivotRow(r);
                 double ratio = reducedCosts[q] / column[r];
-                int p = basis.FB(r);
+                int p = basis.GetBasicVariable(r);
                 foreach (IndexValuePair entry in row.NonzeroComponents)
                     reducedCosts[entry.Index] -= ratio * entry.Value;
                 reducedCosts[q] = 0.0;

@@ -45,7 +45,7 @@ namespace Extreme
         }
 
         /// <summary>The variable that is basic at position <paramref name="position"/>.</summary>
-        public new int FB(int position)
+        public int GetBasicVariable(int position)
         {
             return head[position];
         }

@@ -83,7 +83,7 @@ namespace Extreme {
             int m = ama.get_RowCount();
             int k = 0, j = 0;
             while (j < m) {
-                k += ama.brd[FB(j)].NonzeroCount;
+                k += ama.brd[GetBasicVariable(j)].NonzeroCount;
                 j++;
             }
 
@@ -91,7 +91,7 @@ namespace Extreme {
             T.BeginFill();
             j = 0;
             while (j < m) {
-                T.YF(j, ama.brd[FB(j)] as ISparseVector<double>);
+                T.YF(j, ama.brd[GetBasicVariable(j)] as ISparseVector<double>);
                 j++;
             }
             return T;
