@@ -79,7 +79,7 @@ namespace Extreme {
         /// Gathers the basic columns into a square sparse matrix. The nonzeros are counted first so
         /// the storage is allocated exactly once.
         /// </summary>
-        SparseCompressedColumnMatrix FB() {
+        SparseCompressedColumnMatrix BuildBasisMatrix() {
             int m = ama.get_RowCount();
             int k = 0, j = 0;
             while (j < m) {
@@ -99,7 +99,7 @@ namespace Extreme {
 
         protected override void Factorize() {
             // REFACTORIZE
-            var sparseBasis = FB();
+            var sparseBasis = BuildBasisMatrix();
             basisMatrixLU = (SparseSingularLUDecomposition)sparseBasis.GetLUDecomposition(true);
 
             // Integer division: fewer than 3 nonzeros per column on average marks the basis as
