@@ -91,7 +91,7 @@ namespace Extreme {
             T.BeginFill();
             j = 0;
             while (j < m) {
-                T.YF(j, ama.brd[GetBasicVariable(j)] as ISparseVector<double>);
+                T.SetColumnEntries(j, ama.brd[GetBasicVariable(j)] as ISparseVector<double>);
                 j++;
             }
             return T;

@@ -6,7 +6,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// Writes the stored entries of <paramref name="values"/> as column <paramref name="column"/>
         /// while filling (see <see cref="BeginFill"/>).
         /// </summary>
-        internal void YF(int column, ISparseVector<double> values)
+        internal void SetColumnEntries(int column, ISparseVector<double> values)
         {
             SparseArray<double> storage = values.GetStoredEntries();
             for (int k = storage.Beg; k < storage.End; k++)
