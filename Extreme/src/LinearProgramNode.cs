@@ -50,7 +50,7 @@ namespace Extreme
         /// Returns the largest fractional part among the integer variables and reports which
         /// variable has it, or -1 when all are integral, plus how many are fractional.
         /// </summary>
-        public double DB(out int index, out int count)
+        public double LargestFraction(out int index, out int count)
         {
             Vector values = solution.Result;
             double maxFraction = 0d;
@@ -136,7 +136,7 @@ namespace Extreme
                     return false;
                 // Reading this property also sets the branch variable and fractional count that BB
                 // later uses.
-                double k = DB(out branchIndex, out fractionalCount);
+                double k = LargestFraction(out branchIndex, out fractionalCount);
                 // A largest fraction within 1e-7 of an integer counts as an integral solution.
                 return Math.Abs(k) <= 1e-7;
             }
