@@ -31,7 +31,7 @@ namespace Extreme
         }
 
         /// <summary>Solves the node's relaxation and returns its objective value.</summary>
-        public abstract double V();
+        public abstract double SolveRelaxation();
 
         /// <summary>Whether the solution satisfies the integrality conditions.</summary>
         public abstract bool Z { get; }

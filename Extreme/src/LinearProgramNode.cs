@@ -96,7 +96,7 @@ namespace Extreme
         /// A child node first applies its bound on the branch variable to the parent model; a null
         /// model means the branch is infeasible, so the node has no solution.
         /// </summary>
-        public override double V()
+        public override double SolveRelaxation()
         {
             if (branchIndex >= 0)
                 ano = ano.V(branchIndex, this.upBranch);
