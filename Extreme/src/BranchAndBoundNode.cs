@@ -34,7 +34,7 @@ namespace Extreme
         public abstract double SolveRelaxation();
 
         /// <summary>Whether the solution satisfies the integrality conditions.</summary>
-        public abstract bool Z { get; }
+        public abstract bool IsIntegral { get; }
 
         /// <summary>Whether the node has an optimal solution.</summary>
         public abstract bool AB { get; }

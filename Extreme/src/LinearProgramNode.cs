@@ -128,7 +128,7 @@ namespace Extreme
             return solution.OptimalValue;
         }
 
-        public override bool Z
+        public override bool IsIntegral
         {
             get
             {
