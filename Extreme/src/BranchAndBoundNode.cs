@@ -37,7 +37,7 @@ namespace Extreme
         public abstract bool IsIntegral { get; }
 
         /// <summary>Whether the node has an optimal solution.</summary>
-        public abstract bool AB { get; }
+        public abstract bool IsOptimal { get; }
 
         /// <summary>The child nodes.</summary>
         public abstract IEnumerable<BranchAndBoundNode> BB();

@@ -142,7 +142,7 @@ namespace Extreme
             }
         }
 
-        public override bool AB
+        public override bool IsOptimal
         {
             get { return solution != null && solution.ModelStatus == OptimizationModelStatus.Optimal; }
         }
