@@ -40,7 +40,7 @@ namespace Extreme
         public abstract bool IsOptimal { get; }
 
         /// <summary>The child nodes.</summary>
-        public abstract IEnumerable<BranchAndBoundNode> BB();
+        public abstract IEnumerable<BranchAndBoundNode> GetChildren();
 
         public virtual int CompareTo(BranchAndBoundNode other)
         {

@@ -147,7 +147,7 @@ namespace Extreme
             get { return solution != null && solution.ModelStatus == OptimizationModelStatus.Optimal; }
         }
 
-        public override IEnumerable<BranchAndBoundNode> BB()
+        public override IEnumerable<BranchAndBoundNode> GetChildren()
         {
             bool branchDown;
             // Both children share the parent's branch variable; the first child's direction comes
