@@ -102,7 +102,7 @@ namespace Extreme
             if (linearProgram.Constraints.get_ByRow())
                 amu = linearProgram.Constraints.dpm();
             else
-                amt = (SparseCompressedColumnMatrix)linearProgram.Constraints.IB();
+                amt = (SparseCompressedColumnMatrix)linearProgram.Constraints.GetConstraintMatrix();
 
             foreach (DecisionVariable variable in linearProgram.Variables)
             {

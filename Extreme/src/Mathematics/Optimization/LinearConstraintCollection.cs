@@ -48,7 +48,7 @@ namespace Extreme.Mathematics.Optimization
         /// <summary>
         /// The constraint matrix, one row per constraint.
         /// </summary>
-        internal Matrix IB()
+        internal Matrix GetConstraintMatrix()
         {
             return dpm().Transpose();
         }
