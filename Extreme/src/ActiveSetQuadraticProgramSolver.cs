@@ -128,7 +128,7 @@ namespace Extreme
 		internal LinearProgramSolutionReport Reduce()
 		{
 			RevisedSimplex solver = new RevisedSimplex();
-			solver.set_Model(qpInternal.O());
+			solver.set_Model(qpInternal.WithBoundColumns());
 			OptimizationModelStatus modelStatus = solver.dtd();
 			return (LinearProgramSolutionReport)solver.SolutionReport;
 		}

@@ -266,7 +266,7 @@ namespace Extreme
         /// <summary>
         /// Creates a program with an additional column for each finite constraint bound.
         /// </summary>
-        public virtual LinearProgramModel O()
+        public virtual LinearProgramModel WithBoundColumns()
         {
             var di = new System.Collections.Generic.List<int>();
             var dj = new System.Collections.Generic.List<int>();
