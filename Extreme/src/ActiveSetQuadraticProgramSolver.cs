@@ -291,7 +291,7 @@ namespace Extreme
 
 		internal void Clean()
 		{
-			qpInternal.V();
+			qpInternal.ClearCachedMatrices();
 			if (multipliers != null)
 				multipliers.SetToZero();
 			if (activeInverseCost != null)

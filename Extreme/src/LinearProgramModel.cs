@@ -331,7 +331,7 @@ namespace Extreme
         /// <summary>
         /// Drops the cached matrices; they are built again from amu when next needed.
         /// </summary>
-        internal void V()
+        internal void ClearCachedMatrices()
         {
             amt = null;
             amw = null;
