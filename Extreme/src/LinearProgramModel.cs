@@ -345,7 +345,7 @@ namespace Extreme
         /// <param name="isAbove">Whether the slave's domain shall be requrired to exceed the current real-valued
         /// solution for the variable with the given <paramref name="id"/> or whether it's
         /// domain shall be constrainted to a smaller value..</param>
-        internal LinearProgramModel V(int id, bool isAbove)
+        internal LinearProgramModel Branch(int id, bool isAbove)
         {
             LinearProgramModel ft;
             double value;

@@ -99,7 +99,7 @@ namespace Extreme
         public override double SolveRelaxation()
         {
             if (branchIndex >= 0)
-                ano = ano.V(branchIndex, this.upBranch);
+                ano = ano.Branch(branchIndex, this.upBranch);
             if (ano == null)
             {
                 solution = null;
