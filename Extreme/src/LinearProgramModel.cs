@@ -394,7 +394,7 @@ namespace Extreme
         /// Replaces the matrix and all arrays, sets the counts from the matrix, and resets the
         /// solution vectors.
         /// </summary>
-        internal void V(SparseCompressedColumnMatrix objectFunction, double[] constraints, double[] upperBounds, double[] lowerBounds)
+        internal void SetData(SparseCompressedColumnMatrix objectFunction, double[] constraints, double[] upperBounds, double[] lowerBounds)
         {
             amt = objectFunction;
             rowCount = objectFunction.RowCount;

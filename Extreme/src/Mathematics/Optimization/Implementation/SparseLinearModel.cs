@@ -23,7 +23,7 @@ namespace Extreme
         /// </summary>
         internal void SetLinearComponents(SparseCompressedColumnMatrix matrix, double[] objective, double[] lowerBounds, double[] upperBounds)
         {
-            V(matrix, objective, lowerBounds, upperBounds);
+            SetData(matrix, objective, lowerBounds, upperBounds);
         }
 
         public SparseCompressedColumnMatrix ConstraintMatrix
