@@ -175,7 +175,7 @@ namespace Extreme
         /// are a positive and a negative copy of each structural column, each paired with its own
         /// identity row, and all of them cost 1.
         /// </summary>
-        public LinearProgramModel V(Extreme.Mathematics.Vector newLowerBounds,
+        public LinearProgramModel BuildAuxiliaryProgram(Extreme.Mathematics.Vector newLowerBounds,
             System.Collections.Generic.IEnumerable<int> basicIndices)
         {
             int[] columnReplacements = new int[rowCount];
