@@ -128,7 +128,7 @@ namespace Extreme
 		internal LinearProgramSolutionReport Reduce()
 		{
 			RevisedSimplex solver = new RevisedSimplex();
-			solver.set_O(qpInternal.O());
+			solver.set_Model(qpInternal.WithBoundColumns());
 			OptimizationModelStatus modelStatus = solver.dtd();
 			return (LinearProgramSolutionReport)solver.SolutionReport;
 		}
@@ -291,7 +291,7 @@ namespace Extreme
 
 		internal void Clean()
 		{
-			qpInternal.V();
+			qpInternal.ClearCachedMatrices();
 			if (multipliers != null)
 				multipliers.SetToZero();
 			if (activeInverseCost != null)
@@ -680,7 +680,7 @@ namespace Extreme
 
 					if (M2.IsSparse)
 					{
-						QuasiMinimalResidualSolver solver = new QuasiMinimalResidualSolver((Matrix)M2);
+						QuasiMinimalResidualSolver solver = new QuasiMinimalResidualSolver(M2);
 						solver.RightHandSide = Button_FT;
 						Button_FT = solver.Solve();
 					}

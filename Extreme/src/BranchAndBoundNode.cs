@@ -19,28 +19,28 @@ namespace Extreme
         }
 
         /// <summary>The depth of the node in the search tree.</summary>
-        public int get_DB()
+        public int get_Depth()
         {
             return depth;
         }
 
         /// <summary>The node's objective value; before it is solved, its bound.</summary>
-        public virtual double get_O()
+        public virtual double get_ObjectiveValue()
         {
             return bound;
         }
 
         /// <summary>Solves the node's relaxation and returns its objective value.</summary>
-        public abstract double V();
+        public abstract double SolveRelaxation();
 
         /// <summary>Whether the solution satisfies the integrality conditions.</summary>
-        public abstract bool Z { get; }
+        public abstract bool IsIntegral { get; }
 
         /// <summary>Whether the node has an optimal solution.</summary>
-        public abstract bool AB { get; }
+        public abstract bool IsOptimal { get; }
 
         /// <summary>The child nodes.</summary>
-        public abstract IEnumerable<BranchAndBoundNode> BB();
+        public abstract IEnumerable<BranchAndBoundNode> GetChildren();
 
         public virtual int CompareTo(BranchAndBoundNode other)
         {

@@ -107,14 +107,14 @@ namespace Extreme
             // Cloned so that the caller's vector is left unchanged when overwrite is false.
             if (!overwrite) result = (DenseVector)result.Clone();
 
-            var rhsData = result.YF();
+            var rhsData = result.GetContiguousStorage();
 
             int info;
             // The vector is passed as an n-by-1 array, a single right-hand side.
             CI.Decompositions.SymmetricSolve(factoredMatrix.triangleMode, factoredMatrix.rowCount, 1, factoredMatrix.Storage,
                 pivots, rhsData.AsArray2DFrom(0, result.length), out info);
 
-            result.YF(rhsData);
+            result.SetContiguousStorage(rhsData);
 
             return result;
         }
@@ -134,13 +134,13 @@ namespace Extreme
 
             if (!overwrite) result = result.ToDenseMatrix();
 
-            var rhsData = result.YF();
+            var rhsData = result.GetColumnMajorStorage();
 
             int info;
             CI.Decompositions.SymmetricSolve(factoredMatrix.triangleMode, factoredMatrix.rowCount, result.columnCount, factoredMatrix.Storage,
                 pivots, rhsData, out info);
 
-            result.YF(rhsData);
+            result.SetColumnMajorStorage(rhsData);
 
             return result;
         }

@@ -27,7 +27,7 @@ namespace Extreme
         /// <summary>
         /// Pops..
         /// </summary>
-        public RevisedSimplex O()
+        public RevisedSimplex Take()
         {
             lock (available)
             {
@@ -43,12 +43,12 @@ namespace Extreme
                     return available.Pop();
                 if (available.Count == 0)
                 {
-                    var initialCopy = initialFactorization.O();
+                    var initialCopy = initialFactorization.CopySettings();
                     allFactorizations.Add(initialCopy);
                     return initialCopy;
                 }
                 var top = available.Pop();
-                var copy = top.O();
+                var copy = top.CopySettings();
                 // Every copy is recorded in allFactorizations, so that list holds all the
                 // factorizations this pool has created.
                 allFactorizations.Add(copy);
@@ -60,7 +60,7 @@ namespace Extreme
         /// <summary>
         /// Returns a factorization to the pool; the same one must not be returned twice.
         /// </summary>
-        public void O(RevisedSimplex op2)
+        public void Return(RevisedSimplex op2)
         {
             lock (available)
             {

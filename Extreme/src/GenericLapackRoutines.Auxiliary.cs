@@ -22,7 +22,7 @@ namespace Extreme
         /// <summary>
         /// DLADIV: p + i*q = (a + i*b) / (c + i*d) in real arithmetic, scaled to avoid overflow.
         /// </summary>
-        public static void V(A a, A b, A c, A d, out A p, out A q)
+        public static void DLADIV(A a, A b, A c, A d, out A p, out A q)
         {
             if (Operations<A>.LessThan(Operations<A>.Abs(d), Operations<A>.Abs(c)))
             {
@@ -52,7 +52,7 @@ namespace Extreme
         /// DLANGE: the max-abs, one, infinity or Frobenius norm of the m by n matrix a. work (m
         /// entries) is used for the infinity norm only.
         /// </summary>
-        public static A O(MatrixNorm norm, int m, int n, Array2D<A> a, Array1D<A> work)
+        public static A DLANGE(MatrixNorm norm, int m, int n, Array2D<A> a, Array1D<A> work)
         {
             A value = Operations<A>.Zero;
             if (Math.Min(m, n) == 0) return value;
@@ -97,7 +97,7 @@ namespace Extreme
         /// DLANSY: the max-abs, one (= infinity) or Frobenius norm of the symmetric matrix whose
         /// uplo triangle is stored in a. work (n entries) is used for the one and infinity norms.
         /// </summary>
-        public static A O(MatrixNorm norm, MatrixTriangle uplo, int n, Array2D<A> a, Array1D<A> work)
+        public static A DLANSY(MatrixNorm norm, MatrixTriangle uplo, int n, Array2D<A> a, Array1D<A> work)
         {
             A value = Operations<A>.Zero;
             if (n == 0) return value;
@@ -173,7 +173,7 @@ namespace Extreme
         /// whose uplo part is stored in a; with a unit diagonal the stored diagonal is not read.
         /// work (m entries) is used for the infinity norm only.
         /// </summary>
-        public static A O(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int m, int n, Array2D<A> a, Array1D<A> work)
+        public static A DLANTR(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int m, int n, Array2D<A> a, Array1D<A> work)
         {
             A value = Operations<A>.Zero;
             if (Math.Min(m, n) == 0) return value;
@@ -498,7 +498,7 @@ namespace Extreme
         /// DLANST: the max-abs, one, infinity or Frobenius norm of the symmetric tridiagonal matrix
         /// with diagonal d and off-diagonal e.
         /// </summary>
-        public static A O(MatrixNorm norm, int n, Array1D<A> d, Array1D<A> e)
+        public static A DLANST(MatrixNorm norm, int n, Array1D<A> d, Array1D<A> e)
         {
             A anorm = Operations<A>.Zero;
             if (n <= 0) return anorm;
@@ -595,7 +595,7 @@ namespace Extreme
         /// <summary>
         /// DLASRT: sorts d in increasing (id 'I') or decreasing (id 'D') order.
         /// </summary>
-        public static void O(char id, int n, Array1D<A> d, out int info)
+        public static void DLASRT(char id, int n, Array1D<A> d, out int info)
         {
             info = 0;
             int dir = id == 'D' || id == 'd' ? 0 : id == 'I' || id == 'i' ? 1 : -1;
@@ -655,7 +655,7 @@ namespace Extreme
         /// or descending (stride -1), fills index with the one-based permutation that merges them
         /// in ascending order.
         /// </summary>
-        public static void O(int n1, int n2, Array1D<A> a, int dtrd1, int dtrd2, Array1D<int> index)
+        public static void DLAMRG(int n1, int n2, Array1D<A> a, int dtrd1, int dtrd2, Array1D<int> index)
         {
             int n1sv = n1;
             int n2sv = n2;
@@ -797,7 +797,7 @@ namespace Extreme
         /// ZROT: applies the plane rotation with real cosine c and complex sine s to the pairs
         /// (x[i], y[i]): x := c x + s y, y := c y - conj(s) x.
         /// </summary>
-        public static void O(int n, ArraySlice<Complex<A>> x, ArraySlice<Complex<A>> y, A c, Complex<A> s)
+        public static void ZROT(int n, ArraySlice<Complex<A>> x, ArraySlice<Complex<A>> y, A c, Complex<A> s)
         {
             for (int i = 0; i < n; i++)
             {
@@ -810,7 +810,7 @@ namespace Extreme
         /// DLAS2: the singular values ssmin &lt;= ssmax of the 2 by 2 upper triangular matrix
         /// [f g; 0 h], computed without overflow.
         /// </summary>
-        public static void O(A f, A g, A h, out A ssmin, out A ssmax)
+        public static void DLAS2(A f, A g, A h, out A ssmin, out A ssmax)
         {
             A zero = Operations<A>.Zero;
             A one = Operations<A>.One;
@@ -950,7 +950,7 @@ namespace Extreme
         /// <summary>
         /// ZLASR: as DLASR, for a complex matrix a and real rotations (c(k), s(k)).
         /// </summary>
-        public static void O(MatrixOperationSide side, char pivot, char direct, int m, int n, Array1D<A> c, Array1D<A> s, Array2D<Complex<A>> a)
+        public static void ZLASR(MatrixOperationSide side, char pivot, char direct, int m, int n, Array1D<A> c, Array1D<A> s, Array2D<Complex<A>> a)
         {
             if (m == 0 || n == 0) return;
             bool forward = direct == 'F';

@@ -376,7 +376,7 @@ namespace Extreme
                 }
             }
             //Call the updating procedure.
-            GenericLapackRoutines<A>.O(MatrixTriangle.Upper, c, e, f, i, k, m, n, p, q, r, out s);
+            GenericLapackRoutines<A>.DBDSQR(MatrixTriangle.Upper, c, e, f, i, k, m, n, p, q, r, out s);
             //Sort the singular values into increasing order ( insertion sort on s
             //ingular values, but only one transposition per singular vector ).
             for (u = 0; u < c; u++)
@@ -645,7 +645,7 @@ namespace Extreme
                     // merging overwrites them.
                     kd = c[s];
                     kl = e[s];
-                    GenericLapackRoutines<A>.Z(@do, @if, @is, c.From(dx), ref kd, ref kl, f.From(dx, dx), i.From(dx, dx), m.From(u), m.From(z), n, out p);
+                    GenericLapackRoutines<A>.DLASD1(@do, @if, @is, c.From(dx), ref kd, ref kl, f.From(dx, dx), i.From(dx, dx), m.From(u), m.From(z), n, out p);
                     if (p != 0)
                     {
                         return;

@@ -13,7 +13,7 @@ namespace Extreme
         ///  problem where singular values are close together or where an entry
         ///  of the Z vector is negligible.
         /// </summary>
-        public static void O
+        public static void DLASD7
         (
             int icompq, int nl, int nr, int sqre, out int k, Array1D<A> d, Array1D<A> z, Array1D<A> zw,
             Array1D<A> vf, Array1D<A> vfw, Array1D<A> vl, Array1D<A> vlw, A alpha, A beta, Array1D<A> dsigma,
@@ -87,7 +87,7 @@ namespace Extreme
             }
             // Sort the entries 1..last into one ascending list; each half is already ascending, so
             // only a merge of the two runs of nl and nr entries is needed.
-            O(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
+            DLAMRG(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
             for (i = 1; i <= last; i++)
             {
                 j = idx[i];
@@ -254,7 +254,7 @@ namespace Extreme
         ///  calls to DLASD4, and stores, for each  element in D, the distance
         ///  to the closest root, in DSIGMA.
         /// </summary>
-        public static void V
+        public static void DLASD8
         (
             int icompq, int k, Array1D<A> d, Array1D<A> z, Array1D<A> vf, Array1D<A> vl, Array1D<A> difl,
             Array2D<A> difr, Array1D<A> dsigma, Array1D<A> work, out int info
@@ -322,7 +322,7 @@ namespace Extreme
                 // Solve for the j-th root. The solver returns the distances dsigma[i]-root in
                 // work[iwk1..] and the sums dsigma[i]+root in work[iwk2..], and writes the root
                 // itself into d[j].
-                O(k, j + 1, dsigma, z, work.From(iwk1), rho, out d.Values[d.GetIndex(j)], work.From(iwk2), out info);
+                DLASD4(k, j + 1, dsigma, z, work.From(iwk1), rho, out d.Values[d.GetIndex(j)], work.From(iwk2), out info);
                 if (info != 0)
                 {
                     CoreImplementations<A>.Blas.XERBLA("DLASD4", -info);
@@ -399,7 +399,7 @@ namespace Extreme
         ///  The problem is scaled, deflated (DLASD7), the secular equation is
         ///  solved (DLASD8), and the singular values are scaled back and sorted.
         /// </summary>
-        public static void O
+        public static void DLASD6
         (
             int icompq, int nl, int nr, int sqre, Array1D<A> d, Array1D<A> vf, Array1D<A> vl, ref A alpha, ref A beta,
             Array1D<int> idxq, Array1D<int> perm, out int givptr, Array2D<int> givcol, int ldgcol, Array2D<A> givnum,
@@ -458,13 +458,13 @@ namespace Extreme
             O('G', 0, 0, orgnrm, Operations<A>.One, n, 1, d.AsArray2DFrom(0, n), out info);
             alpha = Operations<A>.Divide.Invoke(alpha, orgnrm);
             beta = Operations<A>.Divide.Invoke(beta, orgnrm);
-            O
+            DLASD7
             (
                 icompq, nl, nr, sqre, out k, d, z, work.From(iw), vf, work.From(ivfw), vl, work.From(ivlw),
                 alpha, beta, work.From(isigma), iwork.From(idx), iwork.From(idxp), idxq, perm, out givptr,
                 givcol, ldgcol, givnum, ldgnum, out c, out s, out info
             );
-            V(icompq, k, d, z, vf, vl, difl, difr.AsArray2DFrom(0, ldgnum), work.From(isigma),
+            DLASD8(icompq, k, d, z, vf, vl, difl, difr.AsArray2DFrom(0, ldgnum), work.From(isigma),
                 work.From(iw), out info);
             if (info != 0)
             {
@@ -482,7 +482,7 @@ namespace Extreme
             n2 = n - k;
             // The computed values 0..k-1 and the deflated values k..n-1 are each sorted, so
             // merging them fills idxq with the permutation that sorts the whole d.
-            O(n1, n2, d, 1, -1, idxq);
+            DLAMRG(n1, n2, d, 1, -1, idxq);
         }
     }
 }

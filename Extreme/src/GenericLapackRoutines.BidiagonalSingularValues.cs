@@ -20,7 +20,7 @@ namespace Extreme
         /// columns) becomes P' vt, u (nru rows) u Q and c (ncc columns) Q' c. work holds 4 n
         /// entries. info &gt; 0 counts the off-diagonal entries that did not converge.
         /// </summary>
-        public static void O(MatrixTriangle uplo, int n, int ncvt, int nru, int ncc, Array1D<A> d, Array1D<A> e, Array2D<A> vt, Array2D<A> u, Array2D<A> c, Array1D<A> work, out int info)
+        public static void DBDSQR(MatrixTriangle uplo, int n, int ncvt, int nru, int ncc, Array1D<A> d, Array1D<A> e, Array2D<A> vt, Array2D<A> u, Array2D<A> c, Array1D<A> work, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -226,12 +226,12 @@ namespace Extreme
                 if (idir == 1)
                 {
                     sll = Operations<A>.Abs(d[ll - 1]);
-                    O(d[m - 2], e[m - 2], d[m - 1], out shift, out r);
+                    DLAS2(d[m - 2], e[m - 2], d[m - 1], out shift, out r);
                 }
                 else
                 {
                     sll = Operations<A>.Abs(d[m - 1]);
-                    O(d[ll - 1], e[ll - 1], d[ll], out shift, out r);
+                    DLAS2(d[ll - 1], e[ll - 1], d[ll], out shift, out r);
                 }
                 // A negligible shift is set to zero.
                 if (gt(sll, zero))
@@ -412,7 +412,7 @@ namespace Extreme
         /// 1 + rho * sum(z(j)^2 / ((d(j) - sigma)(d(j) + sigma))) = 0 with 0 &lt;= d(1) &lt; d(2);
         /// delta(j) returns d(j) - sigma and work(j) d(j) + sigma.
         /// </summary>
-        public static void V(int i, Array1D<A> d, Array1D<A> z, Array1D<A> delta, A rho, out A dsigma, Array1D<A> work)
+        public static void DLASD5(int i, Array1D<A> d, Array1D<A> z, Array1D<A> delta, A rho, out A dsigma, Array1D<A> work)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -477,7 +477,7 @@ namespace Extreme
         /// rho &gt; 0 and norm(z) = 1; delta(j) returns d(j) - sigma and work(j) d(j) + sigma,
         /// both accurate. info = 1 when 400 iterations did not converge.
         /// </summary>
-        public static void O(int n, int i, Array1D<A> d, Array1D<A> z, Array1D<A> delta, A rho, out A sigma, Array1D<A> work, out int info)
+        public static void DLASD4(int n, int i, Array1D<A> d, Array1D<A> z, Array1D<A> delta, A rho, out A sigma, Array1D<A> work, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -494,7 +494,7 @@ namespace Extreme
             }
             if (n == 2)
             {
-                V(i, d, z, delta, rho, out sigma, work);
+                DLASD5(i, d, z, delta, rho, out sigma, work);
                 return;
             }
 
@@ -1019,7 +1019,7 @@ namespace Extreme
         /// vectors u (n by n) and vt (m by m) (DLASD3), and returns in idxq the permutation that
         /// sorts d in ascending order. iwork and work are scratch.
         /// </summary>
-        public static void Z(int nl, int nr, int sqre, Array1D<A> d, ref A alpha, ref A beta, Array2D<A> u, Array2D<A> vt, Array1D<int> idxq, Array1D<int> iwork, Array1D<A> work, out int info)
+        public static void DLASD1(int nl, int nr, int sqre, Array1D<A> d, ref A alpha, ref A beta, Array2D<A> u, Array2D<A> vt, Array1D<int> idxq, Array1D<int> iwork, Array1D<A> work, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -1072,7 +1072,7 @@ namespace Extreme
             O('G', 0, 0, one, orgnrm, n, 1, d.AsArray2DFrom(0, n), out info);
 
             // The permutation that sorts d.
-            O(k, n - k, d, 1, -1, idxq);
+            DLAMRG(k, n - k, d, 1, -1, idxq);
         }
 
         /// <summary>
@@ -1151,7 +1151,7 @@ namespace Extreme
                 u2[i - 1, 0] = z[idxq[i - 1] - 1];
                 idxc[i - 1] = coltyp[idxq[i - 1] - 1];
             }
-            O(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
+            DLAMRG(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
             for (int i = 2; i <= n; i++)
             {
                 int idxi = 1 + idx[i - 1];
@@ -1407,7 +1407,7 @@ namespace Extreme
             // The new singular values.
             for (int j = 1; j <= k; j++)
             {
-                O(k, j, dsigma, z, u.Column(j - 1), rho, out A sigma, vt.Column(j - 1), out info);
+                DLASD4(k, j, dsigma, z, u.Column(j - 1), rho, out A sigma, vt.Column(j - 1), out info);
                 d[j - 1] = sigma;
                 // If the zero finder fails, report the convergence failure.
                 if (info != 0) return;

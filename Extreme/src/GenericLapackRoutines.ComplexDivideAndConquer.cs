@@ -19,7 +19,7 @@ namespace Extreme
         /// tridiagonal form on entry and the eigenvectors on exit; qStore (ldqs) keeps parts of
         /// the eigenvector matrix during the updates. info &gt; 0 encodes the submatrix that failed.
         /// </summary>
-        public static void O(int qSize, int n, Array1D<A> diagonal, Array1D<A> offDiagonal, Array2D<Complex<A>> q, Array2D<Complex<A>> qStore, int ldqs, Array1D<A> work, Array1D<int> intWork, out int info)
+        public static void ZLAED0(int qSize, int n, Array1D<A> diagonal, Array1D<A> offDiagonal, Array2D<Complex<A>> q, Array2D<Complex<A>> qStore, int ldqs, Array1D<A> work, Array1D<int> intWork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -200,7 +200,7 @@ namespace Extreme
                     // The coupling passed in is the off-diagonal entry at the cut. It is the same
                     // magnitude that was subtracted from the two diagonal entries before the
                     // leaves were solved.
-                    O(matrixSize, cutPoint, qSize, levels, currentLevel, currentProblem, diagonal.From(subMatrix), qStore.From(0, subMatrix), offDiagonal[subMatrix + cutPoint - 1], intWork.From(indexQ + subMatrix), work.From(qOffset), intWork.From(qPointer), intWork.From(permutationPointer), intWork.From(permutation), intWork.From(givensPointer), intWork.AsArray2DFrom(givensColumn, 2), work.AsArray2DFrom(givensNumber, 2), q.Column(subMatrix), work.From(workRemainder), intWork.From(lastSubProblem + 1), out info);
+                    ZLAED7(matrixSize, cutPoint, qSize, levels, currentLevel, currentProblem, diagonal.From(subMatrix), qStore.From(0, subMatrix), offDiagonal[subMatrix + cutPoint - 1], intWork.From(indexQ + subMatrix), work.From(qOffset), intWork.From(qPointer), intWork.From(permutationPointer), intWork.From(permutation), intWork.From(givensPointer), intWork.AsArray2DFrom(givensColumn, 2), work.AsArray2DFrom(givensNumber, 2), q.Column(subMatrix), work.From(workRemainder), intWork.From(lastSubProblem + 1), out info);
                     if (info > 0)
                     {
                         info = (subMatrix + 1) * (n + 1) + subMatrix + matrixSize;
@@ -235,7 +235,7 @@ namespace Extreme
         /// the columns of the complex q are permuted and rotated alike through q2, and perm,
         /// givptr, givcol and givnum record what was done for DLAEDA (one-based).
         /// </summary>
-        public static void O(out int k, int n, int qsiz, Array2D<Complex<A>> q, Array1D<A> d, ref A rho, int cutpnt, Array1D<A> z, Array1D<A> dlamda, Array2D<Complex<A>> q2, Array1D<A> w, Array1D<int> indxp, Array1D<int> indx, Array1D<int> indxq, Array1D<int> perm, out int givptr, Array2D<int> givcol, Array2D<A> givnum, out int info)
+        public static void ZLAED8(out int k, int n, int qsiz, Array2D<Complex<A>> q, Array1D<A> d, ref A rho, int cutpnt, Array1D<A> z, Array1D<A> dlamda, Array2D<Complex<A>> q2, Array1D<A> w, Array1D<int> indxp, Array1D<int> indx, Array1D<int> indxq, Array1D<int> perm, out int givptr, Array2D<int> givcol, Array2D<A> givnum, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -285,7 +285,7 @@ namespace Extreme
                 dlamda[i] = d[indxq[i] - 1];
                 w[i] = z[indxq[i] - 1];
             }
-            O(n1, n2, dlamda, 1, 1, indx);
+            DLAMRG(n1, n2, dlamda, 1, 1, indx);
             for (int i = 0; i < n; i++)
             {
                 d[i] = dlamda[indx[i] - 1];
@@ -366,7 +366,7 @@ namespace Extreme
                         givcol[1, givptr - 1] = indxq[indx[jj - 1] - 1];
                         givnum[0, givptr - 1] = c;
                         givnum[1, givptr - 1] = s;
-                        O(qsiz, q.Column(indxq[indx[jlam - 1] - 1] - 1), q.Column(indxq[indx[jj - 1] - 1] - 1), c, new Complex<A>(s));
+                        ZROT(qsiz, q.Column(indxq[indx[jlam - 1] - 1] - 1), q.Column(indxq[indx[jj - 1] - 1] - 1), c, new Complex<A>(s));
                         t = add(mul(mul(d[jlam - 1], c), c), mul(mul(d[jj - 1], s), s));
                         d[jj - 1] = add(mul(mul(d[jlam - 1], s), s), mul(mul(d[jj - 1], c), c));
                         d[jlam - 1] = t;
@@ -441,7 +441,7 @@ namespace Extreme
         /// qstore, qptr, prmptr, perm, givptr, givcol and givnum keep what the next levels need.
         /// work (qsiz by n complex), rwork and iwork are scratch.
         /// </summary>
-        public static void O(int n, int cutpnt, int qsiz, int tlvls, int curlvl, int curpbm, Array1D<A> d, Array2D<Complex<A>> q, A rho, Array1D<int> indxq, Array1D<A> qstore, Array1D<int> qptr, Array1D<int> prmptr, Array1D<int> perm, Array1D<int> givptr, Array2D<int> givcol, Array2D<A> givnum, Array1D<Complex<A>> work, Array1D<A> rwork, Array1D<int> iwork, out int info)
+        public static void ZLAED7(int n, int cutpnt, int qsiz, int tlvls, int curlvl, int curpbm, Array1D<A> d, Array2D<Complex<A>> q, A rho, Array1D<int> indxq, Array1D<A> qstore, Array1D<int> qptr, Array1D<int> prmptr, Array1D<int> perm, Array1D<int> givptr, Array2D<int> givcol, Array2D<A> givnum, Array1D<Complex<A>> work, Array1D<A> rwork, Array1D<int> iwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -490,7 +490,7 @@ namespace Extreme
             }
 
             // Sort and deflate the eigenvalues.
-                O(out int k, n, qsiz, q, d, ref rho, cutpnt, rwork.From(iz), rwork.From(idlmda), work.AsArray2DFrom(0, qsiz), rwork.From(iw), iwork.From(indxp), iwork.From(indx), indxq, perm.From(prmptr[curr] - 1), out int rotations, givcol.From(0, givptr[curr] - 1), givnum.From(0, givptr[curr] - 1), out info);
+                ZLAED8(out int k, n, qsiz, q, d, ref rho, cutpnt, rwork.From(iz), rwork.From(idlmda), work.AsArray2DFrom(0, qsiz), rwork.From(iw), iwork.From(indxp), iwork.From(indx), indxq, perm.From(prmptr[curr] - 1), out int rotations, givcol.From(0, givptr[curr] - 1), givnum.From(0, givptr[curr] - 1), out info);
             givptr[curr + 1] = rotations;
             prmptr[curr + 1] = prmptr[curr] + n;
             givptr[curr + 1] = givptr[curr + 1] + givptr[curr];
@@ -498,13 +498,13 @@ namespace Extreme
             // Solve the secular equation.
             if (k != 0)
             {
-                    O(k, 1, k, n, d, rwork.AsArray2DFrom(iq, k), rho, rwork.From(idlmda), rwork.From(iw), qstore.AsArray2DFrom(qptr[curr] - 1, k), out info);
+                    DLAED9(k, 1, k, n, d, rwork.AsArray2DFrom(iq, k), rho, rwork.From(idlmda), rwork.From(iw), qstore.AsArray2DFrom(qptr[curr] - 1, k), out info);
                 O(qsiz, k, work.AsArray2DFrom(0, qsiz), qstore.AsArray2DFrom(qptr[curr] - 1, k), q, rwork.From(iq));
                 qptr[curr + 1] = qptr[curr] + k * k;
                 if (info != 0) return;
 
                 // The permutation that sorts d.
-                O(k, n - k, d, 1, -1, indxq);
+                DLAMRG(k, n - k, d, 1, -1, indxq);
             }
             else
             {

@@ -88,7 +88,7 @@ namespace Extreme
             } 
             if (vectorMode == 0) 
             { 
-                GenericLapackRoutines<A>.AB(order, diagonal, offDiagonal, out info); 
+                GenericLapackRoutines<A>.DSTERF(order, diagonal, offDiagonal, out info); 
             } 
             else if (order <= smallSize) 
             { 
@@ -105,7 +105,7 @@ namespace Extreme
                 // The eigenvectors occupy the first order*order entries of realWork, and the
                 // solver's scratch space starts after them.
                 workOffset = order * order; 
-                GenericLapackRoutines<A>.V('I', order, diagonal, offDiagonal, realWork.AsArray2DFrom(0, order), realWork.From(workOffset), realWorkLength - workOffset, intWork, intWorkLength, out info); 
+                GenericLapackRoutines<A>.DSTEDC('I', order, diagonal, offDiagonal, realWork.AsArray2DFrom(0, order), realWork.From(workOffset), realWorkLength - workOffset, intWork, intWorkLength, out info); 
                 for (j = 0; j < order; j++) 
                 { 
                     var column = vectors.Column(j); 
@@ -114,7 +114,7 @@ namespace Extreme
             } 
             else 
             { 
-                norm = GenericLapackRoutines<A>.O(MatrixNorm.Maximum, order, diagonal, offDiagonal); 
+                norm = GenericLapackRoutines<A>.DLANST(MatrixNorm.Maximum, order, diagonal, offDiagonal); 
                 // A zero matrix needs no work. Its eigenvalues are the zero diagonal, and the
                 // vectors are left as given.
                 if (!Operations<A>.EqualTo(norm, Operations<A>.Zero)) 
@@ -141,7 +141,7 @@ namespace Extreme
                         blockSize = end - start + 1; 
                         if (blockSize > smallSize) 
                         { 
-                            norm = GenericLapackRoutines<A>.O(MatrixNorm.Maximum, blockSize, diagonal.From(start), offDiagonal.From(start)); 
+                            norm = GenericLapackRoutines<A>.DLANST(MatrixNorm.Maximum, blockSize, diagonal.From(start), offDiagonal.From(start)); 
                             // The block is scaled to unit max-norm before the divide-and-conquer
                             // step and scaled back afterwards. Only the diagonal is restored,
                             // because the off-diagonal holds no output.
@@ -149,7 +149,7 @@ namespace Extreme
                                 diagonal.AsArray2DFrom(start, blockSize), out info); 
                             GenericLapackRoutines<A>.O('G', 0, 0, norm, Operations<A>.One, blockSize - 1, 1, 
                                 offDiagonal.AsArray2DFrom(start, blockSize - 1), out info); 
-                            GenericLapackRoutines<A>.O(order, blockSize, diagonal.From(start), offDiagonal.From(start), vectors.From(0, start), work.AsArray2DFrom(0, order), order, 
+                            GenericLapackRoutines<A>.ZLAED0(order, blockSize, diagonal.From(start), offDiagonal.From(start), vectors.From(0, start), work.AsArray2DFrom(0, order), order, 
                                 realWork, intWork, out info); 
                             if (info > 0) 
                             { 
@@ -418,15 +418,15 @@ namespace Extreme
                 // above it. The block's own diagonal is then swapped directly, so the matrix stays
                 // upper triangular.
                 if (j + 3 <= order) 
-                    GenericLapackRoutines<A>.O(order - j - 2, schur.RowFrom(j, j + 2), schur.RowFrom(j + 1, j + 2), cosine, sine); 
+                    GenericLapackRoutines<A>.ZROT(order - j - 2, schur.RowFrom(j, j + 2), schur.RowFrom(j + 1, j + 2), cosine, sine); 
                 // Columns use the conjugated sine, so the rows and columns together form a unitary
                 // similarity transform.
-                GenericLapackRoutines<A>.O(j, schur.Column(j), schur.Column(j + 1), cosine, Complex<A>.Conjugate(sine)); 
+                GenericLapackRoutines<A>.ZROT(j, schur.Column(j), schur.Column(j + 1), cosine, Complex<A>.Conjugate(sine)); 
                 schur[j, j] = t22; 
                 schur[j + 1, j + 1] = t11; 
                 if (updateVectors) 
                 { 
-                    GenericLapackRoutines<A>.O(order, vectors.Column(j), vectors.Column(j + 1), cosine, Complex<A>.Conjugate(sine)); 
+                    GenericLapackRoutines<A>.ZROT(order, vectors.Column(j), vectors.Column(j + 1), cosine, Complex<A>.Conjugate(sine)); 
                 } 
             } 
         }

@@ -73,7 +73,7 @@ Array1D<Complex<A>> eigenvalues, int iloz, int ihiz, Array2D<Complex<A>> z, Arra
             if (n <= 11) {
                 optimalWork = 1;
                 if (lwork != -1) {
-                    O(computeSchur, computeVectors, n, ilo, ihi, h, eigenvalues, iloz, ihiz, z, out info);
+                    ZLAHQR(computeSchur, computeVectors, n, ilo, ihi, h, eigenvalues, iloz, ihiz, z, out info);
                 }
             } else {
                 info = 0;
@@ -101,7 +101,7 @@ Array1D<Complex<A>> eigenvalues, int iloz, int ihiz, Array2D<Complex<A>> z, Arra
                 nsr = System.Math.Max(2, nsr - nsr % 2);
                 // Workspace query for a window of nwr + 1, the largest size the window-growing
                 // step below can reach.
-                O(computeSchur, computeVectors, n, ilo, ihi, nwr + 1, h, iloz, ihiz, z, out shiftCount, out deflatedCount,
+                ZLAQR2(computeSchur, computeVectors, n, ilo, ihi, nwr + 1, h, iloz, ihiz, z, out shiftCount, out deflatedCount,
 eigenvalues, h, n, h, n, h, work, -1);
                 // Room for 3*nsr/2 entries is also reserved.
                 optimalWork = System.Math.Max(3 * nsr / 2, Operations<A>.ToInt32(work[0].Re));
@@ -177,7 +177,7 @@ eigenvalues, h, n, h, n, h, work, -1);
                     nho = n - nw - kt - 1;
                     kwv = nw + 1;
                     nve = n - nw - kwv;
-                    O(computeSchur, computeVectors, n, top, bottom + 1, nw, h, iloz, ihiz, z, out shiftCount, out deflatedCount,
+                    ZLAQR2(computeSchur, computeVectors, n, top, bottom + 1, nw, h, iloz, ihiz, z, out shiftCount, out deflatedCount,
 eigenvalues, h.From(kv, 0), nho, h.From(kv, kt), nve, h.From(kwv, 0), work, lwork);
                     // Deflated eigenvalues leave the bottom of the block; the undeflated window
                     // eigenvalues just above the new bottom become the candidate shifts.
@@ -207,7 +207,7 @@ eigenvalues, h.From(kv, 0), nho, h.From(kv, kt), nve, h.From(kwv, 0), work, lwor
                                 ks = bottom - ns + 1;
                                 kt = n - ns;
                                 O(MatrixTriangle.Both, ns, ns, h.From(ks, ks), h.From(kt, 0));
-                                O(false, false, ns, 1, ns, h.From(kt, 0), eigenvalues.From(ks), 1, 1, dummy, out smallInfo);
+                                ZLAHQR(false, false, ns, 1, ns, h.From(kt, 0), eigenvalues.From(ks), 1, 1, dummy, out smallInfo);
                                 ks = ks + smallInfo;
                                 // If that also fails, the two eigenvalues of the trailing 2-by-2
                                 // block are used. Scaling by the sum of entry sizes keeps the
@@ -269,7 +269,7 @@ cabs1(h[bottom, bottom - 1])), cabs1(h[bottom - 1, bottom])), cabs1(h[bottom, bo
                         nho = n - kdu - kdu + -3;
                         kwv = kdu + 3;
                         nve = n - kdu - kwv;
-                        O(computeSchur, computeVectors, kacc22, n, top, bottom + 1, ns, eigenvalues.From(ks), h, iloz, ihiz, z, work.AsArray2DFrom(0, 3), h.From(ku, 0),
+                        ZLAQR5(computeSchur, computeVectors, kacc22, n, top, bottom + 1, ns, eigenvalues.From(ks), h, iloz, ihiz, z, work.AsArray2DFrom(0, 3), h.From(ku, 0),
 nve, h.From(kwv, 0), nho, h.From(ku, kwh));
                     }
                     if (deflatedCount > 0) {
@@ -332,7 +332,7 @@ int nv, Array2D<Complex<A>> wv, Array1D<Complex<A>> work, int lwork) {
             if (jw <= 2) {
                 optimalWork = 1;
             } else {
-                O(jw, 1, jw - 1, t, work, work, -1, out info);
+                ZGEHRD(jw, 1, jw - 1, t, work, work, -1, out info);
                 lwk1 = Operations<A>.ToInt32(work[0].Re);
                 DORMHR(MatrixOperationSide.Right, TransposeOperation.None, jw, jw, 1, jw - 1, t, work, v, work, -1, out info);
                 lwk2 = Operations<A>.ToInt32(work[0].Re);
@@ -390,7 +390,7 @@ cabs1(h[kwtop, kwtop]))))) {
             if (jw > nmin) {
                 O(true, true, jw, 1, jw, t, shifts.From(kwtop), 1, jw, v, work, lwork, out infoQR);
             } else {
-                O(true, true, jw, 1, jw, t, shifts.From(kwtop), 1, jw, v, out infoQR);
+                ZLAHQR(true, true, jw, 1, jw, t, shifts.From(kwtop), 1, jw, v, out infoQR);
             }
             shiftCount = jw;
             // Working from the bottom of t, an eigenvalue deflates if its spike entry s*v[0,k] is
@@ -451,7 +451,7 @@ Operations<A>.Max(smallNum, Operations<A>.Multiply(ulp, foo)))) {
                     O(MatrixOperationSide.Left, shiftCount, jw, (ArraySlice<Complex<A>>)work, Complex<A>.Conjugate(tau), t, work.From(jw));
                     O(MatrixOperationSide.Right, shiftCount, shiftCount, (ArraySlice<Complex<A>>)work, tau, t, work.From(jw));
                     O(MatrixOperationSide.Right, jw, shiftCount, (ArraySlice<Complex<A>>)work, tau, v, work.From(jw));
-                    O(jw, 1, shiftCount, t, work, work.From(jw), lwork - jw, out info);
+                    ZGEHRD(jw, 1, shiftCount, t, work, work.From(jw), lwork - jw, out info);
                 }
                 if (kwtop + 1 > 1) {
                     // The new subdiagonal entry at the window edge is the spike rotated by the

@@ -91,7 +91,7 @@ namespace Extreme
             var tau = new Array1D<Complex<A>>(n);
             int lwrk = Math.Max(1, n * 64);
             var wrk = new Array1D<Complex<A>>(lwrk);
-            O(n, ilo, ihi, a, tau, wrk, lwrk, out ierr);
+            ZGEHRD(n, ilo, ihi, a, tau, wrk, lwrk, out ierr);
 
             // The Schur vectors go to vl (left wanted) or vr (right only).
             if (wantvl || wantvr)
@@ -658,10 +658,10 @@ namespace Extreme
 
                         // Form the triangular factor of the block reflector
                         // H = H(i) H(i+1) . . . H(i+ib-1)
-                        O('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        ZLARFT('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
 
                         // Apply H to A(i:m,i+ib:n) from the left
-                        O(MatrixOperationSide.Left, TransposeOperation.None, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
+                        ZLARFB(MatrixOperationSide.Left, TransposeOperation.None, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
                     }
 
                     // Apply H to rows i:m of current block

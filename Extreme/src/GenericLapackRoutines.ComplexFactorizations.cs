@@ -1772,17 +1772,17 @@ namespace Extreme
                 // that the estimator sees A^{-1}·x.
                 if (upper)
                 {
-                        O(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleL, realWork, out info);
+                        ZLATBS(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleL, realWork, out info);
                     // The first solve may use the caller's norm type to set up column norms in
                     // realWork. Later solves reuse them by passing OneNorm.
                     normType = MatrixNorm.OneNorm;
-                        O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleU, realWork, out info);
+                        ZLATBS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleU, realWork, out info);
                 }
                 else
                 {
-                        O(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleL, realWork, out info);
+                        ZLATBS(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleL, realWork, out info);
                     normType = MatrixNorm.OneNorm;
-                        O(MatrixTriangle.Lower, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleU, realWork, out info);
+                        ZLATBS(MatrixTriangle.Lower, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleU, realWork, out info);
                 }
                 scale = mul(scaleL, scaleU);
                 if (Operations<A>.NotEqualTo(scale, one))
@@ -2209,18 +2209,18 @@ namespace Extreme
                 for (i = 0; i < k - nx; i += nb)
                 {
                     int ib = Math.Min(k - i, nb);
-                    V(m - i, ib, a.From(i, i), tau.From(i), work, out iinfo);
+                    ZGEQR2(m - i, ib, a.From(i, i), tau.From(i), work, out iinfo);
                     if (i + ib < n)
                     {
                         // Form the triangular factor of the block reflector and apply its
                         // conjugate transpose to the trailing columns.
-                        O('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
-                        O(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
+                        ZLARFT('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        ZLARFB(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
                     }
                 }
             }
             if (i < k)
-                V(m - i, n - i, a.From(i, i), tau.From(i), work, out iinfo);
+                ZGEQR2(m - i, n - i, a.From(i, i), tau.From(i), work, out iinfo);
             work[0] = new Complex<A>(Operations<A>.FromInt32(iws), zero);
         }
     }

@@ -56,7 +56,7 @@ namespace Extreme
         /// ZUNMR2: c := op(Q) c or c op(Q), where Q = H(1)^H ... H(k)^H is stored in the rows of a
         /// as ZGERQ2 returns it. work holds n (left) or m (right) entries.
         /// </summary>
-        public static void FB(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k, Array2D<Complex<A>> a, Array1D<Complex<A>> tau, Array2D<Complex<A>> c, Array1D<Complex<A>> work, out int info)
+        public static void ZUNMR2(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k, Array2D<Complex<A>> a, Array1D<Complex<A>> tau, Array2D<Complex<A>> c, Array1D<Complex<A>> work, out int info)
         {
             info = 0;
             bool left = side == MatrixOperationSide.Left;
@@ -98,7 +98,7 @@ namespace Extreme
         /// ZLAPMT: permutes the columns of the complex m by n matrix x by the 1-based permutation
         /// k, forward (column k[j] moves to j) or backward (column j moves to k[j]). k is restored.
         /// </summary>
-        public static void O(bool forwrd, int m, int n, Array2D<Complex<A>> x, Array1D<int> k)
+        public static void ZLAPMT(bool forwrd, int m, int n, Array2D<Complex<A>> x, Array1D<int> k)
         {
             if (n <= 1) return;
             for (int i = 0; i < n; i++) k[i] = -k[i];
@@ -143,7 +143,7 @@ namespace Extreme
         /// unitary transformations when jobu 'U', jobv 'V' and jobq 'Q'. rwork holds 2n entries;
         /// tau and work must not overlap.
         /// </summary>
-        public static void O(char jobu, char jobv, char jobq, int m, int p, int n, Array2D<Complex<A>> a, Array2D<Complex<A>> b, A tola, A tolb,
+        public static void ZGGSVP(char jobu, char jobv, char jobq, int m, int p, int n, Array2D<Complex<A>> a, Array2D<Complex<A>> b, A tola, A tolb,
             out int k, out int l, Array2D<Complex<A>> u, Array2D<Complex<A>> v, Array2D<Complex<A>> q, Array1D<int> iwork, Array1D<A> rwork,
             Array1D<Complex<A>> tau, Array1D<Complex<A>> work, out int info)
         {
@@ -176,7 +176,7 @@ namespace Extreme
             ArrayKernels.O<int>(n, 0, iwork);
             O(p, n, b, iwork, tau, work, rwork, out info);
             // The same column order for a.
-            O(forwrd, m, n, a, iwork);
+            ZLAPMT(forwrd, m, n, a, iwork);
             // The rank of b.
             for (int i = 0; i < Math.Min(p, n); i++)
                 if (Operations<A>.GreaterThan(Complex<A>.Abs(b[i, i]), tolb))
@@ -198,15 +198,15 @@ namespace Extreme
             {
                 // Q starts as the column permutation P.
                 O(MatrixTriangle.Both, n, n, czero, cone, q);
-                O(forwrd, n, n, q, iwork);
+                ZLAPMT(forwrd, n, n, q, iwork);
             }
             if (p >= l && n != l)
             {
                 // RQ factorization of [S11 S12]: [S11 S12] = [0 S12] Z, applied to a and q.
                 AB(l, n, b, tau, work, out info);
-                FB(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, m, n, l, b, tau, a, work, out info);
+                ZUNMR2(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, m, n, l, b, tau, a, work, out info);
                 if (wantq)
-                    FB(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, n, n, l, b, tau, q, work, out info);
+                    ZUNMR2(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, n, n, l, b, tau, q, work, out info);
                 // Clean up b.
                 O(MatrixTriangle.Both, l, n - l, czero, czero, b);
                 for (int j = n - l; j < n; j++)
@@ -221,7 +221,7 @@ namespace Extreme
                 if (Operations<A>.GreaterThan(Complex<A>.Abs(a[i, i]), tola))
                     k++;
             // The same Q^H on the last l columns of a.
-            O(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose, m, l, Math.Min(m, n - l), a, tau, a.From(0, n - l), work, out info);
+            ZUNM2R(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose, m, l, Math.Min(m, n - l), a, tau, a.From(0, n - l), work, out info);
             if (wantu)
             {
                 O(MatrixTriangle.Both, m, m, czero, czero, u);
@@ -230,7 +230,7 @@ namespace Extreme
                 ZUNG2R(m, m, Math.Min(m, n - l), u, tau, work, out info);
             }
             if (wantq)
-                O(forwrd, n, n - l, q, iwork);
+                ZLAPMT(forwrd, n, n - l, q, iwork);
             // Clean up a.
             for (int j = 0; j <= k - 2; j++)
                 ArrayKernels.O(k - j - 1, czero, a.Column(j).From(j + 1));
@@ -241,7 +241,7 @@ namespace Extreme
                 // RQ factorization of [T11 T12] = [0 T12] Z1.
                 AB(k, n - l, a, tau, work, out info);
                 if (wantq)
-                    FB(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, n, n - l, k, a, tau, q, work, out info);
+                    ZUNMR2(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, n, n - l, k, a, tau, q, work, out info);
                 O(MatrixTriangle.Both, k, n - l - k, czero, czero, a);
                 for (int j = n - l - k; j < n - l; j++)
                     ArrayKernels.O(k - (j - n + l + k) - 1, czero, a.Column(j).From(j - n + l + k + 1));
@@ -249,9 +249,9 @@ namespace Extreme
             if (m > k)
             {
                 // QR factorization of a(k:m, n-l:n), applied to u.
-                V(m - k, l, a.From(k, n - l), tau, work, out info);
+                ZGEQR2(m - k, l, a.From(k, n - l), tau, work, out info);
                 if (wantu)
-                    O(MatrixOperationSide.Right, TransposeOperation.None, m, m - k, Math.Min(m - k, l), a.From(k, n - l), tau, u.From(0, k), work, out info);
+                    ZUNM2R(MatrixOperationSide.Right, TransposeOperation.None, m, m - k, Math.Min(m - k, l), a.From(k, n - l), tau, u.From(0, k), work, out info);
                 // Clean up.
                 for (int j = n - l; j < n; j++)
                     ArrayKernels.O(m - (j - n + k + l) - 1, czero, a.Column(j).From(j - n + k + l + 1));
@@ -264,7 +264,7 @@ namespace Extreme
         /// jobv, jobq: 'U'/'V'/'Q' update the given matrix, 'I' starts from the identity, 'N'
         /// leaves it. The diagonals of the blocks are kept real. work holds 2n entries.
         /// </summary>
-        public static void O(char jobu, char jobv, char jobq, int m, int p, int n, int k, int l, Array2D<Complex<A>> a, Array2D<Complex<A>> b,
+        public static void ZTGSJA(char jobu, char jobv, char jobq, int m, int p, int n, int k, int l, Array2D<Complex<A>> a, Array2D<Complex<A>> b,
             A tola, A tolb, Array1D<A> alpha, Array1D<A> beta, Array2D<Complex<A>> u, Array2D<Complex<A>> v, Array2D<Complex<A>> q,
             Array1D<Complex<A>> work, out int ncycle, out int info)
         {
@@ -329,10 +329,10 @@ namespace Extreme
                         O(upper, a1, a2, a3, b1, b2, b3, out A csu, out Complex<A> snu, out A csv, out Complex<A> snv, out A csq, out Complex<A> snq);
                         // Rows k+i, k+j of a (U^H A) and i, j of b (V^H B), then columns n-l+i,
                         // n-l+j of both (A Q, B Q).
-                        if (rowJ) O(l, a.RowFrom(k + j, c0), a.RowFrom(k + i, c0), csu, Complex<A>.Conjugate(snu));
-                        O(l, b.RowFrom(j, c0), b.RowFrom(i, c0), csv, Complex<A>.Conjugate(snv));
-                        O(Math.Min(k + l, m), a.Column(c0 + j), a.Column(c0 + i), csq, snq);
-                        O(l, b.Column(c0 + j), b.Column(c0 + i), csq, snq);
+                        if (rowJ) ZROT(l, a.RowFrom(k + j, c0), a.RowFrom(k + i, c0), csu, Complex<A>.Conjugate(snu));
+                        ZROT(l, b.RowFrom(j, c0), b.RowFrom(i, c0), csv, Complex<A>.Conjugate(snv));
+                        ZROT(Math.Min(k + l, m), a.Column(c0 + j), a.Column(c0 + i), csq, snq);
+                        ZROT(l, b.Column(c0 + j), b.Column(c0 + i), csq, snq);
                         if (upper)
                         {
                             if (rowI) a[k + i, c0 + j] = czero;
@@ -348,9 +348,9 @@ namespace Extreme
                         if (rowJ) a[k + j, c0 + j] = new Complex<A>(a[k + j, c0 + j].Re);
                         b[i, c0 + i] = new Complex<A>(b[i, c0 + i].Re);
                         b[j, c0 + j] = new Complex<A>(b[j, c0 + j].Re);
-                        if (wantu && rowJ) O(m, u.Column(k + j), u.Column(k + i), csu, snu);
-                        if (wantv) O(p, v.Column(j), v.Column(i), csv, snv);
-                        if (wantq) O(n, q.Column(c0 + j), q.Column(c0 + i), csq, snq);
+                        if (wantu && rowJ) ZROT(m, u.Column(k + j), u.Column(k + i), csu, snu);
+                        if (wantv) ZROT(p, v.Column(j), v.Column(i), csv, snv);
+                        if (wantq) ZROT(n, q.Column(c0 + j), q.Column(c0 + i), csq, snq);
                     }
                 }
                 if (!upper)

@@ -50,10 +50,10 @@ namespace Extreme {
             A toleranceB = Extreme.Mathematics.Operations<A>.Multiply.Invoke(Extreme.Mathematics.Operations<A>.Multiply.Invoke(Extreme.Mathematics.Operations<A>.FromInt32.Invoke(System.Math.Max(rowCountB, columnCount)), Extreme.Mathematics.Operations<A>.Max(normB, safeMinimum)), precision);
             // Preprocessing finds rankK and rankL and reduces A and B to triangular form. It uses
             // work from offset columnCount on as a second scratch area.
-            GenericLapackRoutines<A>.O(jobU, jobV, jobQ, rowCountA, rowCountB, columnCount, matrixA, matrixB, toleranceA, toleranceB, out rankK, out rankL, matrixU, matrixV, matrixQ, intWork, realWork, work, work.From(columnCount), out info);
+            GenericLapackRoutines<A>.ZGGSVP(jobU, jobV, jobQ, rowCountA, rowCountB, columnCount, matrixA, matrixB, toleranceA, toleranceB, out rankK, out rankL, matrixU, matrixV, matrixQ, intWork, realWork, work, work.From(columnCount), out info);
             // The Jacobi-type step computes alpha and beta from the reduced triangles. Its info
             // replaces the one from preprocessing.
-            GenericLapackRoutines<A>.O(jobU, jobV, jobQ, rowCountA, rowCountB, columnCount, rankK, rankL, matrixA, matrixB, toleranceA, toleranceB, alpha, beta, matrixU, matrixV, matrixQ, work, out cycleCount, out info);
+            GenericLapackRoutines<A>.ZTGSJA(jobU, jobV, jobQ, rowCountA, rowCountB, columnCount, rankK, rankL, matrixA, matrixB, toleranceA, toleranceB, alpha, beta, matrixU, matrixV, matrixQ, work, out cycleCount, out info);
             // The sort below runs on a copy of alpha, so alpha itself stays in its computed order.
             Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.Copy(columnCount, (Extreme.Collections.ArraySlice<A>)alpha, (Extreme.Collections.ArraySlice<A>)realWork);
             // Only entries rankK to rankK + bound - 1 are sorted, where bound = min(rankL, m -

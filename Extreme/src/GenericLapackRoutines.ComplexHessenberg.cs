@@ -22,7 +22,7 @@ namespace Extreme
         /// transformations are applied to rows iloz..ihiz of z when wantz. info &gt; 0: the
         /// eigenvalues info+1..ihi converged, iterations ran out for the others.
         /// </summary>
-        public static void O(bool wantt, bool wantz, int n, int ilo, int ihi, Array2D<Complex<A>> h, Array1D<Complex<A>> w, int iloz, int ihiz, Array2D<Complex<A>> z, out int info)
+        public static void ZLAHQR(bool wantt, bool wantz, int n, int ilo, int ihi, Array2D<Complex<A>> h, Array1D<Complex<A>> w, int iloz, int ihiz, Array2D<Complex<A>> z, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -295,7 +295,7 @@ namespace Extreme
         /// Hessenberg form Q^H A Q, Q stored as reflectors below the subdiagonal with tau. The
         /// reduction is done column by column (ZGEHD2).
         /// </summary>
-        public static void O(int n, int ilo, int ihi, Array2D<Complex<A>> a, Array1D<Complex<A>> tau, Array1D<Complex<A>> work, int lwork, out int info)
+        public static void ZGEHRD(int n, int ilo, int ihi, Array2D<Complex<A>> a, Array1D<Complex<A>> tau, Array1D<Complex<A>> work, int lwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -429,7 +429,7 @@ namespace Extreme
 			if (blockSize < minimumBlockSize || blockSize >= reflectors)
 			{
 				int unblockedInfo;
-				O(side, transpose, rows, columns, reflectors, matrix, tau, target, work, out unblockedInfo);
+				ZUNM2R(side, transpose, rows, columns, reflectors, matrix, tau, target, work, out unblockedInfo);
 			}
 			else
 			{
@@ -462,7 +462,7 @@ namespace Extreme
 				{
 					// The final block may hold fewer reflectors than blockSize.
 					var currentBlockSize = Math.Min(blockSize, reflectors - index);
-					O('F', 'C', order - index, currentBlockSize, matrix.From(index, index), tau.From(index), triangularFactor);
+					ZLARFT('F', 'C', order - index, currentBlockSize, matrix.From(index, index), tau.From(index), triangularFactor);
 					if (left)
 					{
 						rowCount = rows - index;
@@ -473,7 +473,7 @@ namespace Extreme
 						columnCount = columns - index;
 						columnOffset = index;
 					}
-					O(side, transpose, 'F', 'C', rowCount, columnCount, currentBlockSize, matrix.From(index, index), triangularFactor, target.From(rowOffset, columnOffset), work.AsArray2DFrom(0, workLeadingDimension));
+					ZLARFB(side, transpose, 'F', 'C', rowCount, columnCount, currentBlockSize, matrix.From(index, index), triangularFactor, target.From(rowOffset, columnOffset), work.AsArray2DFrom(0, workLeadingDimension));
 				}
 			}
 			// work served as scratch during the update, so the optimal size is written back at the
@@ -578,7 +578,7 @@ namespace Extreme
         /// for 'R') and their scalars tau; direct 'F' gives H = H(1)...H(k) with t upper
         /// triangular, 'B' gives H = H(k)...H(1) with t lower triangular.
         /// </summary>
-        public static void O(char direct, char storev, int n, int k, Array2D<Complex<A>> v, Array1D<Complex<A>> tau, Array2D<Complex<A>> t)
+        public static void ZLARFT(char direct, char storev, int n, int k, Array2D<Complex<A>> v, Array1D<Complex<A>> tau, Array2D<Complex<A>> t)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -655,7 +655,7 @@ namespace Extreme
         /// stored by columns (storev 'C') or by rows ('R'). work holds at least n (left) or m
         /// (right) rows of k columns.
         /// </summary>
-        public static void O(MatrixOperationSide side, TransposeOperation trans, char direct, char storev, int m, int n, int k, Array2D<Complex<A>> v, Array2D<Complex<A>> t, Array2D<Complex<A>> c, Array2D<Complex<A>> work)
+        public static void ZLARFB(MatrixOperationSide side, TransposeOperation trans, char direct, char storev, int m, int n, int k, Array2D<Complex<A>> v, Array2D<Complex<A>> t, Array2D<Complex<A>> c, Array2D<Complex<A>> work)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -790,7 +790,7 @@ namespace Extreme
         /// (ZLARFT and ZLARFB, backward and columnwise). lwork -1 only returns the optimal
         /// workspace size in work[0].
         /// </summary>
-        public static void Z(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k, Array2D<Complex<A>> a, Array1D<Complex<A>> tau, Array2D<Complex<A>> c, Array1D<Complex<A>> work, int lwork, out int info)
+        public static void ZUNMQL(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k, Array2D<Complex<A>> a, Array1D<Complex<A>> tau, Array2D<Complex<A>> c, Array1D<Complex<A>> work, int lwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -876,13 +876,13 @@ namespace Extreme
                 {
                     int ib = Math.Min(nb, k - i + 1);
                     // The triangular factor of the block reflector H = H(i+ib-1) ... H(i+1) H(i).
-                    O('B', 'C', nq - k + i + ib - 1, ib, a.From(0, i - 1), tau.From(i - 1), t);
+                    ZLARFT('B', 'C', nq - k + i + ib - 1, ib, a.From(0, i - 1), tau.From(i - 1), t);
                     // H or H^H is applied to c(1:m-k+i+ib-1, 1:n) or c(1:m, 1:n-k+i+ib-1).
                     if (left)
                         mi = m - k + i + ib - 1;
                     else
                         ni = n - k + i + ib - 1;
-                    O(side, trans, 'B', 'C', mi, ni, ib, a.From(0, i - 1), t, c, work.AsArray2DFrom(0, ldwork));
+                    ZLARFB(side, trans, 'B', 'C', mi, ni, ib, a.From(0, i - 1), t, c, work.AsArray2DFrom(0, ldwork));
                 }
             }
             work[0] = new Complex<A>(Operations<A>.FromInt32(lwkopt));
@@ -893,7 +893,7 @@ namespace Extreme
         /// ZLAQR4: the same steps, with the window always reduced to Schur form by the single
         /// shift QR (ZLAHQR) rather than by ZLAQR4.
         /// </summary>
-        public static void O(bool computeSchur, bool computeVectors, int n, int top, int bottom, int windowSize, Array2D<Complex<A>> h, int iloz, int ihiz,
+        public static void ZLAQR2(bool computeSchur, bool computeVectors, int n, int top, int bottom, int windowSize, Array2D<Complex<A>> h, int iloz, int ihiz,
 Array2D<Complex<A>> z, out int shiftCount, out int deflatedCount, Array1D<Complex<A>> shifts, Array2D<Complex<A>> v, int nh, Array2D<Complex<A>> t,
 int nv, Array2D<Complex<A>> wv, Array1D<Complex<A>> work, int lwork) {
             shiftCount = 0;
@@ -933,7 +933,7 @@ int nv, Array2D<Complex<A>> wv, Array1D<Complex<A>> work, int lwork) {
             if (jw <= 2) {
                 optimalWork = 1;
             } else {
-                O(jw, 1, jw - 1, t, work, work, -1, out info);
+                ZGEHRD(jw, 1, jw - 1, t, work, work, -1, out info);
                 lwk1 = Operations<A>.ToInt32(work[0].Re);
                 DORMHR(MatrixOperationSide.Right, TransposeOperation.None, jw, jw, 1, jw - 1, t, work, v, work, -1, out info);
                 lwk2 = Operations<A>.ToInt32(work[0].Re);
@@ -985,7 +985,7 @@ cabs1(h[kwtop, kwtop]))))) {
             O(MatrixTriangle.Upper, jw, jw, h.From(kwtop, kwtop), t);
             CoreImplementations<A>.Blas.Copy(jw - 1, h.VectorFrom(kwtop + 1, kwtop, ldh + 1), t.VectorFrom(1, 0, ldt + 1));
             O(MatrixTriangle.Both, jw, jw, Complex<A>.Zero, Complex<A>.One, v);
-            O(true, true, jw, 1, jw, t, shifts.From(kwtop), 1, jw, v, out infoQR);
+            ZLAHQR(true, true, jw, 1, jw, t, shifts.From(kwtop), 1, jw, v, out infoQR);
             shiftCount = jw;
             // Working from the bottom of t, an eigenvalue deflates if its spike entry s*v[0,k] is
             // negligible. Otherwise it is moved by a swap to the top of the undeflated group at
@@ -1045,7 +1045,7 @@ Operations<A>.Max(smallNum, Operations<A>.Multiply(ulp, foo)))) {
                     O(MatrixOperationSide.Left, shiftCount, jw, (ArraySlice<Complex<A>>)work, Complex<A>.Conjugate(tau), t, work.From(jw));
                     O(MatrixOperationSide.Right, shiftCount, shiftCount, (ArraySlice<Complex<A>>)work, tau, t, work.From(jw));
                     O(MatrixOperationSide.Right, jw, shiftCount, (ArraySlice<Complex<A>>)work, tau, v, work.From(jw));
-                    O(jw, 1, shiftCount, t, work, work.From(jw), lwork - jw, out info);
+                    ZGEHRD(jw, 1, shiftCount, t, work, work.From(jw), lwork - jw, out info);
                 }
                 if (kwtop + 1 > 1) {
                     // The new subdiagonal entry at the window edge is the spike rotated by the
@@ -1149,7 +1149,7 @@ Complex<A>.One, z.From(krow, kwtop), v, Complex<A>.Zero, wv);
         /// are taken with all of u also where kacc22 2 allows its 2 by 2 block structure. v (3 by
         /// nshfts/2) holds the reflectors.
         /// </summary>
-        public static void O(bool wantt, bool wantz, int kacc22, int n, int ktop, int kbot, int nshfts, Array1D<Complex<A>> s,
+        public static void ZLAQR5(bool wantt, bool wantz, int kacc22, int n, int ktop, int kbot, int nshfts, Array1D<Complex<A>> s,
             Array2D<Complex<A>> h, int iloz, int ihiz, Array2D<Complex<A>> z, Array2D<Complex<A>> v, Array2D<Complex<A>> u,
             int nv, Array2D<Complex<A>> wv, int nh, Array2D<Complex<A>> wh)
         {

@@ -86,10 +86,10 @@ internal partial class GenericLapackRoutines<A>
         if (itemp >= 0)
         {
             ma = Math.Min(itemp + 1, m);
-            GenericLapackRoutines<A>.V(m, ma, a, tau, work, out info);
+            GenericLapackRoutines<A>.ZGEQR2(m, ma, a, tau, work, out info);
             if (ma < n)
             {
-                GenericLapackRoutines<A>.O(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose,
+                GenericLapackRoutines<A>.ZUNM2R(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose,
                     m, n - ma, ma, a, tau, a.From(0, ma), work, out info);
             }
         }
@@ -363,13 +363,13 @@ internal partial class GenericLapackRoutines<A>
                 }
 
                 //* Multiply by inv(U).
-                GenericLapackRoutines<A>.O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin,
+                GenericLapackRoutines<A>.ZLATBS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin,
                     n, kl + ku, ab, work, out scale, rwork, out info);
             }
             else
             {
                 //* Multiply by inv(U**H).
-                GenericLapackRoutines<A>.O(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normin,
+                GenericLapackRoutines<A>.ZLATBS(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normin,
                     n, kl + ku, ab, work, out scale, rwork, out info);
 
                 //* Multiply by inv(L**H).

@@ -92,7 +92,7 @@ namespace Extreme
                 // In the upper case the reflectors start in the second column of a, so a.From(0,
                 // 1) is passed and C is used whole.
                 if (upper)
-                    Z(side, trans, mi, ni, nq - (1), a.From(0, (1)), tau, c, work, lwork, out iinfo);
+                    ZUNMQL(side, trans, mi, ni, nq - (1), a.From(0, (1)), tau, c, work, lwork, out iinfo);
                 else
                 {
                     // In the lower case the reflectors start one row down in a. The first row of C
@@ -181,7 +181,7 @@ namespace Extreme
                         V(wantt, wantz, order, ilo, ihi, h, eigenvalues, ilo, ihi, z, work, lwork, out info);
                     else
                     {
-                        O(wantt, wantz, order, ilo, ihi, h, eigenvalues, ilo, ihi, z, out info);
+                        ZLAHQR(wantt, wantz, order, ilo, ihi, h, eigenvalues, ilo, ihi, z, out info);
                         if (info > 0)
                         {
                             // A positive info from the small-matrix routine is the row at which it

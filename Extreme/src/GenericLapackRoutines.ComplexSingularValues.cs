@@ -94,14 +94,14 @@ namespace Extreme
 
             if (wntqn)
             {
-                O(uplo, 'N', minmn, s, e, new Array2D<A>(1, 1), new Array2D<A>(1, 1), new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
+                DBDSDC(uplo, 'N', minmn, s, e, new Array2D<A>(1, 1), new Array2D<A>(1, 1), new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
             }
             else
             {
                 // The real singular vectors of the bidiagonal matrix.
                 var ub = new Array2D<A>(minmn, minmn);
                 var vtb = new Array2D<A>(minmn, minmn);
-                O(uplo, 'I', minmn, s, e, ub, vtb, new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
+                DBDSDC(uplo, 'I', minmn, s, e, ub, vtb, new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
                 if (info == 0)
                 {
                     int ucols = wntqa ? m : minmn;
@@ -666,10 +666,10 @@ namespace Extreme
                     {
 
                         // Form the triangular factor of the block reflector H = H(i) H(i+1) . . . H(i+ib-1)
-                        O('F', 'R', n - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        ZLARFT('F', 'R', n - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
 
                         // Apply H' to A(i+ib:m,i:n) from the right
-                        O(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, 'F', 'R', m - i - ib, n - i, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i + ib, i), work.AsArray2DFrom(ib, ldwork));
+                        ZLARFB(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, 'F', 'R', m - i - ib, n - i, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i + ib, i), work.AsArray2DFrom(ib, ldwork));
                     }
 
                     // Apply H' to columns i:n of current block

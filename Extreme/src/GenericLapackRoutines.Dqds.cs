@@ -17,7 +17,7 @@ namespace Extreme
         /// DLASQ3: checks the block I0..N0 for deflation, chooses a shift and takes one dqds step;
         /// sigma accumulates the shifts (desig holds the rounding error of the sum).
         /// </summary>
-        public static void V(int I0, ref int N0, Array1D<A> Z, ref int PP, ref A DMin, ref A Sigma, ref A Desig, A QMax, ref int NFail, ref int Iter, ref int NDiv, bool Ieee, ref int TType, ref A DMin1, ref A DMin2, ref A DN, ref A DN1, ref A DN2, ref A G, ref A Tau)
+        public static void DLASQ3(int I0, ref int N0, Array1D<A> Z, ref int PP, ref A DMin, ref A Sigma, ref A Desig, A QMax, ref int NFail, ref int Iter, ref int NDiv, bool Ieee, ref int TType, ref A DMin1, ref A DMin2, ref A DN, ref A DN1, ref A DN2, ref A G, ref A Tau)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -105,12 +105,12 @@ namespace Extreme
                 }
             }
             // Choose a shift.
-            V(I0, N0, Z, PP, n0in, DMin, DMin1, DMin2, DN, DN1, DN2, ref Tau, ref TType, ref G);
+            DLASQ4(I0, N0, Z, PP, n0in, DMin, DMin1, DMin2, DN, DN1, DN2, ref Tau, ref TType, ref G);
             bool safe = false;
             // Call dqds until DMin > 0.
             while (true)
             {
-                V(I0, N0, Z, PP, Tau, ref DMin, ref DMin1, ref DMin2, ref DN, ref DN1, ref DN2, Ieee);
+                DLASQ5(I0, N0, Z, PP, Tau, ref DMin, ref DMin1, ref DMin2, ref DN, ref DN1, ref DN2, Ieee);
                 NDiv += N0 - I0 + 2;
                 Iter++;
                 if (ge(DMin, zero) && ge(DMin1, zero))
@@ -154,7 +154,7 @@ namespace Extreme
             if (safe)
             {
                 // Risk of underflow.
-                V(I0, N0, Z, PP, ref DMin, ref DMin1, ref DMin2, ref DN, ref DN1, ref DN2);
+                DLASQ6(I0, N0, Z, PP, ref DMin, ref DMin1, ref DMin2, ref DN, ref DN1, ref DN2);
                 NDiv += N0 - I0 + 2;
                 Iter++;
                 Tau = zero;
@@ -178,7 +178,7 @@ namespace Extreme
         /// the last dqds step; tType records which case gave it. Where a case finds no bound,
         /// tau keeps its value.
         /// </summary>
-        public static void V(int I0, int N0, Array1D<A> Z, int PP, int N0In, A DMin, A DMin1, A DMin2, A DN, A DN1, A DN2, ref A Tau, ref int TType, ref A G)
+        public static void DLASQ4(int I0, int N0, Array1D<A> Z, int PP, int N0In, A DMin, A DMin1, A DMin2, A DN, A DN1, A DN2, ref A Tau, ref int TType, ref A G)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan;
@@ -402,7 +402,7 @@ namespace Extreme
         /// dnm1 and dnm2 the last three d's. Without IEEE arithmetic the step stops at the first
         /// negative d.
         /// </summary>
-        public static void V(int I0, int N0, Array1D<A> Z, int PP, A Tau, ref A DMin, ref A DMin1, ref A DMin2, ref A DN, ref A DNm1, ref A DNm2, bool Ieee)
+        public static void DLASQ5(int I0, int N0, Array1D<A> Z, int PP, A Tau, ref A DMin, ref A DMin1, ref A DMin2, ref A DN, ref A DNm1, ref A DNm2, bool Ieee)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             A z(int k) => Z[k - 1];
@@ -454,7 +454,7 @@ namespace Extreme
         /// DLASQ6: one dqd step (no shift) on the block I0..N0, in the form that avoids underflow;
         /// a zero new q restarts the running d from the next q.
         /// </summary>
-        public static void V(int I0, int N0, Array1D<A> Z, int PP, ref A DMin, ref A DMin1, ref A DMin2, ref A DN, ref A DNm1, ref A DNm2)
+        public static void DLASQ6(int I0, int N0, Array1D<A> Z, int PP, ref A DMin, ref A DMin1, ref A DMin2, ref A DN, ref A DNm1, ref A DNm2)
         {
             Func<A, A, A> add = Operations<A>.Add, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan;

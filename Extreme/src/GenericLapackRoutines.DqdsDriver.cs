@@ -11,7 +11,7 @@ namespace Extreme {
     /// <param name="N">The number of rows and columns in the matrix.</param>
     /// <param name="Z">The array containing the qd array.</param>
     /// <param name="Info">Output flag : 0 = no errors, negative = illegal input, 1 = negative shift, 2 = some eigenvalues failed to converge, 3 = too many iterations.</param>
-    public static void O(int N, Array1D<A> Z, out int Info) {
+    public static void DLASQ2(int N, Array1D<A> Z, out int Info) {
       // Local variables
       bool Ieee = false;
       int I = 0;
@@ -157,7 +157,7 @@ namespace Extreme {
             // Moves the q values, which sit at even slots, into the first N slots before sorting.
             Z[I] = Z[2 * (I + 1) - 2];
           }
-          GenericLapackRoutines<A>.O('D', N, Z, out IInfo);
+          GenericLapackRoutines<A>.DLASRT('D', N, Z, out IInfo);
           Z[2 * N - 2] = D;
           return;
         }
@@ -331,7 +331,7 @@ namespace Extreme {
           for (IWhilB = 0; IWhilB < NBig; IWhilB++) {
             if (I0 > N0) break;
             // While submatrix unfinished take a good dqds step.
-            GenericLapackRoutines<A>.V(I0, ref N0, Z, ref PP, ref DMin, ref Sigma, ref Desig, QMax, ref NFail, ref Iter, ref NDiv, Ieee, ref TType, ref DMin1, ref DMin2, ref DN, ref DNm1, ref DNm2, ref G, ref Tau);
+            GenericLapackRoutines<A>.DLASQ3(I0, ref N0, Z, ref PP, ref DMin, ref Sigma, ref Desig, QMax, ref NFail, ref Iter, ref NDiv, Ieee, ref TType, ref DMin1, ref DMin2, ref DN, ref DNm1, ref DNm2, ref G, ref Tau);
             // The step has consumed one half of the array, so the next step reads the other half.
             PP = 1 - PP;
             // When EMIN is very small check for splits.
@@ -413,7 +413,7 @@ namespace Extreme {
           Z[I] = Z[4 * (I + 1) - 4];
         }
         // Sort and compute sum of eigenvalues.
-        GenericLapackRoutines<A>.O('D', N, Z, out IInfo);
+        GenericLapackRoutines<A>.DLASRT('D', N, Z, out IInfo);
         E = Operations<A>.Zero;
         for (I = N - 1; I >= 0; I--) {
           E = Operations<A>.Add.Invoke(E, Z[I]);

@@ -17,7 +17,7 @@ namespace Extreme
         /// DGEQR2: unblocked QR factorization A = Q*R; the reflectors stay below the diagonal of a
         /// with their scalars in tau. work holds n entries.
         /// </summary>
-        public static void V(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, out int info)
+        public static void DGEQR2(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, out int info)
         {
             info = 0;
             if (m < 0) info = -1;
@@ -50,7 +50,7 @@ namespace Extreme
         /// DGERQ2: unblocked RQ factorization A = R*Q; the reflectors stay in the rows of a left
         /// of the last k columns, with their scalars in tau. work holds m entries.
         /// </summary>
-        public static void AB(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, out int info)
+        public static void DGERQ2(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, out int info)
         {
             info = 0;
             if (m < 0) info = -1;
@@ -83,7 +83,7 @@ namespace Extreme
         /// DORMR2: C := op(Q)*C or C*op(Q), where Q = H(1)...H(k) is stored in the rows of a as
         /// DGERQ2 returns it. work holds n (left) or m (right) entries.
         /// </summary>
-        public static void FB(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k, Array2D<A> a, Array1D<A> tau, Array2D<A> c, Array1D<A> work, out int info)
+        public static void DORMR2(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k, Array2D<A> a, Array1D<A> tau, Array2D<A> c, Array1D<A> work, out int info)
         {
             info = 0;
             bool left = side == MatrixOperationSide.Left;
@@ -121,7 +121,7 @@ namespace Extreme
         /// DLAPMT: permutes the columns of the m by n matrix x by the 1-based permutation k,
         /// forward (column k[j] moves to j) or backward (column j moves to k[j]). k is restored.
         /// </summary>
-        public static void O(bool forwrd, int m, int n, Array2D<A> x, Array1D<int> k)
+        public static void DLAPMT(bool forwrd, int m, int n, Array2D<A> x, Array1D<int> k)
         {
             if (n <= 1) return;
             for (int i = 0; i < n; i++) k[i] = -k[i];
@@ -164,7 +164,7 @@ namespace Extreme
         /// moved to the front and factored first; on return jpvt[i] = j (1-based) means column i
         /// of A*P was column j of A. work holds 3n entries.
         /// </summary>
-        public static void Z(int m, int n, Array2D<A> a, Array1D<int> jpvt, Array1D<A> tau, Array1D<A> work, out int info)
+        public static void DGEQPF(int m, int n, Array2D<A> a, Array1D<int> jpvt, Array1D<A> tau, Array1D<A> work, out int info)
         {
             info = 0;
             if (m < 0) info = -1;
@@ -200,7 +200,7 @@ namespace Extreme
             if (fixedCount > 0)
             {
                 int ma = Math.Min(fixedCount, m);
-                GenericLapackRoutines<A>.V(m, ma, a, tau, work, out info2);
+                GenericLapackRoutines<A>.DGEQR2(m, ma, a, tau, work, out info2);
                 if (ma < n)
                     GenericLapackRoutines<A>.DORM2R(MatrixOperationSide.Left, TransposeOperation.Transpose, m, n - ma, ma, a, tau, a.From(0, ma), work, out info2);
             }
@@ -382,7 +382,7 @@ namespace Extreme
             A y1 = y[1];
             GenericLapackRoutines<A>.O(n - 1, ref y1, y.From(2), out tau);
             y[1] = y1;
-            GenericLapackRoutines<A>.O(a11, y[0], y[1], out ssmin, out ssmax);
+            GenericLapackRoutines<A>.DLAS2(a11, y[0], y[1], out ssmin, out ssmax);
         }
 
         /// <summary>
@@ -391,7 +391,7 @@ namespace Extreme
         /// jobv, jobq: 'U'/'V'/'Q' update the given matrix, 'I' starts from the identity, 'N'
         /// leaves it. work holds 2n entries.
         /// </summary>
-        public static void O(char jobu, char jobv, char jobq, int m, int p, int n, int k, int l, Array2D<A> a, Array2D<A> b, A tola, A tolb, Array1D<A> alpha, Array1D<A> beta, Array2D<A> u, Array2D<A> v, Array2D<A> q, Array1D<A> work, out int ncycle, out int info)
+        public static void DTGSJA(char jobu, char jobv, char jobq, int m, int p, int n, int k, int l, Array2D<A> a, Array2D<A> b, A tola, A tolb, Array1D<A> alpha, Array1D<A> beta, Array2D<A> u, Array2D<A> v, Array2D<A> q, Array1D<A> work, out int ncycle, out int info)
         {
             const int maxit = 40;
             A zero = Operations<A>.Zero, one = Operations<A>.One;

@@ -388,10 +388,10 @@ namespace Extreme
       {
         // A zero in iwork marks every column as free to move during column-pivoted QR of b.
         ArrayKernels.O<int>(n, 0, iwork);
-        GenericLapackRoutines<A>.Z(p, n, b, iwork, tau, work, out info);
+        GenericLapackRoutines<A>.DGEQPF(p, n, b, iwork, tau, work, out info);
         // The column order chosen while pivoting b must also be applied to a, so that both
         // matrices keep the same columns.
-        GenericLapackRoutines<A>.O(forwrd, m, n, a, iwork);
+        GenericLapackRoutines<A>.DLAPMT(forwrd, m, n, a, iwork);
         l = 0;
         for (int i = 0; i < Math.Min(p, n); ++i)
         {
@@ -415,23 +415,23 @@ namespace Extreme
         if (wantq)
         {
           GenericLapackRoutines<A>.O(MatrixTriangle.Both, n, n, Mathematics.Operations<A>.Zero, Mathematics.Operations<A>.One, q);
-          GenericLapackRoutines<A>.O(forwrd, n, n, q, iwork);
+          GenericLapackRoutines<A>.DLAPMT(forwrd, n, n, q, iwork);
         }
         // When b has rank below n, an RQ step pushes b's nonzero block into its last l columns and
         // applies the same transform to a and q.
         if (p >= l && n != l)
         {
-          GenericLapackRoutines<A>.AB(l, n, b, tau, work, out info);
-          GenericLapackRoutines<A>.FB(MatrixOperationSide.Right, TransposeOperation.Transpose, m, n, l, b, tau, a, work, out info);
+          GenericLapackRoutines<A>.DGERQ2(l, n, b, tau, work, out info);
+          GenericLapackRoutines<A>.DORMR2(MatrixOperationSide.Right, TransposeOperation.Transpose, m, n, l, b, tau, a, work, out info);
           if (wantq)
-            GenericLapackRoutines<A>.FB(MatrixOperationSide.Right, TransposeOperation.Transpose, n, n, l, b, tau, q, work, out info);
+            GenericLapackRoutines<A>.DORMR2(MatrixOperationSide.Right, TransposeOperation.Transpose, n, n, l, b, tau, q, work, out info);
           GenericLapackRoutines<A>.O(MatrixTriangle.Both, l, n - l, Mathematics.Operations<A>.Zero, Mathematics.Operations<A>.Zero, b);
           for (int j = n - l; j < n; ++j)
             ArrayKernels.O<A>(l - (j - n + l) - 1, Mathematics.Operations<A>.Zero, b.Column(j).From(j - n + l + 1));
         }
         // Clearing iwork again lets only the first n-l columns of a be pivoted in the second QR.
         ArrayKernels.O<int>(n - l, 0, iwork);
-        GenericLapackRoutines<A>.Z(m, n - l, a, iwork, tau, work, out info);
+        GenericLapackRoutines<A>.DGEQPF(m, n - l, a, iwork, tau, work, out info);
         k = 0;
         for (int i = 0; i < Math.Min(m, n - l); ++i)
         {
@@ -448,16 +448,16 @@ namespace Extreme
           GenericLapackRoutines<A>.DORG2R(m, m, Math.Min(m, n - l), u, tau, work, out info);
         }
         if (wantq)
-          GenericLapackRoutines<A>.O(forwrd, n, n - l, q, iwork);
+          GenericLapackRoutines<A>.DLAPMT(forwrd, n, n - l, q, iwork);
         for (int j = 0; j <= k - 2; ++j)
           ArrayKernels.O<A>(k - j - 1, Mathematics.Operations<A>.Zero, a.Column(j).From(j + 1));
         if (m > k)
           GenericLapackRoutines<A>.O(MatrixTriangle.Both, m - k, n - l, Mathematics.Operations<A>.Zero, Mathematics.Operations<A>.Zero, a.From(k, 0));
         if (n - l > k)
         {
-          GenericLapackRoutines<A>.AB(k, n - l, a, tau, work, out info);
+          GenericLapackRoutines<A>.DGERQ2(k, n - l, a, tau, work, out info);
           if (wantq)
-            GenericLapackRoutines<A>.FB(MatrixOperationSide.Right, TransposeOperation.Transpose, n, n - l, k, a, tau, q, work, out info);
+            GenericLapackRoutines<A>.DORMR2(MatrixOperationSide.Right, TransposeOperation.Transpose, n, n - l, k, a, tau, q, work, out info);
           GenericLapackRoutines<A>.O(MatrixTriangle.Both, k, n - l - k, Mathematics.Operations<A>.Zero, Mathematics.Operations<A>.Zero, a);
           for (int j = n - l - k; j < n - l; ++j)
             ArrayKernels.O<A>(k - (j - n + l + k) - 1, Mathematics.Operations<A>.Zero, a.Column(j).From(j - n + l + k + 1));
@@ -466,7 +466,7 @@ namespace Extreme
         // u.
         if (m > k)
         {
-          GenericLapackRoutines<A>.V(m - k, l, a.From(k, n - l), tau, work, out info);
+          GenericLapackRoutines<A>.DGEQR2(m - k, l, a.From(k, n - l), tau, work, out info);
           if (wantu)
             GenericLapackRoutines<A>.DORM2R(MatrixOperationSide.Right, TransposeOperation.None, m, m - k, Math.Min(m - k, l), a.From(k, n - l), tau, u.From(0, k), work, out info);
           for (int j = n - l; j < n; ++j)
@@ -530,8 +530,8 @@ namespace Extreme
       }
       else
       {
-        anorm = GenericLapackRoutines<A>.O(MatrixNorm.OneNorm, m, n, a, work);
-        bnorm = GenericLapackRoutines<A>.O(MatrixNorm.OneNorm, p, n, b, work);
+        anorm = GenericLapackRoutines<A>.DLANGE(MatrixNorm.OneNorm, m, n, a, work);
+        bnorm = GenericLapackRoutines<A>.DLANGE(MatrixNorm.OneNorm, p, n, b, work);
         ulp = GenericLapackRoutines<A>.DLAMCH('P');
         unfl = GenericLapackRoutines<A>.DLAMCH('S');
         // Rank tolerance max(m,n)·max(‖A‖₁, 'S')·'P'. For example, m=3, n=4 and ‖A‖₁=2 give
@@ -541,7 +541,7 @@ namespace Extreme
         // Passing work as tau and work.From(n) as workspace keeps the first n entries reserved for
         // tau.
         GenericLapackRoutines<A>.V(jobu, jobv, jobq, m, p, n, a, b, tola, tolb, out k, out l, u, v, q, iwork, work, work.From(n), out info);
-        GenericLapackRoutines<A>.O(jobu, jobv, jobq, m, p, n, k, l, a, b, tola, tolb, alpha, beta, u, v, q, work, out ncycle, out info);
+        GenericLapackRoutines<A>.DTGSJA(jobu, jobv, jobq, m, p, n, k, l, a, b, tola, tolb, alpha, beta, u, v, q, work, out ncycle, out info);
         // Sorts a copy of alpha, so alpha itself stays in its original order.
         Mathematics.Generic.CoreImplementations<A>.Blas.Copy(n, (ArraySlice<A>)alpha, (ArraySlice<A>)work);
         int count = Math.Min(l, m - k);

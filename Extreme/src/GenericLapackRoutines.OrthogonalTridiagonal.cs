@@ -166,7 +166,7 @@ namespace Extreme
                 {
                     int ib = Math.Min(nb, k - i + 1);
                     // The triangular factor of the block reflector H = H(i+ib-1) ... H(i+1) H(i).
-                    O('B', 'C', nq - k + i + ib - 1, ib, a.From(0, i - 1), tau.From(i - 1), t);
+                    DLARFT('B', 'C', nq - k + i + ib - 1, ib, a.From(0, i - 1), tau.From(i - 1), t);
                     // H or H^H is applied to c(1:m-k+i+ib-1, 1:n) or c(1:m, 1:n-k+i+ib-1).
                     if (left)
                         mi = m - k + i + ib - 1;
@@ -184,7 +184,7 @@ namespace Extreme
         /// Upper means reflectors of a QL form, Lower of a QR form). lwork -1 only returns the
         /// optimal workspace size in work[0].
         /// </summary>
-        public static void V(MatrixOperationSide side, MatrixTriangle uplo, TransposeOperation trans, int m, int n, Array2D<A> a, Array1D<A> tau, Array2D<A> c, Array1D<A> work, int lwork, out int info)
+        public static void DORMTR(MatrixOperationSide side, MatrixTriangle uplo, TransposeOperation trans, int m, int n, Array2D<A> a, Array1D<A> tau, Array2D<A> c, Array1D<A> work, int lwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             A zero = Operations<A>.Zero, one = Operations<A>.One;

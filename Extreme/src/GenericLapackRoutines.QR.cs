@@ -57,16 +57,16 @@ namespace Extreme
                 for (i = 0; i <= k - nx - 1; i += nb)
                 {
                     int ib = Math.Min(k - i, nb);
-                    GenericLapackRoutines<A>.V(m - i, ib, a.From(i, i), tau.From(i), work, out iinfo);
+                    GenericLapackRoutines<A>.DGEQR2(m - i, ib, a.From(i, i), tau.From(i), work, out iinfo);
                     if (i + ib < n)
                     {
-                        GenericLapackRoutines<A>.O('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        GenericLapackRoutines<A>.DLARFT('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
                         GenericLapackRoutines<A>.V(MatrixOperationSide.Left, TransposeOperation.Transpose, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
                     }
                 }
             }
             if (i < k)
-                GenericLapackRoutines<A>.V(m - i, n - i, a.From(i, i), tau.From(i), work, out iinfo);
+                GenericLapackRoutines<A>.DGEQR2(m - i, n - i, a.From(i, i), tau.From(i), work, out iinfo);
             work[0] = Operations<A>.FromInt32(iws);
         }
     }

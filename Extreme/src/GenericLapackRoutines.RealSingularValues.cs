@@ -80,7 +80,7 @@ namespace Extreme
             A eps = DLAMCH('P');
             A smlnum = div(Operations<A>.Sqrt(DLAMCH('S')), eps);
             A bignum = div(one, smlnum);
-            A anrm = O(MatrixNorm.Maximum, m, n, a, wrk);
+            A anrm = DLANGE(MatrixNorm.Maximum, m, n, a, wrk);
             int iscl = 0;
             if (gt(anrm, zero) && lt(anrm, smlnum))
             {
@@ -100,14 +100,14 @@ namespace Extreme
 
             if (wntqn)
             {
-                O(uplo, 'N', minmn, s, e, new Array2D<A>(1, 1), new Array2D<A>(1, 1), new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
+                DBDSDC(uplo, 'N', minmn, s, e, new Array2D<A>(1, 1), new Array2D<A>(1, 1), new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
             }
             else
             {
                 // The singular vectors of the bidiagonal matrix.
                 var ub = new Array2D<A>(minmn, minmn);
                 var vtb = new Array2D<A>(minmn, minmn);
-                O(uplo, 'I', minmn, s, e, ub, vtb, new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
+                DBDSDC(uplo, 'I', minmn, s, e, ub, vtb, new Array1D<A>(1), new Array1D<int>(1), bdwork, iwork, out info);
                 if (info == 0)
                 {
                     int ucols = wntqa ? m : minmn;
@@ -223,7 +223,7 @@ namespace Extreme
         /// DGEBD2 reduces a real general m by n matrix A to upper or lower
         /// bidiagonal form B by an orthogonal transformation: Q' * A * P = B.
         /// </summary>
-        public static void AB(int m, int n, Array2D<A> a, Array1D<A> d, Array1D<A> e, Array1D<A> tauq, Array1D<A> taup, Array1D<A> work, out int info)
+        public static void DGEBD2(int m, int n, Array2D<A> a, Array1D<A> d, Array1D<A> e, Array1D<A> tauq, Array1D<A> taup, Array1D<A> work, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -460,7 +460,7 @@ namespace Extreme
                 // Reduce rows and columns i:i+nb-1 to bidiagonal form and return
                 // the matrices X and Y which are needed to update the unreduced
                 // part of the matrix.
-                O(m - i, n - i, nb, a.From(i, i), d.From(i), e.From(i), tauq.From(i), taup.From(i), work.AsArray2DFrom(0, ldwrkx), work.AsArray2DFrom(ldwrkx * nb, ldwrky));
+                DLABRD(m - i, n - i, nb, a.From(i, i), d.From(i), e.From(i), tauq.From(i), taup.From(i), work.AsArray2DFrom(0, ldwrkx), work.AsArray2DFrom(ldwrkx * nb, ldwrky));
                 // Update the trailing submatrix A(i+nb:m,i+nb:n), using an update
                 // of the form  A := A - V*Y' - X*U'
                 la.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.Transpose, (m - i) - nb, (n - i) - nb, nb, Operations<A>.MinusOne, a.From(i + nb, i), work.AsArray2DFrom(ldwrkx * nb + nb, ldwrky), Operations<A>.One, a.From(i + nb, i + nb));
@@ -493,7 +493,7 @@ namespace Extreme
                 i += nb;
             }
             // Use unblocked code to reduce the remainder of the matrix.
-            AB(m - i, n - i, a.From(i, i), d.From(i), e.From(i), tauq.From(i), taup.From(i), work, out iinfo);
+            DGEBD2(m - i, n - i, a.From(i, i), d.From(i), e.From(i), tauq.From(i), taup.From(i), work, out iinfo);
             // The workspace actually used is reported back; it can be smaller than the lwkopt
             // returned by a query.
             work[0] = ws;
@@ -505,7 +505,7 @@ namespace Extreme
         /// <summary>
         /// DGELQ2 computes an LQ factorization of a real m by n matrix A:A = L * Q.
         /// </summary>
-        public static void Z(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, out int info)
+        public static void DGELQ2(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -564,7 +564,7 @@ namespace Extreme
         /// <summary>
         /// DGELQF computes an LQ factorization of a real M-by-N matrix A: A = L * Q.
         /// </summary>
-        public static void Z(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, int lwork, out int info)
+        public static void DGELQF(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, int lwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -646,7 +646,7 @@ namespace Extreme
                     //*           Compute the LQ factorization of the current block
                     //*           A(i:i+ib-1,i:n)
                     //*
-                    Z(ib, (n - i), a.From(i, i), tau.From(i), work, out iinfo);
+                    DGELQ2(ib, (n - i), a.From(i, i), tau.From(i), work, out iinfo);
                     // The triangular factor is formed and applied only when rows remain below the
                     // current block.
                     if ((i + ib) < m)
@@ -655,7 +655,7 @@ namespace Extreme
                         //*              Form the triangular factor of the block reflector
                         //*              H = H(i) H(i+1) . . . H(i+ib-1)
                         //*
-                        O('F', 'R', (n - i), ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        DLARFT('F', 'R', (n - i), ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
                         //*
                         //*              Apply H to A(i+ib:m,i:n) from the right
                         //*
@@ -671,7 +671,7 @@ namespace Extreme
                 //*
                 //*        Use unblocked code to factor the last or only block.
                 //*
-                Z(m - (i), n - (i), a.From(i, i), tau.From(i), work, out iinfo);
+                DGELQ2(m - (i), n - (i), a.From(i, i), tau.From(i), work, out iinfo);
             }
             // The minimum workspace actually required is reported back, not the optimal size set
             // earlier.
@@ -687,7 +687,7 @@ namespace Extreme
         /// respectively. DBDSDC can be used to compute all singular values,
         /// and optionally, singular vectors or singular vectors in compact form.
         /// </summary>
-        public static void O( MatrixTriangle a, char b, int c, Array1D<A> e, Array1D<A> f, Array2D<A> i, Array2D<A> k, Array1D<A> m, Array1D<int> n, Array1D<A> p, Array1D<int> q, out int r)
+        public static void DBDSDC( MatrixTriangle a, char b, int c, Array1D<A> e, Array1D<A> f, Array2D<A> i, Array2D<A> k, Array1D<A> m, Array1D<int> n, Array1D<A> p, Array1D<int> q, out int r)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -957,7 +957,7 @@ namespace Extreme
                                                             // norm means every singular value is 0, and the
                                                             // values are already in e, so the routine returns
                                                             // early.
-                                                            originalNorm = O(MatrixNorm.Maximum, c, e, f);
+                                                            originalNorm = DLANST(MatrixNorm.Maximum, c, e, f);
                                                             if (Operations<A>.EqualTo(originalNorm, zero)) return;
                                                             // The diagonal and off-diagonal are divided by
                                                             // originalNorm here; the diagonal alone is
@@ -1074,7 +1074,7 @@ namespace Extreme
                                                                         // block writes into its own rows and columns.
                                                                         if (compq == 2) V(subSize, sqre, e.From(start), f.From(start), i.From(start, start), k.From(start, start), smallSize, q, p.From(workStart), out r);
                                                                         else
-                                                                            O(compq, smallSize, subSize, sqre, e.From(start), f.From(start), m.AsArray2DFrom(start + ((uStart + qStart - 2) * c), c), m.AsArray2DFrom(start + ((vtStart + qStart - 2) * c), c), n.From(start + (kStart * c)), m.AsArray2DFrom(start + ((diflStart + qStart - 2) * c), c), m.AsArray2DFrom(start + ((difrStart + qStart - 2) * c), c), m.AsArray2DFrom(start + ((zStart + qStart - 2) * c), c), m.AsArray2DFrom(start + ((polesStart + qStart - 2) * c), c), n.From(start + (givptrStart * c)), n.AsArray2DFrom(start + (givcolStart * c), c), c, n.AsArray2DFrom(start + (permStart * c), c), m.AsArray2DFrom(start + ((givnumStart + qStart - 2) * c), c), m.From(start + ((cStart + qStart - 2) * c)), m.From(start + ((sStart + qStart - 2) * c)), p.From(workStart), q, out r);
+                                                                            DLASDA(compq, smallSize, subSize, sqre, e.From(start), f.From(start), m.AsArray2DFrom(start + ((uStart + qStart - 2) * c), c), m.AsArray2DFrom(start + ((vtStart + qStart - 2) * c), c), n.From(start + (kStart * c)), m.AsArray2DFrom(start + ((diflStart + qStart - 2) * c), c), m.AsArray2DFrom(start + ((difrStart + qStart - 2) * c), c), m.AsArray2DFrom(start + ((zStart + qStart - 2) * c), c), m.AsArray2DFrom(start + ((polesStart + qStart - 2) * c), c), n.From(start + (givptrStart * c)), n.AsArray2DFrom(start + (givcolStart * c), c), c, n.AsArray2DFrom(start + (permStart * c), c), m.AsArray2DFrom(start + ((givnumStart + qStart - 2) * c), c), m.From(start + ((cStart + qStart - 2) * c)), m.From(start + ((sStart + qStart - 2) * c)), p.From(workStart), q, out r);
                                                                     }
                                                                     while (false) ;
                                                                     // A failure in any block stops the whole routine,
@@ -1194,7 +1194,7 @@ namespace Extreme
         /// matrices x (m by nb) and y (n by nb) needed to update the rest as
         /// A := A - V Y' - X U'. d, e get the bidiagonal, tauq and taup the reflector scalars.
         /// </summary>
-        public static void O(int m, int n, int nb, Array2D<A> a, Array1D<A> d, Array1D<A> e, Array1D<A> tauq, Array1D<A> taup, Array2D<A> x, Array2D<A> y)
+        public static void DLABRD(int m, int n, int nb, Array2D<A> a, Array1D<A> d, Array1D<A> e, Array1D<A> tauq, Array1D<A> taup, Array2D<A> x, Array2D<A> y)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -1313,7 +1313,7 @@ namespace Extreme
         /// values only). Leaves of at most smlsiz rows are solved by DLASDQ and merged bottom-up
         /// by DLASD6.
         /// </summary>
-        public static void O(int icompq, int smlsiz, int n, int sqre, Array1D<A> d, Array1D<A> e, Array2D<A> u, Array2D<A> vt, Array1D<int> k, Array2D<A> difl, Array2D<A> difr, Array2D<A> z, Array2D<A> poles, Array1D<int> givptr, Array2D<int> givcol, int ldgcol, Array2D<int> perm, Array2D<A> givnum, Array1D<A> c, Array1D<A> s, Array1D<A> work, Array1D<int> iwork, out int info)
+        public static void DLASDA(int icompq, int smlsiz, int n, int sqre, Array1D<A> d, Array1D<A> e, Array2D<A> u, Array2D<A> vt, Array1D<int> k, Array2D<A> difl, Array2D<A> difr, Array2D<A> z, Array2D<A> poles, Array1D<int> givptr, Array2D<int> givcol, int ldgcol, Array2D<int> perm, Array2D<A> givnum, Array1D<A> c, Array1D<A> s, Array1D<A> work, Array1D<int> iwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -1478,7 +1478,7 @@ namespace Extreme
                     A cc, ss;
                     if (icompq == 0)
                     {
-                        O(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta, iwork.From(idxqi - 1), perm.Column(0), out gp, givcol, ldgcol, givnum, ldu, poles, difl.Column(0), difr.Column(0), z.Column(0), out kk, out cc, out ss, work.From(nwork1 - 1), iwork.From(iwk - 1), out info);
+                        DLASD6(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta, iwork.From(idxqi - 1), perm.Column(0), out gp, givcol, ldgcol, givnum, ldu, poles, difl.Column(0), difr.Column(0), z.Column(0), out kk, out cc, out ss, work.From(nwork1 - 1), iwork.From(iwk - 1), out info);
                         givptr[0] = gp;
                         k[0] = kk;
                         c[0] = cc;
@@ -1487,7 +1487,7 @@ namespace Extreme
                     else
                     {
                         jj = jj - 1;
-                        O(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta, iwork.From(idxqi - 1), perm.ColumnFrom(nlf - 1, lvl - 1), out gp, givcol.From(nlf - 1, lvl2 - 1), ldgcol, givnum.From(nlf - 1, lvl2 - 1), ldu, poles.From(nlf - 1, lvl2 - 1), difl.ColumnFrom(nlf - 1, lvl - 1), difr.ColumnFrom(nlf - 1, lvl2 - 1), z.ColumnFrom(nlf - 1, lvl - 1), out kk, out cc, out ss, work.From(nwork1 - 1), iwork.From(iwk - 1), out info);
+                        DLASD6(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta, iwork.From(idxqi - 1), perm.ColumnFrom(nlf - 1, lvl - 1), out gp, givcol.From(nlf - 1, lvl2 - 1), ldgcol, givnum.From(nlf - 1, lvl2 - 1), ldu, poles.From(nlf - 1, lvl2 - 1), difl.ColumnFrom(nlf - 1, lvl - 1), difr.ColumnFrom(nlf - 1, lvl2 - 1), z.ColumnFrom(nlf - 1, lvl - 1), out kk, out cc, out ss, work.From(nwork1 - 1), iwork.From(iwk - 1), out info);
                         givptr[jj - 1] = gp;
                         k[jj - 1] = kk;
                         c[jj - 1] = cc;

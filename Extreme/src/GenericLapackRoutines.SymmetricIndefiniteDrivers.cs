@@ -95,13 +95,13 @@ namespace Extreme
                     // panelSize so that a 2 by 2 pivot is never split.
                     if (!(index + 1 <= panelSize))
                     {
-                        GenericLapackRoutines<A>.V(triangle, index + 1, panelSize, out blockSize, matrix, pivots, work.AsArray2DFrom(0, ldWork), out stepInfo);
+                        GenericLapackRoutines<A>.DLASYF(triangle, index + 1, panelSize, out blockSize, matrix, pivots, work.AsArray2DFrom(0, ldWork), out stepInfo);
                     }
                     else
                     {
                         // The remaining leading columns fit in one panel and are finished by the
                         // unblocked routine, which ends the loop.
-                        GenericLapackRoutines<A>.O(triangle, index + 1, matrix, pivots, out stepInfo);
+                        GenericLapackRoutines<A>.DSYTF2(triangle, index + 1, matrix, pivots, out stepInfo);
                         blockSize = index + 1;
                     }
                     // Only the first singular diagonal is recorded; later zero pivots do not
@@ -121,12 +121,12 @@ namespace Extreme
                     {
                         // The lower case factors the trailing submatrix starting at (index,
                         // index), so step results and pivots are relative to that offset.
-                        GenericLapackRoutines<A>.V(triangle, order - index, panelSize, out blockSize, matrix.From(index, index), pivots.From(index), work.AsArray2DFrom(0, ldWork), out stepInfo
+                        GenericLapackRoutines<A>.DLASYF(triangle, order - index, panelSize, out blockSize, matrix.From(index, index), pivots.From(index), work.AsArray2DFrom(0, ldWork), out stepInfo
                         );
                     }
                     else
                     {
-                        GenericLapackRoutines<A>.O(triangle, order - index, matrix.From(index, index), pivots.From(index), out stepInfo);
+                        GenericLapackRoutines<A>.DSYTF2(triangle, order - index, matrix.From(index, index), pivots.From(index), out stepInfo);
                         blockSize = order - index;
                     }
                     if (!(info != 0 || !(stepInfo > 0)))

@@ -79,7 +79,7 @@ public static void Sycon(MatrixTriangle Uplo, int N,Array2D<A> Matrix,Array1D<in
                   Kk = N - ((N - Nx + Nb - 1) / Nb) * Nb;
                   for(I = N - Nb; I >= Kk; I -= Nb){
                // Reduce columns i:i+nb-1 to tridiagonal form and form the matrix W which is needed to update the unreduced part of the matrix
-               GenericLapackRoutines<A>.Z(Uplo,I + Nb, Nb, Matrix, E, Tau, Work.AsArray2DFrom(0, Ldwork));
+               GenericLapackRoutines<A>.DLATRD(Uplo,I + Nb, Nb, Matrix, E, Tau, Work.AsArray2DFrom(0, Ldwork));
                // update the unreduced submatrix a(1:i+ib-1,1:i+ib-1), using an update of the form:  a := a - v*w**T - w*v**T
                CoreImplementations<A>.Blas.SymmetricRankUpdate(Uplo,TransposeOperation.None,I,Nb,          Operations<A>.Negate.Invoke(Operations<A>.One), Matrix.From(0,I), Work.AsArray2DFrom(0,Ldwork), Operations<A>.One,Matrix);
                         // The blocked step leaves the off-diagonal positions holding reflector
@@ -90,7 +90,7 @@ public static void Sycon(MatrixTriangle Uplo, int N,Array2D<A> Matrix,Array1D<in
                GenericLapackRoutines<A>.V(Uplo, Kk,Matrix, D, E, Tau, out Iinfo);}else{// Reduce the lower triangle of A.
                   for(I = 0; I <= N - Nx - 1; I += Nb){
                // Reduce columns i:i+nb-1 to tridiagonal form and form the matrix W which is needed to update the unreduced part of the matrix
-               GenericLapackRoutines<A>.Z(Uplo,N - I,Nb, Matrix.From(I,I), E.From(I), Tau.From(I), Work.AsArray2DFrom(0,Ldwork));
+               GenericLapackRoutines<A>.DLATRD(Uplo,N - I,Nb, Matrix.From(I,I), E.From(I), Tau.From(I), Work.AsArray2DFrom(0,Ldwork));
                               // update the unreduced submatrix a(i+ib:n,i+ib:n), using an update of the form:  a := a - v*w**T - w*v**T
                CoreImplementations<A>.Blas.SymmetricRankUpdate(Uplo,TransposeOperation.None,N-I-Nb, Nb,          Operations<A>.Negate.Invoke(Operations<A>.One), Matrix.From(I+Nb,I), Work.AsArray2DFrom(Nb,Ldwork),    Operations<A>.One, Matrix.From(I+Nb,I+Nb));
                         // Same restoration as in the upper case, using the subdiagonal for the
@@ -116,7 +116,7 @@ public static void Sycon(MatrixTriangle Uplo, int N,Array2D<A> Matrix,Array1D<in
             // range where the reduction neither underflows nor overflows; Sigma scales it into
             // that range.
             SmLnm = (Operations<A>.Divide.Invoke(SafMin,Eps));
-      BgNrm = (Operations<A>.Divide.Invoke(Operations<A>.One,SmLnm));RMin = (Operations<A>.Sqrt(SmLnm));RMax = (Operations<A>.Sqrt(BgNrm));Anrm =GenericLapackRoutines<A>.O(MatrixNorm.Maximum, Uplo, N,    Matrix, Work);Iscale = 0;if(Operations<A>.GreaterThan.Invoke(Anrm,Operations<A>.Zero)  && Operations<A>.LessThan.Invoke(Anrm,RMin)){Iscale = 1;Sigma = (Operations<A>.Divide.Invoke(RMin,Anrm));}else if(Operations<A>.GreaterThan.Invoke(Anrm,RMax)){ Iscale = 1;   Sigma = (Operations<A>.Divide.Invoke(RMax,Anrm)); }if(Iscale==1){ GenericLapackRoutines<A>.O(ManagedLapack.ToLapackChar(Uplo), 0,0, Operations<A>.One,Sigma, N, N, Matrix, out Info);}// Call DSYTRD to reduce symmetric matrix to tridiagonal form
+      BgNrm = (Operations<A>.Divide.Invoke(Operations<A>.One,SmLnm));RMin = (Operations<A>.Sqrt(SmLnm));RMax = (Operations<A>.Sqrt(BgNrm));Anrm =GenericLapackRoutines<A>.DLANSY(MatrixNorm.Maximum, Uplo, N,    Matrix, Work);Iscale = 0;if(Operations<A>.GreaterThan.Invoke(Anrm,Operations<A>.Zero)  && Operations<A>.LessThan.Invoke(Anrm,RMin)){Iscale = 1;Sigma = (Operations<A>.Divide.Invoke(RMin,Anrm));}else if(Operations<A>.GreaterThan.Invoke(Anrm,RMax)){ Iscale = 1;   Sigma = (Operations<A>.Divide.Invoke(RMax,Anrm)); }if(Iscale==1){ GenericLapackRoutines<A>.O(ManagedLapack.ToLapackChar(Uplo), 0,0, Operations<A>.One,Sigma, N, N, Matrix, out Info);}// Call DSYTRD to reduce symmetric matrix to tridiagonal form
          // Work is laid out as E (N elements), Tau (N), then either the workspace of the reduction
          // or an N-by-N eigenvector matrix followed by the remaining space at Indwk2.
          Inde = 0;
@@ -132,7 +132,7 @@ public static void Sycon(MatrixTriangle Uplo, int N,Array2D<A> Matrix,Array1D<in
          GenericLapackRoutines<A>.Z(Uplo, N, Matrix, Wk, Work.From(Inde), Work.From(Indtau), Work.From(Indwrk), Llwork, out Iinfo);
       // For eigenvalues only, call DSTERF.  For eigenvectors, first call DSTEDC to compute the eigenvalues and eigenvectors of the tridiagonal matrix, then call DORMTR to back
       //  transform eigenvectors of matrix to eigenvectors of original symmetric matrix.
-      if(!(Wantz))GenericLapackRoutines<A>.AB(N, Wk, Work.From(Inde), out Info);else{ GenericLapackRoutines<A>.V( 'I', N, Wk, Work.From(Inde),    Work.AsArray2DFrom(Indwrk, N), Work.From(Indwk2), Llwrk2, IWork, Liwork, out Info);GenericLapackRoutines<A>.V(MatrixOperationSide.Left,Uplo,TransposeOperation.None, N,N,Matrix, Work.From(Indtau),    Work.AsArray2DFrom(Indwrk, N),Work.From(Indwk2), Llwrk2, out Iinfo);GenericLapackRoutines<A>.V(MatrixTriangle.Both,N,N,Work.AsArray2DFrom(Indwrk, N),Matrix);}// If matrix was scaled, then rescale eigenvalues appropriately.
+      if(!(Wantz))GenericLapackRoutines<A>.DSTERF(N, Wk, Work.From(Inde), out Info);else{ GenericLapackRoutines<A>.DSTEDC( 'I', N, Wk, Work.From(Inde),    Work.AsArray2DFrom(Indwrk, N), Work.From(Indwk2), Llwrk2, IWork, Liwork, out Info);GenericLapackRoutines<A>.DORMTR(MatrixOperationSide.Left,Uplo,TransposeOperation.None, N,N,Matrix, Work.From(Indtau),    Work.AsArray2DFrom(Indwrk, N),Work.From(Indwk2), Llwrk2, out Iinfo);GenericLapackRoutines<A>.V(MatrixTriangle.Both,N,N,Work.AsArray2DFrom(Indwrk, N),Matrix);}// If matrix was scaled, then rescale eigenvalues appropriately.
       // The eigenvalues are divided by Sigma to undo the scaling; eigenvectors are unchanged by
       // scaling.
       if(Iscale==1)CoreImplementations<A>.Blas.MultiplyInPlace(N,Operations<A>.Divide.Invoke(Operations<A>.One,Sigma),Wk);Work[0] = Operations<A>.FromInt32.Invoke(Lopt);IWork[0] = Liopt;}}

@@ -20,7 +20,7 @@ namespace Extreme
         /// destroyed; info &gt; 0 is the number of off-diagonal entries that did not converge
         /// to zero after 30 n sweeps.
         /// </summary>
-        public static void AB(int n, Array1D<A> d, Array1D<A> e, out int info)
+        public static void DSTERF(int n, Array1D<A> d, Array1D<A> e, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -72,7 +72,7 @@ namespace Extreme
             if (lend == l) goto NextBlock;
 
             // Scale the submatrix in rows and columns l to lend.
-            anorm = O(Extreme.Mathematics.MatrixNorm.Maximum, lend - l + 1, d.From(l - 1), e.From(l - 1));
+            anorm = DLANST(Extreme.Mathematics.MatrixNorm.Maximum, lend - l + 1, d.From(l - 1), e.From(l - 1));
             iscale = 0;
             if (Operations<A>.EqualTo(anorm, zero)) goto NextBlock;
             if (gt(anorm, ssfmax))
@@ -259,7 +259,7 @@ namespace Extreme
 
         // Sort the eigenvalues in increasing order.
         Sort:
-            O('I', n, d, out info);
+            DLASRT('I', n, d, out info);
         }
 
 		/// <summary>
@@ -446,7 +446,7 @@ namespace Extreme
 				}
 
 				// Scale submatrix in rows and columns L to LEND
-				anorm = O(MatrixNorm.InfinityNorm, lend - l + 1, diag.From(l), e.From(l));
+				anorm = DLANST(MatrixNorm.InfinityNorm, lend - l + 1, diag.From(l), e.From(l));
 				iscale = 0;
 				if (Operations<A>.EqualTo(anorm, zero))
 				{
@@ -761,7 +761,7 @@ namespace Extreme
 			if (icompz == 0)
 			{
 				// Sort eigenvalues in increasing order.
-				O('I', n, diag, out info);
+				DLASRT('I', n, diag, out info);
 			}
 			else
 			{
@@ -801,7 +801,7 @@ namespace Extreme
         /// rows are solved by DSTEQR. lwork or liwork -1 only returns the workspace sizes in
         /// work[0] and iwork[0].
         /// </summary>
-        public static void V(char compz, int n, Array1D<A> d, Array1D<A> e, Array2D<A> z, Array1D<A> work, int lwork, Array1D<int> iwork, int liwork, out int info)
+        public static void DSTEDC(char compz, int n, Array1D<A> d, Array1D<A> e, Array2D<A> z, Array1D<A> work, int lwork, Array1D<int> iwork, int liwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -871,7 +871,7 @@ namespace Extreme
             if (icompz == 0)
             {
                 // Eigenvalues only: DSTERF.
-                AB(n, d, e, out info);
+                DSTERF(n, d, e, out info);
             }
             else if (n <= smlsiz)
             {
@@ -885,7 +885,7 @@ namespace Extreme
                 if (icompz == 2)
                     O(MatrixTriangle.Both, n, n, zero, one, z);
 
-                A orgnrm = O(MatrixNorm.Maximum, n, d, e);
+                A orgnrm = DLANST(MatrixNorm.Maximum, n, d, e);
                 if (Operations<A>.EqualTo(orgnrm, zero)) goto Done;
                 A eps = DLAMCH('E');
 
@@ -913,11 +913,11 @@ namespace Extreme
                     if (m > smlsiz)
                     {
                         // Scale.
-                        orgnrm = O(MatrixNorm.Maximum, m, d.From(start - 1), e.From(start - 1));
+                        orgnrm = DLANST(MatrixNorm.Maximum, m, d.From(start - 1), e.From(start - 1));
                         O('G', 0, 0, orgnrm, one, m, 1, d.AsArray2DFrom(start - 1, m), out info);
                         O('G', 0, 0, orgnrm, one, m - 1, 1, e.AsArray2DFrom(start - 1, m - 1), out info);
                         int strtrw = icompz == 1 ? 1 : start;
-                            O(icompz, n, m, d.From(start - 1), e.From(start - 1), z.From(strtrw - 1, start - 1), work.AsArray2DFrom(0, n), n, work.From(storez - 1), iwork, out info);
+                            DLAED0(icompz, n, m, d.From(start - 1), e.From(start - 1), z.From(strtrw - 1, start - 1), work.AsArray2DFrom(0, n), n, work.From(storez - 1), iwork, out info);
                         if (info != 0)
                         {
                             info = (info / (m + 1) + start - 1) * (n + 1) + info % (m + 1) + start - 1;
@@ -939,7 +939,7 @@ namespace Extreme
                         else if (icompz == 2)
                             V('I', m, d.From(start - 1), e.From(start - 1), z.From(start - 1, start - 1), work, out info);
                         else
-                            AB(m, d.From(start - 1), e.From(start - 1), out info);
+                            DSTERF(m, d.From(start - 1), e.From(start - 1), out info);
                         if (info != 0)
                         {
                             info = start * (n + 1) + finish;
@@ -984,7 +984,7 @@ namespace Extreme
         /// the secular equation and updates q (DLAED3), and returns in indxq the permutation
         /// that sorts d. work and iwork are scratch.
         /// </summary>
-        public static void O(int n, Array1D<A> d, Array2D<A> q, Array1D<int> indxq, A rho, int cutpnt, Array1D<A> work, Array1D<int> iwork, out int info)
+        public static void DLAED1(int n, Array1D<A> d, Array2D<A> q, Array1D<int> indxq, A rho, int cutpnt, Array1D<A> work, Array1D<int> iwork, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -1027,11 +1027,11 @@ namespace Extreme
             if (k != 0)
             {
                 int iS = (iwork[coltyp] + iwork[coltyp + 1]) * cutpnt + (iwork[coltyp + 1] + iwork[coltyp + 2]) * (n - cutpnt) + iq2;
-                    O(k, n, cutpnt, d, q, rho, work.From(idlmda), work.From(iq2), iwork.From(indxc), iwork.From(coltyp), work.From(iw), work.From(iS), out info);
+                    DLAED3(k, n, cutpnt, d, q, rho, work.From(idlmda), work.From(iq2), iwork.From(indxc), iwork.From(coltyp), work.From(iw), work.From(iS), out info);
                 if (info != 0) return;
 
                 // The permutation that sorts d.
-                O(k, n - k, d, 1, -1, indxq);
+                DLAMRG(k, n - k, d, 1, -1, indxq);
             }
             else
             {
@@ -1047,7 +1047,7 @@ namespace Extreme
         /// orthogonal) multiplied into the deflated blocks of q2 (DLAED2's layout, ctot counting
         /// its column types, indx its order). s is scratch.
         /// </summary>
-        public static void O(int k, int n, int n1, Array1D<A> d, Array2D<A> q, A rho, Array1D<A> dlamda, Array1D<A> q2, Array1D<int> indx, Array1D<int> ctot, Array1D<A> w, Array1D<A> s, out int info)
+        public static void DLAED3(int k, int n, int n1, Array1D<A> d, Array2D<A> q, A rho, Array1D<A> dlamda, Array1D<A> q2, Array1D<int> indx, Array1D<int> ctot, Array1D<A> w, Array1D<A> s, out int info)
         {
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -1068,7 +1068,7 @@ namespace Extreme
 
             for (int j = 1; j <= k; j++)
             {
-                O(k, j, dlamda, w, q.Column(j - 1), rho, out A root, out info);
+                DLAED4(k, j, dlamda, w, q.Column(j - 1), rho, out A root, out info);
                 d[j - 1] = root;
                 // If the zero finder fails, the computation is terminated.
                 if (info != 0) return;

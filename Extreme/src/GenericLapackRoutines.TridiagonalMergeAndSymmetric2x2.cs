@@ -191,7 +191,7 @@ namespace Extreme
             givptr[curr + 1] = givptr[curr + 1] + givptr[curr];
             if (k != 0)
             {
-                GenericLapackRoutines<A>.O(k, 1, k, n, d, work.AsArray2DFrom(iS, k), rho, work.From(idlmda), work.From(iw),
+                GenericLapackRoutines<A>.DLAED9(k, 1, k, n, d, work.AsArray2DFrom(iS, k), rho, work.From(idlmda), work.From(iw),
                     qstore.AsArray2DFrom(qptr[curr] - 1, k), out info);
                 // On failure the method returns before qptr and indxq are updated.
                 if (info != 0) return;
@@ -204,7 +204,7 @@ namespace Extreme
                 qptr[curr + 1] = qptr[curr] + (int)Elementary.Pow(k, 2);
                 n1 = k;
                 n2 = n - k;
-                GenericLapackRoutines<A>.O(n1, n2, d, 1, -1, indxq);
+                GenericLapackRoutines<A>.DLAMRG(n1, n2, d, 1, -1, indxq);
             }
             else
             {

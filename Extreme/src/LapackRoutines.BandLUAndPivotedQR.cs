@@ -257,7 +257,7 @@ namespace Extreme
 				// this row is applied from the right to all rows above it, over the leading
 				// n-mn+k+1 columns.
 				a[m - mn + k, n - mn + k] = 1.0;
-				O(MatrixOperationSide.Right, m - mn + k, n - mn + k + 1, a.Row(m - mn + k), tau[k], a, work);
+				DLARF(MatrixOperationSide.Right, m - mn + k, n - mn + k + 1, a.Row(m - mn + k), tau[k], a, work);
 				a[m - mn + k, n - mn + k] = aii;
 			}
 		}
@@ -383,7 +383,7 @@ namespace Extreme
 				// product of work with inv(A) or inv(A'), or as 0 when ainvnm holds the final
 				// estimate. isave carries the estimator's state between calls and must not be
 				// touched in between.
-				O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+				DLACN2(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
 				if (kase == 0)
 					break;
 
@@ -412,12 +412,12 @@ namespace Extreme
 					}
 
 					// Multiply by inv(U).
-					O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kl + ku, a, work, out scale, work.From(2 * n), out innerInfo);
+					DLATBS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kl + ku, a, work, out scale, work.From(2 * n), out innerInfo);
 				}
 				else
 				{
 					// Multiply by inv(U').
-					O(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kl + ku, a, work, out scale, work.From(2 * n), out innerInfo);
+					DLATBS(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kl + ku, a, work, out scale, work.From(2 * n), out innerInfo);
 
 					// Multiply by inv(L').
 					if (lnoti)
@@ -448,7 +448,7 @@ namespace Extreme
 					// and leaves rcond at 0, treating the matrix as numerically singular.
 					if (scale < Math.Abs(work[isamax]) * smlnum || scale == 0.0)
 						return;
-					O(n, scale, work);
+					DRSCL(n, scale, work);
 				}
 
 			} while (true);

@@ -167,7 +167,7 @@ namespace Extreme {
                     while (j < topbmn) {
                         jb = System.Math.Min(nb, topbmn - j);
                         //*                 Factorize NB columns among columns J:N.
-                        V(m, (n - j), j, jb, out fjb,
+                        DLAQPS(m, (n - j), j, jb, out fjb,
                             a.From(0, j),
                             jpvt.From(j),
                             tau.From(j),
@@ -183,7 +183,7 @@ namespace Extreme {
                     j = nfxd + 1;
                 }
                 if (j < minmn) {
-                    O(m, (n - j),
+                    DLAQP2(m, (n - j),
                         j,
                         a.From(0, j),
                         jpvt.From(j),
@@ -207,7 +207,7 @@ namespace Extreme {
         /// DGEBD2 reduces a real general m by n matrix A to upper or lower
         /// bidiagonal form B by an orthogonal transformation: Q' * A * P = B.
         /// </summary>
-        public static void AB(int m, int n, Extreme.Collections.Array2D<double> a,
+        public static void DGEBD2(int m, int n, Extreme.Collections.Array2D<double> a,
             Extreme.Collections.Array1D<double> d, Extreme.Collections.Array1D<double> e,
             Extreme.Collections.Array1D<double> tauq, Extreme.Collections.Array1D<double> taup,
             Extreme.Collections.Array1D<double> work, out int info) {
@@ -255,7 +255,7 @@ namespace Extreme {
                     //*           Apply H(i) to A(i:m,i+1:n) from the left
                     //*
                     if ((i + 1) < n) {
-                        O(Extreme.Mathematics.MatrixOperationSide.Left,
+                        DLARF(Extreme.Mathematics.MatrixOperationSide.Left,
                             (m - (i)),
                             ((n - (i)) - 1),
                             (Extreme.Collections.ArraySlice<double>)a.ColumnFrom(i, i),
@@ -276,7 +276,7 @@ namespace Extreme {
                         //*
                         //*              Apply G(i) to A(i+1:m,i+1:n) from the right
                         //*
-                        O(Extreme.Mathematics.MatrixOperationSide.Right,
+                        DLARF(Extreme.Mathematics.MatrixOperationSide.Right,
                             (m - (i)) - 1,
                             (n - (i)) - 1,
                             a.RowFrom(i, i + 1),
@@ -307,7 +307,7 @@ namespace Extreme {
                     //*           Apply G(i) to A(i+1:m,i:n) from the right
                     //*
                     if ((i + 1) < m) {
-                        O(Extreme.Mathematics.MatrixOperationSide.Right, (m - (i)) - 1,
+                        DLARF(Extreme.Mathematics.MatrixOperationSide.Right, (m - (i)) - 1,
                             (n - (i)),
                             a.RowFrom(i, i),
                             taup[i],
@@ -329,7 +329,7 @@ namespace Extreme {
                         //*
                         //*              Apply H(i) to A(i+1:m,i+1:n) from the left
                         //*
-                        O(
+                        DLARF(
                             Extreme.Mathematics.MatrixOperationSide.Left,
                             (m - (i)) - 1,
                             ((n - (i)) - 1),
@@ -435,7 +435,7 @@ namespace Extreme {
                 // Reduce rows and columns i:i+nb-1 to bidiagonal form and return
                 // the matrices X and Y which are needed to update the unreduced
                 // part of the matrix.
-                O(m - i, n - i, nb,
+                DLABRD(m - i, n - i, nb,
                     a.From(i, i),
                     d.From(i),
                     e.From(i),
@@ -481,7 +481,7 @@ namespace Extreme {
                 i += nb;
             }
             // Use unblocked code to reduce the remainder of the matrix.
-            AB(m - i, n - i, a.From(i, i),
+            DGEBD2(m - i, n - i, a.From(i, i),
                 d.From(i),
                 e.From(i),
                 tauq.From(i),
@@ -497,7 +497,7 @@ namespace Extreme {
         /// <summary>
         /// DGELQ2 computes an LQ factorization of a real m by n matrix A:A = L * Q.
         /// </summary>
-        public static void Z(int m, int n, Extreme.Collections.Array2D<double> a, Extreme.Collections.Array1D<double> tau, Extreme.Collections.Array1D<double> work, out int info) {
+        public static void DGELQ2(int m, int n, Extreme.Collections.Array2D<double> a, Extreme.Collections.Array1D<double> tau, Extreme.Collections.Array1D<double> work, out int info) {
             info = 0;
             //*     .. Local Scalars ..
             int i = 0;
@@ -534,7 +534,7 @@ namespace Extreme {
                     //*
                     //*           Apply H(i) to A(i+1:m,i:n) from the right
                     //*
-                    O(Extreme.Mathematics.MatrixOperationSide.Right, (m - (i)) - 1,
+                    DLARF(Extreme.Mathematics.MatrixOperationSide.Right, (m - (i)) - 1,
                         n - (i),
                         a.RowFrom(i, i),
                         tau[i],
@@ -548,7 +548,7 @@ namespace Extreme {
         /// <summary>
         /// DGELQF computes an LQ factorization of a real M-by-N matrix A: A = L * Q.
         /// </summary>
-        public static void Z(int m, int n, Extreme.Collections.Array2D<double> a, Extreme.Collections.Array1D<double> tau, Extreme.Collections.Array1D<double> work, int lwork, out int info) {
+        public static void DGELQF(int m, int n, Extreme.Collections.Array2D<double> a, Extreme.Collections.Array1D<double> tau, Extreme.Collections.Array1D<double> work, int lwork, out int info) {
             info = 0;
             //*     .. Local Scalars ..
             bool lquery = false;
@@ -615,7 +615,7 @@ namespace Extreme {
                     //*           Compute the LQ factorization of the current block
                     //*           A(i:i+ib-1,i:n)
                     //*
-                    Z(ib,
+                    DGELQ2(ib,
                         (n - i),
                         a.From(i, i),
                         tau.From(i),
@@ -627,7 +627,7 @@ namespace Extreme {
                         //*              Form the triangular factor of the block reflector
                         //*              H = H(i) H(i+1) . . . H(i+ib-1)
                         //*
-                        O('F', 'R',
+                        DLARFT('F', 'R',
                             (n - i), ib,
                             a.From(i, i),
                             tau.From(i),
@@ -652,7 +652,7 @@ namespace Extreme {
                 //*
                 //*        Use unblocked code to factor the last or only block.
                 //*
-                Z(m - (i),
+                DGELQ2(m - (i),
                     n - (i),
                     a.From(i, i),
                     tau.From(i),

@@ -21,7 +21,7 @@ namespace Extreme
         /// columns) becomes P' vt, u (nru rows) u Q and c (ncc columns) Q' c. work holds 4 n
         /// entries. info &gt; 0 counts the off-diagonal entries that did not converge.
         /// </summary>
-        public static void O(MatrixTriangle uplo, int n, int ncvt, int nru, int ncc, Array1D<double> d, Array1D<double> e,
+        public static void DBDSQR(MatrixTriangle uplo, int n, int ncvt, int nru, int ncc, Array1D<double> d, Array1D<double> e,
             Array2D<double> vt, Array2D<double> u, Array2D<double> c, Array1D<double> work, out int info)
         {
             const double hndrth = 0.01, ten = 10.0, hndrd = 100.0, meigth = -0.125;
@@ -226,12 +226,12 @@ namespace Extreme
                 if (idir == 1)
                 {
                     sll = Math.Abs(d[ll - 1]);
-                    O(d[m - 2], e[m - 2], d[m - 1], out shift, out r);
+                    DLAS2(d[m - 2], e[m - 2], d[m - 1], out shift, out r);
                 }
                 else
                 {
                     sll = Math.Abs(d[m - 1]);
-                    O(d[ll - 1], e[ll - 1], d[ll], out shift, out r);
+                    DLAS2(d[ll - 1], e[ll - 1], d[ll], out shift, out r);
                 }
                 // A negligible shift is set to zero.
                 if (sll > 0.0)
@@ -412,7 +412,7 @@ namespace Extreme
         /// 1 + rho * sum(z(j)^2 / ((d(j) - sigma)(d(j) + sigma))) = 0 with 0 &lt;= d(1) &lt; d(2);
         /// delta(j) returns d(j) - sigma and work(j) d(j) + sigma.
         /// </summary>
-        public static void V(int i, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho,
+        public static void DLASD5(int i, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho,
             out double dsigma, Array1D<double> work)
         {
             double b, c, tau, w;
@@ -475,7 +475,7 @@ namespace Extreme
         /// rho &gt; 0 and norm(z) = 1; delta(j) returns d(j) - sigma and work(j) d(j) + sigma,
         /// both accurate. info = 1 when 400 iterations did not converge.
         /// </summary>
-        public static void O(int n, int i, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho,
+        public static void DLASD4(int n, int i, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho,
             out double sigma, Array1D<double> work, out int info)
         {
             const int maxit = 400;
@@ -490,7 +490,7 @@ namespace Extreme
             }
             if (n == 2)
             {
-                V(i, d, z, delta, rho, out sigma, work);
+                DLASD5(i, d, z, delta, rho, out sigma, work);
                 return;
             }
 
@@ -906,7 +906,7 @@ namespace Extreme
                 dd[0] = dtiim;
                 dd[1] = delta[ii - 1] * work[ii - 1];
                 dd[2] = dtiip;
-                O(niter, orgati, c, new Array1D<double>(dd), new Array1D<double>(zz), w, out eta, out info);
+                DLAED6(niter, orgati, c, new Array1D<double>(dd), new Array1D<double>(zz), w, out eta, out info);
                 if (info == 0) return eta;
                 // DLAED6 failed: switch back to two-pole interpolation.
                 swtch3 = false;
@@ -1011,7 +1011,7 @@ namespace Extreme
         /// vectors u (n by n) and vt (m by m) (DLASD3), and returns in idxq the permutation that
         /// sorts d in ascending order. iwork and work are scratch.
         /// </summary>
-        public static void Z(int nl, int nr, int sqre, Array1D<double> d, ref double alpha, ref double beta,
+        public static void DLASD1(int nl, int nr, int sqre, Array1D<double> d, ref double alpha, ref double beta,
             Array2D<double> u, Array2D<double> vt, Array1D<int> idxq, Array1D<int> iwork, Array1D<double> work, out int info)
         {
             info = 0;
@@ -1065,7 +1065,7 @@ namespace Extreme
             O('G', 0, 0, 1.0, orgnrm, n, 1, d.AsArray2DFrom(0, n), out info);
 
             // The permutation that sorts d.
-            O(k, n - k, d, 1, -1, idxq);
+            DLAMRG(k, n - k, d, 1, -1, idxq);
         }
 
         /// <summary>
@@ -1143,7 +1143,7 @@ namespace Extreme
                 u2[i - 1, 0] = z[idxq[i - 1] - 1];
                 idxc[i - 1] = coltyp[idxq[i - 1] - 1];
             }
-            O(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
+            DLAMRG(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
             for (int i = 2; i <= n; i++)
             {
                 int idxi = 1 + idx[i - 1];
@@ -1398,7 +1398,7 @@ namespace Extreme
             // The new singular values.
             for (int j = 1; j <= k; j++)
             {
-                O(k, j, dsigma, z, u.Column(j - 1), rho, out double sigma, vt.Column(j - 1), out info);
+                DLASD4(k, j, dsigma, z, u.Column(j - 1), rho, out double sigma, vt.Column(j - 1), out info);
                 d[j - 1] = sigma;
                 // If the zero finder fails, report the convergence failure.
                 if (info != 0) return;
@@ -1509,7 +1509,7 @@ namespace Extreme
         /// values only). Leaves of at most smlsiz rows are solved by DLASDQ and merged bottom-up
         /// by DLASD6.
         /// </summary>
-        public static void O(int icompq, int smlsiz, int n, int sqre, Array1D<double> d, Array1D<double> e, Array2D<double> u,
+        public static void DLASDA(int icompq, int smlsiz, int n, int sqre, Array1D<double> d, Array1D<double> e, Array2D<double> u,
             Array2D<double> vt, Array1D<int> k, Array2D<double> difl, Array2D<double> difr, Array2D<double> z,
             Array2D<double> poles, Array1D<int> givptr, Array2D<int> givcol, int ldgcol, Array2D<int> perm,
             Array2D<double> givnum, Array1D<double> c, Array1D<double> s, Array1D<double> work, Array1D<int> iwork, out int info)
@@ -1539,9 +1539,9 @@ namespace Extreme
             if (n <= smlsiz)
             {
                 if (icompq == 0)
-                    O(MatrixTriangle.Upper, sqre, n, 0, 0, 0, d, e, vt, u, u, work, out info);
+                    DLASDQ(MatrixTriangle.Upper, sqre, n, 0, 0, 0, d, e, vt, u, u, work, out info);
                 else
-                    O(MatrixTriangle.Upper, sqre, n, m, n, 0, d, e, vt, u, u, work, out info);
+                    DLASDQ(MatrixTriangle.Upper, sqre, n, m, n, 0, d, e, vt, u, u, work, out info);
                 return;
             }
 
@@ -1558,7 +1558,7 @@ namespace Extreme
             int vl = vf + m;
             int nwork1 = vl + m;
             int nwork2 = nwork1 + smlszp * smlszp;
-            O(n, out int nlvl, out int nd, iwork.From(inode - 1), iwork.From(ndiml - 1), iwork.From(ndimr - 1), smlsiz);
+            DLASDT(n, out int nlvl, out int nd, iwork.From(inode - 1), iwork.From(ndiml - 1), iwork.From(ndimr - 1), smlsiz);
 
             // The leaves are solved by DLASDQ.
             int ndb1 = (nd + 1) / 2;
@@ -1580,7 +1580,7 @@ namespace Extreme
                 if (icompq == 0)
                 {
                     O(MatrixTriangle.Both, nlp1, nlp1, 0.0, 1.0, work.AsArray2DFrom(nwork1 - 1, smlszp));
-                    O(MatrixTriangle.Upper, sqrei, nl, nlp1, nru, ncc, d.From(nlf - 1), e.From(nlf - 1),
+                    DLASDQ(MatrixTriangle.Upper, sqrei, nl, nlp1, nru, ncc, d.From(nlf - 1), e.From(nlf - 1),
                         work.AsArray2DFrom(nwork1 - 1, smlszp), work.AsArray2DFrom(nwork2 - 1, nl),
                         work.AsArray2DFrom(nwork2 - 1, nl), work.From(nwork2 - 1), out info);
                     int itemp = nwork1 + nl * smlszp;
@@ -1594,7 +1594,7 @@ namespace Extreme
                 {
                     O(MatrixTriangle.Both, nl, nl, 0.0, 1.0, u.From(nlf - 1, 0));
                     O(MatrixTriangle.Both, nlp1, nlp1, 0.0, 1.0, vt.From(nlf - 1, 0));
-                    O(MatrixTriangle.Upper, sqrei, nl, nlp1, nl, ncc, d.From(nlf - 1), e.From(nlf - 1), vt.From(nlf - 1, 0),
+                    DLASDQ(MatrixTriangle.Upper, sqrei, nl, nlp1, nl, ncc, d.From(nlf - 1), e.From(nlf - 1), vt.From(nlf - 1, 0),
                         u.From(nlf - 1, 0), u.From(nlf - 1, 0), work.From(nwork1 - 1), out info);
                     for (int j = 0; j < nlp1; j++)
                     {
@@ -1616,7 +1616,7 @@ namespace Extreme
                 if (icompq == 0)
                 {
                     O(MatrixTriangle.Both, nrp1, nrp1, 0.0, 1.0, work.AsArray2DFrom(nwork1 - 1, smlszp));
-                    O(MatrixTriangle.Upper, sqrei, nr, nrp1, nru, ncc, d.From(nrf - 1), e.From(nrf - 1),
+                    DLASDQ(MatrixTriangle.Upper, sqrei, nr, nrp1, nru, ncc, d.From(nrf - 1), e.From(nrf - 1),
                         work.AsArray2DFrom(nwork1 - 1, smlszp), work.AsArray2DFrom(nwork2 - 1, nr),
                         work.AsArray2DFrom(nwork2 - 1, nr), work.From(nwork2 - 1), out info);
                     int itemp = nwork1 + (nrp1 - 1) * smlszp;
@@ -1630,7 +1630,7 @@ namespace Extreme
                 {
                     O(MatrixTriangle.Both, nr, nr, 0.0, 1.0, u.From(nrf - 1, 0));
                     O(MatrixTriangle.Both, nrp1, nrp1, 0.0, 1.0, vt.From(nrf - 1, 0));
-                    O(MatrixTriangle.Upper, sqrei, nr, nrp1, nr, ncc, d.From(nrf - 1), e.From(nrf - 1), vt.From(nrf - 1, 0),
+                    DLASDQ(MatrixTriangle.Upper, sqrei, nr, nrp1, nr, ncc, d.From(nrf - 1), e.From(nrf - 1), vt.From(nrf - 1, 0),
                         u.From(nrf - 1, 0), u.From(nrf - 1, 0), work.From(nwork1 - 1), out info);
                     for (int j = 0; j < nrp1; j++)
                     {
@@ -1677,7 +1677,7 @@ namespace Extreme
                     double cc, ss;
                     if (icompq == 0)
                     {
-                        O(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta,
+                        DLASD6(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta,
                             iwork.From(idxqi - 1), perm.Column(0), out gp, givcol, ldgcol, givnum, ldu, poles,
                             difl.Column(0), difr.Column(0), z.Column(0), out kk, out cc, out ss, work.From(nwork1 - 1),
                             iwork.From(iwk - 1), out info);
@@ -1689,7 +1689,7 @@ namespace Extreme
                     else
                     {
                         jj = jj - 1;
-                        O(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta,
+                        DLASD6(icompq, nl, nr, sqrei, d.From(nlf - 1), work.From(vfi - 1), work.From(vli - 1), ref alpha, ref beta,
                             iwork.From(idxqi - 1), perm.ColumnFrom(nlf - 1, lvl - 1), out gp, givcol.From(nlf - 1, lvl2 - 1), ldgcol,
                             givnum.From(nlf - 1, lvl2 - 1), ldu, poles.From(nlf - 1, lvl2 - 1), difl.ColumnFrom(nlf - 1, lvl - 1),
                             difr.ColumnFrom(nlf - 1, lvl2 - 1), z.ColumnFrom(nlf - 1, lvl - 1), out kk, out cc, out ss,
@@ -1709,7 +1709,7 @@ namespace Extreme
         /// optionally updating n, p and q; results are sorted into increasing order. s reports the
         /// first bad argument as a negative position.
         /// </summary>
-        public static void O(MatrixTriangle a, int b, int c, int e, int f, int i, Array1D<double> k, Array1D<double> m, Array2D<double> n, Array2D<double> p, Array2D<double> q, Array1D<double> r, out int s)
+        public static void DLASDQ(MatrixTriangle a, int b, int c, int e, int f, int i, Array1D<double> k, Array1D<double> m, Array2D<double> n, Array2D<double> p, Array2D<double> q, Array1D<double> r, out int s)
         {
             //  Test the input parameters.
             s = 0;
@@ -1877,7 +1877,7 @@ namespace Extreme
                 }
             }
             //Call the updating procedure.
-            O(MatrixTriangle.Upper, c, e, f, i, k, m, n, p, q, r, out s);
+            DBDSQR(MatrixTriangle.Upper, c, e, f, i, k, m, n, p, q, r, out s);
             //Sort the singular values into increasing order ( insertion sort on s
             //ingular values, but only one transposition per singular vector ).
             for (u = 0; u < c; u++)
@@ -1919,7 +1919,7 @@ namespace Extreme
         /// nodes; k is the largest leaf size. Example: a=10, k=3 gives b = trunc(log2(10/4))+1 = 2
         /// and c = 3.
         /// </summary>
-        public static void O(int a, out int b, out int c, Array1D<int> e, Array1D<int> f, Array1D<int> i, int k)
+        public static void DLASDT(int a, out int b, out int c, Array1D<int> e, Array1D<int> f, Array1D<int> i, int k)
         {
             b = 0;
             c = 0;
@@ -1971,7 +1971,7 @@ namespace Extreme
         /// DLASD0: drives divide and conquer: leaves are solved directly, then pairs are merged bottom-up,
         /// level by level. k is the leaf size and must be at least 3.
         /// </summary>
-        public static void V(int a, int b, Array1D<double> c, Array1D<double> e, Array2D<double> f, Array2D<double> i, int k, Array1D<int> m, Array1D<double> n, out int p)
+        public static void DLASD0(int a, int b, Array1D<double> c, Array1D<double> e, Array2D<double> f, Array2D<double> i, int k, Array1D<int> m, Array1D<double> n, out int p)
         {
             //  Test the input parameters.
             //
@@ -2050,7 +2050,7 @@ namespace Extreme
             //If the input matrix is too small, call DLASDQ to find the SVD.
             if (a <= k)
             {
-                O(MatrixTriangle.Upper, b, a, ca, a, 0, c, e, i, f, f, n, out p);
+                DLASDQ(MatrixTriangle.Upper, b, a, ca, a, 0, c, e, i, f, f, n, out p);
                 return;
             }
             // Set up the computation tree.
@@ -2062,7 +2062,7 @@ namespace Extreme
             t = db + a + 1;
             z = t + a - 1;
             //
-            O(a, out hi, out cx, m.From(x), m.From(da), m.From(db), k);
+            DLASDT(a, out hi, out cx, m.From(x), m.From(da), m.From(db), k);
             //
             //For the nodes on bottom level of the tree, solve
             //their subproblems by DLASDQ.
@@ -2079,7 +2079,7 @@ namespace Extreme
                 dx = s - @do;
                 im = s + 1;
                 @is = 1;
-                O(MatrixTriangle.Upper, @is, @do, dy, @do, cb, c.From(dx), e.From(dx), i.From(dx, dx), f.From(dx, dx), f.From(dx, dx), n, out p);
+                DLASDQ(MatrixTriangle.Upper, @is, @do, dy, @do, cb, c.From(dx), e.From(dx), i.From(dx, dx), f.From(dx, dx), f.From(dx, dx), n, out p);
                 if (p != 0)
                 {
                     return;
@@ -2101,7 +2101,7 @@ namespace Extreme
                     @is = 1;
                 }
                 @in = @if + @is;
-                O(MatrixTriangle.Upper, @is, @if, @in, @if, cb, c.From(im), e.From(im), i.From(im, im), f.From(im, im), f.From(im, im), n, out p);
+                DLASDQ(MatrixTriangle.Upper, @is, @if, @in, @if, cb, c.From(im), e.From(im), i.From(im, im), f.From(im, im), f.From(im, im), n, out p);
                 if (p != 0)
                 {
                     return;
@@ -2148,7 +2148,7 @@ namespace Extreme
                     // merging overwrites them.
                     kd = c[s];
                     kl = e[s];
-                    Z(@do, @if, @is, c.From(dx), ref kd, ref kl, f.From(dx, dx), i.From(dx, dx), m.From(u), m.From(z), n, out p);
+                    DLASD1(@do, @if, @is, c.From(dx), ref kd, ref kl, f.From(dx, dx), i.From(dx, dx), m.From(u), m.From(z), n, out p);
                     if (p != 0)
                     {
                         return;
@@ -2163,7 +2163,7 @@ namespace Extreme
         ///  problem where singular values are close together or where an entry
         ///  of the Z vector is negligible.
         /// </summary>
-        public static void O
+        public static void DLASD7
         (
             int icompq, int nl, int nr, int sqre, out int k, Array1D<double> d, Array1D<double> z, Array1D<double> zw,
             Array1D<double> vf, Array1D<double> vfw, Array1D<double> vl, Array1D<double> vlw, double alpha, double beta, Array1D<double> dsigma,
@@ -2237,7 +2237,7 @@ namespace Extreme
             }
             // Sort the entries 1..last into one ascending list; each half is already ascending, so
             // only a merge of the two runs of nl and nr entries is needed.
-            O(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
+            DLAMRG(nl, nr, dsigma.From(1), 1, 1, idx.From(1));
             for (i = 1; i <= last; i++)
             {
                 j = idx[i];
@@ -2399,7 +2399,7 @@ namespace Extreme
         ///  calls to DLASD4, and stores, for each  element in D, the distance
         ///  to the closest root, in DSIGMA.
         /// </summary>
-        public static void V
+        public static void DLASD8
         (
             int icompq, int k, Array1D<double> d, Array1D<double> z, Array1D<double> vf, Array1D<double> vl, Array1D<double> difl,
             Array2D<double> difr, Array1D<double> dsigma, Array1D<double> work, out int info
@@ -2467,7 +2467,7 @@ namespace Extreme
                 // Solve for the j-th root. The solver returns the distances dsigma[i]-root in
                 // work[iwk1..] and the sums dsigma[i]+root in work[iwk2..], and writes the root
                 // itself into d[j].
-                O(k, j + 1, dsigma, z, work.From(iwk1), rho, out d.Values[d.GetIndex(j)], work.From(iwk2), out info);
+                DLASD4(k, j + 1, dsigma, z, work.From(iwk1), rho, out d.Values[d.GetIndex(j)], work.From(iwk2), out info);
                 if (info != 0)
                 {
                     Extreme.Mathematics.CoreImplementations.LinearAlgebra.XERBLA("DLASD4", -info);
@@ -2534,7 +2534,7 @@ namespace Extreme
         ///  The problem is scaled, deflated (DLASD7), the secular equation is
         ///  solved (DLASD8), and the singular values are scaled back and sorted.
         /// </summary>
-        public static void O
+        public static void DLASD6
         (
             int icompq, int nl, int nr, int sqre, Array1D<double> d, Array1D<double> vf, Array1D<double> vl, ref double alpha, ref double beta,
             Array1D<int> idxq, Array1D<int> perm, out int givptr, Array2D<int> givcol, int ldgcol, Array2D<double> givnum,
@@ -2593,13 +2593,13 @@ namespace Extreme
             O('G', 0, 0, orgnrm, 1.0, n, 1, d.AsArray2DFrom(0, n), out info);
             alpha = (alpha / orgnrm);
             beta = (beta / orgnrm);
-            O
+            DLASD7
             (
                 icompq, nl, nr, sqre, out k, d, z, work.From(iw), vf, work.From(ivfw), vl, work.From(ivlw),
                 alpha, beta, work.From(isigma), iwork.From(idx), iwork.From(idxp), idxq, perm, out givptr,
                 givcol, ldgcol, givnum, ldgnum, out c, out s, out info
             );
-            V(icompq, k, d, z, vf, vl, difl, difr.AsArray2DFrom(0, ldgnum), work.From(isigma),
+            DLASD8(icompq, k, d, z, vf, vl, difl, difr.AsArray2DFrom(0, ldgnum), work.From(isigma),
                 work.From(iw), out info);
             if (info != 0)
             {
@@ -2617,7 +2617,7 @@ namespace Extreme
             n2 = n - k;
             // The computed values 0..k-1 and the deflated values k..n-1 are each sorted, so
             // merging them fills idxq with the permutation that sorts the whole d.
-            O(n1, n2, d, 1, -1, idxq);
+            DLAMRG(n1, n2, d, 1, -1, idxq);
         }
     }
 }

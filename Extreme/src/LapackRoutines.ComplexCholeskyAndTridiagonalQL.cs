@@ -308,7 +308,7 @@ namespace Extreme
 			}
 
 			// Form inv(U)*inv(U)^H or inv(L)^H*inv(L).
-			V(uplo, n, a, out info);
+			ZLAUUM(uplo, n, a, out info);
 			return;
 		}
 
@@ -501,7 +501,7 @@ namespace Extreme
 
 			// Compute the eigenvalues and eigenvectors of the tridiagonal
 			// matrix.
-			if (icompz == 2) O(MatrixTriangle.Both, n, n, DoubleComplex.Zero, DoubleComplex.One, z);
+			if (icompz == 2) ZLASET(MatrixTriangle.Both, n, n, DoubleComplex.Zero, DoubleComplex.One, z);
 
 			nmaxit = n * 30;
 			jtot = 0;
@@ -549,7 +549,7 @@ namespace Extreme
 				}
 
 				// Scale submatrix in rows and columns L to LEND
-				anorm = O(MatrixNorm.InfinityNorm, lend - l + 1, diag.From(l), e.From(l));
+				anorm = DLANST(MatrixNorm.InfinityNorm, lend - l + 1, diag.From(l), e.From(l));
 				iscale = 0;
 				if (anorm == 0d) {
 					continue;
@@ -816,7 +816,7 @@ namespace Extreme
 			// Order eigenvalues and eigenvectors.
 			if (icompz == 0) {
 				// Sort eigenvalues in increasing order.
-				O('I', n, diag, out info);
+				DLASRT('I', n, diag, out info);
 			} else {
 				// Use Selection Sort to minimize swaps of eigenvectors
 				ii = 2;

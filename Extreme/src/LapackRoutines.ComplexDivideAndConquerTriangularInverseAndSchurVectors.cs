@@ -169,7 +169,7 @@ namespace Extreme
             if (icompz == 0)
             {
                 // .. No eigenvectors.
-                LapackRoutines.AB(n, d, e, out info);
+                LapackRoutines.DSTERF(n, d, e, out info);
             }
             else if (n <= smlsiz)
             {
@@ -183,7 +183,7 @@ namespace Extreme
                 // The first n*n reals of rwork hold the real eigenvector matrix, and the rest is
                 // handed on as scratch. The remaining length must therefore shrink by ll.
                 ll = n * n;
-                LapackRoutines.V('I', n, d, e, rwork.AsArray2DFrom(0, n), rwork.From(ll), lrwork - ll, iwork, liwork, out info);
+                LapackRoutines.DSTEDC('I', n, d, e, rwork.AsArray2DFrom(0, n), rwork.From(ll), lrwork - ll, iwork, liwork, out info);
                 for (j = 0; j < n; j++)
                 {
                     column = z.Column(j);
@@ -198,7 +198,7 @@ namespace Extreme
             else
             {
                 // .. Eigenvectors of the original matrix: split into independent blocks.
-                orgnrm = LapackRoutines.O(Extreme.Mathematics.MatrixNorm.Maximum, n, d, e);
+                orgnrm = LapackRoutines.DLANST(Extreme.Mathematics.MatrixNorm.Maximum, n, d, e);
                 // A zero matrix already holds its eigenvalues in d, and z is left as given.
                 if (orgnrm != 0d)
                 {
@@ -223,7 +223,7 @@ namespace Extreme
                         if (m > smlsiz)
                         {
                             // .. Scale, solve by divide and conquer, and scale back.
-                            orgnrm = LapackRoutines.O(Extreme.Mathematics.MatrixNorm.Maximum, m, d.From(start), e.From(start));
+                            orgnrm = LapackRoutines.DLANST(Extreme.Mathematics.MatrixNorm.Maximum, m, d.From(start), e.From(start));
                             // The block's d and e are divided by its largest magnitude so the
                             // solver sees entries of order one. Only d is multiplied back
                             // afterwards.
@@ -588,8 +588,8 @@ namespace Extreme
                 LapackRoutines.O(t[k, k + 1], OP.Subtract(t22, t11), out cs, out sn, out temp);
 
                 // .. Apply transformation to the matrix T.
-                if (k + 3 <= n) LapackRoutines.O(n - k - 2, t.RowFrom(k, k + 2), t.RowFrom(k + 1, k + 2), cs, sn);
-                LapackRoutines.O(k, t.Column(k), t.Column(k + 1), cs, VEC.Conjugate(sn));
+                if (k + 3 <= n) LapackRoutines.ZROT(n - k - 2, t.RowFrom(k, k + 2), t.RowFrom(k + 1, k + 2), cs, sn);
+                LapackRoutines.ZROT(k, t.Column(k), t.Column(k + 1), cs, VEC.Conjugate(sn));
 
                 // The diagonal entries are exchanged directly instead of through the rotation,
                 // which keeps their values exact.
@@ -599,7 +599,7 @@ namespace Extreme
                 if (wantq)
                 {
                     // .. Accumulate transformation in the matrix Q.
-                    LapackRoutines.O(n, q.Column(k), q.Column(k + 1), cs, VEC.Conjugate(sn));
+                    LapackRoutines.ZROT(n, q.Column(k), q.Column(k + 1), cs, VEC.Conjugate(sn));
                 }
             }
         }

@@ -332,7 +332,7 @@ namespace Extreme
                 w[i - 1] = h[i - 1, i - 1];
             for (int i = ihi + 1; i <= n; i++)
                 w[i - 1] = h[i - 1, i - 1];
-            if (initz) O(MatrixTriangle.Both, n, n, DoubleComplex.Zero, DoubleComplex.One, z);
+            if (initz) ZLASET(MatrixTriangle.Both, n, n, DoubleComplex.Zero, DoubleComplex.One, z);
             if (ilo == ihi)
             {
                 w[ilo - 1] = h[ilo - 1, ilo - 1];
@@ -341,7 +341,7 @@ namespace Extreme
             ZLAHQR(wantt, wantz, n, ilo, ihi, h, w, ilo, ihi, z, out info);
             // Clear out the entries below the subdiagonal.
             if ((wantt || info != 0) && n > 2)
-                O(MatrixTriangle.Lower, n - 2, n - 2, DoubleComplex.Zero, DoubleComplex.Zero, h.From(2, 0));
+                ZLASET(MatrixTriangle.Lower, n - 2, n - 2, DoubleComplex.Zero, DoubleComplex.Zero, h.From(2, 0));
         }
 
         /// <summary>
@@ -668,7 +668,7 @@ namespace Extreme
             Ignore(ref smlnum, ref bignum);
             smlnum = Math.Sqrt(smlnum) / eps;
             bignum = 1.0 / smlnum;
-            double anrm = O(MatrixNorm.Maximum, n, n, a, rwork);
+            double anrm = ZLANGE(MatrixNorm.Maximum, n, n, a, rwork);
             bool scalea = false;
             double cscale = 1.0;
             int ierr;
@@ -682,7 +682,7 @@ namespace Extreme
                 scalea = true;
                 cscale = bignum;
             }
-            if (scalea) O('G', 0, 0, anrm, cscale, n, n, a, out ierr);
+            if (scalea) ZLASCL('G', 0, 0, anrm, cscale, n, n, a, out ierr);
 
             // Balance, then reduce to Hessenberg form.
             var scale = rwork.From(0);
@@ -737,9 +737,9 @@ namespace Extreme
             // Undo the scaling.
             if (scalea)
             {
-                O('G', 0, 0, cscale, anrm, n - info, 1, w.From(info).AsArray2DFrom(0, Math.Max(n - info, 1)), out ierr);
+                ZLASCL('G', 0, 0, cscale, anrm, n - info, 1, w.From(info).AsArray2DFrom(0, Math.Max(n - info, 1)), out ierr);
                 if (info > 0)
-                    O('G', 0, 0, cscale, anrm, ilo - 1, 1, w.AsArray2DFrom(0, n), out ierr);
+                    ZLASCL('G', 0, 0, cscale, anrm, ilo - 1, 1, w.AsArray2DFrom(0, n), out ierr);
             }
             work[0] = new DoubleComplex(maxwrk);
         }
@@ -993,17 +993,17 @@ namespace Extreme
             double eps = DLAMCH('P');
             double smlnum = Math.Sqrt(DLAMCH('S')) / eps;
             double bignum = 1.0 / smlnum;
-            double anrm = O(MatrixNorm.Maximum, m, n, a, new Array1D<double>(1));
+            double anrm = ZLANGE(MatrixNorm.Maximum, m, n, a, new Array1D<double>(1));
             int iscl = 0, ierr;
             if (anrm > 0.0 && anrm < smlnum)
             {
                 iscl = 1;
-                O('G', 0, 0, anrm, smlnum, m, n, a, out ierr);
+                ZLASCL('G', 0, 0, anrm, smlnum, m, n, a, out ierr);
             }
             else if (anrm > bignum)
             {
                 iscl = 1;
-                O('G', 0, 0, anrm, bignum, m, n, a, out ierr);
+                ZLASCL('G', 0, 0, anrm, bignum, m, n, a, out ierr);
             }
 
             // Reduce to real bidiagonal form: upper for m &gt;= n, lower otherwise.
@@ -1013,7 +1013,7 @@ namespace Extreme
 
             if (wntqn)
             {
-                O(uplo, 'N', minmn, s, e, new Array2D<double>(1, 1), new Array2D<double>(1, 1), new Array1D<double>(1),
+                DBDSDC(uplo, 'N', minmn, s, e, new Array2D<double>(1, 1), new Array2D<double>(1, 1), new Array1D<double>(1),
                     new Array1D<int>(1), bdwork, iwork, out info);
             }
             else
@@ -1021,7 +1021,7 @@ namespace Extreme
                 // The real singular vectors of the bidiagonal matrix.
                 var ub = new Array2D<double>(minmn, minmn);
                 var vtb = new Array2D<double>(minmn, minmn);
-                O(uplo, 'I', minmn, s, e, ub, vtb, new Array1D<double>(1), new Array1D<int>(1), bdwork, iwork, out info);
+                DBDSDC(uplo, 'I', minmn, s, e, ub, vtb, new Array1D<double>(1), new Array1D<int>(1), bdwork, iwork, out info);
                 if (info == 0)
                 {
                     int ucols = wntqa ? m : minmn;

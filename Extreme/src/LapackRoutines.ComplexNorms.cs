@@ -46,7 +46,7 @@ namespace Extreme
         /// ZLANGE: the max-abs, one, infinity or Frobenius norm of the m by n complex matrix a.
         /// work (m entries) is used for the infinity norm only.
         /// </summary>
-        public static double O(MatrixNorm norm, int m, int n, Array2D<DoubleComplex> a, Array1D<double> work)
+        public static double ZLANGE(MatrixNorm norm, int m, int n, Array2D<DoubleComplex> a, Array1D<double> work)
         {
             double value = 0.0;
             if (Math.Min(m, n) == 0) return value;
@@ -91,7 +91,7 @@ namespace Extreme
         /// matrix whose uplo part is stored in a; with a unit diagonal the stored diagonal is not
         /// read. work (m entries) is used for the infinity norm only.
         /// </summary>
-        public static double O(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int m, int n, Array2D<DoubleComplex> a, Array1D<double> work)
+        public static double ZLANTR(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int m, int n, Array2D<DoubleComplex> a, Array1D<double> work)
         {
             double value = 0.0;
             if (Math.Min(m, n) == 0) return value;
@@ -153,7 +153,7 @@ namespace Extreme
         /// whose uplo triangle is stored in a. work (n entries) is used for the one and infinity
         /// norms.
         /// </summary>
-        public static double O(MatrixNorm norm, MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, Array1D<double> work)
+        public static double ZLANSY(MatrixNorm norm, MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, Array1D<double> work)
         {
             return SymmetricOrHermitianNorm(norm, uplo, n, a, work, false);
         }
@@ -161,7 +161,7 @@ namespace Extreme
         /// <summary>
         /// ZLANHE: as ZLANSY for a Hermitian matrix, whose diagonal is taken as real.
         /// </summary>
-        public static double V(MatrixNorm norm, MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, Array1D<double> work)
+        public static double ZLANHE(MatrixNorm norm, MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, Array1D<double> work)
         {
             return SymmetricOrHermitianNorm(norm, uplo, n, a, work, true);
         }

@@ -52,7 +52,7 @@ namespace Extreme
 			// The safe minimum is scaled by the order and used as the threshold below which
 			// rescaling would overflow.
 			var smallNumber = DLAMCH('S')*Math.Max(1, size);
-			var matrixNorm = O(norm, triangle, diagonal, size, size, matrix, realWork);
+			var matrixNorm = ZLANTR(norm, triangle, diagonal, size, size, matrix, realWork);
 			// A zero norm, or a NaN one, leaves reciprocalCondition at 0, which marks the matrix
 			// as singular.
 			if (!(matrixNorm > 0.0))
@@ -174,7 +174,7 @@ namespace Extreme
 				return;
 			}
 			var smallNumber = DLAMCH('S')*Math.Max(size, 1);
-			var matrixNorm = V(norm, triangle, diagonal, size, bandwidth, matrix, realWork);
+			var matrixNorm = ZLANTB(norm, triangle, diagonal, size, bandwidth, matrix, realWork);
 			if (!(matrixNorm > 0.0))
 				return;
 			var normalKase = oneNorm ? 1 : 2;
@@ -450,7 +450,7 @@ namespace Extreme
 				{
 					// The final block may hold fewer reflectors than blockSize.
 					var currentBlockSize = Math.Min(blockSize, reflectors - index);
-					O('F', 'C', order - index, currentBlockSize, matrix.From(index, index), tau.From(index), triangularFactor);
+					ZLARFT('F', 'C', order - index, currentBlockSize, matrix.From(index, index), tau.From(index), triangularFactor);
 					if (left)
 					{
 						rowCount = rows - index;
@@ -461,7 +461,7 @@ namespace Extreme
 						columnCount = columns - index;
 						columnOffset = index;
 					}
-					O(side, transpose, 'F', 'C', rowCount, columnCount, currentBlockSize, matrix.From(index, index), triangularFactor, target.From(rowOffset, columnOffset), work.AsArray2DFrom(0, workLeadingDimension));
+					ZLARFB(side, transpose, 'F', 'C', rowCount, columnCount, currentBlockSize, matrix.From(index, index), triangularFactor, target.From(rowOffset, columnOffset), work.AsArray2DFrom(0, workLeadingDimension));
 				}
 			}
 			// work served as scratch during the update, so the optimal size is written back at the

@@ -516,7 +516,7 @@ namespace Extreme
                     ib = Math.Min(nb, ihi - i - 1);
 
                     // Reduce the current block and compute its block reflector.
-                    O(ihi, i + 1, ib, a.From(0, i), tau.From(i), t, work.AsArray2DFrom(0, ldwork));
+                    DLAHR2(ihi, i + 1, ib, a.From(0, i), tau.From(i), t, work.AsArray2DFrom(0, ldwork));
 
                     // The subdiagonal entry is overwritten with 1 so the stored reflectors form a
                     // unit lower-trapezoidal V for the product below, and it is restored straight
@@ -635,7 +635,7 @@ namespace Extreme
                         // This workspace query runs the QR-iteration routine with lwork = -1 just
                         // to read its work[0]. info is set here, but it is overwritten only within
                         // this block before lwork is checked.
-                        AB('S', 'V', n, 1, n, a, wr, wi, vl, work, -1, out info);
+                        DHSEQR('S', 'V', n, 1, n, a, wr, wi, vl, work, -1, out info);
 
                         hswork = (int)work[0];
 
@@ -648,7 +648,7 @@ namespace Extreme
                         minwrk = 4 * n;
                         maxwrk = Math.Max(maxwrk, 2 * n + (n - 1) * Ilaenv(1, "DORGHR", " ", n, 1, n, -1));
 
-                        AB('S', 'V', n, 1, n, a, wr, wi, vr, work, -1, out info);
+                        DHSEQR('S', 'V', n, 1, n, a, wr, wi, vr, work, -1, out info);
 
                         hswork = (int)work[0];
 
@@ -660,7 +660,7 @@ namespace Extreme
                     {
                         minwrk = 3 * n;
 
-                        AB('E', 'N', n, 1, n, a, wr, wi, vr, work, -1, out info);
+                        DHSEQR('E', 'N', n, 1, n, a, wr, wi, vr, work, -1, out info);
 
                         hswork = (int)work[0];
 
@@ -702,7 +702,7 @@ namespace Extreme
             bignum = 1 / smlnum;
 
             // Scale A if its largest element is outside the range [SMLNUM,BIGNUM].
-            anrm = O(MatrixNorm.Maximum, n, n, a, dum);
+            anrm = DLANGE(MatrixNorm.Maximum, n, n, a, dum);
             scalea = false;
 
             // A zero matrix (anrm = 0) is never scaled. Otherwise, entries are rescaled into
@@ -745,7 +745,7 @@ namespace Extreme
                 iwrk = itau;
 
                 // Perform QR iteration, accumulating Schur vectors in VL
-                AB('S', 'V', n, ilo, ihi, a, wr, wi, vl, work.From(iwrk), lwork - iwrk, out info);
+                DHSEQR('S', 'V', n, ilo, ihi, a, wr, wi, vl, work.From(iwrk), lwork - iwrk, out info);
 
                 if (wantvr)
                 {
@@ -769,7 +769,7 @@ namespace Extreme
                 iwrk = itau;
 
                 // Perform QR iteration, accumulating Schur vectors in VR
-                AB('S', 'V', n, ilo, ihi, a, wr, wi, vr, work.From(iwrk), lwork - iwrk, out info);
+                DHSEQR('S', 'V', n, ilo, ihi, a, wr, wi, vr, work.From(iwrk), lwork - iwrk, out info);
             }
             else
             {
@@ -777,7 +777,7 @@ namespace Extreme
                 iwrk = itau;
 
                 // Perform QR iteration, computing eigenvalues only
-                AB('E', 'N', n, ilo, ihi, a, wr, wi, vr, work.From(iwrk), lwork - iwrk, out info);
+                DHSEQR('E', 'N', n, ilo, ihi, a, wr, wi, vr, work.From(iwrk), lwork - iwrk, out info);
             }
 
             // The eigenvectors are only computed if the QR iteration succeeded.
@@ -792,7 +792,7 @@ namespace Extreme
                 if (wantvl)
                 {
                     // Undo balancing of the left eigenvectors
-                    O('B', MatrixOperationSide.Left, n, ilo, ihi, work.From(ibal), n, vl, out ierr);
+                    DGEBAK('B', MatrixOperationSide.Left, n, ilo, ihi, work.From(ibal), n, vl, out ierr);
 
                     // Normalize left eigenvectors and make largest component real
                     for (i = 0; i < n; i++)
@@ -836,7 +836,7 @@ namespace Extreme
                 if (wantvr)
                 {
                     // Undo balancing of the right eigenvectors
-                    O('B', MatrixOperationSide.Right, n, ilo, ihi, work.From(ibal), n, vr, out ierr);
+                    DGEBAK('B', MatrixOperationSide.Right, n, ilo, ihi, work.From(ibal), n, vr, out ierr);
 
                     // Normalize right eigenvectors and make largest component real
                     for (i = 0; i < n; i++)
@@ -1040,7 +1040,7 @@ namespace Extreme
                     if (i + ib < n)
                     {
                         // Form the triangular factor of the block reflector
-                        O('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        DLARFT('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
 
                         // Apply the block reflector to the rest of the matrix from the left
                         V(MatrixOperationSide.Left, TransposeOperation.Transpose, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));

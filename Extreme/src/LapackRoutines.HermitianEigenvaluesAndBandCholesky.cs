@@ -134,7 +134,7 @@ namespace Extreme
             minScale = Math.Sqrt(smallNumber);
             maxScale = Math.Sqrt(bigNumber);
             // Scale matrix to allowable range, if necessary.
-            matrixNorm = LapackRoutines.V(MatrixNorm.Maximum, uplo, order, matrix, realWork);
+            matrixNorm = LapackRoutines.ZLANHE(MatrixNorm.Maximum, uplo, order, matrix, realWork);
             scaled = 0;
             // Scale only when the largest entry is positive but below sqrt(safeMinimum/precision),
             // or above its reciprocal's square root. A zero matrix stays unscaled, which avoids a
@@ -152,7 +152,7 @@ namespace Extreme
                 }
             if (scaled == 1)
             {
-                LapackRoutines.O(ManagedLapack.ToLapackChar(uplo),
+                LapackRoutines.ZLASCL(ManagedLapack.ToLapackChar(uplo),
                     0, 0, 1.0, sigma, order,
                     order, matrix, out info);
             }
@@ -177,7 +177,7 @@ namespace Extreme
             // and copy the result into the matrix.
             if (!wantVectors)
             {
-                AB(order, eigenvalues, realWork.From(offDiagonalIndex), out info);
+                DSTERF(order, eigenvalues, realWork.From(offDiagonalIndex), out info);
             }
             else
             {
@@ -188,7 +188,7 @@ namespace Extreme
                 // Apply the unitary reflectors from the tridiagonal reduction, stored in matrix
                 // and tau, to the tridiagonal eigenvectors. The order matters: this must follow
                 // the eigensolve and come before the copy into matrix.
-                LapackRoutines.O(MatrixOperationSide.Left, uplo,
+                LapackRoutines.ZUNMTR(MatrixOperationSide.Left, uplo,
                     TransposeOperation.None, order, order,
                     matrix,
                     work.From(tauIndex),

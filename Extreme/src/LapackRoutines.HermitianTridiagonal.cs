@@ -18,7 +18,7 @@ namespace Extreme
         /// similarity, and returns the n by nb matrix w needed to update the rest as
         /// A := A - V W^H - W V^H. e gets the off-diagonal entries, tau the reflector scalars.
         /// </summary>
-        public static void O(MatrixTriangle uplo, int n, int nb, Array2D<DoubleComplex> a, Array1D<double> e,
+        public static void ZLATRD(MatrixTriangle uplo, int n, int nb, Array2D<DoubleComplex> a, Array1D<double> e,
             Array1D<DoubleComplex> tau, Array2D<DoubleComplex> w)
         {
             if (n <= 0) return;
@@ -258,7 +258,7 @@ namespace Extreme
         /// (ZLARFT and ZLARFB, backward and columnwise). lwork -1 only returns the optimal
         /// workspace size in work[0].
         /// </summary>
-        public static void Z(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k,
+        public static void ZUNMQL(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k,
             Array2D<DoubleComplex> a, Array1D<DoubleComplex> tau, Array2D<DoubleComplex> c, Array1D<DoubleComplex> work, int lwork, out int info)
         {
             const int nbmax = 64;
@@ -338,13 +338,13 @@ namespace Extreme
                 {
                     int ib = Math.Min(nb, k - i + 1);
                     // The triangular factor of the block reflector H = H(i+ib-1) ... H(i+1) H(i).
-                    O('B', 'C', nq - k + i + ib - 1, ib, a.From(0, i - 1), tau.From(i - 1), t);
+                    ZLARFT('B', 'C', nq - k + i + ib - 1, ib, a.From(0, i - 1), tau.From(i - 1), t);
                     // H or H^H is applied to c(1:m-k+i+ib-1, 1:n) or c(1:m, 1:n-k+i+ib-1).
                     if (left)
                         mi = m - k + i + ib - 1;
                     else
                         ni = n - k + i + ib - 1;
-                    O(side, trans, 'B', 'C', mi, ni, ib, a.From(0, i - 1), t, c, work.AsArray2DFrom(0, ldwork));
+                    ZLARFB(side, trans, 'B', 'C', mi, ni, ib, a.From(0, i - 1), t, c, work.AsArray2DFrom(0, ldwork));
                 }
             }
             work[0] = new DoubleComplex(lwkopt);
@@ -356,7 +356,7 @@ namespace Extreme
         /// Upper means reflectors of a QL form, Lower of a QR form). lwork -1 only returns the
         /// optimal workspace size in work[0].
         /// </summary>
-        public static void O(MatrixOperationSide side, MatrixTriangle uplo, TransposeOperation trans, int m, int n,
+        public static void ZUNMTR(MatrixOperationSide side, MatrixTriangle uplo, TransposeOperation trans, int m, int n,
             Array2D<DoubleComplex> a, Array1D<DoubleComplex> tau, Array2D<DoubleComplex> c, Array1D<DoubleComplex> work, int lwork, out int info)
         {
             info = 0;
@@ -421,7 +421,7 @@ namespace Extreme
             if (upper)
             {
                 // Q from ZHETRD with uplo Upper.
-                Z(side, trans, mi, ni, nq - 1, a.From(0, 1), tau, c, work, lwork, out iinfo);
+                ZUNMQL(side, trans, mi, ni, nq - 1, a.From(0, 1), tau, c, work, lwork, out iinfo);
             }
             else
             {

@@ -19,7 +19,7 @@ namespace Extreme
         /// respectively. DBDSDC can be used to compute all singular values,
         /// and optionally, singular vectors or singular vectors in compact form. 
         /// </summary>
-        public static void O(
+        public static void DBDSDC(
             MatrixTriangle a,
             char b,
             int c,
@@ -222,7 +222,7 @@ namespace Extreme
                                             // whatever the size.
                                             if (compq == 0)
                                             {
-                                                O(MatrixTriangle.Upper, 0, c, 0, 0, 0, e, f, k, i, i, p.From(workStart), out r);
+                                                DLASDQ(MatrixTriangle.Upper, 0, c, 0, 0, 0, e, f, k, i, i, p.From(workStart), out r);
                                             }
                                             else
                                                 do
@@ -240,7 +240,7 @@ namespace Extreme
                                                                 // accumulating its rotations into them.
                                                                 O(MatrixTriangle.Both, c, c, 0, 1, i);
                                                                 O(MatrixTriangle.Both, c, c, 0, 1, k);
-                                                                O(MatrixTriangle.Upper, 0, c, c, c, 0, e, f, k, i, i, p.From(workStart), out r);
+                                                                DLASDQ(MatrixTriangle.Upper, 0, c, c, c, 0, e, f, k, i, i, p.From(workStart), out r);
                                                             }
                                                             else
                                                                 do
@@ -256,7 +256,7 @@ namespace Extreme
                                                                         vtStart = (uStart + c);
                                                                         O(MatrixTriangle.Both, c, c, 0, 1, m.AsArray2DFrom(uStart + ((qStart - 1) * c) - 1, c));
                                                                         O(MatrixTriangle.Both, c, c, 0, 1, m.AsArray2DFrom(vtStart + ((qStart - 1) * c) - 1, c));
-                                                                        O(
+                                                                        DLASDQ(
                                                                             MatrixTriangle.Upper,
                                                                             0,
                                                                             c,
@@ -292,7 +292,7 @@ namespace Extreme
                                                             // norm means every singular value is 0, and the
                                                             // values are already in e, so the routine returns
                                                             // early.
-                                                            originalNorm = O(MatrixNorm.Maximum, c, e, f);
+                                                            originalNorm = DLANST(MatrixNorm.Maximum, c, e, f);
                                                             if (originalNorm == 0) return;
                                                             // The diagonal and off-diagonal are divided by
                                                             // originalNorm here; the diagonal alone is
@@ -402,9 +402,9 @@ namespace Extreme
                                                                         // Explicit vectors go to V and the compact form to
                                                                         // O, with every output offset by start so that each
                                                                         // block writes into its own rows and columns.
-                                                                        if (compq == 2) V(subSize, sqre, e.From(start), f.From(start), i.From(start, start), k.From(start, start), smallSize, q, p.From(workStart), out r);
+                                                                        if (compq == 2) DLASD0(subSize, sqre, e.From(start), f.From(start), i.From(start, start), k.From(start, start), smallSize, q, p.From(workStart), out r);
                                                                         else
-                                                                            O(
+                                                                            DLASDA(
                                                                                 compq,
                                                                                 smallSize,
                                                                                 subSize,
@@ -609,7 +609,7 @@ namespace Extreme
                                         // and the vector in i, this loop applies inv(A) or its
                                         // transpose to i, and the estimator is called again until
                                         // kase returns 0.
-                                        O(b, i.From(b), i, k, ref estimate, ref kase, isave);
+                                        DLACN2(b, i.From(b), i, k, ref estimate, ref kase, isave);
                                         if (kase == 0) break;
                                         do
                                         {
@@ -619,7 +619,7 @@ namespace Extreme
                                                 // lower solve must come before the upper solve. The
                                                 // scaled solves return scale factors to avoid
                                                 // overflow.
-                                                O(
+                                                DLATRS(
                                                     MatrixTriangle.Lower,
                                                     TransposeOperation.None,
                                                     MatrixDiagonal.UnitDiagonal,
@@ -630,7 +630,7 @@ namespace Extreme
                                                     out lowerScale,
                                                     i.From(2 * b),
                                                     out m);
-                                                O(
+                                                DLATRS(
                                                     MatrixTriangle.Upper,
                                                     TransposeOperation.None,
                                                     MatrixDiagonal.NonUnitDiagonal,
@@ -647,7 +647,7 @@ namespace Extreme
                                                 {
                                                     // The transpose reverses the order:
                                                     // inv(L')*inv(U')*x.
-                                                    O(
+                                                    DLATRS(
                                                         MatrixTriangle.Upper,
                                                         TransposeOperation.Transpose,
                                                         MatrixDiagonal.NonUnitDiagonal,
@@ -658,7 +658,7 @@ namespace Extreme
                                                         out upperScale,
                                                         i.From(3 * b),
                                                         out m);
-                                                    O(
+                                                    DLATRS(
                                                         MatrixTriangle.Lower,
                                                         TransposeOperation.Transpose,
                                                         MatrixDiagonal.UnitDiagonal,
@@ -690,7 +690,7 @@ namespace Extreme
                                                     if ((scale < (System.Math.Abs(i[maxIndex]) * safeMinimum)) || (scale == 0)) return;
                                                     // Dividing i by the combined scale restores the true
                                                     // product before it goes back to the estimator.
-                                                    O(b, scale, i);
+                                                    DRSCL(b, scale, i);
                                                 } while (false);
                                             }
                                         } while (false);
@@ -720,7 +720,7 @@ namespace Extreme
         /// 
         /// This is the right-looking Level 2 BLAS version of the algorithm.
         /// </summary>
-        public static void O(
+        public static void DGETF2(
             int a,
             int b,
             Array2D<double> c,
@@ -859,7 +859,7 @@ namespace Extreme
                             {
                                 if ((optimalBlockSize <= 1) || (optimalBlockSize >= System.Math.Min(a, b)))
                                 {
-                                    O(a, b, c, e, out f);
+                                    DGETF2(a, b, c, e, out f);
                                 }
                                 else
                                     do
@@ -870,7 +870,7 @@ namespace Extreme
                                             // The panel is factored on all rows from blockStart
                                             // down, so its pivot search covers the full remaining
                                             // column.
-                                            O(a - blockStart, blockSize, c.From(blockStart, blockStart), e.From(blockStart), out blockInfo);
+                                            DGETF2(a - blockStart, blockSize, c.From(blockStart, blockStart), e.From(blockStart), out blockInfo);
                                             do
                                             {
                                                 // Panel info is relative to the panel, so blockStart
@@ -1171,7 +1171,7 @@ namespace Extreme
         /// by backward transformation on the computed eigenvectors of the
         /// balanced matrix.
         /// </summary>
-        public static void O(
+        public static void DGEBAK(
             char a,
             MatrixOperationSide b,
             int c,

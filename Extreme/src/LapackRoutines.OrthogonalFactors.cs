@@ -205,7 +205,7 @@ namespace Extreme
 
                 // WORK takes N entries when applying from the left and M when applying from the
                 // right. That is the minimum size stated for WORK.
-                O(SIDE, MI, NI, (ArraySlice<double>)A.ColumnFrom(I, I), TAU[I], C.From(IC, JC), WORK);
+                DLARF(SIDE, MI, NI, (ArraySlice<double>)A.ColumnFrom(I, I), TAU[I], C.From(IC, JC), WORK);
 
                 // This restore must follow the call, or the R factor stored in A would be
                 // corrupted.
@@ -466,7 +466,7 @@ namespace Extreme
 
                         // Form the triangular factor of the block reflector
                         // H = H(i) H(i+1) . . . H(i+ib-1)
-                        O('F', 'C', NQ - I, IB, A.From(I, I), TAU.From(I), TMATRIX);
+                        DLARFT('F', 'C', NQ - I, IB, A.From(I, I), TAU.From(I), TMATRIX);
 
                         if (APPLYLEFT == true)
                         {
@@ -548,7 +548,7 @@ namespace Extreme
                     // multiply routine, there is no restore, because line 777 overwrites the
                     // entry.
                     A[I, I] = 1.0;
-                    O(MatrixOperationSide.Left, M - I, N - I - 1, (ArraySlice<double>)A.ColumnFrom(I, I), TAU[I], A.From(I, I + 1), WORK);
+                    DLARF(MatrixOperationSide.Left, M - I, N - I - 1, (ArraySlice<double>)A.ColumnFrom(I, I), TAU[I], A.From(I, I + 1), WORK);
                 }
                 if (I + 1 < M)
                     Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyInPlace(M - I - 1, -TAU[I], (ArraySlice<double>)A.ColumnFrom(I + 1, I));
@@ -676,7 +676,7 @@ namespace Extreme
                     if (I + IB < N)
                     {
                         // Form the triangular factor of the block reflector
-                        O('F', 'C', M - I, IB, A.From(I, I), TAU.From(I), WORK.AsArray2DFrom(0, LDWORK));
+                        DLARFT('F', 'C', M - I, IB, A.From(I, I), TAU.From(I), WORK.AsArray2DFrom(0, LDWORK));
 
                         // Apply H to A(i:m,i+ib:n) from the left
                         V(MatrixOperationSide.Left, TransposeOperation.None, 'F', 'C', M - I, N - I - IB, IB, A.From(I, I),

@@ -43,7 +43,7 @@ namespace Extreme
         /// matrix a, one column at a time; jpvt records the permutation, vn1 and vn2 hold the
         /// partial and exact column norms, work n entries.
         /// </summary>
-        public static void O(int m, int n, int offset, Array2D<double> a, Array1D<int> jpvt, Array1D<double> tau,
+        public static void DLAQP2(int m, int n, int offset, Array2D<double> a, Array1D<int> jpvt, Array1D<double> tau,
             Array1D<double> vn1, Array1D<double> vn2, Array1D<double> work)
         {
             var ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
@@ -119,7 +119,7 @@ namespace Extreme
         /// the block, with f (n by nb) holding what it needs; columns whose norm estimate became
         /// unreliable stop the block and have their norms recomputed.
         /// </summary>
-        public static void V(int m, int n, int offset, int nb, out int kb, Array2D<double> a, Array1D<int> jpvt,
+        public static void DLAQPS(int m, int n, int offset, int nb, out int kb, Array2D<double> a, Array1D<int> jpvt,
             Array1D<double> tau, Array1D<double> vn1, Array1D<double> vn2, Array1D<double> auxv, Array2D<double> f)
         {
             var ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
@@ -232,7 +232,7 @@ namespace Extreme
         /// matrices x (m by nb) and y (n by nb) needed to update the rest as
         /// A := A - V Y' - X U'. d, e get the bidiagonal, tauq and taup the reflector scalars.
         /// </summary>
-        public static void O(int m, int n, int nb, Array2D<double> a, Array1D<double> d, Array1D<double> e,
+        public static void DLABRD(int m, int n, int nb, Array2D<double> a, Array1D<double> d, Array1D<double> e,
             Array1D<double> tauq, Array1D<double> taup, Array2D<double> x, Array2D<double> y)
         {
             if (m <= 0 || n <= 0) return;

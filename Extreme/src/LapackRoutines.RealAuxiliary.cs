@@ -13,7 +13,7 @@ namespace Extreme
         /// vector with est = norm(A * v) / norm(v). isgn holds the sign pattern and isave the
         /// state between calls (one-based indices, as ZLACN2).
         /// </summary>
-        public static void O(int n, Array1D<double> v, Array1D<double> x, Array1D<int> isgn, ref double est, ref int kase, Array1D<int> isave)
+        public static void DLACN2(int n, Array1D<double> v, Array1D<double> x, Array1D<int> isgn, ref double est, ref int kase, Array1D<int> isave)
         {
             const int itmax = 5;
             if (kase == 0)
@@ -219,7 +219,7 @@ namespace Extreme
         /// <summary>
         /// ZLASCL: DLASCL for a complex matrix.
         /// </summary>
-        public static void O(char type, int kl, int ku, double cfrom, double cto, int m, int n, Array2D<DoubleComplex> a, out int info)
+        public static void ZLASCL(char type, int kl, int ku, double cfrom, double cto, int m, int n, Array2D<DoubleComplex> a, out int info)
         {
             type = char.ToUpperInvariant(type);
             info = CheckScaleArguments(type, cfrom, cto);
@@ -241,7 +241,7 @@ namespace Extreme
         /// DRSCL: multiplies the first n entries of x by 1/a without overflow or underflow in
         /// forming the reciprocal.
         /// </summary>
-        public static void O(int n, double a, ArraySlice<double> x)
+        public static void DRSCL(int n, double a, ArraySlice<double> x)
         {
             if (n <= 0) return;
             double smlnum = DLAMCH('S');

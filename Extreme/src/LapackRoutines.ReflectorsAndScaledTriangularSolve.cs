@@ -27,7 +27,7 @@ namespace Extreme
         /// overflow, the Level 2 BLAS routine DTRSV is called.  If the matrix A is singular (A(j,j) = 0 for some j), then s is set to 0 and a non-trivial solution to A*x = 0 is
         /// returned.
         /// </summary>
-        public static void O(Mathematics.MatrixTriangle uplo, Mathematics.TransposeOperation trans, Mathematics.MatrixDiagonal diag, Mathematics.MatrixNorm normin, int n, Collections.Array2D<double> a, Collections.Array1D<double> x, out double scale, Collections.Array1D<double> cnorm, out int info)
+        public static void DLATRS(Mathematics.MatrixTriangle uplo, Mathematics.TransposeOperation trans, Mathematics.MatrixDiagonal diag, Mathematics.MatrixNorm normin, int n, Collections.Array2D<double> a, Collections.Array1D<double> x, out double scale, Collections.Array1D<double> cnorm, out int info)
         {
             scale = 0;
             info = 0;
@@ -755,7 +755,7 @@ namespace Extreme
         /// DLARF: applies an elementary reflector H = I - tau * v * v' to a matrix C,
         /// from either the left or the right.
         /// </summary>
-        public static void O(MatrixOperationSide side, int m, int n, Collections.ArraySlice<double> v, double tau, Collections.Array2D<double> c, Collections.Array1D<double> work)
+        public static void DLARF(MatrixOperationSide side, int m, int n, Collections.ArraySlice<double> v, double tau, Collections.Array2D<double> c, Collections.Array1D<double> work)
         {
             Extreme.Mathematics.Implementation.LinearAlgebraOperations<double, Extreme.Mathematics.DoubleComplex> la = Mathematics.CoreImplementations.LinearAlgebra;
             bool applyLeft = false;
@@ -1001,7 +1001,7 @@ namespace Extreme
         /// the elements below the k-th subdiagonal are zero, and returns the matrices
         /// T and Y needed to apply the transformation to the unreduced part of A.
         /// </summary>
-        public static void O(int n, int k, int nb, Collections.Array2D<double> a, Collections.Array1D<double> tau, Collections.Array2D<double> t, Collections.Array2D<double> y)
+        public static void DLAHR2(int n, int k, int nb, Collections.Array2D<double> a, Collections.Array1D<double> tau, Collections.Array2D<double> t, Collections.Array2D<double> y)
         {
             Extreme.Mathematics.Implementation.LinearAlgebraOperations<double, Extreme.Mathematics.DoubleComplex> la = Mathematics.CoreImplementations.LinearAlgebra;
             int i = 0;

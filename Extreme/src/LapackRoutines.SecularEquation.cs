@@ -19,7 +19,7 @@ namespace Extreme
         /// norm(z) = 1. delta(j) returns d(j) - lambda, computed so that the differences stay
         /// accurate; info = 1 when 30 iterations did not converge.
         /// </summary>
-        public static void O(int n, int i, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho,
+        public static void DLAED4(int n, int i, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho,
             out double dlam, out int info)
         {
             const int maxit = 30;
@@ -34,7 +34,7 @@ namespace Extreme
             }
             if (n == 2)
             {
-                O(i, d, z, delta, rho, out dlam);
+                DLAED5(i, d, z, delta, rho, out dlam);
                 return;
             }
 
@@ -327,7 +327,7 @@ namespace Extreme
                         zz[2] = z[iip1 - 1] * z[iip1 - 1];
                     }
                     zz[1] = z[ii - 1] * z[ii - 1];
-                    O(niter, orgati, c, delta.From(iim1 - 1), new Array1D<double>(zz), w, out eta, out info);
+                    DLAED6(niter, orgati, c, delta.From(iim1 - 1), new Array1D<double>(zz), w, out eta, out info);
                     if (info != 0)
                         return;
                 }
@@ -452,7 +452,7 @@ namespace Extreme
                                 zz[2] = z[iip1 - 1] * z[iip1 - 1];
                             }
                         }
-                        O(niter, orgati, c, delta.From(iim1 - 1), new Array1D<double>(zz), w, out eta, out info);
+                        DLAED6(niter, orgati, c, delta.From(iim1 - 1), new Array1D<double>(zz), w, out eta, out info);
                         if (info != 0)
                             return;
                     }
@@ -548,7 +548,7 @@ namespace Extreme
         /// Gragg-Thornton-Warner cubically convergent scheme; rho is the starting constant term.
         /// info = 1 when 40 iterations did not converge.
         /// </summary>
-        public static void O(int kniter, bool orgati, double rho, Array1D<double> d, Array1D<double> z, double finit,
+        public static void DLAED6(int kniter, bool orgati, double rho, Array1D<double> d, Array1D<double> z, double finit,
             out double tau, out int info)
         {
             const int maxit = 40;
@@ -763,7 +763,7 @@ namespace Extreme
         /// that the vectors stay orthogonal. q (k by k) is scratch. info is DLAED4's when a root
         /// does not converge.
         /// </summary>
-        public static void O(int k, int kstart, int kstop, int n, Array1D<double> d, Array2D<double> q, double rho,
+        public static void DLAED9(int k, int kstart, int kstop, int n, Array1D<double> d, Array2D<double> q, double rho,
             Array1D<double> dlamda, Array1D<double> w, Array2D<double> s, out int info)
         {
             info = 0;
@@ -788,7 +788,7 @@ namespace Extreme
 
             for (int j = kstart; j <= kstop; j++)
             {
-                O(k, j, dlamda, w, q.Column(j - 1), rho, out double root, out info);
+                DLAED4(k, j, dlamda, w, q.Column(j - 1), rho, out double root, out info);
                 d[j - 1] = root;
                 // If the zero finder fails, the computation is terminated.
                 if (info != 0) return;
@@ -839,7 +839,7 @@ namespace Extreme
         /// pointer arrays (qptr, prmptr, givptr) and perm hold one-based positions; ztemp is
         /// scratch.
         /// </summary>
-        public static void O(int n, int tlvls, int curlvl, int curpbm, Array1D<int> prmptr, Array1D<int> perm,
+        public static void DLAEDA(int n, int tlvls, int curlvl, int curpbm, Array1D<int> prmptr, Array1D<int> perm,
             Array1D<int> givptr, Array2D<int> givcol, Array2D<double> givnum, Array1D<double> q, Array1D<int> qptr,
             Array1D<double> z, Array1D<double> ztemp, out int info)
         {
@@ -947,7 +947,7 @@ namespace Extreme
         /// the columns of the complex q are permuted and rotated alike through q2, and perm,
         /// givptr, givcol and givnum record what was done for DLAEDA (one-based).
         /// </summary>
-        public static void O(out int k, int n, int qsiz, Array2D<DoubleComplex> q, Array1D<double> d, ref double rho,
+        public static void ZLAED8(out int k, int n, int qsiz, Array2D<DoubleComplex> q, Array1D<double> d, ref double rho,
             int cutpnt, Array1D<double> z, Array1D<double> dlamda, Array2D<DoubleComplex> q2, Array1D<double> w,
             Array1D<int> indxp, Array1D<int> indx, Array1D<int> indxq, Array1D<int> perm, out int givptr,
             Array2D<int> givcol, Array2D<double> givnum, out int info)
@@ -997,7 +997,7 @@ namespace Extreme
                 dlamda[i] = d[indxq[i] - 1];
                 w[i] = z[indxq[i] - 1];
             }
-            O(n1, n2, dlamda, 1, 1, indx);
+            DLAMRG(n1, n2, dlamda, 1, 1, indx);
             for (int i = 0; i < n; i++)
             {
                 d[i] = dlamda[indx[i] - 1];
@@ -1078,7 +1078,7 @@ namespace Extreme
                         givcol[1, givptr - 1] = indxq[indx[jj - 1] - 1];
                         givnum[0, givptr - 1] = c;
                         givnum[1, givptr - 1] = s;
-                        O(qsiz, q.Column(indxq[indx[jlam - 1] - 1] - 1), q.Column(indxq[indx[jj - 1] - 1] - 1), c, new DoubleComplex(s));
+                        ZROT(qsiz, q.Column(indxq[indx[jlam - 1] - 1] - 1), q.Column(indxq[indx[jj - 1] - 1] - 1), c, new DoubleComplex(s));
                         t = d[jlam - 1] * c * c + d[jj - 1] * s * s;
                         d[jj - 1] = d[jlam - 1] * s * s + d[jj - 1] * c * c;
                         d[jlam - 1] = t;
@@ -1153,7 +1153,7 @@ namespace Extreme
         /// qstore, qptr, prmptr, perm, givptr, givcol and givnum keep what the next levels need.
         /// work (qsiz by n complex), rwork and iwork are scratch.
         /// </summary>
-        public static void O(int n, int cutpnt, int qsiz, int tlvls, int curlvl, int curpbm, Array1D<double> d,
+        public static void ZLAED7(int n, int cutpnt, int qsiz, int tlvls, int curlvl, int curpbm, Array1D<double> d,
             Array2D<DoubleComplex> q, double rho, Array1D<int> indxq, Array1D<double> qstore, Array1D<int> qptr,
             Array1D<int> prmptr, Array1D<int> perm, Array1D<int> givptr, Array2D<int> givcol, Array2D<double> givnum,
             Array1D<DoubleComplex> work, Array1D<double> rwork, Array1D<int> iwork, out int info)
@@ -1190,7 +1190,7 @@ namespace Extreme
             for (int i = 1; i <= curlvl - 1; i++)
                 ptr = ptr + (1 << (tlvls - i));
             int curr = ptr + curpbm - 1;
-            O(n, tlvls, curlvl, curpbm, prmptr, perm, givptr, givcol, givnum, qstore, qptr, rwork.From(iz),
+            DLAEDA(n, tlvls, curlvl, curpbm, prmptr, perm, givptr, givcol, givnum, qstore, qptr, rwork.From(iz),
                 rwork.From(iz + n), out info);
 
             // For the final problem the stored data are no longer needed, so this level's data
@@ -1203,7 +1203,7 @@ namespace Extreme
             }
 
             // Sort and deflate the eigenvalues.
-            O(out int k, n, qsiz, q, d, ref rho, cutpnt, rwork.From(iz), rwork.From(idlmda), work.AsArray2DFrom(0, qsiz),
+            ZLAED8(out int k, n, qsiz, q, d, ref rho, cutpnt, rwork.From(iz), rwork.From(idlmda), work.AsArray2DFrom(0, qsiz),
                 rwork.From(iw), iwork.From(indxp), iwork.From(indx), indxq, perm.From(prmptr[curr] - 1),
                 out int rotations, givcol.From(0, givptr[curr] - 1), givnum.From(0, givptr[curr] - 1), out info);
             givptr[curr + 1] = rotations;
@@ -1213,14 +1213,14 @@ namespace Extreme
             // Solve the secular equation.
             if (k != 0)
             {
-                O(k, 1, k, n, d, rwork.AsArray2DFrom(iq, k), rho, rwork.From(idlmda), rwork.From(iw),
+                DLAED9(k, 1, k, n, d, rwork.AsArray2DFrom(iq, k), rho, rwork.From(idlmda), rwork.From(iw),
                     qstore.AsArray2DFrom(qptr[curr] - 1, k), out info);
                 O(qsiz, k, work.AsArray2DFrom(0, qsiz), qstore.AsArray2DFrom(qptr[curr] - 1, k), q, rwork.From(iq));
                 qptr[curr + 1] = qptr[curr] + k * k;
                 if (info != 0) return;
 
                 // The permutation that sorts d.
-                O(k, n - k, d, 1, -1, indxq);
+                DLAMRG(k, n - k, d, 1, -1, indxq);
             }
             else
             {
@@ -1235,7 +1235,7 @@ namespace Extreme
         /// z1^2/(d1-x)) = 0, with d[0] &lt; d[1] required. index selects the root; delta returns
         /// the normalized eigenvector.
         /// </summary>
-        public static void O(int index, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho, out double lambda)
+        public static void DLAED5(int index, Array1D<double> d, Array1D<double> z, Array1D<double> delta, double rho, out double lambda)
         {
             lambda = 0.0;
             double linear = 0.0;
@@ -1303,7 +1303,7 @@ namespace Extreme
         /// or descending (stride -1), fills index with the one-based permutation that merges them
         /// in ascending order.
         /// </summary>
-        public static void O(int n1, int n2, Array1D<double> a, int dtrd1, int dtrd2, Array1D<int> index)
+        public static void DLAMRG(int n1, int n2, Array1D<double> a, int dtrd1, int dtrd2, Array1D<int> index)
         {
             int n1sv = n1;
             int n2sv = n2;

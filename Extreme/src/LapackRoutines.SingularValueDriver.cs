@@ -140,7 +140,7 @@ namespace Extreme
             double eps = DLAMCH('P');
             double smlnum = Math.Sqrt(DLAMCH('S')) / eps;
             double bignum = 1.0 / smlnum;
-            double anrm = O(MatrixNorm.Maximum, m, n, a, wrk);
+            double anrm = DLANGE(MatrixNorm.Maximum, m, n, a, wrk);
             int iscl = 0;
             if (anrm > 0.0 && anrm < smlnum)
             {
@@ -160,7 +160,7 @@ namespace Extreme
 
             if (wntqn)
             {
-                O(uplo, 'N', minmn, s, e, new Array2D<double>(1, 1), new Array2D<double>(1, 1), new Array1D<double>(1),
+                DBDSDC(uplo, 'N', minmn, s, e, new Array2D<double>(1, 1), new Array2D<double>(1, 1), new Array1D<double>(1),
                     new Array1D<int>(1), bdwork, iwork, out info);
             }
             else
@@ -168,7 +168,7 @@ namespace Extreme
                 // The singular vectors of the bidiagonal matrix.
                 var ub = new Array2D<double>(minmn, minmn);
                 var vtb = new Array2D<double>(minmn, minmn);
-                O(uplo, 'I', minmn, s, e, ub, vtb, new Array1D<double>(1), new Array1D<int>(1), bdwork, iwork, out info);
+                DBDSDC(uplo, 'I', minmn, s, e, ub, vtb, new Array1D<double>(1), new Array1D<int>(1), bdwork, iwork, out info);
                 if (info == 0)
                 {
                     int ucols = wntqa ? m : minmn;
@@ -265,7 +265,7 @@ namespace Extreme
                     if (I + 1 < M)
                     {
                         A[I, I] = 1.0;
-                        O(MatrixOperationSide.Right, M - I - 1, N - I, A.RowFrom(I, I), TAU[I], A.From(I + 1, I), WORK);
+                        DLARF(MatrixOperationSide.Right, M - I - 1, N - I, A.RowFrom(I, I), TAU[I], A.From(I + 1, I), WORK);
                     }
                     Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyInPlace(N - I - 1, (-TAU[I]), A.RowFrom(I, I + 1));
                 }
@@ -391,7 +391,7 @@ namespace Extreme
                     if (I + IB < M)
                     {
                         // Form the triangular factor of the block reflector
-                        O('F', 'R', N - I, IB, A.From(I, I), TAU.From(I), WORK.AsArray2DFrom(0, LDWORK));
+                        DLARFT('F', 'R', N - I, IB, A.From(I, I), TAU.From(I), WORK.AsArray2DFrom(0, LDWORK));
 
                         // Apply H' to A(i+ib:m,i:n) from the right
                         V(MatrixOperationSide.Right, TransposeOperation.Transpose, 'F', 'R', M - I - IB, N - I, IB, A.From(I, I),

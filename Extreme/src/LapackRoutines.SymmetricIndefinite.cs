@@ -92,13 +92,13 @@ namespace Extreme
                     // panelSize so that a 2 by 2 pivot is never split.
                     if (!(index + 1 <= panelSize))
                     {
-                        V(triangle, index + 1, panelSize, out blockSize, matrix, pivots, work.AsArray2DFrom(0, ldWork), out stepInfo);
+                        DLASYF(triangle, index + 1, panelSize, out blockSize, matrix, pivots, work.AsArray2DFrom(0, ldWork), out stepInfo);
                     }
                     else
                     {
                         // The remaining leading columns fit in one panel and are finished by the
                         // unblocked routine, which ends the loop.
-                        O(triangle, index + 1, matrix, pivots, out stepInfo);
+                        DSYTF2(triangle, index + 1, matrix, pivots, out stepInfo);
                         blockSize = index + 1;
                     }
                     // Only the first singular diagonal is recorded; later zero pivots do not
@@ -118,12 +118,12 @@ namespace Extreme
                     {
                         // The lower case factors the trailing submatrix starting at (index,
                         // index), so step results and pivots are relative to that offset.
-                        V(triangle, order - index, panelSize, out blockSize, matrix.From(index, index), pivots.From(index), work.AsArray2DFrom(0, ldWork), out stepInfo
+                        DLASYF(triangle, order - index, panelSize, out blockSize, matrix.From(index, index), pivots.From(index), work.AsArray2DFrom(0, ldWork), out stepInfo
                         );
                     }
                     else
                     {
-                        O(triangle, order - index, matrix.From(index, index), pivots.From(index), out stepInfo);
+                        DSYTF2(triangle, order - index, matrix.From(index, index), pivots.From(index), out stepInfo);
                         blockSize = order - index;
                     }
                     if (!(info != 0 || !(stepInfo > 0)))
@@ -152,7 +152,7 @@ namespace Extreme
         /// interchanges (one-based, negative for a 2 by 2 block). info &gt; 0: d(info, info) is
         /// exactly zero.
         /// </summary>
-        public static void O(MatrixTriangle uplo, int n, Array2D<double> a, Array1D<int> ipiv, out int info)
+        public static void DSYTF2(MatrixTriangle uplo, int n, Array2D<double> a, Array1D<int> ipiv, out int info)
         {
             info = 0;
             bool upper = uplo == MatrixTriangle.Upper;
@@ -433,7 +433,7 @@ namespace Extreme
         /// = 0:  successful exit
         /// &gt; 0:  if INFO = k, D(k,k) is exactly zero.
         /// </param>
-        public static void V(MatrixTriangle  uplo,
+        public static void DLASYF(MatrixTriangle  uplo,
             int  n,
             int  nb,
             out int  kb,

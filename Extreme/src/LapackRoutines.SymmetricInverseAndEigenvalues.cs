@@ -309,7 +309,7 @@ namespace Extreme
 			while (true)
 			{
 				/* Estimate the 1-norm of inv(A). */
-				O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+				DLACN2(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
 				if (kase == 0)
 				{
 					break;
@@ -510,7 +510,7 @@ namespace Extreme
 				kk = n - (n - nx + nb - 1) / nb * nb;
 				for (i = n - nb; -nb > 0 ? i <= kk : i >= kk; i -= nb)
 				{
-					Z(uplo, i + nb, nb, a, e, tau, work.AsArray2DFrom(0, ldwork));
+					DLATRD(uplo, i + nb, nb, a, e, tau, work.AsArray2DFrom(0, ldwork));
 
 					linearAlgebra.SymmetricRankUpdate(uplo, TransposeOperation.None, i, nb, -1, a.From(0, i), work.AsArray2DFrom(0, ldwork), 1, a);
 
@@ -528,7 +528,7 @@ namespace Extreme
 			{
 				for (i = 0; nb > 0 ? i <= n - nx - 1 : i >= n - nx - 1; i += nb)
 				{
-					Z(uplo, n - i, nb, a.From(i, i), e.From(i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+					DLATRD(uplo, n - i, nb, a.From(i, i), e.From(i), tau.From(i), work.AsArray2DFrom(0, ldwork));
 
 					linearAlgebra.SymmetricRankUpdate(uplo, TransposeOperation.None, n - i - nb, nb, -1, a.From(i + nb, i), work.AsArray2DFrom(nb, ldwork), 1, a.From(i + nb, i + nb));
 
@@ -658,7 +658,7 @@ namespace Extreme
 			rmax = Math.Sqrt(bignum);
 
 			/* Scale matrix to allowable range, if necessary. */
-			anrm = O(MatrixNorm.Maximum, uplo, n, a, work);
+			anrm = DLANSY(MatrixNorm.Maximum, uplo, n, a, work);
 			iscale = 0;
 			// Scaling the norm into [sqrt(safmin/eps), sqrt(1/that)] keeps the reduction and
 			// iteration from overflowing or losing precision to underflow. The eigenvalues are
@@ -690,16 +690,16 @@ namespace Extreme
 			/* For eigenvalues only, call DSTERF. */
 			if (!wantz)
 			{
-				AB(n, w, work.From(inde), out info);
+				DSTERF(n, w, work.From(inde), out info);
 			}
 			else
 			{
 
 				/* For eigenvalues and eigenvectors, call DSTEDC, which calls DSTEQR. */
-				V('I', n, w, work.From(inde), work.AsArray2DFrom(indwrk, n), work.From(indwk2), llwrk2, iwork, liwork, out info);
+				DSTEDC('I', n, w, work.From(inde), work.AsArray2DFrom(indwrk, n), work.From(indwk2), llwrk2, iwork, liwork, out info);
 
 				/* Apply orthogonal matrix used in reduction to tridiagonal form to eigenvectors returned by DSTEDC. */
-				V(MatrixOperationSide.Left, uplo, TransposeOperation.None, n, n, a, work.From(indtau), work.AsArray2DFrom(indwrk, n), work.From(indwk2), llwrk2, out iinfo);
+				DORMTR(MatrixOperationSide.Left, uplo, TransposeOperation.None, n, n, a, work.From(indtau), work.AsArray2DFrom(indwrk, n), work.From(indwk2), llwrk2, out iinfo);
 
 				/* Copy results to Z. */
 				V(MatrixTriangle.Both, n, n, work.AsArray2DFrom(indwrk, n), a);

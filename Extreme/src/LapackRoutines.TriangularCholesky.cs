@@ -560,18 +560,18 @@ namespace Extreme
             {
                 // Reverse communication: kase 1 or 2 asks for work to be multiplied by inv(A) or
                 // inv(A'); kase 0 means ainvnm holds the estimate.
-                O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+                DLACN2(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
                 if (kase == 0) break;
                 if (kase == kase1)
-                    O(uplo, TransposeOperation.None, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
+                    DLATRS(uplo, TransposeOperation.None, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
                 else
-                    O(uplo, TransposeOperation.Transpose, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
+                    DLATRS(uplo, TransposeOperation.Transpose, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
                 if (scale != 1.0)
                 {
                     // Dividing by scale would overflow, or scale is zero: rcond stays 0.
                     int ix = ops.AbsoluteMaxIndex(n, work);
                     if (scale < Math.Abs(work[ix]) * smlnum || scale == 0.0) return;
-                    O(n, scale, work);
+                    DRSCL(n, scale, work);
                 }
             }
             if (ainvnm != 0.0)
@@ -611,26 +611,26 @@ namespace Extreme
             Array1D<int> isave = new Array1D<int>(3);
             while (true)
             {
-                O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+                DLACN2(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
                 if (kase == 0) break;
                 if (uplo == MatrixTriangle.Upper)
                 {
                     // inv(U') then inv(U).
-                    O(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, work.From(2 * n), out info);
-                    O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, work.From(2 * n), out info);
+                    DLATRS(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, work.From(2 * n), out info);
+                    DLATRS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, work.From(2 * n), out info);
                 }
                 else
                 {
                     // inv(L) then inv(L').
-                    O(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, work.From(2 * n), out info);
-                    O(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, work.From(2 * n), out info);
+                    DLATRS(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, work.From(2 * n), out info);
+                    DLATRS(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, work.From(2 * n), out info);
                 }
                 double scale = scalel * scaleu;
                 if (scale != 1.0)
                 {
                     int ix = ops.AbsoluteMaxIndex(n, work);
                     if (scale < Math.Abs(work[ix]) * smlnum || scale == 0.0) return;
-                    O(n, scale, work);
+                    DRSCL(n, scale, work);
                 }
             }
             if (ainvnm != 0.0)
@@ -670,24 +670,24 @@ namespace Extreme
             Array1D<int> isave = new Array1D<int>(3);
             while (true)
             {
-                O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+                DLACN2(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
                 if (kase == 0) break;
                 if (uplo == MatrixTriangle.Upper)
                 {
-                    O(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scalel, work.From(2 * n), out info);
-                    O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scaleu, work.From(2 * n), out info);
+                    DLATBS(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scalel, work.From(2 * n), out info);
+                    DLATBS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scaleu, work.From(2 * n), out info);
                 }
                 else
                 {
-                    O(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scalel, work.From(2 * n), out info);
-                    O(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scaleu, work.From(2 * n), out info);
+                    DLATBS(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scalel, work.From(2 * n), out info);
+                    DLATBS(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scaleu, work.From(2 * n), out info);
                 }
                 double scale = scalel * scaleu;
                 if (scale != 1.0)
                 {
                     int ix = ops.AbsoluteMaxIndex(n, work);
                     if (scale < Math.Abs(work[ix]) * smlnum || scale == 0.0) return;
-                    O(n, scale, work);
+                    DRSCL(n, scale, work);
                 }
             }
             if (ainvnm != 0.0)

@@ -14,7 +14,7 @@ namespace Extreme
         /// DLANST: the max-abs, one, infinity or Frobenius norm of the symmetric tridiagonal matrix
         /// with diagonal d and off-diagonal e.
         /// </summary>
-        public static double O(MatrixNorm norm, int n, Array1D<double> d, Array1D<double> e)
+        public static double DLANST(MatrixNorm norm, int n, Array1D<double> d, Array1D<double> e)
         {
             double anorm = 0.0;
             if (n <= 0) return anorm;
@@ -65,7 +65,7 @@ namespace Extreme
         /// <summary>
         /// DLASRT: sorts d in increasing (id 'I') or decreasing (id 'D') order.
         /// </summary>
-        public static void O(char id, int n, Array1D<double> d, out int info)
+        public static void DLASRT(char id, int n, Array1D<double> d, out int info)
         {
             info = 0;
             int dir = id == 'D' || id == 'd' ? 0 : id == 'I' || id == 'i' ? 1 : -1;
@@ -276,7 +276,7 @@ namespace Extreme
         /// ZLASET: DLASET for a complex matrix: sets the strictly upper (uplo Upper), strictly lower (uplo Lower) or all
         /// (otherwise) off-diagonal entries of the m by n matrix a to alpha and its diagonal to beta.
         /// </summary>
-        public static void O(MatrixTriangle uplo, int m, int n, DoubleComplex alpha, DoubleComplex beta, Array2D<DoubleComplex> a)
+        public static void ZLASET(MatrixTriangle uplo, int m, int n, DoubleComplex alpha, DoubleComplex beta, Array2D<DoubleComplex> a)
         {
             if (uplo == MatrixTriangle.Upper)
             {

@@ -14,7 +14,7 @@ namespace Extreme
         /// destroyed; info &gt; 0 is the number of off-diagonal entries that did not converge
         /// to zero after 30 n sweeps.
         /// </summary>
-        public static void AB(int n, Array1D<double> d, Array1D<double> e, out int info)
+        public static void DSTERF(int n, Array1D<double> d, Array1D<double> e, out int info)
         {
             const int maxit = 30;
             info = 0;
@@ -63,7 +63,7 @@ namespace Extreme
             if (lend == l) goto NextBlock;
 
             // Scale the submatrix in rows and columns l to lend.
-            anorm = O(Extreme.Mathematics.MatrixNorm.Maximum, lend - l + 1, d.From(l - 1), e.From(l - 1));
+            anorm = DLANST(Extreme.Mathematics.MatrixNorm.Maximum, lend - l + 1, d.From(l - 1), e.From(l - 1));
             iscale = 0;
             if (anorm == 0.0) goto NextBlock;
             if (anorm > ssfmax)
@@ -250,7 +250,7 @@ namespace Extreme
 
         // Sort the eigenvalues in increasing order.
         Sort:
-            O('I', n, d, out info);
+            DLASRT('I', n, d, out info);
         }
     
 		/// <summary>
@@ -412,7 +412,7 @@ namespace Extreme
 				}
 
 				// Scale submatrix in rows and columns L to LEND
-				anorm = O(MatrixNorm.InfinityNorm, lend - l + 1, diag.From(l), e.From(l));
+				anorm = DLANST(MatrixNorm.InfinityNorm, lend - l + 1, diag.From(l), e.From(l));
 				iscale = 0;
 				if (anorm == 0d) {
 					continue;
@@ -679,7 +679,7 @@ namespace Extreme
 			// Order eigenvalues and eigenvectors.
 			if (icompz == 0) {
 				// Sort eigenvalues in increasing order.
-				O('I', n, diag, out info);
+				DLASRT('I', n, diag, out info);
 			} else {
 				// Use Selection Sort to minimize swaps of eigenvectors
 				ii = 2;

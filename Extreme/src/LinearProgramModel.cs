@@ -99,10 +99,10 @@ namespace Extreme
             }
             // Only one orientation of the matrix is kept; the other is built from it on demand by
             // transposing.
-            if (linearProgram.Constraints.get_IB())
+            if (linearProgram.Constraints.get_ByRow())
                 amu = linearProgram.Constraints.dpm();
             else
-                amt = (SparseCompressedColumnMatrix)linearProgram.Constraints.IB();
+                amt = (SparseCompressedColumnMatrix)linearProgram.Constraints.GetConstraintMatrix();
 
             foreach (DecisionVariable variable in linearProgram.Variables)
             {
@@ -175,7 +175,7 @@ namespace Extreme
         /// are a positive and a negative copy of each structural column, each paired with its own
         /// identity row, and all of them cost 1.
         /// </summary>
-        public LinearProgramModel V(Extreme.Mathematics.Vector newLowerBounds,
+        public LinearProgramModel BuildAuxiliaryProgram(Extreme.Mathematics.Vector newLowerBounds,
             System.Collections.Generic.IEnumerable<int> basicIndices)
         {
             int[] columnReplacements = new int[rowCount];
@@ -213,7 +213,7 @@ namespace Extreme
             foreach (var column in amt.Columns)
             {
                 var mcb = (ISparseVector<double>)column;
-                var mcbro = mcb.FE();
+                var mcbro = mcb.GetStoredEntries();
                 for (int k = mcbro.Beg; k < mcbro.End; ++k)
                 {
                     int nrf = columnReplacements[mcbro.Indexes[k]];
@@ -226,7 +226,7 @@ namespace Extreme
             foreach (var column in amt.Columns)
             {
                 var mcb = (ISparseVector<double>)column;
-                var mcbro = mcb.FE();
+                var mcbro = mcb.GetStoredEntries();
                 for (int k = mcbro.Beg; k < mcbro.End; ++k)
                 {
                     int nrf = columnReplacements[mcbro.Indexes[k]];
@@ -266,7 +266,7 @@ namespace Extreme
         /// <summary>
         /// Creates a program with an additional column for each finite constraint bound.
         /// </summary>
-        public virtual LinearProgramModel O()
+        public virtual LinearProgramModel WithBoundColumns()
         {
             var di = new System.Collections.Generic.List<int>();
             var dj = new System.Collections.Generic.List<int>();
@@ -331,7 +331,7 @@ namespace Extreme
         /// <summary>
         /// Drops the cached matrices; they are built again from amu when next needed.
         /// </summary>
-        internal void V()
+        internal void ClearCachedMatrices()
         {
             amt = null;
             amw = null;
@@ -345,7 +345,7 @@ namespace Extreme
         /// <param name="isAbove">Whether the slave's domain shall be requrired to exceed the current real-valued
         /// solution for the variable with the given <paramref name="id"/> or whether it's
         /// domain shall be constrainted to a smaller value..</param>
-        internal LinearProgramModel V(int id, bool isAbove)
+        internal LinearProgramModel Branch(int id, bool isAbove)
         {
             LinearProgramModel ft;
             double value;
@@ -394,7 +394,7 @@ namespace Extreme
         /// Replaces the matrix and all arrays, sets the counts from the matrix, and resets the
         /// solution vectors.
         /// </summary>
-        internal void V(SparseCompressedColumnMatrix objectFunction, double[] constraints, double[] upperBounds, double[] lowerBounds)
+        internal void SetData(SparseCompressedColumnMatrix objectFunction, double[] constraints, double[] upperBounds, double[] lowerBounds)
         {
             amt = objectFunction;
             rowCount = objectFunction.RowCount;
@@ -479,7 +479,7 @@ namespace Extreme
 
         private static SparseArray<double> ToStorage(Extreme.Mathematics.Vector vector)
         {
-            return (vector as ISparseVector<double>).FE();
+            return (vector as ISparseVector<double>).GetStoredEntries();
         }
 
         #region Object Model

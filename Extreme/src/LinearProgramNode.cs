@@ -50,7 +50,7 @@ namespace Extreme
         /// Returns the largest fractional part among the integer variables and reports which
         /// variable has it, or -1 when all are integral, plus how many are fractional.
         /// </summary>
-        public double DB(out int index, out int count)
+        public double LargestFraction(out int index, out int count)
         {
             Vector values = solution.Result;
             double maxFraction = 0d;
@@ -78,7 +78,7 @@ namespace Extreme
             return maxFraction;
         }
 
-        public LinearProgramSolutionReport get_DB()
+        public LinearProgramSolutionReport get_Solution()
         {
             return solution;
         }
@@ -87,7 +87,7 @@ namespace Extreme
 
         #region Methods
 
-        public override double get_O()
+        public override double get_ObjectiveValue()
         {
             return solution == null ? double.NaN : solution.OptimalValue;
         }
@@ -96,17 +96,17 @@ namespace Extreme
         /// A child node first applies its bound on the branch variable to the parent model; a null
         /// model means the branch is infeasible, so the node has no solution.
         /// </summary>
-        public override double V()
+        public override double SolveRelaxation()
         {
             if (branchIndex >= 0)
-                ano = ano.V(branchIndex, this.upBranch);
+                ano = ano.Branch(branchIndex, this.upBranch);
             if (ano == null)
             {
                 solution = null;
                 return double.NaN;
             }
-            RevisedSimplex optimizer = optimizerPool.O();
-            optimizer.set_O(ano);
+            RevisedSimplex optimizer = optimizerPool.Take();
+            optimizer.set_Model(ano);
             try
             {
                 OptimizationModelStatus modelStatus = optimizer.dtd();
@@ -120,15 +120,15 @@ namespace Extreme
             // replaced with EmptyLinearProgram.Instance.
             if (!optimizer.bql)
             {
-                optimizer.get_Basis().KB();
-                optimizer.set_O(EmptyLinearProgram.Instance);
+                optimizer.get_Basis().MarkStale();
+                optimizer.set_Model(EmptyLinearProgram.Instance);
                 optimizer.bql = true;
             }
-            optimizerPool.O(optimizer);
+            optimizerPool.Return(optimizer);
             return solution.OptimalValue;
         }
 
-        public override bool Z
+        public override bool IsIntegral
         {
             get
             {
@@ -136,24 +136,24 @@ namespace Extreme
                     return false;
                 // Reading this property also sets the branch variable and fractional count that BB
                 // later uses.
-                double k = DB(out branchIndex, out fractionalCount);
+                double k = LargestFraction(out branchIndex, out fractionalCount);
                 // A largest fraction within 1e-7 of an integer counts as an integral solution.
                 return Math.Abs(k) <= 1e-7;
             }
         }
 
-        public override bool AB
+        public override bool IsOptimal
         {
             get { return solution != null && solution.ModelStatus == OptimizationModelStatus.Optimal; }
         }
 
-        public override IEnumerable<BranchAndBoundNode> BB()
+        public override IEnumerable<BranchAndBoundNode> GetChildren()
         {
             bool branchDown;
             // Both children share the parent's branch variable; the first child's direction comes
             // from the sign of that variable's amn entry.
-            yield return new LinearProgramNode(this, ((BranchAndBoundNode)this).get_DB() + 1, fractionalCount, branchIndex, branchDown = ano.amn[branchIndex] <= 0d);
-            yield return new LinearProgramNode(this, ((BranchAndBoundNode)this).get_DB() + 1, fractionalCount, branchIndex, !branchDown);
+            yield return new LinearProgramNode(this, get_Depth() + 1, fractionalCount, branchIndex, branchDown = ano.amn[branchIndex] <= 0d);
+            yield return new LinearProgramNode(this, get_Depth() + 1, fractionalCount, branchIndex, !branchDown);
         }
 
         #endregion
@@ -164,14 +164,14 @@ namespace Extreme
             LinearProgramNode os = (LinearProgramNode)other;
             // Ranks nodes by depth minus twice the fractional count, so a deep node with few
             // fractional variables comes first.
-            if (((BranchAndBoundNode)this).get_DB() - 2 * fractionalCount > other.get_DB() - 2 * os.fractionalCount)
+            if (get_Depth() - 2 * fractionalCount > other.get_Depth() - 2 * os.fractionalCount)
                 return -1;
-            if (((BranchAndBoundNode)this).get_DB() - 2 * fractionalCount < other.get_DB() - 2 * os.fractionalCount)
+            if (get_Depth() - 2 * fractionalCount < other.get_Depth() - 2 * os.fractionalCount)
                 return 1;
             // Depth alone decides only when the depths differ by more than 2.
-            if (((BranchAndBoundNode)this).get_DB() > other.get_DB() + 2)
+            if (get_Depth() > other.get_Depth() + 2)
                 return -1;
-            if (((BranchAndBoundNode)this).get_DB() + 2 < other.get_DB())
+            if (get_Depth() + 2 < other.get_Depth())
                 return 1;
             int k = base.CompareTo(other);
             if (k != 0)

@@ -10,22 +10,22 @@ namespace Extreme {
         /// Bound-flip ratio test: returns the row whose step limit is tighter than the variable's
         /// own range, or -1 if flipping to the other bound is the binding move.
         /// </summary>
-        public override int V(SimplexBasis basis, int i, out SimplexVariableStatus newState) {
+        public override int PrimalTest(SimplexBasis basis, int i, out SimplexVariableStatus newState) {
             int rowWithMinimumUpperBound = -1;
-            var rowCount = basis.get_FB();
+            var rowCount = basis.get_RowCount();
 
             // Compute the quotient test
             newState = SimplexVariableStatus.O;
-            var upperMinusLower = amg.brh[i] - amg.brg[i];
-            var boundMultiplier = (((BasisVariableStates)basis).FB(i) == SimplexVariableStatus.BB) ? -1 : 1;
+            var upperMinusLower = simplexMethod.brh[i] - simplexMethod.brg[i];
+            var boundMultiplier = (((BasisVariableStates)basis).GetState(i) == SimplexVariableStatus.BB) ? -1 : 1;
             var minimumUpperBound = upperMinusLower;
             for (var k = 0; k < rowCount; k++) {
-                var denominator = amg.brm.GetValue(k) * boundMultiplier;
+                var denominator = simplexMethod.brm.GetValue(k) * boundMultiplier;
                 // Pivots with magnitude below 1e-3 are skipped to avoid unstable tiny divisors.
                 if (Math.Abs(denominator) < 1e-3)
                     continue;
 
-                var newUpperLimit = (denominator < 0.0) ? (amg.brl.GetValue(k) - amg.brs.GetValue(k)) / denominator : (amg.brl.GetValue(k) - amg.brt.GetValue(k)) / denominator;
+                var newUpperLimit = (denominator < 0.0) ? (simplexMethod.brl.GetValue(k) - simplexMethod.brs.GetValue(k)) / denominator : (simplexMethod.brl.GetValue(k) - simplexMethod.brt.GetValue(k)) / denominator;
                 if (newUpperLimit < minimumUpperBound) {
                     rowWithMinimumUpperBound = k;
                     minimumUpperBound = newUpperLimit;
@@ -39,7 +39,7 @@ namespace Extreme {
         /// Dual ratio test over the nonzeros of the pivot row. Columns at a bound whose slope has
         /// the wrong sign, or is below 1e-7, cannot limit the step.
         /// </summary>
-        public override int Z(SimplexBasis basis, SimplexVariableStatus orientation, double tolerance, DenseVector B, SparseVector A, out double minUpper) {
+        public override int DualTest(SimplexBasis basis, SimplexVariableStatus orientation, double tolerance, DenseVector B, SparseVector A, out double minUpper) {
             SimplexVariableStatus[] states = ((BasisVariableStates)basis).O;
             int rowWithMinimumIneligibility = -1;
             double sigma = orientation == SimplexVariableStatus.BB ? 1 : -1;

@@ -20,7 +20,7 @@ namespace Extreme {
             }
         }
 
-        public virtual void O(SimplexBasis basis) {
+        public virtual void UseBasis(SimplexBasis basis) {
         }
 
         /// <summary>
@@ -28,7 +28,7 @@ namespace Extreme {
         /// when none passes the tolerance. On return, value holds the negated magnitude for a
         /// column at its lower bound and the positive magnitude for one at its upper bound.
         /// </summary>
-        public virtual int V(SimplexBasis basis, DenseVector u, bool devex, out double value) {
+        public virtual int SelectEnteringColumn(SimplexBasis basis, DenseVector u, bool devex, out double value) {
             int index = -1;
             value = double.MaxValue;
             SimplexVariableStatus[] states = ((BasisVariableStates)basis).O;
@@ -117,10 +117,10 @@ namespace Extreme {
         /// Primal leaving-row choice: picks the row with the largest bound violation. When the
         /// violation is of a lower bound, the returned value is negated.
         /// </summary>
-        public virtual int Z(Vector A, DenseVector w, DenseVector b, bool devex, out double value, out SimplexVariableStatus newState) {
-            var solution = new GS() { index = -1, state = SimplexVariableStatus.O };
+        public virtual int SelectLeavingRow(Vector A, DenseVector w, DenseVector b, bool devex, out double value, out SimplexVariableStatus newState) {
+            var solution = new PricingCandidate() { index = -1, state = SimplexVariableStatus.O };
             int n = A.Length;
-            AB(A, w.StorageArray, b.StorageArray, devex, 0, n, solution);
+            ScanViolations(A, w.StorageArray, b.StorageArray, devex, 0, n, solution);
             newState = solution.state;
             value = solution.inf;
             if (newState == SimplexVariableStatus.AB)
@@ -133,7 +133,7 @@ namespace Extreme {
         /// non-finite bound can never be violated, so it is skipped. For example, x=5 and w=3 give
         /// an upper violation of 2.
         /// </summary>
-        private void AB(Vector A, double[] w, double[] cb, bool devex, int j, int n, GS solution) {
+        private void ScanViolations(Vector A, double[] w, double[] cb, bool devex, int j, int n, PricingCandidate solution) {
             // Overflows occur if A[j] is large and w[j] is huge.
             // Overflows also occur if A[j] is close to zero, since
             // then the value of alpha will be near epsilon.
@@ -179,9 +179,9 @@ namespace Extreme {
                 }
             }
         }
-        #region Nested type: GS
+        #region Nested type: PricingCandidate
 
-        internal class GS {
+        internal class PricingCandidate {
             public double weightedInf;
             public double inf;
             public int index;

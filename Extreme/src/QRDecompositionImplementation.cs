@@ -58,7 +58,7 @@ namespace Extreme
                 // permutation is built.
                 for (int i = 0; i < pivots.Length; i++)
                     pivots[i]--;
-                ColumnPermutation = Permutation.O(pivots);
+                ColumnPermutation = Permutation.FromColumnPivots(pivots);
             }
             else
             {
@@ -89,7 +89,7 @@ namespace Extreme
 
         public override A GetDeterminant()
         {
-            YF();
+            CheckSquare();
             Decompose();
             var res = O.GetDiagonal(0).Product();
             var count = Math.Min(O.RowCount, O.ColumnCount);

@@ -14,7 +14,7 @@ namespace Extreme
         /// Requires data already sorted ascending and non-empty; probability 0 and 1 return the
         /// extremes exactly, without interpolation.
         /// </summary>
-        internal static double O(double[] sortedData, double probability)
+        internal static double Quantile(double[] sortedData, double probability)
         {
             if (probability == 0) {
                 return sortedData[0];
@@ -51,7 +51,7 @@ namespace Extreme
         /// Empty input gives NaN rather than throwing; a single value is returned for every
         /// probability. The input list is copied before sorting and is never reordered.
         /// </summary>
-        public static double O(this IList<double> data, double probability)
+        public static double Quantile(this IList<double> data, double probability)
         {
             if (data.Count == 0) {
                 return double.NaN;
@@ -62,14 +62,14 @@ namespace Extreme
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return O(sorted, probability);
+            return Quantile(sorted, probability);
         }
 
         /// <summary>
         /// Sorts once and evaluates every requested probability against the same sorted copy; the
         /// result has one entry per probability, in the order given.
         /// </summary>
-        public static double[] V(this IList<double> data, double[] probabilities)
+        public static double[] Quantile(this IList<double> data, double[] probabilities)
         {
             if (data.Count == 0) {
                 return ArrayHelpers.Create<double>(probabilities.Length, DoubleMissingValue);
@@ -80,14 +80,14 @@ namespace Extreme
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return ArrayHelpers.Map<double, double>(probabilities, p => O(sorted, p));
+            return ArrayHelpers.Map<double, double>(probabilities, p => Quantile(sorted, p));
         }
 
         /// <summary>
         /// Same interpolation as the double version; the result is a double, so quantiles of
         /// integers can fall between two values.
         /// </summary>
-        internal static double O(int[] sortedData, double probability)
+        internal static double Quantile(int[] sortedData, double probability)
         {
             if (probability == 0) {
                 return sortedData[0];
@@ -109,7 +109,7 @@ namespace Extreme
             }
         }
 
-        public static double O(this IList<int> data, double probability)
+        public static double Quantile(this IList<int> data, double probability)
         {
             if (data.Count == 0) {
                 return double.NaN;
@@ -120,10 +120,10 @@ namespace Extreme
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return O(sorted, probability);
+            return Quantile(sorted, probability);
         }
 
-        public static double[] V(this IList<int> data, double[] probabilities)
+        public static double[] Quantile(this IList<int> data, double[] probabilities)
         {
             if (data.Count == 0) {
                 return ArrayHelpers.Create<double>(probabilities.Length, IntMissingValue);
@@ -134,14 +134,14 @@ namespace Extreme
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return ArrayHelpers.Map<double, double>(probabilities, p => O(sorted, p));
+            return ArrayHelpers.Map<double, double>(probabilities, p => Quantile(sorted, p));
         }
         
         /// <summary>
         /// Interpolates on Ticks and truncates back to a whole tick count when building the
         /// DateTime.
         /// </summary>
-        internal static DateTime O(DateTime[] sortedData, double probability)
+        internal static DateTime Quantile(DateTime[] sortedData, double probability)
         {
             if (probability == 0) {
                 return sortedData[0];
@@ -163,7 +163,7 @@ namespace Extreme
             }
         }
 
-        public static DateTime O(this IList<DateTime> data, double probability)
+        public static DateTime Quantile(this IList<DateTime> data, double probability)
         {
             // Empty input yields the DateTime missing value, the counterpart of NaN in the numeric
             // overloads.
@@ -176,10 +176,10 @@ namespace Extreme
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return O(sorted, probability);
+            return Quantile(sorted, probability);
         }
 
-        public static DateTime[] O(this IList<DateTime> data, double[] probabilities)
+        public static DateTime[] Quantile(this IList<DateTime> data, double[] probabilities)
         {
             if (data.Count == 0) {
                 return ArrayHelpers.Create<DateTime>(probabilities.Length, DateTimeMissingValue);
@@ -190,7 +190,7 @@ namespace Extreme
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return ArrayHelpers.Map<double, DateTime>(probabilities, p => O(sorted, p));
+            return ArrayHelpers.Map<double, DateTime>(probabilities, p => Quantile(sorted, p));
         }
         private static double DoubleMissingValue(int index) => double.NaN;
         private static double IntMissingValue(int index) => double.NaN;
@@ -247,7 +247,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         internal static IRingOperations<T> O = (IRingOperations<T>)TypeAssociationRegistry.GetInstance(typeof(T), "Arithmetic");
 
-        internal static void YF(object value, string name)
+        internal static void CheckNotNull(object value, string name)
         {
             if (value == null) {
                 throw new ArgumentNullException(name);
@@ -257,31 +257,31 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <summary>
         /// Throws unless the operator is square.
         /// </summary>
-        internal void YF()
+        internal void CheckSquare()
         {
             if (!(RowCount == ColumnCount)) {
                 throw new MatrixNotSquareException();
             }
         }
 
-        internal void YF(int index)
+        internal void CheckRowIndex(int index)
         {
-            YF(index, "row");
+            CheckRowIndex(index, "row");
         }
 
-        internal void YF(int index, string name)
+        internal void CheckRowIndex(int index, string name)
         {
             if (!(index >= 0 && index < RowCount)) {
                 throw new ArgumentOutOfRangeException(name);
             }
         }
 
-        internal void ZF(int index)
+        internal void CheckColumnIndex(int index)
         {
-            ZF(index, "column");
+            CheckColumnIndex(index, "column");
         }
 
-        internal void ZF(int index, string name)
+        internal void CheckColumnIndex(int index, string name)
         {
             if (!(index >= 0 && index < ColumnCount)) {
                 throw new ArgumentOutOfRangeException(name);
@@ -292,7 +292,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// Requires both dimensions to match; the row count is checked first, so a mismatch in both
         /// reports the row.
         /// </summary>
-        internal void YF<A>(LinearOperator<A> other, string name)
+        internal void CheckSameDimensions<A>(LinearOperator<A> other, string name)
         {
             if (rowCount != other.rowCount) {
                 throw new DimensionMismatchException(DimensionType.Row, name, DimensionType.Row);
@@ -302,7 +302,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
         }
 
-        internal void YF<A>(string name, LinearOperator<A> other, string otherName)
+        internal void CheckSameDimensions<A>(string name, LinearOperator<A> other, string otherName)
         {
             if (rowCount != other.rowCount) {
                 throw new DimensionMismatchException(DimensionType.Row, name, DimensionType.Row, otherName);
@@ -312,14 +312,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
         }
 
-        internal void ZF<A>(LinearOperator<A> other, string name)
+        internal void CheckSameRowCount<A>(LinearOperator<A> other, string name)
         {
             if (rowCount != other.rowCount) {
                 throw new DimensionMismatchException(DimensionType.Row, name, DimensionType.Row);
             }
         }
 
-        internal void AG<A>(LinearOperator<A> other, string name)
+        internal void CheckSameColumnCount<A>(LinearOperator<A> other, string name)
         {
             if (columnCount != other.columnCount) {
                 throw new DimensionMismatchException(DimensionType.Column, name, DimensionType.Column);
@@ -363,7 +363,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 // Without transposition the result must have this operator's rows; with it, this
                 // operator's columns. In both cases it needs the columns of right.
                 if ((transpose & TransposeOperation.Transpose) == 0) {
-                    ZF<T>(result, "result");
+                    CheckSameRowCount<T>(result, "result");
                     if (right.ColumnCount != result.ColumnCount) {
                         throw new DimensionMismatchException(
                             DimensionType.Column, "result", DimensionType.Column, "right");
@@ -484,19 +484,19 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public virtual Matrix<T> SolveInto(
             TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            YF((object)rightHandSide, "rightHandSide");
+            CheckNotNull((object)rightHandSide, "rightHandSide");
             // A transposed solve needs the right-hand side to have as many columns as this
             // operator, a plain solve as many rows. Result, if given, must match the right-hand
             // side in both dimensions.
             if (operation.IsTransposed()) {
-                AG(rightHandSide, "rightHandSide");
+                CheckSameColumnCount(rightHandSide, "rightHandSide");
             } else {
-                ZF(rightHandSide, "rightHandSide");
+                CheckSameRowCount(rightHandSide, "rightHandSide");
             }
             if (result == null) {
                 result = Matrix<T>.Create(rightHandSide.RowCount, rightHandSide.ColumnCount);
             } else {
-                rightHandSide.YF("rightHandSide", result, "result");
+                rightHandSide.CheckSameDimensions("rightHandSide", result, "result");
             }
 
             // Solves one column at a time. When result is the right-hand side, each column is

@@ -9,15 +9,15 @@ namespace Extreme
     internal abstract class RatioTest
     {
         /// <summary>The simplex method whose vectors the tests read.</summary>
-        protected RevisedSimplex amg;
+        protected RevisedSimplex simplexMethod;
         /// <summary>The smallest pivot used, and the absolute widening of the bounds.</summary>
-        protected double amh = 1e-9;
+        protected double absoluteTolerance = 1e-9;
         /// <summary>The widening of the bounds relative to their size.</summary>
-        protected double ami = 1e-9;
+        protected double relativeTolerance = 1e-9;
 
         protected RatioTest(RevisedSimplex linearProgram)
         {
-            amg = linearProgram;
+            simplexMethod = linearProgram;
         }
 
         /// <summary>
@@ -25,13 +25,13 @@ namespace Extreme
         /// the program's brm): the position of the leaving basic variable, or -1 when the column
         /// reaches its other bound first.
         /// </summary>
-        public abstract int V(SimplexBasis basis, int i, out SimplexVariableStatus newState);
+        public abstract int PrimalTest(SimplexBasis basis, int i, out SimplexVariableStatus newState);
 
         /// <summary>
         /// Dual ratio test for a row leaving towards bound <paramref name="orientation"/>: the
         /// entering column, -1 when none limits the dual step (the program is infeasible), -2 on
         /// reduced costs of the wrong sign; <paramref name="ratio"/> is the dual step.
         /// </summary>
-        public abstract int Z(SimplexBasis basis, SimplexVariableStatus orientation, double residual, DenseVector reducedCosts, SparseVector pivotRow, out double ratio);
+        public abstract int DualTest(SimplexBasis basis, SimplexVariableStatus orientation, double residual, DenseVector reducedCosts, SparseVector pivotRow, out double ratio);
     }
 }

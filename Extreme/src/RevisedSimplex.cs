@@ -47,7 +47,7 @@ namespace Extreme
         internal DenseVector brl, brs, brt;
 
         /// <summary>A simplex method with the same settings, for another program.</summary>
-        public RevisedSimplex O()
+        public RevisedSimplex CopySettings()
         {
             RevisedSimplex copy = new RevisedSimplex();
             copy.bsm = bsm;
@@ -55,7 +55,7 @@ namespace Extreme
         }
 
         /// <summary>The number of rows.</summary>
-        public int get_O()
+        public int get_RowCount()
         {
             return m;
         }
@@ -78,7 +78,7 @@ namespace Extreme
             return model;
         }
 
-        public void set_O(LinearProgramModel value)
+        public void set_Model(LinearProgramModel value)
         {
             model = value;
             bql = false;
@@ -86,19 +86,19 @@ namespace Extreme
         }
 
         /// <summary>The dual feasibility tolerance.</summary>
-        public double get_Z()
+        public double get_DualTolerance()
         {
             return DualTolerance;
         }
 
         /// <summary>The smallest pivot the dual ratio test takes.</summary>
-        public double get_AB()
+        public double get_PivotTolerance()
         {
             return PivotTolerance;
         }
 
         /// <summary>The relative slack of the dual ratio test.</summary>
-        public double get_BB()
+        public double get_RelativeSlack()
         {
             return 1e-9;
         }
@@ -212,16 +212,16 @@ namespace Extreme
                     if (states[j] != SimplexVariableStatus.O)
                         x[j] = NonbasicValue(j);
                 for (int k = 0; k < m; k++)
-                    x[basis.FB(k)] = brl[k];
+                    x[basis.GetBasicVariable(k)] = brl[k];
                 double value = model.amm;
                 for (int j = 0; j < size; j++)
                     if (j < model.amn.Length && model.amn[j] != 0)
                         value += model.amn[j] * x[j];
                 DenseVector y = Vector.Create(m);
                 for (int k = 0; k < m; k++)
-                    y[k] = model.amn.Length > basis.FB(k) ? model.amn[basis.FB(k)] : 0.0;
+                    y[k] = model.amn.Length > basis.GetBasicVariable(k) ? model.amn[basis.GetBasicVariable(k)] : 0.0;
                 if (m > 0)
-                    basis.CB(y, y);
+                    basis.Btran(y, y);
                 model.amx = x;
                 model.AB = y;
                 report.Result = x;
@@ -242,9 +242,9 @@ namespace Extreme
         {
             if (m > 0)
                 basis.Refactor();
-            if (m > 0 && basis.get_V())
+            if (m > 0 && basis.get_IsSingular())
             {
-                basis.AB();
+                basis.RepairWithSlacks();
                 for (int j = 0; j < states.Length; j++)
                 {
                     if (states[j] != SimplexVariableStatus.AB)
@@ -299,10 +299,10 @@ namespace Extreme
                     rhs[entry.Index] -= entry.Value * value;
             }
             if (m > 0)
-                basis.BB(rhs, brl);
+                basis.Ftran(rhs, brl);
             for (int k = 0; k < m; k++)
             {
-                int j = basis.FB(k);
+                int j = basis.GetBasicVariable(k);
                 brs[k] = brh[j];
                 brt[k] = brg[j];
             }
@@ -313,9 +313,9 @@ namespace Extreme
         {
             DenseVector y = Vector.Create(m);
             for (int k = 0; k < m; k++)
-                y[k] = cost[basis.FB(k)];
+                y[k] = cost[basis.GetBasicVariable(k)];
             if (m > 0)
-                basis.CB(y, y);
+                basis.Btran(y, y);
             for (int j = 0; j < states.Length; j++)
                 reducedCosts[j] = states[j] == SimplexVariableStatus.O ? 0.0 : cost[j] - brd[j].DotProduct(y);
         }
@@ -325,7 +325,7 @@ namespace Extreme
         {
             DenseVector rho = Vector.Create(m);
             rho[r] = 1.0;
-            basis.CB(rho, rho);
+            basis.Btran(rho, rho);
             SparseVector row = new SparseVector(states.Length);
             for (int j = 0; j < states.Length; j++)
             {
@@ -341,7 +341,7 @@ namespace Extreme
         DenseVector TransformedColumn(int q)
         {
             DenseVector column = Vector.Create(m);
-            basis.BB(brd[q], column);
+            basis.Ftran(brd[q], column);
             brm = column;
             return column;
         }
@@ -350,7 +350,7 @@ namespace Extreme
         // -step times the transformed column; the leaving variable takes state leavingState.
         void Pivot(int r, int q, DenseVector column, double step, double enteringValue, SimplexVariableStatus leavingState)
         {
-            int p = basis.FB(r);
+            int p = basis.GetBasicVariable(r);
             for (int k = 0; k < m; k++)
                 brl[k] -= step * column[k];
             states[p] = brg[p] == brh[p] ? SimplexVariableStatus.Z : leavingState;
@@ -359,8 +359,8 @@ namespace Extreme
             brl[r] = enteringValue;
             brs[r] = brh[q];
             brt[r] = brg[q];
-            if (basis.EB(r, column))
-                basis.KB();
+            if (basis.Update(r, column))
+                basis.MarkStale();
         }
 
         int IterationLimit
@@ -378,17 +378,17 @@ namespace Extreme
                     return OptimizationModelStatus.Optimal;
                 double residual;
                 SimplexVariableStatus leavingState;
-                int r = pricing.Z(brl, brs, brt, false, out residual, out leavingState);
+                int r = pricing.SelectLeavingRow(brl, brs, brt, false, out residual, out leavingState);
                 if (r < 0 || Math.Abs(residual) <= PrimalTolerance * (1 + Math.Abs(leavingState == SimplexVariableStatus.BB ? brs[r] : brt[r])))
                     return OptimizationModelStatus.Optimal;
 
                 SparseVector row = PivotRow(r);
                 double ratio;
-                int q = ratioTest.Z(basis, leavingState, residual, reducedCosts, row, out ratio);
+                int q = ratioTest.DualTest(basis, leavingState, residual, reducedCosts, row, out ratio);
                 if (q == -2)
                 {
                     skipDualCheck = true;
-                    basis.KB();
+                    basis.MarkStale();
                     continue;
                 }
                 if (q < 0)
@@ -398,10 +398,10 @@ namespace Extreme
                 double pivot = column[r];
                 if (Math.Abs(pivot) < PivotTolerance)
                 {
-                    basis.KB();
+                    basis.MarkStale();
                     continue;
                 }
-                int p = basis.FB(r);
+                int p = basis.GetBasicVariable(r);
                 double target = leavingState == SimplexVariableStatus.BB ? brs[r] : brt[r];
                 double step = (brl[r] - target) / pivot;
                 foreach (IndexValuePair entry in row.NonzeroComponents)
@@ -424,12 +424,12 @@ namespace Extreme
                     ComputeBasicValues();
                 }
                 double value;
-                int q = pricing.V(basis, reducedCosts, false, out value);
+                int q = pricing.SelectEnteringColumn(basis, reducedCosts, false, out value);
                 if (q < 0)
                     return OptimizationModelStatus.Optimal;
                 DenseVector column = TransformedColumn(q);
                 SimplexVariableStatus newState;
-                int r = ratioTest.V(basis, q, out newState);
+                int r = ratioTest.PrimalTest(basis, q, out newState);
                 double sign = states[q] == SimplexVariableStatus.BB ? -1 : 1;
                 if (r < 0)
                 {
@@ -448,7 +448,7 @@ namespace Extreme
                 double enteringValue = NonbasicValue(q) + sign * t;
                 SparseVector row = PivotRow(r);
                 double ratio = reducedCosts[q] / column[r];
-                int p = basis.FB(r);
+                int p = basis.GetBasicVariable(r);
                 foreach (IndexValuePair entry in row.NonzeroComponents)
                     reducedCosts[entry.Index] -= ratio * entry.Value;
                 reducedCosts[q] = 0.0;

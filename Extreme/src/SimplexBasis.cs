@@ -6,8 +6,8 @@ namespace Extreme
 
     /// <summary>
     /// A basis of the simplex method: which variable is basic at each position, the states of
-    /// the others, and a factorization that solves with the basis matrix (FTRAN, BB) and its
-    /// transpose (BTRAN, CB), updated column by column (EB) and refactorized when the updates
+    /// the others, and a factorization that solves with the basis matrix (FTRAN, Ftran) and its
+    /// transpose (BTRAN, Btran), updated column by column (Update) and refactorized when the updates
     /// reach their limit.
     /// </summary>
     internal abstract class SimplexBasis : BasisVariableStates
@@ -22,7 +22,7 @@ namespace Extreme
         protected SimplexBasis(RevisedSimplex linearProgram)
         {
             ama = linearProgram;
-            int m = linearProgram.get_O();
+            int m = linearProgram.get_RowCount();
             head = new int[m];
             weights = Vector.Create(m, i => 1.0);
         }
@@ -30,7 +30,7 @@ namespace Extreme
         /// <summary>
         /// Takes over the basic variables, states and weights of another basis.
         /// </summary>
-        public virtual void O(SimplexBasis oldBasis)
+        public virtual void CopyFrom(SimplexBasis oldBasis)
         {
             head = (int[])oldBasis.head.Clone();
             ((BasisVariableStates)this).O = (SimplexVariableStatus[])((BasisVariableStates)oldBasis).O.Clone();
@@ -39,13 +39,13 @@ namespace Extreme
         }
 
         /// <summary>The number of basic variables (rows).</summary>
-        public int get_FB()
+        public int get_RowCount()
         {
             return head.Length;
         }
 
         /// <summary>The variable that is basic at position <paramref name="position"/>.</summary>
-        public new int FB(int position)
+        public int GetBasicVariable(int position)
         {
             return head[position];
         }
@@ -54,7 +54,7 @@ namespace Extreme
         /// Reorders the basic positions after a factorization whose column permutation is
         /// <paramref name="columnPermutation"/>: the variable at position k moves to position q[k].
         /// </summary>
-        protected void FB(Permutation columnPermutation)
+        protected void PermutePositions(Permutation columnPermutation)
         {
             int[] oldHead = (int[])head.Clone();
             double[] w = weights.StorageArray;
@@ -78,13 +78,13 @@ namespace Extreme
         }
 
         /// <summary>Whether the last factorization found the basis matrix singular.</summary>
-        public abstract bool get_V();
+        public abstract bool get_IsSingular();
 
         /// <summary>
         /// Repairs a singular basis: the slacks become the basis; the structural variables that
         /// were basic become nonbasic (the simplex method then places them at a bound).
         /// </summary>
-        public virtual void AB()
+        public virtual void RepairWithSlacks()
         {
             SimplexVariableStatus[] states = ((BasisVariableStates)this).O;
             int n = states.Length - head.Length;
@@ -107,24 +107,24 @@ namespace Extreme
         /// the column whose transformed column is <paramref name="a"/>; returns true when the
         /// factorization must be computed anew instead.
         /// </summary>
-        public abstract bool EB(int position, Vector a);
+        public abstract bool Update(int position, Vector a);
 
         /// <summary>Factorizes the basis matrix.</summary>
-        protected abstract void DB();
+        protected abstract void Factorize();
 
         /// <summary>FTRAN: solves B u = a.</summary>
-        public abstract void BB(Vector a, Vector u);
+        public abstract void Ftran(Vector a, Vector u);
 
         /// <summary>BTRAN: solves B' v2 = v.</summary>
-        public abstract void CB(Vector v, Vector v2);
+        public abstract void Btran(Vector v, Vector v2);
 
         /// <summary>The number of updates allowed before the basis is factorized anew.</summary>
-        public int get_HB()
+        public int get_UpdateLimit()
         {
             return updateLimit;
         }
 
-        public void set_HB(int value)
+        public void set_UpdateLimit(int value)
         {
             updateLimit = value;
         }
@@ -132,26 +132,26 @@ namespace Extreme
         /// <summary>
         /// Lowers the update limit to <paramref name="limit"/> when that is smaller.
         /// </summary>
-        public void HB(int limit)
+        public void LowerUpdateLimit(int limit)
         {
             if (limit < updateLimit)
                 updateLimit = limit;
         }
 
         /// <summary>The number of updates since the last factorization.</summary>
-        public int get_GB()
+        public int get_UpdateCount()
         {
             return updateCount;
         }
 
         /// <summary>Counts an update.</summary>
-        protected void JB()
+        protected void CountUpdate()
         {
             updateCount++;
         }
 
         /// <summary>Starts counting the updates anew (after a factorization).</summary>
-        protected void IB()
+        protected void ResetUpdateCount()
         {
             updateCount = 0;
         }
@@ -159,7 +159,7 @@ namespace Extreme
         /// <summary>
         /// Drops the factorization: it is computed anew before the basis is next used.
         /// </summary>
-        public void KB()
+        public void MarkStale()
         {
             stale = true;
         }
@@ -196,7 +196,7 @@ namespace Extreme
         /// <summary>Factorizes the basis matrix.</summary>
         internal void Refactor()
         {
-            DB();
+            Factorize();
             stale = false;
         }
     }

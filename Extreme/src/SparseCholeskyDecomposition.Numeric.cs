@@ -74,7 +74,7 @@ namespace Extreme
     }
 
     /// <summary>A resizable array that the sparse Cholesky decomposition can keep as work space.</summary>
-    internal sealed class VCB<T>
+    internal sealed class WorkBuffer<T>
     {
     }
 
@@ -84,7 +84,7 @@ namespace Extreme
         /// The number of nonzeros in each column of the Cholesky factor of the matrix of order
         /// <paramref name="n"/> whose lower triangle has the pattern <paramref name="lower"/>.
         /// </summary>
-        internal static int[] YF(int n, int m, CompressedColumnPattern lower, EliminationTree tree)
+        internal static int[] FactorColumnCounts(int n, int m, CompressedColumnPattern lower, EliminationTree tree)
         {
             // Column k of the upper triangle is row k of the lower one.
             CompressedColumnPattern upper = lower.dpj(n, m);
@@ -132,7 +132,7 @@ namespace Extreme
                     if (lowerStored ? r < c : r > c) continue;
                     counts[Math.Max(inverse[r], inverse[c])]++;
                 }
-            CompressedColumnPattern cPattern = CompressedColumnPattern.O(counts);
+            CompressedColumnPattern cPattern = CompressedColumnPattern.FromColumnCounts(counts);
             var cValues = new A[cPattern.RowIndexes.Length];
             var next = (int[])cPattern.PointerB.Clone();
             for (int c = 0; c < n; c++)

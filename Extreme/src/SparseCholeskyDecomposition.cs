@@ -11,7 +11,7 @@ namespace Extreme
         private A O;
         private SparseCompressedColumnMatrix<A> aaq;
         private EliminationTree aar;
-        private VCB<int> aas;
+        private WorkBuffer<int> aas;
         private bool[] aat;
 
         public SparseCholeskyDecomposition(SparseCompressedColumnMatrix<A> matrix, bool overwrite)
@@ -47,12 +47,12 @@ namespace Extreme
             // order.
             CompressedColumnPattern permuted = pattern.dpk(rc, Permutation.GetInverse());
             aar = new EliminationTree(rc, permuted);
-            int[] array = YF(rc, rc, 
+            int[] array = FactorColumnCounts(rc, rc, 
                 permuted.dpj(rc, rc), aar);
             // The factor's sparsity pattern is fixed here with the column counts from the
             // elimination analysis, and the numeric step only fills in the values.
             LowerTriangularFactor = aaq = new SparseCompressedColumnMatrix<A>(rc, rc,
-                CompressedColumnPattern.O(array), MatrixStructure.LowerTriangular, 
+                CompressedColumnPattern.FromColumnCounts(array), MatrixStructure.LowerTriangular, 
                 MatrixTriangle.Lower, MatrixDiagonal.NonUnitDiagonal);
         }
     }

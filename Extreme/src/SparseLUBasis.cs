@@ -24,16 +24,16 @@ namespace Extreme {
 
         public SparseLUBasis(RevisedSimplex linearProgram) : base(linearProgram) {
             luU = null;
-            P = new int[linearProgram.get_O()];
+            P = new int[linearProgram.get_RowCount()];
         }
 
-        public override void O(SimplexBasis oldBasis) {
-            base.O(oldBasis);
+        public override void CopyFrom(SimplexBasis oldBasis) {
+            base.CopyFrom(oldBasis);
 
-            P = new int[oldBasis.get_FB()];
+            P = new int[oldBasis.get_RowCount()];
         }
 
-        public override bool get_V() {
+        public override bool get_IsSingular() {
             if (basisMatrixLU == null)
                 throw new InvalidOperationException();
             return basisMatrixLU.IsSingular();
@@ -43,27 +43,27 @@ namespace Extreme {
         /// Each singular basis lowers the eta-file limit in proportion to 1/(1+count), which forces
         /// earlier refactorization. For example, a limit of 100 with count 1 moves 50 entries.
         /// </summary>
-        public override void AB() {
-            base.AB();
+        public override void RepairWithSlacks() {
+            base.RepairWithSlacks();
             singularityCounter++;
             // decrease memlimit by additional columns
-            int imSparse = get_HB() / (1 + singularityCounter);
-            int etaCount = get_GB();
-            set_HB(get_HB() - imSparse);
-            HB(etaCount + imSparse);
+            int imSparse = get_UpdateLimit() / (1 + singularityCounter);
+            int etaCount = get_UpdateCount();
+            set_UpdateLimit(get_UpdateLimit() - imSparse);
+            LowerUpdateLimit(etaCount + imSparse);
         }
 
         public override int Z() {
-            return basisMatrixLU.get_YF();
+            return basisMatrixLU.get_MinimumOrderedSize();
         }
 
         /// <summary>
         /// Returns true when the eta file is full, meaning the caller must refactorize instead of
         /// appending the new column.
         /// </summary>
-        public override bool EB(int failedColumnInA, Vector a) {
-            JB();
-            if (get_GB() >= get_HB())
+        public override bool Update(int failedColumnInA, Vector a) {
+            CountUpdate();
+            if (get_UpdateCount() >= get_UpdateLimit())
                 return true;
 
             // generate a sparse column and add it
@@ -71,7 +71,7 @@ namespace Extreme {
             if (a is SparseVector == false)
                 newColE = a.ToSparseVector();
 
-            E.O(newColE, failedColumnInA);
+            E.Append(newColE, failedColumnInA);
             return false;
         }
 
@@ -79,11 +79,11 @@ namespace Extreme {
         /// Gathers the basic columns into a square sparse matrix. The nonzeros are counted first so
         /// the storage is allocated exactly once.
         /// </summary>
-        SparseCompressedColumnMatrix FB() {
-            int m = ama.get_O();
+        SparseCompressedColumnMatrix BuildBasisMatrix() {
+            int m = ama.get_RowCount();
             int k = 0, j = 0;
             while (j < m) {
-                k += ama.brd[FB(j)].NonzeroCount;
+                k += ama.brd[GetBasicVariable(j)].NonzeroCount;
                 j++;
             }
 
@@ -91,25 +91,25 @@ namespace Extreme {
             T.BeginFill();
             j = 0;
             while (j < m) {
-                T.YF(j, ama.brd[FB(j)] as ISparseVector<double>);
+                T.SetColumnEntries(j, ama.brd[GetBasicVariable(j)] as ISparseVector<double>);
                 j++;
             }
             return T;
         }
 
-        protected override void DB() {
+        protected override void Factorize() {
             // REFACTORIZE
-            var sparseBasis = FB();
+            var sparseBasis = BuildBasisMatrix();
             basisMatrixLU = (SparseSingularLUDecomposition)sparseBasis.GetLUDecomposition(true);
 
             // Integer division: fewer than 3 nonzeros per column on average marks the basis as
             // very sparse.
             if (sparseBasis.NonzeroCount / sparseBasis.ColumnCount < 3)
-                basisMatrixLU.set_YF(10);
+                basisMatrixLU.set_MinimumOrderedSize(10);
 
             basisMatrixLU.Decompose(etaTolerance);
 
-            FB(basisMatrixLU.ColumnPermutation);
+            PermutePositions(basisMatrixLU.ColumnPermutation);
 
             int numLZ = ((SparseMatrix)basisMatrixLU.LowerTriangularFactor).NonzeroCount + ((SparseMatrix)basisMatrixLU.UpperTriangularFactor).NonzeroCount;
             averageNumberOfNonZerosPerColumn = numLZ / basisMatrixLU.BaseMatrix.ColumnCount;
@@ -127,21 +127,21 @@ namespace Extreme {
             // determines at which point linear programming will factorize
             // the basis anew.            
 
-            int basisDimension = ama.get_O();
+            int basisDimension = ama.get_RowCount();
             // The eta limit is capped at 1800 and divided by 1 plus the singularity count, with
             // the count capped at 10. For example, a count of 2 divides the limit by 3.
-            set_HB(Math.Min(LinearProgram.alj + basisDimension / LinearProgram.alk, 1800) / (1 + Math.Min(10, singularityCounter)));
+            set_UpdateLimit(Math.Min(LinearProgram.alj + basisDimension / LinearProgram.alk, 1800) / (1 + Math.Min(10, singularityCounter)));
             if (E == null)
-                E = new EtaFile(get_HB() + 2, (double)sparseBasis.NonzeroCount / (double)sparseBasis.ColumnCount);
+                E = new EtaFile(get_UpdateLimit() + 2, (double)sparseBasis.NonzeroCount / (double)sparseBasis.ColumnCount);
             else
-                E.O();
+                E.Clear();
 
-            IB();
+            ResetUpdateCount();
         }
 
         private DenseVector dqa() {
             if (luU == null)
-                luU = Vector.Create(ama.get_O());
+                luU = Vector.Create(ama.get_RowCount());
             return luU;
         }
 
@@ -150,7 +150,7 @@ namespace Extreme {
         /// sparse solve is used only for very sparse A on bases averaging fewer than 15 nonzeros
         /// per column.
         /// </summary>
-        public override void BB(Vector A, Vector U) {
+        public override void Ftran(Vector A, Vector U) {
             SparseVector U2 = U as SparseVector;
             DenseVector denseu = U as DenseVector;
             int method = 0;
@@ -188,7 +188,7 @@ namespace Extreme {
             double[] x = denseu.StorageArray;
 
             // Apply eta-file transformations from oldest to newest.
-            E.O(x);
+            E.Apply(x);
 
             // When U is itself the dense work vector, the result is already in place.
             if (object.ReferenceEquals(denseu, U))
@@ -218,7 +218,7 @@ namespace Extreme {
         /// Backward transformation for the transposed basis: applies the eta file in reverse first,
         /// then the transposed triangular solves, then undoes the row permutation.
         /// </summary>
-        public override void CB(Vector V, Vector V2) {
+        public override void Btran(Vector V, Vector V2) {
             DenseVector v = V2 as DenseVector;
             if (object.ReferenceEquals(v, null)) {
                 v = dqa();
@@ -230,7 +230,7 @@ namespace Extreme {
             double[] x = v.StorageArray;
 
             // Apply the updating operator
-            E.V(x);
+            E.ApplyTransposed(x);
 
             // Solve the two triangular systems to apply the inverse of the basis matrix.
             DenseVector z = basisMatrix.Solve(v, true);
@@ -277,11 +277,11 @@ namespace Extreme {
                 C = new int[basisDimension];
             }
 
-            public void O() {
+            public void Clear() {
                 numberOfColumns = 0;
             }
 
-            public void O(SparseVector x, int pivotIndex) {
+            public void Append(SparseVector x, int pivotIndex) {
                 // C[0] is never written and stays 0, so the first column starts at offset 0.
                 int len = C[numberOfColumns];
                 int num = x.NonzeroCount;
@@ -293,7 +293,7 @@ namespace Extreme {
                     Array.Resize<int>(ref etaIndices, Math.Max(len + num, 2 * etaValues.Length));
                 }
 
-                SparseArray<double> pos = ((ISparseVector<double>)x).FE();
+                SparseArray<double> pos = ((ISparseVector<double>)x).GetStoredEntries();
                 Array.Copy(pos.Indexes, pos.Beg, etaIndices, len, num);
                 Array.Copy(pos.Values, pos.Beg, etaValues, len, num);
                 int last = len + num;
@@ -319,7 +319,7 @@ namespace Extreme {
             /// Applies the etas oldest first. Each reads the current pivot value before its own
             /// column updates it.
             /// </summary>
-            public void O(double[] v) {
+            public void Apply(double[] v) {
                 double[] d = etaValues;
                 int[] c = etaIndices;
                 int[] r = R;
@@ -342,7 +342,7 @@ namespace Extreme {
             /// Transposed application, newest first. Each pivot entry receives the dot product of
             /// its eta column with w.
             /// </summary>
-            public void V(double[] w) {
+            public void ApplyTransposed(double[] w) {
                 int next = C[numberOfColumns];
                 int j = numberOfColumns - 1;
 

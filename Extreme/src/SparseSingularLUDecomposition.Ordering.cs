@@ -8,12 +8,12 @@ namespace Extreme
         /// The smallest column count for which the fill-reducing column ordering is computed;
         /// smaller matrices are factorized in their natural column order.
         /// </summary>
-        internal int get_YF()
+        internal int get_MinimumOrderedSize()
         {
             return minimumOrderedSize;
         }
 
-        internal void set_YF(int value)
+        internal void set_MinimumOrderedSize(int value)
         {
             minimumOrderedSize = value;
         }

@@ -196,7 +196,7 @@ namespace Extreme.Mathematics
         /// <summary>
         /// For x &gt; 4, the modulus and phase of J0: J0(x) = (3/4 + fx)/sqrt(x) cos(x - pi/4 + bx/x).
         /// </summary>
-        private static void Z(double x, out double fx, out double bx)
+        private static void BesselJ0Asymptotic(double x, out double fx, out double bx)
         {
             double t = 32.0 / (x * x) - 1.0;
             fx = BesselSeries(0, false).ValueAt(t);
@@ -206,7 +206,7 @@ namespace Extreme.Mathematics
         /// <summary>
         /// The phase factor of J0: cos(x - pi/4 + d).
         /// </summary>
-        private static double FB(double x, double d)
+        private static double BesselJ0Phase(double x, double d)
         {
             return Math.Cos(x - 0.25 * Math.PI + d);
         }
@@ -215,7 +215,7 @@ namespace Extreme.Mathematics
         /// For |x| &gt; 4, the modulus and phase of J1 at |x|:
         /// J1(|x|) = (3/4 + fx)/sqrt(|x|) cos(|x| - 3pi/4 + bx/|x|).
         /// </summary>
-        private static void AB(double x, out double fx, out double bx)
+        private static void BesselJ1Asymptotic(double x, out double fx, out double bx)
         {
             x = Math.Abs(x);
             double t = 32.0 / (x * x) - 1.0;
@@ -226,7 +226,7 @@ namespace Extreme.Mathematics
         /// <summary>
         /// The phase factor of J1: cos(x - 3pi/4 + d).
         /// </summary>
-        private static double GB(double x, double d)
+        private static double BesselJ1Phase(double x, double d)
         {
             return Math.Cos(x - 0.75 * Math.PI + d);
         }
@@ -235,7 +235,7 @@ namespace Extreme.Mathematics
         /// The Bessel function of the first kind (<paramref name="kind"/> -1) of real order
         /// <paramref name="nu"/> at 0 &lt; x &lt;= 25, from its power series summed in fixed point.
         /// </summary>
-        private static double V(double nu, double x, int kind)
+        private static double BesselJSeries(double nu, double x, int kind)
         {
             BigInteger half = ToFixed(0.5 * x);
             BigInteger step = -Multiply(half, half);

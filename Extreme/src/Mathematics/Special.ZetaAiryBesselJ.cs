@@ -761,11 +761,11 @@ namespace Extreme.Mathematics
             }
 
             double fx, bx;
-            Z(x, out fx, out bx);
+            BesselJ0Asymptotic(x, out fx, out bx);
 
             // Large-argument form: amplitude (0.75 + fx)/sqrt(x) times a phase-dependent factor.
             // Here x > 4.
-            return (0.75 + fx) / Math.Sqrt(x) * FB(x, bx / x);
+            return (0.75 + fx) / Math.Sqrt(x) * BesselJ0Phase(x, bx / x);
         }
 
         /// <summary>
@@ -911,7 +911,7 @@ namespace Extreme.Mathematics
             if (x > 25.0)
                 return signFactor * BesselJLd(n, x);
 
-            return signFactor * V(n, x, -1);
+            return signFactor * BesselJSeries(n, x, -1);
         }
 
         /// <summary>
@@ -940,7 +940,7 @@ namespace Extreme.Mathematics
             if (Math.Abs(x) > 25.0)
                 return BesselJLd(nu, x);
 
-            return V(nu, x, -1);
+            return BesselJSeries(nu, x, -1);
         }
         #endregion
 
@@ -982,8 +982,8 @@ namespace Extreme.Mathematics
             }
 
             double fx, bx;
-            AB(x, out fx, out bx);
-            double v = (0.75 + fx) / Math.Sqrt(ax) * GB(ax, bx / ax);
+            BesselJ1Asymptotic(x, out fx, out bx);
+            double v = (0.75 + fx) / Math.Sqrt(ax) * BesselJ1Phase(ax, bx / ax);
             // The asymptotic part is computed at |x|, and the sign is restored afterward because
             // J1 is odd.
             return x < 0 ? -v : v;

@@ -398,14 +398,14 @@ namespace Extreme.Mathematics.Generic
         {
             get
             {
-                YF(row);
-                ZF(column);
+                CheckRowIndex(row);
+                CheckColumnIndex(column);
                 return GetValue(row, column);
             }
             set
             {
-                YF(row);
-                ZF(column);
+                CheckRowIndex(row);
+                CheckColumnIndex(column);
                 SetValue(value, row, column);
             }
         }
@@ -586,7 +586,7 @@ namespace Extreme.Mathematics.Generic
         /// </summary>
         public virtual Vector<T> GetColumn(int column, int startRow, int endRow, int rowStride, Intent intent)
         {
-            ZF(column);
+            CheckColumnIndex(column);
             CheckRange(startRow, endRow, rowStride, RowCount, "startRow", "endRow");
             if (intent == Intent.Copy)
             {
@@ -620,7 +620,7 @@ namespace Extreme.Mathematics.Generic
 
         public virtual Vector<T> GetRow(int row, int startColumn, int endColumn, int columnStride, Intent intent)
         {
-            YF(row);
+            CheckRowIndex(row);
             CheckRange(startColumn, endColumn, columnStride, ColumnCount, "startColumn", "endColumn");
             if (intent == Intent.Copy)
             {
@@ -899,8 +899,8 @@ namespace Extreme.Mathematics.Generic
 
         public virtual Matrix<T> SwapRows(int row1, int row2)
         {
-            YF(row1, "row1");
-            YF(row2, "row2");
+            CheckRowIndex(row1, "row1");
+            CheckRowIndex(row2, "row2");
             for (int j = 0; j < ColumnCount; j++)
             {
                 T value = GetValue(row1, j);
@@ -912,8 +912,8 @@ namespace Extreme.Mathematics.Generic
 
         public virtual Matrix<T> SwapColumns(int column1, int column2)
         {
-            ZF(column1, "column1");
-            ZF(column2, "column2");
+            CheckColumnIndex(column1, "column1");
+            CheckColumnIndex(column2, "column2");
             for (int i = 0; i < RowCount; i++)
             {
                 T value = GetValue(i, column1);
@@ -1032,7 +1032,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(result, null))
                 result = Create(RowCount, ColumnCount);
             else
-                YF("this", result, "result");
+                CheckSameDimensions("this", result, "result");
             for (int j = 0; j < ColumnCount; j++)
                 for (int i = 0; i < RowCount; i++)
                     result.SetValue(Operations<T>.Multiply(factors.GetValue(i), GetValue(i, j)), i, j);
@@ -1049,7 +1049,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(result, null))
                 result = Create(RowCount, ColumnCount);
             else
-                YF("this", result, "result");
+                CheckSameDimensions("this", result, "result");
             for (int j = 0; j < ColumnCount; j++)
                 for (int i = 0; i < RowCount; i++)
                     result.SetValue(Operations<T>.Multiply(factors.GetValue(j), GetValue(i, j)), i, j);
@@ -1194,7 +1194,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(result, null))
                 result = Create(RowCount, ColumnCount);
             else
-                YF("this", result, "result");
+                CheckSameDimensions("this", result, "result");
             for (int j = 0; j < ColumnCount; j++)
                 for (int i = 0; i < RowCount; i++)
                     result.SetValue(function(GetValue(i, j)), i, j);
@@ -1215,11 +1215,11 @@ namespace Extreme.Mathematics.Generic
         /// </summary>
         internal static Matrix<T> MapInto(Func<T, T, T> function, Matrix<T> first, Matrix<T> second, Matrix<T> result)
         {
-            first.YF("first", second, "second");
+            first.CheckSameDimensions("first", second, "second");
             if (ReferenceEquals(result, null))
                 result = Create(first.RowCount, first.ColumnCount);
             else
-                first.YF("first", result, "result");
+                first.CheckSameDimensions("first", result, "result");
             for (int j = 0; j < first.ColumnCount; j++)
                 for (int i = 0; i < first.RowCount; i++)
                     result.SetValue(function(first.GetValue(i, j), second.GetValue(i, j)), i, j);
@@ -1274,11 +1274,11 @@ namespace Extreme.Mathematics.Generic
         /// </summary>
         internal static Matrix<T> MapInto(Func<T, int, T> function, Matrix<T> first, Matrix<int> exponents, Matrix<T> result)
         {
-            first.YF("first", exponents, "exponents");
+            first.CheckSameDimensions("first", exponents, "exponents");
             if (ReferenceEquals(result, null))
                 result = Create(first.RowCount, first.ColumnCount);
             else
-                first.YF("first", result, "result");
+                first.CheckSameDimensions("first", result, "result");
             for (int j = 0; j < first.ColumnCount; j++)
                 for (int i = 0; i < first.RowCount; i++)
                     result.SetValue(function(first.GetValue(i, j), exponents.GetValue(i, j)), i, j);
@@ -1292,17 +1292,17 @@ namespace Extreme.Mathematics.Generic
         internal static OperatorLabels<T> PrepareResult<T1, T2>(ref Matrix<T> matrix, ref Vector<T2> vector, ResultKind kind, ref Matrix<T> result)
         {
             if (!ReferenceEquals(result, null))
-                matrix.YF("matrix", result, "result");
+                matrix.CheckSameDimensions("matrix", result, "result");
             return matrix.metaData;
         }
 
         /// <summary>
         /// The one-operand form of <see cref="PrepareResult"/>.
         /// </summary>
-        internal static OperatorLabels<T> YF(ref Matrix<T> matrix, ref Matrix<T> result)
+        internal static OperatorLabels<T> PrepareResult(ref Matrix<T> matrix, ref Matrix<T> result)
         {
             if (!ReferenceEquals(result, null))
-                matrix.YF("matrix", result, "result");
+                matrix.CheckSameDimensions("matrix", result, "result");
             return matrix.metaData;
         }
 
@@ -1351,7 +1351,7 @@ namespace Extreme.Mathematics.Generic
         /// <summary>
         /// Gives the matrix the given row and column labels.
         /// </summary>
-        internal Matrix<T> YF(IIndex rowIndex, IIndex columnIndex)
+        internal Matrix<T> FinishResultWithLabels(IIndex rowIndex, IIndex columnIndex)
         {
             return FinishResult(metaData.ReplaceIndices(rowIndex, columnIndex));
         }
@@ -1372,7 +1372,7 @@ namespace Extreme.Mathematics.Generic
         /// </summary>
         internal void ValidateResult(Matrix<T> result, string name)
         {
-            YF("this", result, name);
+            CheckSameDimensions("this", result, name);
             result.EnsureWritable();
         }
 

@@ -76,11 +76,11 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (n != BaseMatrix.ColumnCount)
                 throw new MatrixNotSquareException();
             DenseMatrix factored = Overwrite ? BaseMatrix.AsDenseMatrix() : BaseMatrix.ToDenseMatrix();
-            Array2D<double> storage = factored.YF();
+            Array2D<double> storage = factored.GetColumnMajorStorage();
             int[] pivots = new int[n];
             int info;
             CI.Decompositions.LUDecompose(n, n, storage, new Array1D<int>(pivots), out info);
-            factored.YF(storage);
+            factored.SetColumnMajorStorage(storage);
             // info > 0: U(info-1, info-1) is exactly zero.
             if (info > 0)
                 SetSingular();

@@ -6,7 +6,7 @@ namespace Extreme.Mathematics.LinearAlgebra {
         private double norm;
         private SparseCompressedColumnMatrix L;
         private Eliminator eliminator;
-        private VCB<int> indexBuffer;
+        private WorkBuffer<int> indexBuffer;
         private bool[] includeDiagonal;
 
         public SparseCholeskyDecomposition(SparseCompressedColumnMatrix matrix, bool overwrite)
@@ -59,7 +59,7 @@ namespace Extreme.Mathematics.LinearAlgebra {
             LowerTriangularFactor = L = new SparseCompressedColumnMatrix(
             n,
             n,
-            CompressedColumnSparsityPattern.O(newColumnPointers),
+            CompressedColumnSparsityPattern.FromColumnCounts(newColumnPointers),
             MatrixStructure.LowerTriangular,
             MatrixTriangle.Lower,
             MatrixDiagonal.NonUnitDiagonal);

@@ -24,7 +24,7 @@ namespace Extreme.Mathematics.LinearAlgebra
     /// its inputs.</para>
     /// </remarks>
     [System.Diagnostics.DebuggerTypeProxy(typeof(SparseVector.SparseVectorDebugView))]
-    public sealed class SparseVector : Vector, JO<double>, ISparseVector<double>
+    public sealed class SparseVector : Vector, IDenseArrayOperations<double>, ISparseVector<double>
     {
         /// <summary>
         /// Parallel arrays: data[j] is the value stored at position indexes[j]. Only the first
@@ -277,7 +277,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// </summary>
         internal void AppendRange(ISparseVector<double> source)
         {
-            SparseArray<double> storage = source.FE();
+            SparseArray<double> storage = source.GetStoredEntries();
             int newCount = nonZeroCount + storage.Size;
             if (newCount > indexes.Length)
                 Resize(Math.Max(2 * indexes.Length, newCount));
@@ -916,7 +916,7 @@ namespace Extreme.Mathematics.LinearAlgebra
                 denseArray[arrayIndexes[j]] += value * arrayValues[j];
         }
 
-        void JO<double>.DE(double[] denseArray, double value)
+        void IDenseArrayOperations<double>.AddScaledToArray(double[] denseArray, double value)
         {
             AddScaledTo(denseArray, value);
         }
@@ -937,7 +937,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             return sum;
         }
 
-        double JO<double>.EE(double[] denseArray)
+        double IDenseArrayOperations<double>.DotWithArray(double[] denseArray)
         {
             return DotProduct(denseArray);
         }
@@ -989,7 +989,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             {
                 // When the other operand has sparse storage of its own, it is asked for it, and
                 // its count can shortcut the result.
-                SparseArray<double> qv_storage = qv.FE();
+                SparseArray<double> qv_storage = qv.GetStoredEntries();
                 switch (qv_storage.Size)
                 {
                     case 0:
@@ -1449,7 +1449,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// Exposes the live arrays without copying; the returned storage shares them with this
         /// vector.
         /// </summary>
-        SparseArray<double> ISparseVector<double>.FE()
+        SparseArray<double> ISparseVector<double>.GetStoredEntries()
         {
             return new SparseArray<double>(nonZeroCount, indexes, data);
         }

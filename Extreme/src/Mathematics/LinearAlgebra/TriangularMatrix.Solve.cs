@@ -108,7 +108,7 @@ partial class TriangularMatrix {
 		}
 
 		// The solve works on the array and copies it back afterwards.
-		Array2D<double> array = matrix.YF();
+		Array2D<double> array = matrix.GetColumnMajorStorage();
 		int info;
 
 		CoreImplementations.Decompositions.TriangularSolve(triangleMode, trans,
@@ -118,7 +118,7 @@ partial class TriangularMatrix {
 
 		// The result is copied back before the singularity check, so on failure the right-hand
 		// side may already be partly overwritten.
-		matrix.YF(array);
+		matrix.SetColumnMajorStorage(array);
 
 		if (info > 0)
 			throw new MatrixSingularException();
@@ -162,7 +162,7 @@ partial class TriangularMatrix {
 			trans = TransposeOperation.None;
 		}
 
-		Array2D<double> array = matrix.YF();
+		Array2D<double> array = matrix.GetColumnMajorStorage();
 		int info;
 
 		CoreImplementations.Decompositions.TriangularSolve(triangleMode, trans,
@@ -170,7 +170,7 @@ partial class TriangularMatrix {
 			matrix.RowCount, matrix.ColumnCount,
 			storage, array, out info);
 
-		matrix.YF(array);
+		matrix.SetColumnMajorStorage(array);
 
 		if (info > 0)
 			throw new MatrixSingularException();

@@ -176,7 +176,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       
       Decompose();
       
-      LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+      LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
       if (BaseMatrix.RowCount != rightHandSide.Length)
         throw new DimensionMismatchException(DimensionType.Length,
           "rightHandSide", DimensionType.Row);
@@ -249,8 +249,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       
       Decompose();
       
-      LinearOperator<A>.YF(rightHandSide, "rightHandSide");
-      ZF(rightHandSide, "rightHandSide");
+      LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
+      CheckSameRowCount(rightHandSide, "rightHandSide");
       Decompose();
       if (IsSingular())
         throw new MatrixSingularException();
@@ -258,7 +258,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       if (result == null)
         result = Matrix<A>.Create(rightHandSide.RowCount, rightHandSide.ColumnCount);
       else
-        rightHandSide.YF("rightHandSide", result, "result");
+        rightHandSide.CheckSameDimensions("rightHandSide", result, "result");
 
       DenseMatrix<A> denseResult = result.AsDenseMatrix();
       rightHandSide.CopyTo(denseResult);

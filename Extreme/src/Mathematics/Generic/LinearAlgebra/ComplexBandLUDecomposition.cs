@@ -91,8 +91,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Vector<Complex<A>> SolveInto(TransposeOperation operation, 
             Vector<Complex<A>> rightHandSide, Vector<Complex<A>> result)
         {
-            this.YF();
-            LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
+            this.CheckSquare();
+            LinearOperator<Complex<A>>.CheckNotNull(rightHandSide, "rightHandSide");
 
             if (BaseMatrix.RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length,
@@ -130,8 +130,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<Complex<A>> SolveInto(TransposeOperation operation,
             Matrix<Complex<A>> rightHandSide, Matrix<Complex<A>> result)
         {
-            this.YF();
-            LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
+            this.CheckSquare();
+            LinearOperator<Complex<A>>.CheckNotNull(rightHandSide, "rightHandSide");
 
             if (BaseMatrix.RowCount != rightHandSide.RowCount)
                 throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
@@ -145,7 +145,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 result = Matrix<Complex<A>>.Create(
                     rightHandSide.RowCount, rightHandSide.ColumnCount);
             else
-                rightHandSide.YF("rightHandSide", result, "result");
+                rightHandSide.CheckSameDimensions("rightHandSide", result, "result");
 
             DenseMatrix<Complex<A>> resultMatrix = result.AsDenseMatrix();
             int n;

@@ -175,10 +175,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
             // Validate is called before the size checks that follow.
-            YF();
+            CheckSquare();
 
             // The right-hand side is checked before the matrix size.
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 
             // A constant matrix larger than 1×1 has identical rows, so it is always singular.
             if (RowCount > 1)
@@ -194,10 +194,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
             // Validate is called before the size checks that follow.
-            YF();
+            CheckSquare();
 
             // The right-hand side is checked before the matrix size.
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
 
             // A constant matrix larger than 1×1 has identical rows, so it is always singular.
             if (RowCount > 1)
@@ -219,7 +219,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override T GetDeterminant()
         {
             // Validate is called before the row count is read.
-            YF();
+            CheckSquare();
 
             // The result depends only on the row count; with one row it is the value itself.
             if (RowCount == 1)
@@ -362,7 +362,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<T> GetInverse(Boolean overwrite)
         {
             // Validate is called before the checks that follow.
-            YF();
+            CheckSquare();
 
             // A nonzero value is checked here, so Reciprocal never receives zero.
             if (RowCount > 1 || Operations<T>.IsZero(value))

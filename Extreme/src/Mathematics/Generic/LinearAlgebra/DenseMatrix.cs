@@ -164,7 +164,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override Vector<T> GetColumn(int column, int startRow, int endRow, int rowStride, Intent intent)
         {
-            ZF(column);
+            CheckColumnIndex(column);
             if (intent == Intent.Copy)
                 return base.GetColumn(column, startRow, endRow, rowStride, intent);
             int step = elementOrder == MatrixElementOrder.RowMajor ? storage.LeadingDimension : 1;
@@ -177,7 +177,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override Vector<T> GetRow(int row, int startColumn, int endColumn, int columnStride, Intent intent)
         {
-            YF(row);
+            CheckRowIndex(row);
             if (intent == Intent.Copy)
                 return base.GetRow(row, startColumn, endColumn, columnStride, intent);
             int step = elementOrder == MatrixElementOrder.RowMajor ? 1 : storage.LeadingDimension;
@@ -228,7 +228,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         }
 
         /// <summary>The same as <see cref="GetRawStorage"/>.</summary>
-        internal new Array2D<T> YF()
+        internal Array2D<T> YF()
         {
             return GetRawStorage();
         }

@@ -13,8 +13,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override Vector<A> SolveInto(TransposeOperation operation, Vector<A> rightHandSide, Vector<A> result)
         {
-            YF();
-            LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+            CheckSquare();
+            LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
 
             //
             // Check for dimension consistency
@@ -80,8 +80,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override Matrix<A> SolveInto(TransposeOperation operation, Matrix<A> rightHandSide, Matrix<A> result)
         {
-            YF();
-            LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+            CheckSquare();
+            LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
             //
             // Check for dimension consistency
             //

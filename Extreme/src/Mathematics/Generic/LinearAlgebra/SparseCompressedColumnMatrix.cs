@@ -2180,7 +2180,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 {
                     destinationEnumerator.MoveNext();
                     Vector<T> columnCopy = column.CopyTo(
-                        (Vector<T>)destinationEnumerator.Current);
+                        destinationEnumerator.Current);
                 }
             }
             else
@@ -2192,7 +2192,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 {
                     destinationEnumerator.MoveNext();
                     Vector<T> columnCopy = column.CopyTo(
-                        (Vector<T>)destinationEnumerator.Current);
+                        destinationEnumerator.Current);
                 }
             }
             return destination;
@@ -2323,7 +2323,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 pointerE[j] = pointerB[j];
             }
 
-            var data = vector.FE();
+            var data = vector.GetStoredEntries();
 
             int n = data.Size;
             Array.Copy(data.Indexes, data.Beg, rows, pointerB[column], n);
@@ -2650,8 +2650,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
-            base.YF();
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            base.CheckSquare();
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Row);
 
@@ -2688,8 +2688,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            base.YF();
-            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            base.CheckSquare();
+            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.RowCount)
                 throw ThrowHelper.RowCountMismatch("rightHandSide");
 
@@ -3444,7 +3444,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// stays valid after inserts shift the column.
         /// </summary>
         [System.Diagnostics.DebuggerTypeProxy(typeof(Vector<>.DebugView))]
-        private sealed class SparseColumn : Vector<T>, ISparseVector<T>, JO<T>
+        private sealed class SparseColumn : Vector<T>, ISparseVector<T>, IDenseArrayOperations<T>
         {
             private SparseCompressedColumnMatrix<T> matrix;
             private int column;
@@ -3792,7 +3792,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 }
             }
 
-            SparseArray<T> ISparseVector<T>.FE()
+            SparseArray<T> ISparseVector<T>.GetStoredEntries()
             {
                 return new SparseArray<T>(
                     matrix.pointerE[column] - matrix.pointerB[column],
@@ -3836,7 +3836,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 return target;
             }
 
-            void JO<T>.DE(T[] target, T factor)
+            void IDenseArrayOperations<T>.AddScaledToArray(T[] target, T factor)
             {
                 int start = matrix.pointerB[column];
                 int end = matrix.pointerE[column];
@@ -3846,7 +3846,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     target[rows[i]] = Operations<T>.Add.Invoke(target[rows[i]], Operations<T>.Multiply.Invoke(factor, values[i]));
             }
 
-            T JO<T>.EE(T[] array)
+            T IDenseArrayOperations<T>.DotWithArray(T[] array)
             {
                 int start = matrix.pointerB[column];
                 int end = matrix.pointerE[column];

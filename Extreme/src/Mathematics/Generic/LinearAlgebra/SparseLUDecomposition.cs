@@ -217,13 +217,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // Sorts the first length indices so the sparse result is filled in index order.
             Array.Sort(indices, 0, length);
 
-            result.YF(length);
+            result.EnsureCapacity(length);
             // Clears the destination before the nonzero entries are copied in.
             var resultValues = result.SetValue(Operations<A>.Zero);
             for (int i = 0; i < length; i++)
             {
                 var k = indices[i];
-                result.YF(values[k], k);
+                result.AppendEntry(values[k], k);
             }
 
             return result;
@@ -248,7 +248,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (this.IsSingular())
                 throw new MatrixSingularException();
 
-            var rhsStorage = rightHandSide.FE();
+            var rhsStorage = rightHandSide.GetStoredEntries();
 
             var rhsValues = rhsStorage.Values;
             var rhsCount = rhsStorage.Size;

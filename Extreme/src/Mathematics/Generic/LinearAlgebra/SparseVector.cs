@@ -13,7 +13,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 	/// </summary>
 	/// <typeparam name="T">Type of the components of the vector.</typeparam>
 	[DebuggerTypeProxy(typeof(SparseVector<>.DebugView))]
-	public sealed class SparseVector<T> : Vector<T>, ISparseVector<T>, JO<T>
+	public sealed class SparseVector<T> : Vector<T>, ISparseVector<T>, IDenseArrayOperations<T>
 	{
 		#region Private fields
 
@@ -172,7 +172,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// is already at least minCapacity, nothing is reallocated. Otherwise growth starts from at
 		/// least 4 and multiplies by 1.5. Example: capacity 4 with minCapacity 9 goes 4, 6, 9.
 		/// </summary>
-		internal void YF(int minCapacity)
+		internal void EnsureCapacity(int minCapacity)
 		{
 			var newCapacity = storedValues.Length;
 
@@ -210,11 +210,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// Appends without searching or sorting. The caller must add indexes in increasing order,
 		/// or restore the order later, because every lookup assumes sorted indexes.
 		/// </summary>
-		internal void YF(T value, int index)
+		internal void AppendEntry(T value, int index)
 		{
 			var position = storedCount;
 			if (position == storedIndexes.Length)
-			    this.YF(this.GetGrowthCapacity());
+			    this.EnsureCapacity(this.GetGrowthCapacity());
 
 			storedIndexes[position] = index;
 			storedValues[position] = value;
@@ -227,13 +227,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// The result stays sorted only if all of the incoming indexes are greater than the
 		/// existing ones.
 		/// </summary>
-		internal void YF(ISparseVector<T> vector)
+		internal void AppendEntries(ISparseVector<T> vector)
 		{
-			var slice = vector.FE();
+			var slice = vector.GetStoredEntries();
 
 			var requiredCapacity = storedCount + slice.Size;
 			if (requiredCapacity > storedIndexes.Length)
-			    this.YF(Math.Max(2 * storedIndexes.Length, requiredCapacity));
+			    this.EnsureCapacity(Math.Max(2 * storedIndexes.Length, requiredCapacity));
 
 			System.Array.Copy(slice.Indexes, slice.Beg, storedIndexes, storedCount, slice.Size);
 			System.Array.Copy(slice.Values, slice.Beg, storedValues, storedCount, slice.Size);
@@ -256,7 +256,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			    return;
 
 			if (storedCount == storedValues.Length)
-			    this.YF(this.GetGrowthCapacity());
+			    this.EnsureCapacity(this.GetGrowthCapacity());
 
 			// Shift the tail up by one before writing, so the new entry can go at position without
 			// losing the entry already there.
@@ -425,7 +425,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// Like SetValue, but takes a cursor from the previous call so sequential writes avoid a
 		/// full search. Unlike SetValue, it removes zeros even when keepZeros is set.
 		/// </summary>
-		internal void YF(T value, int index, ref int position)
+		internal void SetValueWithCursor(T value, int index, ref int position)
 		{
 
 			var isZero = Operations<T>.IsZero(value);
@@ -775,7 +775,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// Drops every entry whose absolute value is below threshold, compacting in place in one
 		/// pass. Entries exactly equal to threshold are kept.
 		/// </summary>
-		internal SparseVector<T> YF(T threshold)
+		internal SparseVector<T> DropSmall(T threshold)
 		{
 			int numRemovals = 0;
 			for (int i = 0; i < this.storedCount; ++i)
@@ -871,7 +871,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// <summary>
 		/// Adds factor times this vector into the dense array y, touching only the stored indexes.
 		/// </summary>
-		internal void DE(T[] y, T factor)
+		internal void AddScaledToArray(T[] y, T factor)
 		{
 			if (Operations<T>.IsZero(factor))
 				// Optimization
@@ -880,9 +880,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			CoreImplementations<T>.SparseBlas.ScaleAndAddInPlace(this.storedCount, factor, this.storedValues, this.storedIndexes, ArrayHelpers.AsSlice<T>(y));
 		}
 
-		void JO<T>.DE(T[] y, T factor)
+		void IDenseArrayOperations<T>.AddScaledToArray(T[] y, T factor)
 		{
-			this.DE(y, factor);
+			this.AddScaledToArray(y, factor);
 		}
 
 
@@ -890,7 +890,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// Dot product with a dense array. x must have at least Length elements, or at least cover
 		/// every stored index.
 		/// </summary>
-		internal T EE(T[] x)
+		internal T DotWithArray(T[] x)
 		{
 			var indices = storedIndexes;
 			var values = storedValues;
@@ -903,9 +903,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			return result;
 		}
 
-		T JO<T>.EE(T[] x)
+		T IDenseArrayOperations<T>.DotWithArray(T[] x)
 		{
-			return this.EE(x);
+			return this.DotWithArray(x);
 		}
 
 		/// <summary>Multiplies this vector with a scalar and stores the result
@@ -942,7 +942,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			var rvec = vector as ISparseVector<T>;
 			if (rvec != null)
 			{
-				var rslice = rvec.FE();
+				var rslice = rvec.GetStoredEntries();
 				switch (rslice.Size)
 				{
 					case 0: return Operations<T>.Zero;
@@ -1361,7 +1361,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// Relabels the stored indexes through map without sorting them again. map must be
 		/// order-preserving and send each index into [0, length) for lookups to stay valid.
 		/// </summary>
-		internal void YF(int[] map, int length)
+		internal void Relabel(int[] map, int length)
 		{
 			Length = length;
 
@@ -1381,7 +1381,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			}
 		}
 
-		SparseArray<T> ISparseVector<T>.FE()
+		SparseArray<T> ISparseVector<T>.GetStoredEntries()
 		{
 			return new SparseArray<T>(storedCount, storedIndexes, storedValues);
 		}
@@ -1389,11 +1389,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// <summary>
 		/// Appends an index only. The value slot is left as whatever was there, to be filled later.
 		/// </summary>
-		internal void AG(int index)
+		internal void AppendIndex(int index)
 		{
 			var position = storedCount;
 			if (position == storedIndexes.Length)
-			    this.YF(this.GetIncrementalCapacity());
+			    this.EnsureCapacity(this.GetIncrementalCapacity());
 
 			storedIndexes[position] = index;
 			storedCount++;
@@ -1403,7 +1403,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// Gathers the values at the stored indexes from source and zeroes those slots in source.
 		/// This leaves source all zero wherever this vector has structure.
 		/// </summary>
-		internal void YF(T[] source)
+		internal void GatherAndClear(T[] source)
 		{
 			var length = storedCount;
 			var values = storedValues;

@@ -154,8 +154,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // The input is projected onto the eigenvectors, divided by each eigenvalue, and mapped
             // back with the conjugate-transposed operation. Using result as both input and output
             // of the last multiply assumes MultiplyInto allows that aliasing.
-            this.YF();
-            LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+            this.CheckSquare();
+            LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
             if (this.BaseMatrix.RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Row);
             // Dimensions are checked before decomposing, so a mismatch throws without the cost of
@@ -180,8 +180,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <returns>A matrix containing the solution of the problem.</returns>
         public override Matrix<A> SolveInto(TransposeOperation operation, Matrix<A> rightHandSide, Matrix<A> result)
         {
-            this.YF();
-            LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+            this.CheckSquare();
+            LinearOperator<A>.CheckNotNull(rightHandSide, "rightHandSide");
             if (this.BaseMatrix.RowCount != rightHandSide.RowCount)
                 throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
             Decompose();

@@ -308,7 +308,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (norm == MatrixNorm.InfinityNorm)
                 work = new Array1D<double>(Math.Max(m, 1));
 
-            return LapackRoutines.O(norm, m, n, a, work);
+            return LapackRoutines.DLANGE(norm, m, n, a, work);
         }
         #endregion
 
@@ -320,7 +320,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (norm == MatrixNorm.InfinityNorm)
                 work = new Array1D<double>(Math.Max(m, 1));
 
-            return LapackRoutines.O(norm, storageTriangle,
+            return LapackRoutines.DLANTR(norm, storageTriangle,
                 diag, m, n, a, work);
         }
         #endregion
@@ -338,7 +338,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 norm == MatrixNorm.OneNorm)
                 work = new Array1D<double>(Math.Max(n, 1));
 
-            return LapackRoutines.O(norm, storageTriangle, n, a, work);
+            return LapackRoutines.DLANSY(norm, storageTriangle, n, a, work);
         }
 
         /// <summary>
