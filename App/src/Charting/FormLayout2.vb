@@ -21,10 +21,10 @@ Module FormLayout2
                 ' used is 358, handed to a plot builder, so lastIndex must stay at least that.
                 ReDim controls(lastIndex)
                 layout.Push(105, 460, True)
-                controls(CInt(6)) = layout.BuildHeading(StringTable2.GetText(527551), 0, 0, 0)
-                controls(CInt(204)) = layout.BuildMultiLineTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable2.GetText(36973), StringTable2.GetText(539593), 221, 0, 460, 0, 0, "", 0, 0)
-                controls(CInt(205)) = layout.BuildMultiLineTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable2.GetText(594311), StringTable2.GetText(585529), 220, 3, 0, 0, 0, "", 0, 0)
-                controls(CInt(247)) = layout.BuildMultiLineTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable2.GetText(594336), StringTable2.GetText(594369), 219, 3, 0, 0, 0, StringTable2.GetText(594496), 0, 0)
+                controls(6) = layout.BuildHeading(StringTable2.GetText(527551), 0, 0, 0)
+                controls(204) = layout.BuildMultiLineTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable2.GetText(36973), StringTable2.GetText(539593), 221, 0, 460, 0, 0, "", 0, 0)
+                controls(205) = layout.BuildMultiLineTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable2.GetText(594311), StringTable2.GetText(585529), 220, 3, 0, 0, 0, "", 0, 0)
+                controls(247) = layout.BuildMultiLineTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable2.GetText(594336), StringTable2.GetText(594369), 219, 3, 0, 0, 0, StringTable2.GetText(594496), 0, 0)
 
                 Dim listLeft As Integer
 
@@ -44,14 +44,14 @@ Module FormLayout2
                 ' adding or removing one changes it.
                 methodOptions = StringTable2.GetText(5584) & separator & StringTable2.GetText(512244) & separator & separator & separator & separator & separator & separator & separator & separator & separator & separator & separator
 
-                controls(CInt(315)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(594536), 0, 1376, 214, 250, listLeft, listTop, methodOptions, 0, 0, 0)
-                controls(CInt(314)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(594585), 0, 1377, 213, 160, listLeft, listTop, "", 0, 0, 0)
+                controls(315) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(594536), 0, 1376, 214, 250, listLeft, listTop, methodOptions, 0, 0, 0)
+                controls(314) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(594585), 0, 1377, 213, 160, listLeft, listTop, "", 0, 0, 0)
 
-                controls(CInt(206)) = layout.BuildVariableTextBox(_ButtonType.TextBoxSingleVar_5, StringTable2.GetText(594634), StringTable2.GetText(539869), 224, 240, 0, 0, "", 0, 0, 0)
+                controls(206) = layout.BuildVariableTextBox(_ButtonType.TextBoxSingleVar_5, StringTable2.GetText(594634), StringTable2.GetText(539869), 224, 240, 0, 0, "", 0, 0, 0)
 
-                controls(CInt(7)) = layout.FormatVertSpacer(3)
+                controls(7) = layout.FormatVertSpacer(3)
 
-                controls(CInt(322)) = layout.BuildHeading(StringTable2.GetText(594651), 0, 0, 0)
+                controls(322) = layout.BuildHeading(StringTable2.GetText(594651), 0, 0, 0)
 
                 Dim groupHeight As Integer, referenceOptions As String
 
@@ -63,7 +63,7 @@ Module FormLayout2
                 Dim groupWidth As Integer
 
                 groupWidth = 150
-                controls(CInt(243)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(594736), 0, 1371, 203, groupWidth, 0, groupHeight, referenceOptions, 0, 0, 0)
+                controls(243) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(594736), 0, 1371, 203, groupWidth, 0, groupHeight, referenceOptions, 0, 0, 0)
 
                 ' The combo and command button are built between SavePosition and RestorePosition,
                 ' so the scroll boxes that follow take layout.Position from the restored point.
@@ -72,17 +72,17 @@ Module FormLayout2
                 ' The left edge is Position + groupHeight + groupWidth + 110, so Position + 60 +
                 ' 150 + 110 = Position + 320. Changing groupHeight or groupWidth also moves this
                 ' combo.
-                controls(CInt(244)) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(594749), StringTable2.GetText(20294), 1373, 1523, 50, (layout.Position + groupHeight + groupWidth + CInt(110)), 220, "", 0, 0, 0)
+                controls(244) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(594749), StringTable2.GetText(20294), 1373, 1523, 50, (layout.Position + groupHeight + groupWidth + 110), 220, "", 0, 0, 0)
 
                 ' Only the caption depends on the program mode. The ids 409 and 567 and the width
                 ' 60 are the same in both branches.
                 If ReportSettings.ProgramMode = 0 Then
 
-                    controls(CInt(33)) = layout.FormatActionCommand(StringTable2.GetText(132502), 409, 567, 0, 60, 0, 0)
+                    controls(33) = layout.FormatActionCommand(StringTable2.GetText(132502), 409, 567, 0, 60, 0, 0)
 
                 Else
 
-                    controls(CInt(33)) = layout.FormatActionCommand(StringTable2.GetText(28138), 409, 567, 0, 60, 0, 0)
+                    controls(33) = layout.FormatActionCommand(StringTable2.GetText(28138), 409, 567, 0, 60, 0, 0)
 
                 End If
 
@@ -90,37 +90,37 @@ Module FormLayout2
 
                 ' Both scroll boxes pass groupHeight (60) in the same argument slot the reference
                 ' list above uses for it.
-                controls(CInt(245)) = layout.BuildScrollTextBox(_ButtonType.TextBoxScroll_33, StringTable2.GetText(89021), "", 1498, 10, 530, layout.Position, groupHeight, "", 0, 0, 0, 1)
+                controls(245) = layout.BuildScrollTextBox(_ButtonType.TextBoxScroll_33, StringTable2.GetText(89021), "", 1498, 10, 530, layout.Position, groupHeight, "", 0, 0, 0, 1)
 
-                controls(CInt(30)) = layout.BuildScrollTextBox(_ButtonType.TextBoxScroll_33, StringTable2.GetText(317775), "", 408, 10, 530, layout.Position, groupHeight, "", 0, 0, 1, 1)
+                controls(30) = layout.BuildScrollTextBox(_ButtonType.TextBoxScroll_33, StringTable2.GetText(317775), "", 408, 10, 530, layout.Position, groupHeight, "", 0, 0, 1, 1)
 
-                controls(CInt(208)) = layout.BuildCheckBox(StringTable2.GetText(573120), 0, 218, 0, "", 0, 0)
+                controls(208) = layout.BuildCheckBox(StringTable2.GetText(573120), 0, 218, 0, "", 0, 0)
 
                 layout.SavePosition()
 
-                controls(CInt(246)) = layout.FormatActionCommand(StringTable2.GetText(594810), 200, 340, 0, 0, 0, 0)
+                controls(246) = layout.FormatActionCommand(StringTable2.GetText(594810), 200, 340, 0, 0, 0, 0)
 
                 layout.RestorePosition()
                 layout.Push(224, 300, -2)
 
-                controls(CInt(347)) = layout.BuildHeading(StringTable2.GetText(594889), 0, 0, 0)
+                controls(347) = layout.BuildHeading(StringTable2.GetText(594889), 0, 0, 0)
 
                 Const labelWidth As Integer = 90
                 Const boxWidth As Integer = 130
 
-                controls(CInt(207)) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(594946), StringTable2.GetText(542504), 9, 411, labelWidth, 0, boxWidth, "", 0, 0, 0)
-                controls(CInt(100)) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(549768), StringTable2.GetText(543783), 9, 1552, labelWidth, 0, boxWidth, "", 0, 0, 0)
-                controls(CInt(28)) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(548435), StringTable2.GetText(5746), 1602, 412, labelWidth, 0, boxWidth, "", 0, 0, 0)
+                controls(207) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(594946), StringTable2.GetText(542504), 9, 411, labelWidth, 0, boxWidth, "", 0, 0, 0)
+                controls(100) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(549768), StringTable2.GetText(543783), 9, 1552, labelWidth, 0, boxWidth, "", 0, 0, 0)
+                controls(28) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(548435), StringTable2.GetText(5746), 1602, 412, labelWidth, 0, boxWidth, "", 0, 0, 0)
 
                 layout.SavePosition()
 
                 ' The label sits at Position + labelWidth + boxWidth + 2, so Position + 90 + 130 +
                 ' 2 = Position + 222. That places it just past the three combos above. Changing
                 ' either width constant moves the label with them.
-                controls(CInt(29)) = layout.BuildLabel(StringTable2.GetText(29083), layout.Position + labelWidth + boxWidth + 2, 0, 0, 0)
+                controls(29) = layout.BuildLabel(StringTable2.GetText(29083), layout.Position + labelWidth + boxWidth + 2, 0, 0, 0)
 
                 layout.RestorePosition()
-                controls(CInt(325)) = layout.BuildHeading(StringTable2.GetText(540276), 0, 0, 0)
+                controls(325) = layout.BuildHeading(StringTable2.GetText(540276), 0, 0, 0)
 
                 Const CheckboxTop As Integer = 160
 
@@ -138,7 +138,7 @@ Module FormLayout2
 
                 layout.StartToolBarRow()
 
-                controls(CInt(348)) = layout.BuildSubHeading(StringTable2.GetText(594971), CheckboxTop, 0, 0, 0)
+                controls(348) = layout.BuildSubHeading(StringTable2.GetText(594971), CheckboxTop, 0, 0, 0)
 
                 Dim savedPosition As Integer
                 ' This is captured before the checkbox columns advance the position, and written
@@ -146,46 +146,46 @@ Module FormLayout2
                 ' starts 10 past this point, however far the columns moved Position.
                 savedPosition = layout.Position + 10
 
-                controls(CInt(257)) = layout.BuildCheckBox(StringTable2.GetText(529888), 1, 370, 0, "", 0, 0)
-                controls(CInt(212)) = layout.BuildCheckBox(StringTable2.GetText(530324), 1, 371, 0, "", 0, 0)
-                controls(CInt(213)) = layout.BuildCheckBox(StringTable2.GetText(580600), 0, 372, 0, "", 0, 0)
-                controls(CInt(350)) = layout.BuildSubHeading(StringTable2.GetText(566644), CheckboxTop, 0, 0, 0)
+                controls(257) = layout.BuildCheckBox(StringTable2.GetText(529888), 1, 370, 0, "", 0, 0)
+                controls(212) = layout.BuildCheckBox(StringTable2.GetText(530324), 1, 371, 0, "", 0, 0)
+                controls(213) = layout.BuildCheckBox(StringTable2.GetText(580600), 0, 372, 0, "", 0, 0)
+                controls(350) = layout.BuildSubHeading(StringTable2.GetText(566644), CheckboxTop, 0, 0, 0)
 
-                controls(CInt(214)) = layout.BuildCheckBox(StringTable2.GetText(594990), 1, 373, 0, "", 0, 0)
-                controls(CInt(215)) = layout.BuildCheckBox(StringTable2.GetText(595029), 1, 375, 0, "", 0, 0)
-                controls(CInt(242)) = layout.BuildCheckBox(StringTable2.GetText(595064), 1, 422, 0, "", 0, 0)
+                controls(214) = layout.BuildCheckBox(StringTable2.GetText(594990), 1, 373, 0, "", 0, 0)
+                controls(215) = layout.BuildCheckBox(StringTable2.GetText(595029), 1, 375, 0, "", 0, 0)
+                controls(242) = layout.BuildCheckBox(StringTable2.GetText(595064), 1, 422, 0, "", 0, 0)
 
-                controls(CInt(201)) = layout.BuildCheckBox(StringTable2.GetText(595101), 0, 1592, 0, StringTable2.GetText(595134), 0, 0)
-                controls(CInt(351)) = layout.BuildSubHeading(StringTable2.GetText(336224), CheckboxTop, 0, 0, 0)
+                controls(201) = layout.BuildCheckBox(StringTable2.GetText(595101), 0, 1592, 0, StringTable2.GetText(595134), 0, 0)
+                controls(351) = layout.BuildSubHeading(StringTable2.GetText(336224), CheckboxTop, 0, 0, 0)
 
-                controls(CInt(216)) = layout.BuildCheckBox(StringTable2.GetText(595207), 1, 376, 0, "", 0, 0)
-                controls(CInt(288)) = layout.BuildCheckBox(StringTable2.GetText(595234), 1, 377, 0, "", 0, 0)
+                controls(216) = layout.BuildCheckBox(StringTable2.GetText(595207), 1, 376, 0, "", 0, 0)
+                controls(288) = layout.BuildCheckBox(StringTable2.GetText(595234), 1, 377, 0, "", 0, 0)
 
                 layout.ExtendToolBar(layout.Position + 170)
                 layout.ResetToolMargin()
 
                 Const plotHeadingTop As Integer = 180
 
-                controls(CInt(352)) = layout.BuildSubHeading(StringTable2.GetText(549691), plotHeadingTop, 0, 0, 0)
+                controls(352) = layout.BuildSubHeading(StringTable2.GetText(549691), plotHeadingTop, 0, 0, 0)
 
 
-                controls(CInt(258)) = layout.BuildCheckBox(StringTable2.GetText(595259), 0, 378, 0, "", 0, 0)
-                controls(CInt(255)) = layout.BuildCheckBox(StringTable2.GetText(555885), 1, 379, 0, "", 0, 0)
-                controls(CInt(256)) = layout.BuildCheckBox(StringTable2.GetText(595292), 0, 380, 0, "", 0, 0)
+                controls(258) = layout.BuildCheckBox(StringTable2.GetText(595259), 0, 378, 0, "", 0, 0)
+                controls(255) = layout.BuildCheckBox(StringTable2.GetText(555885), 1, 379, 0, "", 0, 0)
+                controls(256) = layout.BuildCheckBox(StringTable2.GetText(595292), 0, 380, 0, "", 0, 0)
 
-                controls(CInt(353)) = layout.BuildSubHeading(StringTable2.GetText(595319), plotHeadingTop, 0, 0, 0)
+                controls(353) = layout.BuildSubHeading(StringTable2.GetText(595319), plotHeadingTop, 0, 0, 0)
 
-                controls(CInt(217)) = layout.BuildCheckBox(StringTable2.GetText(530627), 0, 383, 0, "", 0, 0)
-                controls(CInt(218)) = layout.BuildCheckBox(StringTable2.GetText(595346), 0, 385, 0, "", 0, 0)
-                controls(CInt(219)) = layout.BuildCheckBox(StringTable2.GetText(595381), 0, 386, 0, "", 0, 0)
-                controls(CInt(220)) = layout.BuildCheckBox(StringTable2.GetText(595410), 0, 387, 0, "", 0, 0)
-                controls(CInt(225)) = layout.BuildCheckBox(StringTable2.GetText(580625), 0, 388, 0, "", 0, 0)
-                controls(CInt(354)) = layout.BuildSubHeading(StringTable2.GetText(580660), plotHeadingTop, 0, 0, 0)
+                controls(217) = layout.BuildCheckBox(StringTable2.GetText(530627), 0, 383, 0, "", 0, 0)
+                controls(218) = layout.BuildCheckBox(StringTable2.GetText(595346), 0, 385, 0, "", 0, 0)
+                controls(219) = layout.BuildCheckBox(StringTable2.GetText(595381), 0, 386, 0, "", 0, 0)
+                controls(220) = layout.BuildCheckBox(StringTable2.GetText(595410), 0, 387, 0, "", 0, 0)
+                controls(225) = layout.BuildCheckBox(StringTable2.GetText(580625), 0, 388, 0, "", 0, 0)
+                controls(354) = layout.BuildSubHeading(StringTable2.GetText(580660), plotHeadingTop, 0, 0, 0)
 
-                controls(CInt(226)) = layout.BuildCheckBox(StringTable2.GetText(595445), 0, 389, 0, "", 0, 0)
-                controls(CInt(227)) = layout.BuildCheckBox(StringTable2.GetText(595490), 0, 391, 0, "", 0, 0)
-                controls(CInt(228)) = layout.BuildCheckBox(StringTable2.GetText(595537), 0, 390, 0, "", 0, 0)
-                controls(CInt(229)) = layout.BuildCheckBox(StringTable2.GetText(595586), 0, 392, 0, "", 0, 0)
+                controls(226) = layout.BuildCheckBox(StringTable2.GetText(595445), 0, 389, 0, "", 0, 0)
+                controls(227) = layout.BuildCheckBox(StringTable2.GetText(595490), 0, 391, 0, "", 0, 0)
+                controls(228) = layout.BuildCheckBox(StringTable2.GetText(595537), 0, 390, 0, "", 0, 0)
+                controls(229) = layout.BuildCheckBox(StringTable2.GetText(595586), 0, 392, 0, "", 0, 0)
 
                 layout.EndToolBarGroup()
 
@@ -194,36 +194,36 @@ Module FormLayout2
 
                 layout.ResetToolMargin()
 
-                controls(CInt(53)) = layout.BuildSubHeading(StringTable2.GetText(595637), influenceHeadingTop, 0, 0, 0)
+                controls(53) = layout.BuildSubHeading(StringTable2.GetText(595637), influenceHeadingTop, 0, 0, 0)
 
                 ' These five buttons repeat the ids and texts of the five in the row4Top row
                 ' further down. They fill different slots (10, 13, 12, 16, 18 here against 11, 14,
                 ' 21, 23, 27 there), so a change to one set does not carry to the other.
-                controls(CInt(10)) = layout.FormatActionCommand(StringTable2.GetText(595676), 204, 0, 0, pickButtonWidth, 0, 0)
-                controls(CInt(13)) = layout.FormatActionCommand(StringTable2.GetText(595699), 205, 0, 0, pickButtonWidth, 0, 0)
-                controls(CInt(12)) = layout.FormatActionCommand(StringTable2.GetText(595718), 206, 0, 0, pickButtonWidth, 0, 0)
-                controls(CInt(16)) = layout.FormatActionCommand(StringTable2.GetText(595739), 209, 0, 0, pickButtonWidth, 0, 0)
-                controls(CInt(18)) = layout.FormatActionCommand(StringTable2.GetText(580625), 211, 0, 0, pickButtonWidth, 0, 0)
-                controls(CInt(61)) = layout.FormatVertSpacer(7)
+                controls(10) = layout.FormatActionCommand(StringTable2.GetText(595676), 204, 0, 0, pickButtonWidth, 0, 0)
+                controls(13) = layout.FormatActionCommand(StringTable2.GetText(595699), 205, 0, 0, pickButtonWidth, 0, 0)
+                controls(12) = layout.FormatActionCommand(StringTable2.GetText(595718), 206, 0, 0, pickButtonWidth, 0, 0)
+                controls(16) = layout.FormatActionCommand(StringTable2.GetText(595739), 209, 0, 0, pickButtonWidth, 0, 0)
+                controls(18) = layout.FormatActionCommand(StringTable2.GetText(580625), 211, 0, 0, pickButtonWidth, 0, 0)
+                controls(61) = layout.FormatVertSpacer(7)
 
-                controls(CInt(355)) = layout.BuildSubHeading(StringTable2.GetText(595774), influenceHeadingTop, 0, 0, 0)
-                controls(CInt(106)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(512249), 1, 1381, 414, 150, 0, 50, "", 0, 0, 0)
+                controls(355) = layout.BuildSubHeading(StringTable2.GetText(595774), influenceHeadingTop, 0, 0, 0)
+                controls(106) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(512249), 1, 1381, 414, 150, 0, 50, "", 0, 0, 0)
 
-                controls(CInt(221)) = layout.BuildCheckBox(StringTable2.GetText(595807), 0, 393, 0, "", 0, 0)
-                controls(CInt(222)) = layout.BuildCheckBox(StringTable2.GetText(595860), 1, 394, 0, "", 0, 0)
-                controls(CInt(223)) = layout.BuildCheckBox(StringTable2.GetText(13672), 0, 395, 0, "", 0, 0)
-                controls(CInt(224)) = layout.BuildCheckBox(StringTable2.GetText(595925), 0, 396, 0, "", 0, 0)
-                controls(CInt(230)) = layout.BuildCheckBox(StringTable2.GetText(595970), 0, 397, 0, "", 0, 0)
+                controls(221) = layout.BuildCheckBox(StringTable2.GetText(595807), 0, 393, 0, "", 0, 0)
+                controls(222) = layout.BuildCheckBox(StringTable2.GetText(595860), 1, 394, 0, "", 0, 0)
+                controls(223) = layout.BuildCheckBox(StringTable2.GetText(13672), 0, 395, 0, "", 0, 0)
+                controls(224) = layout.BuildCheckBox(StringTable2.GetText(595925), 0, 396, 0, "", 0, 0)
+                controls(230) = layout.BuildCheckBox(StringTable2.GetText(595970), 0, 397, 0, "", 0, 0)
 
                 layout.EndPickButtonGroup()
 
                 ' This is an absolute reset to the value saved before the columns, not a restore
                 ' of the SavePosition stack.
                 layout.Position = savedPosition
-                controls(CInt(336)) = layout.BuildHeading(StringTable2.GetText(595985), 0, 0, 0)
-                controls(CInt(160)) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(548806), StringTable2.GetText(548843), 646, 423, 319, 0, 125, "", 0, 0, 0)
+                controls(336) = layout.BuildHeading(StringTable2.GetText(595985), 0, 0, 0)
+                controls(160) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(548806), StringTable2.GetText(548843), 646, 423, 319, 0, 125, "", 0, 0, 0)
                 layout.SavePosition()
-                controls(CInt(31)) = layout.BuildLabel(StringTable2.GetText(29083), 480, 0, 0, 0)
+                controls(31) = layout.BuildLabel(StringTable2.GetText(29083), 480, 0, 0, 0)
                 layout.RestorePosition()
                 layout.StartToolBarRow()
 
@@ -231,27 +231,27 @@ Module FormLayout2
 
                 Const decimalsLabelWidth As Integer = 90
 
-                controls(CInt(158)) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(596020), StringTable2.GetText(548885), 645, 1560, decimalsLabelWidth, 0, decimalsWidth, "", 0, 0, 0)
-                controls(CInt(159)) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(548919), StringTable2.GetText(5600), 69, 1561, decimalsLabelWidth, 0, decimalsWidth, "", 0, 0, 0)
+                controls(158) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(596020), StringTable2.GetText(548885), 645, 1560, decimalsLabelWidth, 0, decimalsWidth, "", 0, 0, 0)
+                controls(159) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(548919), StringTable2.GetText(5600), 69, 1561, decimalsLabelWidth, 0, decimalsWidth, "", 0, 0, 0)
                 layout.ResetToolMargin()
 
                 Const digitListLeft As Integer = 240
                 Const digitListWidth As Integer = 130
                 Const digitListTop As Integer = 110
 
-                controls(CInt(137)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(548936), 0, 89, 141, digitListWidth, digitListLeft, digitListTop, "", 0, 0, 0)
-                controls(CInt(138)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(548894), 1, 647, 1563, digitListWidth, digitListLeft, digitListTop, "", 0, 0, 0)
+                controls(137) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(548936), 0, 89, 141, digitListWidth, digitListLeft, digitListTop, "", 0, 0, 0)
+                controls(138) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(548894), 1, 647, 1563, digitListWidth, digitListLeft, digitListTop, "", 0, 0, 0)
                 layout.Push(115, 100)
 
-                controls(CInt(330)) = layout.BuildHeading(StringTable2.GetText(596037), 0, 0, 0)
+                controls(330) = layout.BuildHeading(StringTable2.GetText(596037), 0, 0, 0)
 
-                controls(CInt(210)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(544291), 0, 5, 278, 90, 0, 120, "", 0, 0, 0)
+                controls(210) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(544291), 0, 5, 278, 90, 0, 120, "", 0, 0, 0)
 
-                controls(CInt(248)) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(596068), StringTable2.GetText(91440), 627, 413, 50, 0, 260, "", 0, 0, 0)
+                controls(248) = layout.BuildCombo(_ButtonType.Combo_4, StringTable2.GetText(596068), StringTable2.GetText(91440), 627, 413, 50, 0, 260, "", 0, 0, 0)
 
-                controls(CInt(331)) = layout.BuildHeading(StringTable2.GetText(544322), 0, 0, 0)
+                controls(331) = layout.BuildHeading(StringTable2.GetText(544322), 0, 0, 0)
                 Const TextTop As Integer = 125
-                controls(CInt(211)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(541395), 0, 3, 207, 90, 0, TextTop, "", 0, 0, 0)
+                controls(211) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(541395), 0, 3, 207, 90, 0, TextTop, "", 0, 0, 0)
 
                 layout.StartToolBarRow()
                 layout.StartLineGroup()
@@ -260,13 +260,13 @@ Module FormLayout2
 
                 ' These seven lists and the seven at TextTop2 share ids 132 and 38 and
                 ' lineListWidth. Only the text and the third argument (0, 4 or 5) tell them apart.
-                controls(CInt(251)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596159), 0, 132, 38, lineListWidth, 0, TextTop, "", 0, 0, 0)
-                controls(CInt(60)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596194), 0, 132, 38, lineListWidth, 0, TextTop, "", 0, 0, 0)
-                controls(CInt(252)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(544476), 4, 132, 38, lineListWidth, 0, TextTop, "", 0, 0, 0)
-                controls(CInt(253)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(557020), 5, 132, 38, lineListWidth, 0, TextTop, "", 0, 0, 0)
-                controls(CInt(57)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596229), 4, 132, 38, lineListWidth, 0, TextTop, "", 0, 0, 0)
-                controls(CInt(249)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(557007), 0, 132, 38, lineListWidth, 0, TextTop, "", 0, 0, 0)
-                controls(CInt(56)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596254), 0, 132, 38, lineListWidth, 0, TextTop, "", 0, 0, 0)
+                controls(251) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596159), 0, 132, 38, lineListWidth, 0, TextTop, "", 0, 0, 0)
+                controls(60) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596194), 0, 132, 38, lineListWidth, 0, TextTop, "", 0, 0, 0)
+                controls(252) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(544476), 4, 132, 38, lineListWidth, 0, TextTop, "", 0, 0, 0)
+                controls(253) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(557020), 5, 132, 38, lineListWidth, 0, TextTop, "", 0, 0, 0)
+                controls(57) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596229), 4, 132, 38, lineListWidth, 0, TextTop, "", 0, 0, 0)
+                controls(249) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(557007), 0, 132, 38, lineListWidth, 0, TextTop, "", 0, 0, 0)
+                controls(56) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596254), 0, 132, 38, lineListWidth, 0, TextTop, "", 0, 0, 0)
 
 
                 layout.EndToolBarGroup()
@@ -275,17 +275,17 @@ Module FormLayout2
                 layout.ExtendToolBar(layout.Position + 260)
 
                 Const TextTop2 As Integer = 240
-                controls(CInt(250)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596285), 5, 132, 38, lineListWidth, 0, TextTop2, "", 0, 0, 0)
-                controls(CInt(254)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596362), 0, 132, 38, lineListWidth, 0, TextTop2, "", 0, 0, 0)
-                controls(CInt(259)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596421), 0, 132, 38, lineListWidth, 0, TextTop2, "", 0, 0, 0)
-                controls(CInt(58)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596464), 0, 132, 38, lineListWidth, 0, TextTop2, "", 0, 0, 0)
-                controls(CInt(54)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596495), 5, 132, 38, lineListWidth, 0, TextTop2, "", 0, 0, 0)
-                controls(CInt(55)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596520), 5, 132, 38, lineListWidth, 0, TextTop2, "", 0, 0, 0)
-                controls(CInt(59)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596547), 0, 132, 38, lineListWidth, 0, TextTop2, "", 0, 0, 0)
+                controls(250) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596285), 5, 132, 38, lineListWidth, 0, TextTop2, "", 0, 0, 0)
+                controls(254) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596362), 0, 132, 38, lineListWidth, 0, TextTop2, "", 0, 0, 0)
+                controls(259) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596421), 0, 132, 38, lineListWidth, 0, TextTop2, "", 0, 0, 0)
+                controls(58) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596464), 0, 132, 38, lineListWidth, 0, TextTop2, "", 0, 0, 0)
+                controls(54) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596495), 5, 132, 38, lineListWidth, 0, TextTop2, "", 0, 0, 0)
+                controls(55) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596520), 5, 132, 38, lineListWidth, 0, TextTop2, "", 0, 0, 0)
+                controls(59) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(596547), 0, 132, 38, lineListWidth, 0, TextTop2, "", 0, 0, 0)
                 ' From here on, vertical placement comes from the row constants below rather than
                 ' from the running position.
                 layout.Push(137, 110, -4)
-                controls(CInt(20)) = layout.BuildHeading(StringTable2.GetText(541470), 0, 0, 0)
+                controls(20) = layout.BuildHeading(StringTable2.GetText(541470), 0, 0, 0)
 
 
                 ' The row tops work out to 45, 195, 345 and 495. The sub-headings for rows three
@@ -297,91 +297,90 @@ Module FormLayout2
                 Const row4Top As Integer = row3Top + 150
 
                 layout.StartToolBarRow()
-                controls(CInt(37)) = layout.BuildSubHeading(StringTable2.GetText(596596), 270, headingTop, 0, 0)
+                controls(37) = layout.BuildSubHeading(StringTable2.GetText(596596), 270, headingTop, 0, 0)
                 layout.ResetToolMargin()
                 ' The third row's caption text (588731) is also used for the checkbox in slot 157.
-                controls(CInt(41)) = layout.BuildSubHeading(StringTable2.GetText(588731), 120, (row3Top - 10), 0, 0)
+                controls(41) = layout.BuildSubHeading(StringTable2.GetText(588731), 120, (row3Top - 10), 0, 0)
                 layout.ResetToolMargin()
 
-                controls(CInt(38)) = layout.BuildSubHeading(StringTable2.GetText(595637), 150, (row4Top - 10), 0, 0)
+                controls(38) = layout.BuildSubHeading(StringTable2.GetText(595637), 150, (row4Top - 10), 0, 0)
                 layout.StartToolBarRow()
 
-                controls(CInt(232)) = layout.BuildCheckBox(StringTable2.GetText(39110), 1, 39, row1Top, "", 0, 0)
+                controls(232) = layout.BuildCheckBox(StringTable2.GetText(39110), 1, 39, row1Top, "", 0, 0)
                 ' Each plot builder receives the whole array and the slot right after its own (85
                 ' here). In this method those following slots (85, 89, 274, 285, 342, 296, 304,
                 ' 109, 358, 25, 271) are never assigned any other control.
-                controls(CInt(84)) = layout.BuildHistogram(_HistoPlotSubType.Regular, 85, controls, row1Top)
+                controls(84) = layout.BuildHistogram(_HistoPlotSubType.Regular, 85, controls, row1Top)
                 layout.ResetToolMargin()
-                controls(CInt(231)) = layout.BuildCheckBox(StringTable2.GetText(426899), 1, 40, row2Top, "", 0, 0)
-                controls(CInt(88)) = layout.BuildProbabilityPlot(_ProbPlotSubType.ManyGroups, 89, controls, row2Top, 0)
+                controls(231) = layout.BuildCheckBox(StringTable2.GetText(426899), 1, 40, row2Top, "", 0, 0)
+                controls(88) = layout.BuildProbabilityPlot(_ProbPlotSubType.ManyGroups, 89, controls, row2Top, 0)
                 layout.EndToolBarGroup()
                 layout.ResetToolMargin()
 
                 ' This row uses the same checkbox-then-plot pairing as the rows above, with the
                 ' OneGroup subtype instead of a histogram or probability plot.
-                controls(CInt(157)) = layout.BuildCheckBox(StringTable2.GetText(588731), 0, 41, (row3Top), "", 0, 0)
-                controls(CInt(273)) = layout.BuildScatterPlot(_PlotSubType.OneGroup, 274, controls, row3Top, 0, 1, 1)
+                controls(157) = layout.BuildCheckBox(StringTable2.GetText(588731), 0, 41, (row3Top), "", 0, 0)
+                controls(273) = layout.BuildScatterPlot(_PlotSubType.OneGroup, 274, controls, row3Top, 0, 1, 1)
 
                 layout.ResetToolMargin()
 
                 ' This is the same button set as the influence group earlier, placed at row4Top,
                 ' under the sub-heading that reuses text 595637.
-                controls(CInt(11)) = layout.FormatActionCommand(StringTable2.GetText(595676), 204, row4Top, 0, pickButtonWidth, 0, 0)
-                controls(CInt(14)) = layout.FormatActionCommand(StringTable2.GetText(595699), 205, row4Top, 0, pickButtonWidth, 0, 0)
-                controls(CInt(21)) = layout.FormatActionCommand(StringTable2.GetText(595718), 206, row4Top, 0, pickButtonWidth, 0, 0)
-                controls(CInt(23)) = layout.FormatActionCommand(StringTable2.GetText(595739), 209, row4Top, 0, pickButtonWidth, 0, 0)
-                controls(CInt(27)) = layout.FormatActionCommand(StringTable2.GetText(580625), 211, row4Top, 0, pickButtonWidth, 0, 0)
-                controls(CInt(36)) = layout.FormatVertSpacer(11)
-                controls(CInt(39)) = layout.BuildSubHeading(StringTable2.GetText(596647), 600, headingTop, 0, 0)
+                controls(11) = layout.FormatActionCommand(StringTable2.GetText(595676), 204, row4Top, 0, pickButtonWidth, 0, 0)
+                controls(14) = layout.FormatActionCommand(StringTable2.GetText(595699), 205, row4Top, 0, pickButtonWidth, 0, 0)
+                controls(21) = layout.FormatActionCommand(StringTable2.GetText(595718), 206, row4Top, 0, pickButtonWidth, 0, 0)
+                controls(23) = layout.FormatActionCommand(StringTable2.GetText(595739), 209, row4Top, 0, pickButtonWidth, 0, 0)
+                controls(27) = layout.FormatActionCommand(StringTable2.GetText(580625), 211, row4Top, 0, pickButtonWidth, 0, 0)
+                controls(36) = layout.FormatVertSpacer(11)
+                controls(39) = layout.BuildSubHeading(StringTable2.GetText(596647), 600, headingTop, 0, 0)
 
                 layout.StartToolBarRow()
                 ' Each residual row pairs a checkbox with a plot built at the same row top. The
                 ' checkbox ids run 42 through 48 across this block and the next.
-                controls(CInt(239)) = layout.BuildCheckBox(StringTable2.GetText(596694), 0, 42, row1Top, "", 0, 0)
-                controls(CInt(284)) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 285, controls, row1Top, 0, 1, 1)
+                controls(239) = layout.BuildCheckBox(StringTable2.GetText(596694), 0, 42, row1Top, "", 0, 0)
+                controls(284) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 285, controls, row1Top, 0, 1, 1)
                 layout.ResetToolMargin()
-                controls(CInt(235)) = layout.BuildCheckBox(StringTable2.GetText(596731), 0, 43, row2Top, "", 0, 0)
-                controls(CInt(341)) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 342, controls, row2Top, 0, 1, 1)
+                controls(235) = layout.BuildCheckBox(StringTable2.GetText(596731), 0, 43, row2Top, "", 0, 0)
+                controls(341) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 342, controls, row2Top, 0, 1, 1)
                 layout.ResetToolMargin()
-                controls(CInt(236)) = layout.BuildCheckBox(StringTable2.GetText(596758), 0, 44, (row3Top), "", 0, 0)
-                controls(CInt(295)) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 296, controls, row3Top, 0, 1, 1)
+                controls(236) = layout.BuildCheckBox(StringTable2.GetText(596758), 0, 44, (row3Top), "", 0, 0)
+                controls(295) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 296, controls, row3Top, 0, 1, 1)
                 layout.ResetToolMargin()
-                controls(CInt(233)) = layout.BuildCheckBox(StringTable2.GetText(596789), 0, 45, row4Top, "", 0, 0)
-                controls(CInt(303)) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 304, controls, row4Top, 0, 1, 1)
-                controls(CInt(32)) = layout.FormatVertSpacer(-6)
+                controls(233) = layout.BuildCheckBox(StringTable2.GetText(596789), 0, 45, row4Top, "", 0, 0)
+                controls(303) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 304, controls, row4Top, 0, 1, 1)
+                controls(32) = layout.FormatVertSpacer(-6)
 
                 layout.StartToolBarRow()
-                controls(CInt(234)) = layout.BuildCheckBox(StringTable2.GetText(596818), 1, 46, row1Top, "", 0, 0)
-                controls(CInt(108)) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 109, controls, row1Top, 0, 1, 1)
+                controls(234) = layout.BuildCheckBox(StringTable2.GetText(596818), 1, 46, row1Top, "", 0, 0)
+                controls(108) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 109, controls, row1Top, 0, 1, 1)
                 layout.ResetToolMargin()
-                controls(CInt(237)) = layout.BuildCheckBox(StringTable2.GetText(596841), 0, 47, row2Top, "", 0, 0)
-                controls(CInt(357)) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 358, controls, row2Top, 0, 1, 1)
+                controls(237) = layout.BuildCheckBox(StringTable2.GetText(596841), 0, 47, row2Top, "", 0, 0)
+                controls(357) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 358, controls, row2Top, 0, 1, 1)
                 layout.ResetToolMargin()
-                controls(CInt(238)) = layout.BuildCheckBox(StringTable2.GetText(596868), 0, 48, (row3Top), "", 0, 0)
-                controls(CInt(24)) = layout.BuildScatterPlot(_PlotSubType.OneGroup, 25, controls, row3Top, 0, 1, 1)
+                controls(238) = layout.BuildCheckBox(StringTable2.GetText(596868), 0, 48, (row3Top), "", 0, 0)
+                controls(24) = layout.BuildScatterPlot(_PlotSubType.OneGroup, 25, controls, row3Top, 0, 1, 1)
 
-                controls(CInt(35)) = layout.FormatVertSpacer(-6)
+                controls(35) = layout.FormatVertSpacer(-6)
 
                 layout.StartToolBarRow()
-                controls(CInt(40)) = layout.BuildSubHeading(StringTable2.GetText(596907), 600, headingTop, 0, 0)
+                controls(40) = layout.BuildSubHeading(StringTable2.GetText(596907), 600, headingTop, 0, 0)
 
-                controls(CInt(3)) = layout.BuildCheckBox(StringTable2.GetText(596948), 1, 49, row1Top, "", 0, 0)
-                controls(CInt(270)) = layout.BuildHistogram(_HistoPlotSubType.Regular, 271, controls, row1Top)
+                controls(3) = layout.BuildCheckBox(StringTable2.GetText(596948), 1, 49, row1Top, "", 0, 0)
+                controls(270) = layout.BuildHistogram(_HistoPlotSubType.Regular, 271, controls, row1Top)
 
                 layout.Push(130, 220)
-                controls(CInt(262)) = layout.BuildHeading(StringTable2.GetText(544617), 0, 0, 0)
+                controls(262) = layout.BuildHeading(StringTable2.GetText(544617), 0, 0, 0)
 
                 Dim rangeText As String
                 rangeText = StringTable2.GetText(596985)
                 ' The range text goes through layout.FormatRange before it becomes the list's
                 ' options string.
-                controls(CInt(260)) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(544697), 0, 631, 1511, 0, 0, 0, layout.FormatRange(rangeText, ""), 0, 0, 0)
-                controls(CInt(261)) = layout.BuildVariableTextBox(_ButtonType.TextBoxSingleVarOutput_49, StringTable2.GetText(544728), StringTable2.GetText(539869), 1509, 0, 0, 0, "", 0, 0, 0)
-                controls(CInt(263)) = layout.BuildSubHeading(StringTable2.GetText(544769), 0, 0, 0, 0)
+                controls(260) = layout.BuildList(_ButtonType.List_1, StringTable2.GetText(544697), 0, 631, 1511, 0, 0, 0, layout.FormatRange(rangeText, ""), 0, 0, 0)
+                controls(261) = layout.BuildVariableTextBox(_ButtonType.TextBoxSingleVarOutput_49, StringTable2.GetText(544728), StringTable2.GetText(539869), 1509, 0, 0, 0, "", 0, 0, 0)
+                controls(263) = layout.BuildSubHeading(StringTable2.GetText(544769), 0, 0, 0, 0)
                 layout.StartToolBarRow()
                 ' Every report checkbox from here down uses id 1510, so they are distinguished
-                ' only by their slot. These slots are written as plain literals instead of CInt,
-                ' which gives the same index.
+                ' only by their slot.
                 controls(182) = layout.BuildCheckBox(StringTable2.GetText(597151), 0, 1510, 0, "", 0, 0)
                 controls(183) = layout.BuildCheckBox(StringTable2.GetText(13672), 0, 1510, 0, "", 0, 0)
                 controls(184) = layout.BuildCheckBox(StringTable2.GetText(597174), 0, 1510, 0, "", 0, 0)
