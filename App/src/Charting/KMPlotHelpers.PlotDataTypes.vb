@@ -309,13 +309,13 @@ Partial Module KMPlotHelpers
                 Me.YAxisSet = CInt(ColorConversion.ToDouble2(linesplit(k)))
                 k = k + 1
                 ' Grid line index 1 comes before index 0 for both arrays, matching Serialize.
-                Me.iGridLine1(1) = CInt(CDbl(ColorConversion.ToDouble2(linesplit(k))))
+                Me.iGridLine1(1) = CInt(ColorConversion.ToDouble2(linesplit(k)))
                 k = k + 1
-                Me.iGridLine2(1) = CInt(CDbl(ColorConversion.ToDouble2(linesplit(k))))
+                Me.iGridLine2(1) = CInt(ColorConversion.ToDouble2(linesplit(k)))
                 k = k + 1
-                Me.iGridLine1(0) = CInt(CDbl(ColorConversion.ToDouble2(linesplit(k))))
+                Me.iGridLine1(0) = CInt(ColorConversion.ToDouble2(linesplit(k)))
                 k = k + 1
-                Me.iGridLine2(0) = CInt(CDbl(ColorConversion.ToDouble2(linesplit(k))))
+                Me.iGridLine2(0) = CInt(ColorConversion.ToDouble2(linesplit(k)))
 
                 k = k + 1
                 Me.NumGroups = CInt(ColorConversion.ToDouble2(linesplit(k)))
