@@ -17,16 +17,16 @@ Partial Friend NotInheritable Class DemingReportWriter
         ReportPrinter.ApplyTabsToSelection(_rulers(3), Document)
         Document.FirstSectionTitle = 1
 
-        Dim t30 As String = StringTable2.GetText(652495)
-        Dim t31 As String
+        Dim titleText As String = StringTable2.GetText(652495)
+        Dim groupSuffix As String
         ' With one grouping level or none, the title has no group suffix and GroupingLabels is not
         ' read.
         If _regression.NumGroupingLevels <= 1 Then
-            t31 = ""
+            groupSuffix = ""
         Else
-            t31 = StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.TI(CStr(_regression.GroupingLabels(groupIndex)), False)
+            groupSuffix = StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.TI(CStr(_regression.GroupingLabels(groupIndex)), False)
         End If
-        ReportPrinter.WriteTitle(t30 & t31, 0, Document)
+        ReportPrinter.WriteTitle(titleText & groupSuffix, 0, Document)
 
         ReportPrinter.ApplyTabsToSelection(_rulers(3), Document)
         ReportPrinter.SetPosition(Document, 1, 0)
