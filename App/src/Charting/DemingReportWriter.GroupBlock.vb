@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class DemingReportWriter
         If _regression.NumGroupingLevels <= 1 Then
             groupSuffix = ""
         Else
-            groupSuffix = StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.TI(CStr(_regression.GroupingLabels(groupIndex)), False)
+            groupSuffix = StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.TI(_regression.GroupingLabels(groupIndex), False)
         End If
         ReportPrinter.WriteTitle(titleText & groupSuffix, 0, Document)
 
