@@ -128,16 +128,16 @@ Partial Friend NotInheritable Class DescriptiveStats
             Case ProbabilityCalculator.ComputeMode.Detailed, ProbabilityCalculator.ComputeMode.Ratios
                 ReportPrinter.ApplyTabsToSelection(_rulers(7), _heType)
 
-                Dim Temp7 As String
-                Temp7 = ""
+                Dim groupNameList As String
+                groupNameList = ""
 
                 For nameIndex = 1 To _currentItem.GroupCount
                     ' A separator goes between names only, so the last name has no trailing comma.
-                    Temp7 = Temp7 & _currentItem.GroupNames(nameIndex) & If(nameIndex < _currentItem.GroupCount, ", ", "")
+                    groupNameList = groupNameList & _currentItem.GroupNames(nameIndex) & If(nameIndex < _currentItem.GroupCount, ", ", "")
                 Next nameIndex
 
                 table(row, labelCol) = "Number of Groups"
-                table(row, valueCol) = CStr(_currentItem.GroupCount) & ":" & Microsoft.VisualBasic.Left(Temp7, 65) & ""
+                table(row, valueCol) = CStr(_currentItem.GroupCount) & ":" & Microsoft.VisualBasic.Left(groupNameList, 65) & ""
 
                 row = row + 1
                 table(row, labelCol) = "Groups Per Subject"
