@@ -89,7 +89,7 @@ Friend NotInheritable Class DataFile
 
         Catch ex As Exception
             If Not silent Then
-                Dim result As DialogResult = MessageBox.Show(ex.Message, StringTable2.GetText(265176), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(ex.Message, StringTable2.GetText(265176), MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         End Try
 

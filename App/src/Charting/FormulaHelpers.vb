@@ -1222,7 +1222,7 @@ Restart:
                             message &= StringTable2.GetText(266409)
                             message &= StringTable2.GetText(525457)
                         End If
-                        Dim answer As DialogResult = MessageBox.Show(message, StringTable2.GetText(525570), MessageBoxButtons.OK, MessageBoxIcon.Hand)
+                        MessageBox.Show(message, StringTable2.GetText(525570), MessageBoxButtons.OK, MessageBoxIcon.Hand)
                     End If
                 End If
             End If

@@ -119,12 +119,12 @@ Partial Friend NotInheritable Class ImportForm
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                 HasError = True
                 _dataReader.Close()
-                Dim result As MsgBoxResult = MsgBox(ReportSettings.Messages(481))
+                MsgBox(ReportSettings.Messages(481))
                 Exit Sub
             End If
         Catch ex As Exception
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-            Dim result As MsgBoxResult = MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & StringTable2.GetText(50052) & ErrorToString(Err.Number))
+            MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & StringTable2.GetText(50052) & ErrorToString(Err.Number))
             HasError = True
         End Try
         _dataReader.Close()
@@ -260,7 +260,7 @@ Partial Friend NotInheritable Class ImportForm
             End If
         Catch ex As Exception
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-            Dim result As MsgBoxResult = MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & ErrorToString(Err.Number))
+            MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & ErrorToString(Err.Number))
             HasError = True
         End Try
         _dataReader.Close()

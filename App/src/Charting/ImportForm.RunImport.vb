@@ -262,7 +262,7 @@ Partial Friend NotInheritable Class ImportForm
             _isLoading = True
         Catch ex As Exception
             Cursor.Current = Cursors.Default
-            Dim wait2 As MsgBoxResult = MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & StringTable2.GetText(50052) & ErrorToString(Err.Number))
+            MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & StringTable2.GetText(50052) & ErrorToString(Err.Number))
             HasError = True
             _isLoading = False
         End Try
@@ -290,7 +290,7 @@ Partial Friend NotInheritable Class ImportForm
                     ' Importing zero variables is an error, and no rows are read.
                     If _columnCount <= 0 Then
                         Cursor.Current = Cursors.Default
-                        Dim wait1 As MsgBoxResult = MsgBox(StringTable2.GetText(279638))
+                        MsgBox(StringTable2.GetText(279638))
                         HasError = True
                         Exit Try
                     End If
@@ -342,7 +342,7 @@ Partial Friend NotInheritable Class ImportForm
 
         Catch ex As Exception
             Cursor.Current = Cursors.Default
-            Dim wait3 As MsgBoxResult = MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & ErrorToString(Err.Number))
+            MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & ErrorToString(Err.Number))
             HasError = True
         End Try
 
