@@ -57,8 +57,8 @@ Partial Module LineRenderer
         frmFillFormat.ChangeGroups = changeGroups.Clone
         frmFillFormat.ShowTransparency = showTransparency
         frmFillFormat.FormType = formType
-        Dim DR As DialogResult = frmFillFormat.ShowDialog()
-        ' The Cancelled flag decides the outcome, not DR. On accept, the result is read back from
+        frmFillFormat.ShowDialog()
+        ' The Cancelled flag decides the outcome, not the DialogResult. On accept, the result is read back from
         ' InitialGroups, which the dialog edits in place.
         If frmFillFormat.Cancelled = False Then
             fillGroups = frmFillFormat.InitialGroups.Clone
@@ -88,7 +88,7 @@ Partial Module LineRenderer
         frmFillFormat.ShowTransparency = False
         frmFillFormat.AllowMultiple = True
         frmFillFormat.FormType = formType
-        Dim DR As DialogResult = frmFillFormat.ShowDialog()
+        frmFillFormat.ShowDialog()
         If frmFillFormat.Cancelled = False Then
             fillGroups = frmFillFormat.InitialGroups.Clone
         Else
@@ -119,8 +119,8 @@ Partial Module LineRenderer
         frmFillDefault._fillChangeAll = ReportSettings.FillChangeAll.Clone
         frmFillDefault._groupKind = fillGroups.Grp
         frmFillDefault._formType = formType
-        Dim DR As DialogResult = frmFillDefault.ShowDialog()
-        ' The dialog's own flag decides the outcome, not DR. On cancel, ReportSettings,
+        frmFillDefault.ShowDialog()
+        ' The dialog's own flag decides the outcome, not the DialogResult. On cancel, ReportSettings,
         ' fillGroups, the buttons and the boxes are all left unchanged.
         If frmFillDefault._isCancelled = False Then
             ' The accepted change-all settings are stored first, because ApplyFillChangeAll reads
@@ -197,7 +197,7 @@ Partial Module LineRenderer
         frmFillDefault.Text = title
         frmFillDefault._fillFormat = fillFormat.Clone
         frmFillDefault._formType = formType
-        Dim DR As DialogResult = frmFillDefault.ShowDialog()
+        frmFillDefault.ShowDialog()
         ' On accept, the edited format replaces the caller's. Otherwise the copy taken before the
         ' dialog is put back.
         If frmFillDefault._isCancelled = False Then
@@ -219,7 +219,7 @@ Partial Module LineRenderer
         frmFillColor.Text = title
         frmFillColor.Fill = fill.Clone
         frmFillColor.FormType = formType
-        Dim DR As DialogResult = frmFillColor.ShowDialog()
+        frmFillColor.ShowDialog()
         ' The button preview is redrawn only when the fill was accepted.
         If frmFillColor.Cancelled = False Then
             fill = frmFillColor.Fill.Clone

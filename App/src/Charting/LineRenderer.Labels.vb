@@ -23,7 +23,7 @@ Partial Module LineRenderer
         co.Caption = title
         co.ItemIndex = itemIndex
 
-        Dim rr As DialogResult = co.ShowDialog
+        co.ShowDialog()
         ' Cancelled, not the DialogResult, decides whether the edit is kept.
         If co.Cancelled = False Then
             pieText = co.TextLine _
@@ -61,7 +61,7 @@ Partial Module LineRenderer
         co.FormatIndex = 0
         co.AllowTextEdit = allowTextEdit
 
-        Dim rr As DialogResult = co.ShowDialog()
+        co.ShowDialog()
 
         ' On cancel textFormat is left exactly as the caller passed it.
         If co.Cancelled = False Then
@@ -88,7 +88,7 @@ Partial Module LineRenderer
         co.TextLine = textLine.Clone
         co.FormatIndex = formatIndex
 
-        Dim rr As DialogResult = co.ShowDialog()
+        co.ShowDialog()
 
         ' The Cancelled flag, not the DialogResult, decides whether the edited line or the
         ' snapshot is returned.
@@ -116,7 +116,7 @@ Partial Module LineRenderer
         co.TextLine = pieText.Clone
         co.FormatIndex = formatIndex
 
-        Dim rr As DialogResult = co.ShowDialog()
+        co.ShowDialog()
 
         ' On cancel the snapshot taken before the dialog opened is written back to pieText.
         If co.Cancelled = False Then

@@ -116,7 +116,7 @@ Partial Module LineRenderer
 		Frm._fillGroups = CType(vFill.Clone, FillGroupsStructure)
 		Frm.UseSingleBase = ShapeOnly
 		Frm._formType = CType(vGraphType, Enums._FormType)
-		Dim dResult As DialogResult = Frm.ShowDialog
+		Frm.ShowDialog()
         ' When _isDirty is set, the caller gets the snapshot back. Otherwise the caller gets the
         ' form's edited groups.
         If Not Frm._isDirty Then
@@ -151,7 +151,7 @@ Partial Module LineRenderer
 		SymbolFrm._changeAllSettings = CType(Tolerances.SymbolChangeAll.Clone, SymbolChangeAllStructure)
 		SymbolFrm._symbolIndex = vSymbolGroups.Grp
 		SymbolFrm._formType = vGraphType
-		Dim dResult As DialogResult = SymbolFrm.ShowDialog
+		SymbolFrm.ShowDialog()
 		' The caller's groups and the shared change-all settings are updated only when
 		' _loadingFlag is False. Otherwise both stay untouched.
 		If Not SymbolFrm._loadingFlag Then
@@ -189,7 +189,7 @@ Partial Module LineRenderer
         SymbolFrm._changeAllSettings = CType(Tolerances.Symbol3DChangeAll.Clone, SymbolChangeAllStructure)
         SymbolFrm._symbolIndex = vSymbolGroups.Grp
         SymbolFrm._formType = vGraphType
-        Dim dResult As DialogResult = SymbolFrm.ShowDialog
+        SymbolFrm.ShowDialog()
         If Not SymbolFrm._loadingFlag Then
             Tolerances.Symbol3DChangeAll = CType(SymbolFrm._changeAllSettings.Clone, SymbolChangeAllStructure)
             Call ApplySymbolChangeAll(vSymbolGroups, Tolerances.Symbol3DChangeAll, SymbolFrm._fillGroups)
@@ -298,7 +298,7 @@ Partial Module LineRenderer
         SymbolFrm._groupsAvailable = vUpdateSymbols
         SymbolFrm._formType = vGraphType
         SymbolFrm._symbolIndex = vSymbolGroups.Grp
-        Dim dResult As DialogResult = SymbolFrm.ShowDialog
+        SymbolFrm.ShowDialog()
         If Not SymbolFrm._loadingFlag Then
             vSymbolGroups.Group(vSymbolGroups.Grp) = CType(SymbolFrm._symbolSettings.Clone, SymbolStructure)
             ' Only this single button's image is rebuilt. The other groups keep their current

@@ -24,7 +24,7 @@ Partial Module LineRenderer
         symbolForm._formType = formType
         symbolForm._symbolIndex = symbolGroups.Grp
 
-        Dim result As DialogResult = symbolForm.ShowDialog
+        symbolForm.ShowDialog()
         ' The dialog's DialogResult is not used; _loadingFlag alone decides whether the edit is
         ' committed (False) or discarded.
         If symbolForm._loadingFlag = False Then
@@ -55,7 +55,7 @@ Partial Module LineRenderer
         symbolForm._formType = formType
         symbolForm._symbolIndex = symbolGroups.Grp
 
-        Dim result As DialogResult = symbolForm.ShowDialog
+        symbolForm.ShowDialog()
         ' The DialogResult is ignored here as well; _loadingFlag alone decides commit or restore.
         If symbolForm._loadingFlag = False Then
             symbolGroups.Group(symbolGroups.Grp) = symbolForm._symbolSettings.Clone
