@@ -143,8 +143,7 @@ Namespace Charting
 
                 ' The seven pieces join with no added separators, so any spacing must come from
                 ' the table texts.
-                Dim SS As String = S(0) & S(1) & S(2) & S(3) & S(4) & S(5) & S(6)
-                ReportPrinter.WriteCell(SS, 0, Document)
+                ReportPrinter.WriteCell(S(0) & S(1) & S(2) & S(3) & S(4) & S(5) & S(6), 0, Document)
                 ReportPrinter.Commit(Document)
                 ReportPrinter.Commit(Document)
 
@@ -289,8 +288,7 @@ Namespace Charting
                 S(5) = CStr(.DF)
                 S(6) = StringTable2.GetText(887182)
 
-                Dim SS As String = S(0) & S(1) & S(2) & S(3) & S(4) & S(5) & S(6)
-                ReportPrinter.WriteCell(SS, 0, Document)
+                ReportPrinter.WriteCell(S(0) & S(1) & S(2) & S(3) & S(4) & S(5) & S(6), 0, Document)
                 ReportPrinter.Commit(Document)
                 ReportPrinter.Commit(Document)
 
