@@ -68,8 +68,7 @@ Partial Module FileHelpers
                         DirNamen = targetPath + System.IO.Path.GetFileName(SourceDirectory)
 
                         ' Recursively call this method to establish all of the files and subdirectories in the subdirectories.
-                        Dim dc As Boolean = CopyDirectory(DirName, DirNamen, True, normalizeNames)
-                        If Not dc Then
+                        If Not CopyDirectory(DirName, DirNamen, True, normalizeNames) Then
                             Return False
                         End If
 

@@ -113,8 +113,7 @@ Partial Friend NotInheritable Class FitReportWriter
 		End If
 		' calculates the estimated Beta at each execution
 		For l As Integer = 2 To d.numXys
-			Dim X As Integer = l - 1
-			For j As Integer = 1 To X
+			For j As Integer = 1 To l - 1
 				RowDiag = CurveFitMath.VLoc(j, j)
 				If d.FPT.Gradient(RowDiag) > d.FPT.Azero Then
 					RowR = CurveFitMath.VLoc(l, j)
@@ -137,8 +136,7 @@ Partial Friend NotInheritable Class FitReportWriter
 			If d.FPT.Gradient(RowDiag) > d.FPT.Azero Then
 				d.FPT.Beta(j) = d.FPT.Gradient(CurveFitMath.VLoc(d.numXys, j)) / d.FPT.Gradient(RowDiag)
 				If j <> d.NumXs Then
-					Dim R As Integer = j + 1
-					For k As Integer = R To d.NumXs
+					For k As Integer = j + 1 To d.NumXs
 						d.FPT.Beta(j) = d.FPT.Beta(j) - d.FPT.Beta(k) * d.FPT.Gradient(CurveFitMath.VLoc(k, j)) / d.FPT.Gradient(RowDiag)
 					Next k
 				End If

@@ -176,8 +176,7 @@ Partial Friend NotInheritable Class ImportForm
 									If IsNumeric(_cellData(row, col)) Then
 										If InStr(cellText, ReportSettings.Separator) = 0 Then
 											If InStr(cellText, StringTable2.GetText(276859)) = 0 Then
-												Dim removeChars As String = StringTable2.GetText(171998)
-												FormatHelpers.RemoveChars(cellText, removeChars)
+												FormatHelpers.RemoveChars(cellText, StringTable2.GetText(171998))
 												' More than 16 characters after stripping is beyond
 												' what a Double holds exactly, so CDbl would round
 												' such values. One such value makes the whole column
