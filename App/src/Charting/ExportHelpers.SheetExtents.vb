@@ -96,66 +96,66 @@ Partial Friend Module ExportHelpers
     End Function
 
     ''' <summary>
-    ''' Despite the loop variable name, topRow and height select 0-based column indexes topRow ..
-    ''' topRow + height - 1. The result is the highest 1-based filled row over those columns, or 0
+    ''' firstColumn and columnCount select 0-based column indexes firstColumn .. firstColumn +
+    ''' columnCount - 1. The result is the highest 1-based filled row over those columns, or 0
     ''' if all are empty.
     ''' </summary>
-    Public Function GetMaxNonEmptyRowExtent(ByVal sh As FarPoint.Win.Spread.SheetView, ByVal topRow As Integer, ByVal height As Integer) As Integer
-        Dim col, coll, colNonEmCols, maxWidth, colNonEmRows As Integer
+    Public Function GetMaxNonEmptyRowExtent(ByVal sh As FarPoint.Win.Spread.SheetView, ByVal firstColumn As Integer, ByVal columnCount As Integer) As Integer
+        Dim col, lastRow, row, maxRow, lastColumn As Integer
         Dim cellType As Integer
 
-        colNonEmRows = topRow - 1 + height
+        lastColumn = firstColumn - 1 + columnCount
 
-        coll = sh.NonEmptyRowCount - 1
-        maxWidth = 0
+        lastRow = sh.NonEmptyRowCount - 1
+        maxRow = 0
 
-        For col = topRow To colNonEmRows
+        For col = firstColumn To lastColumn
             ' Rows at or below the best extent found so far are not rescanned. Example: column 0
-            ' filled to row 5 gives maxWidth 5, so the next column only scans indexes down to 5,
+            ' filled to row 5 gives maxRow 5, so the next column only scans indexes down to 5,
             ' that is 1-based row 6 and beyond.
-            For colNonEmCols = coll To maxWidth Step -1
-                If GetCellValue(sh, colNonEmCols + 1, col + 1) IsNot Nothing Then
-                    cellType = CInt(System.Type.GetTypeCode(GetCellValue(sh, colNonEmCols + 1, col + 1).GetType()))
+            For row = lastRow To maxRow Step -1
+                If GetCellValue(sh, row + 1, col + 1) IsNot Nothing Then
+                    cellType = CInt(System.Type.GetTypeCode(GetCellValue(sh, row + 1, col + 1).GetType()))
                 Else
                     cellType = 0
                 End If
                 If cellType <> 0 Then
-                    maxWidth = colNonEmCols + 1
+                    maxRow = row + 1
                     Exit For
                 End If
             Next
-            If maxWidth > GetMaxNonEmptyRowExtent Then
-                GetMaxNonEmptyRowExtent = maxWidth
+            If maxRow > GetMaxNonEmptyRowExtent Then
+                GetMaxNonEmptyRowExtent = maxRow
             End If
         Next
     End Function
 
     ''' <summary>
-    ''' The same scan transposed: topRow and height select 0-based row indexes, and the result is
-    ''' the highest 1-based filled column over those rows, or 0.
+    ''' The same scan transposed: firstRow and rowCount select 0-based row indexes, and the result
+    ''' is the highest 1-based filled column over those rows, or 0.
     ''' </summary>
-    Public Function GetMaxNonEmptyColumnExtent(ByVal Sh As FarPoint.Win.Spread.SheetView, ByVal topRow As Integer, ByVal height As Integer) As Integer
-        Dim CellType, i, col, colNonEmCols, maxWidth, colNonEmRows As Integer
+    Public Function GetMaxNonEmptyColumnExtent(ByVal Sh As FarPoint.Win.Spread.SheetView, ByVal firstRow As Integer, ByVal rowCount As Integer) As Integer
+        Dim CellType, i, row, lastColumn, maxColumn, lastRow As Integer
 
-        colNonEmRows = topRow - 1 + height
+        lastRow = firstRow - 1 + rowCount
 
-        colNonEmCols = Sh.NonEmptyColumnCount - 1
-        maxWidth = 0
+        lastColumn = Sh.NonEmptyColumnCount - 1
+        maxColumn = 0
 
-        For col = topRow To colNonEmRows
-            For i = colNonEmCols To maxWidth Step -1
-                If GetCellValue(Sh, col + 1, i + 1) IsNot Nothing Then
-                    CellType = CInt(System.Type.GetTypeCode(GetCellValue(Sh, col + 1, i + 1).GetType()))
+        For row = firstRow To lastRow
+            For i = lastColumn To maxColumn Step -1
+                If GetCellValue(Sh, row + 1, i + 1) IsNot Nothing Then
+                    CellType = CInt(System.Type.GetTypeCode(GetCellValue(Sh, row + 1, i + 1).GetType()))
                 Else
                     CellType = 0
                 End If
                 If CellType <> 0 Then
-                    maxWidth = i + 1
+                    maxColumn = i + 1
                     Exit For
                 End If
             Next
-            If maxWidth > GetMaxNonEmptyColumnExtent Then
-                GetMaxNonEmptyColumnExtent = maxWidth
+            If maxColumn > GetMaxNonEmptyColumnExtent Then
+                GetMaxNonEmptyColumnExtent = maxColumn
             End If
         Next
     End Function
