@@ -12,7 +12,7 @@ Partial Public NotInheritable Class GridForm
             For e As Integer = 1 To TransformTable.Count
                 If TransformTable.Items(e).VarCount = Col Then
                     ' As RecalculateGrid does for each row of the table.
-                    Charting.FormulaHelpers.TryApplyFormula(Col, CStr(Charting.ExportHelpers.GetFieldValue(Charting.ImportSettings.VariableField.Header2, Col)), TransformTable.Items(e).Format = Charting.ImportSettings.ValueFormat.Valid, TransformTable.Items(e).HasValueLabels)
+                    Charting.FormulaHelpers.TryApplyFormula(Col, CStr(Charting.ExportHelpers.GetFieldValue(Charting.ImportSettings.VariableField.Header2, Col)), TransformTable.Items(e).Format = Charting.ImportSettings.ValueFormat.Valid, TransformTable.Items(e).IsMarked)
                 End If
             Next e
         End If

@@ -3,11 +3,11 @@ Namespace Charting
 
         ''' <summary>
         ''' Marks (Selected True) or unmarks a row of the transformation table for recalculation: the
-        ''' mark is the row's HasValueLabels flag, which CollectSelectedIndices and ApplyCellStyle
+        ''' mark is the row's IsMarked flag, which CollectSelectedIndices and ApplyCellStyle
         ''' read. With Restyle the row's cells are repainted for the new state at once.
         ''' </summary>
         Sub MarkSelection(ByVal Selected As Boolean, ByRef Selection As ImportSettings.VariableSelection, ByVal Restyle As Boolean)
-            Selection.HasValueLabels = Selected
+            Selection.IsMarked = Selected
             If Restyle Then ApplyCellStyle(Selection)
         End Sub
 

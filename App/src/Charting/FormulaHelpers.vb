@@ -807,7 +807,7 @@ Restart:
                 Dim e As Integer
                 Dim frm As BRAVATRO.GridForm = AppContext.ChartFormFactory.ActiveForm()
                 For e = 1 To frm.TransformTable.Count
-                    If TryApplyFormula(frm.TransformTable.Items(e).VarCount, CStr(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Header2, frm.TransformTable.Items(e).VarCount)), frm.TransformTable.Items(e).Format = ImportSettings.ValueFormat.Valid, frm.TransformTable.Items(e).HasValueLabels) AndAlso frm.TransformTable.ManualRecalc Then
+                    If TryApplyFormula(frm.TransformTable.Items(e).VarCount, CStr(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Header2, frm.TransformTable.Items(e).VarCount)), frm.TransformTable.Items(e).Format = ImportSettings.ValueFormat.Valid, frm.TransformTable.Items(e).IsMarked) AndAlso frm.TransformTable.ManualRecalc Then
                         If Not AppContext.ChartFormFactory.ActiveForm()._isApplyingFilter Then
                             frm.TransformTable.RecalcPending = True
                         End If
@@ -823,7 +823,7 @@ Restart:
         ''' Styles the column for Selection.VarCount. Variable numbers are 1-based and sheet indices
         ''' 0-based, hence VarCount - 1. Valid columns are locked because their cells are computed.
         ''' Comment, Invalid and Circular only change the text color in the info sheets and stay
-        ''' editable. Returns True only for a Valid row with HasValueLabels while manual recalc is
+        ''' editable. Returns True only for a Valid row with IsMarked while manual recalc is
         ''' off.
         ''' </summary>
         Function ApplyCellStyle(ByVal Selection As ImportSettings.VariableSelection) As Boolean
@@ -840,7 +840,7 @@ Restart:
 
             Select Case Selection.Format
                 Case ImportSettings.ValueFormat.Valid
-                    If Selection.HasValueLabels And Not AppContext.ChartFormFactory.ActiveForm().TransformTable.ManualRecalc Then
+                    If Selection.IsMarked And Not AppContext.ChartFormFactory.ActiveForm().TransformTable.ManualRecalc Then
                         hasLabels = True
                         backColor = Color.Snow
                     Else
@@ -943,9 +943,9 @@ Restart:
         End Sub
 
         ''' <summary>
-        ''' Walks the rows in evaluation Order. For each Valid row with HasValueLabels set, every
+        ''' Walks the rows in evaluation Order. For each Valid row with IsMarked set, every
         ''' later row that depends on it is passed to MarkSelection with True. Returns True when any
-        ''' Valid row has HasValueLabels set afterwards.
+        ''' Valid row has IsMarked set afterwards.
         ''' </summary>
         Function CollectSelectedRows() As Boolean
 
@@ -959,7 +959,7 @@ Restart:
 
             For j = 1 To frm.TransformTable.Count
                 g = frm.TransformTable.Order(j)
-                If frm.TransformTable.Items(g).Format = ImportSettings.ValueFormat.Valid And frm.TransformTable.Items(g).HasValueLabels Then
+                If frm.TransformTable.Items(g).Format = ImportSettings.ValueFormat.Valid And frm.TransformTable.Items(g).IsMarked Then
                     For m = j + 1 To frm.TransformTable.Count
                         i = frm.TransformTable.Order(m)
                         If frm.TransformTable.Items(i).Format = ImportSettings.ValueFormat.Valid Then
@@ -974,7 +974,7 @@ Restart:
             Next j
 
             For o = 1 To frm.TransformTable.Count
-                If frm.TransformTable.Items(o).Format = ImportSettings.ValueFormat.Valid And frm.TransformTable.Items(o).HasValueLabels Then
+                If frm.TransformTable.Items(o).Format = ImportSettings.ValueFormat.Valid And frm.TransformTable.Items(o).IsMarked Then
                     count += 1
                     varNumbers(count) = frm.TransformTable.Items(o).VarCount
                 End If
@@ -1108,7 +1108,7 @@ Restart:
         End Function
 
         ''' <summary>
-        ''' Recomputes rows FirstRow to LastRow of every Valid row with HasValueLabels. It goes in
+        ''' Recomputes rows FirstRow to LastRow of every Valid row with IsMarked. It goes in
         ''' evaluation Order so inputs are computed before the formulas that read them.
         ''' </summary>
         Function ApplyRowRange(ByVal FirstRow As Integer, ByVal LastRow As Integer) As Integer
@@ -1125,7 +1125,7 @@ Restart:
                 For m = 1 To frm.TransformTable.Count
                     AppContext.ChartFormFactory.ActiveForm().GrdFrmLoadedFlag = False
                     j = frm.TransformTable.Order(m)
-                    If frm.TransformTable.Items(j).HasValueLabels And frm.TransformTable.Items(j).Format = ImportSettings.ValueFormat.Valid Then
+                    If frm.TransformTable.Items(j).IsMarked And frm.TransformTable.Items(j).Format = ImportSettings.ValueFormat.Valid Then
                         parser = New ExpressionParser()
                         ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.Header2, frm.TransformTable.Items(j).VarCount, info)
                         parser.LoadVariables(frm.TransformTable.Items(j).VarCount, info.Transform, FirstRow, LastRow, errorCount, False, False)
@@ -1543,7 +1543,7 @@ Restart:
         End Function
 
         ''' <summary>
-        ''' Saves the variable numbers of rows with HasValueLabels into SelList from index 1. With
+        ''' Saves the variable numbers of rows with IsMarked into SelList from index 1. With
         ''' none, SelList keeps only slot 0. SelectByIndices restores the same set.
         ''' </summary>
         Sub CollectSelectedIndices(ByRef SelCount As Integer, ByRef SelList() As Integer)
@@ -1553,7 +1553,7 @@ Restart:
             SelCount = 0
             ReDim SelList(frm.TransformTable.Count)
             For g = 1 To frm.TransformTable.Count
-                If frm.TransformTable.Items(g).HasValueLabels Then
+                If frm.TransformTable.Items(g).IsMarked Then
                     SelCount += 1
                     SelList(SelCount) = frm.TransformTable.Items(g).VarCount
                 End If

@@ -122,7 +122,7 @@ Partial Module ImportSettings
         Implements ICloneable
         Dim VarCount As Integer
         Dim Format As ValueFormat
-        Dim HasValueLabels As Boolean
+        Dim IsMarked As Boolean
         Dim HasMissing As Boolean
         Dim IsSigned As Boolean
         Dim Width As Integer
@@ -133,7 +133,7 @@ Partial Module ImportSettings
             Dim r As New VariableSelection
             r.VarCount = Me.VarCount
             r.Format = Me.Format
-            r.HasValueLabels = Me.HasValueLabels
+            r.IsMarked = Me.IsMarked
             r.HasMissing = Me.HasMissing
             r.IsSigned = Me.IsSigned
             r.Width = Me.Width
