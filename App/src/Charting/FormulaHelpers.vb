@@ -707,7 +707,7 @@ Namespace Charting
                     selection.WidthList = New Integer(0) {}
                 End If
                 selection.HasMissing = False
-                selection.IsSigned = False
+                selection.WasChecked = False
                 frm = AppContext.ChartFormFactory.ActiveForm()
                 rowIndex = FindRowIndex(VarNo)
                 ' Replace the existing row for this variable or append a new one. Either way it
@@ -1170,10 +1170,10 @@ Restart:
                                 AppContext.ChartFormFactory.ActiveForm().TransformTable.HasCircular = True
                                 circularCount += 1
                                 circular(circularCount) = .VarCount
-                                ' IsSigned is set on every row below. Only a row seen for the
+                                ' WasChecked is set on every row below. Only a row seen for the
                                 ' first time as circular triggers the dialog; a circular row seen
                                 ' on an earlier call does not.
-                                If Not .IsSigned Then
+                                If Not .WasChecked Then
                                     showMessage = True
                                 End If
                             End If
@@ -1185,7 +1185,7 @@ Restart:
                     ElseIf .Format = ImportSettings.ValueFormat.Invalid Then
                         AppContext.ChartFormFactory.ActiveForm().TransformTable.HasInvalid = True
                     End If
-                    .IsSigned = True
+                    .WasChecked = True
                 End With
             Next j
 

@@ -124,7 +124,7 @@ Partial Module ImportSettings
         Dim Format As ValueFormat
         Dim IsMarked As Boolean
         Dim HasMissing As Boolean
-        Dim IsSigned As Boolean
+        Dim WasChecked As Boolean
         Dim Width As Integer
         Dim WidthList() As Integer
         Dim Decimals As Integer
@@ -135,7 +135,7 @@ Partial Module ImportSettings
             r.Format = Me.Format
             r.IsMarked = Me.IsMarked
             r.HasMissing = Me.HasMissing
-            r.IsSigned = Me.IsSigned
+            r.WasChecked = Me.WasChecked
             r.Width = Me.Width
             ' Both lists are copied element by element into new arrays, so edits to the copy's
             ' lists leave the original untouched. A Nothing list stays Nothing.
