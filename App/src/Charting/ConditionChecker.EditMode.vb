@@ -97,8 +97,8 @@ Partial Friend Module ConditionChecker
                         If er And Not DummyError Then
                             For i = Col0 To Col1
                                 For j = 1 To AppContext.ChartFormFactory.ActiveForm().TransformTable.Count
-                                    For k = 1 To AppContext.ChartFormFactory.ActiveForm().TransformTable.Items(j).Width
-                                        If i = AppContext.ChartFormFactory.ActiveForm().TransformTable.Items(j).WidthList(k) Then
+                                    For k = 1 To AppContext.ChartFormFactory.ActiveForm().TransformTable.Items(j).InputCount
+                                        If i = AppContext.ChartFormFactory.ActiveForm().TransformTable.Items(j).InputList(k) Then
                                             DummyError = ValidStatements(AppContext.ChartFormFactory.ActiveForm().TransformTable.Items(j).VarCount, AppContext.ChartFormFactory.ActiveForm().TransformTable.Items(j).VarCount)
                                             If DummyError Then Exit For
                                         End If

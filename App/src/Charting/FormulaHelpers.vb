@@ -669,7 +669,7 @@ Namespace Charting
 
         ''' <summary>
         ''' Parses Formula for variable VarNo and stores the outcome as a table row. A parsed
-        ''' formula becomes Valid, with the sorted variables it reads in Width and WidthList. A
+        ''' formula becomes Valid, with the sorted variables it reads in InputCount and InputList. A
         ''' parse error becomes Invalid. Text that starts with the comment marker becomes Comment
         ''' without being parsed. An empty Formula removes the row instead, except while a filter is
         ''' being applied. Returns False only for Invalid.
@@ -692,19 +692,19 @@ Namespace Charting
                         ' the filled slots are sorted and stored.
                         ReDim Preserve parser.UsedVarNumbers(parser.UsedVarCount)
                         RankUtilities.SortArray(parser.UsedVarCount, parser.UsedVarNumbers)
-                        selection.Width = parser.UsedVarCount
-                        selection.WidthList = parser.UsedVarNumbers
+                        selection.InputCount = parser.UsedVarCount
+                        selection.InputList = parser.UsedVarNumbers
                         selection.Format = ImportSettings.ValueFormat.Valid
                         MarkSelection(HasLabels, selection, False)
                     Else
                         selection.Format = ImportSettings.ValueFormat.Invalid
-                        selection.Width = 0
-                        selection.WidthList = New Integer(0) {}
+                        selection.InputCount = 0
+                        selection.InputList = New Integer(0) {}
                     End If
                 Else
                     selection.Format = ImportSettings.ValueFormat.Comment
-                    selection.Width = 0
-                    selection.WidthList = New Integer(0) {}
+                    selection.InputCount = 0
+                    selection.InputList = New Integer(0) {}
                 End If
                 selection.HasMissing = False
                 selection.WasChecked = False
@@ -731,7 +731,7 @@ Namespace Charting
 
         ''' <summary>
         ''' Used when Offset variables are inserted at StartVar. Every variable number from StartVar
-        ''' on moves by Offset, both a row's own number and those in its WidthList. Example:
+        ''' on moves by Offset, both a row's own number and those in its InputList. Example:
         ''' inserting 2 at 5 turns 7 into 9 and leaves 4 alone.
         ''' </summary>
         Sub ShiftRowIndices(ByVal StartVar As Integer, ByVal Offset As Integer)
@@ -744,9 +744,9 @@ Namespace Charting
                         If .VarCount >= StartVar Then
                             .VarCount += Offset
                         End If
-                        For i = 1 To .Width
-                            If .WidthList(i) >= StartVar Then
-                                .WidthList(i) += Offset
+                        For i = 1 To .InputCount
+                            If .InputList(i) >= StartVar Then
+                                .InputList(i) += Offset
                             End If
                         Next i
                     End With
@@ -779,15 +779,15 @@ Restart:
                         If .VarCount >= StartVar Then
                             .VarCount -= Removed
                         End If
-                        For m = 1 To .Width
+                        For m = 1 To .InputCount
                             ' A row that read a removed variable can no longer be computed as
                             ' stored, so the table is flagged for recalculation.
-                            If .WidthList(m) >= StartVar And .WidthList(m) <= lastVar Then
+                            If .InputList(m) >= StartVar And .InputList(m) <= lastVar Then
                                 AppContext.ChartFormFactory.ActiveForm().TransformTable.NeedsRecalc = True
                                 Exit For
                             End If
-                            If .WidthList(m) > lastVar Then
-                                .WidthList(m) -= Removed
+                            If .InputList(m) > lastVar Then
+                                .InputList(m) -= Removed
                             End If
                         Next m
                     End With
@@ -1268,7 +1268,7 @@ Restart:
         End Sub
 
         ''' <summary>
-        ''' Depth-first walk over WidthList, the variables each formula reads, adding every
+        ''' Depth-first walk over InputList, the variables each formula reads, adding every
         ''' reachable variable to DepList once. DepList stays 1-based and sorted ascending. Start
         ''' with DepCount 0. A variable already in the list is not visited again, which also ends
         ''' the walk on a cycle.
@@ -1285,9 +1285,9 @@ Restart:
                 Dim o, r As Integer
                 With AppContext.ChartFormFactory.ActiveForm().TransformTable.Items(j)
                     If Not (.Format = ImportSettings.ValueFormat.Invalid) And Not (.Format = ImportSettings.ValueFormat.Comment) Then
-                        i = .Width
+                        i = .InputCount
                         If i > 0 Then
-                            widths = DirectCast(.WidthList.Clone(), Integer())
+                            widths = DirectCast(.InputList.Clone(), Integer())
                         End If
                         For o = 1 To i
                             found = False

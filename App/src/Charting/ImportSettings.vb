@@ -125,8 +125,8 @@ Partial Module ImportSettings
         Dim IsMarked As Boolean
         Dim HasMissing As Boolean
         Dim WasChecked As Boolean
-        Dim Width As Integer
-        Dim WidthList() As Integer
+        Dim InputCount As Integer
+        Dim InputList() As Integer
         Dim Decimals As Integer
         Dim DecimalsList() As Integer
         Public Function Clone() As Object Implements ICloneable.Clone
@@ -136,14 +136,14 @@ Partial Module ImportSettings
             r.IsMarked = Me.IsMarked
             r.HasMissing = Me.HasMissing
             r.WasChecked = Me.WasChecked
-            r.Width = Me.Width
+            r.InputCount = Me.InputCount
             ' Both lists are copied element by element into new arrays, so edits to the copy's
             ' lists leave the original untouched. A Nothing list stays Nothing.
-            If Not Me.WidthList Is Nothing Then
-                Dim uBound As Integer = Me.WidthList.GetUpperBound(0)
-                ReDim r.WidthList(uBound)
+            If Not Me.InputList Is Nothing Then
+                Dim uBound As Integer = Me.InputList.GetUpperBound(0)
+                ReDim r.InputList(uBound)
                 For i As Integer = 0 To uBound Step 1
-                    r.WidthList(i) = Me.WidthList(i)
+                    r.InputList(i) = Me.InputList(i)
                 Next
             End If
             r.Decimals = Me.Decimals

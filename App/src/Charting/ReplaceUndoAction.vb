@@ -44,8 +44,8 @@ Friend NotInheritable Class ReplaceUndoAction
                 End If
             Next i
             For row As Integer = 1 To .TransformTable.NumColumns
-                For col As Integer = 1 To .TransformTable.Items(row).Width
-                    If .TransformTable.Items(row).WidthList(col) = itemIndex Then
+                For col As Integer = 1 To .TransformTable.Items(row).InputCount
+                    If .TransformTable.Items(row).InputList(col) = itemIndex Then
                         RowsChanged = True
                         If .TransformTable.Items(row).Format <> ImportSettings.ValueFormat.Formula Then
                             mvarCol = mvarCol + 1
@@ -196,9 +196,9 @@ Friend NotInheritable Class ReplaceUndoAction
                 If .TransformTable.NumColumns > 0 Then
                     For row = 1 To .TransformTable.NumColumns
                         If .TransformTable.Items(row).Format <> ImportSettings.ValueFormat.Formula Then
-                            For col = 1 To .TransformTable.Items(row).Width
+                            For col = 1 To .TransformTable.Items(row).InputCount
                                 ' mvarColText must convert with CDbl, or this comparison throws.
-                                If .TransformTable.Items(row).WidthList(col) = CDbl(mvarColText) Then
+                                If .TransformTable.Items(row).InputList(col) = CDbl(mvarColText) Then
                                     ' The header text in sheet row 7 of the transformation column
                                     ' is rewritten with the new name and stored through
                                     ' ApplyCellChange.
