@@ -963,8 +963,8 @@ Restart:
                     For m = j + 1 To frm.TransformTable.Count
                         i = frm.TransformTable.Order(m)
                         If frm.TransformTable.Items(i).Format = ImportSettings.ValueFormat.Valid Then
-                            For n = 1 To frm.TransformTable.Items(i).Decimals
-                                If frm.TransformTable.Items(i).DecimalsList(n) = frm.TransformTable.Items(g).VarCount Then
+                            For n = 1 To frm.TransformTable.Items(i).DependencyCount
+                                If frm.TransformTable.Items(i).DependencyList(n) = frm.TransformTable.Items(g).VarCount Then
                                     MarkSelection(True, frm.TransformTable.Items(i), False)
                                 End If
                             Next n
@@ -1016,8 +1016,8 @@ Restart:
                     y = FindRowIndex(o)
                     MarkSelection(True, frm.TransformTable.Items(y), Append)
                     found = True
-                    For k = 1 To frm.TransformTable.Items(y).Decimals
-                        r = frm.TransformTable.Items(y).DecimalsList(k)
+                    For k = 1 To frm.TransformTable.Items(y).DependencyCount
+                        r = frm.TransformTable.Items(y).DependencyList(k)
                         x = FindRowIndex(r)
                         If IsTransformVariable(r) Then
                             MarkSelection(True, frm.TransformTable.Items(x), Append)
@@ -1026,8 +1026,8 @@ Restart:
                     Next k
                 Else
                     For bt = 1 To frm.TransformTable.Count
-                        For bu = 1 To frm.TransformTable.Items(bt).Decimals
-                            If frm.TransformTable.Items(bt).DecimalsList(bu) = o Then
+                        For bu = 1 To frm.TransformTable.Items(bt).DependencyCount
+                            If frm.TransformTable.Items(bt).DependencyList(bu) = o Then
                                 MarkSelection(True, frm.TransformTable.Items(bt), Append)
                                 found = True
                                 ' This leaves only this row's dependency loop; the remaining rows
@@ -1075,7 +1075,7 @@ Restart:
             End If
 
             For x = 1 To frm.TransformTable.Count
-                If frm.TransformTable.Items(x).Decimals = 0 AndAlso frm.TransformTable.Items(x).Format = ImportSettings.ValueFormat.Valid Then
+                If frm.TransformTable.Items(x).DependencyCount = 0 AndAlso frm.TransformTable.Items(x).Format = ImportSettings.ValueFormat.Valid Then
                     lastRow = ExportHelpers.FindLastFilledRow(frm.TransformTable.Items(x).VarCount, rowCount)
                     If lastRow > maxExtent Then
                         If Not MarkOnly Then
@@ -1090,8 +1090,8 @@ Restart:
                         changed = True
                     End If
                     For y = 1 To frm.TransformTable.Count
-                        For k = 1 To frm.TransformTable.Items(y).Decimals
-                            If frm.TransformTable.Items(y).DecimalsList(k) = frm.TransformTable.Items(x).VarCount Then
+                        For k = 1 To frm.TransformTable.Items(y).DependencyCount
+                            If frm.TransformTable.Items(y).DependencyList(k) = frm.TransformTable.Items(x).VarCount Then
                                 MarkSelection(True, frm.TransformTable.Items(y), MarkOnly)
                                 changed = True
                             End If
@@ -1139,7 +1139,7 @@ Restart:
         End Function
 
         ''' <summary>
-        ''' Recomputes each row's full dependency list into Decimals and DecimalsList. A row is
+        ''' Recomputes each row's full dependency list into DependencyCount and DependencyList. A row is
         ''' marked Circular when its own variable is reachable from itself. Circular rows are set
         ''' back to Valid first, so circularity is decided afresh on every call. HasCircular,
         ''' HasValid and HasInvalid are only set here, never cleared, so the caller resets them.
@@ -1158,14 +1158,14 @@ Restart:
 
             For j = 1 To AppContext.ChartFormFactory.ActiveForm().TransformTable.Count
                 With AppContext.ChartFormFactory.ActiveForm().TransformTable.Items(j)
-                    .Decimals = 0
-                    .DecimalsList = New Integer(0) {}
+                    .DependencyCount = 0
+                    .DependencyList = New Integer(0) {}
                     dependencies = ""
                     If Not (.Format = ImportSettings.ValueFormat.Invalid) And Not (.Format = ImportSettings.ValueFormat.Comment) Then
                         .Format = ImportSettings.ValueFormat.Valid
-                        CollectDependencies(.VarCount, .Decimals, .DecimalsList)
-                        For m = 1 To .Decimals
-                            If .DecimalsList(m) = .VarCount Then
+                        CollectDependencies(.VarCount, .DependencyCount, .DependencyList)
+                        For m = 1 To .DependencyCount
+                            If .DependencyList(m) = .VarCount Then
                                 .Format = ImportSettings.ValueFormat.Circular
                                 AppContext.ChartFormFactory.ActiveForm().TransformTable.HasCircular = True
                                 circularCount += 1
@@ -1177,7 +1177,7 @@ Restart:
                                     showMessage = True
                                 End If
                             End If
-                            dependencies = dependencies & CStr(.DecimalsList(m)) & StringTable2.GetText(50052)
+                            dependencies = dependencies & CStr(.DependencyList(m)) & StringTable2.GetText(50052)
                         Next m
                         If .Format = ImportSettings.ValueFormat.Valid Then
                             AppContext.ChartFormFactory.ActiveForm().TransformTable.HasValid = True
@@ -1316,7 +1316,7 @@ Restart:
         ''' <summary>
         ''' Builds an evaluation order for Valid rows. sorted holds variable numbers so that each
         ''' one comes after the transformed variables it depends on. Order(k) then gives the row
-        ''' index of the k-th variable. This relies on DecimalsList as filled by
+        ''' index of the k-th variable. This relies on DependencyList as filled by
         ''' ShowInvalidReferenceMessage.
         ''' </summary>
         Sub RebuildIndexMap()
@@ -1329,9 +1329,9 @@ Restart:
             For n = 1 To AppContext.ChartFormFactory.ActiveForm().TransformTable.Count
                 With AppContext.ChartFormFactory.ActiveForm().TransformTable.Items(n)
                     If .Format = ImportSettings.ValueFormat.Valid Then
-                        e = .Decimals
+                        e = .DependencyCount
                         If e > 0 Then
-                            deps = DirectCast(.DecimalsList.Clone(), Integer())
+                            deps = DirectCast(.DependencyList.Clone(), Integer())
                         End If
                         i = 0
                         For o = 1 To g

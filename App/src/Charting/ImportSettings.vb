@@ -115,8 +115,8 @@ Partial Module ImportSettings
     End Structure
 
     ''' <summary>
-    ''' Format settings for the selected variables, with optional per-variable width and decimals
-    ''' lists.
+    ''' A row of the transformation table: the variable its formula fills (VarCount), the formula's
+    ''' state (Format), its recalculation mark, the variables it reads and those it depends on.
     ''' </summary>
     Structure VariableSelection
         Implements ICloneable
@@ -127,8 +127,8 @@ Partial Module ImportSettings
         Dim WasChecked As Boolean
         Dim InputCount As Integer
         Dim InputList() As Integer
-        Dim Decimals As Integer
-        Dim DecimalsList() As Integer
+        Dim DependencyCount As Integer
+        Dim DependencyList() As Integer
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim r As New VariableSelection
             r.VarCount = Me.VarCount
@@ -146,12 +146,12 @@ Partial Module ImportSettings
                     r.InputList(i) = Me.InputList(i)
                 Next
             End If
-            r.Decimals = Me.Decimals
-            If Not Me.DecimalsList Is Nothing Then
-                Dim uBound As Integer = Me.DecimalsList.GetUpperBound(0)
-                ReDim r.DecimalsList(uBound)
+            r.DependencyCount = Me.DependencyCount
+            If Not Me.DependencyList Is Nothing Then
+                Dim uBound As Integer = Me.DependencyList.GetUpperBound(0)
+                ReDim r.DependencyList(uBound)
                 For i As Integer = 0 To uBound Step 1
-                    r.DecimalsList(i) = Me.DecimalsList(i)
+                    r.DependencyList(i) = Me.DependencyList(i)
                 Next
             End If
             Return r
