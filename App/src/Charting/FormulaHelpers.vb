@@ -674,7 +674,7 @@ Namespace Charting
         ''' without being parsed. An empty Formula removes the row instead, except while a filter is
         ''' being applied. Returns False only for Invalid.
         ''' </summary>
-        Function TryApplyFormula(ByVal VarNo As Integer, ByVal Formula As String, ByVal IsNewFormula As Boolean, ByVal HasLabels As Boolean) As Boolean
+        Function TryApplyFormula(ByVal VarNo As Integer, ByVal Formula As String, ByVal IsNewFormula As Boolean, ByVal Marked As Boolean) As Boolean
 
             Dim selection As ImportSettings.VariableSelection
             selection.VarCount = VarNo
@@ -695,7 +695,7 @@ Namespace Charting
                         selection.InputCount = parser.UsedVarCount
                         selection.InputList = parser.UsedVarNumbers
                         selection.Format = ImportSettings.ValueFormat.Valid
-                        MarkSelection(HasLabels, selection, False)
+                        MarkSelection(Marked, selection, False)
                     Else
                         selection.Format = ImportSettings.ValueFormat.Invalid
                         selection.InputCount = 0
@@ -831,7 +831,7 @@ Restart:
             Dim backColor As Color
             Dim headerColor As Color
             Dim locked As Boolean
-            Dim hasLabels As Boolean
+            Dim marked As Boolean
             Dim foreColor As Color
             foreColor = Nothing
             headerColor = Nothing
@@ -841,7 +841,7 @@ Restart:
             Select Case Selection.Format
                 Case ImportSettings.ValueFormat.Valid
                     If Selection.IsMarked And Not AppContext.ChartFormFactory.ActiveForm().TransformTable.ManualRecalc Then
-                        hasLabels = True
+                        marked = True
                         backColor = Color.Snow
                     Else
                         backColor = Color.FromArgb(248, 250, 252)
@@ -868,7 +868,7 @@ Restart:
                 AppContext.ChartFormFactory.ActiveForm().DataSheet().Columns(Selection.VarCount - 1).BackColor = backColor
             End If
             AppContext.ChartFormFactory.ActiveForm().DataSheet().Columns(Selection.VarCount - 1).Locked = locked
-            Return hasLabels
+            Return marked
         End Function
 
         ''' <summary>
@@ -1236,7 +1236,7 @@ Restart:
         ''' </summary>
         Sub RefreshSelectionState()
 
-            Dim hasLabels As Boolean
+            Dim anyMarked As Boolean
             Dim styled As Boolean
             Dim savedFlag As Boolean
             Dim i As Integer
@@ -1253,16 +1253,16 @@ Restart:
                 For i = 1 To frm.TransformTable.Count
                     styled = ApplyCellStyle(frm.TransformTable.Items(i))
                     If styled Then
-                        hasLabels = True
+                        anyMarked = True
                     End If
                 Next i
                 AppContext.ChartFormFactory.ActiveForm().GrdFrmLoadedFlag = savedFlag
                 RebuildIndexMap()
             End If
-            SetToolbarState(hasLabels)
+            SetToolbarState(anyMarked)
             ' This runs after SetToolbarState, so the warning button and its panel are shown
             ' whenever rows are circular or invalid, even if SetToolbarState just hid the panel.
-            UpdateButtonState(hasLabels)
+            UpdateButtonState(anyMarked)
             ConditionChecker.ApplyColumnRenderers()
             frm.TransformTable.IsDirty = False
         End Sub
