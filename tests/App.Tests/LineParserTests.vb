@@ -25,7 +25,7 @@ Public Class LineParserTests
     <Fact>
     Public Sub MarksInsideTheEnclosedPartsStay()
         Assert.Equal("a;b[c,d];e", LineParser.ReplaceWithin("a,b[c,d],e", ",", ";", "[", "]"))
-        Assert.Equal("ab[c d]", LineParser.ReplaceOutside("a b [c d]", " ", "[", "]"))
+        Assert.Equal("ab[c d]", LineParser.RemoveOutside("a b [c d]", " ", "[", "]"))
     End Sub
 
     <Fact>

@@ -42,7 +42,7 @@ Partial Public NotInheritable Class VarSelFrm
                 VarName = FormatHelpers.ReplaceText(VarName, StringTable2.GetText(279486), StringTable2.GetText(318739))
                 VarName = FormatHelpers.ReplaceText(VarName, StringTable2.GetText(328405), StringTable2.GetText(171998))
                 VarName = FormatHelpers.ReplaceText(VarName, StringTable2.GetText(328410), StringTable2.GetText(171998))
-                VarName = LineParser.ReplaceOutside(VarName, StringTable2.GetText(50052), StringTable2.GetText(37187), StringTable2.GetText(36886))
+                VarName = LineParser.RemoveOutside(VarName, StringTable2.GetText(50052), StringTable2.GetText(37187), StringTable2.GetText(36886))
                 VarName = LineParser.ReplaceWithin(VarName, StringTable2.GetText(37146), StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
                 VarName = LineParser.ReplaceWithin(VarName, StringTable2.GetText(76844), StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
                 VarName = LineParser.ReplaceWithin(VarName, ValueModule.Separator, StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))

@@ -88,7 +88,7 @@ Partial Public Module LineParser
     End Sub
 
     ''' <summary>Removes mark wherever it stands outside the parts enclosed by openMark and closeMark.</summary>
-    Public Function ReplaceOutside(ByVal text As String, ByVal mark As String, ByVal openMark As String, ByVal closeMark As String) As String
+    Public Function RemoveOutside(ByVal text As String, ByVal mark As String, ByVal openMark As String, ByVal closeMark As String) As String
         Return ReplaceWithin(text, mark, "", openMark, closeMark)
     End Function
 

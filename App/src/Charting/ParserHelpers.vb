@@ -173,7 +173,7 @@ Module ParserHelpers
         text = FormatHelpers.FU_ReplaceCharInStr2(text, StringTable2.GetText(279486), StringTable2.GetText(318739))
         text = FormatHelpers.FU_ReplaceCharInStr2(text, StringTable2.GetText(328405), StringTable2.GetText(171998))
         text = FormatHelpers.FU_ReplaceCharInStr2(text, StringTable2.GetText(328410), StringTable2.GetText(171998))
-        text = LineParser.ReplaceOutside(text, StringTable2.GetText(50052), StringTable2.GetText(37187), StringTable2.GetText(36886))
+        text = LineParser.RemoveOutside(text, StringTable2.GetText(50052), StringTable2.GetText(37187), StringTable2.GetText(36886))
         ' Order matters here. Delimiters outside the bracketed labels are first parked on a
         ' temporary symbol. The ones still left, which are inside labels, become DefaultCode. The
         ' parked ones then become Separator. The two groups therefore end up as different
