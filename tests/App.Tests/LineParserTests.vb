@@ -24,7 +24,7 @@ Public Class LineParserTests
     End Sub
     <Fact>
     Public Sub MarksInsideTheEnclosedPartsStay()
-        Assert.Equal("a;b[c,d];e", LineParser.ReplaceWithin("a,b[c,d],e", ",", ";", "[", "]"))
+        Assert.Equal("a;b[c,d];e", LineParser.ReplaceOutside("a,b[c,d],e", ",", ";", "[", "]"))
         Assert.Equal("ab[c d]", LineParser.RemoveOutside("a b [c d]", " ", "[", "]"))
     End Sub
 

@@ -89,14 +89,14 @@ Partial Public Module LineParser
 
     ''' <summary>Removes mark wherever it stands outside the parts enclosed by openMark and closeMark.</summary>
     Public Function RemoveOutside(ByVal text As String, ByVal mark As String, ByVal openMark As String, ByVal closeMark As String) As String
-        Return ReplaceWithin(text, mark, "", openMark, closeMark)
+        Return ReplaceOutside(text, mark, "", openMark, closeMark)
     End Function
 
     ''' <summary>
     ''' Replaces mark by replacement wherever it stands outside the parts enclosed by openMark and
     ''' closeMark; the enclosed parts stay as they are.
     ''' </summary>
-    Public Function ReplaceWithin(ByVal text As String, ByVal mark As String, ByVal replacement As String, ByVal openMark As String, ByVal closeMark As String) As String
+    Public Function ReplaceOutside(ByVal text As String, ByVal mark As String, ByVal replacement As String, ByVal openMark As String, ByVal closeMark As String) As String
         If String.IsNullOrEmpty(text) OrElse String.IsNullOrEmpty(mark) Then Return text
         Dim result As New System.Text.StringBuilder
         Dim inside As Boolean = False

@@ -178,10 +178,10 @@ Module ParserHelpers
         ' temporary symbol. The ones still left, which are inside labels, become DefaultCode. The
         ' parked ones then become Separator. The two groups therefore end up as different
         ' separators.
-        text = LineParser.ReplaceWithin(text, StringTable2.GetText(37146), StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
-        text = LineParser.ReplaceWithin(text, StringTable2.GetText(76844), StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
-        text = LineParser.ReplaceWithin(text, ValueModule.Separator, StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
-        text = LineParser.ReplaceWithin(text, ValueModule.DefaultCode, StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
+        text = LineParser.ReplaceOutside(text, StringTable2.GetText(37146), StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
+        text = LineParser.ReplaceOutside(text, StringTable2.GetText(76844), StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
+        text = LineParser.ReplaceOutside(text, ValueModule.Separator, StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
+        text = LineParser.ReplaceOutside(text, ValueModule.DefaultCode, StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
         text = FormatHelpers.FU_ReplaceCharInStr2(text, StringTable2.GetText(37146), ValueModule.DefaultCode)
         text = FormatHelpers.FU_ReplaceCharInStr2(text, StringTable2.GetText(76844), ValueModule.DefaultCode)
         text = FormatHelpers.FU_ReplaceCharInStr2(text, StringTable2.GetText(328415), ValueModule.Separator)
