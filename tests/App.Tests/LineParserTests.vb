@@ -38,7 +38,7 @@ Public Class LineParserTests
     <Fact>
     Public Sub FixedPositionRecordsAreReadableBeyondTheCount()
         Dim words() As String = Nothing
-        Assert.Equal(2, LineParser.RemoveWords3("a,b", ",", words, 8, 1))
+        Assert.Equal(2, LineParser.SplitFixedFields("a,b", ",", words, 8, 1))
         Assert.Equal("b", words(2))
         Assert.Equal("", words(8))
     End Sub

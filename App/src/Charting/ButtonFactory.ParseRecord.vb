@@ -226,9 +226,9 @@ Partial Module ButtonFactory
                 ReDim bWords(1)
                 ' bWords is only given two slots before the split, yet index 8 is written on the
                 ' next line and later cases read up to index 32. Those indexes only work if
-                ' RemoveWords3 returns the array resized. Its return value x is treated below as
+                ' SplitFixedFields returns the array resized. Its return value x is treated below as
                 ' the last field index filled: a test of "x > 10" guards a read of bWords(11).
-                x = LineParser.RemoveWords3(sRecords(k), ",", bWords, 8, 1)
+                x = LineParser.SplitFixedFields(sRecords(k), ",", bWords, 8, 1)
                 ' The record number is appended to field 8 before any case reads it, so every Qtls
                 ' taken from bWords(8) carries its source record. For example, "0.25" on record 3
                 ' becomes "0.25;3". Cases 22 and 28 take Qtls from fields 4 and 6, so their Qtls

@@ -30,7 +30,7 @@ Partial Public Module LineParser
     ''' no part reaches are empty), so fixed positions can be read without checking the count, and
     ''' the parts start at firstIndex.
     ''' </summary>
-    Public Function RemoveWords3(ByVal text As String, ByVal separator As String, ByRef fields() As String, ByVal minUpper As Integer, ByVal firstIndex As Integer) As Integer
+    Public Function SplitFixedFields(ByVal text As String, ByVal separator As String, ByRef fields() As String, ByVal minUpper As Integer, ByVal firstIndex As Integer) As Integer
         Dim parts() As String = Nothing
         Dim count As Integer = ParseFields(text, separator, parts)
         ReDim fields(Math.Max(minUpper, count + firstIndex - 1))
