@@ -298,10 +298,10 @@ Partial Module AxisLayoutModule
                 Call LineRenderer.InitAxisLabels(plot.Axis, plotIn.SPL.Labels)
                 plot.LineValLabs.Format.VarDataType = plotIn.SPL.Labels.YVarDataType
                 '11.WRITE AXIS LABELS AND TICK LABELS.
-                Call LineRenderer.FindAxisOrigin(plot.Axis(0), Grf, 0)
-                Call LineRenderer.FindAxisOrigin(plot.Axis(1), Grf, 0)
-                Call LineRenderer.FindAxisOrigin(plot.Axis(3), Grf, 0)
-                Call LineRenderer.FindAxisOrigin(plot.Axis(2), Grf, 0)
+                Call LineRenderer.LayoutTickLabels(plot.Axis(0), Grf, 0)
+                Call LineRenderer.LayoutTickLabels(plot.Axis(1), Grf, 0)
+                Call LineRenderer.LayoutTickLabels(plot.Axis(3), Grf, 0)
+                Call LineRenderer.LayoutTickLabels(plot.Axis(2), Grf, 0)
                 If plot.XDisplayIndexes Then
                     Call MeasureRefLabels(plot.Axis(3), plotData(1), Grf, labelIndex)
                     Call MeasureRefLabels(plot.Axis(2), plotData(1), Grf, labelIndex)

@@ -1306,15 +1306,15 @@ Namespace Charting
             BoxPlotModule.ComputeAxisScale(D.NumFactors, D.Axis(3), E.SPL, TempGraphics, False)
 
 
-            LineRenderer.FindAxisOrigin(D.Axis(2), TempGraphics, 0)
-            LineRenderer.FindAxisOrigin(D.Axis(3), TempGraphics, 0)
-            LineRenderer.FindAxisOrigin(D.Axis(0), TempGraphics, 0)
-            LineRenderer.FindAxisOrigin(D.Axis(1), TempGraphics, 0)
+            LineRenderer.LayoutTickLabels(D.Axis(2), TempGraphics, 0)
+            LineRenderer.LayoutTickLabels(D.Axis(3), TempGraphics, 0)
+            LineRenderer.LayoutTickLabels(D.Axis(0), TempGraphics, 0)
+            LineRenderer.LayoutTickLabels(D.Axis(1), TempGraphics, 0)
 
             If D.NumFactors = 2 Then
                 ChartHelpers.ComputeAxisScale(D.Axis(4))
                 BoxPlotModule.ComputeAxisScale(D.NumFactors, D.Axis(4), E.SPL, TempGraphics, True)
-                LineRenderer.FindAxisOrigin(D.Axis(4), TempGraphics, 0)
+                LineRenderer.LayoutTickLabels(D.Axis(4), TempGraphics, 0)
             End If
 
             ' This must follow ComputeAxisScale, which sets Ref.Minimum and Ref.Maximum. Without a

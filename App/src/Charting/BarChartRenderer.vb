@@ -357,13 +357,13 @@ Partial Module BarChartRenderer
                 BarC.Meta.Min(iXaxis) = BarC.Axis(BarC.Meta.HiGrp).Ref.Minimum
                 BarC.Meta.Max(iYaxis) = BarC.Axis(BarC.Meta.LoNum).Ref.Maximum
                 BarC.Meta.Min(iYaxis) = BarC.Axis(BarC.Meta.LoNum).Ref.Minimum
-                LineRenderer.FindAxisOrigin(BarC.Axis(BarC.Meta.LoNum), g, 0.0)
+                LineRenderer.LayoutTickLabels(BarC.Axis(BarC.Meta.LoNum), g, 0.0)
 
-                LineRenderer.FindAxisOrigin(BarC.Axis(BarC.Meta.HiNum), g, 0.0)
+                LineRenderer.LayoutTickLabels(BarC.Axis(BarC.Meta.HiNum), g, 0.0)
 
-                LineRenderer.FindAxisOrigin(BarC.Axis(BarC.Meta.LoGrp), g, 0.0)
+                LineRenderer.LayoutTickLabels(BarC.Axis(BarC.Meta.LoGrp), g, 0.0)
 
-                LineRenderer.FindAxisOrigin(BarC.Axis(BarC.Meta.HiGrp), g, 0.0)
+                LineRenderer.LayoutTickLabels(BarC.Axis(BarC.Meta.HiGrp), g, 0.0)
 
                 AxisRangeCalculator.InitExtraLines(BarC.NumExtraLines, BarC.ExtraLines, BarC.ExtraLineAddEnds, BarC.GridLine1(0), BarC.GridLine2(0), BarC.GridLine1(1), BarC.GridLine2(1))
 

@@ -1028,10 +1028,10 @@ Partial Module BootstrapModule
                 '-----------------------------------------
                 '   Find Origin of Intersecting Axes Scales
                 '-----------------------------------------
-                Call LineRenderer.FindAxisOrigin(plot.Axis(0), gr, 0.0#)
-                Call LineRenderer.FindAxisOrigin(plot.Axis(1), gr, 0.0#)
-                Call LineRenderer.FindAxisOrigin(plot.Axis(3), gr, 0.0#)
-                Call LineRenderer.FindAxisOrigin(plot.Axis(2), gr, 0.0#)
+                Call LineRenderer.LayoutTickLabels(plot.Axis(0), gr, 0.0#)
+                Call LineRenderer.LayoutTickLabels(plot.Axis(1), gr, 0.0#)
+                Call LineRenderer.LayoutTickLabels(plot.Axis(3), gr, 0.0#)
+                Call LineRenderer.LayoutTickLabels(plot.Axis(2), gr, 0.0#)
                 '------------------------------------------
                 '   Initialize Extra Line Array Structure
                 '------------------------------------------

@@ -458,10 +458,10 @@ Namespace Charting
                     plot.Box.XMin = plot.Axis(plot.Meta.LoGrp).Ref.Minimum
                     plot.Box.XMax = plot.Axis(plot.Meta.LoGrp).Ref.Maximum
 
-                    LineRenderer.FindAxisOrigin(plot.Axis(plot.Meta.LoNum), ghPlot, 0.0)
-                    LineRenderer.FindAxisOrigin(plot.Axis(plot.Meta.HiNum), ghPlot, 0.0)
-                    LineRenderer.FindAxisOrigin(plot.Axis(plot.Meta.LoGrp), ghPlot, 0.0)
-                    LineRenderer.FindAxisOrigin(plot.Axis(plot.Meta.HiGrp), ghPlot, 0.0)
+                    LineRenderer.LayoutTickLabels(plot.Axis(plot.Meta.LoNum), ghPlot, 0.0)
+                    LineRenderer.LayoutTickLabels(plot.Axis(plot.Meta.HiNum), ghPlot, 0.0)
+                    LineRenderer.LayoutTickLabels(plot.Axis(plot.Meta.LoGrp), ghPlot, 0.0)
+                    LineRenderer.LayoutTickLabels(plot.Axis(plot.Meta.HiGrp), ghPlot, 0.0)
 
                     AxisRangeCalculator.InitExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLine1(1), plot.GridLine2(1))
 

@@ -68,7 +68,7 @@ Partial Module ChartAxisHelpers
                     .DataMaxNice = .DataMax
                 End With
                 ChartHelpers.ComputeAxisScale(.Axis(side))
-                LineRenderer.FindAxisOrigin(.Axis(side), page.Canvas, 0.0#)
+                LineRenderer.LayoutTickLabels(.Axis(side), page.Canvas, 0.0#)
             Next side
             .Meta.Min(.Meta.iX) = .Axis(3).Ref.Minimum
             .Meta.Max(.Meta.iX) = .Axis(3).Ref.Maximum

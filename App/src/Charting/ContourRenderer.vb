@@ -264,10 +264,10 @@ Friend Sub RenderContour( _
       e.Meta.Min(e.Meta.iY) = e.Axis(0).Ref.Minimum
 
       'Determine vertical and horizontal title parameters
-      LineRenderer.FindAxisOrigin(e.Axis(0), gr, 0.0)
-      LineRenderer.FindAxisOrigin(e.Axis(1), gr, 0.0)
-      LineRenderer.FindAxisOrigin(e.Axis(3), gr, 0.0)
-      LineRenderer.FindAxisOrigin(e.Axis(2), gr, 0.0)
+      LineRenderer.LayoutTickLabels(e.Axis(0), gr, 0.0)
+      LineRenderer.LayoutTickLabels(e.Axis(1), gr, 0.0)
+      LineRenderer.LayoutTickLabels(e.Axis(3), gr, 0.0)
+      LineRenderer.LayoutTickLabels(e.Axis(2), gr, 0.0)
 
 
       ' Compute the contour lines

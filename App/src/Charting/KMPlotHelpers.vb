@@ -404,10 +404,10 @@ Partial Friend Module KMPlotHelpers
                     Next iLine
                 End If
 
-                LineRenderer.FindAxisOrigin(L.Axis(0), Gr, 0.0#)
-                LineRenderer.FindAxisOrigin(L.Axis(1), Gr, 0.0#)
-                LineRenderer.FindAxisOrigin(L.Axis(3), Gr, 0.0#)
-                LineRenderer.FindAxisOrigin(L.Axis(2), Gr, 0.0#)
+                LineRenderer.LayoutTickLabels(L.Axis(0), Gr, 0.0#)
+                LineRenderer.LayoutTickLabels(L.Axis(1), Gr, 0.0#)
+                LineRenderer.LayoutTickLabels(L.Axis(3), Gr, 0.0#)
+                LineRenderer.LayoutTickLabels(L.Axis(2), Gr, 0.0#)
 
                 AxisRangeCalculator.InitExtraLines(L.NumExtraLines, L.ExtraLines, L.ExtraLineAddEnds, L.GridLine1(0), L.GridLine2(0), L.GridLine1(1), L.GridLine2(1))
 

@@ -16,7 +16,7 @@ Partial Module LineRenderer
     ''' The tick values, their labels and the largest label's size of an axis, as LayoutAxisLabels
     ''' makes them (labelScale 0: the values themselves; else each as a percent of labelScale).
     ''' </summary>
-    Friend Sub FindAxisOrigin(ByRef axis As ChartStructures.AxisParmsType, ByRef g As Graphics, ByVal labelScale As Double)
+    Friend Sub LayoutTickLabels(ByRef axis As ChartStructures.AxisParmsType, ByRef g As Graphics, ByVal labelScale As Double)
         ChartAxisHelpers.LayoutAxisLabels("", labelScale, axis, "", g)
     End Sub
 

@@ -416,16 +416,16 @@ Friend Module ParetoChartRenderer
                 chart.Meta.Min(yIndex) = chart.Axis(chart.Meta.LoNum).Ref.Minimum
 
                 labelText = ""
-                LineRenderer.FindAxisOrigin(chart.Axis(chart.Meta.LoNum), canvas, 0.0#)
+                LineRenderer.LayoutTickLabels(chart.Axis(chart.Meta.LoNum), canvas, 0.0#)
                 Select Case chart.AxisScale
                     Case _ParetoScale.Individual
                         secondaryMax = chart.Axis(chart.Meta.HiNum).Ref.Maximum
                     Case _ParetoScale.Cumulative
                         secondaryMax = numMax
                 End Select
-                LineRenderer.FindAxisOrigin(chart.Axis(chart.Meta.HiNum), canvas, secondaryMax)
-                LineRenderer.FindAxisOrigin(chart.Axis(chart.Meta.LoGrp), canvas, 0.0#)
-                LineRenderer.FindAxisOrigin(chart.Axis(chart.Meta.HiGrp), canvas, 0.0#)
+                LineRenderer.LayoutTickLabels(chart.Axis(chart.Meta.HiNum), canvas, secondaryMax)
+                LineRenderer.LayoutTickLabels(chart.Axis(chart.Meta.LoGrp), canvas, 0.0#)
+                LineRenderer.LayoutTickLabels(chart.Axis(chart.Meta.HiGrp), canvas, 0.0#)
                 AxisRangeCalculator.InitExtraLines(chart.NumExtraLines, chart.ExtraLines, chart.ExtraLineAddEnds, chart.GridLine1(0), chart.GridLine2(0), chart.GridLine1(1), chart.GridLine2(1))
                 For k = 1 To legendGroups
                     chart.Legend.GLab(k).ShowGroup = True
