@@ -45,14 +45,14 @@ Namespace Charting
                     ComputeStatistics()
 
                     For _innerIndex = 1 To VariableTotal
-                        For DecimalPlaces = 1 To InputPosition
-                            If Contingency(DecimalPlaces, _innerIndex) > 1 Then
+                        For ClusterIndex = 1 To InputPosition
+                            If Contingency(ClusterIndex, _innerIndex) > 1 Then
                                 ' A group's entry becomes Sqrt(value / (count - 1)), e.g. 18 over
                                 ' 3 records gives Sqrt(9) = 3. Groups with one or no records get 0
                                 ' instead of dividing by zero or a negative number.
-                                InverseMatrix(DecimalPlaces, _innerIndex) = System.Math.Sqrt(InverseMatrix(DecimalPlaces, _innerIndex) / (Contingency(DecimalPlaces, _innerIndex) - 1))
+                                InverseMatrix(ClusterIndex, _innerIndex) = System.Math.Sqrt(InverseMatrix(ClusterIndex, _innerIndex) / (Contingency(ClusterIndex, _innerIndex) - 1))
                             Else
-                                InverseMatrix(DecimalPlaces, _innerIndex) = 0
+                                InverseMatrix(ClusterIndex, _innerIndex) = 0
                             End If
                         Next
                     Next

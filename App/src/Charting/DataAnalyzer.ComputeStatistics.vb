@@ -29,7 +29,7 @@ Namespace Charting
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow))
                 End If
 
-                DecimalPlaces = _records(CurrentRow).PrimaryCluster
+                ClusterIndex = _records(CurrentRow).PrimaryCluster
                 Call ExportHelpers.ApplyRowValues(_records(CurrentRow).CurrentRow, VariableTotal, ValueItems, DataRows, RecordFlag)
                 For _innerIndex = 1 To VariableTotal
                     Bias = CDbl(DataRows(ValueItems(_innerIndex).VarNo))
@@ -37,24 +37,24 @@ Namespace Charting
                     ' sums or squared deviations.
                     If Bias = -1.7E+308 Then
                     Else
-                        Contingency(DecimalPlaces, _innerIndex) = Contingency(DecimalPlaces, _innerIndex) + 1
+                        Contingency(ClusterIndex, _innerIndex) = Contingency(ClusterIndex, _innerIndex) + 1
                         ' Row 0 holds the count and sum over all groups, so a value is counted
                         ' twice, once for its group and once overall.
                         Contingency(0, _innerIndex) = Contingency(0, _innerIndex) + 1
-                        CovarianceMatrix(DecimalPlaces, _innerIndex) = CovarianceMatrix(DecimalPlaces, _innerIndex) + Bias
+                        CovarianceMatrix(ClusterIndex, _innerIndex) = CovarianceMatrix(ClusterIndex, _innerIndex) + Bias
                         CovarianceMatrix(0, _innerIndex) = CovarianceMatrix(0, _innerIndex) + Bias
                     End If
                 Next _innerIndex
             Next CurrentRow
             For _innerIndex = 1 To VariableTotal
-                For DecimalPlaces = 0 To InputPosition
-                    If Contingency(DecimalPlaces, _innerIndex) > 0 Then
+                For ClusterIndex = 0 To InputPosition
+                    If Contingency(ClusterIndex, _innerIndex) > 0 Then
                         ' A zero count leaves the sum, which is then 0, in place instead of
                         ' dividing by zero. Example: values 2, 4 and 9 in a group give count 3,
                         ' total 15, mean 5.
-                        CovarianceMatrix(DecimalPlaces, _innerIndex) = CovarianceMatrix(DecimalPlaces, _innerIndex) / Contingency(DecimalPlaces, _innerIndex)
+                        CovarianceMatrix(ClusterIndex, _innerIndex) = CovarianceMatrix(ClusterIndex, _innerIndex) / Contingency(ClusterIndex, _innerIndex)
                     End If
-                Next DecimalPlaces
+                Next ClusterIndex
             Next _innerIndex
             ReDim XValues(VariableTotal)
             ReDim YValues(VariableTotal)
@@ -64,7 +64,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow))
                 End If
-                DecimalPlaces = _records(CurrentRow).PrimaryCluster
+                ClusterIndex = _records(CurrentRow).PrimaryCluster
                 Call ExportHelpers.ApplyRowValues(_records(CurrentRow).CurrentRow, VariableTotal, ValueItems, DataRows, RecordFlag)
                 For _innerIndex = 1 To VariableTotal
                     Bias = CDbl(DataRows(ValueItems(_innerIndex).VarNo))
@@ -72,12 +72,12 @@ Namespace Charting
                     Else
                         ' For values 2 and 4 in group A (mean 3), 9 in group B (mean 9), overall
                         ' mean 5: within sum 1+1+0 = 2, total sum 9+1+16 = 26.
-                        Kurtosis = Bias - CovarianceMatrix(DecimalPlaces, _innerIndex)
+                        Kurtosis = Bias - CovarianceMatrix(ClusterIndex, _innerIndex)
                         Skewness = Bias - CovarianceMatrix(0, _innerIndex)
                         XValues(_innerIndex) = XValues(_innerIndex) + Kurtosis * Kurtosis
                         YValues(_innerIndex) = YValues(_innerIndex) + Skewness * Skewness
 
-                        InverseMatrix(DecimalPlaces, _innerIndex) = InverseMatrix(DecimalPlaces, _innerIndex) + Kurtosis * Kurtosis
+                        InverseMatrix(ClusterIndex, _innerIndex) = InverseMatrix(ClusterIndex, _innerIndex) + Kurtosis * Kurtosis
                     End If
                 Next _innerIndex
             Next CurrentRow

@@ -8,9 +8,9 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private Sub OptimalTransfer()
         ' Clusters flagged in RankPositions stay in the live set for the whole pass; the end of
         ' the pass subtracts _recordCount again.
-        For Me.DecimalPlaces = 1 To Me.ProcessedCount
-            If Me.RankPositions(Me.DecimalPlaces) = 1 Then
-                Me.Frequencies(Me.DecimalPlaces) = Me._recordCount + 1
+        For Me.ClusterIndex = 1 To Me.ProcessedCount
+            If Me.RankPositions(Me.ClusterIndex) = 1 Then
+                Me.Frequencies(Me.ClusterIndex) = Me._recordCount + 1
             End If
 
         Next
@@ -56,18 +56,18 @@ Partial Friend NotInheritable Class DataAnalyzer
                 ' This is the cost of moving the row to its second cluster, weighted by n/(n+1) of
                 ' that cluster.
                 Me.Statistic = Me.MeanSquare * Me.ResidualValues(Me.PageIndex) / Me.RecordCount * Me.VariableTotal
-                For Me.DecimalPlaces = 1 To Me.ProcessedCount
+                For Me.ClusterIndex = 1 To Me.ProcessedCount
                     ' Only candidates in the live set are tried, never the current or second
                     ' cluster.
-                    If (Me.CurrentRow < Me.Frequencies(Me.ColumnLimit) Or Me.CurrentRow < Me.Frequencies(Me.DecimalPlaces)) AndAlso (Not (Me.DecimalPlaces = Me.ColumnLimit) And Not (Me.DecimalPlaces = Me.ClassCount)) Then
+                    If (Me.CurrentRow < Me.Frequencies(Me.ColumnLimit) Or Me.CurrentRow < Me.Frequencies(Me.ClusterIndex)) AndAlso (Not (Me.ClusterIndex = Me.ColumnLimit) And Not (Me.ClusterIndex = Me.ClassCount)) Then
                         ' The threshold is kept unweighted so the partial sum can stop early once
                         ' it is already too large.
-                        Me.CenterValue = Me.Statistic / Me.ResidualValues(Me.DecimalPlaces)
+                        Me.CenterValue = Me.Statistic / Me.ResidualValues(Me.ClusterIndex)
                         Me.Minimum = 0.0#
                         Me.RecordCount = 0
                         For Me._innerIndex = 1 To Me.VariableTotal
                             If Me._values(Me._innerIndex) <> -1.7E+308 Then
-                                Me.Maximum = Me._values(Me._innerIndex) - Me.ValueMatrix(Me.DecimalPlaces, Me._innerIndex)
+                                Me.Maximum = Me._values(Me._innerIndex) - Me.ValueMatrix(Me.ClusterIndex, Me._innerIndex)
                                 Me.Minimum += Me.Maximum * Me.Maximum
                                 Me.RecordCount += 1
                                 If Me.Minimum >= Me.CenterValue Then
@@ -77,8 +77,8 @@ Partial Friend NotInheritable Class DataAnalyzer
                         Next
                         Me.Minimum = Me.Minimum / Me.RecordCount * Me.VariableTotal
                         If Me.Minimum < Me.CenterValue Then
-                            Me.Statistic = Me.Minimum * Me.ResidualValues(Me.DecimalPlaces)
-                            Me.PageIndex = Me.DecimalPlaces
+                            Me.Statistic = Me.Minimum * Me.ResidualValues(Me.ClusterIndex)
+                            Me.PageIndex = Me.ClusterIndex
                         End If
 
                     End If
@@ -96,9 +96,9 @@ Partial Friend NotInheritable Class DataAnalyzer
             ' clusters are stable, and the method leaves without the live-set reset.
             If Me.ItemCount = Me._recordCount Then Exit Sub
         Next
-        For Me.DecimalPlaces = 1 To Me.ProcessedCount
-            Me.RankPositions(Me.DecimalPlaces) = 0
-            Me.Frequencies(Me.DecimalPlaces) = Me.Frequencies(Me.DecimalPlaces) - Me._recordCount
+        For Me.ClusterIndex = 1 To Me.ProcessedCount
+            Me.RankPositions(Me.ClusterIndex) = 0
+            Me.Frequencies(Me.ClusterIndex) = Me.Frequencies(Me.ClusterIndex) - Me._recordCount
         Next
 
     End Sub

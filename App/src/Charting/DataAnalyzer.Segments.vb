@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class DataAnalyzer
 
         RankUtilities.SortIndices2(_recordCount, DistMerged, OrderMerged)
 
-        DecimalPlaces = 1
+        ClusterIndex = 1
         Level = 0
 
         ' Level is the first sorted position holding a complete case.
@@ -58,19 +58,19 @@ Partial Friend NotInheritable Class DataAnalyzer
             Exit Sub
         End If
 
-        For DecimalPlaces = 1 To ProcessedCount
+        For ClusterIndex = 1 To ProcessedCount
 
             AppHelpers.Tick()
 
             ' Spreads the ProcessedCount centres evenly from Level to the end: Level 1, 100 cases,
             ' 4 groups picks positions 1, 26, 51 and 100.
-            TotalRows = CInt(Level + (DecimalPlaces - 1) * (_recordCount - Level + 1) / ProcessedCount)
+            TotalRows = CInt(Level + (ClusterIndex - 1) * (_recordCount - Level + 1) / ProcessedCount)
 
-            If DecimalPlaces = ProcessedCount Then
+            If ClusterIndex = ProcessedCount Then
                 TotalRows = _recordCount
             End If
 
-            If DecimalPlaces = 1 Then
+            If ClusterIndex = 1 Then
                 TotalRows = Level
             End If
 
@@ -79,10 +79,10 @@ Partial Friend NotInheritable Class DataAnalyzer
             TransformValues()
 
             For _innerIndex = 1 To VariableTotal
-                ValueMatrix(DecimalPlaces, _innerIndex) = _values(_innerIndex)
+                ValueMatrix(ClusterIndex, _innerIndex) = _values(_innerIndex)
             Next _innerIndex
 
-        Next DecimalPlaces
+        Next ClusterIndex
     End Sub
 
     Private Sub QuickTransfer()

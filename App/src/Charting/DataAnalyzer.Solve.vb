@@ -43,12 +43,12 @@ Partial Friend NotInheritable Class DataAnalyzer
                 MathHelper.Swap(NearestDistances(1), NearestDistances(2))
             End If
             If ProcessedCount <> 2 Then
-                For DecimalPlaces = 3 To ProcessedCount
+                For ClusterIndex = 3 To ProcessedCount
                     Threshold = 0.0
                     RecordCount = 0
                     For _innerIndex = 1 To VariableTotal
                         If _values(_innerIndex) <> -1.7E+308 Then
-                            Minimum = _values(_innerIndex) - ValueMatrix(DecimalPlaces, _innerIndex)
+                            Minimum = _values(_innerIndex) - ValueMatrix(ClusterIndex, _innerIndex)
                             RecordCount += 1
                             Threshold += Minimum * Minimum
                             ' Stop summing once this center can no longer beat the second best.
@@ -61,13 +61,13 @@ Partial Friend NotInheritable Class DataAnalyzer
                     If Threshold < NearestDistances(2) Then
                         If Threshold >= NearestDistances(1) Then
                             NearestDistances(2) = Threshold
-                            _records(CurrentRow).SecondaryCluster = DecimalPlaces
+                            _records(CurrentRow).SecondaryCluster = ClusterIndex
                         Else
                             ' A new nearest center moves the old nearest down to second place.
                             NearestDistances(2) = NearestDistances(1)
                             _records(CurrentRow).SecondaryCluster = _records(CurrentRow).PrimaryCluster
                             NearestDistances(1) = Threshold
-                            _records(CurrentRow).PrimaryCluster = DecimalPlaces
+                            _records(CurrentRow).PrimaryCluster = ClusterIndex
                         End If
                     End If
                 Next
@@ -83,42 +83,42 @@ Partial Friend NotInheritable Class DataAnalyzer
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(ProcessedCount))
             End If
             TransformValues()
-            DecimalPlaces = _records(CurrentRow).PrimaryCluster
-            RowOrder(DecimalPlaces) += 1
+            ClusterIndex = _records(CurrentRow).PrimaryCluster
+            RowOrder(ClusterIndex) += 1
             For _innerIndex = 1 To VariableTotal
                 If _values(_innerIndex) <> -1.7E+308 Then
-                    ValueMatrix(DecimalPlaces, _innerIndex) = ValueMatrix(DecimalPlaces, _innerIndex) + _values(_innerIndex)
-                    Contingency(DecimalPlaces, _innerIndex) += 1
+                    ValueMatrix(ClusterIndex, _innerIndex) = ValueMatrix(ClusterIndex, _innerIndex) + _values(_innerIndex)
+                    Contingency(ClusterIndex, _innerIndex) += 1
                 End If
             Next
         Next
         FactorCount = 1
-        For DecimalPlaces = 1 To ProcessedCount
+        For ClusterIndex = 1 To ProcessedCount
             For _innerIndex = 1 To VariableTotal
                 ' If any cluster has no observed values for a variable, both loops are forced to
                 ' end and the method returns with FactorCount = 5.
-                If Contingency(DecimalPlaces, _innerIndex) = 0 Then
+                If Contingency(ClusterIndex, _innerIndex) = 0 Then
                     _innerIndex = VariableTotal
-                    DecimalPlaces = ProcessedCount
+                    ClusterIndex = ProcessedCount
                     FactorCount = 5
                 End If
             Next
         Next
         If FactorCount = 5 Then Return
         FactorCount = 0
-        For DecimalPlaces = 1 To ProcessedCount
-            MinOffset = RowOrder(DecimalPlaces)
+        For ClusterIndex = 1 To ProcessedCount
+            MinOffset = RowOrder(ClusterIndex)
             For _innerIndex = 1 To VariableTotal
                 ' The counts are known to be nonzero here because of the check above.
-                ValueMatrix(DecimalPlaces, _innerIndex) = ValueMatrix(DecimalPlaces, _innerIndex) / Contingency(DecimalPlaces, _innerIndex)
+                ValueMatrix(ClusterIndex, _innerIndex) = ValueMatrix(ClusterIndex, _innerIndex) / Contingency(ClusterIndex, _innerIndex)
             Next
             ' With n members, the factors are n/(n+1) and n/(n-1). For n = 4 these are 0.8 and
             ' 1.333. A single-member cluster keeps the 1.0E+10 weight instead.
-            ResidualValues(DecimalPlaces) = MinOffset / (MinOffset + 1.0)
-            WeightValues(DecimalPlaces) = BigValue
-            If MinOffset > 1.0 Then WeightValues(DecimalPlaces) = MinOffset / (MinOffset - 1.0)
-            RankPositions(DecimalPlaces) = 1
-            ColumnMap(DecimalPlaces) = -1
+            ResidualValues(ClusterIndex) = MinOffset / (MinOffset + 1.0)
+            WeightValues(ClusterIndex) = BigValue
+            If MinOffset > 1.0 Then WeightValues(ClusterIndex) = MinOffset / (MinOffset - 1.0)
+            RankPositions(ClusterIndex) = 1
+            ColumnMap(ClusterIndex) = -1
         Next
         AppHelpers.Tick()
         ItemCount = 0
@@ -129,8 +129,8 @@ Partial Friend NotInheritable Class DataAnalyzer
             If ItemCount = _recordCount Then Exit For
             QuickTransfer()
             If ProcessedCount = 2 Then Exit For
-            For DecimalPlaces = 1 To ProcessedCount
-                ColumnMap(DecimalPlaces) = 0
+            For ClusterIndex = 1 To ProcessedCount
+                ColumnMap(ClusterIndex) = 0
             Next
             ' FactorCount = 2 is set only when every pass runs without an early exit.
             If Degrees = StartRow Then FactorCount = 2
@@ -155,10 +155,10 @@ Partial Friend NotInheritable Class DataAnalyzer
         Next
         AppHelpers.Tick()
         For _innerIndex = 1 To VariableTotal
-            For DecimalPlaces = 1 To ProcessedCount
+            For ClusterIndex = 1 To ProcessedCount
                 ' A cluster with no observed values for a variable keeps a zero center there.
-                If Contingency(DecimalPlaces, _innerIndex) > 0 Then
-                    ValueMatrix(DecimalPlaces, _innerIndex) = ValueMatrix(DecimalPlaces, _innerIndex) / Contingency(DecimalPlaces, _innerIndex)
+                If Contingency(ClusterIndex, _innerIndex) > 0 Then
+                    ValueMatrix(ClusterIndex, _innerIndex) = ValueMatrix(ClusterIndex, _innerIndex) / Contingency(ClusterIndex, _innerIndex)
                 End If
             Next
         Next

@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private StartIndex As Integer
     Private EndIndex As Integer
     Private Precision As Integer
-    Private DecimalPlaces As Integer
+    Private ClusterIndex As Integer
     Private TotalRows As Integer
     Private TotalColumns As Integer
     Private SelectedIndex As Integer
