@@ -114,7 +114,7 @@ Public Class BiasedRegressionKMeansTests
         SetField(kmeans, "VariableTotal", 1)
         SetField(kmeans, "_values", New Double() {0, 4})
         SetField(kmeans, "ValueMatrix", centres)
-        SetField(kmeans, "RowOrder", New Integer() {0, 3, 1})
+        SetField(kmeans, "ClusterSizes", New Integer() {0, 3, 1})
         SetField(kmeans, "Frequencies", New Integer(2) {})
         SetField(kmeans, "ColumnMap", New Integer(2) {})
         SetField(kmeans, "WeightValues", New Double(2) {})

@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             Me.PageIndex = Me._records(Me.CurrentRow).SecondaryCluster
             Me.ClassCount = Me.PageIndex
             ' A cluster with a single member cannot give it up, so such rows are skipped.
-            If Me.RowOrder(Me.ColumnLimit) <> 1 Then
+            If Me.ClusterSizes(Me.ColumnLimit) <> 1 Then
                 ' A nonzero ColumnMap entry means the centre has moved, so the removal cost for
                 ' this row is recomputed.
                 If Me.ColumnMap(Me.ColumnLimit) <> 0 Then
@@ -109,9 +109,9 @@ Partial Friend NotInheritable Class DataAnalyzer
         Me.Frequencies(Me.PageIndex) = Me._recordCount + Me.CurrentRow
         Me.ColumnMap(Me.ColumnLimit) = Me.CurrentRow
         Me.ColumnMap(Me.PageIndex) = Me.CurrentRow
-        Me.Scale = Me.RowOrder(Me.ColumnLimit)
+        Me.Scale = Me.ClusterSizes(Me.ColumnLimit)
         Me.Tolerance = Me.Scale - 1.0#
-        Me.MaxOffset = Me.RowOrder(Me.PageIndex)
+        Me.MaxOffset = Me.ClusterSizes(Me.PageIndex)
         Me.Offset = Me.MaxOffset + 1.0#
         For Me._innerIndex = 1 To Me.VariableTotal
             If Me._values(Me._innerIndex) <> -1.7E+308 Then
@@ -122,8 +122,8 @@ Partial Friend NotInheritable Class DataAnalyzer
                 Me.ValueMatrix(Me.PageIndex, Me._innerIndex) = (Me.ValueMatrix(Me.PageIndex, Me._innerIndex) * Me.MaxOffset + Me._values(Me._innerIndex)) / Me.Offset
             End If
         Next
-        Me.RowOrder(Me.ColumnLimit) = Me.RowOrder(Me.ColumnLimit) - 1
-        Me.RowOrder(Me.PageIndex) = Me.RowOrder(Me.PageIndex) + 1
+        Me.ClusterSizes(Me.ColumnLimit) = Me.ClusterSizes(Me.ColumnLimit) - 1
+        Me.ClusterSizes(Me.PageIndex) = Me.ClusterSizes(Me.PageIndex) + 1
         ' The weights are recomputed for the new sizes n-1 and m+1.
         Me.ResidualValues(Me.ColumnLimit) = Me.Tolerance / Me.Scale
         Me.WeightValues(Me.ColumnLimit) = Me.BigValue

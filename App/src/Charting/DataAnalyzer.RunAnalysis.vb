@@ -14,7 +14,7 @@ Namespace Charting
             ReDim ValueMatrix(MinCases, VariableTotal)
             ReDim WeightValues(MinCases)
             ReDim ResidualValues(MinCases)
-            ReDim RowOrder(MinCases)
+            ReDim ClusterSizes(MinCases)
             ReDim ColumnMap(MinCases)
             ReDim SumValues(VariableTotal)
             ReDim ScaledValues(VariableTotal)

@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                 PageIndex = _records(CurrentRow).SecondaryCluster
 
                 ' A cluster of size 1 is never emptied.
-                If RowOrder(ColumnLimit) <> 1 Then
+                If ClusterSizes(ColumnLimit) <> 1 Then
 
                     ' Distance is recomputed only while the case's cluster is live; otherwise the
                     ' stored value is reused.
@@ -169,9 +169,9 @@ Partial Friend NotInheritable Class DataAnalyzer
                             ColumnMap(ColumnLimit) = FieldCount + _recordCount
                             ColumnMap(PageIndex) = FieldCount + _recordCount
 
-                            Scale = RowOrder(ColumnLimit)
+                            Scale = ClusterSizes(ColumnLimit)
                             Tolerance = Scale - 1
-                            MaxOffset = RowOrder(PageIndex)
+                            MaxOffset = ClusterSizes(PageIndex)
                             Offset = MaxOffset + 1
 
                             For _innerIndex = 1 To VariableTotal
@@ -186,8 +186,8 @@ Partial Friend NotInheritable Class DataAnalyzer
                                 End If
                             Next _innerIndex
 
-                            RowOrder(ColumnLimit) = RowOrder(ColumnLimit) - 1
-                            RowOrder(PageIndex) = RowOrder(PageIndex) + 1
+                            ClusterSizes(ColumnLimit) = ClusterSizes(ColumnLimit) - 1
+                            ClusterSizes(PageIndex) = ClusterSizes(PageIndex) + 1
 
                             ResidualValues(ColumnLimit) = Tolerance / Scale
                             WeightValues(ColumnLimit) = BigValue

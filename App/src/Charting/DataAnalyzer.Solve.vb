@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                 Next
             End If
         Next
-        ReDim RowOrder(ProcessedCount)
+        ReDim ClusterSizes(ProcessedCount)
         ReDim Contingency(ProcessedCount, VariableTotal)
         ' ReDim clears the centers so they can be rebuilt below as per-variable sums.
         ReDim ValueMatrix(MinCases, VariableTotal)
@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             End If
             TransformValues()
             ClusterIndex = _records(CurrentRow).PrimaryCluster
-            RowOrder(ClusterIndex) += 1
+            ClusterSizes(ClusterIndex) += 1
             For _innerIndex = 1 To VariableTotal
                 If _values(_innerIndex) <> -1.7E+308 Then
                     ValueMatrix(ClusterIndex, _innerIndex) = ValueMatrix(ClusterIndex, _innerIndex) + _values(_innerIndex)
@@ -107,7 +107,7 @@ Partial Friend NotInheritable Class DataAnalyzer
         If FactorCount = 5 Then Return
         FactorCount = 0
         For ClusterIndex = 1 To ProcessedCount
-            MinOffset = RowOrder(ClusterIndex)
+            MinOffset = ClusterSizes(ClusterIndex)
             For _innerIndex = 1 To VariableTotal
                 ' The counts are known to be nonzero here because of the check above.
                 ValueMatrix(ClusterIndex, _innerIndex) = ValueMatrix(ClusterIndex, _innerIndex) / Contingency(ClusterIndex, _innerIndex)

@@ -101,7 +101,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private PageNumber As Integer
     Private LineNumber As Integer
     Private ReportRow As Integer
-    Private RowOrder() As Integer
+    Private ClusterSizes() As Integer
     Private ItemsPerPage As Integer
     Private RecordLimit As Integer
     Private FieldCount As Integer
