@@ -22,14 +22,14 @@ Partial Friend NotInheritable Class DataAnalyzer
             End If
             Me.ItemCount += 1
             Me.TransformValues()
-            Me.ColumnLimit = Me._records(Me.CurrentRow).PrimaryCluster
-            Me.PageIndex = Me._records(Me.CurrentRow).SecondaryCluster
-            Me.ClassCount = Me.PageIndex
+            Me.CurrentCluster = Me._records(Me.CurrentRow).PrimaryCluster
+            Me.SecondCluster = Me._records(Me.CurrentRow).SecondaryCluster
+            Me.ClassCount = Me.SecondCluster
             ' A cluster with a single member cannot give it up, so such rows are skipped.
-            If Me.ClusterSizes(Me.ColumnLimit) <> 1 Then
+            If Me.ClusterSizes(Me.CurrentCluster) <> 1 Then
                 ' A nonzero ColumnMap entry means the centre has moved, so the removal cost for
                 ' this row is recomputed.
-                If Me.ColumnMap(Me.ColumnLimit) <> 0 Then
+                If Me.ColumnMap(Me.CurrentCluster) <> 0 Then
                     Me.Lambda = 0.0#
                     Me.RecordCount = 0
                     For Me._innerIndex = 1 To Me.VariableTotal
@@ -37,29 +37,29 @@ Partial Friend NotInheritable Class DataAnalyzer
                         ' by VariableTotal / RecordCount, so 3 of 4 present with sum 6 gives 8. At
                         ' least one value must be present.
                         If Me._values(Me._innerIndex) <> -1.7E+308 Then
-                            Me.Sigma = Me._values(Me._innerIndex) - Me.ValueMatrix(Me.ColumnLimit, Me._innerIndex)
+                            Me.Sigma = Me._values(Me._innerIndex) - Me.ValueMatrix(Me.CurrentCluster, Me._innerIndex)
                             Me.Lambda += Me.Sigma * Me.Sigma
                             Me.RecordCount += 1
                         End If
                     Next
-                    Me._records(Me.CurrentRow).Distance = Me.Lambda * Me.WeightValues(Me.ColumnLimit) / Me.RecordCount * Me.VariableTotal
+                    Me._records(Me.CurrentRow).Distance = Me.Lambda * Me.WeightValues(Me.CurrentCluster) / Me.RecordCount * Me.VariableTotal
                 End If
                 Me.MeanSquare = 0.0#
                 Me.RecordCount = 0
                 For Me._innerIndex = 1 To Me.VariableTotal
                     If Me._values(Me._innerIndex) <> -1.7E+308 Then
-                        Me.Threshold = Me._values(Me._innerIndex) - Me.ValueMatrix(Me.PageIndex, Me._innerIndex)
+                        Me.Threshold = Me._values(Me._innerIndex) - Me.ValueMatrix(Me.SecondCluster, Me._innerIndex)
                         Me.MeanSquare += Me.Threshold * Me.Threshold
                         Me.RecordCount += 1
                     End If
                 Next
                 ' This is the cost of moving the row to its second cluster, weighted by n/(n+1) of
                 ' that cluster.
-                Me.Statistic = Me.MeanSquare * Me.ResidualValues(Me.PageIndex) / Me.RecordCount * Me.VariableTotal
+                Me.Statistic = Me.MeanSquare * Me.ResidualValues(Me.SecondCluster) / Me.RecordCount * Me.VariableTotal
                 For Me.ClusterIndex = 1 To Me.ProcessedCount
                     ' Only candidates in the live set are tried, never the current or second
                     ' cluster.
-                    If (Me.CurrentRow < Me.Frequencies(Me.ColumnLimit) Or Me.CurrentRow < Me.Frequencies(Me.ClusterIndex)) AndAlso (Not (Me.ClusterIndex = Me.ColumnLimit) And Not (Me.ClusterIndex = Me.ClassCount)) Then
+                    If (Me.CurrentRow < Me.Frequencies(Me.CurrentCluster) Or Me.CurrentRow < Me.Frequencies(Me.ClusterIndex)) AndAlso (Not (Me.ClusterIndex = Me.CurrentCluster) And Not (Me.ClusterIndex = Me.ClassCount)) Then
                         ' The threshold is kept unweighted so the partial sum can stop early once
                         ' it is already too large.
                         Me.CenterValue = Me.Statistic / Me.ResidualValues(Me.ClusterIndex)
@@ -78,7 +78,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                         Me.Minimum = Me.Minimum / Me.RecordCount * Me.VariableTotal
                         If Me.Minimum < Me.CenterValue Then
                             Me.Statistic = Me.Minimum * Me.ResidualValues(Me.ClusterIndex)
-                            Me.PageIndex = Me.ClusterIndex
+                            Me.SecondCluster = Me.ClusterIndex
                         End If
 
                     End If
@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                 If Me.Statistic < Me._records(Me.CurrentRow).Distance Then
                     Me.SplitSegment()
                 Else
-                    Me._records(Me.CurrentRow).SecondaryCluster = Me.PageIndex
+                    Me._records(Me.CurrentRow).SecondaryCluster = Me.SecondCluster
                 End If
             End If
             ' ItemCount counts rows since the last move. A full pass with no move means the
@@ -105,36 +105,36 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private Sub SplitSegment()
         Me.ItemCount = 0
         ' Both clusters stay live until this same row comes round in the next pass.
-        Me.Frequencies(Me.ColumnLimit) = Me._recordCount + Me.CurrentRow
-        Me.Frequencies(Me.PageIndex) = Me._recordCount + Me.CurrentRow
-        Me.ColumnMap(Me.ColumnLimit) = Me.CurrentRow
-        Me.ColumnMap(Me.PageIndex) = Me.CurrentRow
-        Me.Scale = Me.ClusterSizes(Me.ColumnLimit)
+        Me.Frequencies(Me.CurrentCluster) = Me._recordCount + Me.CurrentRow
+        Me.Frequencies(Me.SecondCluster) = Me._recordCount + Me.CurrentRow
+        Me.ColumnMap(Me.CurrentCluster) = Me.CurrentRow
+        Me.ColumnMap(Me.SecondCluster) = Me.CurrentRow
+        Me.Scale = Me.ClusterSizes(Me.CurrentCluster)
         Me.Tolerance = Me.Scale - 1.0#
-        Me.MaxOffset = Me.ClusterSizes(Me.PageIndex)
+        Me.MaxOffset = Me.ClusterSizes(Me.SecondCluster)
         Me.Offset = Me.MaxOffset + 1.0#
         For Me._innerIndex = 1 To Me.VariableTotal
             If Me._values(Me._innerIndex) <> -1.7E+308 Then
                 ' These are running-mean updates. For a mean of 4 over 3 members, removing 6 gives
                 ' (12-6)/2 = 3. Tolerance is at least 1 because single-member clusters never get
                 ' here.
-                Me.ValueMatrix(Me.ColumnLimit, Me._innerIndex) = (Me.ValueMatrix(Me.ColumnLimit, Me._innerIndex) * Me.Scale - Me._values(Me._innerIndex)) / Me.Tolerance
-                Me.ValueMatrix(Me.PageIndex, Me._innerIndex) = (Me.ValueMatrix(Me.PageIndex, Me._innerIndex) * Me.MaxOffset + Me._values(Me._innerIndex)) / Me.Offset
+                Me.ValueMatrix(Me.CurrentCluster, Me._innerIndex) = (Me.ValueMatrix(Me.CurrentCluster, Me._innerIndex) * Me.Scale - Me._values(Me._innerIndex)) / Me.Tolerance
+                Me.ValueMatrix(Me.SecondCluster, Me._innerIndex) = (Me.ValueMatrix(Me.SecondCluster, Me._innerIndex) * Me.MaxOffset + Me._values(Me._innerIndex)) / Me.Offset
             End If
         Next
-        Me.ClusterSizes(Me.ColumnLimit) = Me.ClusterSizes(Me.ColumnLimit) - 1
-        Me.ClusterSizes(Me.PageIndex) = Me.ClusterSizes(Me.PageIndex) + 1
+        Me.ClusterSizes(Me.CurrentCluster) = Me.ClusterSizes(Me.CurrentCluster) - 1
+        Me.ClusterSizes(Me.SecondCluster) = Me.ClusterSizes(Me.SecondCluster) + 1
         ' The weights are recomputed for the new sizes n-1 and m+1.
-        Me.ResidualValues(Me.ColumnLimit) = Me.Tolerance / Me.Scale
-        Me.WeightValues(Me.ColumnLimit) = Me.BigValue
+        Me.ResidualValues(Me.CurrentCluster) = Me.Tolerance / Me.Scale
+        Me.WeightValues(Me.CurrentCluster) = Me.BigValue
         If Me.Tolerance > 1.0# Then
-            Me.WeightValues(Me.ColumnLimit) = Me.Tolerance / (Me.Tolerance - 1.0#)
+            Me.WeightValues(Me.CurrentCluster) = Me.Tolerance / (Me.Tolerance - 1.0#)
         End If
-        Me.WeightValues(Me.PageIndex) = Me.Offset / Me.MaxOffset
-        Me.ResidualValues(Me.PageIndex) = Me.Offset / (Me.Offset + 1.0#)
+        Me.WeightValues(Me.SecondCluster) = Me.Offset / Me.MaxOffset
+        Me.ResidualValues(Me.SecondCluster) = Me.Offset / (Me.Offset + 1.0#)
         ' The old cluster becomes the row's second-best choice.
-        Me._records(Me.CurrentRow).PrimaryCluster = Me.PageIndex
-        Me._records(Me.CurrentRow).SecondaryCluster = Me.ColumnLimit
+        Me._records(Me.CurrentRow).PrimaryCluster = Me.SecondCluster
+        Me._records(Me.CurrentRow).SecondaryCluster = Me.CurrentCluster
     End Sub
     Private Sub InitializeMatrix()
 

@@ -105,15 +105,15 @@ Partial Friend NotInheritable Class DataAnalyzer
 
                 TransformValues()
 
-                ColumnLimit = _records(CurrentRow).PrimaryCluster
-                PageIndex = _records(CurrentRow).SecondaryCluster
+                CurrentCluster = _records(CurrentRow).PrimaryCluster
+                SecondCluster = _records(CurrentRow).SecondaryCluster
 
                 ' A cluster of size 1 is never emptied.
-                If ClusterSizes(ColumnLimit) <> 1 Then
+                If ClusterSizes(CurrentCluster) <> 1 Then
 
                     ' Distance is recomputed only while the case's cluster is live; otherwise the
                     ' stored value is reused.
-                    If FieldCount <= ColumnMap(ColumnLimit) Then
+                    If FieldCount <= ColumnMap(CurrentCluster) Then
 
                         MeanSquare = 0
                         RecordCount = 0
@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                         For _innerIndex = 1 To VariableTotal
                             If _values(_innerIndex) <> -1.7E+308 Then
                                 RecordCount = RecordCount + 1
-                                Threshold = _values(_innerIndex) - ValueMatrix(ColumnLimit, _innerIndex)
+                                Threshold = _values(_innerIndex) - ValueMatrix(CurrentCluster, _innerIndex)
                                 MeanSquare = MeanSquare + Threshold * Threshold
                             End If
                         Next _innerIndex
@@ -131,22 +131,22 @@ Partial Friend NotInheritable Class DataAnalyzer
 
                         ' WeightValues holds n/(n-1) for the current cluster, so Distance is the
                         ' drop in scatter if the case leaves it.
-                        _records(CurrentRow).Distance = MeanSquare * WeightValues(ColumnLimit)
+                        _records(CurrentRow).Distance = MeanSquare * WeightValues(CurrentCluster)
 
                     End If
 
-                    If FieldCount < ColumnMap(ColumnLimit) Or FieldCount < ColumnMap(PageIndex) Then
+                    If FieldCount < ColumnMap(CurrentCluster) Or FieldCount < ColumnMap(SecondCluster) Then
 
                         ' ResidualValues holds m/(m+1) for the second cluster, so a move pays when
                         ' m/(m+1)*d² there is below Distance.
-                        Statistic = _records(CurrentRow).Distance / ResidualValues(PageIndex)
+                        Statistic = _records(CurrentRow).Distance / ResidualValues(SecondCluster)
                         Maximum = 0
                         RecordCount = 0
 
                         For _innerIndex = 1 To VariableTotal
 
                             If _values(_innerIndex) <> -1.7E+308 Then
-                                Lambda = _values(_innerIndex) - ValueMatrix(PageIndex, _innerIndex)
+                                Lambda = _values(_innerIndex) - ValueMatrix(SecondCluster, _innerIndex)
                                 Maximum = Maximum + Lambda * Lambda
                                 RecordCount = RecordCount + 1
                                 ' Partial sums only grow and the later scaling only enlarges them,
@@ -162,16 +162,16 @@ Partial Friend NotInheritable Class DataAnalyzer
                             VariableCount = 0
                             ItemCount = 0
 
-                            RankPositions(ColumnLimit) = 1
-                            RankPositions(PageIndex) = 1
+                            RankPositions(CurrentCluster) = 1
+                            RankPositions(SecondCluster) = 1
 
                             ' Both clusters stay in the live set for the next _recordCount steps.
-                            ColumnMap(ColumnLimit) = FieldCount + _recordCount
-                            ColumnMap(PageIndex) = FieldCount + _recordCount
+                            ColumnMap(CurrentCluster) = FieldCount + _recordCount
+                            ColumnMap(SecondCluster) = FieldCount + _recordCount
 
-                            Scale = ClusterSizes(ColumnLimit)
+                            Scale = ClusterSizes(CurrentCluster)
                             Tolerance = Scale - 1
-                            MaxOffset = ClusterSizes(PageIndex)
+                            MaxOffset = ClusterSizes(SecondCluster)
                             Offset = MaxOffset + 1
 
                             For _innerIndex = 1 To VariableTotal
@@ -180,28 +180,28 @@ Partial Friend NotInheritable Class DataAnalyzer
 
                                     ' Running means after one case leaves or joins: mean 4 over 3
                                     ' cases minus 2 gives (12-2)/2 = 5.
-                                    ValueMatrix(ColumnLimit, _innerIndex) = (ValueMatrix(ColumnLimit, _innerIndex) * Scale - _values(_innerIndex)) / Tolerance
-                                    ValueMatrix(PageIndex, _innerIndex) = (ValueMatrix(PageIndex, _innerIndex) * MaxOffset + _values(_innerIndex)) / Offset
+                                    ValueMatrix(CurrentCluster, _innerIndex) = (ValueMatrix(CurrentCluster, _innerIndex) * Scale - _values(_innerIndex)) / Tolerance
+                                    ValueMatrix(SecondCluster, _innerIndex) = (ValueMatrix(SecondCluster, _innerIndex) * MaxOffset + _values(_innerIndex)) / Offset
 
                                 End If
                             Next _innerIndex
 
-                            ClusterSizes(ColumnLimit) = ClusterSizes(ColumnLimit) - 1
-                            ClusterSizes(PageIndex) = ClusterSizes(PageIndex) + 1
+                            ClusterSizes(CurrentCluster) = ClusterSizes(CurrentCluster) - 1
+                            ClusterSizes(SecondCluster) = ClusterSizes(SecondCluster) + 1
 
-                            ResidualValues(ColumnLimit) = Tolerance / Scale
-                            WeightValues(ColumnLimit) = BigValue
+                            ResidualValues(CurrentCluster) = Tolerance / Scale
+                            WeightValues(CurrentCluster) = BigValue
                             ' A cluster left with one case would make n/(n-1) divide by zero, so
                             ' BigValue is used instead.
                             If Tolerance > 1 Then
-                                WeightValues(ColumnLimit) = Tolerance / (Tolerance - 1)
+                                WeightValues(CurrentCluster) = Tolerance / (Tolerance - 1)
                             End If
-                            WeightValues(PageIndex) = Offset / MaxOffset
-                            ResidualValues(PageIndex) = Offset / (Offset + 1)
+                            WeightValues(SecondCluster) = Offset / MaxOffset
+                            ResidualValues(SecondCluster) = Offset / (Offset + 1)
 
                             ' The old cluster becomes the runner-up for this case.
-                            _records(CurrentRow).PrimaryCluster = PageIndex
-                            _records(CurrentRow).SecondaryCluster = ColumnLimit
+                            _records(CurrentRow).PrimaryCluster = SecondCluster
+                            _records(CurrentRow).SecondaryCluster = CurrentCluster
 
                         End If
                     End If

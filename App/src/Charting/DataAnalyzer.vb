@@ -14,9 +14,9 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private ReportTitle As String
     Private ValueMatrix(,) As Double
     Private ResultMatrix(,) As Double
-    Private ColumnLimit As Integer
+    Private CurrentCluster As Integer
     Private RowLimit As Integer
-    Private PageIndex As Integer
+    Private SecondCluster As Integer
     Private StartIndex As Integer
     Private EndIndex As Integer
     Private Precision As Integer
