@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                             Me.RecordCount += 1
                         End If
                     Next
-                    Me._records(Me.CurrentRow).Distance = Me.Lambda * Me.WeightValues(Me.CurrentCluster) / Me.RecordCount * Me.VariableTotal
+                    Me._records(Me.CurrentRow).Distance = Me.Lambda * Me.RemoveFactors(Me.CurrentCluster) / Me.RecordCount * Me.VariableTotal
                 End If
                 Me.MeanSquare = 0.0#
                 Me.RecordCount = 0
@@ -55,14 +55,14 @@ Partial Friend NotInheritable Class DataAnalyzer
                 Next
                 ' This is the cost of moving the row to its second cluster, weighted by n/(n+1) of
                 ' that cluster.
-                Me.Statistic = Me.MeanSquare * Me.ResidualValues(Me.SecondCluster) / Me.RecordCount * Me.VariableTotal
+                Me.Statistic = Me.MeanSquare * Me.AddFactors(Me.SecondCluster) / Me.RecordCount * Me.VariableTotal
                 For Me.ClusterIndex = 1 To Me.ProcessedCount
                     ' Only candidates in the live set are tried, never the current or second
                     ' cluster.
                     If (Me.CurrentRow < Me.Frequencies(Me.CurrentCluster) Or Me.CurrentRow < Me.Frequencies(Me.ClusterIndex)) AndAlso (Not (Me.ClusterIndex = Me.CurrentCluster) And Not (Me.ClusterIndex = Me.ClassCount)) Then
                         ' The threshold is kept unweighted so the partial sum can stop early once
                         ' it is already too large.
-                        Me.CenterValue = Me.Statistic / Me.ResidualValues(Me.ClusterIndex)
+                        Me.CenterValue = Me.Statistic / Me.AddFactors(Me.ClusterIndex)
                         Me.Minimum = 0.0#
                         Me.RecordCount = 0
                         For Me._innerIndex = 1 To Me.VariableTotal
@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                         Next
                         Me.Minimum = Me.Minimum / Me.RecordCount * Me.VariableTotal
                         If Me.Minimum < Me.CenterValue Then
-                            Me.Statistic = Me.Minimum * Me.ResidualValues(Me.ClusterIndex)
+                            Me.Statistic = Me.Minimum * Me.AddFactors(Me.ClusterIndex)
                             Me.SecondCluster = Me.ClusterIndex
                         End If
 
@@ -125,13 +125,13 @@ Partial Friend NotInheritable Class DataAnalyzer
         Me.ClusterSizes(Me.CurrentCluster) = Me.ClusterSizes(Me.CurrentCluster) - 1
         Me.ClusterSizes(Me.SecondCluster) = Me.ClusterSizes(Me.SecondCluster) + 1
         ' The weights are recomputed for the new sizes n-1 and m+1.
-        Me.ResidualValues(Me.CurrentCluster) = Me.Tolerance / Me.Scale
-        Me.WeightValues(Me.CurrentCluster) = Me.BigValue
+        Me.AddFactors(Me.CurrentCluster) = Me.Tolerance / Me.Scale
+        Me.RemoveFactors(Me.CurrentCluster) = Me.BigValue
         If Me.Tolerance > 1.0# Then
-            Me.WeightValues(Me.CurrentCluster) = Me.Tolerance / (Me.Tolerance - 1.0#)
+            Me.RemoveFactors(Me.CurrentCluster) = Me.Tolerance / (Me.Tolerance - 1.0#)
         End If
-        Me.WeightValues(Me.SecondCluster) = Me.Offset / Me.MaxOffset
-        Me.ResidualValues(Me.SecondCluster) = Me.Offset / (Me.Offset + 1.0#)
+        Me.RemoveFactors(Me.SecondCluster) = Me.Offset / Me.MaxOffset
+        Me.AddFactors(Me.SecondCluster) = Me.Offset / (Me.Offset + 1.0#)
         ' The old cluster becomes the row's second-best choice.
         Me._records(Me.CurrentRow).PrimaryCluster = Me.SecondCluster
         Me._records(Me.CurrentRow).SecondaryCluster = Me.CurrentCluster

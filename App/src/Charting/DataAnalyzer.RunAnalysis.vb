@@ -12,8 +12,8 @@ Namespace Charting
             _recordCount = RecordLimit
             ReDim _values(VariableTotal)
             ReDim ValueMatrix(MinCases, VariableTotal)
-            ReDim WeightValues(MinCases)
-            ReDim ResidualValues(MinCases)
+            ReDim RemoveFactors(MinCases)
+            ReDim AddFactors(MinCases)
             ReDim ClusterSizes(MinCases)
             ReDim ColumnMap(MinCases)
             ReDim SumValues(VariableTotal)

@@ -129,17 +129,17 @@ Partial Friend NotInheritable Class DataAnalyzer
                         ' values stay comparable: 3 of 5 present summing to 6 gives 6/3*5 = 10.
                         MeanSquare = MeanSquare / RecordCount * VariableTotal
 
-                        ' WeightValues holds n/(n-1) for the current cluster, so Distance is the
+                        ' RemoveFactors holds n/(n-1) for the current cluster, so Distance is the
                         ' drop in scatter if the case leaves it.
-                        _records(CurrentRow).Distance = MeanSquare * WeightValues(CurrentCluster)
+                        _records(CurrentRow).Distance = MeanSquare * RemoveFactors(CurrentCluster)
 
                     End If
 
                     If FieldCount < ColumnMap(CurrentCluster) Or FieldCount < ColumnMap(SecondCluster) Then
 
-                        ' ResidualValues holds m/(m+1) for the second cluster, so a move pays when
+                        ' AddFactors holds m/(m+1) for the second cluster, so a move pays when
                         ' m/(m+1)*d² there is below Distance.
-                        Statistic = _records(CurrentRow).Distance / ResidualValues(SecondCluster)
+                        Statistic = _records(CurrentRow).Distance / AddFactors(SecondCluster)
                         Maximum = 0
                         RecordCount = 0
 
@@ -189,15 +189,15 @@ Partial Friend NotInheritable Class DataAnalyzer
                             ClusterSizes(CurrentCluster) = ClusterSizes(CurrentCluster) - 1
                             ClusterSizes(SecondCluster) = ClusterSizes(SecondCluster) + 1
 
-                            ResidualValues(CurrentCluster) = Tolerance / Scale
-                            WeightValues(CurrentCluster) = BigValue
+                            AddFactors(CurrentCluster) = Tolerance / Scale
+                            RemoveFactors(CurrentCluster) = BigValue
                             ' A cluster left with one case would make n/(n-1) divide by zero, so
                             ' BigValue is used instead.
                             If Tolerance > 1 Then
-                                WeightValues(CurrentCluster) = Tolerance / (Tolerance - 1)
+                                RemoveFactors(CurrentCluster) = Tolerance / (Tolerance - 1)
                             End If
-                            WeightValues(SecondCluster) = Offset / MaxOffset
-                            ResidualValues(SecondCluster) = Offset / (Offset + 1)
+                            RemoveFactors(SecondCluster) = Offset / MaxOffset
+                            AddFactors(SecondCluster) = Offset / (Offset + 1)
 
                             ' The old cluster becomes the runner-up for this case.
                             _records(CurrentRow).PrimaryCluster = SecondCluster

@@ -114,9 +114,9 @@ Partial Friend NotInheritable Class DataAnalyzer
             Next
             ' With n members, the factors are n/(n+1) and n/(n-1). For n = 4 these are 0.8 and
             ' 1.333. A single-member cluster keeps the 1.0E+10 weight instead.
-            ResidualValues(ClusterIndex) = MinOffset / (MinOffset + 1.0)
-            WeightValues(ClusterIndex) = BigValue
-            If MinOffset > 1.0 Then WeightValues(ClusterIndex) = MinOffset / (MinOffset - 1.0)
+            AddFactors(ClusterIndex) = MinOffset / (MinOffset + 1.0)
+            RemoveFactors(ClusterIndex) = BigValue
+            If MinOffset > 1.0 Then RemoveFactors(ClusterIndex) = MinOffset / (MinOffset - 1.0)
             RankPositions(ClusterIndex) = 1
             ColumnMap(ClusterIndex) = -1
         Next

@@ -7,8 +7,8 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private Scale As Double
     Private Offset As Double
     Private Tolerance As Double
-    Private WeightValues() As Double
-    Private ResidualValues() As Double
+    Private RemoveFactors() As Double
+    Private AddFactors() As Double
     Private BigValue As Single
     Private BreakParameters As PlotData.BreakParmType 'Scatter plot matrix page breaks
     Private ReportTitle As String
