@@ -85,11 +85,11 @@ Namespace Charting
 
         Private Sub CommitSlot()
             '
-            SortedIndices(ProcessedCount) = BinCount
-            Centroids(ProcessedCount) = Total
-            Weights(ProcessedCount) = Correlation
+            SortedIndices(NumClusters) = BinCount
+            Centroids(NumClusters) = Total
+            Weights(NumClusters) = Correlation
             ' Groups are saved and results copied only for the last slot.
-            If ProcessedCount = PageNumber Then
+            If NumClusters = PageNumber Then
                 For CurrentRow = 1 To _recordCount
                     If CurrentRow Mod 1000 = 0 Then
                         AppHelpers.Tick()

@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private Sub OptimalTransfer()
         ' Clusters flagged in RankPositions stay in the live set for the whole pass; the end of
         ' the pass subtracts _recordCount again.
-        For Me.ClusterIndex = 1 To Me.ProcessedCount
+        For Me.ClusterIndex = 1 To Me.NumClusters
             If Me.RankPositions(Me.ClusterIndex) = 1 Then
                 Me.Frequencies(Me.ClusterIndex) = Me._recordCount + 1
             End If
@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             ' Reports progress and keeps the UI responsive every 1000 rows.
             If Me.CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendNote(Me._panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Me.CurrentRow) & StringTable2.GetText(975255) & CStr(Me.SkippedCount) & StringTable2.GetText(975266) & CStr(Me.ProcessedCount))
+                RichTextHelper.AppendNote(Me._panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Me.CurrentRow) & StringTable2.GetText(975255) & CStr(Me.SkippedCount) & StringTable2.GetText(975266) & CStr(Me.NumClusters))
             End If
             Me.ItemCount += 1
             Me.TransformValues()
@@ -56,7 +56,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                 ' This is the cost of moving the row to its second cluster, weighted by n/(n+1) of
                 ' that cluster.
                 Me.Statistic = Me.MeanSquare * Me.AddFactors(Me.SecondCluster) / Me.RecordCount * Me.VariableTotal
-                For Me.ClusterIndex = 1 To Me.ProcessedCount
+                For Me.ClusterIndex = 1 To Me.NumClusters
                     ' Only candidates in the live set are tried, never the current or second
                     ' cluster.
                     If (Me.CurrentRow < Me.Frequencies(Me.CurrentCluster) Or Me.CurrentRow < Me.Frequencies(Me.ClusterIndex)) AndAlso (Not (Me.ClusterIndex = Me.CurrentCluster) And Not (Me.ClusterIndex = Me.ClassCount)) Then
@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             ' clusters are stable, and the method leaves without the live-set reset.
             If Me.ItemCount = Me._recordCount Then Exit Sub
         Next
-        For Me.ClusterIndex = 1 To Me.ProcessedCount
+        For Me.ClusterIndex = 1 To Me.NumClusters
             Me.RankPositions(Me.ClusterIndex) = 0
             Me.Frequencies(Me.ClusterIndex) = Me.Frequencies(Me.ClusterIndex) - Me._recordCount
         Next
@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class DataAnalyzer
         For Me.CurrentRow = 1 To Me._recordCount
             If Me.CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendNote(Me._panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Me.CurrentRow) & StringTable2.GetText(975255) & CStr(Me.SkippedCount) & StringTable2.GetText(975266) & CStr(Me.ProcessedCount))
+                RichTextHelper.AppendNote(Me._panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Me.CurrentRow) & StringTable2.GetText(975255) & CStr(Me.SkippedCount) & StringTable2.GetText(975266) & CStr(Me.NumClusters))
             End If
             Me._records(Me.CurrentRow).PrimaryCluster = Me._records(Me.CurrentRow).SavedGroup
         Next

@@ -46,9 +46,9 @@ Namespace Charting
             RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(35))
 
             Intercept = 0
-            For ProcessedCount = Limit To MinCases
+            For NumClusters = Limit To MinCases
                 AppHelpers.Tick()
-                InputPosition = ProcessedCount
+                InputPosition = NumClusters
                 For SkippedCount = 1 To ItemsPerPage
                     Intercept += 1
                     AppHelpers.Tick()
@@ -75,16 +75,16 @@ Namespace Charting
                     ' Only the first MissingCount passes are recorded. Later passes are still
                     ' compared below but are not stored.
                     If BinCount <= MissingCount Then
-                        Ranks(BinCount) = ProcessedCount
+                        Ranks(BinCount) = NumClusters
                         PartialSums(BinCount) = Total
                     End If
 
                     ' The first repeat for a group count is always committed. Later repeats are
-                    ' committed only when their Total is below Centroids(ProcessedCount).
+                    ' committed only when their Total is below Centroids(NumClusters).
                     If SkippedCount = 1 Then
                         CommitSlot()
                         AppHelpers.Tick()
-                    ElseIf Total < Centroids(ProcessedCount) Then
+                    ElseIf Total < Centroids(NumClusters) Then
                         CommitSlot()
                         AppHelpers.Tick()
                     End If

@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class DataAnalyzer
         For CurrentRow = 1 To _recordCount
             If CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(ProcessedCount))
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(NumClusters))
             End If
 
             TransformValues()
@@ -58,15 +58,15 @@ Partial Friend NotInheritable Class DataAnalyzer
             Exit Sub
         End If
 
-        For ClusterIndex = 1 To ProcessedCount
+        For ClusterIndex = 1 To NumClusters
 
             AppHelpers.Tick()
 
-            ' Spreads the ProcessedCount centres evenly from Level to the end: Level 1, 100 cases,
+            ' Spreads the NumClusters centres evenly from Level to the end: Level 1, 100 cases,
             ' 4 groups picks positions 1, 26, 51 and 100.
-            TotalRows = CInt(Level + (ClusterIndex - 1) * (_recordCount - Level + 1) / ProcessedCount)
+            TotalRows = CInt(Level + (ClusterIndex - 1) * (_recordCount - Level + 1) / NumClusters)
 
-            If ClusterIndex = ProcessedCount Then
+            If ClusterIndex = NumClusters Then
                 TotalRows = _recordCount
             End If
 
@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             For CurrentRow = 1 To _recordCount
                 If CurrentRow Mod 1000 = 0 Then
                     AppHelpers.Tick()
-                    RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(ProcessedCount))
+                    RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(NumClusters))
                 End If
 
                 VariableCount = VariableCount + 1

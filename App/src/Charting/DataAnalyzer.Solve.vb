@@ -8,12 +8,12 @@ Partial Friend NotInheritable Class DataAnalyzer
         FactorCount = 3
         ' At least two clusters are needed, and fewer clusters than records. Otherwise FactorCount
         ' stays 3.
-        If ProcessedCount <= 1 Or ProcessedCount >= _recordCount Then Return
+        If NumClusters <= 1 Or NumClusters >= _recordCount Then Return
         For CurrentRow = 1 To _recordCount
             '   some diagnostic information for the user
             If CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(ProcessedCount))
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(NumClusters))
             End If
             TransformValues()
             _records(CurrentRow).PrimaryCluster = 1 'PrimaryCluster is the cluster to which the case is to be assigned
@@ -42,8 +42,8 @@ Partial Friend NotInheritable Class DataAnalyzer
                 _records(CurrentRow).SecondaryCluster = 1
                 MathHelper.Swap(NearestDistances(1), NearestDistances(2))
             End If
-            If ProcessedCount <> 2 Then
-                For ClusterIndex = 3 To ProcessedCount
+            If NumClusters <> 2 Then
+                For ClusterIndex = 3 To NumClusters
                     Threshold = 0.0
                     RecordCount = 0
                     For _innerIndex = 1 To VariableTotal
@@ -73,14 +73,14 @@ Partial Friend NotInheritable Class DataAnalyzer
                 Next
             End If
         Next
-        ReDim ClusterSizes(ProcessedCount)
-        ReDim Contingency(ProcessedCount, VariableTotal)
+        ReDim ClusterSizes(NumClusters)
+        ReDim Contingency(NumClusters, VariableTotal)
         ' ReDim clears the centers so they can be rebuilt below as per-variable sums.
         ReDim ValueMatrix(MinCases, VariableTotal)
         For CurrentRow = 1 To _recordCount
             If CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(ProcessedCount))
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(NumClusters))
             End If
             TransformValues()
             ClusterIndex = _records(CurrentRow).PrimaryCluster
@@ -93,20 +93,20 @@ Partial Friend NotInheritable Class DataAnalyzer
             Next
         Next
         FactorCount = 1
-        For ClusterIndex = 1 To ProcessedCount
+        For ClusterIndex = 1 To NumClusters
             For _innerIndex = 1 To VariableTotal
                 ' If any cluster has no observed values for a variable, both loops are forced to
                 ' end and the method returns with FactorCount = 5.
                 If Contingency(ClusterIndex, _innerIndex) = 0 Then
                     _innerIndex = VariableTotal
-                    ClusterIndex = ProcessedCount
+                    ClusterIndex = NumClusters
                     FactorCount = 5
                 End If
             Next
         Next
         If FactorCount = 5 Then Return
         FactorCount = 0
-        For ClusterIndex = 1 To ProcessedCount
+        For ClusterIndex = 1 To NumClusters
             MinOffset = ClusterSizes(ClusterIndex)
             For _innerIndex = 1 To VariableTotal
                 ' The counts are known to be nonzero here because of the check above.
@@ -128,8 +128,8 @@ Partial Friend NotInheritable Class DataAnalyzer
             ' The passes end early once ItemCount reaches the record count after OptimalTransfer.
             If ItemCount = _recordCount Then Exit For
             QuickTransfer()
-            If ProcessedCount = 2 Then Exit For
-            For ClusterIndex = 1 To ProcessedCount
+            If NumClusters = 2 Then Exit For
+            For ClusterIndex = 1 To NumClusters
                 ColumnMap(ClusterIndex) = 0
             Next
             ' FactorCount = 2 is set only when every pass runs without an early exit.
@@ -138,11 +138,11 @@ Partial Friend NotInheritable Class DataAnalyzer
         ChiSquare = 0.0
         TotalValue = 0.0
         ReDim ValueMatrix(MinCases, VariableTotal)
-        ReDim Contingency(ProcessedCount, VariableTotal)
+        ReDim Contingency(NumClusters, VariableTotal)
         For CurrentRow = 1 To _recordCount
             If CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(ProcessedCount))
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(NumClusters))
             End If
             TransformValues()
             CurrentItem = _records(CurrentRow).PrimaryCluster
@@ -155,7 +155,7 @@ Partial Friend NotInheritable Class DataAnalyzer
         Next
         AppHelpers.Tick()
         For _innerIndex = 1 To VariableTotal
-            For ClusterIndex = 1 To ProcessedCount
+            For ClusterIndex = 1 To NumClusters
                 ' A cluster with no observed values for a variable keeps a zero center there.
                 If Contingency(ClusterIndex, _innerIndex) > 0 Then
                     ValueMatrix(ClusterIndex, _innerIndex) = ValueMatrix(ClusterIndex, _innerIndex) / Contingency(ClusterIndex, _innerIndex)

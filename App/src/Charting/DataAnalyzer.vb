@@ -94,7 +94,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private ObservationCounts() As Integer 'Number of non-missing values of each variable
     Private Contingency(,) As Integer
     Private ResidualRanks() As Integer
-    Private ProcessedCount As Integer
+    Private NumClusters As Integer
     Private InputPosition As Integer
     Private StartRow As Integer
     Private EndRow As Integer
@@ -271,7 +271,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             ' This counter is the index of the kept record, not the data row number.
             If CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CurrentRow & StringTable2.GetText(975255) & SkippedCount & StringTable2.GetText(975266) & ProcessedCount)
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CurrentRow & StringTable2.GetText(975255) & SkippedCount & StringTable2.GetText(975266) & NumClusters)
             End If
 
             ExportHelpers.ApplyRowValues(_records(CurrentRow).CurrentRow, VariableTotal, ValueItems, DataRows, RecordFlag)
