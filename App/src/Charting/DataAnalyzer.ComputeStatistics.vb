@@ -101,7 +101,7 @@ Namespace Charting
                 For _innerIndex = 1 To VariableTotal
                     ' Only group rows are copied. Row 0, the overall row, is left out.
                     For EndIndex = 1 To InputPosition
-                        ResultMatrix(EndIndex, _innerIndex) = ValueMatrix(EndIndex, _innerIndex)
+                        ResultMatrix(EndIndex, _innerIndex) = ClusterCentres(EndIndex, _innerIndex)
                     Next EndIndex
                 Next _innerIndex
                 AppHelpers.Tick()

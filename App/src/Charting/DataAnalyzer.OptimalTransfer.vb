@@ -37,7 +37,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                         ' by VariableTotal / RecordCount, so 3 of 4 present with sum 6 gives 8. At
                         ' least one value must be present.
                         If Me._values(Me._innerIndex) <> -1.7E+308 Then
-                            Me.Sigma = Me._values(Me._innerIndex) - Me.ValueMatrix(Me.CurrentCluster, Me._innerIndex)
+                            Me.Sigma = Me._values(Me._innerIndex) - Me.ClusterCentres(Me.CurrentCluster, Me._innerIndex)
                             Me.Lambda += Me.Sigma * Me.Sigma
                             Me.RecordCount += 1
                         End If
@@ -48,7 +48,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                 Me.RecordCount = 0
                 For Me._innerIndex = 1 To Me.VariableTotal
                     If Me._values(Me._innerIndex) <> -1.7E+308 Then
-                        Me.Threshold = Me._values(Me._innerIndex) - Me.ValueMatrix(Me.SecondCluster, Me._innerIndex)
+                        Me.Threshold = Me._values(Me._innerIndex) - Me.ClusterCentres(Me.SecondCluster, Me._innerIndex)
                         Me.MeanSquare += Me.Threshold * Me.Threshold
                         Me.RecordCount += 1
                     End If
@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                         Me.RecordCount = 0
                         For Me._innerIndex = 1 To Me.VariableTotal
                             If Me._values(Me._innerIndex) <> -1.7E+308 Then
-                                Me.Maximum = Me._values(Me._innerIndex) - Me.ValueMatrix(Me.ClusterIndex, Me._innerIndex)
+                                Me.Maximum = Me._values(Me._innerIndex) - Me.ClusterCentres(Me.ClusterIndex, Me._innerIndex)
                                 Me.Minimum += Me.Maximum * Me.Maximum
                                 Me.RecordCount += 1
                                 If Me.Minimum >= Me.CenterValue Then
@@ -118,8 +118,8 @@ Partial Friend NotInheritable Class DataAnalyzer
                 ' These are running-mean updates. For a mean of 4 over 3 members, removing 6 gives
                 ' (12-6)/2 = 3. Tolerance is at least 1 because single-member clusters never get
                 ' here.
-                Me.ValueMatrix(Me.CurrentCluster, Me._innerIndex) = (Me.ValueMatrix(Me.CurrentCluster, Me._innerIndex) * Me.Scale - Me._values(Me._innerIndex)) / Me.Tolerance
-                Me.ValueMatrix(Me.SecondCluster, Me._innerIndex) = (Me.ValueMatrix(Me.SecondCluster, Me._innerIndex) * Me.MaxOffset + Me._values(Me._innerIndex)) / Me.Offset
+                Me.ClusterCentres(Me.CurrentCluster, Me._innerIndex) = (Me.ClusterCentres(Me.CurrentCluster, Me._innerIndex) * Me.Scale - Me._values(Me._innerIndex)) / Me.Tolerance
+                Me.ClusterCentres(Me.SecondCluster, Me._innerIndex) = (Me.ClusterCentres(Me.SecondCluster, Me._innerIndex) * Me.MaxOffset + Me._values(Me._innerIndex)) / Me.Offset
             End If
         Next
         Me.ClusterSizes(Me.CurrentCluster) = Me.ClusterSizes(Me.CurrentCluster) - 1
@@ -149,10 +149,10 @@ Partial Friend NotInheritable Class DataAnalyzer
         AppHelpers.Tick()
         ' ReDim clears the array, so the centres are copied again from ResultMatrix. Index 0 stays
         ' unused.
-        ReDim Me.ValueMatrix(Me.InputPosition, Me.VariableTotal)
+        ReDim Me.ClusterCentres(Me.InputPosition, Me.VariableTotal)
         For Me._innerIndex = 1 To Me.VariableTotal
             For Me.Precision = 1 To Me.InputPosition
-                Me.ValueMatrix(Me.Precision, Me._innerIndex) = Me.ResultMatrix(Me.Precision, Me._innerIndex)
+                Me.ClusterCentres(Me.Precision, Me._innerIndex) = Me.ResultMatrix(Me.Precision, Me._innerIndex)
             Next
         Next
         AppHelpers.Tick()

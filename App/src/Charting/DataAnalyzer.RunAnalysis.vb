@@ -11,7 +11,7 @@ Namespace Charting
             ReDim Weights(MinCases)
             _recordCount = RecordLimit
             ReDim _values(VariableTotal)
-            ReDim ValueMatrix(MinCases, VariableTotal)
+            ReDim ClusterCentres(MinCases, VariableTotal)
             ReDim RemoveFactors(MinCases)
             ReDim AddFactors(MinCases)
             ReDim ClusterSizes(MinCases)
@@ -117,7 +117,7 @@ Namespace Charting
             For _innerIndex = 1 To VariableTotal
                 If _values(_innerIndex) <> -1.7E+308 Then
                     RecordCount += 1
-                    Threshold = _values(_innerIndex) - ValueMatrix(RowLimit, _innerIndex)
+                    Threshold = _values(_innerIndex) - ClusterCentres(RowLimit, _innerIndex)
                     MeanSquare += Threshold * Threshold
                 End If
             Next

@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             TransformValues()
 
             For _innerIndex = 1 To VariableTotal
-                ValueMatrix(ClusterIndex, _innerIndex) = _values(_innerIndex)
+                ClusterCentres(ClusterIndex, _innerIndex) = _values(_innerIndex)
             Next _innerIndex
 
         Next ClusterIndex
@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                         For _innerIndex = 1 To VariableTotal
                             If _values(_innerIndex) <> -1.7E+308 Then
                                 RecordCount = RecordCount + 1
-                                Threshold = _values(_innerIndex) - ValueMatrix(CurrentCluster, _innerIndex)
+                                Threshold = _values(_innerIndex) - ClusterCentres(CurrentCluster, _innerIndex)
                                 MeanSquare = MeanSquare + Threshold * Threshold
                             End If
                         Next _innerIndex
@@ -146,7 +146,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                         For _innerIndex = 1 To VariableTotal
 
                             If _values(_innerIndex) <> -1.7E+308 Then
-                                Lambda = _values(_innerIndex) - ValueMatrix(SecondCluster, _innerIndex)
+                                Lambda = _values(_innerIndex) - ClusterCentres(SecondCluster, _innerIndex)
                                 Maximum = Maximum + Lambda * Lambda
                                 RecordCount = RecordCount + 1
                                 ' Partial sums only grow and the later scaling only enlarges them,
@@ -180,8 +180,8 @@ Partial Friend NotInheritable Class DataAnalyzer
 
                                     ' Running means after one case leaves or joins: mean 4 over 3
                                     ' cases minus 2 gives (12-2)/2 = 5.
-                                    ValueMatrix(CurrentCluster, _innerIndex) = (ValueMatrix(CurrentCluster, _innerIndex) * Scale - _values(_innerIndex)) / Tolerance
-                                    ValueMatrix(SecondCluster, _innerIndex) = (ValueMatrix(SecondCluster, _innerIndex) * MaxOffset + _values(_innerIndex)) / Offset
+                                    ClusterCentres(CurrentCluster, _innerIndex) = (ClusterCentres(CurrentCluster, _innerIndex) * Scale - _values(_innerIndex)) / Tolerance
+                                    ClusterCentres(SecondCluster, _innerIndex) = (ClusterCentres(SecondCluster, _innerIndex) * MaxOffset + _values(_innerIndex)) / Offset
 
                                 End If
                             Next _innerIndex

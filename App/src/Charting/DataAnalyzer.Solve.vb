@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                     ' -1.7E+308 marks a missing value, so that variable is left out of the
                     ' distance.
                     If _values(_innerIndex) <> -1.7E+308 Then
-                        MeanSquare = _values(_innerIndex) - ValueMatrix(PlotIndex, _innerIndex)
+                        MeanSquare = _values(_innerIndex) - ClusterCentres(PlotIndex, _innerIndex)
                         NearestDistances(PlotIndex) = NearestDistances(PlotIndex) + MeanSquare * MeanSquare
                         RecordCount += 1
                     End If
@@ -48,7 +48,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                     RecordCount = 0
                     For _innerIndex = 1 To VariableTotal
                         If _values(_innerIndex) <> -1.7E+308 Then
-                            Minimum = _values(_innerIndex) - ValueMatrix(ClusterIndex, _innerIndex)
+                            Minimum = _values(_innerIndex) - ClusterCentres(ClusterIndex, _innerIndex)
                             RecordCount += 1
                             Threshold += Minimum * Minimum
                             ' Stop summing once this center can no longer beat the second best.
@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class DataAnalyzer
         ReDim ClusterSizes(NumClusters)
         ReDim Contingency(NumClusters, VariableTotal)
         ' ReDim clears the centers so they can be rebuilt below as per-variable sums.
-        ReDim ValueMatrix(MinCases, VariableTotal)
+        ReDim ClusterCentres(MinCases, VariableTotal)
         For CurrentRow = 1 To _recordCount
             If CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             ClusterSizes(ClusterIndex) += 1
             For _innerIndex = 1 To VariableTotal
                 If _values(_innerIndex) <> -1.7E+308 Then
-                    ValueMatrix(ClusterIndex, _innerIndex) = ValueMatrix(ClusterIndex, _innerIndex) + _values(_innerIndex)
+                    ClusterCentres(ClusterIndex, _innerIndex) = ClusterCentres(ClusterIndex, _innerIndex) + _values(_innerIndex)
                     Contingency(ClusterIndex, _innerIndex) += 1
                 End If
             Next
@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             MinOffset = ClusterSizes(ClusterIndex)
             For _innerIndex = 1 To VariableTotal
                 ' The counts are known to be nonzero here because of the check above.
-                ValueMatrix(ClusterIndex, _innerIndex) = ValueMatrix(ClusterIndex, _innerIndex) / Contingency(ClusterIndex, _innerIndex)
+                ClusterCentres(ClusterIndex, _innerIndex) = ClusterCentres(ClusterIndex, _innerIndex) / Contingency(ClusterIndex, _innerIndex)
             Next
             ' With n members, the factors are n/(n+1) and n/(n-1). For n = 4 these are 0.8 and
             ' 1.333. A single-member cluster keeps the 1.0E+10 weight instead.
@@ -137,7 +137,7 @@ Partial Friend NotInheritable Class DataAnalyzer
         Next
         ChiSquare = 0.0
         TotalValue = 0.0
-        ReDim ValueMatrix(MinCases, VariableTotal)
+        ReDim ClusterCentres(MinCases, VariableTotal)
         ReDim Contingency(NumClusters, VariableTotal)
         For CurrentRow = 1 To _recordCount
             If CurrentRow Mod 1000 = 0 Then
@@ -148,7 +148,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             CurrentItem = _records(CurrentRow).PrimaryCluster
             For _innerIndex = 1 To VariableTotal
                 If _values(_innerIndex) <> -1.7E+308 Then
-                    ValueMatrix(CurrentItem, _innerIndex) = ValueMatrix(CurrentItem, _innerIndex) + _values(_innerIndex)
+                    ClusterCentres(CurrentItem, _innerIndex) = ClusterCentres(CurrentItem, _innerIndex) + _values(_innerIndex)
                     Contingency(CurrentItem, _innerIndex) += 1
                 End If
             Next
@@ -158,7 +158,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             For ClusterIndex = 1 To NumClusters
                 ' A cluster with no observed values for a variable keeps a zero center there.
                 If Contingency(ClusterIndex, _innerIndex) > 0 Then
-                    ValueMatrix(ClusterIndex, _innerIndex) = ValueMatrix(ClusterIndex, _innerIndex) / Contingency(ClusterIndex, _innerIndex)
+                    ClusterCentres(ClusterIndex, _innerIndex) = ClusterCentres(ClusterIndex, _innerIndex) / Contingency(ClusterIndex, _innerIndex)
                 End If
             Next
         Next
@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                 ClusterCount = 0
                 For _innerIndex = 1 To VariableTotal
                     If _values(_innerIndex) <> -1.7E+308 Then
-                        MeanSquare = _values(_innerIndex) - ValueMatrix(RowLimit, _innerIndex)
+                        MeanSquare = _values(_innerIndex) - ClusterCentres(RowLimit, _innerIndex)
                         MeanSquare *= MeanSquare
                         If StartIndex = RowLimit Then
                             ChiSquare += MeanSquare

@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private BigValue As Single
     Private BreakParameters As PlotData.BreakParmType 'Scatter plot matrix page breaks
     Private ReportTitle As String
-    Private ValueMatrix(,) As Double
+    Private ClusterCentres(,) As Double
     Private ResultMatrix(,) As Double
     Private CurrentCluster As Integer
     Private RowLimit As Integer
