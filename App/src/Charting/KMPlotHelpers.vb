@@ -663,12 +663,12 @@ Partial Friend Module KMPlotHelpers
                             End If
                         Case 22
                             ' A Dim without an initializer inside the loop keeps its value between
-                            ' passes of the k loop. Once set, Temp stays True for any later 22
+                            ' passes of the k loop. Once set, refLinesActive stays True for any later 22
                             ' entry in SubOrder.
-                            Dim Temp As Boolean
-                            If L.XRefValsLine.Active <> 0 Then Temp = True
-                            If L.YRefValsLine.Active <> 0 Then Temp = True
-                            If Temp Then
+                            Dim refLinesActive As Boolean
+                            If L.XRefValsLine.Active <> 0 Then refLinesActive = True
+                            If L.YRefValsLine.Active <> 0 Then refLinesActive = True
+                            If refLinesActive Then
                                 RenderPlotLayers(Order, GroupData, L, Gr, BW)
                             End If
                         Case 14
