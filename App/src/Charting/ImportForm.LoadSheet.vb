@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class ImportForm
         Dim NumType As Integer = 0
         Dim strError As String
         Dim varIndex As Integer
-        Dim strTemp1, strTemp2 As String
+        Dim labelText, nameText As String
         Dim num, row, ret, errRet, a As Integer
         Dim BinaryData(255) As Byte
         Dim startRow, col As Integer
@@ -76,15 +76,15 @@ Partial Friend NotInheritable Class ImportForm
                     ' leaking in.
                     BinaryData = New Byte(255) {}
                     ret = StatTransferNative.CopyVarName(fName, varIndex, BinaryData)
-                    strTemp2 = StatTransferNative.FromCString(BinaryData)
-                    strTemp2 = LineParser.CleanText(strTemp2)
+                    nameText = StatTransferNative.FromCString(BinaryData)
+                    nameText = LineParser.CleanText(nameText)
 
-                    strTemp2 = Replace(strTemp2, StringTable2.GetText(50052), StringTable2.GetText(77092))
+                    nameText = Replace(nameText, StringTable2.GetText(50052), StringTable2.GetText(77092))
 
                     row = row + 1
                     If ret > 0 Then
                         ' ret is used as the name length; the string is cut to ret characters.
-                        _variables(row).Name = Trim(Microsoft.VisualBasic.Left(strTemp2, ret))
+                        _variables(row).Name = Trim(Microsoft.VisualBasic.Left(nameText, ret))
                         ' A default name is renumbered by its overall position, so column 3 here
                         ' becomes the prefix plus 13.
                         If UCase(_variables(row).Name) = StringTable2.GetText(2584) & CStr(col) Then
@@ -99,10 +99,10 @@ Partial Friend NotInheritable Class ImportForm
                     BinaryData = New Byte(32000) {}
                     ret = StatTransferNative.CopyVarLabel(fName, varIndex, BinaryData)
                     If ret > 0 Then
-                        strTemp1 = StatTransferNative.FromCString(BinaryData)
-                        strTemp1 = LineParser.CleanText(strTemp1)
+                        labelText = StatTransferNative.FromCString(BinaryData)
+                        labelText = LineParser.CleanText(labelText)
 
-                        _variables(row).Label = Trim(Microsoft.VisualBasic.Left(strTemp1, ret))
+                        _variables(row).Label = Trim(Microsoft.VisualBasic.Left(labelText, ret))
                     Else
                         _variables(row).Label = ""
                     End If
