@@ -102,9 +102,9 @@ Partial Friend NotInheritable Class FitReportWriter
         Dim Mdl2 As String
         Dim Mdl3 As String
         Dim I As Integer
-        Dim Str1 As String
-        Dim Str2 As String
-        Dim Str3 As String
+        Dim numeratorMdl0 As String
+        Dim denominatorMdl0 As String
+        Dim xTerm As String
         Dim NumTerms As Integer
 
 
@@ -246,26 +246,26 @@ Partial Friend NotInheritable Class FitReportWriter
                     .TermName(1) = ""
                     Mdl1 = .BetaName(1)
                     Mdl2 = StringTable2.GetText(28068)
-                    Str1 = Mdl1
-                    Str2 = Mdl2
+                    numeratorMdl0 = Mdl1
+                    denominatorMdl0 = Mdl2
                     For I = 1 To .FPT.InnLimit
                         If (.FPT.Inn(I) > 0) Then
                             .NumXs = (.NumXs + 1)
                             .FPT.Model1(.NumXs) = I
-                            Str3 = StringTable2.GetText(413408)
+                            xTerm = StringTable2.GetText(413408)
                             If (.FPT.Mult(I) <> 1) Then _
-                            Str3 = (CStr(.FPT.Mult(I)) & StringTable2.GetText(533282))
+                            xTerm = (CStr(.FPT.Mult(I)) & StringTable2.GetText(533282))
                             If (.FPT.Add(I) <> 0) Then
-                                Str3 = (Str3 & _
+                                xTerm = (xTerm & _
                                 StringTable2.GetText(181242) & _
                                 CStr(.FPT.Add(I)))
                             End If
-                            If (Str3 <> StringTable2.GetText(413408)) Then _
-                            Str3 = (StringTable2.GetText(37187) & _
-                             Str3 & StringTable2.GetText(36886))
+                            If (xTerm <> StringTable2.GetText(413408)) Then _
+                            xTerm = (StringTable2.GetText(37187) & _
+                             xTerm & StringTable2.GetText(36886))
                             NumTerms = 0
                             Mdl = FormatHelpers.ReplaceAllOccurrences(NumTerms, _
-                            .FuncSym(.FPT.Inn(I)), StringTable2.GetText(3920), Str3)
+                            .FuncSym(.FPT.Inn(I)), StringTable2.GetText(3920), xTerm)
                             ' Positions up to InnNumerLimit feed the numerator and later positions
                             ' feed the denominator. Both share one BetaName sequence, so slot
                             ' numbers keep running across the split.
@@ -296,14 +296,14 @@ Partial Friend NotInheritable Class FitReportWriter
                             StringTable2.GetText(36886))
                             If (I <= .FPT.InnNumerLimit) Then
                                 Mdl1 = (Mdl1 & StringTable2.GetText(181242) & Mdl)
-                                Str1 = (Str1 & _
+                                numeratorMdl0 = (numeratorMdl0 & _
                                 StringTable2.GetText(181242) & _
                                 .BetaName((.NumXs + 1)) & _
                                 StringTable2.GetText(181313) & _
                                 .FuncSym0(.FPT.Inn(I)))
                             Else
                                 Mdl2 = (Mdl2 & StringTable2.GetText(181242) & Mdl)
-                                Str2 = (Str2 & _
+                                denominatorMdl0 = (denominatorMdl0 & _
                                 StringTable2.GetText(181242) & _
                                 .BetaName((.NumXs + 1)) & _
                                 StringTable2.GetText(181313) & _
@@ -317,12 +317,12 @@ Partial Friend NotInheritable Class FitReportWriter
                     If (Mdl2 = StringTable2.GetText(28068)) Then
                         .FPT.Mdl = Mdl1
                         .FPT.Model = Mdl1
-                        .FPT.Mdl0 = Str1
+                        .FPT.Mdl0 = numeratorMdl0
                     ElseIf (Mdl1 = StringTable2.GetText(28068)) Then
                         .FPT.Mdl = (StringTable2.GetText(834957) & _
                         Mdl2 & StringTable2.GetText(36886))
                         .FPT.Mdl0 = (StringTable2.GetText(834964) & _
-                        Str2 & StringTable2.GetText(36886))
+                        denominatorMdl0 & StringTable2.GetText(36886))
                         .FPT.Model = (StringTable2.GetText(834964) & _
                         Mdl2 & StringTable2.GetText(36886))
                     Else
@@ -332,8 +332,8 @@ Partial Friend NotInheritable Class FitReportWriter
                          Mdl1 & StringTable2.GetText(825442) & _
                          Mdl2 & StringTable2.GetText(36886))
                         .FPT.Mdl0 = (StringTable2.GetText(37187) & _
-                         Str1 & StringTable2.GetText(823826) & _
-                         Str2 & StringTable2.GetText(36886))
+                         numeratorMdl0 & StringTable2.GetText(823826) & _
+                         denominatorMdl0 & StringTable2.GetText(36886))
                         .FPT.Model = (StringTable2.GetText(37187) & _
                          Mdl1 & StringTable2.GetText(823826) & _
                          Mdl2 & StringTable2.GetText(36886))
