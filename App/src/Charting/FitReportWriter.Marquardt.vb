@@ -9,7 +9,7 @@ Namespace Charting
             Dim Sum As Double
             Dim Temp1 As Double
             Dim Temp2 As Double
-            Dim Temp3 As Double
+            Dim savedBeta As Double
             Dim Limit As Double
             Dim CurStep As Double
             Dim Col As Integer
@@ -97,11 +97,11 @@ Lab110:
                     '10-07-82 Use forward difference formula for derivatives
                     If FitEq.FPT.FixedBound(Col) <> 0 Then
 
-                        Temp3 = FitEq.FPT.Beta(Col)
+                        savedBeta = FitEq.FPT.Beta(Col)
                         ' Forward-difference increment, scaled to the parameter's size. E.g.
                         ' DerivStep 1E-7 and Beta 3 give about 3E-7. StdErr holds the derivative
                         ' for this row here, not a standard error.
-                        Sum = FitEq.FPT.DerivStep * (Math.Abs(Temp3) + FitEq.FPT.DerivStep)
+                        Sum = FitEq.FPT.DerivStep * (Math.Abs(savedBeta) + FitEq.FPT.DerivStep)
                         FitEq.FPT.Beta(Col) = FitEq.FPT.Beta(Col) + Sum
 
                         ComputeResidual(FitEq)
@@ -112,7 +112,7 @@ Lab110:
                             FitEq.StdErr(Col) = (Temp1 - FitEq.ResidVal) / Sum
                         End If
 
-                        FitEq.FPT.Beta(Col) = Temp3
+                        FitEq.FPT.Beta(Col) = savedBeta
 
                     End If
 
