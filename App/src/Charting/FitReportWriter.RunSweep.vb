@@ -173,12 +173,12 @@ Partial Friend NotInheritable Class FitReportWriter
 	
 	Private Sub BuildModelString(ByRef d As CurveFit.CFitType)
 		Dim Inn As Integer
-		Dim S, temp, temp1, T1 As String
+		Dim S, modelText, termText, T1 As String
 		
 		If d.Dbl = 2 Then
-			temp = CStr(CSng(d.FPT.Beta(1)))
+			modelText = CStr(CSng(d.FPT.Beta(1)))
 		Else
-			temp = CStr(d.FPT.Beta(1))
+			modelText = CStr(d.FPT.Beta(1))
 		End If
 		S = "+0"
 		Dim TT As Integer = 1
@@ -191,46 +191,46 @@ Partial Friend NotInheritable Class FitReportWriter
 				If d.FPT.Add(i) <> 0.0# Then T1 = T1 & "+" & CStr(d.FPT.Add(i))
 				If T1 <> d.FPT.LabTranX Then T1 = "(" & T1 & ")"
 				Inn = 0
-				temp1 = FormatHelpers.ReplaceAllOccurrences(Inn, d.FuncSym(d.FPT.Inn(i)), "(", T1)
+				termText = FormatHelpers.ReplaceAllOccurrences(Inn, d.FuncSym(d.FPT.Inn(i)), "(", T1)
 				If i <= d.FPT.InnNumerLimit Then
 					If d.FPT.Beta(TT) < 0.0# Then
 						If d.Dbl = 2 Then
 							' The sign is written separately from Abs(Beta), so a negative
 							' coefficient shows as "-" rather than "+-".
-							temp = temp & "-" & Trim(CStr(System.Math.Abs(CSng(d.FPT.Beta(TT))))) & "*" & temp1
+							modelText = modelText & "-" & Trim(CStr(System.Math.Abs(CSng(d.FPT.Beta(TT))))) & "*" & termText
 						Else
-							temp = temp & "-" & Trim(CStr(System.Math.Abs(d.FPT.Beta(TT)))) & "*" & temp1
+							modelText = modelText & "-" & Trim(CStr(System.Math.Abs(d.FPT.Beta(TT)))) & "*" & termText
 						End If
 					Else
 						If d.Dbl = 2 Then
-							temp = temp & "+" & Trim(CStr(System.Math.Abs(CSng(d.FPT.Beta(TT))))) & "*" & temp1
+							modelText = modelText & "+" & Trim(CStr(System.Math.Abs(CSng(d.FPT.Beta(TT))))) & "*" & termText
 						Else
-							temp = temp & "+" & Trim(CStr(System.Math.Abs(d.FPT.Beta(TT)))) & "*" & temp1
+							modelText = modelText & "+" & Trim(CStr(System.Math.Abs(d.FPT.Beta(TT)))) & "*" & termText
 						End If
 					End If
 				Else
 					If d.FPT.Beta(TT) < 0.0# Then
 						If d.Dbl = 2 Then
-							S = S & "-" & Trim(CStr(System.Math.Abs(CSng(d.FPT.Beta(TT))))) & "*" & temp1
+							S = S & "-" & Trim(CStr(System.Math.Abs(CSng(d.FPT.Beta(TT))))) & "*" & termText
 						Else
-							S = S & "-" & Trim(CStr(System.Math.Abs(d.FPT.Beta(TT)))) & "*" & temp1
+							S = S & "-" & Trim(CStr(System.Math.Abs(d.FPT.Beta(TT)))) & "*" & termText
 						End If
 					Else
 						If d.Dbl = 2 Then
-							S = S & "+" & Trim(CStr(System.Math.Abs(CSng(d.FPT.Beta(TT))))) & "*" & temp1
+							S = S & "+" & Trim(CStr(System.Math.Abs(CSng(d.FPT.Beta(TT))))) & "*" & termText
 						Else
-							S = S & "+" & Trim(CStr(System.Math.Abs(d.FPT.Beta(TT)))) & "*" & temp1
+							S = S & "+" & Trim(CStr(System.Math.Abs(d.FPT.Beta(TT)))) & "*" & termText
 						End If
 					End If
 				End If
 			End If
 		Next i
 		If S <> "+0" Then
-			temp = "(" & temp & ")*(" & S & ")"
+			modelText = "(" & modelText & ")*(" & S & ")"
 		End If
-		d.Mdl = "(" & temp & ")"
+		d.Mdl = "(" & modelText & ")"
 		FormatHelpers.INSERTMULT(d.Mdl, "")
-		temp = ""
+		modelText = ""
 	End Sub
 	
 	Private Sub ApplyBounds(ByRef d As CurveFit.CFitType)
