@@ -259,7 +259,6 @@ LZ:
       Dim ProcName As String
       Dim Asci1(ReportSettings.CountSSFields) As Object
       Dim CntSS As Integer
-      Dim MbResText As MsgBoxResult
 
       CntSS = 0
       ' Cutting the name to CountSSFields characters keeps the count of rejected characters within
@@ -279,7 +278,7 @@ LZ:
       For IChar = 1 To CntSS
          Str1 = Chr(CInt(Asci1(IChar)))
          Cursor.Current = Cursors.Default
-         MbResText = MsgBox(StringTable2.GetText(510277) + Str1 + StringTable2.GetText(510314))
+         MsgBox(StringTable2.GetText(510277) + Str1 + StringTable2.GetText(510314))
          Call FormatHelpers.ReplaceStr(ProcName, Str1)
       Next IChar
 
