@@ -253,7 +253,7 @@ LZ:
    ''' </summary>
    Public Sub ShowInvalidCharacters(ByRef PrnPanel As PanelFrm)
       Dim IChar As Integer
-      Dim Str1 As String
+      Dim invalidChar As String
       Dim Asci As Integer
       Dim NumChars As Integer
       Dim ProcName As String
@@ -276,10 +276,10 @@ LZ:
          End Select
       Next IChar
       For IChar = 1 To CntSS
-         Str1 = Chr(CInt(Asci1(IChar)))
+         invalidChar = Chr(CInt(Asci1(IChar)))
          Cursor.Current = Cursors.Default
-         MsgBox(StringTable2.GetText(510277) + Str1 + StringTable2.GetText(510314))
-         Call FormatHelpers.ReplaceStr(ProcName, Str1)
+         MsgBox(StringTable2.GetText(510277) + invalidChar + StringTable2.GetText(510314))
+         Call FormatHelpers.ReplaceStr(ProcName, invalidChar)
       Next IChar
 
       Call CallByName(PrnPanel.Controls(StringTable2.GetText(510252)), StringTable2.GetText(45174), CallType.Let, ProcName)
