@@ -159,10 +159,10 @@ Namespace Charting
                         If TotalColumns = 1 Then
                             CellValues(TargetCount + 1, TotalColumns + 1 - 1) = _records(StepIndex).PrimaryCluster
                         Else
-                            ' Column 2 maps to index 1. ComputeStandardError leaves its result in
+                            ' Column 2 maps to index 1. ComputeCentreDistance leaves its result in
                             ' MeanSquare, which is read right after the call.
                             RowLimit = TotalColumns - 1
-                            ComputeStandardError()
+                            ComputeCentreDistance()
 
                             CellValues(TargetCount + 1, TotalColumns + 1 - 1) = FormatHelpers.FormatNumber(MeanSquare, StringTable2.GetText(804723))
                         End If
@@ -251,7 +251,7 @@ Namespace Charting
                                 CellValues(StepIndex + 1, TotalColumns + 1 - 1) = _records(StepIndex).PrimaryCluster
                             Else
                                 RowLimit = TotalColumns - 1
-                                ComputeStandardError()
+                                ComputeCentreDistance()
 
                                 CellValues(StepIndex + 1, TotalColumns + 1 - 1) = FormatHelpers.FormatNumber(MeanSquare, StringTable2.GetText(804723))
                             End If

@@ -111,7 +111,7 @@ Namespace Charting
             Next
         End Sub
 
-        Private Sub ComputeStandardError()
+        Private Sub ComputeCentreDistance()
             MeanSquare = 0
             RecordCount = 0
             For _innerIndex = 1 To VariableTotal
