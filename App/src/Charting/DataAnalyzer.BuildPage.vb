@@ -161,7 +161,7 @@ Namespace Charting
                         Else
                             ' Column 2 maps to index 1. ComputeCentreDistance leaves its result in
                             ' MeanSquare, which is read right after the call.
-                            RowLimit = TotalColumns - 1
+                            TargetCluster = TotalColumns - 1
                             ComputeCentreDistance()
 
                             CellValues(TargetCount + 1, TotalColumns + 1 - 1) = FormatHelpers.FormatNumber(MeanSquare, StringTable2.GetText(804723))
@@ -250,7 +250,7 @@ Namespace Charting
                             If TotalColumns = 1 Then
                                 CellValues(StepIndex + 1, TotalColumns + 1 - 1) = _records(StepIndex).PrimaryCluster
                             Else
-                                RowLimit = TotalColumns - 1
+                                TargetCluster = TotalColumns - 1
                                 ComputeCentreDistance()
 
                                 CellValues(StepIndex + 1, TotalColumns + 1 - 1) = FormatHelpers.FormatNumber(MeanSquare, StringTable2.GetText(804723))
@@ -278,7 +278,7 @@ Namespace Charting
                         CellValues(1, TotalColumns + 1 - 1) = _messages(11) + Format(TotalColumns, "")
                     Case 3, 4
                         ' In sections 3 and 4, column 1 is the group id. Later columns are
-                        ' numbered from 1 so they line up with RowLimit.
+                        ' numbered from 1 so they line up with TargetCluster.
                         If TotalColumns = 1 Then
                             CellValues(1, TotalColumns + 1 - 1) = _messages(11)
                         Else

@@ -117,7 +117,7 @@ Namespace Charting
             For _innerIndex = 1 To VariableTotal
                 If _values(_innerIndex) <> -1.7E+308 Then
                     RecordCount += 1
-                    Threshold = _values(_innerIndex) - ClusterCentres(RowLimit, _innerIndex)
+                    Threshold = _values(_innerIndex) - ClusterCentres(TargetCluster, _innerIndex)
                     MeanSquare += Threshold * Threshold
                 End If
             Next

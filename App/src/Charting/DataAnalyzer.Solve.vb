@@ -170,14 +170,14 @@ Partial Friend NotInheritable Class DataAnalyzer
             End If
             TransformValues()
             StartIndex = _records(CurrentRow).PrimaryCluster
-            For RowLimit = 1 To InputPosition
+            For TargetCluster = 1 To InputPosition
                 Epsilon = 0.0
                 ClusterCount = 0
                 For _innerIndex = 1 To VariableTotal
                     If _values(_innerIndex) <> -1.7E+308 Then
-                        MeanSquare = _values(_innerIndex) - ClusterCentres(RowLimit, _innerIndex)
+                        MeanSquare = _values(_innerIndex) - ClusterCentres(TargetCluster, _innerIndex)
                         MeanSquare *= MeanSquare
-                        If StartIndex = RowLimit Then
+                        If StartIndex = TargetCluster Then
                             ChiSquare += MeanSquare
                             TotalValue += 1
                         End If

@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private ClusterCentres(,) As Double
     Private ResultMatrix(,) As Double
     Private CurrentCluster As Integer
-    Private RowLimit As Integer
+    Private TargetCluster As Integer
     Private SecondCluster As Integer
     Private StartIndex As Integer
     Private EndIndex As Integer
