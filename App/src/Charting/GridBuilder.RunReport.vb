@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class GridBuilder
         End Select
     End Sub
 
-    Private Sub SetPttHeader()
+    Private Sub SetPageTitle()
 
         PageType.PageTitle.Title = SectionTitles(1)
         PageType.PageTitle.Line1a = SectionTitles(2)

@@ -361,7 +361,7 @@ Partial Friend NotInheritable Class GridBuilder
         ReDim Rulers(16)
         LookupTables.RouteByCode(ProcIdNum, SectionTitles)
         InitializeFlaggedSections()
-        SetPttHeader()
+        SetPageTitle()
         RunDesignCheck()
         ComputeLikelihoods()
         ComputeGroupMatrices()
