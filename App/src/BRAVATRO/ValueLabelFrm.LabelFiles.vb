@@ -12,7 +12,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 		If FileHelpers.FileExists(LName) Then
 			FileHelpers.SplitPath(LName, Min_, Max_)
 			ListLabel.Text = StringTable2.GetText(275789) & FormatHelpers.JustFile(Max_, False) & StringTable2.GetText(318739)
-			FilePreviewTextBox.Text = LabelHelpers.Numeric_Unit_Desc(LName, False)
+			FilePreviewTextBox.Text = LabelHelpers.ValueLabelFilePreview(LName, False)
 		Else
 			If LName = "" Then
 				ListLabel.Text = StringTable2.GetText(317775)

@@ -6,7 +6,7 @@ Partial Module LabelHelpers
     ''' fields split as LookupValueLabel reads them. With allLines, lines that are no value and
     ''' label pair are shown too. "" when the file cannot be read.
     ''' </summary>
-    Public Function Numeric_Unit_Desc(ByVal fileName As String, ByVal allLines As Boolean) As String
+    Public Function ValueLabelFilePreview(ByVal fileName As String, ByVal allLines As Boolean) As String
         Dim desc As New System.Text.StringBuilder
         Dim fields() As String = Nothing
         Dim line As String
