@@ -52,8 +52,8 @@ Partial Public NotInheritable Class ValueLabelFrm
 			If ReportSettings.VlcDlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 				FileName = LineParser.CleanText(ReportSettings.VlcDlg.FileName)
 				ExportHelpers.FillFileInfo(FileName, InfoString, StringTable2.GetText(173115))
-				ExportHelpers.Get_VLC(File_Info, FileName, Reason)
-				' Reason set means Get_VLC failed, and the read-error message is shown.
+				ExportHelpers.ReadValueLabelLists(File_Info, FileName, Reason)
+				' Reason set means ReadValueLabelLists failed, and the read-error message is shown.
 				If Not (Reason) Then
 					With AppContext.ChartFormFactory.GetMainForm()
 						If File_Info.LabelCount > 0 Then

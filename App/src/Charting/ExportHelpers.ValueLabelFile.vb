@@ -5,7 +5,7 @@ Partial Module ExportHelpers
     ''' Reads only the value label lists of one of the program's data files (the load stages up to
     ''' the value labels). Failed is set when the file cannot be opened or read.
     ''' </summary>
-    Public Sub Get_VLC(ByRef ValueLabels As ImportSettings.ValueLabelSet, ByVal fileName As String, ByRef Failed As Boolean)
+    Public Sub ReadValueLabelLists(ByRef ValueLabels As ImportSettings.ValueLabelSet, ByVal fileName As String, ByRef Failed As Boolean)
         Dim f As New DataFile
         If Not f.Open(FileHelpers.StorageFormat.BinaryInput, fileName, False) Then
             Failed = True
