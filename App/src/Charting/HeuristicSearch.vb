@@ -14,7 +14,7 @@ Partial Module HeuristicSearch
         Dim J As Double
         Dim Y As Integer
         Dim Z As Double
-        Dim Scale As Double
+        Dim trialValue As Double
         Dim Best() As Double
 
         ReDim d.Fitness(d.PopulationSize)
@@ -51,7 +51,7 @@ CheckInBounds:
             Y = 0
             For X1 = 1 To d.PopulationSize
 CheckRange:
-                Scale = d.Candidates(X1) * (1 - d.Rate) + d.Candidates(d.BestIndex) * d.Rate
+                trialValue = d.Candidates(X1) * (1 - d.Rate) + d.Candidates(d.BestIndex) * d.Rate
                 If RandomSource.NextDouble() > d.MutationThreshold Then
                     ' CInt rounds to nearest, so G runs 1..PopulationSize+1. With PopulationSize
                     ' 10 and a draw of 0.97, 9.7 rounds to 10, then 11, which the next line clamps
@@ -60,19 +60,19 @@ CheckRange:
                     If G > d.PopulationSize Then G = d.PopulationSize
                     H = CInt(CSng(RandomSource.NextDouble() * d.PopulationSize)) + 1
                     If H > d.PopulationSize Then H = d.PopulationSize
-                    Scale = Scale + d.Rate * (d.Candidates(G) - d.Candidates(H))
+                    trialValue = trialValue + d.Rate * (d.Candidates(G) - d.Candidates(H))
                 End If
-                ' Without a mutation, Scale is a weighted mean of two in-range candidates and
+                ' Without a mutation, trialValue is a weighted mean of two in-range candidates and
                 ' stays in range, so only the mutation step can push it out. Jumping back redraws
                 ' both blend and mutation until the value fits.
-                If Scale < d.MinValue Or Scale > d.MaxValue Then GoTo CheckRange
-                If Scale >= d.MinValue And Scale <= d.MaxValue Then
-                    HypothesisTests.AccumulateTableProbability(Scale, e, Z, J)
+                If trialValue < d.MinValue Or trialValue > d.MaxValue Then GoTo CheckRange
+                If trialValue >= d.MinValue And trialValue <= d.MaxValue Then
+                    HypothesisTests.AccumulateTableProbability(trialValue, e, Z, J)
                 End If
-                ' Z comes from the evaluation just above, so it always belongs to Scale.
+                ' Z comes from the evaluation just above, so it always belongs to trialValue.
                 If Z > d.Fitness(X1) Then
                     Y = Y + 1
-                    d.Candidates(X1) = Scale
+                    d.Candidates(X1) = trialValue
                     d.Fitness(X1) = Z
                     If d.Fitness(X1) > d.BestFitness Then
                         d.BestFitness = d.Fitness(X1)
