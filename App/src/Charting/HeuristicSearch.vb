@@ -13,7 +13,7 @@ Partial Module HeuristicSearch
         Dim H As Integer, G As Integer
         Dim J As Double
         Dim Y As Integer
-        Dim Z As Double
+        Dim trialFitness As Double
         Dim trialValue As Double
         Dim Best() As Double
 
@@ -67,13 +67,13 @@ CheckRange:
                 ' both blend and mutation until the value fits.
                 If trialValue < d.MinValue Or trialValue > d.MaxValue Then GoTo CheckRange
                 If trialValue >= d.MinValue And trialValue <= d.MaxValue Then
-                    HypothesisTests.AccumulateTableProbability(trialValue, e, Z, J)
+                    HypothesisTests.AccumulateTableProbability(trialValue, e, trialFitness, J)
                 End If
-                ' Z comes from the evaluation just above, so it always belongs to trialValue.
-                If Z > d.Fitness(X1) Then
+                ' trialFitness comes from the evaluation just above, so it always belongs to trialValue.
+                If trialFitness > d.Fitness(X1) Then
                     Y = Y + 1
                     d.Candidates(X1) = trialValue
-                    d.Fitness(X1) = Z
+                    d.Fitness(X1) = trialFitness
                     If d.Fitness(X1) > d.BestFitness Then
                         d.BestFitness = d.Fitness(X1)
                         d.BestIndex = X1
