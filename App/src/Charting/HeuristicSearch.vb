@@ -87,7 +87,7 @@ CheckRange:
         Next GenNum
     End Sub
 
-    Public Sub RunAnnealingSearch(ByRef d As Integer, ByRef e() As Double, ByRef g() As Double, ByRef i() As Double, ByRef j As Double, ByRef m As Integer)
+    Public Sub RunDifferentialSearch(ByRef d As Integer, ByRef e() As Double, ByRef g() As Double, ByRef i() As Double, ByRef j As Double, ByRef m As Integer)
         ' Purpose: Maximizes the objective function of d variables, each between e(.) and g(.).
         '     Program Variables:
         '       Gen -- Maximum number of generations that will be produced.
