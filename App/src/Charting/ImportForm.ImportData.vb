@@ -20,10 +20,7 @@ Partial Friend NotInheritable Class ImportForm
         Dim EnvOpen As Integer
         Dim FileOpen As Integer
         Dim ReadRc As Integer
-        Dim SheetResult As Integer
-        Dim VarResult As Integer
         Dim NumCols As Integer
-        Dim VarName As String
         Dim IX As Integer
         Dim LabelIdx As Integer
         Dim MaxLenName As Integer
@@ -73,10 +70,10 @@ Partial Friend NotInheritable Class ImportForm
                 If ImportInfo.HasSheets Then
                     ' Start is 1-based and the page or table index is 0-based: Start = 1 selects
                     ' page 0 or _tableNames(0).
-                    SheetResult = StatTransferNative.SetWksPage(iRc, Start - 1)
+                    StatTransferNative.SetWksPage(iRc, Start - 1)
                 End If
                 If ImportInfo.HasTables Then
-                    SheetResult = StatTransferNative.SetMember(iRc, _tableNames(Start - 1))
+                    StatTransferNative.SetMember(iRc, _tableNames(Start - 1))
                 End If
 
                 ' FileOpen becomes 1 only after OpenInputFile succeeds. When the open fails, Exit
@@ -92,7 +89,7 @@ Partial Friend NotInheritable Class ImportForm
                 End If
                 For Num1 = 1 To NumCols
                     IX = Num1 - 1
-                    VarResult = StatTransferNative.SetVarSelect(iRc, IX, 1)
+                    StatTransferNative.SetVarSelect(iRc, IX, 1)
                 Next Num1
                 Select Case ImportInfo.Type
                     Case ValueModule._FileList.Excel_XLS, ValueModule._FileList.Excel_XLSX, ValueModule._FileList.Lotus123, ValueModule._FileList.Quattro
@@ -105,7 +102,6 @@ Partial Friend NotInheritable Class ImportForm
                         Next Num1
                     Case Else
                 End Select
-                VarName = Space(255)
                 StatTransferNative.InitReadOnly(iRc)
                 If ImportInfo.Type = ValueModule._FileList.Excel_XLS Or ImportInfo.Type = ValueModule._FileList.Quattro Or ImportInfo.Type = ValueModule._FileList.Lotus123 Then
                     ' The row counter starts from the sheet's start row and drops by one when
@@ -284,10 +280,10 @@ Partial Friend NotInheritable Class ImportForm
                 End If
 
                 If ImportInfo.HasSheets Then
-                    SheetResult = StatTransferNative.SetWksPage(iRc, Start - 1)
+                    StatTransferNative.SetWksPage(iRc, Start - 1)
                 End If
                 If ImportInfo.HasTables Then
-                    SheetResult = StatTransferNative.SetMember(iRc, _tableNames(Start - 1))
+                    StatTransferNative.SetMember(iRc, _tableNames(Start - 1))
                 End If
 
                 FileOpen = 1
@@ -301,7 +297,7 @@ Partial Friend NotInheritable Class ImportForm
                 If NumCols > 0 Then
                     For Num1 = 1 To NumCols
                         IX = Num1 - 1
-                        VarResult = StatTransferNative.SetVarSelect(iRc, IX, 1)
+                        StatTransferNative.SetVarSelect(iRc, IX, 1)
                     Next Num1
                     Select Case ImportInfo.Type
                         Case ValueModule._FileList.Excel_XLS, ValueModule._FileList.Excel_XLSX, ValueModule._FileList.Lotus123, ValueModule._FileList.Quattro
@@ -312,7 +308,6 @@ Partial Friend NotInheritable Class ImportForm
                             Next Num1
                         Case Else
                     End Select
-                    VarName = Space(255)
 
                     StatTransferNative.InitReadOnly(iRc)
                     If ImportInfo.Type = ValueModule._FileList.Excel_XLS Or ImportInfo.Type = ValueModule._FileList.Quattro Or ImportInfo.Type = ValueModule._FileList.Lotus123 Then

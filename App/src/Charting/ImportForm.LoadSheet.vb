@@ -9,9 +9,9 @@ Partial Friend NotInheritable Class ImportForm
         Dim strError As String
         Dim varIndex As Integer
         Dim labelText, nameText As String
-        Dim num, row, ret, errRet, a As Integer
+        Dim row, ret, a As Integer
         Dim BinaryData(255) As Byte
-        Dim startRow, col As Integer
+        Dim col As Integer
 
         Try
 
@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ImportForm
 
             If StatTransferNative.OpenInputFile(fName, ImportInfo.Type, StatTransferNative.ToCString(_filePath)) = -1 Then
                 strError = Space(255)
-                errRet = StatTransferNative.CopyErrorMsg(fName, strError)
+                StatTransferNative.CopyErrorMsg(fName, strError)
 
                 strError = LineParser.CleanText(strError)
                 Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class ImportForm
                 ret = StatTransferNative.SetMember(fName, _tableNames(sheetNumber - 1))
             End If
 
-            startRow = StatTransferNative.GetWksStartRow(fName)
+            StatTransferNative.GetWksStartRow(fName)
             StatTransferNative.SetWksUseNullCol(fName, 1)
             StatTransferNative.SetWksMinStrWidth(fName, 255)
             a = StatTransferNative.ReadDict(fName)
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class ImportForm
                     End If
 
                     varIndex = col - 1
-                    num = StatTransferNative.SetVarSelect(fName, varIndex, 1)
+                    StatTransferNative.SetVarSelect(fName, varIndex, 1)
 
                     ' A fresh buffer for each column keeps bytes from the previous name from
                     ' leaking in.

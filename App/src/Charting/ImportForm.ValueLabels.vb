@@ -306,7 +306,6 @@ Partial Friend NotInheritable Class ImportForm
 		Dim envHandle As Integer
 		Dim environmentOpen As Integer
 		Dim itemIndex As Integer
-		Dim pageResult As Integer
 		Dim rowCount As Integer
 		Dim filesOpen As Integer
 		Dim loadError As System.Exception
@@ -400,11 +399,11 @@ Partial Friend NotInheritable Class ImportForm
 			For itemIndex = 1 To listCount
 				'Select the next sheet/table
 				If ImportInfo.HasSheets Then
-					pageResult = StatTransferNative.SetWksPage(envHandle, itemIndex - 1)
+					StatTransferNative.SetWksPage(envHandle, itemIndex - 1)
 				ElseIf _tableCount > 1 Then
 					' Reached only with more than one table. Otherwise the current sheet, member
 					' or file is read as is.
-					pageResult = StatTransferNative.SetMember(envHandle, _tableNames(itemIndex - 1))
+					StatTransferNative.SetMember(envHandle, _tableNames(itemIndex - 1))
 				End If
 				'Get the rows in the sheet or table
 				rowCount = StatTransferNative.ReadDict(envHandle)
