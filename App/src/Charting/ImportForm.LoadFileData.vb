@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class ImportForm
         Dim fields() As String
         Dim totalFields As Double
         Try
-            Dim opened As Boolean = _dataReader.Open(FileHelpers.StorageFormat.TextFile, _filePath, False)
+            _dataReader.Open(FileHelpers.StorageFormat.TextFile, _filePath, False)
             totalFields = 0
             ReDim _variables(1)
             ' Skips VarNamesRow - 1 whole observations, so the first observation read below is the
@@ -146,7 +146,7 @@ Partial Friend NotInheritable Class ImportForm
                 AppContext.ChartFormFactory.ActiveForm().FpSpread1.ResumeLayout()
                 AppHelpers.Tick()
                 AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
-                Dim opened As Boolean = _dataReader.Open(FileHelpers.StorageFormat.TextFile, _filePath, False)
+                _dataReader.Open(FileHelpers.StorageFormat.TextFile, _filePath, False)
                 AppContext.ChartFormFactory.ActiveForm().EnsureColumnCount(_columnCount, 256)
                 For outerIndex = 1 To ImportInfo.VarNamesRow
                     For lineIndex = 1 To ImportInfo.LinesPerObs
@@ -208,7 +208,7 @@ Partial Friend NotInheritable Class ImportForm
                 Loop Until _dataReader.AtEndOfFile()
                 _rowCount = rowIndex
             Else
-                Dim opened As Boolean = _dataReader.Open(FileHelpers.StorageFormat.TextFile, _filePath, False) ' Reset stream
+                _dataReader.Open(FileHelpers.StorageFormat.TextFile, _filePath, False) ' Reset stream
                 ' Preview rows are indexed 1 to MaxPreviewRows and columns 1 to _columnCount.
                 ' Columns are the last dimension because ReDim Preserve can only resize the last
                 ' one.

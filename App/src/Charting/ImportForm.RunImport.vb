@@ -105,26 +105,22 @@ Partial Friend NotInheritable Class ImportForm
                     ' Only the exact Shift+Tab combination matches. The keystroke is consumed even
                     ' if Focus fails.
                     If keyData = (Keys.Shift Or Keys.Tab) Then
-                        Dim Success As Boolean
-                        Success = DataFileTextBox.Focus
+                        DataFileTextBox.Focus()
                         Return True
                     End If
                     If keyData = Keys.Tab Then
-                        Dim Success As Boolean
-                        Success = RowHeaderButton.Focus
+                        RowHeaderButton.Focus()
                         Return True
                     End If
                     Return MyBase.ProcessCmdKey(msg, keyData)
                 End If
             Else
                 If keyData = (Keys.Shift Or Keys.Tab) Then
-                    Dim Success As Boolean
-                    Success = btnBack.Focus
+                    btnBack.Focus()
                     Return True
                 End If
                 If keyData = Keys.Tab Then
-                    Dim Success As Boolean
-                    Success = btnNext.Focus
+                    btnNext.Focus()
                     Return True
                 End If
                 Return MyBase.ProcessCmdKey(msg, keyData)
