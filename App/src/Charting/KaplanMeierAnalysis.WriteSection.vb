@@ -11,7 +11,7 @@ Partial Module KaplanMeierAnalysis
 	''' </summary>
 	Public Sub WriteSection(ByRef pt As Integer, ByRef so As ChartDataModule.KMType, ByRef r As ChartDataModule.KMRowType(), ByRef s As String(), ByRef body As PlotData.RulerType(), ByRef head As PlotData.HeType, ByRef pf As PanelFrm)
 		head.FirstSectionTitle = 1
-		Dim gn, gf, strat, gord, g, f, s3, t, t1, tlen, pg, rowNum, other, odg, ngpg, ods As Integer
+		Dim gn, gf, strat, gord, g, f, t, t1, tlen, pg, rowNum, other, odg, ngpg, ods As Integer
 		Dim maxt, tc, sesc, ci, mint, crit, cv, tsum, atRisk, degFree, pValue As Double
 		Dim v() As Object
 		Dim title, p1 As String
@@ -338,7 +338,6 @@ Partial Module KaplanMeierAnalysis
 								Else
 									For g = gord + 1 To so.N
 										If (r(g).GroupNum = gn And r(g).Censor = 1) Then
-											s3 = 1
 											If (maxt < r(g).Time) Then
 												f = 1
 												Exit For
@@ -350,7 +349,6 @@ Partial Module KaplanMeierAnalysis
 												Exit For
 											End If
 										ElseIf (r(g).GroupNum = gn And g = so.GroupLastObs(gn)) Then
-											s3 = 1
 											If (maxt <= r(g).Time) Then
 												f = 1
 												Exit For
@@ -560,7 +558,6 @@ Partial Module KaplanMeierAnalysis
 								Else
 									For g = gord + 1 To so.N
 										If (r(g).GroupNum = gn And r(g).Censor = 1) Then
-											s3 = 1
 											If (maxt < r(g).Time) Then
 												f = 1
 												Exit For
@@ -572,7 +569,6 @@ Partial Module KaplanMeierAnalysis
 												Exit For
 											End If
 										ElseIf (r(g).GroupNum = gn And g = so.GroupLastObs(gn)) Then
-											s3 = 1
 											If (maxt <= r(g).Time) Then
 												f = 1
 												Exit For
