@@ -299,7 +299,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
 
             If sel_SheetView Is My.Forms.GridForm.DataSheet Then
                 ' On the X view, a paste that touches blank columns is refused.
-                If FormulaHelpers.IsBlank(PasteRange.Column + 1, PasteRange.ColumnCount) = True Then
+                If FormulaHelpers.HasComputedColumn(PasteRange.Column + 1, PasteRange.ColumnCount) = True Then
                     Dim msgResult As DialogResult = MessageBox.Show(StringTable2.GetText(1237030), StringTable2.GetText(1236833), MessageBoxButtons.OK)
                     Suspend_SetActiveCell = True
                     Exit Sub
@@ -338,7 +338,7 @@ Friend NotInheritable Class CellValueUndoAction : Inherits UndoAction
     Protected Overrides Function SaveUndoState() As Boolean
         Try
             If SuspendSetActiveCell = False Then
-                If FormulaHelpers.IsBlank(ColIndex, 1) Then
+                If FormulaHelpers.HasComputedColumn(ColIndex, 1) Then
                     Dim msgText As String = StringTable2.GetText(1237431)
                     msgText &= StringTable2.GetText(1237548)
                     msgText &= StringTable2.GetText(1237671)

@@ -6,7 +6,7 @@ Namespace Charting
         ''' valid transformation: its cells are computed (ApplyCellStyle locks them), so a paste or
         ''' an edit there is refused.
         ''' </summary>
-        Function IsBlank(ByVal FirstColumn As Integer, ByVal Count As Integer) As Boolean
+        Function HasComputedColumn(ByVal FirstColumn As Integer, ByVal Count As Integer) As Boolean
             Dim frm As BRAVATRO.GridForm = AppContext.ChartFormFactory.ActiveForm()
             For col As Integer = FirstColumn To FirstColumn + Count - 1
                 Dim rowIndex As Integer = FindRowIndex(col)
