@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class DescriptiveStats
     ''' each row's total; the column totals as percentages of the grand total, which becomes 100.
     ''' With asText the cells are formatted with the percent format.
     ''' </summary>
-    Private Sub AccumulateCounts(ByVal mode As Integer, ByRef table As Object(,), ByRef total As Object, ByRef rowSums As Object(), ByRef columnSums As Object(), ByVal asText As Boolean)
+    Private Sub FillRowPercentages(ByVal mode As Integer, ByRef table As Object(,), ByRef total As Object, ByRef rowSums As Object(), ByRef columnSums As Object(), ByVal asText As Boolean)
         AccumulateSums(mode, table, total, rowSums, columnSums)
         For row As Integer = 1 To UBound(rowSums)
             For column As Integer = 1 To UBound(columnSums)
@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class DescriptiveStats
     End Sub
 
     ''' <summary>
-    ''' As AccumulateCounts, with each cell a percentage of its column's total and the row totals
+    ''' As FillRowPercentages, with each cell a percentage of its column's total and the row totals
     ''' percentages of the grand total.
     ''' </summary>
     Private Sub AccumulateMeans(ByVal mode As Integer, ByRef table As Object(,), ByRef total As Object, ByRef rowSums As Object(), ByRef columnSums As Object(), ByVal asText As Boolean)
@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class DescriptiveStats
         total = PercentOf(total, total, asText)
     End Sub
 
-    ''' <summary>As AccumulateCounts, with every cell and total a percentage of the grand total.</summary>
+    ''' <summary>As FillRowPercentages, with every cell and total a percentage of the grand total.</summary>
     Private Sub AccumulatePercents(ByVal mode As Integer, ByRef table As Object(,), ByRef total As Object, ByRef rowSums As Object(), ByRef columnSums As Object(), ByVal asText As Boolean)
         AccumulateSums(mode, table, total, rowSums, columnSums)
         For row As Integer = 1 To UBound(rowSums)

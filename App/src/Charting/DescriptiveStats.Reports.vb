@@ -67,7 +67,7 @@ Namespace Charting
                             ' passes 1. Everything else matches that method.
                             AccumulateSums(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals)
                         Case 2
-                            AccumulateCounts(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
+                            FillRowPercentages(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                         Case 3
                             AccumulateMeans(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                         Case 4
@@ -153,7 +153,7 @@ Namespace Charting
                         Case 1
                             AccumulateSums(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals)
                         Case 2
-                            AccumulateCounts(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
+                            FillRowPercentages(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                         Case 3
                             AccumulateMeans(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                         Case 4
