@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class DescriptiveStats
     ''' As FillRowPercentages, with each cell a percentage of its column's total and the row totals
     ''' percentages of the grand total.
     ''' </summary>
-    Private Sub AccumulateMeans(ByVal mode As Integer, ByRef table As Object(,), ByRef total As Object, ByRef rowSums As Object(), ByRef columnSums As Object(), ByVal asText As Boolean)
+    Private Sub FillColumnPercentages(ByVal mode As Integer, ByRef table As Object(,), ByRef total As Object, ByRef rowSums As Object(), ByRef columnSums As Object(), ByVal asText As Boolean)
         AccumulateSums(mode, table, total, rowSums, columnSums)
         For column As Integer = 1 To UBound(columnSums)
             For row As Integer = 1 To UBound(rowSums)

@@ -69,7 +69,7 @@ Namespace Charting
                         Case 2
                             FillRowPercentages(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                         Case 3
-                            AccumulateMeans(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
+                            FillColumnPercentages(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                         Case 4
                             AccumulatePercents(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                     End Select
@@ -155,7 +155,7 @@ Namespace Charting
                         Case 2
                             FillRowPercentages(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                         Case 3
-                            AccumulateMeans(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
+                            FillColumnPercentages(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                         Case 4
                             AccumulatePercents(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                     End Select
