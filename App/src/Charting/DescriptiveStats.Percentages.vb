@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class DescriptiveStats
     End Sub
 
     ''' <summary>As FillRowPercentages, with every cell and total a percentage of the grand total.</summary>
-    Private Sub AccumulatePercents(ByVal mode As Integer, ByRef table As Object(,), ByRef total As Object, ByRef rowSums As Object(), ByRef columnSums As Object(), ByVal asText As Boolean)
+    Private Sub FillTotalPercentages(ByVal mode As Integer, ByRef table As Object(,), ByRef total As Object, ByRef rowSums As Object(), ByRef columnSums As Object(), ByVal asText As Boolean)
         AccumulateSums(mode, table, total, rowSums, columnSums)
         For row As Integer = 1 To UBound(rowSums)
             For column As Integer = 1 To UBound(columnSums)

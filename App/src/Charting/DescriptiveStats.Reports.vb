@@ -71,7 +71,7 @@ Namespace Charting
                         Case 3
                             FillColumnPercentages(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                         Case 4
-                            AccumulatePercents(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
+                            FillTotalPercentages(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                     End Select
                 End If
             Next
@@ -157,7 +157,7 @@ Namespace Charting
                         Case 3
                             FillColumnPercentages(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                         Case 4
-                            AccumulatePercents(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
+                            FillTotalPercentages(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                     End Select
                 End If
             Next
