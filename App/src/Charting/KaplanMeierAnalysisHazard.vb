@@ -8,7 +8,7 @@ Partial Module KaplanMeierAnalysis
     ''' The cumulative hazard -ln S of a survival probability S, as the Nelson-Aalen hazard is
     ''' turned back into survival with Exp(-H); S of zero or less gives -1.7E+308.
     ''' </summary>
-    Public Function LogLogTransform(ByVal survival As Double) As Double
+    Public Function HazardFromSurvival(ByVal survival As Double) As Double
         If survival <= 0 Then Return -1.7E+308
         Return -Math.Log(survival)
     End Function

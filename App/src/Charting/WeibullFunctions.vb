@@ -1064,19 +1064,19 @@ Partial Module WeibullFunctions
 						.SurvivalCL(4).Lower = Exp(-.Hazard(4).Upper)
 						.SurvivalCL(4).Upper = Exp(-.Hazard(4).Lower)
 
-						.Hazard(1).Value = KaplanMeierAnalysis.LogLogTransform(.SurvivalCL(1).Value)
+						.Hazard(1).Value = KaplanMeierAnalysis.HazardFromSurvival(.SurvivalCL(1).Value)
 						' The lower survival bound feeds the upper hazard bound and the other way
 						' round.
-						.Hazard(1).Upper = KaplanMeierAnalysis.LogLogTransform(.SurvivalCL(1).Lower)
-						.Hazard(1).Lower = KaplanMeierAnalysis.LogLogTransform(.SurvivalCL(1).Upper)
+						.Hazard(1).Upper = KaplanMeierAnalysis.HazardFromSurvival(.SurvivalCL(1).Lower)
+						.Hazard(1).Lower = KaplanMeierAnalysis.HazardFromSurvival(.SurvivalCL(1).Upper)
 
-						.Hazard(2).Value = KaplanMeierAnalysis.LogLogTransform(.SurvivalCL(2).Value)
-						.Hazard(2).Upper = KaplanMeierAnalysis.LogLogTransform(.SurvivalCL(2).Lower)
-						.Hazard(2).Lower = KaplanMeierAnalysis.LogLogTransform(.SurvivalCL(2).Upper)
+						.Hazard(2).Value = KaplanMeierAnalysis.HazardFromSurvival(.SurvivalCL(2).Value)
+						.Hazard(2).Upper = KaplanMeierAnalysis.HazardFromSurvival(.SurvivalCL(2).Lower)
+						.Hazard(2).Lower = KaplanMeierAnalysis.HazardFromSurvival(.SurvivalCL(2).Upper)
 
-						.Hazard(3).Value = KaplanMeierAnalysis.LogLogTransform(.SurvivalCL(3).Value)
-						.Hazard(3).Upper = KaplanMeierAnalysis.LogLogTransform(.SurvivalCL(3).Lower)
-						.Hazard(3).Lower = KaplanMeierAnalysis.LogLogTransform(.SurvivalCL(3).Upper)
+						.Hazard(3).Value = KaplanMeierAnalysis.HazardFromSurvival(.SurvivalCL(3).Value)
+						.Hazard(3).Upper = KaplanMeierAnalysis.HazardFromSurvival(.SurvivalCL(3).Lower)
+						.Hazard(3).Lower = KaplanMeierAnalysis.HazardFromSurvival(.SurvivalCL(3).Upper)
 						For I = 1 To 4
 							' Find max confidence limits for each CI at a given time.
 							MathHelper.UpdateLimits(.Hazard(I).Value, Weib.Midpoint, Weib.ReferenceLine)
