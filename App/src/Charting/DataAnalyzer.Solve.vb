@@ -172,7 +172,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             StartIndex = _records(CurrentRow).PrimaryCluster
             For TargetCluster = 1 To InputPosition
                 Epsilon = 0.0
-                ClusterCount = 0
+                PresentCount = 0
                 For _innerIndex = 1 To VariableTotal
                     If _values(_innerIndex) <> -1.7E+308 Then
                         MeanSquare = _values(_innerIndex) - ClusterCentres(TargetCluster, _innerIndex)
@@ -182,13 +182,13 @@ Partial Friend NotInheritable Class DataAnalyzer
                             TotalValue += 1
                         End If
                         Epsilon += MeanSquare
-                        ClusterCount += 1
+                        PresentCount += 1
                     End If
                 Next
-                If ClusterCount > 0 Then
+                If PresentCount > 0 Then
                     ' Correlation ends as the largest scaled distance from any record to any of
                     ' the first InputPosition centers.
-                    Epsilon = Sqrt(Epsilon / ClusterCount * VariableTotal)
+                    Epsilon = Sqrt(Epsilon / PresentCount * VariableTotal)
                     If Correlation < Epsilon Then Correlation = Epsilon
                 End If
             Next

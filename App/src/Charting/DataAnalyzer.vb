@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private BetweenMeanSquare As Double
     Private MatrixPrintMode As MatrixPrinter.MatPrintType
     Private ColumnMap() As Integer
-    Private ClusterCount As Integer
+    Private PresentCount As Integer
     Private RecordCount As Integer
     Private ObservationCounts() As Integer 'Number of non-missing values of each variable
     Private Contingency(,) As Integer
