@@ -87,7 +87,7 @@ Namespace Charting
             '
             SortedIndices(NumClusters) = BinCount
             Centroids(NumClusters) = Total
-            Weights(NumClusters) = Correlation
+            Weights(NumClusters) = MaxDistance
             ' Groups are saved and results copied only for the last slot.
             If NumClusters = PageNumber Then
                 For CurrentRow = 1 To _recordCount

@@ -162,7 +162,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                 End If
             Next
         Next
-        Correlation = 0.0
+        MaxDistance = 0.0
         For CurrentRow = 1 To _recordCount
             If CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
@@ -186,10 +186,10 @@ Partial Friend NotInheritable Class DataAnalyzer
                     End If
                 Next
                 If PresentCount > 0 Then
-                    ' Correlation ends as the largest scaled distance from any record to any of
+                    ' MaxDistance ends as the largest scaled distance from any record to any of
                     ' the first InputPosition centers.
                     Epsilon = Sqrt(Epsilon / PresentCount * VariableTotal)
-                    If Correlation < Epsilon Then Correlation = Epsilon
+                    If MaxDistance < Epsilon Then MaxDistance = Epsilon
                 End If
             Next
         Next

@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private ClassCount As Integer
     Private MinCases As Integer
     Private LabelCapacity As Integer
-    Private Correlation As Double
+    Private MaxDistance As Double
     Private Weights() As Double
     Private MissingCount As Integer
     Private MaxValues() As Double 'Maximum value of each variable
