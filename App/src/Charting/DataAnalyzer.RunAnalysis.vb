@@ -71,7 +71,7 @@ Namespace Charting
                     BinCount += 1
                     ' This is Double division, so a zero DegreesOfFreedom gives Infinity or NaN
                     ' rather than an exception.
-                    Total = 100 * ChiSquare / DegreesOfFreedom
+                    Total = 100 * WithinSumSquares / DegreesOfFreedom
                     ' Only the first MissingCount passes are recorded. Later passes are still
                     ' compared below but are not stored.
                     If BinCount <= MissingCount Then

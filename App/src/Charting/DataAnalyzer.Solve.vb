@@ -135,8 +135,8 @@ Partial Friend NotInheritable Class DataAnalyzer
             ' FactorCount = 2 is set only when every pass runs without an early exit.
             If Degrees = StartRow Then FactorCount = 2
         Next
-        ChiSquare = 0.0
-        TotalValue = 0.0
+        WithinSumSquares = 0.0
+        ObservedCount = 0.0
         ReDim ClusterCentres(MinCases, VariableTotal)
         ReDim Contingency(NumClusters, VariableTotal)
         For CurrentRow = 1 To _recordCount
@@ -178,8 +178,8 @@ Partial Friend NotInheritable Class DataAnalyzer
                         MeanSquare = _values(_innerIndex) - ClusterCentres(TargetCluster, _innerIndex)
                         MeanSquare *= MeanSquare
                         If StartIndex = TargetCluster Then
-                            ChiSquare += MeanSquare
-                            TotalValue += 1
+                            WithinSumSquares += MeanSquare
+                            ObservedCount += 1
                         End If
                         Epsilon += MeanSquare
                         PresentCount += 1
@@ -195,7 +195,7 @@ Partial Friend NotInheritable Class DataAnalyzer
         Next
         ' This scales the within-cluster sum up to all records times all variables. For example,
         ' 50 over 200 observed values with 100 records and 3 variables gives 50 / 200 * 300 = 75.
-        ChiSquare = ChiSquare / TotalValue * _recordCount * VariableTotal
+        WithinSumSquares = WithinSumSquares / ObservedCount * _recordCount * VariableTotal
     End Sub
 
 End Class

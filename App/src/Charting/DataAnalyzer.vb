@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private GroupCount As Integer
     Private VariableTotal As Integer
     Private CaseTotal As Integer
-    Private TotalValue As Double
+    Private ObservedCount As Double
     Private SectionItems() As PlotData.VariableInfo
     Private _records() As CrossTabModule.Segment
     Private _recordCount As Integer
@@ -170,7 +170,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private SortedItems() As ValueModule.ValueType
     Private Gap As Double
     Private VariableNames() As String
-    Private ChiSquare As Double
+    Private WithinSumSquares As Double
     Private DegreesOfFreedom As Double
     Private Bias As Double
     Private Kurtosis As Double
