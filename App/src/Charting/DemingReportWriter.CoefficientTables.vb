@@ -23,7 +23,7 @@ Namespace Charting
             If Me._regression.NumGroupingLevels <= 1 Then
                 GroupStr = ""
             Else
-                GroupStr = StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(CStr(Me._regression.GroupingLabels(gr)), False)
+                GroupStr = StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(Me._regression.GroupingLabels(gr), False)
             End If
             ReportPrinter.WriteLabel(TitleStr & GroupStr, "", 0, Document)
             ReportPrinter.ApplyTabsToSelection(_rulers(5), Document)
@@ -169,7 +169,7 @@ Namespace Charting
             If Me._regression.NumGroupingLevels <= 1 Then
                 GroupStr = ""
             Else
-                GroupStr = StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(CStr(Me._regression.GroupingLabels(gr)), False)
+                GroupStr = StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(Me._regression.GroupingLabels(gr), False)
             End If
             ReportPrinter.WriteLabel(TitleStr & GroupStr, "", 0, Document)
             ReportPrinter.ApplyTabsToSelection(_rulers(6), Document)

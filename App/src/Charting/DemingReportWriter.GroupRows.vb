@@ -21,7 +21,7 @@ Namespace Charting
             If (_regression.NumGroupingLevels <= 1) Then
                 TextLine += ""
             Else
-                TextLine += StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.VBStrDecode(CStr(_regression.GroupingLabels(Group)), False)
+                TextLine += StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.VBStrDecode(_regression.GroupingLabels(Group), False)
             End If
 
             ReportPrinter.WriteTitledLine(TextLine, 0, Document)
@@ -100,7 +100,7 @@ Namespace Charting
             If (_regression.NumGroupingLevels <= 1) Then
                 TextLine += ""
             Else
-                TextLine += StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.VBStrDecode(CStr(_regression.GroupingLabels(Group)), False)
+                TextLine += StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.VBStrDecode(_regression.GroupingLabels(Group), False)
             End If
 
             ReportPrinter.WriteTitledLine(TextLine, 0, Document)

@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class DemingReportWriter
             TitleGrp = ""
         Else
             TitleGrp = ResourceStrings.GetString(819999) & _groupSeparator & ResourceStrings.GetString(519221) & _
-                       FormatHelpers.FormatLabel(CStr(_regression.GroupingLabels(d)), False)
+                       FormatHelpers.FormatLabel(_regression.GroupingLabels(d), False)
         End If
 
         ReportPrinter.WriteLabel(Title & TitleGrp, "", 0, Document)
@@ -120,7 +120,7 @@ Partial Friend NotInheritable Class DemingReportWriter
             TitleGrp = ""
         Else
             TitleGrp = ResourceStrings.GetString(819999) & _groupSeparator & ResourceStrings.GetString(519221) & _
-                       FormatHelpers.FormatLabel(CStr(_regression.GroupingLabels(d)), False)
+                       FormatHelpers.FormatLabel(_regression.GroupingLabels(d), False)
         End If
 
         ReportPrinter.WriteLabel(Title & TitleGrp, "", 0, Document)

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class DemingReportWriter
 		Document.FirstSectionTitle = 1
         ' The stratum suffix is added only when there is more than one grouping level. In that
         ' case d must index GroupingLabels.
-        ReportPrinter.WriteTitle("Results " & If(_regression.NumGroupingLevels > 1, " : Stratum " & _groupSeparator & " # " & FormatHelpers.FormatLabel(CStr(_regression.GroupingLabels(d)), False), ""), 0, Document)
+        ReportPrinter.WriteTitle("Results " & If(_regression.NumGroupingLevels > 1, " : Stratum " & _groupSeparator & " # " & FormatHelpers.FormatLabel(_regression.GroupingLabels(d), False), ""), 0, Document)
 		'capture most recent row of table for IF commands
 		ReportPrinter.Commit(Document)
 		'print column headings
@@ -163,7 +163,7 @@ Partial Friend NotInheritable Class DemingReportWriter
 		ReportPrinter.ApplyTabsToSelection(_rulers(2), Document)
 		'print title rows
 		Document.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle("Statistics: X and Y Variables" & If(_regression.NumGroupingLevels <= 1, "", " : Stratum " & _groupSeparator & " # " & FormatHelpers.FormatLabel(CStr(_regression.GroupingLabels(d)), False)), 0, Document)
+        ReportPrinter.WriteTitle("Statistics: X and Y Variables" & If(_regression.NumGroupingLevels <= 1, "", " : Stratum " & _groupSeparator & " # " & FormatHelpers.FormatLabel(_regression.GroupingLabels(d), False)), 0, Document)
 		Call ReportPrinter.ApplyTabsToSelection(_rulers(2), Document)
 		'new font style for headings
 		Call ReportPrinter.SetPosition(Document, 1, 0)

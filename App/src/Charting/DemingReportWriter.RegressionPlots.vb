@@ -15,7 +15,7 @@ Namespace Charting
             ' Group value on the points.
             SpInParms.NumGroups = 1
             ReDim SpInParms.GroupName(1)
-            SpInParms.GroupName(1) = CStr(_regression.GroupingLabels(groupIndex))
+            SpInParms.GroupName(1) = _regression.GroupingLabels(groupIndex)
             SpInParms.Labels.G = StringTable2.GetText(24170)
 
             ' Any reportType other than 1 to 3 writes nothing, but the labels and group name set
@@ -30,7 +30,7 @@ Namespace Charting
                     Document.PictureSizeFlag = 12
                     ' The title gets the group suffix only when there is more than one grouping
                     ' level.
-                    ReportPrinter.WriteSections(PageCounter, StringTable2.GetText(653007) & If(_regression.NumGroupingLevels > 1, StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(CStr(_regression.GroupingLabels(groupIndex)), False), ""), 4, 4, 1, ColumnHeaders, LineCount, RowHeaders, _rulers, SectionLists, Document)
+                    ReportPrinter.WriteSections(PageCounter, StringTable2.GetText(653007) & If(_regression.NumGroupingLevels > 1, StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(_regression.GroupingLabels(groupIndex), False), ""), 4, 4, 1, ColumnHeaders, LineCount, RowHeaders, _rulers, SectionLists, Document)
 
                 Case 2
                     'Difference plot section.
@@ -39,7 +39,7 @@ Namespace Charting
                     End If
                     Document.FirstSectionTitle = 1
                     Document.PictureSizeFlag = 0
-                    ReportPrinter.WriteSections(_recordCount, StringTable2.GetText(653167) & If(_regression.NumGroupingLevels > 1, StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(CStr(_regression.GroupingLabels(groupIndex)), False), ""), 4, 4, 1, _columnTitles, LineCount, RowHeaders, _rulers, SectionLists, Document)
+                    ReportPrinter.WriteSections(_recordCount, StringTable2.GetText(653167) & If(_regression.NumGroupingLevels > 1, StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(_regression.GroupingLabels(groupIndex), False), ""), 4, 4, 1, _columnTitles, LineCount, RowHeaders, _rulers, SectionLists, Document)
 
                 Case 3
                     'Group detail section.
@@ -64,7 +64,7 @@ Namespace Charting
                     End If
                     Document.FirstSectionTitle = 1
                     Document.PictureSizeFlag = 0
-                    ReportPrinter.WriteSections(_coefficientRowCount, StringTable2.GetText(653222) & If(_regression.NumGroupingLevels > 1, StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(CStr(_regression.GroupingLabels(groupIndex)), False), ""), 4, 4, 1, _coefficientLabels, LineCount, RowHeaders, _rulers, SectionLists, Document)
+                    ReportPrinter.WriteSections(_coefficientRowCount, StringTable2.GetText(653222) & If(_regression.NumGroupingLevels > 1, StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(_regression.GroupingLabels(groupIndex), False), ""), 4, 4, 1, _coefficientLabels, LineCount, RowHeaders, _rulers, SectionLists, Document)
             End Select
 
         End Sub
@@ -101,7 +101,7 @@ Namespace Charting
             ' with the Y label against the X label.
             SpInParms.Labels.T = If(_regression.Reg_Type = DemingModel.RegressionKind.Weighted, StringTable2.GetText(888427), "") & StringTable2.GetText(888446) & SpInParms.Labels.Y & StringTable2.GetText(531230) & SpInParms.Labels.X
             ' The group label goes into the subtitle only when there are several grouping levels.
-            SpInParms.Labels.T2 = If(_regression.NumGroupingLevels > 1, _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(CStr(_regression.GroupingLabels(groupIndex)), False) & StringTable2.GetText(280137), "") & StringTable2.GetText(888489)
+            SpInParms.Labels.T2 = If(_regression.NumGroupingLevels > 1, _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(_regression.GroupingLabels(groupIndex), False) & StringTable2.GetText(280137), "") & StringTable2.GetText(888489)
 
             'Copy the regression results, with this group in the first slot.
             SpInParms.Deming = CType(_regression.Clone(), DemingModel.DemingRegType)
@@ -136,7 +136,7 @@ Namespace Charting
             SpInParms.NumGroups = _regression.NumGroupingLevels
             ReDim SpInParms.GroupName(SpInParms.NumGroups)
             For E = 1 To SpInParms.NumGroups
-                SpInParms.GroupName(E) = CStr(_regression.GroupingLabels(E))
+                SpInParms.GroupName(E) = _regression.GroupingLabels(E)
             Next E
             SpInParms.Labels.G = _groupSeparator
 
