@@ -6,7 +6,7 @@ Namespace Charting
         ''' Writes only the header of the coefficient table, with no data rows. The seventh column's
         ''' subheader is filled only for weighted regression and is left blank otherwise.
         ''' </summary>
-        Private Sub WriteCoefficientTable(ByVal gr As Integer)
+        Private Sub WriteCoefficientHeader(ByVal gr As Integer)
 
             Document.TitleRuler = _rulers(1)
             ReportPrinter.PrintReport(Document)

@@ -130,7 +130,7 @@ Namespace Charting
 
             Document.FirstSectionTitle = 1
 
-            Call WriteCoefficientTable(Group)
+            Call WriteCoefficientHeader(Group)
 
             ' Sized once for the whole loop. Without weighting, element 7 is never set, so that
             ' column stays empty on every row; with weighting, each row overwrites it.
@@ -141,7 +141,7 @@ Namespace Charting
                 ' Once CurrentCount passes MaxCount, the coefficient table is written again before
                 ' this row goes out.
                 If ReportSettings.LayoutSettings.CurrentCount > ReportSettings.LayoutSettings.MaxCount Then
-                    Call WriteCoefficientTable(Group)
+                    Call WriteCoefficientHeader(Group)
 
                 End If
 
