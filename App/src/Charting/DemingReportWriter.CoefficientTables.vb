@@ -84,7 +84,7 @@ Namespace Charting
 
                 ReportSettings.LayoutSettings.ReportStyle = 10
                 Document.FirstSectionTitle = 1                  'Use Section Specific Title Flag Option
-                WriteConfidenceTable(gr)
+                WritePredictionHeader(gr)
 
                 ' Slots 1 to 6 hold the six columns and slot 0 is unused. This array is resized by
                 ' each writer, so its length is not fixed between calls.
@@ -93,7 +93,7 @@ Namespace Charting
                     ' Checked before each row, so when the count passes MaxCount the header is
                     ' reprinted ahead of the next row rather than after it.
                     If ReportSettings.LayoutSettings.CurrentCount > ReportSettings.LayoutSettings.MaxCount Then
-                        WriteConfidenceTable(gr)
+                        WritePredictionHeader(gr)
                     End If
 
                     ' The row identifier goes in as is, while every other column is formatted.
@@ -155,7 +155,7 @@ Namespace Charting
         ''' Writes the header of the predicted-value table. It is called before the first row and
         ''' again each time the page count overflows.
         ''' </summary>
-        Private Sub WriteConfidenceTable(ByVal gr As Integer)
+        Private Sub WritePredictionHeader(ByVal gr As Integer)
 
             Document.TitleRuler = _rulers(1)
             ReportPrinter.PrintReport(Document)
