@@ -2,14 +2,14 @@ Namespace Charting
 Partial Friend NotInheritable Class GridBuilder
 
     ''' <summary>Reads subject _subjectIndex's row and scores it for every group (_scores).</summary>
-    Private Sub StartVariables()
+    Private Sub ScoreSubject()
         ExportHelpers.ApplyRowValues(_subjects(_subjectIndex).obsIndex, _targetIndex, _arguments, _varValues, _missingState)
         ComputeLikelihoods()
     End Sub
 
     ''' <summary>Scores subject _subjectIndex and keeps the group it is classified into (_classifiedGroup) in ClassifiedGroup.</summary>
     Private Sub EvaluateRecord()
-        StartVariables()
+        ScoreSubject()
         _subjects(_subjectIndex).ClassifiedGroup = _classifiedGroup
     End Sub
 

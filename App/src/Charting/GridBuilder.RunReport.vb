@@ -208,10 +208,10 @@ Partial Friend NotInheritable Class GridBuilder
                 End If
                 _rowCount2 = _rowCount2 + 1
 
-                ' Layouts up to 14 take their values from StartVariables. Higher layouts load the
+                ' Layouts up to 14 take their values from ScoreSubject. Higher layouts load the
                 ' subject's row and then format it.
                 If Layout <= 14 Then
-                    If EnteredCount > 0 Then Call StartVariables()
+                    If EnteredCount > 0 Then Call ScoreSubject()
                 Else
                     Call ExportHelpers.ApplyRowValues(_subjects(_subjectIndex).obsIndex, _targetIndex, _arguments, _varValues, _missingState)
                     FormatVariables()
