@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class GridBuilder
     End Sub
 
     ''' <summary>Scores subject _subjectIndex and keeps the group it is classified into (_classifiedGroup) in ClassifiedGroup.</summary>
-    Private Sub EvaluateRecord()
+    Private Sub ClassifySubject()
         ScoreSubject()
         _subjects(_subjectIndex).ClassifiedGroup = _classifiedGroup
     End Sub

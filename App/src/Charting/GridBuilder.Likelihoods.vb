@@ -34,7 +34,7 @@ Namespace Charting
                 ' Skips states 1 and -1. State 2 is still scored but is left out of the tally
                 ' below.
                 If Math.Abs(_subjects(_subjectIndex).MissingState) <> 1 Then
-                    EvaluateRecord()
+                    ClassifySubject()
                     If _subjects(_subjectIndex).MissingState = 0 Then
                         _actualGroup = _subjects(_subjectIndex).GroupIndex
                         If Not (_actualGroup = 0) And _actualGroup <= MaxIndex Then
