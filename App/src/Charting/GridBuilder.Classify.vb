@@ -14,7 +14,7 @@ Partial Friend NotInheritable Class GridBuilder
     End Sub
 
     ''' <summary>The group (1 to MaxIndex) whose value (_groupInfo(1, g)) the row's target holds; 0 for none.</summary>
-    Private Sub ProcessRecord()
+    Private Sub FindActualGroup()
         _actualGroup = 0
         For g As Integer = 1 To MaxIndex
             If CStr(_groupInfo(1, g)) = CStr(_savedValue) Then

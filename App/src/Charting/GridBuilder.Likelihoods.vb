@@ -134,7 +134,7 @@ Namespace Charting
             End If
             If _arguments(_targetIndex).IsMissing = 0 Then
                 _savedValue = _varValues(_outcomeFactors(1).Var.VarNo)
-                ProcessRecord()
+                FindActualGroup()
             Else
                 _actualGroup = 0
             End If
