@@ -214,7 +214,7 @@ Partial Friend NotInheritable Class GridBuilder
                     If EnteredCount > 0 Then Call ScoreSubject()
                 Else
                     Call ExportHelpers.ApplyRowValues(_subjects(_subjectIndex).obsIndex, _targetIndex, _arguments, _varValues, _missingState)
-                    FormatVariables()
+                    ComputeSubjectFunctions()
                 End If
 
                 RowCounter = 0

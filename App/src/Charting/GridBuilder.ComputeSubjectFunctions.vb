@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class GridBuilder
     ''' that layouts 7 and 8 print (Weights, MatrixC; column 0 is the constant); layout 17 gives the
     ''' subject's value on each of the WideColumns functions, as layout 10 does for the group means.
     ''' </summary>
-    Private Sub FormatVariables()
+    Private Sub ComputeSubjectFunctions()
 
         Dim g As Integer, k As Integer
 
