@@ -7,7 +7,7 @@ Public NotInheritable Class FavoritesFrm
     Private Sub FavoritesFrm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim TempIndex As Integer
 
-        DpiScaler.ExpandForm(Me, True)
+        DpiScaler.ScaleForm(Me, True)
         AddtoFavsBtn.Image = DpiScaler.ResizeImage(AddtoFavsBtn.Image, 1, True)
         SplitContainer1.Panel1MinSize = DpiScaler.ScaleHeight(160)
         SplitContainer1.SplitterDistance = DpiScaler.ScaleHeight(242)

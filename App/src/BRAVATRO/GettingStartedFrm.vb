@@ -27,7 +27,7 @@ Partial Public NotInheritable Class GettingStartedFrm
             Btn_Documentation.Image = Charting.DpiScaler.ResizeImage(Btn_Documentation.Image, 1.0R, True)
             Btn_ContactUs.Image = Charting.DpiScaler.ResizeImage(Btn_ContactUs.Image, 1.0R, True)
 
-            Charting.DpiScaler.MakeBackgroundSameColor(Me, False)
+            Charting.DpiScaler.ScaleForm(Me, False)
             ' StartPosition is Manual, so the form is centred here. _ownerForm must be set before
             ' the form is shown.
             Charting.AppHelpers.PositionForm(Charting.AppHelpers.FormPosition.CenterOnOwner, _ownerForm, Me)

@@ -72,7 +72,7 @@ Partial Public NotInheritable Class GridForm
 			Me.Btn_Cut1_End.AutoToolTip = False
 		End If
 
-		DpiScaler.PosControlsX(Me, False)
+		DpiScaler.ScaleForm(Me, False)
 
 		If ReportSettings.PlatformFlags.UseDpiScaling Then
 			SplitContainer1.Panel1MinSize = DpiScaler.ScaleHeight(SplitContainer1.Panel1MinSize)

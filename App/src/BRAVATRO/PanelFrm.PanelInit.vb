@@ -253,7 +253,7 @@ Partial Public NotInheritable Class PanelFrm
         Next X
         InitializeButtons()
         InitializeHelpButtons()
-        DpiScaler.ShowHidePanel(Me, False)
+        DpiScaler.ScaleForm(Me, False)
 
         ' This runs after the button setup calls, so it reads Button1 positions as they stand
         ' then. Only the first record attached to the checkbox is used. For example, a Right of

@@ -82,7 +82,7 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
             TabControl1.TabPages.Item(TabControl1.SelectedIndex).Controls.Add(Panel_Main)
             SetInputFocus()
 
-            DpiScaler.FormatForm(Me, False)
+            DpiScaler.ScaleForm(Me, False)
             AppHelpers.PositionForm(AppHelpers.FormPosition.NextToGrid, GridForm, Me)
             TopMost = True
             BFrmLoaded = True

@@ -14,7 +14,7 @@ Public NotInheritable Class SpreadStackDataFrm
         ' activations therefore do not reload settings over the user's edits.
         If mbolFirstTime = False Then
             If ReportSettings.PlatformFlags.ReplaceText Then
-                DpiScaler.SendKeysToForm(Me, True)
+                DpiScaler.ScaleForm(Me, True)
                 ' Each select button is set one pixel above its text box, and two pixels taller
                 ' and square. A 24-high text box gives 26 × 26 buttons.
                 Btn_SelectStackVars.Top = TextBox_StackColumns.Top - 1

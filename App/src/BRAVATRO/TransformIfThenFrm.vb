@@ -54,7 +54,7 @@ Public NotInheritable Class TransformIfThenFrm
     Private Sub TransformIfThenFrm_Load(ByVal sender As Object, _
                                         ByVal e As System.EventArgs) Handles MyBase.Load
         If ReportSettings.PlatformFlags.AvoidCursorUpdateBug = True Then
-            DpiScaler.ResizeAllBasedOnCurrentFormSize(Me, True)
+            DpiScaler.ScaleForm(Me, True)
 
             ' The button sits 1 pixel above the text box and is 2 pixels taller, so it frames the
             ' box after rescaling. Btn_Clear is then made square at the same height.

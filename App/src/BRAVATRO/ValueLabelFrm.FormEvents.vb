@@ -85,7 +85,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 	
     Private Sub OnFormLoad(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         If ReportSettings.PlatformFlags.ScaleForDpi Then
-            DpiScaler.ResizeForm(Me, False)
+            DpiScaler.ScaleForm(Me, False)
             Me.VideoButton.Image = DpiScaler.ResizeImage(Me.VideoButton.Image, 1.0, True)
             Me.OKButton.Top = Me.OKButton.Top - 1
             Me.CancelButton.Top = Me.CancelButton.Top - 1

@@ -10,7 +10,7 @@ Public NotInheritable Class ValueOrderFrm
         Dim NewFrm As Form
         If CameFromGrdFrm = False Then
             NewFrm = Me
-            DpiScaler.FormSetup(NewFrm, True)
+            DpiScaler.ScaleForm(NewFrm, True)
 
             Btn_InsertValues.Left = ListBox_ValueOrder.Left - 1
             Btn_InsertValues.Width = ListBox_ValueOrder.Width + 2

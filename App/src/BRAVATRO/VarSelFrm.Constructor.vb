@@ -41,7 +41,7 @@ Partial Public NotInheritable Class VarSelFrm
         Dim k As Integer
 
         If ReportSettings.PlatformFlags.IsHighDpi Then
-            DpiScaler.ApplyScaling(Me, False)
+            DpiScaler.ScaleForm(Me, False)
             SettingsToolStripMenuItem.Image = DpiScaler.ResizeImage(SettingsToolStripMenuItem.Image, 1, True)
             SettingsToolStripMenuItem1.Image = DpiScaler.ResizeImage(SettingsToolStripMenuItem1.Image, 1, True)
             SettingsToolStripMenuItem3.Image = DpiScaler.ResizeImage(SettingsToolStripMenuItem3.Image, 1, True)

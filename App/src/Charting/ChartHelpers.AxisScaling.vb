@@ -93,7 +93,7 @@ Partial Module ChartHelpers
         With InSymbol
             .Height = 600
             .Width = 450
-            DpiScaler.cApplyFormToolBar(AppContext.ChartFormFactory.SymbolFrm, True)
+            DpiScaler.ScaleForm(AppContext.ChartFormFactory.SymbolFrm, True)
             .Text = cTitle
             ' The form works on a clone, so the caller's symbol stays untouched until the dialog
             ' is accepted.

@@ -88,39 +88,6 @@ Partial Module DpiScaler
         If DpiFactor <> 1 Then frm.Scale(New System.Drawing.SizeF(CSng(DpiFactor), CSng(DpiFactor)))
     End Sub
 
-    Public Sub FormatForm(ByVal frm As Form, ByVal flag As Boolean)
-        ScaleForm(frm, flag)
-    End Sub
-    Public Sub ApplyScaling(ByVal frm As Form, ByVal flag As Boolean)
-        ScaleForm(frm, flag)
-    End Sub
-    Public Sub ExpandForm(ByVal frm As Form, ByVal flag As Boolean)
-        ScaleForm(frm, flag)
-    End Sub
-    Public Sub FormSetup(ByVal frm As Form, ByVal flag As Boolean)
-        ScaleForm(frm, flag)
-    End Sub
-    Public Sub MakeBackgroundSameColor(ByVal frm As Form, ByVal flag As Boolean)
-        ScaleForm(frm, flag)
-    End Sub
-    Public Sub SendKeysToForm(ByVal frm As Form, ByVal flag As Boolean)
-        ScaleForm(frm, flag)
-    End Sub
-    Public Sub ShowHidePanel(ByVal frm As Form, ByVal flag As Boolean)
-        ScaleForm(frm, flag)
-    End Sub
-    Public Sub ResizeForm(ByVal frm As Form, ByVal flag As Boolean)
-        ScaleForm(frm, flag)
-    End Sub
-    Public Sub ResizeAllBasedOnCurrentFormSize(ByVal frm As Form, ByVal flag As Boolean)
-        ScaleForm(frm, flag)
-    End Sub
-    Public Sub cApplyFormToolBar(ByVal frm As Form, ByVal flag As Boolean)
-        ScaleForm(frm, flag)
-    End Sub
-    Public Sub PosControlsX(ByVal frm As Form, ByVal flag As Boolean)
-        ScaleForm(frm, flag)
-    End Sub
     Public Sub SetFormSize(ByVal frm As Form, ByVal flag As Boolean)
         ScaleForm(frm, flag)
     End Sub
