@@ -88,10 +88,6 @@ Partial Module DpiScaler
         If DpiFactor <> 1 Then frm.Scale(New System.Drawing.SizeF(CSng(DpiFactor), CSng(DpiFactor)))
     End Sub
 
-    Public Sub SetFormSize(ByVal frm As Form, ByVal flag As Boolean)
-        ScaleForm(frm, flag)
-    End Sub
-
     ''' <summary>Scales the controls inside a panel (not the panel itself) to this screen.</summary>
     Public Sub ScaleControls(ByVal container As Control)
         If DpiFactor = 1 Then Return

@@ -26,7 +26,7 @@ Partial Module LineRenderer
 			.Width = 550
 		End With
 		' Scaling runs after the fixed size; setting the size afterwards would undo it.
-		DpiScaler.SetFormSize(LineDefaultStyle3DFrm, True)
+		DpiScaler.ScaleForm(LineDefaultStyle3DFrm, True)
 		With frm
 			.Text = Name
 			.LineDefaultStyle3DFrmSampleText = SampleText
