@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class FitReportWriter2
         Dim IConst As Integer
         Dim Xf As Double
         Dim Yf As Double
-        Dim Temp() As Double
+        Dim designRow() As Double
         Dim NTrans As Double
         Dim D1 As Double
         Dim Delta As Double
@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class FitReportWriter2
         ReDim FIT.Jacobian(FIT.numXys)
         FIT.N = 0
         NTrans = 0
-        ReDim Temp(FIT.numXys)
+        ReDim designRow(FIT.numXys)
         For M = 1 To FIT.FPT.NumObs
             If M Mod 100 = 0 Then
                 AppHelpers.Tick()
@@ -50,14 +50,14 @@ Partial Friend NotInheritable Class FitReportWriter2
                     Case 0
                         For j = 1 To FIT.NumXs
                             J1 = FIT.FPT.Model1(j)
-                            Temp(j) = BootstrapModule.ComputeBasis(FIT.FPT.Inn(J1), Xf, FIT.FPT.Add(J1), FIT.FPT.Mult(J1))
-                            If Temp(j) = -1.7E+308 Then IConst = 1
+                            designRow(j) = BootstrapModule.ComputeBasis(FIT.FPT.Inn(J1), Xf, FIT.FPT.Add(J1), FIT.FPT.Mult(J1))
+                            If designRow(j) = -1.7E+308 Then IConst = 1
                         Next j
                     Case 1
                         For j = 1 To FIT.NumXs
                             J1 = FIT.FPT.Model1(j)
-                            Temp(j) = BootstrapModule.ComputeBasis(FIT.FPT.Inn(J1), Xf, FIT.FPT.Add(J1), FIT.FPT.Mult(J1))
-                            If Temp(j) = -1.7E+308 Then IConst = 1
+                            designRow(j) = BootstrapModule.ComputeBasis(FIT.FPT.Inn(J1), Xf, FIT.FPT.Add(J1), FIT.FPT.Mult(J1))
+                            If designRow(j) = -1.7E+308 Then IConst = 1
                         Next j
                     ' Terms after InnNumerLimit belong to the denominator. Multiplying them by Y
                     ' makes the ratio model linear for the initial solve.
@@ -67,9 +67,9 @@ Partial Friend NotInheritable Class FitReportWriter2
                             D1 = BootstrapModule.ComputeBasis(FIT.FPT.Inn(J1), Xf, FIT.FPT.Add(J1), FIT.FPT.Mult(J1))
                             If D1 <> -1.7E+308 Then
                                 If J1 <= FIT.FPT.InnNumerLimit Then
-                                    Temp(j) = D1
+                                    designRow(j) = D1
                                 Else
-                                    Temp(j) = Yf * D1
+                                    designRow(j) = Yf * D1
                                 End If
                             Else
                                 IConst = 1
@@ -77,29 +77,29 @@ Partial Friend NotInheritable Class FitReportWriter2
                         Next j
                 End Select
                 If IConst = 0 Then
-                    Temp(FIT.numXys) = Yf
+                    designRow(FIT.numXys) = Yf
                 Else
-                    Temp(FIT.numXys) = -1.7E+308
+                    designRow(FIT.numXys) = -1.7E+308
                 End If
             Else
-                Temp(FIT.numXys) = -1.7E+308
+                designRow(FIT.numXys) = -1.7E+308
             End If
 
             ' This is an online update of the means and centred cross-products. For kk >= k,
             ' Jacobian(kk) still holds the old mean when it is used, so SSCP gains (n-1)/n times
             ' the product of the two deviations. Updating the mean before the inner loop would
             ' break this.
-            If Temp(FIT.numXys) <> -1.7E+308 Then
+            If designRow(FIT.numXys) <> -1.7E+308 Then
                 FIT.N = FIT.N + 1
                 NTrans = NTrans + 1
                 For k = 1 To FIT.numXys
-                    D1 = Temp(k)
+                    D1 = designRow(k)
                     If FIT.N > 1 Then
                         Delta = (D1 - FIT.Jacobian(k)) / NTrans
                         Weight = (NTrans - 1) * Delta
                         For kk = k To FIT.numXys
                             J1 = CurveFitMath.VLoc(kk, k)
-                            FIT.SSCP(J1) = FIT.SSCP(J1) + Weight * (Temp(kk) - FIT.Jacobian(kk))
+                            FIT.SSCP(J1) = FIT.SSCP(J1) + Weight * (designRow(kk) - FIT.Jacobian(kk))
                         Next kk
                     Else
                         Delta = (D1 - FIT.Jacobian(k)) / NTrans
