@@ -106,14 +106,14 @@ Partial Friend NotInheritable Class FitReportWriter2
     Dim y As Integer
     Dim Mdl As String
     Dim j As Integer
-    Dim Mult0 As String
+    Dim xTerm As String
     Dim Mdx As String
-    Dim str As String
-    Dim DOF As String
+    Dim denominatorMdl As String
+    Dim numeratorMdl As String
     Dim intB As String
     Dim k As Integer
-    Dim SBetaName As String
-    Dim TempStr As String
+    Dim numeratorMdl0 As String
+    Dim denominatorMdl0 As String
     ' If no slot has Inn above zero, NumXs ends at 0 and the model is only the BetaName(1)
     ' constant.
     Select Case D.FPT.ModelClass
@@ -136,19 +136,19 @@ Partial Friend NotInheritable Class FitReportWriter2
             ' not the term count. For example, if only slots 2 and 5 are selected, BetaName(2) and
             ' BetaName(3) end in 2 and 5.
             D.FPT.Model1(D.NumXs) = I
-            Mult0 = StringTable2.GetText(413408)
+            xTerm = StringTable2.GetText(413408)
             If D.FPT.Mult(I) <> 1 Then
-              Mult0 = D.FPT.Mult(I) & StringTable2.GetText(533282)
+              xTerm = D.FPT.Mult(I) & StringTable2.GetText(533282)
             End If
             If D.FPT.Add(I) <> 0 Then
-              Mult0 = Mult0 & StringTable2.GetText(181242) & D.FPT.Add(I)
+              xTerm = xTerm & StringTable2.GetText(181242) & D.FPT.Add(I)
             End If
             ' The factor is wrapped only when Mult or Add changed it from its default text.
-            If Mult0 <> StringTable2.GetText(413408) Then Mult0 = StringTable2.GetText(37187) & Mult0 & StringTable2.GetText(36886)
+            If xTerm <> StringTable2.GetText(413408) Then xTerm = StringTable2.GetText(37187) & xTerm & StringTable2.GetText(36886)
             y = 0
             ' The slot's template from FuncSym has every key-3920 placeholder replaced by the
             ' factor text.
-            Mdx = FormatHelpers.ReplaceAllOccurrences(y, D.FuncSym(D.FPT.Inn(I)), StringTable2.GetText(3920), Mult0)
+            Mdx = FormatHelpers.ReplaceAllOccurrences(y, D.FuncSym(D.FPT.Inn(I)), StringTable2.GetText(3920), xTerm)
             If D.Id = 0 Then
               D.BetaName(D.NumXs + 1) = StringTable2.GetText(2624) & I.ToString
             Else
@@ -180,16 +180,16 @@ Partial Friend NotInheritable Class FitReportWriter2
           If D.FPT.Inn(j) > 0 Then
             D.NumXs = D.NumXs + 1
             D.FPT.Model1(D.NumXs) = j
-            Mult0 = StringTable2.GetText(413408)
+            xTerm = StringTable2.GetText(413408)
             If D.FPT.Mult(j) <> 1 Then
-              Mult0 = D.FPT.Mult(j) & StringTable2.GetText(533282)
+              xTerm = D.FPT.Mult(j) & StringTable2.GetText(533282)
             End If
             If D.FPT.Add(j) <> 0 Then
-              Mult0 = Mult0 & StringTable2.GetText(181242) & D.FPT.Add(j)
+              xTerm = xTerm & StringTable2.GetText(181242) & D.FPT.Add(j)
             End If
-            If Mult0 <> StringTable2.GetText(413408) Then Mult0 = StringTable2.GetText(37187) & Mult0 & StringTable2.GetText(36886)
+            If xTerm <> StringTable2.GetText(413408) Then xTerm = StringTable2.GetText(37187) & xTerm & StringTable2.GetText(36886)
             y = 0
-            Mdx = FormatHelpers.ReplaceAllOccurrences(y, D.FuncSym(D.FPT.Inn(j)), StringTable2.GetText(3920), Mult0)
+            Mdx = FormatHelpers.ReplaceAllOccurrences(y, D.FuncSym(D.FPT.Inn(j)), StringTable2.GetText(3920), xTerm)
             If D.Id = 0 Then
               D.BetaName(D.NumXs + 1) = StringTable2.GetText(2624) & j.ToString
             Else
@@ -213,25 +213,25 @@ Partial Friend NotInheritable Class FitReportWriter2
           D.BetaName(1) = StringTable2.GetText(1132531)
         End If
         D.TermName(1) = ""
-        DOF = D.BetaName(1)
-        str = StringTable2.GetText(28068)
-        SBetaName = DOF
-        TempStr = str
+        numeratorMdl = D.BetaName(1)
+        denominatorMdl = StringTable2.GetText(28068)
+        numeratorMdl0 = numeratorMdl
+        denominatorMdl0 = denominatorMdl
         ' Slots up to InnNumerLimit go to the numerator and the rest go to the denominator.
         For k = 1 To D.FPT.InnLimit
           If D.FPT.Inn(k) > 0 Then
             D.NumXs = D.NumXs + 1
             D.FPT.Model1(D.NumXs) = k
-            Mult0 = StringTable2.GetText(413408)
+            xTerm = StringTable2.GetText(413408)
             If D.FPT.Mult(k) <> 1 Then
-              Mult0 = D.FPT.Mult(k) & StringTable2.GetText(533282)
+              xTerm = D.FPT.Mult(k) & StringTable2.GetText(533282)
             End If
             If D.FPT.Add(k) <> 0 Then
-              Mult0 = Mult0 & StringTable2.GetText(181242) & D.FPT.Add(k)
+              xTerm = xTerm & StringTable2.GetText(181242) & D.FPT.Add(k)
             End If
-            If Mult0 <> StringTable2.GetText(413408) Then Mult0 = StringTable2.GetText(37187) & Mult0 & StringTable2.GetText(36886)
+            If xTerm <> StringTable2.GetText(413408) Then xTerm = StringTable2.GetText(37187) & xTerm & StringTable2.GetText(36886)
             y = 0
-            intB = FormatHelpers.ReplaceAllOccurrences(y, D.FuncSym(D.FPT.Inn(k)), StringTable2.GetText(3920), Mult0)
+            intB = FormatHelpers.ReplaceAllOccurrences(y, D.FuncSym(D.FPT.Inn(k)), StringTable2.GetText(3920), xTerm)
             If k <= D.FPT.InnNumerLimit Then
               If D.Id = 0 Then
                 D.BetaName(D.NumXs + 1) = StringTable2.GetText(2624) & k.ToString
@@ -250,35 +250,35 @@ Partial Friend NotInheritable Class FitReportWriter2
             D.TermName(D.NumXs + 1) = D.FuncSym0(D.FPT.Inn(k))
             intB = D.BetaName(D.NumXs + 1) & StringTable2.GetText(512696) & intB & StringTable2.GetText(36886)
             If k <= D.FPT.InnNumerLimit Then
-              DOF = DOF & StringTable2.GetText(181242) & intB
-              SBetaName = SBetaName & StringTable2.GetText(181242) & D.BetaName(D.NumXs + 1) & StringTable2.GetText(181313) & D.FuncSym0(D.FPT.Inn(k))
+              numeratorMdl = numeratorMdl & StringTable2.GetText(181242) & intB
+              numeratorMdl0 = numeratorMdl0 & StringTable2.GetText(181242) & D.BetaName(D.NumXs + 1) & StringTable2.GetText(181313) & D.FuncSym0(D.FPT.Inn(k))
             Else
-              str = str & StringTable2.GetText(181242) & intB
-              TempStr = TempStr & StringTable2.GetText(181242) & D.BetaName(D.NumXs + 1) & StringTable2.GetText(181313) & D.FuncSym0(D.FPT.Inn(k))
+              denominatorMdl = denominatorMdl & StringTable2.GetText(181242) & intB
+              denominatorMdl0 = denominatorMdl0 & StringTable2.GetText(181242) & D.BetaName(D.NumXs + 1) & StringTable2.GetText(181313) & D.FuncSym0(D.FPT.Inn(k))
             End If
           End If
         Next k
-        ' If no slot reached the denominator, str still holds its starting text, and the numerator
+        ' If no slot reached the denominator, denominatorMdl still holds its starting text, and the numerator
         ' alone becomes the model.
-        If str = StringTable2.GetText(28068) Then
-          D.FPT.Mdl = DOF
-          D.FPT.Model = DOF
-          D.FPT.Mdl0 = SBetaName
+        If denominatorMdl = StringTable2.GetText(28068) Then
+          D.FPT.Mdl = numeratorMdl
+          D.FPT.Model = numeratorMdl
+          D.FPT.Mdl0 = numeratorMdl0
         Else
-          If DOF = StringTable2.GetText(28068) Then
-            D.FPT.Mdl = StringTable2.GetText(834957) & str & StringTable2.GetText(36886)
-            D.FPT.Mdl0 = StringTable2.GetText(834964) & TempStr & StringTable2.GetText(36886)
-            D.FPT.Model = StringTable2.GetText(834964) & str & StringTable2.GetText(36886)
+          If numeratorMdl = StringTable2.GetText(28068) Then
+            D.FPT.Mdl = StringTable2.GetText(834957) & denominatorMdl & StringTable2.GetText(36886)
+            D.FPT.Mdl0 = StringTable2.GetText(834964) & denominatorMdl0 & StringTable2.GetText(36886)
+            D.FPT.Model = StringTable2.GetText(834964) & denominatorMdl & StringTable2.GetText(36886)
           Else
             ' Mdl is joined with key 825442, but Model and Mdl0 use key 823826, so Mdl may differ
             ' from Model.
-            D.FPT.Mdl = StringTable2.GetText(37187) & DOF & StringTable2.GetText(825442) & str & StringTable2.GetText(36886)
-            D.FPT.Mdl0 = StringTable2.GetText(37187) & SBetaName & StringTable2.GetText(823826) & TempStr & StringTable2.GetText(36886)
-            D.FPT.Model = StringTable2.GetText(37187) & DOF & StringTable2.GetText(823826) & str & StringTable2.GetText(36886)
+            D.FPT.Mdl = StringTable2.GetText(37187) & numeratorMdl & StringTable2.GetText(825442) & denominatorMdl & StringTable2.GetText(36886)
+            D.FPT.Mdl0 = StringTable2.GetText(37187) & numeratorMdl0 & StringTable2.GetText(823826) & denominatorMdl0 & StringTable2.GetText(36886)
+            D.FPT.Model = StringTable2.GetText(37187) & numeratorMdl & StringTable2.GetText(823826) & denominatorMdl & StringTable2.GetText(36886)
           End If
         End If
-        str = ""
-        DOF = ""
+        denominatorMdl = ""
+        numeratorMdl = ""
     End Select
   End Sub
 #End Region
