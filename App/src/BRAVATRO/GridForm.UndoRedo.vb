@@ -151,7 +151,7 @@ Partial Public NotInheritable Class GridForm
             End If
 
 
-            Call FormulaHelpers.CheckEnableReplay()
+            Call FormulaHelpers.UpdateRecalcItems()
 
             If TransformTable.CommandLinePending Then
                 ' While rows are collected, any call to RefreshIfLoaded returns without work. The

@@ -5,7 +5,7 @@ Namespace Charting
         ''' The data window's Recalc items (menu and context menu), which calculate the current
         ''' column's transformation again, are enabled only when that column holds a Valid one.
         ''' </summary>
-        Sub CheckEnableReplay()
+        Sub UpdateRecalcItems()
             Dim frm As BRAVATRO.GridForm = AppContext.ChartFormFactory.ActiveForm()
             Dim rowIndex As Integer = FindRowIndex(ExportHelpers.GetActiveIndex())
             Dim enabled As Boolean = rowIndex > 0 AndAlso frm.TransformTable.Items(rowIndex).Format = ImportSettings.ValueFormat.Valid
