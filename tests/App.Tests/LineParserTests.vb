@@ -24,8 +24,8 @@ Public Class LineParserTests
     End Sub
     <Fact>
     Public Sub MarksInsideTheEnclosedPartsStay()
-        Assert.Equal("a;b[c,d];e", LineParser.ReplaceWithin("a,b[c,d],e", ",", ";", "[", "]"))
-        Assert.Equal("ab[c d]", LineParser.ReplaceOutside("a b [c d]", " ", "[", "]"))
+        Assert.Equal("a;b[c,d];e", LineParser.ReplaceOutside("a,b[c,d],e", ",", ";", "[", "]"))
+        Assert.Equal("ab[c d]", LineParser.RemoveOutside("a b [c d]", " ", "[", "]"))
     End Sub
 
     <Fact>
@@ -38,7 +38,7 @@ Public Class LineParserTests
     <Fact>
     Public Sub FixedPositionRecordsAreReadableBeyondTheCount()
         Dim words() As String = Nothing
-        Assert.Equal(2, LineParser.RemoveWords3("a,b", ",", words, 8, 1))
+        Assert.Equal(2, LineParser.SplitFixedFields("a,b", ",", words, 8, 1))
         Assert.Equal("b", words(2))
         Assert.Equal("", words(8))
     End Sub

@@ -45,14 +45,14 @@ Namespace Charting
                     ComputeStatistics()
 
                     For _innerIndex = 1 To VariableTotal
-                        For DecimalPlaces = 1 To InputPosition
-                            If Contingency(DecimalPlaces, _innerIndex) > 1 Then
+                        For ClusterIndex = 1 To InputPosition
+                            If Contingency(ClusterIndex, _innerIndex) > 1 Then
                                 ' A group's entry becomes Sqrt(value / (count - 1)), e.g. 18 over
                                 ' 3 records gives Sqrt(9) = 3. Groups with one or no records get 0
                                 ' instead of dividing by zero or a negative number.
-                                InverseMatrix(DecimalPlaces, _innerIndex) = System.Math.Sqrt(InverseMatrix(DecimalPlaces, _innerIndex) / (Contingency(DecimalPlaces, _innerIndex) - 1))
+                                InverseMatrix(ClusterIndex, _innerIndex) = System.Math.Sqrt(InverseMatrix(ClusterIndex, _innerIndex) / (Contingency(ClusterIndex, _innerIndex) - 1))
                             Else
-                                InverseMatrix(DecimalPlaces, _innerIndex) = 0
+                                InverseMatrix(ClusterIndex, _innerIndex) = 0
                             End If
                         Next
                     Next
@@ -159,10 +159,10 @@ Namespace Charting
                         If TotalColumns = 1 Then
                             CellValues(TargetCount + 1, TotalColumns + 1 - 1) = _records(StepIndex).PrimaryCluster
                         Else
-                            ' Column 2 maps to index 1. ComputeStandardError leaves its result in
+                            ' Column 2 maps to index 1. ComputeCentreDistance leaves its result in
                             ' MeanSquare, which is read right after the call.
-                            RowLimit = TotalColumns - 1
-                            ComputeStandardError()
+                            TargetCluster = TotalColumns - 1
+                            ComputeCentreDistance()
 
                             CellValues(TargetCount + 1, TotalColumns + 1 - 1) = FormatHelpers.FormatNumber(MeanSquare, StringTable2.GetText(804723))
                         End If
@@ -250,8 +250,8 @@ Namespace Charting
                             If TotalColumns = 1 Then
                                 CellValues(StepIndex + 1, TotalColumns + 1 - 1) = _records(StepIndex).PrimaryCluster
                             Else
-                                RowLimit = TotalColumns - 1
-                                ComputeStandardError()
+                                TargetCluster = TotalColumns - 1
+                                ComputeCentreDistance()
 
                                 CellValues(StepIndex + 1, TotalColumns + 1 - 1) = FormatHelpers.FormatNumber(MeanSquare, StringTable2.GetText(804723))
                             End If
@@ -278,7 +278,7 @@ Namespace Charting
                         CellValues(1, TotalColumns + 1 - 1) = _messages(11) + Format(TotalColumns, "")
                     Case 3, 4
                         ' In sections 3 and 4, column 1 is the group id. Later columns are
-                        ' numbered from 1 so they line up with RowLimit.
+                        ' numbered from 1 so they line up with TargetCluster.
                         If TotalColumns = 1 Then
                             CellValues(1, TotalColumns + 1 - 1) = _messages(11)
                         Else

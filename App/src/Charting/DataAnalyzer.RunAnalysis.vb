@@ -11,10 +11,10 @@ Namespace Charting
             ReDim Weights(MinCases)
             _recordCount = RecordLimit
             ReDim _values(VariableTotal)
-            ReDim ValueMatrix(MinCases, VariableTotal)
-            ReDim WeightValues(MinCases)
-            ReDim ResidualValues(MinCases)
-            ReDim RowOrder(MinCases)
+            ReDim ClusterCentres(MinCases, VariableTotal)
+            ReDim RemoveFactors(MinCases)
+            ReDim AddFactors(MinCases)
+            ReDim ClusterSizes(MinCases)
             ReDim ColumnMap(MinCases)
             ReDim SumValues(VariableTotal)
             ReDim ScaledValues(VariableTotal)
@@ -46,9 +46,9 @@ Namespace Charting
             RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(35))
 
             Intercept = 0
-            For ProcessedCount = Limit To MinCases
+            For NumClusters = Limit To MinCases
                 AppHelpers.Tick()
-                InputPosition = ProcessedCount
+                InputPosition = NumClusters
                 For SkippedCount = 1 To ItemsPerPage
                     Intercept += 1
                     AppHelpers.Tick()
@@ -71,20 +71,20 @@ Namespace Charting
                     BinCount += 1
                     ' This is Double division, so a zero DegreesOfFreedom gives Infinity or NaN
                     ' rather than an exception.
-                    Total = 100 * ChiSquare / DegreesOfFreedom
+                    Total = 100 * WithinSumSquares / DegreesOfFreedom
                     ' Only the first MissingCount passes are recorded. Later passes are still
                     ' compared below but are not stored.
                     If BinCount <= MissingCount Then
-                        Ranks(BinCount) = ProcessedCount
+                        Ranks(BinCount) = NumClusters
                         PartialSums(BinCount) = Total
                     End If
 
                     ' The first repeat for a group count is always committed. Later repeats are
-                    ' committed only when their Total is below Centroids(ProcessedCount).
+                    ' committed only when their Total is below Centroids(NumClusters).
                     If SkippedCount = 1 Then
                         CommitSlot()
                         AppHelpers.Tick()
-                    ElseIf Total < Centroids(ProcessedCount) Then
+                    ElseIf Total < Centroids(NumClusters) Then
                         CommitSlot()
                         AppHelpers.Tick()
                     End If
@@ -111,13 +111,13 @@ Namespace Charting
             Next
         End Sub
 
-        Private Sub ComputeStandardError()
+        Private Sub ComputeCentreDistance()
             MeanSquare = 0
             RecordCount = 0
             For _innerIndex = 1 To VariableTotal
                 If _values(_innerIndex) <> -1.7E+308 Then
                     RecordCount += 1
-                    Threshold = _values(_innerIndex) - ValueMatrix(RowLimit, _innerIndex)
+                    Threshold = _values(_innerIndex) - ClusterCentres(TargetCluster, _innerIndex)
                     MeanSquare += Threshold * Threshold
                 End If
             Next

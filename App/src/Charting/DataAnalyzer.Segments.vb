@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class DataAnalyzer
         For CurrentRow = 1 To _recordCount
             If CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(ProcessedCount))
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(NumClusters))
             End If
 
             TransformValues()
@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class DataAnalyzer
 
         RankUtilities.SortIndices2(_recordCount, DistMerged, OrderMerged)
 
-        DecimalPlaces = 1
+        ClusterIndex = 1
         Level = 0
 
         ' Level is the first sorted position holding a complete case.
@@ -58,19 +58,19 @@ Partial Friend NotInheritable Class DataAnalyzer
             Exit Sub
         End If
 
-        For DecimalPlaces = 1 To ProcessedCount
+        For ClusterIndex = 1 To NumClusters
 
             AppHelpers.Tick()
 
-            ' Spreads the ProcessedCount centres evenly from Level to the end: Level 1, 100 cases,
+            ' Spreads the NumClusters centres evenly from Level to the end: Level 1, 100 cases,
             ' 4 groups picks positions 1, 26, 51 and 100.
-            TotalRows = CInt(Level + (DecimalPlaces - 1) * (_recordCount - Level + 1) / ProcessedCount)
+            TotalRows = CInt(Level + (ClusterIndex - 1) * (_recordCount - Level + 1) / NumClusters)
 
-            If DecimalPlaces = ProcessedCount Then
+            If ClusterIndex = NumClusters Then
                 TotalRows = _recordCount
             End If
 
-            If DecimalPlaces = 1 Then
+            If ClusterIndex = 1 Then
                 TotalRows = Level
             End If
 
@@ -79,10 +79,10 @@ Partial Friend NotInheritable Class DataAnalyzer
             TransformValues()
 
             For _innerIndex = 1 To VariableTotal
-                ValueMatrix(DecimalPlaces, _innerIndex) = _values(_innerIndex)
+                ClusterCentres(ClusterIndex, _innerIndex) = _values(_innerIndex)
             Next _innerIndex
 
-        Next DecimalPlaces
+        Next ClusterIndex
     End Sub
 
     Private Sub QuickTransfer()
@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             For CurrentRow = 1 To _recordCount
                 If CurrentRow Mod 1000 = 0 Then
                     AppHelpers.Tick()
-                    RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(ProcessedCount))
+                    RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(NumClusters))
                 End If
 
                 VariableCount = VariableCount + 1
@@ -105,15 +105,15 @@ Partial Friend NotInheritable Class DataAnalyzer
 
                 TransformValues()
 
-                ColumnLimit = _records(CurrentRow).PrimaryCluster
-                PageIndex = _records(CurrentRow).SecondaryCluster
+                CurrentCluster = _records(CurrentRow).PrimaryCluster
+                SecondCluster = _records(CurrentRow).SecondaryCluster
 
                 ' A cluster of size 1 is never emptied.
-                If RowOrder(ColumnLimit) <> 1 Then
+                If ClusterSizes(CurrentCluster) <> 1 Then
 
                     ' Distance is recomputed only while the case's cluster is live; otherwise the
                     ' stored value is reused.
-                    If FieldCount <= ColumnMap(ColumnLimit) Then
+                    If FieldCount <= ColumnMap(CurrentCluster) Then
 
                         MeanSquare = 0
                         RecordCount = 0
@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                         For _innerIndex = 1 To VariableTotal
                             If _values(_innerIndex) <> -1.7E+308 Then
                                 RecordCount = RecordCount + 1
-                                Threshold = _values(_innerIndex) - ValueMatrix(ColumnLimit, _innerIndex)
+                                Threshold = _values(_innerIndex) - ClusterCentres(CurrentCluster, _innerIndex)
                                 MeanSquare = MeanSquare + Threshold * Threshold
                             End If
                         Next _innerIndex
@@ -129,24 +129,24 @@ Partial Friend NotInheritable Class DataAnalyzer
                         ' values stay comparable: 3 of 5 present summing to 6 gives 6/3*5 = 10.
                         MeanSquare = MeanSquare / RecordCount * VariableTotal
 
-                        ' WeightValues holds n/(n-1) for the current cluster, so Distance is the
+                        ' RemoveFactors holds n/(n-1) for the current cluster, so Distance is the
                         ' drop in scatter if the case leaves it.
-                        _records(CurrentRow).Distance = MeanSquare * WeightValues(ColumnLimit)
+                        _records(CurrentRow).Distance = MeanSquare * RemoveFactors(CurrentCluster)
 
                     End If
 
-                    If FieldCount < ColumnMap(ColumnLimit) Or FieldCount < ColumnMap(PageIndex) Then
+                    If FieldCount < ColumnMap(CurrentCluster) Or FieldCount < ColumnMap(SecondCluster) Then
 
-                        ' ResidualValues holds m/(m+1) for the second cluster, so a move pays when
+                        ' AddFactors holds m/(m+1) for the second cluster, so a move pays when
                         ' m/(m+1)*d² there is below Distance.
-                        Statistic = _records(CurrentRow).Distance / ResidualValues(PageIndex)
+                        Statistic = _records(CurrentRow).Distance / AddFactors(SecondCluster)
                         Maximum = 0
                         RecordCount = 0
 
                         For _innerIndex = 1 To VariableTotal
 
                             If _values(_innerIndex) <> -1.7E+308 Then
-                                Lambda = _values(_innerIndex) - ValueMatrix(PageIndex, _innerIndex)
+                                Lambda = _values(_innerIndex) - ClusterCentres(SecondCluster, _innerIndex)
                                 Maximum = Maximum + Lambda * Lambda
                                 RecordCount = RecordCount + 1
                                 ' Partial sums only grow and the later scaling only enlarges them,
@@ -162,16 +162,16 @@ Partial Friend NotInheritable Class DataAnalyzer
                             VariableCount = 0
                             ItemCount = 0
 
-                            RankPositions(ColumnLimit) = 1
-                            RankPositions(PageIndex) = 1
+                            RankPositions(CurrentCluster) = 1
+                            RankPositions(SecondCluster) = 1
 
                             ' Both clusters stay in the live set for the next _recordCount steps.
-                            ColumnMap(ColumnLimit) = FieldCount + _recordCount
-                            ColumnMap(PageIndex) = FieldCount + _recordCount
+                            ColumnMap(CurrentCluster) = FieldCount + _recordCount
+                            ColumnMap(SecondCluster) = FieldCount + _recordCount
 
-                            Scale = RowOrder(ColumnLimit)
+                            Scale = ClusterSizes(CurrentCluster)
                             Tolerance = Scale - 1
-                            MaxOffset = RowOrder(PageIndex)
+                            MaxOffset = ClusterSizes(SecondCluster)
                             Offset = MaxOffset + 1
 
                             For _innerIndex = 1 To VariableTotal
@@ -180,28 +180,28 @@ Partial Friend NotInheritable Class DataAnalyzer
 
                                     ' Running means after one case leaves or joins: mean 4 over 3
                                     ' cases minus 2 gives (12-2)/2 = 5.
-                                    ValueMatrix(ColumnLimit, _innerIndex) = (ValueMatrix(ColumnLimit, _innerIndex) * Scale - _values(_innerIndex)) / Tolerance
-                                    ValueMatrix(PageIndex, _innerIndex) = (ValueMatrix(PageIndex, _innerIndex) * MaxOffset + _values(_innerIndex)) / Offset
+                                    ClusterCentres(CurrentCluster, _innerIndex) = (ClusterCentres(CurrentCluster, _innerIndex) * Scale - _values(_innerIndex)) / Tolerance
+                                    ClusterCentres(SecondCluster, _innerIndex) = (ClusterCentres(SecondCluster, _innerIndex) * MaxOffset + _values(_innerIndex)) / Offset
 
                                 End If
                             Next _innerIndex
 
-                            RowOrder(ColumnLimit) = RowOrder(ColumnLimit) - 1
-                            RowOrder(PageIndex) = RowOrder(PageIndex) + 1
+                            ClusterSizes(CurrentCluster) = ClusterSizes(CurrentCluster) - 1
+                            ClusterSizes(SecondCluster) = ClusterSizes(SecondCluster) + 1
 
-                            ResidualValues(ColumnLimit) = Tolerance / Scale
-                            WeightValues(ColumnLimit) = BigValue
+                            AddFactors(CurrentCluster) = Tolerance / Scale
+                            RemoveFactors(CurrentCluster) = BigValue
                             ' A cluster left with one case would make n/(n-1) divide by zero, so
                             ' BigValue is used instead.
                             If Tolerance > 1 Then
-                                WeightValues(ColumnLimit) = Tolerance / (Tolerance - 1)
+                                RemoveFactors(CurrentCluster) = Tolerance / (Tolerance - 1)
                             End If
-                            WeightValues(PageIndex) = Offset / MaxOffset
-                            ResidualValues(PageIndex) = Offset / (Offset + 1)
+                            RemoveFactors(SecondCluster) = Offset / MaxOffset
+                            AddFactors(SecondCluster) = Offset / (Offset + 1)
 
                             ' The old cluster becomes the runner-up for this case.
-                            _records(CurrentRow).PrimaryCluster = PageIndex
-                            _records(CurrentRow).SecondaryCluster = ColumnLimit
+                            _records(CurrentRow).PrimaryCluster = SecondCluster
+                            _records(CurrentRow).SecondaryCluster = CurrentCluster
 
                         End If
                     End If

@@ -8,12 +8,12 @@ Partial Friend NotInheritable Class DataAnalyzer
         FactorCount = 3
         ' At least two clusters are needed, and fewer clusters than records. Otherwise FactorCount
         ' stays 3.
-        If ProcessedCount <= 1 Or ProcessedCount >= _recordCount Then Return
+        If NumClusters <= 1 Or NumClusters >= _recordCount Then Return
         For CurrentRow = 1 To _recordCount
             '   some diagnostic information for the user
             If CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(ProcessedCount))
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(NumClusters))
             End If
             TransformValues()
             _records(CurrentRow).PrimaryCluster = 1 'PrimaryCluster is the cluster to which the case is to be assigned
@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                     ' -1.7E+308 marks a missing value, so that variable is left out of the
                     ' distance.
                     If _values(_innerIndex) <> -1.7E+308 Then
-                        MeanSquare = _values(_innerIndex) - ValueMatrix(PlotIndex, _innerIndex)
+                        MeanSquare = _values(_innerIndex) - ClusterCentres(PlotIndex, _innerIndex)
                         NearestDistances(PlotIndex) = NearestDistances(PlotIndex) + MeanSquare * MeanSquare
                         RecordCount += 1
                     End If
@@ -42,13 +42,13 @@ Partial Friend NotInheritable Class DataAnalyzer
                 _records(CurrentRow).SecondaryCluster = 1
                 MathHelper.Swap(NearestDistances(1), NearestDistances(2))
             End If
-            If ProcessedCount <> 2 Then
-                For DecimalPlaces = 3 To ProcessedCount
+            If NumClusters <> 2 Then
+                For ClusterIndex = 3 To NumClusters
                     Threshold = 0.0
                     RecordCount = 0
                     For _innerIndex = 1 To VariableTotal
                         If _values(_innerIndex) <> -1.7E+308 Then
-                            Minimum = _values(_innerIndex) - ValueMatrix(DecimalPlaces, _innerIndex)
+                            Minimum = _values(_innerIndex) - ClusterCentres(ClusterIndex, _innerIndex)
                             RecordCount += 1
                             Threshold += Minimum * Minimum
                             ' Stop summing once this center can no longer beat the second best.
@@ -61,64 +61,64 @@ Partial Friend NotInheritable Class DataAnalyzer
                     If Threshold < NearestDistances(2) Then
                         If Threshold >= NearestDistances(1) Then
                             NearestDistances(2) = Threshold
-                            _records(CurrentRow).SecondaryCluster = DecimalPlaces
+                            _records(CurrentRow).SecondaryCluster = ClusterIndex
                         Else
                             ' A new nearest center moves the old nearest down to second place.
                             NearestDistances(2) = NearestDistances(1)
                             _records(CurrentRow).SecondaryCluster = _records(CurrentRow).PrimaryCluster
                             NearestDistances(1) = Threshold
-                            _records(CurrentRow).PrimaryCluster = DecimalPlaces
+                            _records(CurrentRow).PrimaryCluster = ClusterIndex
                         End If
                     End If
                 Next
             End If
         Next
-        ReDim RowOrder(ProcessedCount)
-        ReDim Contingency(ProcessedCount, VariableTotal)
+        ReDim ClusterSizes(NumClusters)
+        ReDim Contingency(NumClusters, VariableTotal)
         ' ReDim clears the centers so they can be rebuilt below as per-variable sums.
-        ReDim ValueMatrix(MinCases, VariableTotal)
+        ReDim ClusterCentres(MinCases, VariableTotal)
         For CurrentRow = 1 To _recordCount
             If CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(ProcessedCount))
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(NumClusters))
             End If
             TransformValues()
-            DecimalPlaces = _records(CurrentRow).PrimaryCluster
-            RowOrder(DecimalPlaces) += 1
+            ClusterIndex = _records(CurrentRow).PrimaryCluster
+            ClusterSizes(ClusterIndex) += 1
             For _innerIndex = 1 To VariableTotal
                 If _values(_innerIndex) <> -1.7E+308 Then
-                    ValueMatrix(DecimalPlaces, _innerIndex) = ValueMatrix(DecimalPlaces, _innerIndex) + _values(_innerIndex)
-                    Contingency(DecimalPlaces, _innerIndex) += 1
+                    ClusterCentres(ClusterIndex, _innerIndex) = ClusterCentres(ClusterIndex, _innerIndex) + _values(_innerIndex)
+                    Contingency(ClusterIndex, _innerIndex) += 1
                 End If
             Next
         Next
         FactorCount = 1
-        For DecimalPlaces = 1 To ProcessedCount
+        For ClusterIndex = 1 To NumClusters
             For _innerIndex = 1 To VariableTotal
                 ' If any cluster has no observed values for a variable, both loops are forced to
                 ' end and the method returns with FactorCount = 5.
-                If Contingency(DecimalPlaces, _innerIndex) = 0 Then
+                If Contingency(ClusterIndex, _innerIndex) = 0 Then
                     _innerIndex = VariableTotal
-                    DecimalPlaces = ProcessedCount
+                    ClusterIndex = NumClusters
                     FactorCount = 5
                 End If
             Next
         Next
         If FactorCount = 5 Then Return
         FactorCount = 0
-        For DecimalPlaces = 1 To ProcessedCount
-            MinOffset = RowOrder(DecimalPlaces)
+        For ClusterIndex = 1 To NumClusters
+            MinOffset = ClusterSizes(ClusterIndex)
             For _innerIndex = 1 To VariableTotal
                 ' The counts are known to be nonzero here because of the check above.
-                ValueMatrix(DecimalPlaces, _innerIndex) = ValueMatrix(DecimalPlaces, _innerIndex) / Contingency(DecimalPlaces, _innerIndex)
+                ClusterCentres(ClusterIndex, _innerIndex) = ClusterCentres(ClusterIndex, _innerIndex) / Contingency(ClusterIndex, _innerIndex)
             Next
             ' With n members, the factors are n/(n+1) and n/(n-1). For n = 4 these are 0.8 and
             ' 1.333. A single-member cluster keeps the 1.0E+10 weight instead.
-            ResidualValues(DecimalPlaces) = MinOffset / (MinOffset + 1.0)
-            WeightValues(DecimalPlaces) = BigValue
-            If MinOffset > 1.0 Then WeightValues(DecimalPlaces) = MinOffset / (MinOffset - 1.0)
-            RankPositions(DecimalPlaces) = 1
-            ColumnMap(DecimalPlaces) = -1
+            AddFactors(ClusterIndex) = MinOffset / (MinOffset + 1.0)
+            RemoveFactors(ClusterIndex) = BigValue
+            If MinOffset > 1.0 Then RemoveFactors(ClusterIndex) = MinOffset / (MinOffset - 1.0)
+            RankPositions(ClusterIndex) = 1
+            ColumnMap(ClusterIndex) = -1
         Next
         AppHelpers.Tick()
         ItemCount = 0
@@ -128,41 +128,41 @@ Partial Friend NotInheritable Class DataAnalyzer
             ' The passes end early once ItemCount reaches the record count after OptimalTransfer.
             If ItemCount = _recordCount Then Exit For
             QuickTransfer()
-            If ProcessedCount = 2 Then Exit For
-            For DecimalPlaces = 1 To ProcessedCount
-                ColumnMap(DecimalPlaces) = 0
+            If NumClusters = 2 Then Exit For
+            For ClusterIndex = 1 To NumClusters
+                ColumnMap(ClusterIndex) = 0
             Next
             ' FactorCount = 2 is set only when every pass runs without an early exit.
             If Degrees = StartRow Then FactorCount = 2
         Next
-        ChiSquare = 0.0
-        TotalValue = 0.0
-        ReDim ValueMatrix(MinCases, VariableTotal)
-        ReDim Contingency(ProcessedCount, VariableTotal)
+        WithinSumSquares = 0.0
+        ObservedCount = 0.0
+        ReDim ClusterCentres(MinCases, VariableTotal)
+        ReDim Contingency(NumClusters, VariableTotal)
         For CurrentRow = 1 To _recordCount
             If CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(ProcessedCount))
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(NumClusters))
             End If
             TransformValues()
             CurrentItem = _records(CurrentRow).PrimaryCluster
             For _innerIndex = 1 To VariableTotal
                 If _values(_innerIndex) <> -1.7E+308 Then
-                    ValueMatrix(CurrentItem, _innerIndex) = ValueMatrix(CurrentItem, _innerIndex) + _values(_innerIndex)
+                    ClusterCentres(CurrentItem, _innerIndex) = ClusterCentres(CurrentItem, _innerIndex) + _values(_innerIndex)
                     Contingency(CurrentItem, _innerIndex) += 1
                 End If
             Next
         Next
         AppHelpers.Tick()
         For _innerIndex = 1 To VariableTotal
-            For DecimalPlaces = 1 To ProcessedCount
+            For ClusterIndex = 1 To NumClusters
                 ' A cluster with no observed values for a variable keeps a zero center there.
-                If Contingency(DecimalPlaces, _innerIndex) > 0 Then
-                    ValueMatrix(DecimalPlaces, _innerIndex) = ValueMatrix(DecimalPlaces, _innerIndex) / Contingency(DecimalPlaces, _innerIndex)
+                If Contingency(ClusterIndex, _innerIndex) > 0 Then
+                    ClusterCentres(ClusterIndex, _innerIndex) = ClusterCentres(ClusterIndex, _innerIndex) / Contingency(ClusterIndex, _innerIndex)
                 End If
             Next
         Next
-        Correlation = 0.0
+        MaxDistance = 0.0
         For CurrentRow = 1 To _recordCount
             If CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
@@ -170,32 +170,32 @@ Partial Friend NotInheritable Class DataAnalyzer
             End If
             TransformValues()
             StartIndex = _records(CurrentRow).PrimaryCluster
-            For RowLimit = 1 To InputPosition
+            For TargetCluster = 1 To InputPosition
                 Epsilon = 0.0
-                ClusterCount = 0
+                PresentCount = 0
                 For _innerIndex = 1 To VariableTotal
                     If _values(_innerIndex) <> -1.7E+308 Then
-                        MeanSquare = _values(_innerIndex) - ValueMatrix(RowLimit, _innerIndex)
+                        MeanSquare = _values(_innerIndex) - ClusterCentres(TargetCluster, _innerIndex)
                         MeanSquare *= MeanSquare
-                        If StartIndex = RowLimit Then
-                            ChiSquare += MeanSquare
-                            TotalValue += 1
+                        If StartIndex = TargetCluster Then
+                            WithinSumSquares += MeanSquare
+                            ObservedCount += 1
                         End If
                         Epsilon += MeanSquare
-                        ClusterCount += 1
+                        PresentCount += 1
                     End If
                 Next
-                If ClusterCount > 0 Then
-                    ' Correlation ends as the largest scaled distance from any record to any of
+                If PresentCount > 0 Then
+                    ' MaxDistance ends as the largest scaled distance from any record to any of
                     ' the first InputPosition centers.
-                    Epsilon = Sqrt(Epsilon / ClusterCount * VariableTotal)
-                    If Correlation < Epsilon Then Correlation = Epsilon
+                    Epsilon = Sqrt(Epsilon / PresentCount * VariableTotal)
+                    If MaxDistance < Epsilon Then MaxDistance = Epsilon
                 End If
             Next
         Next
         ' This scales the within-cluster sum up to all records times all variables. For example,
         ' 50 over 200 observed values with 100 records and 3 variables gives 50 / 200 * 300 = 75.
-        ChiSquare = ChiSquare / TotalValue * _recordCount * VariableTotal
+        WithinSumSquares = WithinSumSquares / ObservedCount * _recordCount * VariableTotal
     End Sub
 
 End Class

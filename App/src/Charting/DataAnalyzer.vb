@@ -7,20 +7,20 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private Scale As Double
     Private Offset As Double
     Private Tolerance As Double
-    Private WeightValues() As Double
-    Private ResidualValues() As Double
+    Private RemoveFactors() As Double
+    Private AddFactors() As Double
     Private BigValue As Single
     Private BreakParameters As PlotData.BreakParmType 'Scatter plot matrix page breaks
     Private ReportTitle As String
-    Private ValueMatrix(,) As Double
+    Private ClusterCentres(,) As Double
     Private ResultMatrix(,) As Double
-    Private ColumnLimit As Integer
-    Private RowLimit As Integer
-    Private PageIndex As Integer
+    Private CurrentCluster As Integer
+    Private TargetCluster As Integer
+    Private SecondCluster As Integer
     Private StartIndex As Integer
     Private EndIndex As Integer
     Private Precision As Integer
-    Private DecimalPlaces As Integer
+    Private ClusterIndex As Integer
     Private TotalRows As Integer
     Private TotalColumns As Integer
     Private SelectedIndex As Integer
@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private ClassCount As Integer
     Private MinCases As Integer
     Private LabelCapacity As Integer
-    Private Correlation As Double
+    Private MaxDistance As Double
     Private Weights() As Double
     Private MissingCount As Integer
     Private MaxValues() As Double 'Maximum value of each variable
@@ -89,19 +89,19 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private BetweenMeanSquare As Double
     Private MatrixPrintMode As MatrixPrinter.MatPrintType
     Private ColumnMap() As Integer
-    Private ClusterCount As Integer
+    Private PresentCount As Integer
     Private RecordCount As Integer
     Private ObservationCounts() As Integer 'Number of non-missing values of each variable
     Private Contingency(,) As Integer
     Private ResidualRanks() As Integer
-    Private ProcessedCount As Integer
+    Private NumClusters As Integer
     Private InputPosition As Integer
     Private StartRow As Integer
     Private EndRow As Integer
     Private PageNumber As Integer
     Private LineNumber As Integer
     Private ReportRow As Integer
-    Private RowOrder() As Integer
+    Private ClusterSizes() As Integer
     Private ItemsPerPage As Integer
     Private RecordLimit As Integer
     Private FieldCount As Integer
@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private GroupCount As Integer
     Private VariableTotal As Integer
     Private CaseTotal As Integer
-    Private TotalValue As Double
+    Private ObservedCount As Double
     Private SectionItems() As PlotData.VariableInfo
     Private _records() As CrossTabModule.Segment
     Private _recordCount As Integer
@@ -170,7 +170,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private SortedItems() As ValueModule.ValueType
     Private Gap As Double
     Private VariableNames() As String
-    Private ChiSquare As Double
+    Private WithinSumSquares As Double
     Private DegreesOfFreedom As Double
     Private Bias As Double
     Private Kurtosis As Double
@@ -271,7 +271,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             ' This counter is the index of the kept record, not the data row number.
             If CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CurrentRow & StringTable2.GetText(975255) & SkippedCount & StringTable2.GetText(975266) & ProcessedCount)
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CurrentRow & StringTable2.GetText(975255) & SkippedCount & StringTable2.GetText(975266) & NumClusters)
             End If
 
             ExportHelpers.ApplyRowValues(_records(CurrentRow).CurrentRow, VariableTotal, ValueItems, DataRows, RecordFlag)

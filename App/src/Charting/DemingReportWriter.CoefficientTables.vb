@@ -6,7 +6,7 @@ Namespace Charting
         ''' Writes only the header of the coefficient table, with no data rows. The seventh column's
         ''' subheader is filled only for weighted regression and is left blank otherwise.
         ''' </summary>
-        Private Sub WriteCoefficientTable(ByVal gr As Integer)
+        Private Sub WriteCoefficientHeader(ByVal gr As Integer)
 
             Document.TitleRuler = _rulers(1)
             ReportPrinter.PrintReport(Document)
@@ -23,7 +23,7 @@ Namespace Charting
             If Me._regression.NumGroupingLevels <= 1 Then
                 GroupStr = ""
             Else
-                GroupStr = StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(CStr(Me._regression.GroupingLabels(gr)), False)
+                GroupStr = StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(Me._regression.GroupingLabels(gr), False)
             End If
             ReportPrinter.WriteLabel(TitleStr & GroupStr, "", 0, Document)
             ReportPrinter.ApplyTabsToSelection(_rulers(5), Document)
@@ -84,7 +84,7 @@ Namespace Charting
 
                 ReportSettings.LayoutSettings.ReportStyle = 10
                 Document.FirstSectionTitle = 1                  'Use Section Specific Title Flag Option
-                WriteConfidenceTable(gr)
+                WritePredictionHeader(gr)
 
                 ' Slots 1 to 6 hold the six columns and slot 0 is unused. This array is resized by
                 ' each writer, so its length is not fixed between calls.
@@ -93,7 +93,7 @@ Namespace Charting
                     ' Checked before each row, so when the count passes MaxCount the header is
                     ' reprinted ahead of the next row rather than after it.
                     If ReportSettings.LayoutSettings.CurrentCount > ReportSettings.LayoutSettings.MaxCount Then
-                        WriteConfidenceTable(gr)
+                        WritePredictionHeader(gr)
                     End If
 
                     ' The row identifier goes in as is, while every other column is formatted.
@@ -143,8 +143,7 @@ Namespace Charting
 
                 ' The seven pieces join with no added separators, so any spacing must come from
                 ' the table texts.
-                Dim SS As String = S(0) & S(1) & S(2) & S(3) & S(4) & S(5) & S(6)
-                ReportPrinter.WriteCell(SS, 0, Document)
+                ReportPrinter.WriteCell(S(0) & S(1) & S(2) & S(3) & S(4) & S(5) & S(6), 0, Document)
                 ReportPrinter.Commit(Document)
                 ReportPrinter.Commit(Document)
 
@@ -156,7 +155,7 @@ Namespace Charting
         ''' Writes the header of the predicted-value table. It is called before the first row and
         ''' again each time the page count overflows.
         ''' </summary>
-        Private Sub WriteConfidenceTable(ByVal gr As Integer)
+        Private Sub WritePredictionHeader(ByVal gr As Integer)
 
             Document.TitleRuler = _rulers(1)
             ReportPrinter.PrintReport(Document)
@@ -170,7 +169,7 @@ Namespace Charting
             If Me._regression.NumGroupingLevels <= 1 Then
                 GroupStr = ""
             Else
-                GroupStr = StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(CStr(Me._regression.GroupingLabels(gr)), False)
+                GroupStr = StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(Me._regression.GroupingLabels(gr), False)
             End If
             ReportPrinter.WriteLabel(TitleStr & GroupStr, "", 0, Document)
             ReportPrinter.ApplyTabsToSelection(_rulers(6), Document)
@@ -289,8 +288,7 @@ Namespace Charting
                 S(5) = CStr(.DF)
                 S(6) = StringTable2.GetText(887182)
 
-                Dim SS As String = S(0) & S(1) & S(2) & S(3) & S(4) & S(5) & S(6)
-                ReportPrinter.WriteCell(SS, 0, Document)
+                ReportPrinter.WriteCell(S(0) & S(1) & S(2) & S(3) & S(4) & S(5) & S(6), 0, Document)
                 ReportPrinter.Commit(Document)
                 ReportPrinter.Commit(Document)
 

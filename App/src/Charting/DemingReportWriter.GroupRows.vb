@@ -21,7 +21,7 @@ Namespace Charting
             If (_regression.NumGroupingLevels <= 1) Then
                 TextLine += ""
             Else
-                TextLine += StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.VBStrDecode(CStr(_regression.GroupingLabels(Group)), False)
+                TextLine += StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.VBStrDecode(_regression.GroupingLabels(Group), False)
             End If
 
             ReportPrinter.WriteTitledLine(TextLine, 0, Document)
@@ -100,7 +100,7 @@ Namespace Charting
             If (_regression.NumGroupingLevels <= 1) Then
                 TextLine += ""
             Else
-                TextLine += StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.VBStrDecode(CStr(_regression.GroupingLabels(Group)), False)
+                TextLine += StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.VBStrDecode(_regression.GroupingLabels(Group), False)
             End If
 
             ReportPrinter.WriteTitledLine(TextLine, 0, Document)
@@ -130,7 +130,7 @@ Namespace Charting
 
             Document.FirstSectionTitle = 1
 
-            Call WriteCoefficientTable(Group)
+            Call WriteCoefficientHeader(Group)
 
             ' Sized once for the whole loop. Without weighting, element 7 is never set, so that
             ' column stays empty on every row; with weighting, each row overwrites it.
@@ -141,7 +141,7 @@ Namespace Charting
                 ' Once CurrentCount passes MaxCount, the coefficient table is written again before
                 ' this row goes out.
                 If ReportSettings.LayoutSettings.CurrentCount > ReportSettings.LayoutSettings.MaxCount Then
-                    Call WriteCoefficientTable(Group)
+                    Call WriteCoefficientHeader(Group)
 
                 End If
 

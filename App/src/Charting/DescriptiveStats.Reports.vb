@@ -67,11 +67,11 @@ Namespace Charting
                             ' passes 1. Everything else matches that method.
                             AccumulateSums(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals)
                         Case 2
-                            AccumulateCounts(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
+                            FillRowPercentages(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                         Case 3
-                            AccumulateMeans(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
+                            FillColumnPercentages(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                         Case 4
-                            AccumulatePercents(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
+                            FillTotalPercentages(0, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                     End Select
                 End If
             Next
@@ -153,11 +153,11 @@ Namespace Charting
                         Case 1
                             AccumulateSums(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals)
                         Case 2
-                            AccumulateCounts(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
+                            FillRowPercentages(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                         Case 3
-                            AccumulateMeans(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
+                            FillColumnPercentages(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                         Case 4
-                            AccumulatePercents(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
+                            FillTotalPercentages(1, table.Blocks(blockIndex).Cells, table.Blocks(blockIndex).GrandTotal, table.Blocks(blockIndex).RowTotals, table.Blocks(blockIndex).ColumnTotals, True)
                     End Select
                 End If
             Next

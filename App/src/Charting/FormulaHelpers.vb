@@ -669,12 +669,12 @@ Namespace Charting
 
         ''' <summary>
         ''' Parses Formula for variable VarNo and stores the outcome as a table row. A parsed
-        ''' formula becomes Valid, with the sorted variables it reads in Width and WidthList. A
+        ''' formula becomes Valid, with the sorted variables it reads in InputCount and InputList. A
         ''' parse error becomes Invalid. Text that starts with the comment marker becomes Comment
         ''' without being parsed. An empty Formula removes the row instead, except while a filter is
         ''' being applied. Returns False only for Invalid.
         ''' </summary>
-        Function TryApplyFormula(ByVal VarNo As Integer, ByVal Formula As String, ByVal IsNewFormula As Boolean, ByVal HasLabels As Boolean) As Boolean
+        Function TryApplyFormula(ByVal VarNo As Integer, ByVal Formula As String, ByVal IsNewFormula As Boolean, ByVal Marked As Boolean) As Boolean
 
             Dim selection As ImportSettings.VariableSelection
             selection.VarCount = VarNo
@@ -692,22 +692,22 @@ Namespace Charting
                         ' the filled slots are sorted and stored.
                         ReDim Preserve parser.UsedVarNumbers(parser.UsedVarCount)
                         RankUtilities.SortArray(parser.UsedVarCount, parser.UsedVarNumbers)
-                        selection.Width = parser.UsedVarCount
-                        selection.WidthList = parser.UsedVarNumbers
+                        selection.InputCount = parser.UsedVarCount
+                        selection.InputList = parser.UsedVarNumbers
                         selection.Format = ImportSettings.ValueFormat.Valid
-                        MarkSelection(HasLabels, selection, False)
+                        MarkSelection(Marked, selection, False)
                     Else
                         selection.Format = ImportSettings.ValueFormat.Invalid
-                        selection.Width = 0
-                        selection.WidthList = New Integer(0) {}
+                        selection.InputCount = 0
+                        selection.InputList = New Integer(0) {}
                     End If
                 Else
                     selection.Format = ImportSettings.ValueFormat.Comment
-                    selection.Width = 0
-                    selection.WidthList = New Integer(0) {}
+                    selection.InputCount = 0
+                    selection.InputList = New Integer(0) {}
                 End If
                 selection.HasMissing = False
-                selection.IsSigned = False
+                selection.WasChecked = False
                 frm = AppContext.ChartFormFactory.ActiveForm()
                 rowIndex = FindRowIndex(VarNo)
                 ' Replace the existing row for this variable or append a new one. Either way it
@@ -731,7 +731,7 @@ Namespace Charting
 
         ''' <summary>
         ''' Used when Offset variables are inserted at StartVar. Every variable number from StartVar
-        ''' on moves by Offset, both a row's own number and those in its WidthList. Example:
+        ''' on moves by Offset, both a row's own number and those in its InputList. Example:
         ''' inserting 2 at 5 turns 7 into 9 and leaves 4 alone.
         ''' </summary>
         Sub ShiftRowIndices(ByVal StartVar As Integer, ByVal Offset As Integer)
@@ -744,9 +744,9 @@ Namespace Charting
                         If .VarCount >= StartVar Then
                             .VarCount += Offset
                         End If
-                        For i = 1 To .Width
-                            If .WidthList(i) >= StartVar Then
-                                .WidthList(i) += Offset
+                        For i = 1 To .InputCount
+                            If .InputList(i) >= StartVar Then
+                                .InputList(i) += Offset
                             End If
                         Next i
                     End With
@@ -779,15 +779,15 @@ Restart:
                         If .VarCount >= StartVar Then
                             .VarCount -= Removed
                         End If
-                        For m = 1 To .Width
+                        For m = 1 To .InputCount
                             ' A row that read a removed variable can no longer be computed as
                             ' stored, so the table is flagged for recalculation.
-                            If .WidthList(m) >= StartVar And .WidthList(m) <= lastVar Then
+                            If .InputList(m) >= StartVar And .InputList(m) <= lastVar Then
                                 AppContext.ChartFormFactory.ActiveForm().TransformTable.NeedsRecalc = True
                                 Exit For
                             End If
-                            If .WidthList(m) > lastVar Then
-                                .WidthList(m) -= Removed
+                            If .InputList(m) > lastVar Then
+                                .InputList(m) -= Removed
                             End If
                         Next m
                     End With
@@ -807,7 +807,7 @@ Restart:
                 Dim e As Integer
                 Dim frm As BRAVATRO.GridForm = AppContext.ChartFormFactory.ActiveForm()
                 For e = 1 To frm.TransformTable.Count
-                    If TryApplyFormula(frm.TransformTable.Items(e).VarCount, CStr(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Header2, frm.TransformTable.Items(e).VarCount)), frm.TransformTable.Items(e).Format = ImportSettings.ValueFormat.Valid, frm.TransformTable.Items(e).HasValueLabels) AndAlso frm.TransformTable.ManualRecalc Then
+                    If TryApplyFormula(frm.TransformTable.Items(e).VarCount, CStr(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Header2, frm.TransformTable.Items(e).VarCount)), frm.TransformTable.Items(e).Format = ImportSettings.ValueFormat.Valid, frm.TransformTable.Items(e).IsMarked) AndAlso frm.TransformTable.ManualRecalc Then
                         If Not AppContext.ChartFormFactory.ActiveForm()._isApplyingFilter Then
                             frm.TransformTable.RecalcPending = True
                         End If
@@ -823,7 +823,7 @@ Restart:
         ''' Styles the column for Selection.VarCount. Variable numbers are 1-based and sheet indices
         ''' 0-based, hence VarCount - 1. Valid columns are locked because their cells are computed.
         ''' Comment, Invalid and Circular only change the text color in the info sheets and stay
-        ''' editable. Returns True only for a Valid row with HasValueLabels while manual recalc is
+        ''' editable. Returns True only for a Valid row with IsMarked while manual recalc is
         ''' off.
         ''' </summary>
         Function ApplyCellStyle(ByVal Selection As ImportSettings.VariableSelection) As Boolean
@@ -831,7 +831,7 @@ Restart:
             Dim backColor As Color
             Dim headerColor As Color
             Dim locked As Boolean
-            Dim hasLabels As Boolean
+            Dim marked As Boolean
             Dim foreColor As Color
             foreColor = Nothing
             headerColor = Nothing
@@ -840,8 +840,8 @@ Restart:
 
             Select Case Selection.Format
                 Case ImportSettings.ValueFormat.Valid
-                    If Selection.HasValueLabels And Not AppContext.ChartFormFactory.ActiveForm().TransformTable.ManualRecalc Then
-                        hasLabels = True
+                    If Selection.IsMarked And Not AppContext.ChartFormFactory.ActiveForm().TransformTable.ManualRecalc Then
+                        marked = True
                         backColor = Color.Snow
                     Else
                         backColor = Color.FromArgb(248, 250, 252)
@@ -868,7 +868,7 @@ Restart:
                 AppContext.ChartFormFactory.ActiveForm().DataSheet().Columns(Selection.VarCount - 1).BackColor = backColor
             End If
             AppContext.ChartFormFactory.ActiveForm().DataSheet().Columns(Selection.VarCount - 1).Locked = locked
-            Return hasLabels
+            Return marked
         End Function
 
         ''' <summary>
@@ -943,9 +943,9 @@ Restart:
         End Sub
 
         ''' <summary>
-        ''' Walks the rows in evaluation Order. For each Valid row with HasValueLabels set, every
+        ''' Walks the rows in evaluation Order. For each Valid row with IsMarked set, every
         ''' later row that depends on it is passed to MarkSelection with True. Returns True when any
-        ''' Valid row has HasValueLabels set afterwards.
+        ''' Valid row has IsMarked set afterwards.
         ''' </summary>
         Function CollectSelectedRows() As Boolean
 
@@ -959,12 +959,12 @@ Restart:
 
             For j = 1 To frm.TransformTable.Count
                 g = frm.TransformTable.Order(j)
-                If frm.TransformTable.Items(g).Format = ImportSettings.ValueFormat.Valid And frm.TransformTable.Items(g).HasValueLabels Then
+                If frm.TransformTable.Items(g).Format = ImportSettings.ValueFormat.Valid And frm.TransformTable.Items(g).IsMarked Then
                     For m = j + 1 To frm.TransformTable.Count
                         i = frm.TransformTable.Order(m)
                         If frm.TransformTable.Items(i).Format = ImportSettings.ValueFormat.Valid Then
-                            For n = 1 To frm.TransformTable.Items(i).Decimals
-                                If frm.TransformTable.Items(i).DecimalsList(n) = frm.TransformTable.Items(g).VarCount Then
+                            For n = 1 To frm.TransformTable.Items(i).DependencyCount
+                                If frm.TransformTable.Items(i).DependencyList(n) = frm.TransformTable.Items(g).VarCount Then
                                     MarkSelection(True, frm.TransformTable.Items(i), False)
                                 End If
                             Next n
@@ -974,7 +974,7 @@ Restart:
             Next j
 
             For o = 1 To frm.TransformTable.Count
-                If frm.TransformTable.Items(o).Format = ImportSettings.ValueFormat.Valid And frm.TransformTable.Items(o).HasValueLabels Then
+                If frm.TransformTable.Items(o).Format = ImportSettings.ValueFormat.Valid And frm.TransformTable.Items(o).IsMarked Then
                     count += 1
                     varNumbers(count) = frm.TransformTable.Items(o).VarCount
                 End If
@@ -1016,8 +1016,8 @@ Restart:
                     y = FindRowIndex(o)
                     MarkSelection(True, frm.TransformTable.Items(y), Append)
                     found = True
-                    For k = 1 To frm.TransformTable.Items(y).Decimals
-                        r = frm.TransformTable.Items(y).DecimalsList(k)
+                    For k = 1 To frm.TransformTable.Items(y).DependencyCount
+                        r = frm.TransformTable.Items(y).DependencyList(k)
                         x = FindRowIndex(r)
                         If IsTransformVariable(r) Then
                             MarkSelection(True, frm.TransformTable.Items(x), Append)
@@ -1026,8 +1026,8 @@ Restart:
                     Next k
                 Else
                     For bt = 1 To frm.TransformTable.Count
-                        For bu = 1 To frm.TransformTable.Items(bt).Decimals
-                            If frm.TransformTable.Items(bt).DecimalsList(bu) = o Then
+                        For bu = 1 To frm.TransformTable.Items(bt).DependencyCount
+                            If frm.TransformTable.Items(bt).DependencyList(bu) = o Then
                                 MarkSelection(True, frm.TransformTable.Items(bt), Append)
                                 found = True
                                 ' This leaves only this row's dependency loop; the remaining rows
@@ -1075,7 +1075,7 @@ Restart:
             End If
 
             For x = 1 To frm.TransformTable.Count
-                If frm.TransformTable.Items(x).Decimals = 0 AndAlso frm.TransformTable.Items(x).Format = ImportSettings.ValueFormat.Valid Then
+                If frm.TransformTable.Items(x).DependencyCount = 0 AndAlso frm.TransformTable.Items(x).Format = ImportSettings.ValueFormat.Valid Then
                     lastRow = ExportHelpers.FindLastFilledRow(frm.TransformTable.Items(x).VarCount, rowCount)
                     If lastRow > maxExtent Then
                         If Not MarkOnly Then
@@ -1090,8 +1090,8 @@ Restart:
                         changed = True
                     End If
                     For y = 1 To frm.TransformTable.Count
-                        For k = 1 To frm.TransformTable.Items(y).Decimals
-                            If frm.TransformTable.Items(y).DecimalsList(k) = frm.TransformTable.Items(x).VarCount Then
+                        For k = 1 To frm.TransformTable.Items(y).DependencyCount
+                            If frm.TransformTable.Items(y).DependencyList(k) = frm.TransformTable.Items(x).VarCount Then
                                 MarkSelection(True, frm.TransformTable.Items(y), MarkOnly)
                                 changed = True
                             End If
@@ -1108,7 +1108,7 @@ Restart:
         End Function
 
         ''' <summary>
-        ''' Recomputes rows FirstRow to LastRow of every Valid row with HasValueLabels. It goes in
+        ''' Recomputes rows FirstRow to LastRow of every Valid row with IsMarked. It goes in
         ''' evaluation Order so inputs are computed before the formulas that read them.
         ''' </summary>
         Function ApplyRowRange(ByVal FirstRow As Integer, ByVal LastRow As Integer) As Integer
@@ -1125,7 +1125,7 @@ Restart:
                 For m = 1 To frm.TransformTable.Count
                     AppContext.ChartFormFactory.ActiveForm().GrdFrmLoadedFlag = False
                     j = frm.TransformTable.Order(m)
-                    If frm.TransformTable.Items(j).HasValueLabels And frm.TransformTable.Items(j).Format = ImportSettings.ValueFormat.Valid Then
+                    If frm.TransformTable.Items(j).IsMarked And frm.TransformTable.Items(j).Format = ImportSettings.ValueFormat.Valid Then
                         parser = New ExpressionParser()
                         ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.Header2, frm.TransformTable.Items(j).VarCount, info)
                         parser.LoadVariables(frm.TransformTable.Items(j).VarCount, info.Transform, FirstRow, LastRow, errorCount, False, False)
@@ -1139,7 +1139,7 @@ Restart:
         End Function
 
         ''' <summary>
-        ''' Recomputes each row's full dependency list into Decimals and DecimalsList. A row is
+        ''' Recomputes each row's full dependency list into DependencyCount and DependencyList. A row is
         ''' marked Circular when its own variable is reachable from itself. Circular rows are set
         ''' back to Valid first, so circularity is decided afresh on every call. HasCircular,
         ''' HasValid and HasInvalid are only set here, never cleared, so the caller resets them.
@@ -1158,26 +1158,26 @@ Restart:
 
             For j = 1 To AppContext.ChartFormFactory.ActiveForm().TransformTable.Count
                 With AppContext.ChartFormFactory.ActiveForm().TransformTable.Items(j)
-                    .Decimals = 0
-                    .DecimalsList = New Integer(0) {}
+                    .DependencyCount = 0
+                    .DependencyList = New Integer(0) {}
                     dependencies = ""
                     If Not (.Format = ImportSettings.ValueFormat.Invalid) And Not (.Format = ImportSettings.ValueFormat.Comment) Then
                         .Format = ImportSettings.ValueFormat.Valid
-                        CollectDependencies(.VarCount, .Decimals, .DecimalsList)
-                        For m = 1 To .Decimals
-                            If .DecimalsList(m) = .VarCount Then
+                        CollectDependencies(.VarCount, .DependencyCount, .DependencyList)
+                        For m = 1 To .DependencyCount
+                            If .DependencyList(m) = .VarCount Then
                                 .Format = ImportSettings.ValueFormat.Circular
                                 AppContext.ChartFormFactory.ActiveForm().TransformTable.HasCircular = True
                                 circularCount += 1
                                 circular(circularCount) = .VarCount
-                                ' IsSigned is set on every row below. Only a row seen for the
+                                ' WasChecked is set on every row below. Only a row seen for the
                                 ' first time as circular triggers the dialog; a circular row seen
                                 ' on an earlier call does not.
-                                If Not .IsSigned Then
+                                If Not .WasChecked Then
                                     showMessage = True
                                 End If
                             End If
-                            dependencies = dependencies & CStr(.DecimalsList(m)) & StringTable2.GetText(50052)
+                            dependencies = dependencies & CStr(.DependencyList(m)) & StringTable2.GetText(50052)
                         Next m
                         If .Format = ImportSettings.ValueFormat.Valid Then
                             AppContext.ChartFormFactory.ActiveForm().TransformTable.HasValid = True
@@ -1185,7 +1185,7 @@ Restart:
                     ElseIf .Format = ImportSettings.ValueFormat.Invalid Then
                         AppContext.ChartFormFactory.ActiveForm().TransformTable.HasInvalid = True
                     End If
-                    .IsSigned = True
+                    .WasChecked = True
                 End With
             Next j
 
@@ -1222,7 +1222,7 @@ Restart:
                             message &= StringTable2.GetText(266409)
                             message &= StringTable2.GetText(525457)
                         End If
-                        Dim answer As DialogResult = MessageBox.Show(message, StringTable2.GetText(525570), MessageBoxButtons.OK, MessageBoxIcon.Hand)
+                        MessageBox.Show(message, StringTable2.GetText(525570), MessageBoxButtons.OK, MessageBoxIcon.Hand)
                     End If
                 End If
             End If
@@ -1236,7 +1236,7 @@ Restart:
         ''' </summary>
         Sub RefreshSelectionState()
 
-            Dim hasLabels As Boolean
+            Dim anyMarked As Boolean
             Dim styled As Boolean
             Dim savedFlag As Boolean
             Dim i As Integer
@@ -1253,22 +1253,22 @@ Restart:
                 For i = 1 To frm.TransformTable.Count
                     styled = ApplyCellStyle(frm.TransformTable.Items(i))
                     If styled Then
-                        hasLabels = True
+                        anyMarked = True
                     End If
                 Next i
                 AppContext.ChartFormFactory.ActiveForm().GrdFrmLoadedFlag = savedFlag
                 RebuildIndexMap()
             End If
-            SetToolbarState(hasLabels)
+            SetToolbarState(anyMarked)
             ' This runs after SetToolbarState, so the warning button and its panel are shown
             ' whenever rows are circular or invalid, even if SetToolbarState just hid the panel.
-            UpdateButtonState(hasLabels)
+            UpdateButtonState(anyMarked)
             ConditionChecker.ApplyColumnRenderers()
             frm.TransformTable.IsDirty = False
         End Sub
 
         ''' <summary>
-        ''' Depth-first walk over WidthList, the variables each formula reads, adding every
+        ''' Depth-first walk over InputList, the variables each formula reads, adding every
         ''' reachable variable to DepList once. DepList stays 1-based and sorted ascending. Start
         ''' with DepCount 0. A variable already in the list is not visited again, which also ends
         ''' the walk on a cycle.
@@ -1285,9 +1285,9 @@ Restart:
                 Dim o, r As Integer
                 With AppContext.ChartFormFactory.ActiveForm().TransformTable.Items(j)
                     If Not (.Format = ImportSettings.ValueFormat.Invalid) And Not (.Format = ImportSettings.ValueFormat.Comment) Then
-                        i = .Width
+                        i = .InputCount
                         If i > 0 Then
-                            widths = DirectCast(.WidthList.Clone(), Integer())
+                            widths = DirectCast(.InputList.Clone(), Integer())
                         End If
                         For o = 1 To i
                             found = False
@@ -1316,7 +1316,7 @@ Restart:
         ''' <summary>
         ''' Builds an evaluation order for Valid rows. sorted holds variable numbers so that each
         ''' one comes after the transformed variables it depends on. Order(k) then gives the row
-        ''' index of the k-th variable. This relies on DecimalsList as filled by
+        ''' index of the k-th variable. This relies on DependencyList as filled by
         ''' ShowInvalidReferenceMessage.
         ''' </summary>
         Sub RebuildIndexMap()
@@ -1329,9 +1329,9 @@ Restart:
             For n = 1 To AppContext.ChartFormFactory.ActiveForm().TransformTable.Count
                 With AppContext.ChartFormFactory.ActiveForm().TransformTable.Items(n)
                     If .Format = ImportSettings.ValueFormat.Valid Then
-                        e = .Decimals
+                        e = .DependencyCount
                         If e > 0 Then
-                            deps = DirectCast(.DecimalsList.Clone(), Integer())
+                            deps = DirectCast(.DependencyList.Clone(), Integer())
                         End If
                         i = 0
                         For o = 1 To g
@@ -1543,7 +1543,7 @@ Restart:
         End Function
 
         ''' <summary>
-        ''' Saves the variable numbers of rows with HasValueLabels into SelList from index 1. With
+        ''' Saves the variable numbers of rows with IsMarked into SelList from index 1. With
         ''' none, SelList keeps only slot 0. SelectByIndices restores the same set.
         ''' </summary>
         Sub CollectSelectedIndices(ByRef SelCount As Integer, ByRef SelList() As Integer)
@@ -1553,7 +1553,7 @@ Restart:
             SelCount = 0
             ReDim SelList(frm.TransformTable.Count)
             For g = 1 To frm.TransformTable.Count
-                If frm.TransformTable.Items(g).HasValueLabels Then
+                If frm.TransformTable.Items(g).IsMarked Then
                     SelCount += 1
                     SelList(SelCount) = frm.TransformTable.Items(g).VarCount
                 End If

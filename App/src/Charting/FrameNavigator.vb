@@ -253,13 +253,12 @@ LZ:
    ''' </summary>
    Public Sub ShowInvalidCharacters(ByRef PrnPanel As PanelFrm)
       Dim IChar As Integer
-      Dim Str1 As String
+      Dim invalidChar As String
       Dim Asci As Integer
       Dim NumChars As Integer
       Dim ProcName As String
       Dim Asci1(ReportSettings.CountSSFields) As Object
       Dim CntSS As Integer
-      Dim MbResText As MsgBoxResult
 
       CntSS = 0
       ' Cutting the name to CountSSFields characters keeps the count of rejected characters within
@@ -277,10 +276,10 @@ LZ:
          End Select
       Next IChar
       For IChar = 1 To CntSS
-         Str1 = Chr(CInt(Asci1(IChar)))
+         invalidChar = Chr(CInt(Asci1(IChar)))
          Cursor.Current = Cursors.Default
-         MbResText = MsgBox(StringTable2.GetText(510277) + Str1 + StringTable2.GetText(510314))
-         Call FormatHelpers.ReplaceStr(ProcName, Str1)
+         MsgBox(StringTable2.GetText(510277) + invalidChar + StringTable2.GetText(510314))
+         Call FormatHelpers.ReplaceStr(ProcName, invalidChar)
       Next IChar
 
       Call CallByName(PrnPanel.Controls(StringTable2.GetText(510252)), StringTable2.GetText(45174), CallType.Let, ProcName)

@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class ImportForm
         Dim fields() As String
         Dim totalFields As Double
         Try
-            Dim opened As Boolean = _dataReader.Open(FileHelpers.StorageFormat.TextFile, _filePath, False)
+            _dataReader.Open(FileHelpers.StorageFormat.TextFile, _filePath, False)
             totalFields = 0
             ReDim _variables(1)
             ' Skips VarNamesRow - 1 whole observations, so the first observation read below is the
@@ -119,12 +119,12 @@ Partial Friend NotInheritable Class ImportForm
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                 HasError = True
                 _dataReader.Close()
-                Dim result As MsgBoxResult = MsgBox(ReportSettings.Messages(481))
+                MsgBox(ReportSettings.Messages(481))
                 Exit Sub
             End If
         Catch ex As Exception
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-            Dim result As MsgBoxResult = MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & StringTable2.GetText(50052) & ErrorToString(Err.Number))
+            MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & StringTable2.GetText(50052) & ErrorToString(Err.Number))
             HasError = True
         End Try
         _dataReader.Close()
@@ -146,7 +146,7 @@ Partial Friend NotInheritable Class ImportForm
                 AppContext.ChartFormFactory.ActiveForm().FpSpread1.ResumeLayout()
                 AppHelpers.Tick()
                 AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
-                Dim opened As Boolean = _dataReader.Open(FileHelpers.StorageFormat.TextFile, _filePath, False)
+                _dataReader.Open(FileHelpers.StorageFormat.TextFile, _filePath, False)
                 AppContext.ChartFormFactory.ActiveForm().EnsureColumnCount(_columnCount, 256)
                 For outerIndex = 1 To ImportInfo.VarNamesRow
                     For lineIndex = 1 To ImportInfo.LinesPerObs
@@ -208,7 +208,7 @@ Partial Friend NotInheritable Class ImportForm
                 Loop Until _dataReader.AtEndOfFile()
                 _rowCount = rowIndex
             Else
-                Dim opened As Boolean = _dataReader.Open(FileHelpers.StorageFormat.TextFile, _filePath, False) ' Reset stream
+                _dataReader.Open(FileHelpers.StorageFormat.TextFile, _filePath, False) ' Reset stream
                 ' Preview rows are indexed 1 to MaxPreviewRows and columns 1 to _columnCount.
                 ' Columns are the last dimension because ReDim Preserve can only resize the last
                 ' one.
@@ -260,7 +260,7 @@ Partial Friend NotInheritable Class ImportForm
             End If
         Catch ex As Exception
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-            Dim result As MsgBoxResult = MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & ErrorToString(Err.Number))
+            MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & ErrorToString(Err.Number))
             HasError = True
         End Try
         _dataReader.Close()

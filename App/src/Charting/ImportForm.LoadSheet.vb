@@ -8,10 +8,10 @@ Partial Friend NotInheritable Class ImportForm
         Dim NumType As Integer = 0
         Dim strError As String
         Dim varIndex As Integer
-        Dim strTemp1, strTemp2 As String
-        Dim num, row, ret, errRet, a As Integer
+        Dim labelText, nameText As String
+        Dim row, ret, a As Integer
         Dim BinaryData(255) As Byte
-        Dim startRow, col As Integer
+        Dim col As Integer
 
         Try
 
@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ImportForm
 
             If StatTransferNative.OpenInputFile(fName, ImportInfo.Type, StatTransferNative.ToCString(_filePath)) = -1 Then
                 strError = Space(255)
-                errRet = StatTransferNative.CopyErrorMsg(fName, strError)
+                StatTransferNative.CopyErrorMsg(fName, strError)
 
                 strError = LineParser.CleanText(strError)
                 Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class ImportForm
                 ret = StatTransferNative.SetMember(fName, _tableNames(sheetNumber - 1))
             End If
 
-            startRow = StatTransferNative.GetWksStartRow(fName)
+            StatTransferNative.GetWksStartRow(fName)
             StatTransferNative.SetWksUseNullCol(fName, 1)
             StatTransferNative.SetWksMinStrWidth(fName, 255)
             a = StatTransferNative.ReadDict(fName)
@@ -70,21 +70,21 @@ Partial Friend NotInheritable Class ImportForm
                     End If
 
                     varIndex = col - 1
-                    num = StatTransferNative.SetVarSelect(fName, varIndex, 1)
+                    StatTransferNative.SetVarSelect(fName, varIndex, 1)
 
                     ' A fresh buffer for each column keeps bytes from the previous name from
                     ' leaking in.
                     BinaryData = New Byte(255) {}
                     ret = StatTransferNative.CopyVarName(fName, varIndex, BinaryData)
-                    strTemp2 = StatTransferNative.FromCString(BinaryData)
-                    strTemp2 = LineParser.CleanText(strTemp2)
+                    nameText = StatTransferNative.FromCString(BinaryData)
+                    nameText = LineParser.CleanText(nameText)
 
-                    strTemp2 = Replace(strTemp2, StringTable2.GetText(50052), StringTable2.GetText(77092))
+                    nameText = Replace(nameText, StringTable2.GetText(50052), StringTable2.GetText(77092))
 
                     row = row + 1
                     If ret > 0 Then
                         ' ret is used as the name length; the string is cut to ret characters.
-                        _variables(row).Name = Trim(Microsoft.VisualBasic.Left(strTemp2, ret))
+                        _variables(row).Name = Trim(Microsoft.VisualBasic.Left(nameText, ret))
                         ' A default name is renumbered by its overall position, so column 3 here
                         ' becomes the prefix plus 13.
                         If UCase(_variables(row).Name) = StringTable2.GetText(2584) & CStr(col) Then
@@ -99,10 +99,10 @@ Partial Friend NotInheritable Class ImportForm
                     BinaryData = New Byte(32000) {}
                     ret = StatTransferNative.CopyVarLabel(fName, varIndex, BinaryData)
                     If ret > 0 Then
-                        strTemp1 = StatTransferNative.FromCString(BinaryData)
-                        strTemp1 = LineParser.CleanText(strTemp1)
+                        labelText = StatTransferNative.FromCString(BinaryData)
+                        labelText = LineParser.CleanText(labelText)
 
-                        _variables(row).Label = Trim(Microsoft.VisualBasic.Left(strTemp1, ret))
+                        _variables(row).Label = Trim(Microsoft.VisualBasic.Left(labelText, ret))
                     Else
                         _variables(row).Label = ""
                     End If

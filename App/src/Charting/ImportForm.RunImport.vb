@@ -105,26 +105,22 @@ Partial Friend NotInheritable Class ImportForm
                     ' Only the exact Shift+Tab combination matches. The keystroke is consumed even
                     ' if Focus fails.
                     If keyData = (Keys.Shift Or Keys.Tab) Then
-                        Dim Success As Boolean
-                        Success = DataFileTextBox.Focus
+                        DataFileTextBox.Focus()
                         Return True
                     End If
                     If keyData = Keys.Tab Then
-                        Dim Success As Boolean
-                        Success = RowHeaderButton.Focus
+                        RowHeaderButton.Focus()
                         Return True
                     End If
                     Return MyBase.ProcessCmdKey(msg, keyData)
                 End If
             Else
                 If keyData = (Keys.Shift Or Keys.Tab) Then
-                    Dim Success As Boolean
-                    Success = btnBack.Focus
+                    btnBack.Focus()
                     Return True
                 End If
                 If keyData = Keys.Tab Then
-                    Dim Success As Boolean
-                    Success = btnNext.Focus
+                    btnNext.Focus()
                     Return True
                 End If
                 Return MyBase.ProcessCmdKey(msg, keyData)
@@ -262,7 +258,7 @@ Partial Friend NotInheritable Class ImportForm
             _isLoading = True
         Catch ex As Exception
             Cursor.Current = Cursors.Default
-            Dim wait2 As MsgBoxResult = MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & StringTable2.GetText(50052) & ErrorToString(Err.Number))
+            MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & StringTable2.GetText(50052) & ErrorToString(Err.Number))
             HasError = True
             _isLoading = False
         End Try
@@ -290,7 +286,7 @@ Partial Friend NotInheritable Class ImportForm
                     ' Importing zero variables is an error, and no rows are read.
                     If _columnCount <= 0 Then
                         Cursor.Current = Cursors.Default
-                        Dim wait1 As MsgBoxResult = MsgBox(StringTable2.GetText(279638))
+                        MsgBox(StringTable2.GetText(279638))
                         HasError = True
                         Exit Try
                     End If
@@ -342,7 +338,7 @@ Partial Friend NotInheritable Class ImportForm
 
         Catch ex As Exception
             Cursor.Current = Cursors.Default
-            Dim wait3 As MsgBoxResult = MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & ErrorToString(Err.Number))
+            MsgBox(ReportSettings.Messages(484) & StringTable2.GetText(175664) & Format(Err.Number, "") & ErrorToString(Err.Number))
             HasError = True
         End Try
 

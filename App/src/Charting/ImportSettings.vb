@@ -115,43 +115,43 @@ Partial Module ImportSettings
     End Structure
 
     ''' <summary>
-    ''' Format settings for the selected variables, with optional per-variable width and decimals
-    ''' lists.
+    ''' A row of the transformation table: the variable its formula fills (VarCount), the formula's
+    ''' state (Format), its recalculation mark, the variables it reads and those it depends on.
     ''' </summary>
     Structure VariableSelection
         Implements ICloneable
         Dim VarCount As Integer
         Dim Format As ValueFormat
-        Dim HasValueLabels As Boolean
+        Dim IsMarked As Boolean
         Dim HasMissing As Boolean
-        Dim IsSigned As Boolean
-        Dim Width As Integer
-        Dim WidthList() As Integer
-        Dim Decimals As Integer
-        Dim DecimalsList() As Integer
+        Dim WasChecked As Boolean
+        Dim InputCount As Integer
+        Dim InputList() As Integer
+        Dim DependencyCount As Integer
+        Dim DependencyList() As Integer
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim r As New VariableSelection
             r.VarCount = Me.VarCount
             r.Format = Me.Format
-            r.HasValueLabels = Me.HasValueLabels
+            r.IsMarked = Me.IsMarked
             r.HasMissing = Me.HasMissing
-            r.IsSigned = Me.IsSigned
-            r.Width = Me.Width
+            r.WasChecked = Me.WasChecked
+            r.InputCount = Me.InputCount
             ' Both lists are copied element by element into new arrays, so edits to the copy's
             ' lists leave the original untouched. A Nothing list stays Nothing.
-            If Not Me.WidthList Is Nothing Then
-                Dim uBound As Integer = Me.WidthList.GetUpperBound(0)
-                ReDim r.WidthList(uBound)
+            If Not Me.InputList Is Nothing Then
+                Dim uBound As Integer = Me.InputList.GetUpperBound(0)
+                ReDim r.InputList(uBound)
                 For i As Integer = 0 To uBound Step 1
-                    r.WidthList(i) = Me.WidthList(i)
+                    r.InputList(i) = Me.InputList(i)
                 Next
             End If
-            r.Decimals = Me.Decimals
-            If Not Me.DecimalsList Is Nothing Then
-                Dim uBound As Integer = Me.DecimalsList.GetUpperBound(0)
-                ReDim r.DecimalsList(uBound)
+            r.DependencyCount = Me.DependencyCount
+            If Not Me.DependencyList Is Nothing Then
+                Dim uBound As Integer = Me.DependencyList.GetUpperBound(0)
+                ReDim r.DependencyList(uBound)
                 For i As Integer = 0 To uBound Step 1
-                    r.DecimalsList(i) = Me.DecimalsList(i)
+                    r.DependencyList(i) = Me.DependencyList(i)
                 Next
             End If
             Return r

@@ -404,10 +404,10 @@ Partial Friend Module KMPlotHelpers
                     Next iLine
                 End If
 
-                LineRenderer.FindAxisOrigin(L.Axis(0), Gr, 0.0#)
-                LineRenderer.FindAxisOrigin(L.Axis(1), Gr, 0.0#)
-                LineRenderer.FindAxisOrigin(L.Axis(3), Gr, 0.0#)
-                LineRenderer.FindAxisOrigin(L.Axis(2), Gr, 0.0#)
+                LineRenderer.LayoutTickLabels(L.Axis(0), Gr, 0.0#)
+                LineRenderer.LayoutTickLabels(L.Axis(1), Gr, 0.0#)
+                LineRenderer.LayoutTickLabels(L.Axis(3), Gr, 0.0#)
+                LineRenderer.LayoutTickLabels(L.Axis(2), Gr, 0.0#)
 
                 AxisRangeCalculator.InitExtraLines(L.NumExtraLines, L.ExtraLines, L.ExtraLineAddEnds, L.GridLine1(0), L.GridLine2(0), L.GridLine1(1), L.GridLine2(1))
 
@@ -663,12 +663,12 @@ Partial Friend Module KMPlotHelpers
                             End If
                         Case 22
                             ' A Dim without an initializer inside the loop keeps its value between
-                            ' passes of the k loop. Once set, Temp stays True for any later 22
+                            ' passes of the k loop. Once set, refLinesActive stays True for any later 22
                             ' entry in SubOrder.
-                            Dim Temp As Boolean
-                            If L.XRefValsLine.Active <> 0 Then Temp = True
-                            If L.YRefValsLine.Active <> 0 Then Temp = True
-                            If Temp Then
+                            Dim refLinesActive As Boolean
+                            If L.XRefValsLine.Active <> 0 Then refLinesActive = True
+                            If L.YRefValsLine.Active <> 0 Then refLinesActive = True
+                            If refLinesActive Then
                                 RenderPlotLayers(Order, GroupData, L, Gr, BW)
                             End If
                         Case 14

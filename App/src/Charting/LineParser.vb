@@ -30,7 +30,7 @@ Partial Public Module LineParser
     ''' no part reaches are empty), so fixed positions can be read without checking the count, and
     ''' the parts start at firstIndex.
     ''' </summary>
-    Public Function RemoveWords3(ByVal text As String, ByVal separator As String, ByRef fields() As String, ByVal minUpper As Integer, ByVal firstIndex As Integer) As Integer
+    Public Function SplitFixedFields(ByVal text As String, ByVal separator As String, ByRef fields() As String, ByVal minUpper As Integer, ByVal firstIndex As Integer) As Integer
         Dim parts() As String = Nothing
         Dim count As Integer = ParseFields(text, separator, parts)
         ReDim fields(Math.Max(minUpper, count + firstIndex - 1))
@@ -88,15 +88,15 @@ Partial Public Module LineParser
     End Sub
 
     ''' <summary>Removes mark wherever it stands outside the parts enclosed by openMark and closeMark.</summary>
-    Public Function ReplaceOutside(ByVal text As String, ByVal mark As String, ByVal openMark As String, ByVal closeMark As String) As String
-        Return ReplaceWithin(text, mark, "", openMark, closeMark)
+    Public Function RemoveOutside(ByVal text As String, ByVal mark As String, ByVal openMark As String, ByVal closeMark As String) As String
+        Return ReplaceOutside(text, mark, "", openMark, closeMark)
     End Function
 
     ''' <summary>
     ''' Replaces mark by replacement wherever it stands outside the parts enclosed by openMark and
     ''' closeMark; the enclosed parts stay as they are.
     ''' </summary>
-    Public Function ReplaceWithin(ByVal text As String, ByVal mark As String, ByVal replacement As String, ByVal openMark As String, ByVal closeMark As String) As String
+    Public Function ReplaceOutside(ByVal text As String, ByVal mark As String, ByVal replacement As String, ByVal openMark As String, ByVal closeMark As String) As String
         If String.IsNullOrEmpty(text) OrElse String.IsNullOrEmpty(mark) Then Return text
         Dim result As New System.Text.StringBuilder
         Dim inside As Boolean = False
