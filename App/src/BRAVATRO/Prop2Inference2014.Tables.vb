@@ -10,7 +10,7 @@ Partial Public NotInheritable Class Prop2Inference2014
         t.Measure22 = counts.Y2
         t.Measure23 = counts.X2
         t.Measure24 = counts.Y1
-        Charting.TableUtil.FullSort(t)
+        Charting.TableUtil.CompleteTable(t)
         Return t
     End Function
 

@@ -2,7 +2,7 @@ Namespace Charting
     ''' <summary>
     ''' Conventions shared by this module: arrays are used from index 1, and -1.7E+308 marks a
     ''' statistic or probability as not computed. Whenever a record's cells are rewritten, Measure01
-    ''' is set to 0 before TableUtil.FullSort is called.
+    ''' is set to 0 before TableUtil.CompleteTable is called.
     ''' </summary>
     Module HypothesisTests
 
@@ -243,7 +243,7 @@ Namespace Charting
 
             If (n12.Measure01 = 0) Then
                 ' Sorting happens only when Measure01 is 0. Callers reset it after changing cells.
-                TableUtil.FullSort(n12)
+                TableUtil.CompleteTable(n12)
             End If
             TS = 0.0#
             ' At least one proportion must be between 0 and 1 to continue
@@ -295,7 +295,7 @@ Namespace Charting
                     T.Measure22 = n1 - n
                     T.Measure24 = n2 - m
                     T.Measure01 = 0
-                    TableUtil.FullSort(T)
+                    TableUtil.CompleteTable(T)
                     ComputeStandardError(T, TS2)
                     ' ComputeHypothesisCase sets Measure11 to 0 for the two-sided request, 2 under
                     ' TestLower and 1 under TestUpper. Any other value takes the Case Else branch.
@@ -339,7 +339,7 @@ Namespace Charting
             T.LowerBound = 0.0000000001
             T.UpperBound = 0.9999999999
 
-            TableUtil.FullSort(X)
+            TableUtil.CompleteTable(X)
 
             ' With GridCount = 100, Delta is about 0.01 and the grid runs from 1E-10 to about
             ' 0.99. The last point is UpperBound - Delta, so 0.9999999999 itself is never
@@ -611,9 +611,9 @@ Namespace Charting
                     Q.Measure22 = MM - J
                     Q.Measure24 = KK - K
                     Q.Measure01 = 0
-                    TableUtil.FullSort(Q)
+                    TableUtil.CompleteTable(Q)
                     ' Q must be sorted first, because the Measure13 and Measure14 values compared
-                    ' here are read only after FullSort.
+                    ' here are read only after CompleteTable.
                     If (Q.Measure13 = TTT.Measure13) And (Q.Measure14 = TTT.Measure14) Then
                         ComputeChiSquareStatistics(Q, R, LogProb)
                         KMtheta = System.Math.Exp(LogProb)
@@ -690,7 +690,7 @@ Namespace Charting
                     Trial.T.Measure22 = n1 - J
                     Trial.T.Measure24 = n2 - K
                     Trial.T.Measure01 = 0
-                    TableUtil.FullSort(Trial.T)
+                    TableUtil.CompleteTable(Trial.T)
                     Select Case Trial.TType
                         Case 1
                             ScoreEvaluator.P2TestDifference(Trial)
@@ -852,7 +852,7 @@ Namespace Charting
         ''' large.
         ''' </summary>
         Public Sub FillHypothesisResults(ByRef Data As Statistics.AnalysisInput, ByVal frmRoot As BRAVATRO.PanelFrm)
-            TableUtil.FullSort(Data.Table)
+            TableUtil.CompleteTable(Data.Table)
             ' The case routines read these settings from the table record (for example
             ' Score.T.Measure08) rather than from Data. They must therefore be copied before any
             ' ComputeHypothesisCase call.
@@ -1105,7 +1105,7 @@ Namespace Charting
             Dim AccDig As Double = 1.0E-12
             MaxIter = 500
             ReDim Params(7)
-            TableUtil.FullSort(Score.T)
+            TableUtil.CompleteTable(Score.T)
 
             Params(1) = Score.T.Measure21
             Params(2) = Score.T.Measure23
@@ -1348,7 +1348,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Delta = Score.T.Measure08
                     If TestCase = 33 Then Score.NFlag = 0
                     If TestCase = 51 Then Score.NFlag = 1
@@ -1363,7 +1363,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Delta = Score.T.Measure08
                     If TestCase = 133 Then Score.NFlag = 0
                     If TestCase = 151 Then Score.NFlag = 1
@@ -1376,7 +1376,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Ratio = Score.T.Measure10
                     ' For the ratio cases, NFlag 0 goes with the middle number (54) and NFlag 1
                     ' with the first (34). The difference cases pair them the other way, with 33
@@ -1393,7 +1393,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Ratio = Score.T.Measure10
                     If TestCase = 154 Then Score.NFlag = 0
                     If TestCase = 134 Then Score.NFlag = 1
@@ -1406,7 +1406,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Delta = Score.T.Measure08
                     ' These exact cases are reached under TestUpper but set Measure11 to 2, while
                     ' case 21 uses 1 for the upper side. The value is passed to ComputeScoreCurve
@@ -1424,7 +1424,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Delta = Score.T.Measure08
                     Score.T.Measure11 = 2
                     Score.TType = 1
@@ -1439,7 +1439,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Ratio = Score.T.Measure10
                     Score.T.Measure11 = 2
                     Score.TType = 2
@@ -1454,7 +1454,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Ratio = Score.T.Measure10
                     Score.T.Measure11 = 2
                     Score.TType = 2
@@ -1469,7 +1469,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Delta = Score.T.Measure08
                     If TestCase = 37 Then Score.NFlag = 0
                     If TestCase = 50 Then Score.NFlag = 1
@@ -1482,7 +1482,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Delta = Score.T.Measure08
                     If TestCase = 137 Then Score.NFlag = 0
                     If TestCase = 150 Then Score.NFlag = 1
@@ -1495,7 +1495,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Ratio = Score.T.Measure10
                     If TestCase = 53 Then Score.NFlag = 0
                     If TestCase = 38 Then Score.NFlag = 1
@@ -1508,7 +1508,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Ratio = Score.T.Measure10
                     If TestCase = 153 Then Score.NFlag = 0
                     If TestCase = 138 Then Score.NFlag = 1
@@ -1521,7 +1521,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Delta = Score.T.Measure08
                     Score.T.Measure11 = 1
                     Score.TType = 1
@@ -1536,7 +1536,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Delta = Score.T.Measure08
                     Score.T.Measure11 = 1
                     Score.TType = 1
@@ -1551,7 +1551,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Ratio = Score.T.Measure10
                     Score.T.Measure11 = 1
                     Score.TType = 2
@@ -1566,7 +1566,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Ratio = Score.T.Measure10
                     Score.T.Measure11 = 1
                     Score.TType = 2
@@ -1581,7 +1581,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Delta = Score.T.Measure08
                     If TestCase = 41 Then Score.NFlag = 0
                     If TestCase = 49 Then Score.NFlag = 1
@@ -1594,7 +1594,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Ratio = Score.T.Measure10
                     If TestCase = 52 Then Score.NFlag = 0
                     If TestCase = 42 Then Score.NFlag = 1
@@ -1607,7 +1607,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Delta = Score.T.Measure08
                     Score.T.Measure11 = 0
                     Score.TType = 1
@@ -1622,7 +1622,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Ratio = Score.T.Measure10
                     Score.T.Measure11 = 0
                     Score.TType = 2
@@ -1637,7 +1637,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     ' Equivalence uses two one-sided tests. The margin in Measure02 is tested with
                     ' the lower tail into TS2/Prob2. The margin in Measure05 is tested with the
                     ' upper tail into TS1/Prob1.
@@ -1666,7 +1666,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     ' The ratio version uses Measure04 for the lower-tail half and Measure07 for
                     ' the upper-tail half.
                     Score.Ratio = Score.T.Measure04
@@ -1690,7 +1690,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Delta = Score.T.Measure05
                     Score.T.Measure11 = 2
                     Score.TType = 1
@@ -1705,7 +1705,7 @@ Namespace Charting
                         ' is switched from 2 to 1 for the other side.
                         Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                         Score.T.Measure01 = 0
-                        TableUtil.FullSort(Score.T)
+                        TableUtil.CompleteTable(Score.T)
                         Score.Delta = Score.T.Measure02
                         Score.T.Measure11 = 1
                         Score.TType = 1
@@ -1721,7 +1721,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.Ratio = Score.T.Measure07
                     Score.T.Measure11 = 2
                     Score.TType = 2
@@ -1747,7 +1747,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.OddsRatio = Score.T.Measure09
                     If TestCase = 81 Then Score.NFlag = 0
                     If TestCase = 82 Then Score.NFlag = 1
@@ -1759,7 +1759,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.OddsRatio = Score.T.Measure09
                     If TestCase = 83 Then Score.NFlag = 0
                     If TestCase = 84 Then Score.NFlag = 1
@@ -1771,7 +1771,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.OddsRatio = Score.T.Measure09
                     If TestCase = 183 Then Score.NFlag = 0
                     If TestCase = 184 Then Score.NFlag = 1
@@ -1783,7 +1783,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.OddsRatio = Score.T.Measure09
                     If TestCase = 85 Then Score.NFlag = 0
                     If TestCase = 86 Then Score.NFlag = 1
@@ -1795,7 +1795,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.OddsRatio = Score.T.Measure09
                     If TestCase = 185 Then Score.NFlag = 0
                     If TestCase = 186 Then Score.NFlag = 1
@@ -1807,7 +1807,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.OddsRatio = Score.T.Measure03
                     If TestCase = 87 Then Score.NFlag = 0
                     If TestCase = 88 Then Score.NFlag = 1
@@ -1828,7 +1828,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     ' The odds-ratio exact equivalence runs Measure06 with Measure11 = 2 into
                     ' TS1/Prob1, then Measure03 with Measure11 = 1 into Prob2.
                     Score.OddsRatio = Score.T.Measure06
@@ -1855,7 +1855,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.OddsRatio = Score.T.Measure09
                     Score.T.Measure11 = 0
                     Score.TType = 3
@@ -1869,7 +1869,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.OddsRatio = Score.T.Measure09
                     Score.T.Measure11 = 1
                     Score.TType = 3
@@ -1883,7 +1883,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.OddsRatio = Score.T.Measure09
                     Score.T.Measure11 = 1
                     Score.TType = 3
@@ -1897,7 +1897,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.OddsRatio = Score.T.Measure09
                     Score.T.Measure11 = 2
                     Score.TType = 3
@@ -1911,7 +1911,7 @@ Namespace Charting
                     AppHelpers.Tick()
                     Score.T = CType(Table.Clone(), PlotData.NumericRecord)
                     Score.T.Measure01 = 0
-                    TableUtil.FullSort(Score.T)
+                    TableUtil.CompleteTable(Score.T)
                     Score.OddsRatio = Score.T.Measure09
                     Score.T.Measure11 = 2
                     Score.TType = 3

@@ -400,7 +400,7 @@ Partial Module ReportWriter3
         score.TType = 0
         score.NFlag = 0
 
-        TableUtil.FullSort(score.T)
+        TableUtil.CompleteTable(score.T)
 
         Dim minProb As Double
         Dim bestProb As Double

@@ -30,7 +30,7 @@ Partial Module ReportWriter3
         RENLEVO_Beta.NFlag = 0
 
         'compute the spacing for the best t
-        TableUtil.FullSort(RENLEVO_Beta.T)
+        TableUtil.CompleteTable(RENLEVO_Beta.T)
 
         Dim MaxAlpha As Double
         Dim MaxR As Double
@@ -650,7 +650,7 @@ ParabolicInterpolationSuccess:
                 Grid.UpperLimit = MathHelper.MinValue(0.9999999999, 1.0# / RENLEVO_Beta.OddsRatio)
         End Select
 
-        TableUtil.FullSort(RENLEVO_Beta.T)
+        TableUtil.CompleteTable(RENLEVO_Beta.T)
 
         Dim Prefix As String
         Dim BestParam As Double

@@ -15,7 +15,7 @@ Partial Friend Module ReportWriter3
             Dim table As PlotData.NumericRecord
             table = CType(data.Clone(), PlotData.NumericRecord)
 
-            TableUtil.FullSort(table)
+            TableUtil.CompleteTable(table)
 
             For index = 1 To count
                 ' This sentinel stays in every slot when any cell is not positive, so callers can

@@ -11,13 +11,13 @@ Namespace Charting
 
         ''' <summary>The score statistic of p1 - p2 against Delta in DY.</summary>
         Public Sub P2TestDifference(ByRef score As StatTypes.P2ScoreType)
-            If score.T.Measure01 = 0 Then TableUtil.FullSort(score.T)
+            If score.T.Measure01 = 0 Then TableUtil.CompleteTable(score.T)
             score.DY = BoundEvaluator.DifferenceScore(score.T.Measure21, score.T.Measure15, score.T.Measure23, score.T.Measure16, score.Delta, score.NFlag <> 0)
         End Sub
 
         ''' <summary>The score statistic of p1 / p2 against Ratio in DY.</summary>
         Public Sub P2TestRatio(ByRef score As StatTypes.P2ScoreType)
-            If score.T.Measure01 = 0 Then TableUtil.FullSort(score.T)
+            If score.T.Measure01 = 0 Then TableUtil.CompleteTable(score.T)
             score.DY = BoundEvaluator.RatioScore(score.T.Measure21, score.T.Measure15, score.T.Measure23, score.T.Measure16, score.Ratio, score.NFlag <> 0)
         End Sub
 
@@ -27,7 +27,7 @@ Namespace Charting
         ''' OddsRatio), over its standard error. Cells 10/20 and 5/20 against 1 give 1.63.
         ''' </summary>
         Public Sub P2TestOR(ByRef score As StatTypes.P2ScoreType)
-            If score.T.Measure01 = 0 Then TableUtil.FullSort(score.T)
+            If score.T.Measure01 = 0 Then TableUtil.CompleteTable(score.T)
             Dim x1 As Double = score.T.Measure21, n1 As Double = score.T.Measure15
             Dim x2 As Double = score.T.Measure23, n2 As Double = score.T.Measure16
             Dim psi As Double = score.OddsRatio

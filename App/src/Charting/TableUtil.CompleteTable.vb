@@ -12,7 +12,7 @@ Namespace Charting
         ''' is set to 1 to mark the record as completed. Cells 10, 20 / 30, 40 give margins 30, 70,
         ''' 40, 60 and total 100.
         ''' </summary>
-        Public Sub FullSort(ByRef table As PlotData.NumericRecord)
+        Public Sub CompleteTable(ByRef table As PlotData.NumericRecord)
             With table
                 .Measure15 = .Measure21 + .Measure22
                 .Measure16 = .Measure23 + .Measure24
