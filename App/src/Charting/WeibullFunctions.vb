@@ -339,8 +339,8 @@ Partial Module WeibullFunctions
 	End Function
 
 	''' <summary>
-	''' Least-squares polynomial of Y on X, stored in Weib.TempA, skipping rows where either value
-	''' is the -1.7E+308 sentinel. On every early exit TempA has just been ReDim'd, so callers read
+	''' Least-squares polynomial of Y on X, stored in Weib.Coefficients, skipping rows where either value
+	''' is the -1.7E+308 sentinel. On every early exit Coefficients has just been ReDim'd, so callers read
 	''' zeros.
 	''' </summary>
 	Public Sub FitPolynomialLeastSquares(ByRef Weib As StatisticalRecords.PolynomialData, ByRef VarX() As Double, ByRef VarY() As Double)
@@ -361,7 +361,7 @@ Partial Module WeibullFunctions
 		NumFits = Weib.NumFits
 
 		ReDim C(PolyOrder)
-		ReDim Weib.TempA(PolyOrder)
+		ReDim Weib.Coefficients(PolyOrder)
 
 		If PolyOrder > NumFits - 1 Then
 			'---Number of coeff must be lower than number of data points in order to get right stats
@@ -478,10 +478,10 @@ Partial Module WeibullFunctions
 				C(I) = 0
 			End If
 			C(0) = C(0) - Means(I) * C(I)
-			Weib.TempA(I) = C(I)
+			Weib.Coefficients(I) = C(I)
 		Next I
 
-		Weib.TempA(0) = C(0)
+		Weib.Coefficients(0) = C(0)
 
 
 		Array.Clear(A, 0, A.Length)
@@ -817,11 +817,11 @@ Partial Module WeibullFunctions
 				Select Case Stage
 					Case 1
 						'-Calculate D value at the lower end
-						LowD = Poly.TempA(2)
+						LowD = Poly.Coefficients(2)
 						MovePoint = UpperIntervalEstimate
 						Stage = 2
 					Case 2
-						HighD = Poly.TempA(2)
+						HighD = Poly.Coefficients(2)
 						' Bisection runs only when the quadratic term is positive at the TMin end
 						' and negative at the far end. Otherwise the threshold is set just under
 						' TMin, fitted once more, and Case Else exits.
@@ -841,11 +841,11 @@ Partial Module WeibullFunctions
 					Case 3
 						' A zero term, which is also what a failed polynomial fit leaves, counts
 						' as positive and moves the TMin end.
-						If Poly.TempA(2) < 0 Then
-							HighD = Poly.TempA(2)
+						If Poly.Coefficients(2) < 0 Then
+							HighD = Poly.Coefficients(2)
 							UpperIntervalEstimate = MovePoint
 						Else
-							LowD = Poly.TempA(2)
+							LowD = Poly.Coefficients(2)
 							LowerIntervalEstimate = MovePoint
 						End If
 						'---test if convergence condition is met
