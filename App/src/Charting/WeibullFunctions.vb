@@ -339,11 +339,11 @@ Partial Module WeibullFunctions
 	End Function
 
 	''' <summary>
-	''' Least-squares polynomial of Y on X, stored in Weib.Coefficients, skipping rows where either value
+	''' Least-squares polynomial of Y on X, stored in Polynomial.Coefficients, skipping rows where either value
 	''' is the -1.7E+308 sentinel. On every early exit Coefficients has just been ReDim'd, so callers read
 	''' zeros.
 	''' </summary>
-	Public Sub FitPolynomialLeastSquares(ByRef Weib As StatisticalRecords.PolynomialData, ByRef VarX() As Double, ByRef VarY() As Double)
+	Public Sub FitPolynomialLeastSquares(ByRef Polynomial As StatisticalRecords.PolynomialData, ByRef VarX() As Double, ByRef VarY() As Double)
 		'This subroutine is used to find the coefficients of a least squares polynomial
 		'of order = PolyOrder
 
@@ -357,11 +357,11 @@ Partial Module WeibullFunctions
 
 		Indx = 0
 
-		PolyOrder = Weib.PolyOrder
-		NumFits = Weib.NumFits
+		PolyOrder = Polynomial.PolyOrder
+		NumFits = Polynomial.NumFits
 
 		ReDim C(PolyOrder)
-		ReDim Weib.Coefficients(PolyOrder)
+		ReDim Polynomial.Coefficients(PolyOrder)
 
 		If PolyOrder > NumFits - 1 Then
 			'---Number of coeff must be lower than number of data points in order to get right stats
@@ -478,10 +478,10 @@ Partial Module WeibullFunctions
 				C(I) = 0
 			End If
 			C(0) = C(0) - Means(I) * C(I)
-			Weib.Coefficients(I) = C(I)
+			Polynomial.Coefficients(I) = C(I)
 		Next I
 
-		Weib.Coefficients(0) = C(0)
+		Polynomial.Coefficients(0) = C(0)
 
 
 		Array.Clear(A, 0, A.Length)
