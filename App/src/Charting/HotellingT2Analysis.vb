@@ -99,7 +99,7 @@ Namespace Charting
 
          AppHelpers.Tick()
          ' Order matters: ComputeLeaveOneOutT2 reads Overall.T2Value from this call, and the
-         ' permutation step compares against Overall.DiffT2Value and VarResults(n).gradientScaled.
+         ' permutation step compares against Overall.DiffT2Value and VarResults(n).SingleTValue.
          Call ComputeGroupT2(context.VarCount, _
             context.Groups(0), context.Overall)
 
@@ -303,9 +303,9 @@ Namespace Charting
                Call ComputeGroupT2(1, subGroup(0), singleResult)
                .SingleT2Value = singleResult.T2Value
                If (singleResult.T2Value <> -1.7E+308) Then
-                  .gradientScaled = Math.Sqrt(Math.Abs(singleResult.T2Value))
+                  .SingleTValue = Math.Sqrt(Math.Abs(singleResult.T2Value))
                Else
-                  .gradientScaled = -1.7E+308
+                  .SingleTValue = -1.7E+308
                End If
                .SinglePValue = singleResult.PValue
             End With
@@ -362,7 +362,7 @@ Namespace Charting
             For n = 1 To context.VarCount
                ' A flagged draw is left out of both the count and the total.
                If (flags(n) = 0) Then
-                  If (context.VarResults(n).gradientScaled <= stats(n)) Then
+                  If (context.VarResults(n).SingleTValue <= stats(n)) Then
                      context.Overall.PermPValues(n) = context.Overall.PermPValues(n) + 1.0
                   End If
                   context.Overall.PermTotals(n) = context.Overall.PermTotals(n) + 1.0

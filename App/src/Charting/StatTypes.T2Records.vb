@@ -64,7 +64,7 @@ Partial Module StatTypes
         Dim ChangePValue As Double
         Dim SingleT2Value As Double
         Dim SinglePValue As Double
-        Dim gradientScaled As Double
+        Dim SingleTValue As Double
         Dim InitialPValue As Double
         Dim InitialTotal As Double
         Dim PermPValues() As Double
