@@ -13,7 +13,7 @@ Partial Module ToolTipHelper
          e.Graphics.FillRectangle(brush, e.Bounds)
       Finally
          If brush IsNot Nothing Then
-            DirectCast(brush, IDisposable).Dispose()
+            brush.Dispose()
          End If
       End Try
       ' Width and height are reduced by one so the border's right and bottom edges stay inside the
