@@ -124,7 +124,6 @@ Namespace Charting
         Public Sub ShowScatterPlot3D(ByRef SPIn As ChartStructures.SpInParmsType, ByRef XYData() As ChartStructures.PlotArrayType, ByRef NumGraphs As Integer, ByRef GrFiles() As String,
                           ByRef InString As String, ByRef frm As BRAVATRO.PanelFrm)
 
-            Dim Response As DialogResult
             Dim plotForm As BRAVATRO.ScatterPlot3DFrm
 
             ' The note is written even when there are no rows to plot.
@@ -151,7 +150,7 @@ Namespace Charting
                     ' Array Clone is shallow, so the editor gets its own array, but any
                     ' reference-type elements are shared with XYData.
                     plotForm.Frm.XYData = CType(XYData.Clone, ChartStructures.PlotArrayType())
-                    Response = AppContext.ChartFormFactory.GetScatterPlot3DFrm().ShowDialog()
+                    AppContext.ChartFormFactory.GetScatterPlot3DFrm().ShowDialog()
                     ' The edited text is copied back only when the form was not cancelled;
                     ' otherwise the caller keeps its InString unchanged.
                     If Not AppContext.ChartFormFactory.GetScatterPlot3DFrm().Cancelled Then

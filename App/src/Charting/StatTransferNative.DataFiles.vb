@@ -19,7 +19,7 @@ Partial Module StatTransferNative
                     FileCopy(fileName, backupName)
                 Else
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-                    Dim answer As MsgBoxResult = MsgBox(StringTable2.GetText(520340) & fileName & StringTable2.GetText(520411))
+                    MsgBox(StringTable2.GetText(520340) & fileName & StringTable2.GetText(520411))
                     status = 1
                 End If
             Case 1
@@ -43,11 +43,11 @@ Partial Module StatTransferNative
                     If errorCode = 0 Then
                         status = 0
                     Else
-                        Dim answer As MsgBoxResult = MsgBox(StringTable2.GetText(520444) & backupName)
+                        MsgBox(StringTable2.GetText(520444) & backupName)
                         status = 2
                     End If
                 Else
-                    Dim answer As MsgBoxResult = MsgBox(StringTable2.GetText(520499) & fileName & StringTable2.GetText(520411))
+                    MsgBox(StringTable2.GetText(520499) & fileName & StringTable2.GetText(520411))
                     status = 1
                 End If
             Case Else

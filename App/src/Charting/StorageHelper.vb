@@ -38,7 +38,7 @@ Partial Module StorageHelper
                     'first column for variables.
 
                     If firstColumn > ReportSettings.SortColumnIndex Then
-                        Dim response As MsgBoxResult = MsgBox(StringTable2.GetText(805333))
+                        MsgBox(StringTable2.GetText(805333))
                         ' A zero first column means the loop below assigns no columns, while
                         ' NumSVC keeps its count.
                         firstColumn = 0
@@ -56,7 +56,7 @@ Partial Module StorageHelper
                     If firstColumn = 0 Then
                         firstColumn = ExportHelpers.GetLastDataColumn() + 1
                         If firstColumn > ReportSettings.SortColumnIndex Then
-                            Dim answer As MsgBoxResult = MsgBox(StringTable2.GetText(805333))
+                            MsgBox(StringTable2.GetText(805333))
                             firstColumn = 0
                         End If
                     End If
