@@ -23,7 +23,7 @@ Module Solver
         s(1).Beta = New Double(Dat.Row) {}
         h1(0).Beta = New Double(Dat.Row) {}
         Dim j, i, iter, UP, LP As Integer
-        Dim bbb As Double
+        Dim bestCriterion As Double
         Dim Optf As Integer  'Were we successful?
         For j = 1 To Dat.Row
             s(1).Beta(j) = Dat.Betas(j).Beta
@@ -37,8 +37,8 @@ Module Solver
         With s(1)
             .Obj = EvaluateCriterion(1, Dat, Data, s)
         End With
-        bbb = s(1).Obj
-        Fx(0) = bbb
+        bestCriterion = s(1).Obj
+        Fx(0) = bestCriterion
         AppHelpers.Tick()
 
         '*
@@ -61,18 +61,18 @@ Module Solver
             With s(i)
                 .Obj = EvaluateCriterion(i, Dat, Data, s)
             End With
-            If s(i).Obj < bbb Then
-                bbb = s(i).Obj
+            If s(i).Obj < bestCriterion Then
+                bestCriterion = s(i).Obj
                 Best = i
             End If
         Next i
 
-        Fx(1) = bbb
+        Fx(1) = bestCriterion
 
         For iter = 1 To Dat.Folds
             Dat.Replications = iter
             RichTextHelper.AppendNote(F.RichTextBox_Notes, StringTable2.GetText(971363) & iter & _
-                            StringTable2.GetText(971384) & bbb)
+                            StringTable2.GetText(971384) & bestCriterion)
             AppHelpers.Tick()
 
             Optf = 0
@@ -105,17 +105,17 @@ Module Solver
                 If h1(0).Obj < s(i).Obj Then
                     Optf += 1
                     s(i) = CType(h1(0).Clone, StatTypes.FBIterType)
-                    If s(i).Obj < bbb Then
-                        bbb = s(i).Obj
+                    If s(i).Obj < bestCriterion Then
+                        bestCriterion = s(i).Obj
                         Best = i
                     End If
                 End If
             Next i
-            Fx(iter) = bbb
+            Fx(iter) = bestCriterion
             ' The search ends after a pass with no replacement, or once the best criterion drops
             ' below Variance.
             If Optf = 0 Then Exit For
-            If bbb < Dat.Variance Then Exit For
+            If bestCriterion < Dat.Variance Then Exit For
         Next iter
 
         ' Assign beta from the best point
