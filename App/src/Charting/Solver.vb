@@ -486,7 +486,7 @@ NewIteration:
     End Sub
 
     '***************************************************************************************************************
-    Public Function EvaluateCriterion(ByRef Ito As Integer, ByRef Dat As StatTypes.EstimationSettings, _
+    Public Function EvaluateCriterion(ByRef TrialIndex As Integer, ByRef Dat As StatTypes.EstimationSettings, _
                             ByRef Data(,) As Double, ByRef Trials() As StatTypes.FBIterType) As Double
         '**************************************************************************************************************
         Dim d2() As Double
@@ -508,7 +508,7 @@ NewIteration:
                 For i = 1 To Dat.Column
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
-                        T = S - ComputeResidualProduct(Ito, i, Dat, Data, Trials)
+                        T = S - ComputeResidualProduct(TrialIndex, i, Dat, Data, Trials)
                         NO += Abs(T / S)
                         Cnt += 1
                     End If
@@ -526,7 +526,7 @@ NewIteration:
                 For i = 1 To Dat.Column
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
-                        T = Abs(S - ComputeResidualProduct(Ito, i, Dat, Data, Trials)) / S * 100
+                        T = Abs(S - ComputeResidualProduct(TrialIndex, i, Dat, Data, Trials)) / S * 100
                         If T > NO Then NO = T
                     End If
                 Next i
@@ -540,7 +540,7 @@ NewIteration:
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
                         tmp += 1
-                        d2(tmp) = Abs(S - ComputeResidualProduct(Ito, i, Dat, Data, Trials)) / S * 100
+                        d2(tmp) = Abs(S - ComputeResidualProduct(TrialIndex, i, Dat, Data, Trials)) / S * 100
                     End If
                 Next i
                 If tmp > 0 Then amlmn = StatisticsFunctions.CalculateMedian(tmp, d2) Else amlmn = -1.7E+308
@@ -552,7 +552,7 @@ NewIteration:
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
                         tmp += 1
-                        d2(tmp) = Abs(S - ComputeResidualProduct(Ito, i, Dat, Data, Trials)) / S * 100
+                        d2(tmp) = Abs(S - ComputeResidualProduct(TrialIndex, i, Dat, Data, Trials)) / S * 100
                     End If
                 Next i
                 If tmp > 0 Then
@@ -566,7 +566,7 @@ NewIteration:
                 For i = 1 To Dat.Column
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
-                        T = S - ComputeResidualProduct(Ito, i, Dat, Data, Trials)
+                        T = S - ComputeResidualProduct(TrialIndex, i, Dat, Data, Trials)
                         NO = NO + Abs(T)
                         Cnt += 1
                     End If
@@ -580,7 +580,7 @@ NewIteration:
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
                         tmp += 1
-                        d2(tmp) = Abs(S - ComputeResidualProduct(Ito, i, Dat, Data, Trials))
+                        d2(tmp) = Abs(S - ComputeResidualProduct(TrialIndex, i, Dat, Data, Trials))
                     End If
                 Next i
                 If tmp > 0 Then amlmn = StatisticsFunctions.CalculateMedian(tmp, d2) Else amlmn = -1.7E+308
@@ -592,7 +592,7 @@ NewIteration:
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 Then
                         tmp += 1
-                        d2(tmp) = Abs(S - ComputeResidualProduct(Ito, i, Dat, Data, Trials))
+                        d2(tmp) = Abs(S - ComputeResidualProduct(TrialIndex, i, Dat, Data, Trials))
                     End If
                 Next i
                 If tmp > 0 Then
@@ -657,12 +657,12 @@ NewIteration:
     End Sub
 
     ''' <summary>
-    ''' This is the model prediction for trial Ito. Each group n = 1..Block gives (sum x*beta) *
+    ''' This is the model prediction for trial TrialIndex. Each group n = 1..Block gives (sum x*beta) *
     ''' product of beta^x * product of x^beta. Group 0 only supplies factors applied to the whole
     ''' sum, and groups with a zero location sum drop out. For example, location 2*3 = 6 with
     ''' exponential 1.5^2 = 2.25 gives 13.5.
     ''' </summary>
-    Public Function ComputeResidualProduct(ByRef Ito As Integer, ByRef Obs As Integer, ByRef Dat As StatTypes.EstimationSettings, _
+    Public Function ComputeResidualProduct(ByRef TrialIndex As Integer, ByRef Obs As Integer, ByRef Dat As StatTypes.EstimationSettings, _
                                 ByRef Data(,) As Double, ByRef Trials() As StatTypes.FBIterType) As Double
         Dim n, k As Integer
         Dim Terms(Dat.Block, 2) As Double
@@ -678,16 +678,16 @@ NewIteration:
             With Dat.Betas(k)
                 Select Case .[Type]
                     Case 0 'Location
-                        Terms(.Group, 0) = Terms(.Group, 0) + X(k) * Trials(Ito).Beta(k)
+                        Terms(.Group, 0) = Terms(.Group, 0) + X(k) * Trials(TrialIndex).Beta(k)
                     Case 1 'Exponential
                         ' Exponential factors need beta > 0 and a nonzero x, and power factors
                         ' need x > 0. They are skipped otherwise, so no non-real power is taken.
-                        If Trials(Ito).Beta(k) > 0 And X(k) <> 0.0# Then
-                            Terms(.Group, 1) = Terms(.Group, 1) * Trials(Ito).Beta(k) ^ X(k)
+                        If Trials(TrialIndex).Beta(k) > 0 And X(k) <> 0.0# Then
+                            Terms(.Group, 1) = Terms(.Group, 1) * Trials(TrialIndex).Beta(k) ^ X(k)
                         End If
                     Case Else 'Power
                         If X(k) > 0 Then
-                            Terms(.Group, 2) = Terms(.Group, 2) * X(k) ^ Trials(Ito).Beta(k)
+                            Terms(.Group, 2) = Terms(.Group, 2) * X(k) ^ Trials(TrialIndex).Beta(k)
                         End If
                 End Select
             End With
