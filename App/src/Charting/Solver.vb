@@ -508,7 +508,7 @@ NewIteration:
                 For i = 1 To Dat.Column
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
-                        T = S - ComputeResidualProduct(TrialIndex, i, Dat, Data, Trials)
+                        T = S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials)
                         NO += Abs(T / S)
                         Cnt += 1
                     End If
@@ -526,7 +526,7 @@ NewIteration:
                 For i = 1 To Dat.Column
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
-                        T = Abs(S - ComputeResidualProduct(TrialIndex, i, Dat, Data, Trials)) / S * 100
+                        T = Abs(S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials)) / S * 100
                         If T > NO Then NO = T
                     End If
                 Next i
@@ -540,7 +540,7 @@ NewIteration:
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
                         tmp += 1
-                        d2(tmp) = Abs(S - ComputeResidualProduct(TrialIndex, i, Dat, Data, Trials)) / S * 100
+                        d2(tmp) = Abs(S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials)) / S * 100
                     End If
                 Next i
                 If tmp > 0 Then amlmn = StatisticsFunctions.CalculateMedian(tmp, d2) Else amlmn = -1.7E+308
@@ -552,7 +552,7 @@ NewIteration:
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
                         tmp += 1
-                        d2(tmp) = Abs(S - ComputeResidualProduct(TrialIndex, i, Dat, Data, Trials)) / S * 100
+                        d2(tmp) = Abs(S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials)) / S * 100
                     End If
                 Next i
                 If tmp > 0 Then
@@ -566,7 +566,7 @@ NewIteration:
                 For i = 1 To Dat.Column
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
-                        T = S - ComputeResidualProduct(TrialIndex, i, Dat, Data, Trials)
+                        T = S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials)
                         NO = NO + Abs(T)
                         Cnt += 1
                     End If
@@ -580,7 +580,7 @@ NewIteration:
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
                         tmp += 1
-                        d2(tmp) = Abs(S - ComputeResidualProduct(TrialIndex, i, Dat, Data, Trials))
+                        d2(tmp) = Abs(S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials))
                     End If
                 Next i
                 If tmp > 0 Then amlmn = StatisticsFunctions.CalculateMedian(tmp, d2) Else amlmn = -1.7E+308
@@ -592,7 +592,7 @@ NewIteration:
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 Then
                         tmp += 1
-                        d2(tmp) = Abs(S - ComputeResidualProduct(TrialIndex, i, Dat, Data, Trials))
+                        d2(tmp) = Abs(S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials))
                     End If
                 Next i
                 If tmp > 0 Then
@@ -662,7 +662,7 @@ NewIteration:
     ''' sum, and groups with a zero location sum drop out. For example, location 2*3 = 6 with
     ''' exponential 1.5^2 = 2.25 gives 13.5.
     ''' </summary>
-    Public Function ComputeResidualProduct(ByRef TrialIndex As Integer, ByRef Obs As Integer, ByRef Dat As StatTypes.EstimationSettings, _
+    Public Function ComputeTrialPrediction(ByRef TrialIndex As Integer, ByRef Obs As Integer, ByRef Dat As StatTypes.EstimationSettings, _
                                 ByRef Data(,) As Double, ByRef Trials() As StatTypes.FBIterType) As Double
         Dim n, k As Integer
         Dim Terms(Dat.Block, 2) As Double
