@@ -241,7 +241,7 @@ NewIteration:
                                 StringTable2.GetText(971498) & Obs)
                 AppHelpers.Tick()
             End If
-            EvaluateLikelihood(1, Obs, Dat, Data, Fit, Resid)
+            EvaluateFitAndResidual(1, Obs, Dat, Data, Fit, Resid)
             For i = 1 To Dat.Row
                 If Dat.Betas(i).FixedBound <> 0 Then
                     OldBeta = Dat.Betas(i).Beta
@@ -249,7 +249,7 @@ NewIteration:
                     ' Delta = 1e-3 * 2.001.
                     Delta = Dat.Threshold * (Abs(OldBeta) + Dat.Threshold)
                     Dat.Betas(i).Beta = Dat.Betas(i).Beta + Delta
-                    EvaluateLikelihood(1, Obs, Dat, Data, FitStep, ResidStep)
+                    EvaluateFitAndResidual(1, Obs, Dat, Data, FitStep, ResidStep)
                     If ResidStep <> -1.7E+308 And Resid <> -1.7E+308 Then
                         ' StdErr holds scratch here: the derivative of the fit for this
                         ' observation. Resid - ResidStep equals Fit(beta + Delta) - Fit(beta). For
@@ -463,7 +463,7 @@ NewIteration:
             If Obs Mod 100 = 0 Then
                 AppHelpers.Tick()
             End If
-            EvaluateLikelihood(1, Obs, Dat, Data, Fit, Resid)
+            EvaluateFitAndResidual(1, Obs, Dat, Data, Fit, Resid)
             If Dat.Indices(Obs) > 0 Then
                 Dat.Group2 += 1
                 ' Residuals at or beyond 1e150 add their absolute value, so the square cannot
@@ -940,7 +940,7 @@ NewIteration:
     ''' This is the same model built from Dat.Betas through SafePower. With Mode 1 it also returns y
     ''' - Fit, or -1.7E+308 for excluded observations, which callers test for.
     ''' </summary>
-    Public Sub EvaluateLikelihood(ByRef Mode As Integer, ByRef Obs As Integer, ByRef Dat As StatTypes.EstimationSettings, _
+    Public Sub EvaluateFitAndResidual(ByRef Mode As Integer, ByRef Obs As Integer, ByRef Dat As StatTypes.EstimationSettings, _
                                         ByRef Data(,) As Double, ByRef Fit As Double, ByRef Resid As Double)
         Dim Thrshld As Double = 1.0E+50
         Dat.Index = 2
