@@ -333,7 +333,7 @@ NewIteration:
                     Msg = Msg & StringTable2.GetText(725700)
                 End If
             Else
-                ApplyInverseScaling(Dat, Hess)
+                SolveWithCholeskyFactor(Dat, Hess)
                 DirDeriv = 0
                 For i = 1 To Dat.Row
                     With Dat.Betas(i)
@@ -826,7 +826,7 @@ NewIteration:
     ''' pass and then a backward pass. Parameters with FixedBound &lt;= 0 are multiplied by 0
     ''' instead of divided, so their zeroed pivots are never used as divisors.
     ''' </summary>
-    Public Sub ApplyInverseScaling(ByRef PN As StatTypes.EstimationSettings, ByRef V() As Double)
+    Public Sub SolveWithCholeskyFactor(ByRef PN As StatTypes.EstimationSettings, ByRef V() As Double)
         Dim i, J, IJ, Ibi As Integer
 
         If PN.Betas(1).FixedBound > 0 Then
