@@ -490,7 +490,7 @@ NewIteration:
                             ByRef Data(,) As Double, ByRef Trials() As StatTypes.FBIterType) As Double
         '**************************************************************************************************************
         Dim d2() As Double
-        Dim T, amlmn As Double
+        Dim T, criterion As Double
         Dim tmp As Integer
         Dim Cnt As Double
         Dim JindexN As Integer
@@ -516,9 +516,9 @@ NewIteration:
                 ' With fewer than two usable observations the result is 1.7E+308, so this trial
                 ' never becomes best.
                 If Cnt > 1 Then
-                    amlmn = NO / Cnt * 100
+                    criterion = NO / Cnt * 100
                 Else
-                    amlmn = 1.7E+308
+                    criterion = 1.7E+308
                 End If
 
             Case 2
@@ -530,7 +530,7 @@ NewIteration:
                         If T > NO Then NO = T
                     End If
                 Next i
-                amlmn = NO
+                criterion = NO
 
             Case 3
                 NO = -1.7E+308 : tmp = 0
@@ -543,7 +543,7 @@ NewIteration:
                         d2(tmp) = Abs(S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials)) / S * 100
                     End If
                 Next i
-                If tmp > 0 Then amlmn = StatisticsFunctions.CalculateMedian(tmp, d2) Else amlmn = -1.7E+308
+                If tmp > 0 Then criterion = StatisticsFunctions.CalculateMedian(tmp, d2) Else criterion = -1.7E+308
 
             Case 4
                 NO = -1.7E+308 : tmp = 0
@@ -557,9 +557,9 @@ NewIteration:
                 Next i
                 If tmp > 0 Then
                     RankUtilities.SortValues2(tmp, d2)
-                    amlmn = Percentiles2.ComputeQuantileDirect(1, Dat.Slope, tmp, d2)
+                    criterion = Percentiles2.ComputeQuantileDirect(1, Dat.Slope, tmp, d2)
                 Else
-                    amlmn = -1.7E+308
+                    criterion = -1.7E+308
                 End If
 
             Case 5
@@ -571,7 +571,7 @@ NewIteration:
                         Cnt += 1
                     End If
                 Next i
-                If Cnt > 1 Then amlmn = NO / Cnt Else amlmn = 1.7E+308
+                If Cnt > 1 Then criterion = NO / Cnt Else criterion = 1.7E+308
 
             Case 6
                 NO = -1.7E+308 : tmp = 0
@@ -583,7 +583,7 @@ NewIteration:
                         d2(tmp) = Abs(S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials))
                     End If
                 Next i
-                If tmp > 0 Then amlmn = StatisticsFunctions.CalculateMedian(tmp, d2) Else amlmn = -1.7E+308
+                If tmp > 0 Then criterion = StatisticsFunctions.CalculateMedian(tmp, d2) Else criterion = -1.7E+308
 
             Case 7
                 NO = -1.7E+308 : tmp = 0
@@ -597,14 +597,14 @@ NewIteration:
                 Next i
                 If tmp > 0 Then
                     RankUtilities.SortValues2(tmp, d2)
-                    amlmn = Percentiles2.ComputeQuantileDirect(1, Dat.Slope, tmp, d2)
+                    criterion = Percentiles2.ComputeQuantileDirect(1, Dat.Slope, tmp, d2)
                 Else
-                    amlmn = -1.7E+308
+                    criterion = -1.7E+308
                 End If
 
         End Select
 
-        Return amlmn
+        Return criterion
     End Function
 
     Public Sub ComputeSummaryStats(ByRef ic As StatTypes.BetaItem)
