@@ -223,8 +223,8 @@ NewIteration:
         ' Each accepted iteration starts by rescaling the damping by Maximum / Mean2.
         Dat.Minimum = Dat.Maximum * Dat.Minimum / Dat.Mean2
         ' Gamma keeps the criterion at the accepted point, and a trial point is accepted only when
-        ' Center falls below it.
-        Dat.Gamma = Dat.Center
+        ' ResidualSS falls below it.
+        Dat.Gamma = Dat.ResidualSS
         AppHelpers.Tick()
         ' Count stays within 0..Rank here, because the loop exits once Count passes Rank.
         History(Dat.Count) = Dat.Gamma
@@ -405,7 +405,7 @@ NewIteration:
                     ' A lower criterion accepts the step. Parameters that ended within a relative
                     ' Intercept2 tolerance of a bound are held there (-2 lower, -1 upper) before
                     ' the next iteration.
-                    If Dat.Center < Dat.Gamma Then
+                    If Dat.ResidualSS < Dat.Gamma Then
                         For i = 1 To Dat.Row
                             With Dat.Betas(i)
                                 If .FixedBound > 0 Then
@@ -440,7 +440,7 @@ NewIteration:
         ' Deviation is Total / Shift floored at 0. For example, y = 1, 2, 3 gives Sigma 14, Shift
         ' 2 and Spread 12; a residual sum of 0.5 then gives Total 1.5 and Deviation 0.75.
         Dat.Spread = Dat.Sigma - Dat.Shift
-        Dat.Total = Dat.Sigma - Dat.Center - Dat.Spread
+        Dat.Total = Dat.Sigma - Dat.ResidualSS - Dat.Spread
         Dat.Deviation = Dat.Total / Dat.Shift
         If Dat.Deviation < 0 Then
             Dat.Deviation = 0
@@ -448,12 +448,12 @@ NewIteration:
     End Sub
 
     ''' <summary>
-    ''' Only observations with Indices &gt; 0 are used. Center gets the residual sum of squares,
+    ''' Only observations with Indices &gt; 0 are used. ResidualSS gets the residual sum of squares,
     ''' Group2 the count, Epsilon sum y, Sigma sum y^2 and Shift the centered total sum of squares.
     ''' </summary>
     Public Sub ComputeGradientStats(ByRef Dat As StatTypes.EstimationSettings, ByRef F As BRAVATRO.PanelFrm, _
                                 ByRef Data(,) As Double, ByRef Resid As Double, ByRef Fit As Double)
-        Dat.Center = 0
+        Dat.ResidualSS = 0
         Dat.Version = 0
         Dat.Group2 = 0
         Dat.Sigma = 0
@@ -469,9 +469,9 @@ NewIteration:
                 ' Residuals at or beyond 1e150 add their absolute value, so the square cannot
                 ' overflow; 1e150 squared is already 1e300.
                 If Abs(Resid) < 1.0E+150 Then
-                    Dat.Center = Dat.Center + Resid * Resid
+                    Dat.ResidualSS = Dat.ResidualSS + Resid * Resid
                 Else
-                    Dat.Center = Dat.Center + Abs(Resid)
+                    Dat.ResidualSS = Dat.ResidualSS + Abs(Resid)
                 End If
                 Dat.Epsilon = Dat.Epsilon + Data(Dat.Size, Obs)
                 Dat.Sigma = Dat.Sigma + Data(Dat.Size, Obs) * Data(Dat.Size, Obs)

@@ -527,7 +527,7 @@ Partial Module StatTypes
         Dim Flag As Integer
         Dim Lower As Double
         Dim Upper As Double
-        Dim Center As Double
+        Dim ResidualSS As Double
         Dim Spread As Double
         Dim Total As Double
         Dim Sigma As Double
@@ -587,7 +587,7 @@ Partial Module StatTypes
             copy.Flag = Flag
             copy.Lower = Lower
             copy.Upper = Upper
-            copy.Center = Center
+            copy.ResidualSS = ResidualSS
             copy.Spread = Spread
             copy.Total = Total
             copy.Sigma = Sigma
