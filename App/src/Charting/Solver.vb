@@ -214,7 +214,7 @@ Module Solver
         ComputeGradientStats(Dat, F, Data, Resid, FitDummy)
         ' With fewer usable observations (Indices > 0) than parameters, the fit stops with message
         ' 588.
-        If Dat.Group2 < Dat.Row Then
+        If Dat.UsedCount < Dat.Row Then
             Dat.Suffix = ReportSettings.Messages(588)
             Exit Sub
         End If
@@ -449,13 +449,13 @@ NewIteration:
 
     ''' <summary>
     ''' Only observations with Indices &gt; 0 are used. ResidualSS gets the residual sum of squares,
-    ''' Group2 the count, Epsilon sum y, Sigma sum y^2 and Shift the centered total sum of squares.
+    ''' UsedCount the count, Epsilon sum y, Sigma sum y^2 and Shift the centered total sum of squares.
     ''' </summary>
     Public Sub ComputeGradientStats(ByRef Dat As StatTypes.EstimationSettings, ByRef F As BRAVATRO.PanelFrm, _
                                 ByRef Data(,) As Double, ByRef Resid As Double, ByRef Fit As Double)
         Dat.ResidualSS = 0
         Dat.Version = 0
-        Dat.Group2 = 0
+        Dat.UsedCount = 0
         Dat.Sigma = 0
         Dat.Epsilon = 0
         Dim Obs As Integer
@@ -465,7 +465,7 @@ NewIteration:
             End If
             EvaluateFitAndResidual(1, Obs, Dat, Data, Fit, Resid)
             If Dat.Indices(Obs) > 0 Then
-                Dat.Group2 += 1
+                Dat.UsedCount += 1
                 ' Residuals at or beyond 1e150 add their absolute value, so the square cannot
                 ' overflow; 1e150 squared is already 1e300.
                 If Abs(Resid) < 1.0E+150 Then
@@ -478,8 +478,8 @@ NewIteration:
             End If
         Next Obs
         AppHelpers.Tick()
-        If Dat.Group2 > 0 Then
-            Dat.Shift = Dat.Sigma - Dat.Epsilon * Dat.Epsilon / Dat.Group2
+        If Dat.UsedCount > 0 Then
+            Dat.Shift = Dat.Sigma - Dat.Epsilon * Dat.Epsilon / Dat.UsedCount
         Else
             Dat.Shift = 0
         End If

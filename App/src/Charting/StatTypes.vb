@@ -513,7 +513,7 @@ Partial Module StatTypes
         Dim [End] As Integer
         Dim [Step] As Integer
         Dim Block As Integer
-        Dim Group2 As Integer
+        Dim UsedCount As Integer
         Dim Column As Integer
         Dim Row As Integer
         Dim Index As Integer
@@ -573,7 +573,7 @@ Partial Module StatTypes
             copy.End = [End]
             copy.Step = [Step]
             copy.Block = Block
-            copy.Group2 = Group2
+            copy.UsedCount = UsedCount
             copy.Column = Column
             copy.Row = Row
             copy.Index = Index
