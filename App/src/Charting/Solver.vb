@@ -449,7 +449,7 @@ NewIteration:
 
     ''' <summary>
     ''' Only observations with Indices &gt; 0 are used. ResidualSS gets the residual sum of squares,
-    ''' UsedCount the count, Epsilon sum y, Sigma sum y^2 and Shift the centered total sum of squares.
+    ''' UsedCount the count, SumY sum y, Sigma sum y^2 and Shift the centered total sum of squares.
     ''' </summary>
     Public Sub ComputeGradientStats(ByRef Dat As StatTypes.EstimationSettings, ByRef F As BRAVATRO.PanelFrm, _
                                 ByRef Data(,) As Double, ByRef Resid As Double, ByRef Fit As Double)
@@ -457,7 +457,7 @@ NewIteration:
         Dat.Version = 0
         Dat.UsedCount = 0
         Dat.Sigma = 0
-        Dat.Epsilon = 0
+        Dat.SumY = 0
         Dim Obs As Integer
         For Obs = 1 To Dat.Column
             If Obs Mod 100 = 0 Then
@@ -473,13 +473,13 @@ NewIteration:
                 Else
                     Dat.ResidualSS = Dat.ResidualSS + Abs(Resid)
                 End If
-                Dat.Epsilon = Dat.Epsilon + Data(Dat.Size, Obs)
+                Dat.SumY = Dat.SumY + Data(Dat.Size, Obs)
                 Dat.Sigma = Dat.Sigma + Data(Dat.Size, Obs) * Data(Dat.Size, Obs)
             End If
         Next Obs
         AppHelpers.Tick()
         If Dat.UsedCount > 0 Then
-            Dat.Shift = Dat.Sigma - Dat.Epsilon * Dat.Epsilon / Dat.UsedCount
+            Dat.Shift = Dat.Sigma - Dat.SumY * Dat.SumY / Dat.UsedCount
         Else
             Dat.Shift = 0
         End If

@@ -536,7 +536,7 @@ Partial Module StatTypes
         Dim Betas() As FBBetaType
         Dim Coefficients() As FBBetaType
         Dim Indices() As Integer
-        Dim Epsilon As Double
+        Dim SumY As Double
 
         Friend Function Clone() As Object Implements ICloneable.Clone
             Dim copy As EstimationSettings
@@ -613,7 +613,7 @@ Partial Module StatTypes
             End If
             ' Indices holds Integers only, so Array.Clone gives a complete copy.
             If Indices IsNot Nothing Then copy.Indices = DirectCast(Indices.Clone(), Integer())
-            copy.Epsilon = Epsilon
+            copy.SumY = SumY
             Return copy
         End Function
     End Structure
