@@ -437,10 +437,10 @@ NewIteration:
         Loop
 
         ' Spread is (sum y)^2 / n, Total is the total minus the residual and mean parts, and
-        ' Deviation is Total / Shift floored at 0. For example, y = 1, 2, 3 gives Sigma 14, Shift
+        ' Deviation is Total / Shift floored at 0. For example, y = 1, 2, 3 gives SumSquaresY 14, Shift
         ' 2 and Spread 12; a residual sum of 0.5 then gives Total 1.5 and Deviation 0.75.
-        Dat.Spread = Dat.Sigma - Dat.Shift
-        Dat.Total = Dat.Sigma - Dat.ResidualSS - Dat.Spread
+        Dat.Spread = Dat.SumSquaresY - Dat.Shift
+        Dat.Total = Dat.SumSquaresY - Dat.ResidualSS - Dat.Spread
         Dat.Deviation = Dat.Total / Dat.Shift
         If Dat.Deviation < 0 Then
             Dat.Deviation = 0
@@ -449,14 +449,14 @@ NewIteration:
 
     ''' <summary>
     ''' Only observations with Indices &gt; 0 are used. ResidualSS gets the residual sum of squares,
-    ''' UsedCount the count, SumY sum y, Sigma sum y^2 and Shift the centered total sum of squares.
+    ''' UsedCount the count, SumY sum y, SumSquaresY sum y^2 and Shift the centered total sum of squares.
     ''' </summary>
     Public Sub ComputeGradientStats(ByRef Dat As StatTypes.EstimationSettings, ByRef F As BRAVATRO.PanelFrm, _
                                 ByRef Data(,) As Double, ByRef Resid As Double, ByRef Fit As Double)
         Dat.ResidualSS = 0
         Dat.Version = 0
         Dat.UsedCount = 0
-        Dat.Sigma = 0
+        Dat.SumSquaresY = 0
         Dat.SumY = 0
         Dim Obs As Integer
         For Obs = 1 To Dat.Column
@@ -474,12 +474,12 @@ NewIteration:
                     Dat.ResidualSS = Dat.ResidualSS + Abs(Resid)
                 End If
                 Dat.SumY = Dat.SumY + Data(Dat.Size, Obs)
-                Dat.Sigma = Dat.Sigma + Data(Dat.Size, Obs) * Data(Dat.Size, Obs)
+                Dat.SumSquaresY = Dat.SumSquaresY + Data(Dat.Size, Obs) * Data(Dat.Size, Obs)
             End If
         Next Obs
         AppHelpers.Tick()
         If Dat.UsedCount > 0 Then
-            Dat.Shift = Dat.Sigma - Dat.SumY * Dat.SumY / Dat.UsedCount
+            Dat.Shift = Dat.SumSquaresY - Dat.SumY * Dat.SumY / Dat.UsedCount
         Else
             Dat.Shift = 0
         End If

@@ -530,7 +530,7 @@ Partial Module StatTypes
         Dim ResidualSS As Double
         Dim Spread As Double
         Dim Total As Double
-        Dim Sigma As Double
+        Dim SumSquaresY As Double
         Dim Shift As Double
         Dim Gamma As Double
         Dim Betas() As FBBetaType
@@ -590,7 +590,7 @@ Partial Module StatTypes
             copy.ResidualSS = ResidualSS
             copy.Spread = Spread
             copy.Total = Total
-            copy.Sigma = Sigma
+            copy.SumSquaresY = SumSquaresY
             copy.Shift = Shift
             copy.Gamma = Gamma
             ' Each FBBetaType is cloned so that its XVar is cloned too. Array.Clone alone would
