@@ -437,11 +437,11 @@ NewIteration:
         Loop
 
         ' Spread is (sum y)^2 / n, Total is the total minus the residual and mean parts, and
-        ' Deviation is Total / Shift floored at 0. For example, y = 1, 2, 3 gives SumSquaresY 14, Shift
+        ' Deviation is Total / CorrectedSS floored at 0. For example, y = 1, 2, 3 gives SumSquaresY 14, CorrectedSS
         ' 2 and Spread 12; a residual sum of 0.5 then gives Total 1.5 and Deviation 0.75.
-        Dat.Spread = Dat.SumSquaresY - Dat.Shift
+        Dat.Spread = Dat.SumSquaresY - Dat.CorrectedSS
         Dat.Total = Dat.SumSquaresY - Dat.ResidualSS - Dat.Spread
-        Dat.Deviation = Dat.Total / Dat.Shift
+        Dat.Deviation = Dat.Total / Dat.CorrectedSS
         If Dat.Deviation < 0 Then
             Dat.Deviation = 0
         End If
@@ -449,7 +449,7 @@ NewIteration:
 
     ''' <summary>
     ''' Only observations with Indices &gt; 0 are used. ResidualSS gets the residual sum of squares,
-    ''' UsedCount the count, SumY sum y, SumSquaresY sum y^2 and Shift the centered total sum of squares.
+    ''' UsedCount the count, SumY sum y, SumSquaresY sum y^2 and CorrectedSS the centered total sum of squares.
     ''' </summary>
     Public Sub ComputeGradientStats(ByRef Dat As StatTypes.EstimationSettings, ByRef F As BRAVATRO.PanelFrm, _
                                 ByRef Data(,) As Double, ByRef Resid As Double, ByRef Fit As Double)
@@ -479,9 +479,9 @@ NewIteration:
         Next Obs
         AppHelpers.Tick()
         If Dat.UsedCount > 0 Then
-            Dat.Shift = Dat.SumSquaresY - Dat.SumY * Dat.SumY / Dat.UsedCount
+            Dat.CorrectedSS = Dat.SumSquaresY - Dat.SumY * Dat.SumY / Dat.UsedCount
         Else
-            Dat.Shift = 0
+            Dat.CorrectedSS = 0
         End If
     End Sub
 

@@ -531,7 +531,7 @@ Partial Module StatTypes
         Dim Spread As Double
         Dim Total As Double
         Dim SumSquaresY As Double
-        Dim Shift As Double
+        Dim CorrectedSS As Double
         Dim Gamma As Double
         Dim Betas() As FBBetaType
         Dim Coefficients() As FBBetaType
@@ -591,7 +591,7 @@ Partial Module StatTypes
             copy.Spread = Spread
             copy.Total = Total
             copy.SumSquaresY = SumSquaresY
-            copy.Shift = Shift
+            copy.CorrectedSS = CorrectedSS
             copy.Gamma = Gamma
             ' Each FBBetaType is cloned so that its XVar is cloned too. Array.Clone alone would
             ' not call FBBetaType.Clone. An empty array gives upper bound -1 and stays empty.
