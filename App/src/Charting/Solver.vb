@@ -222,12 +222,12 @@ Module Solver
 NewIteration:
         ' Each accepted iteration starts by rescaling the damping by Maximum / Mean2.
         Dat.Minimum = Dat.Maximum * Dat.Minimum / Dat.Mean2
-        ' Gamma keeps the criterion at the accepted point, and a trial point is accepted only when
+        ' AcceptedResidualSS keeps the criterion at the accepted point, and a trial point is accepted only when
         ' ResidualSS falls below it.
-        Dat.Gamma = Dat.ResidualSS
+        Dat.AcceptedResidualSS = Dat.ResidualSS
         AppHelpers.Tick()
         ' Count stays within 0..Rank here, because the loop exits once Count passes Rank.
-        History(Dat.Count) = Dat.Gamma
+        History(Dat.Count) = Dat.AcceptedResidualSS
         Notes(Dat.Count) = Msg
         Msg = ""
         ReDim Hess(Dat.Start)
@@ -405,7 +405,7 @@ NewIteration:
                     ' A lower criterion accepts the step. Parameters that ended within a relative
                     ' Intercept2 tolerance of a bound are held there (-2 lower, -1 upper) before
                     ' the next iteration.
-                    If Dat.ResidualSS < Dat.Gamma Then
+                    If Dat.ResidualSS < Dat.AcceptedResidualSS Then
                         For i = 1 To Dat.Row
                             With Dat.Betas(i)
                                 If .FixedBound > 0 Then

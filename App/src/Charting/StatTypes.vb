@@ -532,7 +532,7 @@ Partial Module StatTypes
         Dim Total As Double
         Dim SumSquaresY As Double
         Dim CorrectedSS As Double
-        Dim Gamma As Double
+        Dim AcceptedResidualSS As Double
         Dim Betas() As FBBetaType
         Dim Coefficients() As FBBetaType
         Dim Indices() As Integer
@@ -592,7 +592,7 @@ Partial Module StatTypes
             copy.Total = Total
             copy.SumSquaresY = SumSquaresY
             copy.CorrectedSS = CorrectedSS
-            copy.Gamma = Gamma
+            copy.AcceptedResidualSS = AcceptedResidualSS
             ' Each FBBetaType is cloned so that its XVar is cloned too. Array.Clone alone would
             ' not call FBBetaType.Clone. An empty array gives upper bound -1 and stays empty.
             If Betas IsNot Nothing Then
