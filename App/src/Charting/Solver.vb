@@ -20,12 +20,12 @@ Module Solver
         ' from the previous trial.
         Dim h1 As StatTypes.FBIterType() = New StatTypes.FBIterType(0) {}
         ReDim s(Dat.Level)
-        s(1).Beta = New Double(Dat.Row) {}
-        h1(0).Beta = New Double(Dat.Row) {}
+        s(1).Beta = New Double(Dat.BetaCount) {}
+        h1(0).Beta = New Double(Dat.BetaCount) {}
         Dim j, i, iter, UP, LP As Integer
         Dim bestCriterion As Double
         Dim Optf As Integer  'Were we successful?
-        For j = 1 To Dat.Row
+        For j = 1 To Dat.BetaCount
             s(1).Beta(j) = Dat.Betas(j).Beta
         Next j
         '*********************************************************************************** 
@@ -45,10 +45,10 @@ Module Solver
         '*  Evaluate the Function at Each Trial Point
         '*
         For i = 2 To Dat.Level
-            s(i).Beta = New Double(Dat.Row) {}
+            s(i).Beta = New Double(Dat.BetaCount) {}
             s(i) = CType(s(1).Clone, StatTypes.FBIterType)
 
-            For j = 1 To Dat.Row
+            For j = 1 To Dat.BetaCount
                 tmp = s(1).Beta(j) + (2 * RandomSource.NextDouble() - 1) * Dat.Bandwidth * _
                              (Dat.Betas(j).UpperBound - Dat.Betas(j).LowerBound)
                 ' An out-of-bounds candidate is dropped, so that coordinate keeps the value copied
@@ -84,7 +84,7 @@ Module Solver
                 LP = CInt(CSng(RandomSource.NextDouble() * Dat.Level)) + 1
                 If LP > Dat.Level Then LP = Dat.Level
 
-                For j = 1 To Dat.Row
+                For j = 1 To Dat.BetaCount
                     ' This moves toward the current best by Weight. With probability 1 - Tolerance
                     ' it also adds Weight times the difference of two random members.
                     tmp = s(i).Beta(j) * (1 - Dat.Weight) + s(Best).Beta(j) * Dat.Weight
@@ -120,7 +120,7 @@ Module Solver
 
         ' Assign beta from the best point
         With s(Best)
-            For j = 1 To Dat.Row
+            For j = 1 To Dat.BetaCount
                 Dat.Betas(j).Beta = .Beta(j)
             Next j
         End With
@@ -134,9 +134,9 @@ Module Solver
     ''' </summary>
     Public Sub FillBetaValues(ByRef Obs As Integer, ByRef Data(,) As Double, _
                                 ByRef Dat As StatTypes.EstimationSettings, ByRef Values() As Double)
-        ReDim Values(Dat.Row)
+        ReDim Values(Dat.BetaCount)
         Dim j As Integer
-        For j = 1 To Dat.Row
+        For j = 1 To Dat.BetaCount
             With Dat.Betas(j)
                 If .[Type] = 1 Then
                     Values(j) = Data(.VIndex, Obs)
@@ -160,7 +160,7 @@ Module Solver
         ReDim Notes(Dat.Rank)
         Dat.Count = 0
         Dat.Upper = 0
-        Dat.[End] = Dat.Row
+        Dat.[End] = Dat.BetaCount
         Dim OldBeta, Delta, DirDeriv As Double
         Dim k, i As Integer
         Dim HessSave() As Double
@@ -170,7 +170,7 @@ Module Solver
         ' lower bound. End counts parameters with code 0. Any nonzero input first becomes free and
         ' is then clamped.
         Msg = ""
-        For i = 1 To Dat.Row
+        For i = 1 To Dat.BetaCount
             With Dat.Betas(i)
                 If .FixedBound <> 0 Then
                     .FixedBound = 1
@@ -208,13 +208,13 @@ Module Solver
         Next i
         Dat.[Step] = 10
         ' This is the packed lower-triangle size; 4 parameters need 10 cells.
-        Dat.Start = CInt(Dat.Row * (Dat.Row + 1) / 2)
+        Dat.Start = CInt(Dat.BetaCount * (Dat.BetaCount + 1) / 2)
         ReDim Hess(Dat.Start)
         ReDim HessSave(Dat.Start)
         ComputeGradientStats(Dat, F, Data, Resid, FitDummy)
         ' With fewer usable observations (Indices > 0) than parameters, the fit stops with message
         ' 588.
-        If Dat.UsedCount < Dat.Row Then
+        If Dat.UsedCount < Dat.BetaCount Then
             Dat.Suffix = ReportSettings.Messages(588)
             Exit Sub
         End If
@@ -231,7 +231,7 @@ NewIteration:
         Notes(Dat.Count) = Msg
         Msg = ""
         ReDim Hess(Dat.Start)
-        For i = 1 To Dat.Row
+        For i = 1 To Dat.BetaCount
             Dat.Betas(i).Gradient = 0
         Next i
         Dat.Threshold = Dat.[Step] * Sqrt(Dat.Intercept2)
@@ -242,7 +242,7 @@ NewIteration:
                 AppHelpers.Tick()
             End If
             EvaluateFitAndResidual(1, Obs, Dat, Data, Fit, Resid)
-            For i = 1 To Dat.Row
+            For i = 1 To Dat.BetaCount
                 If Dat.Betas(i).FixedBound <> 0 Then
                     OldBeta = Dat.Betas(i).Beta
                     ' With Intercept2 = 1e-8 and Step 10, Threshold is 1e-3, so a beta of 2 gets
@@ -261,7 +261,7 @@ NewIteration:
             Next i
             AppHelpers.Tick()
             If Resid <> -1.7E+308 Then
-                For i = 1 To Dat.Row
+                For i = 1 To Dat.BetaCount
                     With Dat.Betas(i)
                         ' Gradient accumulates -J*r, the gradient of half the squared residual
                         ' sum. Hess holds the lower triangle of J'J packed by rows, with element
@@ -283,12 +283,12 @@ NewIteration:
         For i = 1 To Dat.Start
             HessSave(i) = Hess(i)
         Next i
-        For i = 1 To Dat.Row
+        For i = 1 To Dat.BetaCount
             With Dat.Betas(i)
                 .FBeta = .Beta
             End With
         Next i
-        For i = 1 To Dat.Row
+        For i = 1 To Dat.BetaCount
             With Dat.Betas(i)
                 If .FixedBound < 0 Then
                     ' (FixedBound + 1.5) is +0.5 at the upper bound (-1) and -0.5 at the lower
@@ -308,7 +308,7 @@ NewIteration:
         Next i
 
         Do
-            For i = 1 To Dat.Row
+            For i = 1 To Dat.BetaCount
                 With Dat.Betas(i)
                     IJ = CInt(i * (i + 1) / 2)
                     ' Marquardt damping scales the diagonal by 1 + Minimum and adds Offset *
@@ -335,7 +335,7 @@ NewIteration:
             Else
                 SolveWithCholeskyFactor(Dat, Hess)
                 DirDeriv = 0
-                For i = 1 To Dat.Row
+                For i = 1 To Dat.BetaCount
                     With Dat.Betas(i)
                         ' Only free parameters (code 1) move; held and fixed ones get a zero step.
                         ' A positive DirDeriv means the step does not descend, and the damping is
@@ -352,7 +352,7 @@ NewIteration:
                     ' T 0.5 give 0.4.
                     Dat.Upper = 1
                     Dat.Lower = Dat.Upper
-                    For i = 1 To Dat.Row
+                    For i = 1 To Dat.BetaCount
                         With Dat.Betas(i)
                             If .T < 0 Then
                                 StepLen = (.LowerBound - .FBeta) / .T
@@ -370,7 +370,7 @@ NewIteration:
                         Msg = Msg & StringTable2.GetText(971509) & CSng(Dat.Lower) & StringTable2.GetText(824231)
                     End If
                     Dat.Status = 0
-                    For i = 1 To Dat.Row
+                    For i = 1 To Dat.BetaCount
                         With Dat.Betas(i)
                             If .FixedBound <> 0 Then
                                 .Beta = .FBeta + Dat.Lower * .T
@@ -384,10 +384,10 @@ NewIteration:
                             End If
                         End With
                     Next i
-                    ' Status counts free coordinates that did not move, and Row - End is the
+                    ' Status counts free coordinates that did not move, and BetaCount - End is the
                     ' number of non-fixed parameters. Equality means the step changed nothing, so
                     ' after more than Order iterations the fit stops as converged.
-                    If Dat.Status = Dat.Row - Dat.[End] And Dat.Count > Dat.Order Then
+                    If Dat.Status = Dat.BetaCount - Dat.[End] And Dat.Count > Dat.Order Then
                         Msg = StringTable2.GetText(725382)
                         Dat.Count -= 1
                         Exit Do
@@ -406,7 +406,7 @@ NewIteration:
                     ' Intercept2 tolerance of a bound are held there (-2 lower, -1 upper) before
                     ' the next iteration.
                     If Dat.ResidualSS < Dat.AcceptedResidualSS Then
-                        For i = 1 To Dat.Row
+                        For i = 1 To Dat.BetaCount
                             With Dat.Betas(i)
                                 If .FixedBound > 0 Then
                                     If .Beta - .LowerBound <= Dat.Intercept2 * (Abs(.LowerBound) + Dat.Intercept2) Then
@@ -673,7 +673,7 @@ NewIteration:
             Terms(n, 1) = 1
             Terms(n, 2) = 1
         Next n
-        For k = 1 To Dat.Row
+        For k = 1 To Dat.BetaCount
             FillBetaValues(Obs, Data, Dat, X)
             With Dat.Betas(k)
                 Select Case .[Type]
@@ -835,10 +835,10 @@ NewIteration:
             PN.[Error] = 0
         End If
         PN.Betas(1).T = PN.Betas(1).T * PN.[Error]
-        If PN.Row <> 1 Then
+        If PN.BetaCount <> 1 Then
             ' IJ walks row i of the packed factor and ends on its diagonal, i(i+1)/2.
             IJ = 1
-            For i = 2 To PN.Row
+            For i = 2 To PN.BetaCount
                 With PN.Betas(i)
                     Ibi = i - 1
                     If i Mod 50 = 0 Then
@@ -861,7 +861,7 @@ NewIteration:
         End If
 
         ' PN.Start is the packed index of the last diagonal.
-        With PN.Betas(PN.Row)
+        With PN.Betas(PN.BetaCount)
             If .FixedBound <= 0 Then
                 PN.[Error] = 0
             Else
@@ -869,8 +869,8 @@ NewIteration:
             End If
             .T = .T * PN.[Error]
         End With
-        If PN.Row <> 1 Then
-            For i = PN.Row To 2 Step -1
+        If PN.BetaCount <> 1 Then
+            For i = PN.BetaCount To 2 Step -1
                 Ibi = i - 1
                 If i Mod 50 = 0 Then
                     AppHelpers.Tick()
@@ -902,13 +902,13 @@ NewIteration:
         '  lower part of the matrix; set the singular flag if the matrix
         '  is not positive definite
 
-        For i = 1 To PN.Row
+        For i = 1 To PN.BetaCount
 
             ' SI is the packed diagonal of column i, and SJ is element (j,i).
             SI = CInt(i * (i + 1) / 2)
 
             If i > 1 Then
-                For j = i To PN.Row
+                For j = i To PN.BetaCount
                     SJ = CInt(j * (j - 1) / 2 + i)
                     PN.[Error] = V(SJ)
                     io = i - 1
@@ -928,7 +928,7 @@ NewIteration:
                 Exit For
             End If
 
-            For j = i To PN.Row
+            For j = i To PN.BetaCount
                 SJ = CInt(j * (j - 1) / 2 + i)
                 V(SJ) = V(SJ) * PN.[Error]
             Next j
@@ -952,7 +952,7 @@ NewIteration:
             Terms(n, 1) = 1
             Terms(n, 2) = 1
         Next n
-        For k = 1 To Dat.Row
+        For k = 1 To Dat.BetaCount
             FillBetaValues(Obs, Data, Dat, X)
             With Dat.Betas(k)
                 Select Case .[Type]

@@ -515,7 +515,7 @@ Partial Module StatTypes
         Dim Block As Integer
         Dim UsedCount As Integer
         Dim Column As Integer
-        Dim Row As Integer
+        Dim BetaCount As Integer
         Dim Index As Integer
         Dim Size As Integer
         Dim Scale As Double
@@ -575,7 +575,7 @@ Partial Module StatTypes
             copy.Block = Block
             copy.UsedCount = UsedCount
             copy.Column = Column
-            copy.Row = Row
+            copy.BetaCount = BetaCount
             copy.Index = Index
             copy.Size = Size
             copy.Scale = Scale
