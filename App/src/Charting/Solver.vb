@@ -323,12 +323,12 @@ NewIteration:
                     End If
                 End With
             Next i
-            ' CholeskyFactor sets Version to 1 on a non-positive pivot of a free parameter. A
+            ' CholeskyFactor sets SingularFlag to 1 on a non-positive pivot of a free parameter. A
             ' failed factor then only raises the damping further down.
-            Dat.Version = 0
+            Dat.SingularFlag = 0
             AppHelpers.Tick()
             CholeskyFactor(Dat, Hess)
-            If Dat.Version <> 0 Then
+            If Dat.SingularFlag <> 0 Then
                 If Dat.Flag = 1 Then
                     Msg = Msg & StringTable2.GetText(725700)
                 End If
@@ -398,7 +398,7 @@ NewIteration:
                         Exit Do
                     End If
                     ComputeGradientStats(Dat, F, Data, Resid, FitDummy)
-                    If Dat.Version <> 0 Then
+                    If Dat.SingularFlag <> 0 Then
                         Dat.Suffix = ReportSettings.Messages(590)
                         Exit Sub
                     End If
@@ -454,7 +454,7 @@ NewIteration:
     Public Sub ComputeGradientStats(ByRef Dat As StatTypes.EstimationSettings, ByRef F As BRAVATRO.PanelFrm, _
                                 ByRef Data(,) As Double, ByRef Resid As Double, ByRef Fit As Double)
         Dat.ResidualSS = 0
-        Dat.Version = 0
+        Dat.SingularFlag = 0
         Dat.UsedCount = 0
         Dat.SumSquaresY = 0
         Dat.SumY = 0
@@ -924,7 +924,7 @@ NewIteration:
             ElseIf V(SI) > 0 Then
                 PN.[Error] = 1 / Sqrt(V(SI))
             Else
-                PN.Version = 1
+                PN.SingularFlag = 1
                 Exit For
             End If
 

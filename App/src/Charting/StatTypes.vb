@@ -482,7 +482,7 @@ Partial Module StatTypes
     Public Structure EstimationSettings
         Implements ICloneable
 
-        Dim Version As Integer
+        Dim SingularFlag As Integer
         Dim Status As Integer
         Dim Tolerance As Double
         Dim Weight As Double
@@ -540,7 +540,7 @@ Partial Module StatTypes
 
         Friend Function Clone() As Object Implements ICloneable.Clone
             Dim copy As EstimationSettings
-            copy.Version = Version
+            copy.SingularFlag = SingularFlag
             copy.Status = Status
             copy.Tolerance = Tolerance
             copy.Weight = Weight
