@@ -560,7 +560,7 @@ After:
         Else
             BoxCox1.SD = Math.Sqrt(BoxCox1.SS / (BoxCox1.SumCnt - 1.0))
         End If
-        ShapiroWilkHelper.ComputeSpread(BoxCox1.N, BoxCox1.YLambda, BoxCox1.SWilk, BoxCox1.SWilkProb, SWError)
+        ShapiroWilkHelper.ComputeShapiroWilk(BoxCox1.N, BoxCox1.YLambda, BoxCox1.SWilk, BoxCox1.SWilkProb, SWError)
     End Sub
 
 

@@ -1037,7 +1037,7 @@ Step_160:
 
             ' Normality is tested on the residuals from the group means, not on the transformed
             ' values.
-            ShapiroWilkHelper.ComputeSpread(YTrans.SampleCount, YTrans.Resid, YTrans.SWilk, YTrans.SWilkProb, ranks)
+            ShapiroWilkHelper.ComputeShapiroWilk(YTrans.SampleCount, YTrans.Resid, YTrans.SWilk, YTrans.SWilkProb, ranks)
 
             MatrixPrinter.SortRowsAscending(YTrans.NumGroups, Cell, LambdaX)
 

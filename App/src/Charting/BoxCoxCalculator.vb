@@ -594,7 +594,7 @@ Namespace Charting
                 BoxCox.RSquared = 0
             End If
             'Compute the Shapiro - Wilk Test
-            Call ShapiroWilkHelper.ComputeSpread(BoxCox.N, BoxCox.Resid, BoxCox.SWilk, BoxCox.SWilkProb, I)
+            Call ShapiroWilkHelper.ComputeShapiroWilk(BoxCox.N, BoxCox.Resid, BoxCox.SWilk, BoxCox.SWilkProb, I)
 
         End Sub
         'Note: This sub assumes that the data are unfiltered.

@@ -139,10 +139,10 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				End If
 			Next _obsIndex
 			
-			' ComputeSpread is given sorted values and runs only with more than two of them.
+			' ComputeShapiroWilk is given sorted values and runs only with more than two of them.
 			If _cycleCount > 2 Then
 				RankUtilities.SortValues2((_cycleCount), _baselineValues)
-				ShapiroWilkHelper.ComputeSpread(_cycleCount, _baselineValues, _shapiroW, _shapiroProb, _fontIndex)
+				ShapiroWilkHelper.ComputeShapiroWilk(_cycleCount, _baselineValues, _shapiroW, _shapiroProb, _fontIndex)
 			End If
 			
 			' Tail bins are worked out only from eight values upward.

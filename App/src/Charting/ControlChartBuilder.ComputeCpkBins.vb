@@ -115,7 +115,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
             ' Sorting and the spread need more than 2 values, and the tail bins need at least 8.
             If GridLines > 2 Then
                 RankUtilities.SortValues2(GridLines, CapturedValues)
-                ShapiroWilkHelper.ComputeSpread(GridLines, CapturedValues, ShapiroW, ShapiroProb, LabelIndex)
+                ShapiroWilkHelper.ComputeShapiroWilk(GridLines, CapturedValues, ShapiroW, ShapiroProb, LabelIndex)
             End If
             If GridLines >= 8 Then ShapiroWilkHelper.ComputeTailBins(GridLines, CapturedValues, 2, ScratchA, Height, LabelIndex)
             AppHelpers.Tick()

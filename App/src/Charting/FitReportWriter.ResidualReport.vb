@@ -281,7 +281,7 @@ Partial Friend NotInheritable Class FitReportWriter
         sre = -1.7E+308
 
         FoundN = 0
-        ShapiroWilkHelper.ComputeSpread(cnt, S, sr, sre, FoundN)
+        ShapiroWilkHelper.ComputeShapiroWilk(cnt, S, sr, sre, FoundN)
 
         '------------------------------------------------------------------------------------
 

@@ -117,7 +117,7 @@ Namespace Charting
                 ' Sorting and spread need more than two values; tail bins need at least eight.
                 If _dropIndex > 2 Then
                     RankUtilities.SortValues2(_dropIndex, _cumulative)
-                    ShapiroWilkHelper.ComputeSpread(_dropIndex, _cumulative, _dampingFactor, _height, _decimalPlaces)
+                    ShapiroWilkHelper.ComputeShapiroWilk(_dropIndex, _cumulative, _dampingFactor, _height, _decimalPlaces)
                 End If
                 If _dropIndex >= 8 Then ShapiroWilkHelper.ComputeTailBins(_dropIndex, _cumulative, 2, MinX, MaxX, _decimalPlaces)
                 AppHelpers.Tick()

@@ -13,7 +13,7 @@ Namespace Charting
         ''' Shapiro-Wilk W of x(1..n), sorted ascending, and its p-value. ErrorCode is 0, 1 when n is
         ''' outside 3..5000, 6 when all values are equal (W and p then stay as they were).
         ''' </summary>
-        Public Sub ComputeSpread(ByVal n As Integer, ByVal x() As Double, ByRef W As Double, ByRef Prob As Double, ByRef ErrorCode As Integer)
+        Public Sub ComputeShapiroWilk(ByVal n As Integer, ByVal x() As Double, ByRef W As Double, ByRef Prob As Double, ByRef ErrorCode As Integer)
             ErrorCode = 0
             If n < 3 Or n > 5000 Then
                 ErrorCode = 1
