@@ -146,7 +146,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 			End If
 			
 			' Tail bins are worked out only from eight values upward.
-			If _cycleCount >= 8 Then ShapiroWilkHelper.ComputeTailBins(_cycleCount, _baselineValues, 2, _tailTestZ, _tailTestProb, _fontIndex)
+			If _cycleCount >= 8 Then ShapiroWilkHelper.ComputeSkewnessTest(_cycleCount, _baselineValues, 2, _tailTestZ, _tailTestProb, _fontIndex)
 			
 			Call AppHelpers.Tick()
 			

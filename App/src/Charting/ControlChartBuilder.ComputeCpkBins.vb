@@ -117,7 +117,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 RankUtilities.SortValues2(GridLines, CapturedValues)
                 ShapiroWilkHelper.ComputeShapiroWilk(GridLines, CapturedValues, ShapiroW, ShapiroProb, LabelIndex)
             End If
-            If GridLines >= 8 Then ShapiroWilkHelper.ComputeTailBins(GridLines, CapturedValues, 2, ScratchA, Height, LabelIndex)
+            If GridLines >= 8 Then ShapiroWilkHelper.ComputeSkewnessTest(GridLines, CapturedValues, 2, ScratchA, Height, LabelIndex)
             AppHelpers.Tick()
             If _parameters.capcount(Phase) > 0 Then
                 ' Turns counts into percentages of the captured values; for example, 5 of 200

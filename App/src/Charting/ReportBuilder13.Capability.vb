@@ -119,7 +119,7 @@ Namespace Charting
                     RankUtilities.SortValues2(_dropIndex, _cumulative)
                     ShapiroWilkHelper.ComputeShapiroWilk(_dropIndex, _cumulative, _dampingFactor, _height, _decimalPlaces)
                 End If
-                If _dropIndex >= 8 Then ShapiroWilkHelper.ComputeTailBins(_dropIndex, _cumulative, 2, MinX, MaxX, _decimalPlaces)
+                If _dropIndex >= 8 Then ShapiroWilkHelper.ComputeSkewnessTest(_dropIndex, _cumulative, 2, MinX, MaxX, _decimalPlaces)
                 AppHelpers.Tick()
                 If _chartParams.capcount(_segmentNumber) > 0 Then
                     ' Raw out-of-spec counts are kept here before the lines below turn them into

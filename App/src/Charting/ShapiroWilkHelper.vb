@@ -99,7 +99,7 @@ Namespace Charting
         ''' D'Agostino's skewness test of x(1..n) (n of 8 or more): Z and its p-value over Tails
         ''' tails (1 or 2). ErrorCode is 0, 1 when n is below 8, 6 when all values are equal.
         ''' </summary>
-        Public Sub ComputeTailBins(ByVal n As Integer, ByVal x() As Double, ByVal Tails As Integer, ByRef Z As Double, ByRef Prob As Double, ByRef ErrorCode As Integer)
+        Public Sub ComputeSkewnessTest(ByVal n As Integer, ByVal x() As Double, ByVal Tails As Integer, ByRef Z As Double, ByRef Prob As Double, ByRef ErrorCode As Integer)
             ErrorCode = 0
             If n < 8 Then
                 ErrorCode = 1
