@@ -7,7 +7,7 @@ Module Statistics2
     ''' be the size by size covariance of orthonormal contrasts. A ggEpsilon of -1.7E+308 marks it
     ''' as undefined.
     ''' </summary>
-    Public Sub ComputeVarianceRatio(ByRef factorCount As Integer, ByRef size As Integer, ByRef sampleCount As Double, ByRef groupCount As Integer, _
+    Public Sub ComputeSphericityEpsilons(ByRef factorCount As Integer, ByRef size As Integer, ByRef sampleCount As Double, ByRef groupCount As Integer, _
           ByRef matrix As Double(,,), ByRef lowerBound As Double, ByRef ggEpsilon As Double, ByRef hfEpsilon As Double)
 Dim denominator, numerator As Double
 Dim diagRow, diagCol, col, row As Integer
@@ -499,7 +499,7 @@ For term = 1 To options.TermCount
                     BuildTransformMatrix(1, levels, transformRows, transformCols, transform)
                     MatrixRoutines.ComputeTensorContraction(0, 0, options.GroupCount, transformRows, transformCols, transform, crossProducts, transformed)
                     ComputeSignificance(totalCount, options.GroupCount, transformRows, transformCols, transformed, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
-                    ComputeVarianceRatio(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
+                    ComputeSphericityEpsilons(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
                     SequenceStatistics.ComputeSequenceStatistics(cellCount, options.GroupCount, groupCounts, crossProducts, 1, seqA, seqB, seqVector1, seqVector2, seqValue1, seqValue2, seqValue3, failFlag)
                     ' The multivariate statistics are stored only when ComputeSequenceStatistics
                     ' reports failFlag = 0. Otherwise those fields, including ReportedDF, keep
@@ -518,7 +518,7 @@ For term = 1 To options.TermCount
                     ' the leading transformRows rows and columns of crossProducts.
                     cellCount = transformRows
                     ComputeSignificance(totalCount, options.GroupCount, transformRows, transformCols, crossProducts, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
-                    ComputeVarianceRatio(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
+                    ComputeSphericityEpsilons(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
                     SequenceStatistics.ComputeSequenceStatistics(cellCount, options.GroupCount, groupCounts, crossProducts, 1, seqA, seqB, seqVector1, seqVector2, seqValue1, seqValue2, seqValue3, failFlag)
                     If failFlag = 0 Then
                         SequenceStatistics.ComputeUpperBound(seqVector1(0), groupCounts(0), options.GroupCount, cellCount, seqValue1, seqValue2, seqValue3, stats(term).FRatio, stats(term).ChiSquare, stats(term).NumeratorDF, stats(term).DenominatorDF, boundFlag1, boundFlag2, stats(term).FProb, stats(term).ChiSquareProb, stats(term).TestValue)
@@ -533,7 +533,7 @@ For term = 1 To options.TermCount
                     MatrixRoutines.ComputeTensorContraction(1, 0, options.GroupCount, transformRows, transformCols, transform, crossProducts, transformed)
                     cellCount = transformRows
                     ComputeSignificance(totalCount, options.GroupCount, transformRows, transformCols, crossProducts, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
-                    ComputeVarianceRatio(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
+                    ComputeSphericityEpsilons(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
                     SequenceStatistics.ComputeSequenceStatistics(cellCount, options.GroupCount, groupCounts, crossProducts, 1, seqA, seqB, seqVector1, seqVector2, seqValue1, seqValue2, seqValue3, failFlag)
                     If failFlag = 0 Then
                         SequenceStatistics.ComputeUpperBound(seqVector1(0), groupCounts(0), options.GroupCount, cellCount, seqValue1, seqValue2, seqValue3, stats(term).FRatio, stats(term).ChiSquare, stats(term).NumeratorDF, stats(term).DenominatorDF, boundFlag1, boundFlag2, stats(term).FProb, stats(term).ChiSquareProb, stats(term).TestValue)
