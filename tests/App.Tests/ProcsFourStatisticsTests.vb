@@ -76,7 +76,7 @@ Public Class ProcsFourSphericityTests
         Dim m(0, 2, 2) As Double
         m(0, 1, 1) = 4 : m(0, 2, 2) = 1
         Dim w, chi, df, p As Double
-        Statistics2.ComputeSignificance(20, 2, 2, 2, m, w, chi, df, p)
+        Statistics2.ComputeMauchlyTest(20, 2, 2, 2, m, w, chi, df, p)
         Assert.Equal(0.64, w, 9)
         Assert.Equal(2.0, df)
         Assert.Equal(7.5869, chi, 3)

@@ -158,7 +158,7 @@ End Sub
 ''' (trace/p)^p, followed by the usual chi-square approximation. A zero trace reports W = 1, and a W
 ''' of zero or less reports a chi-square of 0.
 ''' </summary>
-Public Sub ComputeSignificance(ByRef sampleCount As Double, ByRef groupCount As Integer, ByRef dimension As Integer, ByRef columnCount As Integer, _
+Public Sub ComputeMauchlyTest(ByRef sampleCount As Double, ByRef groupCount As Integer, ByRef dimension As Integer, ByRef columnCount As Integer, _
     ByRef matrix As Double(,,), ByRef wRatio As Double, ByRef chiSquare As Double, ByRef df As Double, ByRef prob As Double)
 Dim determinant As Double
 Dim row As Integer
@@ -498,7 +498,7 @@ For term = 1 To options.TermCount
                     ' and does its own centering.
                     BuildTransformMatrix(1, levels, transformRows, transformCols, transform)
                     MatrixRoutines.ComputeTensorContraction(0, 0, options.GroupCount, transformRows, transformCols, transform, crossProducts, transformed)
-                    ComputeSignificance(totalCount, options.GroupCount, transformRows, transformCols, transformed, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
+                    ComputeMauchlyTest(totalCount, options.GroupCount, transformRows, transformCols, transformed, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
                     ComputeSphericityEpsilons(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
                     SequenceStatistics.ComputeSequenceStatistics(cellCount, options.GroupCount, groupCounts, crossProducts, 1, seqA, seqB, seqVector1, seqVector2, seqValue1, seqValue2, seqValue3, failFlag)
                     ' The multivariate statistics are stored only when ComputeSequenceStatistics
@@ -517,7 +517,7 @@ For term = 1 To options.TermCount
                     ' From here cellCount is the number of contrasts, so the calls below read only
                     ' the leading transformRows rows and columns of crossProducts.
                     cellCount = transformRows
-                    ComputeSignificance(totalCount, options.GroupCount, transformRows, transformCols, crossProducts, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
+                    ComputeMauchlyTest(totalCount, options.GroupCount, transformRows, transformCols, crossProducts, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
                     ComputeSphericityEpsilons(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
                     SequenceStatistics.ComputeSequenceStatistics(cellCount, options.GroupCount, groupCounts, crossProducts, 1, seqA, seqB, seqVector1, seqVector2, seqValue1, seqValue2, seqValue3, failFlag)
                     If failFlag = 0 Then
@@ -532,7 +532,7 @@ For term = 1 To options.TermCount
                     BuildTransformMatrix(3, levels, transformRows, transformCols, transform)
                     MatrixRoutines.ComputeTensorContraction(1, 0, options.GroupCount, transformRows, transformCols, transform, crossProducts, transformed)
                     cellCount = transformRows
-                    ComputeSignificance(totalCount, options.GroupCount, transformRows, transformCols, crossProducts, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
+                    ComputeMauchlyTest(totalCount, options.GroupCount, transformRows, transformCols, crossProducts, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
                     ComputeSphericityEpsilons(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
                     SequenceStatistics.ComputeSequenceStatistics(cellCount, options.GroupCount, groupCounts, crossProducts, 1, seqA, seqB, seqVector1, seqVector2, seqValue1, seqValue2, seqValue3, failFlag)
                     If failFlag = 0 Then
