@@ -217,7 +217,7 @@ End Sub
     ''' then fills the sphericity, epsilon and multivariate fields of stats(term) and sets
     ''' IsRepeated = 1.
     ''' </summary>
-    Public Sub ProcessCodedRecords(ByRef options As StatisticalTypes.Options, ByRef samples() As StatisticalTypes.Sample, ByRef termNames(,) As String, ByRef levelCounts() As Integer, ByRef stats() As StatisticalTypes.SampleStats, ByRef panel As BRAVATRO.PanelFrm)
+    Public Sub AnalyzeRepeatedTerms(ByRef options As StatisticalTypes.Options, ByRef samples() As StatisticalTypes.Sample, ByRef termNames(,) As String, ByRef levelCounts() As Integer, ByRef stats() As StatisticalTypes.SampleStats, ByRef panel As BRAVATRO.PanelFrm)
 ' Replacing stats discards earlier results. Fields of terms not handled below keep their default
 ' values.
 ReDim stats(options.TermCount + 1)
