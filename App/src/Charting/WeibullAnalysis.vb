@@ -6,7 +6,7 @@ Namespace Charting
         ''' be at least 2, because Shape and Scale are written into slots 1 and 2. Slot 0 of each
         ''' array is unused.
         ''' </summary>
-        Public Sub ComputeLikelihoodBounds(ByRef UnCensSingle As Double, ByRef Alpha As Double, _
+        Public Sub ComputeDensityBounds(ByRef UnCensSingle As Double, ByRef Alpha As Double, _
                                            ByRef vr As StatisticalRecords.ChartSettings, _
                                            ByRef LowerX As Double, ByRef Estimate As Double, ByRef UpperX As Double)
 
