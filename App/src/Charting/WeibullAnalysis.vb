@@ -166,7 +166,7 @@ Namespace Charting
         ''' Cumulative hazard -ln(1 - F(z)) at one time, with bounds from moving z by Alpha standard
         ''' errors. MaxValue is only ever raised, so the caller must initialise it.
         ''' </summary>
-        Public Sub ComputeReliabilityBounds(ByRef UnCensSingle As Double, ByRef ProbType As Integer, _
+        Public Sub ComputeCumulativeHazardBounds(ByRef UnCensSingle As Double, ByRef ProbType As Integer, _
                                             ByRef Dist As Integer, ByRef DistParms As Integer, _
                                             ByRef TrueThreshold As Double, ByRef tScale As Double, _
                                             ByRef Vc1(,) As Double, ByRef Alpha As Double, _
@@ -1269,7 +1269,7 @@ Namespace Charting
                 If tScale > 0 Then
                     'standardized value and its standard error
                     XXO = (XX - TrueThreshold) / tScale
-                    ' Same standard error of z as in ComputeReliabilityBounds.
+                    ' Same standard error of z as in ComputeCumulativeHazardBounds.
                     sampling_error = Math.Sqrt(Math.Abs(Vc1(1, 1) + XXO * XXO * Vc1(2, 2) + 2.0# * XXO * Vc1(1, 2))) / tScale
                     Select Case Dist
                         Case 4, 5, 8
