@@ -1258,7 +1258,7 @@ Partial Module StatisticalRecords
 		Public MaxValue As Double
 		Public Threshold2 As Double
 		Public Tolerance As Double
-		Public ShowCaption As Integer
+		Public DistributionType As Integer
 		Public ShowAxis As Integer
 		Public ShowTitle As Integer
 		Public ShowSymbols As Integer
@@ -1361,7 +1361,7 @@ Partial Module StatisticalRecords
 			TargetClass.MaxValue = MaxValue
 			TargetClass.Threshold2 = Threshold2
 			TargetClass.Tolerance = Tolerance
-			TargetClass.ShowCaption = ShowCaption
+			TargetClass.DistributionType = DistributionType
 			TargetClass.ShowAxis = ShowAxis
 			TargetClass.ShowTitle = ShowTitle
 			TargetClass.ShowSymbols = ShowSymbols

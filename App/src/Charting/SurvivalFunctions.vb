@@ -179,7 +179,7 @@ Module SurvivalFunctions
     'the bvs in row Which of B.  Returns LL.
     Function LogLikelihood(ByRef Which As Integer, ByRef pr As StatisticalRecords.ChartSettings, ByRef Row() As StatisticalRecords.WeibullRowType) As Double
         Dim j As Integer
-        ' ShowSymbols selects the group and ShowCaption the distribution. Which picks the row of
+        ' ShowSymbols selects the group and DistributionType the distribution. Which picks the row of
         ' wMLE.B to evaluate; FitModel passes 1 for the current estimate and 2 for trial points.
         Dim CurGroup As Integer = pr.ShowSymbols
         Dim n As Integer = pr.Groups(CurGroup).N
@@ -213,7 +213,7 @@ Module SurvivalFunctions
             ' is an exact failure (log density), 2 is left-censored (log cdf), and 3 is an
             ' interval between Time0 and Time (log of the probability difference). Each row's term
             ' is multiplied by Count, and rows with Count <= 0 are skipped.
-            Select Case pr.ShowCaption
+            Select Case pr.DistributionType
                 Case 4, 8
                     'Exponential - Weibull
                     Temp = 0
@@ -921,10 +921,10 @@ Module SurvivalFunctions
             .wMLE.M = 2
             m = .wMLE.M
 
-            ' The exponential (ShowCaption 4) varies only the location, so cg = 1. The spread in
+            ' The exponential (DistributionType 4) varies only the location, so cg = 1. The spread in
             ' column 2 stays at 1, which turns the Weibull likelihood into its exponential special
             ' case.
-            If pr.ShowCaption = 4 Then cg = 1 Else cg = m
+            If pr.DistributionType = 4 Then cg = 1 Else cg = m
             ' Rows of B: 0 is the Newton basis, 1 the current estimate, 2 the trial point passed
             ' to LogLikelihood, and 3 a copy of the start of each Newton run.
             ReDim .wMLE.B(3, m)
@@ -954,7 +954,7 @@ Module SurvivalFunctions
                                 ' ShowErrorBars picks the scale of the starting location: 1 is
                                 ' natural log, 2 is log10, anything else is raw time. The start
                                 ' lands near the optimum only when this scale matches the one
-                                ' LogLikelihood uses for the distribution chosen by ShowCaption.
+                                ' LogLikelihood uses for the distribution chosen by DistributionType.
                                 Select Case pr.ShowErrorBars
                                     Case 1
                                         Ave = Ave + Log(.Time - th) * .Count
@@ -996,7 +996,7 @@ Module SurvivalFunctions
             'Now compute the standard deviation
 
             '----------------
-            If pr.ShowCaption <> 4 Then
+            If pr.DistributionType <> 4 Then
                 '----------------
                 If pr.Threshold2 <> 0 Then
                     ' A nonzero Threshold2 overrides the estimated spread.
@@ -1337,7 +1337,7 @@ Loop1:
             ' below.
             Zval = Abs(MathHelper2.ToAbsoluteValue(pr.EndAngle / 2))
 
-            Select Case pr.ShowCaption
+            Select Case pr.DistributionType
                 Case 4, 8
                     k = .wMLE.B(1, 1)
                     kk = .wMLE.B(1, 2)

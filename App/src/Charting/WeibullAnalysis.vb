@@ -45,7 +45,7 @@ Namespace Charting
                 Next
 
                 'function value at the current estimates
-                Estimate = SurvivalFunctions.Density(t, vr.ShowCaption, x)
+                Estimate = SurvivalFunctions.Density(t, vr.DistributionType, x)
 
                 'get the gradient estimate of each parameter
                 For j = 1 To .wMLE.M
@@ -60,9 +60,9 @@ Namespace Charting
                     ' Central difference: evaluate the density at half a step on each side of the
                     ' estimate.
                     xp(j) = x(j) + hh / 2.0#
-                    fx = SurvivalFunctions.Density(t, vr.ShowCaption, xp)
+                    fx = SurvivalFunctions.Density(t, vr.DistributionType, xp)
                     xp(j) = x(j) - hh / 2.0#
-                    fxp = SurvivalFunctions.Density(t, vr.ShowCaption, xp)
+                    fxp = SurvivalFunctions.Density(t, vr.DistributionType, xp)
                     ' If the step rounds to zero, this gradient component keeps the 0 it got from
                     ' ReDim.
                     If hh <> 0.0# Then
@@ -239,7 +239,7 @@ Namespace Charting
 
         ''' <summary>
         ''' Builds the threshold caption. ShowErrorBars selects the same axis transform used in
-        ''' FitLinearRegression (0 linear, 1 log, otherwise Box-Cox), and ShowCaption 4 is treated
+        ''' FitLinearRegression (0 linear, 1 log, otherwise Box-Cox), and DistributionType 4 is treated
         ''' as linear there too.
         ''' </summary>
         Public Function BuildThresholdLabel(ByRef vr As StatisticalRecords.ChartSettings) As String
@@ -251,7 +251,7 @@ Namespace Charting
                     Case 0
                         t = StringTable2.GetText(171937)
                     Case 1
-                        If vr.ShowCaption = 4 Then
+                        If vr.DistributionType = 4 Then
                             t = StringTable2.GetText(171937)
                         Else
                             t = StringTable2.GetText(908635)
@@ -272,7 +272,7 @@ Namespace Charting
                     End If
 
                 Case 1
-                    If vr.ShowCaption = 4 Then
+                    If vr.DistributionType = 4 Then
                         If vr.CenterY > 0.0# Then
                             t = StringTable2.GetText(908675) & FormatHelpers.FormatNumber(vr.Groups(vr.ShowSymbols).wPP.Threshold.Value, vr.XAxisTitle)
                         Else
@@ -665,7 +665,7 @@ Namespace Charting
                     If .Censor <> 0 Then
                         'get x and y for each point
                         vr.Groups(Rank).Nxy = vr.Groups(Rank).Nxy + 1
-                        If vr.ShowErrorBars = 0 Or vr.ShowCaption = 4 Then
+                        If vr.ShowErrorBars = 0 Or vr.DistributionType = 4 Then
                             ' Y is the time minus the threshold, taken as is, as its log, or as
                             ' its Box-Cox value.
                             .Y = .Time - vr.Groups(Rank).wPP.Threshold.Value
@@ -705,7 +705,7 @@ Namespace Charting
 
                         ' The x coordinate is the inverse of the chosen distribution at the
                         ' plotting position.
-                        Select Case vr.ShowCaption
+                        Select Case vr.DistributionType
                             Case 5, 8
                                 .X = MathHelper2.Normal_Inverse(Diff)
                             Case 1, 2, 3
@@ -754,7 +754,7 @@ Namespace Charting
             With vr.Groups(Rank)
                 ' ShowConfidence 0 regresses Y on X, and any other value regresses X on Y. When a
                 ' denominator is zero, the previous estimates are kept.
-                Select Case vr.ShowCaption
+                Select Case vr.DistributionType
                     'each distribution uses its own transform
                     Case 8
                         If vr.ShowConfidence = 0 Then
@@ -903,9 +903,9 @@ Namespace Charting
                 'determine coefficient of determination (r^2)
 
                 If h > 0.0# And n > 1 Then
-                    ' ShowCaption 4 was fitted through the origin, so r^2 is taken about zero
+                    ' DistributionType 4 was fitted through the origin, so r^2 is taken about zero
                     ' instead of about the means.
-                    If vr.ShowCaption = 4 Then
+                    If vr.DistributionType = 4 Then
                         'correlation through the origin
                         If sumx2 > 0.0# And sumy2 > 0.0# Then
                             Return sumxy * sumxy / sumx2 / sumy2
