@@ -1253,7 +1253,7 @@ Partial Module StatisticalRecords
 		Public ShowFrame As Integer
 		Public Scale2 As Double
 		Public ColorIndex As Integer
-		Public Opacity As Double
+		Public DerivativeStep As Double
 		Public MinValue As Double
 		Public MaxValue As Double
 		Public Threshold2 As Double
@@ -1356,7 +1356,7 @@ Partial Module StatisticalRecords
 			TargetClass.ShowFrame = ShowFrame
 			TargetClass.Scale2 = Scale2
 			TargetClass.ColorIndex = ColorIndex
-			TargetClass.Opacity = Opacity
+			TargetClass.DerivativeStep = DerivativeStep
 			TargetClass.MinValue = MinValue
 			TargetClass.MaxValue = MaxValue
 			TargetClass.Threshold2 = Threshold2

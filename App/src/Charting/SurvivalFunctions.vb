@@ -1212,7 +1212,7 @@ Loop1:
                     .wMLE.B(2, j) = .wMLE.B(1, j)
                 Next j
 
-                BasisInc = pr.Opacity
+                BasisInc = pr.DerivativeStep
                 BasBV = New Double(m) {}
                 Base = New Double(m) {}
 

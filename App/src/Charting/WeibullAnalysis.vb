@@ -27,7 +27,7 @@ Namespace Charting
 
             n = vr.ShowSymbols
 
-            Tol = vr.Opacity
+            Tol = vr.DerivativeStep
             With vr.Groups(n)
                 ReDim GradEst(.wMLE.M)
                 ' The density is evaluated at the time measured from the MLE threshold, not at the
