@@ -1264,7 +1264,7 @@ Partial Module StatisticalRecords
 		Public ShowSymbols As Integer
 		Public ShowBars As Integer
 		Public CenterX As Double
-		Public SymbolStyle As Integer
+		Public MaxBisectionSteps As Integer
 		Public CenterY As Double
 		Public Caption As String
 		Public DashStyle As Integer
@@ -1367,7 +1367,7 @@ Partial Module StatisticalRecords
 			TargetClass.ShowSymbols = ShowSymbols
 			TargetClass.ShowBars = ShowBars
 			TargetClass.CenterX = CenterX
-			TargetClass.SymbolStyle = SymbolStyle
+			TargetClass.MaxBisectionSteps = MaxBisectionSteps
 			TargetClass.CenterY = CenterY
 			TargetClass.Caption = Caption
 			TargetClass.DashStyle = DashStyle

@@ -826,7 +826,7 @@ Partial Module WeibullFunctions
 						' and negative at the far end. Otherwise the threshold is set just under
 						' TMin, fitted once more, and Case Else exits.
 						If (LowD > 0 And HighD < 0) Then
-							MaxSteps = Weib.SymbolStyle
+							MaxSteps = Weib.MaxBisectionSteps
 							Count = 0
 							ConvParm = Abs(HighD) + Abs(LowD)
 							Count = Count + 1
@@ -851,7 +851,7 @@ Partial Module WeibullFunctions
 						'---test if convergence condition is met
 						If ConvParm > 0 Then
 							' Stops when the interval in SigmaFailedTime units is below CenterX,
-							' or after SymbolStyle midpoints. wPP then holds the fit at the last
+							' or after MaxBisectionSteps midpoints. wPP then holds the fit at the last
 							' midpoint.
 							ThresholdIncrement = (LowerIntervalEstimate - UpperIntervalEstimate) / .SigmaFailedTime
 							If ThresholdIncrement < Weib.CenterX Then
