@@ -273,7 +273,6 @@ Namespace Charting
             AppContext.ChartFormFactory.ActiveForm.DataSheet.Models.Selection.ClearSelection()
             AppContext.ChartFormFactory.ActiveForm.DataSheet.Models.Selection.AddSelection(m_deletedRange.Row, m_deletedRange.Column, m_deletedRange.RowCount, m_deletedRange.ColumnCount)
 
-            Dim m_bTemp As Boolean = AppContext.ChartFormFactory.ActiveForm.GrdFrmLoadedFlag
             ' Columns must exist before their variable settings, formats and widths are written,
             ' and before the validity check below.
             AppContext.ChartFormFactory.ActiveForm.AddSpreadColumns(m_rangeTobeDeleted.Column + 1, m_rangeTobeDeleted.ColumnCount)
