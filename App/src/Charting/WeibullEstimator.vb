@@ -13,7 +13,7 @@ Module WeibullEstimator
         Dim I As Integer
         Dim j As Integer
         Dim TempT As Double
-        Dim sumY As Double
+        Dim adjustedRank As Double
         Dim sumXY As Double
         Dim sumXX As Double
         Dim Yr As Double
@@ -29,7 +29,7 @@ Module WeibullEstimator
             SumT = .Groups(j).SumTotalCount
             sumXX = 0.0#
             sumXY = 0.0#
-            sumY = 0.0#
+            adjustedRank = 0.0#
             TempT = 0#
             flag = 0
             .Groups(j).Nxy = 0
@@ -52,10 +52,10 @@ Module WeibullEstimator
                         ' Rank increment. With SumT = 10, nothing yet summed, and one earlier row
                         ' of count 1 outside the fit, it is (11 - 0) / (11 - 1) = 1.1. With no
                         ' such rows it is 1.
-                        Ckp1 = (SumT + 1.0# - sumY) / (1.0# + SumT - TempT)
+                        Ckp1 = (SumT + 1.0# - adjustedRank) / (1.0# + SumT - TempT)
                         NTies = NTies + .Count
-                        sumY = sumY + Ckp1 * .Count
-                        Yr = WeibullFunctions.ComputePlottingPosition(inDat.ShowBars, sumY, SumT)
+                        adjustedRank = adjustedRank + Ckp1 * .Count
+                        Yr = WeibullFunctions.ComputePlottingPosition(inDat.ShowBars, adjustedRank, SumT)
                         .X = MathHelper2.FindQuantileWeibull(Yr, eta)
                         sumXY = sumXY + .X * .Y * .Count
                         sumXX = sumXX + .X * .X * .Count
