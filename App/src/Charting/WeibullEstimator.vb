@@ -12,7 +12,7 @@ Module WeibullEstimator
         Dim SumT As Double
         Dim I As Integer
         Dim j As Integer
-        Dim TempT As Double
+        Dim countedRows As Double
         Dim adjustedRank As Double
         Dim sumXY As Double
         Dim sumXX As Double
@@ -30,14 +30,14 @@ Module WeibullEstimator
             sumXX = 0.0#
             sumXY = 0.0#
             adjustedRank = 0.0#
-            TempT = 0#
+            countedRows = 0#
             flag = 0
             .Groups(j).Nxy = 0
             eta = .Groups(j).wPP.Shape.Value
 
             For I = 1 To N
                 With WRT(I)
-                    ' Only Censor = 1 rows enter the fit. Other rows only raise TempT, which lifts
+                    ' Only Censor = 1 rows enter the fit. Other rows only raise countedRows, which lifts
                     ' the rank increment of later points.
                     If (.Censor = 1) Then
                         inDat.Groups(j).Nxy = inDat.Groups(j).Nxy + 1
@@ -46,13 +46,13 @@ Module WeibullEstimator
                         ' point's rank. The flag then stops that row being counted again on the
                         ' next pass.
                         If ((I < N) AndAlso (.Time = WRT(I + 1).Time And WRT(I + 1).Censor = 0)) Then
-                            TempT = TempT + WRT(I + 1).Count
+                            countedRows = countedRows + WRT(I + 1).Count
                             flag = 1
                         End If
                         ' Rank increment. With SumT = 10, nothing yet summed, and one earlier row
                         ' of count 1 outside the fit, it is (11 - 0) / (11 - 1) = 1.1. With no
                         ' such rows it is 1.
-                        Ckp1 = (SumT + 1.0# - adjustedRank) / (1.0# + SumT - TempT)
+                        Ckp1 = (SumT + 1.0# - adjustedRank) / (1.0# + SumT - countedRows)
                         NTies = NTies + .Count
                         adjustedRank = adjustedRank + Ckp1 * .Count
                         Yr = WeibullFunctions.ComputePlottingPosition(inDat.ShowBars, adjustedRank, SumT)
@@ -60,9 +60,9 @@ Module WeibullEstimator
                         sumXY = sumXY + .X * .Y * .Count
                         sumXX = sumXX + .X * .X * .Count
                         sumYY = sumYY + .Y * .Y * .Count
-                        TempT = TempT + .Count
+                        countedRows = countedRows + .Count
                     ElseIf flag = 0 Then
-                        TempT = TempT + .Count
+                        countedRows = countedRows + .Count
                     Else
                         flag = 0
                     End If
