@@ -6,8 +6,6 @@ Imports System
 
 #If VBC_VER >= 17.0 Then
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
 #End If
 Namespace Charting
 Partial Module StatisticsFunctions
