@@ -63,7 +63,7 @@ Public Class PlotFamiliesEntryTests
         vars(1).VarNo = 60 : vars(1).InternalType = BRAVATRO.Enums._InternalType.Numeric
         vars(2).VarNo = 61 : vars(2).InternalType = BRAVATRO.Enums._InternalType.Numeric
         SetField(plotter, "valueRecords", vars)
-        SetField(plotter, "tableIndex", 60)
+        SetField(plotter, "xColumn", 60)
         SetField(plotter, "yColumn", 61)
         SetField(plotter, "maxRows", rows)
         SetField(plotter, "maxLag", 1)

@@ -47,7 +47,7 @@ Namespace Charting
         Dim yColumn As Integer
         Dim yVariable As Integer
         Dim xVariableName As String
-        Dim tableIndex As Integer
+        Dim xColumn As Integer
         Dim xVariable As Integer
         Dim needsExtra As Integer
         Dim storageColumn As Integer
@@ -103,7 +103,7 @@ Namespace Charting
                     If missingCount = 0 Then
                         rowCount = rowCount + 1
                         rowIndices(rowCount) = row
-                        xValues(rowCount) = rawValues(tableIndex)
+                        xValues(rowCount) = rawValues(xColumn)
                         yValues(rowCount) = rawValues(yColumn)
                     Else
                         ' Gives 1, 2 or 3 for options 0, 1 and 2. PrintCorrelationReport uses this
@@ -114,7 +114,7 @@ Namespace Charting
                             ' valueRecords(1) holds the missing flag for X and valueRecords(2)
                             ' holds it for Y.
                             If Not valueRecords(1).IsMissing Then
-                                xValues(rowCount) = rawValues(tableIndex)
+                                xValues(rowCount) = rawValues(xColumn)
                             Else
                                 xValues(rowCount) = -1.7e+308
                                 dropState = 1
