@@ -82,7 +82,6 @@ Namespace Charting
         Dim chartIndex1 As Integer
         Dim chartIndex2 As Integer
         Private Sub LoadData()
-            Dim missingMode As Integer
             ReDim rawValues(ReportSettings.SortColumnIndex)
             rowCount = 0
             ReDim xValues(maxRows)
@@ -135,11 +134,10 @@ Namespace Charting
             If dropState = 1 Or skipObs = 1 Then
                 For innerLoop = 1 To rowCount
                     If yValues(innerLoop) = -1.7e+308 Then
-                        missingMode = missingOption
                         ' Option 0 uses the average of the nearest known values before and after.
                         ' If only one side exists, both ends take that value. If neither exists,
                         ' the average is the sentinel itself, so the point stays missing.
-                        Select Case missingMode
+                        Select Case missingOption
                             Case 0
                                 prevValue = -1.7e+308
                                 nextValue = -1.7e+308
