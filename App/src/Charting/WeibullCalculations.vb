@@ -27,11 +27,11 @@ Partial Module WeibullCalculations
 		Dim M4, zzm, zzv, s1, s2, s3, zValue As Double
 		Dim tol As Double = settings.Floor
 		Dim Iterations As Integer = settings.ShowGroups
-		Dim Algorithm As Integer = settings.ShowSymbols
+		Dim group As Integer = settings.ShowSymbols
 		Dim n As Integer
 		Dim TtlCount As Double
-		n = settings.Groups(Algorithm).N
-		TtlCount = settings.Groups(Algorithm).SumFailedCount
+		n = settings.Groups(group).N
+		TtlCount = settings.Groups(group).SumFailedCount
 		lowLimit = settings.LowerLimit
 		highLimit = settings.UpperLimit
 		zzm = highLimit - lowLimit
@@ -61,7 +61,7 @@ Partial Module WeibullCalculations
 			End With
 		Next
 		L3 = L3 / (TtlCount - 1)
-		With settings.Groups(Algorithm)
+		With settings.Groups(group)
 			' Moment-estimate start: with m = L1 and v = L3, this Q is one less than the moment
 			' estimate of q; P is derived from that shifted Q, so the +1 must follow. Example m =
 			' 0.4, v = 0.04 gives Q = 2, P = 2, then Q = 3.
@@ -116,13 +116,13 @@ Partial Module WeibullCalculations
 L5059:
 		L1 = BetaScoreFunction(L3, meanLog1, meanLog2, L2)
 		' L2 is set only through BetaScoreFunction and is stored as P.
-		settings.Groups(Algorithm).wMLE.P.Value = L2
-		settings.Groups(Algorithm).wMLE.Q.Value = L3
-		settings.Groups(Algorithm).LogLikelihood = BetaLogLikelihood(L2, L3, zz2, zzv, TtlCount)
+		settings.Groups(group).wMLE.P.Value = L2
+		settings.Groups(group).wMLE.Q.Value = L3
+		settings.Groups(group).LogLikelihood = BetaLogLikelihood(L2, L3, zz2, zzv, TtlCount)
 		s1 = MathHelper2.Trigamma(L2)
 		s2 = MathHelper2.Trigamma(L3)
 		s3 = MathHelper2.Trigamma(L2 + L3)
-		With settings.Groups(Algorithm).wMLE
+		With settings.Groups(group).wMLE
 			' Determinant of the Fisher information matrix divided by n. Its inverse over TtlCount
 			' gives the covariances; a non-positive determinant uses scale 1 instead.
 			M4 = s1 * s2 - s3 * (s1 + s2)
@@ -138,7 +138,7 @@ L5059:
 			.P.SE = System.Math.Sqrt(System.Math.Abs(.F2Int(1, 1)))
 			.Q.SE = System.Math.Sqrt(System.Math.Abs(.F2Int(2, 2)))
 		End With
-		With settings.Groups(Algorithm).wMLE
+		With settings.Groups(group).wMLE
 			M4 = settings.EndAngle / 2
 			zValue = System.Math.Abs(MathHelper2.ToAbsoluteValue(M4))
 			.P.Lower = .P.Value - zValue * .P.SE
@@ -159,7 +159,7 @@ L5059:
 				.Percentile(j).Value = zzm * MathHelper2.InverseIncompleteBeta(settings.LabelPositions(j), .P.Value, .Q.Value) + lowLimit
 			Next
 		End With
-		With settings.Groups(Algorithm)
+		With settings.Groups(group)
 			' Same values from the moment estimates, for comparison with the fit.
 			ReDim .wPP.Reliability(settings.ShowMarkers)
 			ReDim .wPP.Percentile(settings.ShowSubTicks)
@@ -176,20 +176,20 @@ L5059:
 		Dim priorCount As Double
 		Dim tieFlag As Integer
 		Dim increment As Double
-		Dim algorithm As Integer = settings.ShowSymbols
+		Dim group As Integer = settings.ShowSymbols
 		Dim rowCount, j As Integer
 		Dim adjustedRank, p, q As Double
-		rowCount = settings.Groups(algorithm).N
-		Dim totalCount As Double = settings.Groups(algorithm).SumTotalCount
+		rowCount = settings.Groups(group).N
+		Dim totalCount As Double = settings.Groups(group).SumTotalCount
 		adjustedRank = 0
 		priorCount = 0
 		tieFlag = 0
-		settings.Groups(algorithm).Nxy = 0
-		p = settings.Groups(algorithm).wMLE.P.Value
-		q = settings.Groups(algorithm).wMLE.Q.Value
+		settings.Groups(group).Nxy = 0
+		p = settings.Groups(group).wMLE.P.Value
+		q = settings.Groups(group).wMLE.Q.Value
 		For j = 1 To rowCount
 			With rows(j)
-				settings.Groups(algorithm).Nxy = settings.Groups(algorithm).Nxy + 1
+				settings.Groups(group).Nxy = settings.Groups(group).Nxy + 1
 				.Y = .Time
 				If (j + 1) <= rowCount Then
 					If (.Time = rows(j + 1).Time) And (rows(j + 1).Censor = 0) Then
