@@ -667,7 +667,7 @@ Module SpotProcessing
     ''' Benjamini-Hochberg, and any other value copies the p-values unchanged. a_Props is
     ''' reallocated, so anything it held before is lost.
     ''' </summary>
-    Public Sub ComputeScaledValues(ByRef a_m As Integer, ByRef a_DataType As Integer, ByRef a_Pval() As Double, ByRef a_Props() As Double, ByRef app As BRAVATRO.PanelFrm)
+    Public Sub AdjustPValues(ByRef a_m As Integer, ByRef a_DataType As Integer, ByRef a_Pval() As Double, ByRef a_Props() As Double, ByRef app As BRAVATRO.PanelFrm)
         ReDim a_Props(a_m)
         Dim i As Integer
         Select Case a_DataType
