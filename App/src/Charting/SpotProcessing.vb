@@ -663,14 +663,14 @@ Module SpotProcessing
     End Sub
 
     ''' <summary>
-    ''' Adjusts a_Pval(1..a_m) into a_Props. a_DataType 1 means Bonferroni, 2 means
-    ''' Benjamini-Hochberg, and any other value copies the p-values unchanged. a_Props is
+    ''' Adjusts a_Pval(1..a_m) into a_Adjusted. a_Method 1 means Bonferroni, 2 means
+    ''' Benjamini-Hochberg, and any other value copies the p-values unchanged. a_Adjusted is
     ''' reallocated, so anything it held before is lost.
     ''' </summary>
-    Public Sub AdjustPValues(ByRef a_m As Integer, ByRef a_DataType As Integer, ByRef a_Pval() As Double, ByRef a_Props() As Double, ByRef app As BRAVATRO.PanelFrm)
-        ReDim a_Props(a_m)
+    Public Sub AdjustPValues(ByRef a_m As Integer, ByRef a_Method As Integer, ByRef a_Pval() As Double, ByRef a_Adjusted() As Double, ByRef app As BRAVATRO.PanelFrm)
+        ReDim a_Adjusted(a_m)
         Dim i As Integer
-        Select Case a_DataType
+        Select Case a_Method
             Case 1 ' Bonferroni
                 For i = 1 To a_m
                     ' A progress note is written every 1000 values.
@@ -680,9 +680,9 @@ Module SpotProcessing
                     End If
                     ' Example: with a_m = 1000, p = 0.0004 gives 0.4, and p = 0.002 gives 2, which
                     ' is capped at 1.
-                    a_Props(i) = a_m * a_Pval(i)
-                    If (a_Props(i) > 1) Then
-                        a_Props(i) = 1
+                    a_Adjusted(i) = a_m * a_Pval(i)
+                    If (a_Adjusted(i) > 1) Then
+                        a_Adjusted(i) = 1
                     End If
                 Next i
             Case 2 ' Benjamini-Hochberg
@@ -690,7 +690,7 @@ Module SpotProcessing
                 Dim tmp, tmpP As Double
                 Dim i2(a_m) As Integer
                 Dim p(a_m) As Double
-                ReDim a_Props(a_m)
+                ReDim a_Adjusted(a_m)
                 ' i2 ranks the p-values. The rank formula below assumes that p(1) is the smallest.
                 RankUtilities.SortIndices2(a_m, a_Pval, i2)
                 For i = 1 To a_m
@@ -716,7 +716,7 @@ Module SpotProcessing
                     Next k
                     ' The result is written back through i2, so each value lines up with its
                     ' original p-value.
-                    a_Props(i2(i)) = tmpP
+                    a_Adjusted(i2(i)) = tmpP
                 Next i
             Case Else
                 For i = 1 To a_m
@@ -724,7 +724,7 @@ Module SpotProcessing
                         AppHelpers.Tick()
                         RichTextHelper.AppendNote(app.RichTextBox_Notes, StringTable2.GetText(1022603) & i)
                     End If
-                    a_Props(i) = a_Pval(i)
+                    a_Adjusted(i) = a_Pval(i)
                 Next i
         End Select
     End Sub
