@@ -37,14 +37,12 @@ Friend NotInheritable Class SurfacePlotLauncher
 	''' </summary>
 	Public Sub ShowSurfacePlot(ByRef subType As Integer, ByRef numRows As Integer, ByRef xyzData() As ChartStructures.PlotArrayType, ByRef labelSubs As ChartStructures.LabelSubstitutesType, ByRef plotCount As Integer, ByRef metaFileNames() As String, ByRef editInteractive As Integer, ByRef inString As String, ByRef panelForm As BRAVATRO.PanelFrm)
 		Dim sp3saves As ChartStructures.SpInParmsType
-		Dim Labels As ChartStructures.LabelSubstitutesType
 
 		With panelForm
 			RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(533110))
 		End With
 		If numRows > 0 Then
-			Labels = CType(labelSubs.Clone, ChartStructures.LabelSubstitutesType)
-			sp3saves.Labels = Labels
+			sp3saves.Labels = CType(labelSubs.Clone, ChartStructures.LabelSubstitutesType)
 			sp3saves.NumRows = numRows
 			ReDim sp3saves.GroupName(sp3saves.NumGroups)
 			' plotCount is raised before the resize, so the new name goes in at index plotCount,
