@@ -36,31 +36,31 @@ Friend NotInheritable Class SurfacePlotLauncher
 	''' metaFileNames and inString keep their values.
 	''' </summary>
 	Public Sub ShowSurfacePlot(ByRef subType As Integer, ByRef numRows As Integer, ByRef xyzData() As ChartStructures.PlotArrayType, ByRef labelSubs As ChartStructures.LabelSubstitutesType, ByRef plotCount As Integer, ByRef metaFileNames() As String, ByRef editInteractive As Integer, ByRef inString As String, ByRef panelForm As BRAVATRO.PanelFrm)
-		Dim sp3saves As ChartStructures.SpInParmsType
+		Dim surfaceSettings As ChartStructures.SpInParmsType
 
 		With panelForm
 			RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(533110))
 		End With
 		If numRows > 0 Then
-			sp3saves.Labels = CType(labelSubs.Clone, ChartStructures.LabelSubstitutesType)
-			sp3saves.NumRows = numRows
-			ReDim sp3saves.GroupName(sp3saves.NumGroups)
+			surfaceSettings.Labels = CType(labelSubs.Clone, ChartStructures.LabelSubstitutesType)
+			surfaceSettings.NumRows = numRows
+			ReDim surfaceSettings.GroupName(surfaceSettings.NumGroups)
 			' plotCount is raised before the resize, so the new name goes in at index plotCount,
 			' the new upper bound. Preserve keeps the earlier names.
 			plotCount = plotCount + 1
 			ReDim Preserve metaFileNames(plotCount)
 			metaFileNames(plotCount) = FileHelpers.MakeMetaFileName(StringTable2.GetText(1200650), StringTable2.GetText(531476))
-			sp3saves.MetaFileName = metaFileNames(plotCount)
-			sp3saves.EditInteractive = editInteractive
+			surfaceSettings.MetaFileName = metaFileNames(plotCount)
+			surfaceSettings.EditInteractive = editInteractive
 
-            sp3saves.Formtype = BRAVATRO.Enums._FormType.SurfacePlot3DFrm
+            surfaceSettings.Formtype = BRAVATRO.Enums._FormType.SurfacePlot3DFrm
 
 			' The dialog opens only when interactive editing is requested and the report is not in
 			' batch mode. Otherwise the settings go to rendering as passed.
-			If ((sp3saves.EditInteractive <> 0)) And ReportSettings.BatchMode = False Then
+			If ((surfaceSettings.EditInteractive <> 0)) And ReportSettings.BatchMode = False Then
                 AppContext.ChartFormFactory.SurfacePlot3DForm().PlotSettings.PlotSubType = CType(subType, BRAVATRO.Enums._PlotSubType)
                 With AppContext.ChartFormFactory.SurfacePlot3DForm()
-                    .Frm.SPL = CType(sp3saves.Clone, ChartStructures.SpInParmsType)
+                    .Frm.SPL = CType(surfaceSettings.Clone, ChartStructures.SpInParmsType)
                     .Frm.SPL.GraphicsInitType = 2
                     .Frm.InString = inString
                     ' Array Clone gives the dialog its own array object rather than the caller's
@@ -75,7 +75,7 @@ Friend NotInheritable Class SurfacePlotLauncher
                 End With
 			End If
 			' This runs whether the dialog was skipped, accepted or cancelled.
-			SurfacePlot3DInputs.RenderSurfacePlot(subType, sp3saves, xyzData, inString)
+			SurfacePlot3DInputs.RenderSurfacePlot(subType, surfaceSettings, xyzData, inString)
 		End If
 	End Sub
 
