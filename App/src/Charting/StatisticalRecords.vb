@@ -1272,7 +1272,7 @@ Partial Module StatisticalRecords
 		Public EndAngle As Double
 		Public ShowMarkers As Integer
 		Public TickValues() As Double
-		Public ShowSubTicks As Integer
+		Public PercentileCount As Integer
 		Public LabelPositions() As Double
 		Public ShowRefLines As Integer
 		Public RefLineValues() As Double
@@ -1377,7 +1377,7 @@ Partial Module StatisticalRecords
 			If TickValues IsNot Nothing Then
 				TargetClass.TickValues = CType(TickValues.Clone, Double())
 			End If
-			TargetClass.ShowSubTicks = ShowSubTicks
+			TargetClass.PercentileCount = PercentileCount
 			If LabelPositions IsNot Nothing Then
 				TargetClass.LabelPositions = CType(LabelPositions.Clone, Double())
 			End If

@@ -150,24 +150,24 @@ L5059:
 			If .Q.Lower <= 0 Then .Q.Lower = 0
 			' Results are 1-based; element 0 is left unused.
 			ReDim .Reliability(settings.ShowMarkers)
-			ReDim .Percentile(settings.ShowSubTicks)
+			ReDim .Percentile(settings.PercentileCount)
 			For j = 1 To settings.ShowMarkers
 				zzv = (settings.TickValues(j) - lowLimit) / zzm
 				.Reliability(j).Value = 1 - MathHelper2.IncompleteBeta(zzv, .P.Value, .Q.Value)
 			Next
-			For j = 1 To settings.ShowSubTicks
+			For j = 1 To settings.PercentileCount
 				.Percentile(j).Value = zzm * MathHelper2.InverseIncompleteBeta(settings.LabelPositions(j), .P.Value, .Q.Value) + lowLimit
 			Next
 		End With
 		With settings.Groups(group)
 			' Same values from the moment estimates, for comparison with the fit.
 			ReDim .wPP.Reliability(settings.ShowMarkers)
-			ReDim .wPP.Percentile(settings.ShowSubTicks)
+			ReDim .wPP.Percentile(settings.PercentileCount)
 			For j = 1 To settings.ShowMarkers
 				zzv = (settings.TickValues(j) - lowLimit) / zzm
 				.wPP.Reliability(j).Value = 1 - MathHelper2.IncompleteBeta(zzv, .wPP.P.Value, .wPP.Q.Value)
 			Next
-			For j = 1 To settings.ShowSubTicks
+			For j = 1 To settings.PercentileCount
 				.wPP.Percentile(j).Value = zzm * MathHelper2.InverseIncompleteBeta(settings.LabelPositions(j), .wPP.P.Value, .wPP.Q.Value) + lowLimit
 			Next
 		End With

@@ -745,8 +745,8 @@ Partial Module WeibullFunctions
 				ComputeReliabilityBounds(G1.TickValues(R), ThresholdVar, .wMLE, .wMLE.Reliability(R).Upper, .wMLE.Reliability(R).Lower, .wMLE.Reliability(R).Value)
 			Next R
 			'--Calculate bounds at given percentiles, bounds calculations follow Nelson-Applied Life Data Analysis
-			ReDim .wMLE.Percentile(G1.ShowSubTicks)
-			For R = 1 To G1.ShowSubTicks
+			ReDim .wMLE.Percentile(G1.PercentileCount)
+			For R = 1 To G1.PercentileCount
 				' Percentile t_p = threshold + eta*(-ln(1-p))^(1/beta). Example: p = 0.5, eta =
 				' 100 and beta = 1 give 69.3 above the threshold.
 				.wMLE.Percentile(R).Value = (Eta * (-Log(1 - G1.LabelPositions(R))) ^ (1 / Beta)) + Threshold
