@@ -1273,7 +1273,7 @@ Partial Module StatisticalRecords
 		Public ShowMarkers As Integer
 		Public TickValues() As Double
 		Public PercentileCount As Integer
-		Public LabelPositions() As Double
+		Public PercentileLevels() As Double
 		Public ShowRefLines As Integer
 		Public RefLineValues() As Double
 		Public Groups() As WeibullGroupType
@@ -1378,8 +1378,8 @@ Partial Module StatisticalRecords
 				TargetClass.TickValues = CType(TickValues.Clone, Double())
 			End If
 			TargetClass.PercentileCount = PercentileCount
-			If LabelPositions IsNot Nothing Then
-				TargetClass.LabelPositions = CType(LabelPositions.Clone, Double())
+			If PercentileLevels IsNot Nothing Then
+				TargetClass.PercentileLevels = CType(PercentileLevels.Clone, Double())
 			End If
 			TargetClass.ShowRefLines = ShowRefLines
 			If RefLineValues IsNot Nothing Then

@@ -156,7 +156,7 @@ L5059:
 				.Reliability(j).Value = 1 - MathHelper2.IncompleteBeta(zzv, .P.Value, .Q.Value)
 			Next
 			For j = 1 To settings.PercentileCount
-				.Percentile(j).Value = zzm * MathHelper2.InverseIncompleteBeta(settings.LabelPositions(j), .P.Value, .Q.Value) + lowLimit
+				.Percentile(j).Value = zzm * MathHelper2.InverseIncompleteBeta(settings.PercentileLevels(j), .P.Value, .Q.Value) + lowLimit
 			Next
 		End With
 		With settings.Groups(group)
@@ -168,7 +168,7 @@ L5059:
 				.wPP.Reliability(j).Value = 1 - MathHelper2.IncompleteBeta(zzv, .wPP.P.Value, .wPP.Q.Value)
 			Next
 			For j = 1 To settings.PercentileCount
-				.wPP.Percentile(j).Value = zzm * MathHelper2.InverseIncompleteBeta(settings.LabelPositions(j), .wPP.P.Value, .wPP.Q.Value) + lowLimit
+				.wPP.Percentile(j).Value = zzm * MathHelper2.InverseIncompleteBeta(settings.PercentileLevels(j), .wPP.P.Value, .wPP.Q.Value) + lowLimit
 			Next
 		End With
 	End Function

@@ -617,7 +617,7 @@ Partial Module WeibullFunctions
 	''' <summary>
 	''' Observed information of the wMLE fit for the shown group, with its inverse stored as the
 	''' (eta, beta) covariance in F2Int. Then come bounds on shape, scale, threshold, reliability at
-	''' TickValues and percentiles at LabelPositions. Nothing changes if eta or beta is not
+	''' TickValues and percentiles at PercentileLevels. Nothing changes if eta or beta is not
 	''' positive.
 	''' </summary>
 	Public Sub ComputeConfidenceLimits(ByRef G1 As StatisticalRecords.ChartSettings, ByRef Data() As StatisticalRecords.WeibullRowType)
@@ -749,8 +749,8 @@ Partial Module WeibullFunctions
 			For R = 1 To G1.PercentileCount
 				' Percentile t_p = threshold + eta*(-ln(1-p))^(1/beta). Example: p = 0.5, eta =
 				' 100 and beta = 1 give 69.3 above the threshold.
-				.wMLE.Percentile(R).Value = (Eta * (-Log(1 - G1.LabelPositions(R))) ^ (1 / Beta)) + Threshold
-				Y = MathHelper2.InverseCdf(G1.LabelPositions(R))
+				.wMLE.Percentile(R).Value = (Eta * (-Log(1 - G1.PercentileLevels(R))) ^ (1 / Beta)) + Threshold
+				Y = MathHelper2.InverseCdf(G1.PercentileLevels(R))
 				'--Gamma here is actually the extreme value distribution
 				Gamma = Log(Eta) + (Y / Beta)
 				' Same delta-method variance as in ComputeReliabilityBounds, with Y in place of
