@@ -1262,7 +1262,7 @@ Partial Module StatisticalRecords
 		Public ShowAxis As Integer
 		Public ShowTitle As Integer
 		Public ShowSymbols As Integer
-		Public ShowBars As Integer
+		Public PlottingPositionType As Integer
 		Public CenterX As Double
 		Public MaxBisectionSteps As Integer
 		Public CenterY As Double
@@ -1365,7 +1365,7 @@ Partial Module StatisticalRecords
 			TargetClass.ShowAxis = ShowAxis
 			TargetClass.ShowTitle = ShowTitle
 			TargetClass.ShowSymbols = ShowSymbols
-			TargetClass.ShowBars = ShowBars
+			TargetClass.PlottingPositionType = PlottingPositionType
 			TargetClass.CenterX = CenterX
 			TargetClass.MaxBisectionSteps = MaxBisectionSteps
 			TargetClass.CenterY = CenterY

@@ -701,7 +701,7 @@ Namespace Charting
                         Intensity = Intensity + dify * .Count
 
                         'adjusted for ties and censoring
-                        Diff = WeibullFunctions.ComputePlottingPosition(vr.ShowBars, Intensity, w)
+                        Diff = WeibullFunctions.ComputePlottingPosition(vr.PlottingPositionType, Intensity, w)
 
                         ' The x coordinate is the inverse of the chosen distribution at the
                         ' plotting position.

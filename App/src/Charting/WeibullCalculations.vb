@@ -202,7 +202,7 @@ L5059:
 				adjustedRank = adjustedRank + increment * .Count
 				' X is the beta quantile of the plotting position on the 0..1 scale, not mapped
 				' back to time.
-				.X = MathHelper2.InverseIncompleteBeta(WeibullFunctions.ComputePlottingPosition(settings.ShowBars, adjustedRank, totalCount), p, q)
+				.X = MathHelper2.InverseIncompleteBeta(WeibullFunctions.ComputePlottingPosition(settings.PlottingPositionType, adjustedRank, totalCount), p, q)
 				If Not ((j > 1) AndAlso (rows(j - 1).Time = .Time) AndAlso (.Censor = 0)) Then priorCount = priorCount + .Count
 			End With
 		Next

@@ -55,7 +55,7 @@ Module WeibullEstimator
                         Ckp1 = (SumT + 1.0# - adjustedRank) / (1.0# + SumT - countedRows)
                         NTies = NTies + .Count
                         adjustedRank = adjustedRank + Ckp1 * .Count
-                        Yr = WeibullFunctions.ComputePlottingPosition(inDat.ShowBars, adjustedRank, SumT)
+                        Yr = WeibullFunctions.ComputePlottingPosition(inDat.PlottingPositionType, adjustedRank, SumT)
                         .X = MathHelper2.FindQuantileWeibull(Yr, eta)
                         sumXY = sumXY + .X * .Y * .Count
                         sumXX = sumXX + .X * .X * .Count

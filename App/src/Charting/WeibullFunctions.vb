@@ -187,7 +187,7 @@ Partial Module WeibullFunctions
 					Theta = (SumCount + 1 - Rank) / (1 + SumCount - PlotVar)
 					VarM = VarM + Data(R).Count
 					Rank = Rank + Theta * Data(R).Count
-					PlotY = ComputePlottingPosition(Weib.ShowBars, Rank, SumCount)
+					PlotY = ComputePlottingPosition(Weib.PlottingPositionType, Rank, SumCount)
 
 					Data(R).X = MathHelper2.InverseCdf(PlotY)
 					SumX = SumX + Data(R).X * Data(R).Count
