@@ -1299,7 +1299,7 @@ Partial Module StatisticalRecords
 		Public MeanValue As Double
 		Public StdDev As Double
 		Public ShowErrorBars As Integer
-		Public ShowConfidence As Integer
+		Public RegressXOnY As Integer
 		Public LowerLimit As Double
 		Public UpperLimit As Double
 
@@ -1416,7 +1416,7 @@ Partial Module StatisticalRecords
 			TargetClass.MeanValue = MeanValue
 			TargetClass.StdDev = StdDev
 			TargetClass.ShowErrorBars = ShowErrorBars
-			TargetClass.ShowConfidence = ShowConfidence
+			TargetClass.RegressXOnY = RegressXOnY
 			TargetClass.LowerLimit = LowerLimit
 			TargetClass.UpperLimit = UpperLimit
 			Return TargetClass

@@ -752,12 +752,12 @@ Namespace Charting
             Next j
 
             With vr.Groups(Rank)
-                ' ShowConfidence 0 regresses Y on X, and any other value regresses X on Y. When a
+                ' RegressXOnY 0 regresses Y on X, and any other value regresses X on Y. When a
                 ' denominator is zero, the previous estimates are kept.
                 Select Case vr.DistributionType
                     'each distribution uses its own transform
                     Case 8
-                        If vr.ShowConfidence = 0 Then
+                        If vr.RegressXOnY = 0 Then
                             ' Shape is the reciprocal of the Y-on-X slope, and Scale is exp of the
                             ' intercept.
                             If sxy <> 0.0# Then .wPP.Shape.Value = sxx / sxy
@@ -782,7 +782,7 @@ Namespace Charting
                         End If
 
                     Case 4
-                        If vr.ShowConfidence = 0 Then
+                        If vr.RegressXOnY = 0 Then
                             ' Line through the origin: Shape is fixed at 1 and only the slope is
                             ' fitted.
                             .wPP.Shape.Value = 1.0#
@@ -801,7 +801,7 @@ Namespace Charting
                         End If
 
                     Case 1, 2, 3, 5, 6, 7
-                        If vr.ShowConfidence = 0 Then
+                        If vr.RegressXOnY = 0 Then
                             'regression of y on x
                             If sxx > 0.0# Then
                                 b = sxy / sxx

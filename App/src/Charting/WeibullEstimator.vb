@@ -70,7 +70,7 @@ Module WeibullEstimator
             Next
             ' Both branches fit a line through the origin. The first fits Y on X, the second X on
             ' Y. A zero or negative denominator falls back to a scale of 1.
-            If .ShowConfidence = 0 Then
+            If .RegressXOnY = 0 Then
                 If sumXX > 0.0# Then
                     .Groups(j).wPP.Scale.Value = sumXY / sumXX
                 Else

@@ -227,7 +227,7 @@ Partial Module WeibullFunctions
 
 		With Weib.Groups(G)
 			'--Shape
-			If Weib.ShowConfidence = 0 Then
+			If Weib.RegressXOnY = 0 Then
 				If SumYY <> 0 Then
 					.wPP.Shape.Value = SumSqY / SumYY
 				End If
