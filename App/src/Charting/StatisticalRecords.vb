@@ -1260,7 +1260,7 @@ Partial Module StatisticalRecords
 		Public Tolerance As Double
 		Public DistributionType As Integer
 		Public ShowAxis As Integer
-		Public ShowTitle As Integer
+		Public RowCount As Integer
 		Public ShowSymbols As Integer
 		Public PlottingPositionType As Integer
 		Public CenterX As Double
@@ -1363,7 +1363,7 @@ Partial Module StatisticalRecords
 			TargetClass.Tolerance = Tolerance
 			TargetClass.DistributionType = DistributionType
 			TargetClass.ShowAxis = ShowAxis
-			TargetClass.ShowTitle = ShowTitle
+			TargetClass.RowCount = RowCount
 			TargetClass.ShowSymbols = ShowSymbols
 			TargetClass.PlottingPositionType = PlottingPositionType
 			TargetClass.CenterX = CenterX

@@ -9,8 +9,8 @@ Module SurvivalPlotBuilder
         Dim currentValue As Double
 
 
-        ' ShowTitle is the number of rows to scan; below 1 the plot is left unchanged.
-        If settings.ShowTitle < 1 Then Exit Sub
+        ' RowCount is the number of rows to scan; below 1 the plot is left unchanged.
+        If settings.RowCount < 1 Then Exit Sub
 
         plot.XMinMax.Min = settings.Height
         plot.XMinMax.Max = settings.Depth
@@ -47,7 +47,7 @@ Module SurvivalPlotBuilder
         lastValue = currentValue
 
         ' Rows are read from index 1, and only the rows for this group are used.
-        For row As Integer = 1 To settings.ShowTitle
+        For row As Integer = 1 To settings.RowCount
             If rows(row).GroupNum = groupNum Then
                 If rows(row).Censor <> 0 Then
                     ' Among tied failure times only the first sets lastValue, so it keeps the

@@ -459,8 +459,8 @@ Namespace Charting
                 End If
             Next i
 
-            ' ShowTitle and obscount both hold the number of rows kept.
-            vr.ShowTitle = ii
+            ' RowCount and obscount both hold the number of rows kept.
+            vr.RowCount = ii
             lpp.obscount = ii
 
             AppHelpers.Tick()

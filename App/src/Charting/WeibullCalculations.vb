@@ -210,7 +210,7 @@ L5059:
 	Sub BuildCurvePlotData(ByVal kind As KMPlotHelpers.PlotKind, ByVal group As Integer, ByRef settings As StatisticalRecords.ChartSettings, ByRef rows() As StatisticalRecords.WeibullRowType, ByRef plotData As ChartStructures.LinePlotDataType)
 		Dim lowerValue, upperValue, startTime, curveValue As Double
 		Dim y As Integer
-		If settings.ShowTitle < 1 Then Exit Sub
+		If settings.RowCount < 1 Then Exit Sub
 		With plotData
 			.XMinMax.Min = settings.Height
 			.XMinMax.Max = settings.Depth
@@ -228,7 +228,7 @@ L5059:
 		End Select
 		startTime = 0
 		KMPlotHelpers.AddDataPoint(startTime, curveValue, lowerValue, upperValue, 0, plotData)
-		For y = 1 To settings.ShowTitle
+		For y = 1 To settings.RowCount
 			With rows(y)
 				If (.GroupNum = group) AndAlso (.Censor = 1) Then
 					' Two points at one time, the old value and then the new, draw a vertical

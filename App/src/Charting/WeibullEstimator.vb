@@ -116,7 +116,7 @@ Module WeibullEstimator
         Dim LCL As Double
         Dim Surv As Double
 
-        NI = inDat.ShowTitle
+        NI = inDat.RowCount
 
         If NI < 1 Then
             Exit Sub

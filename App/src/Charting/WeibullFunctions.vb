@@ -878,7 +878,7 @@ Partial Module WeibullFunctions
 
 
 	''' <summary>
-	''' Collects the rows of group ShowSymbols from the first ShowTitle rows of Data, in Data's
+	''' Collects the rows of group ShowSymbols from the first RowCount rows of Data, in Data's
 	''' order. For each failure row it gives Kaplan-Meier survival with plain (1), log-log (2) and
 	''' arcsine (3) bounds, and Nelson-Aalen hazard with the survival from it (4).
 	''' </summary>
@@ -900,7 +900,7 @@ Partial Module WeibullFunctions
 		Dim TMinFail As Double, TMaxFail As Double
 		Dim ZValue As Double, ZArg As Double
 
-		NumRows = Weib.ShowTitle
+		NumRows = Weib.RowCount
 		GroupNum = Weib.ShowSymbols
 		N = 0
 		SumFailCount = 0

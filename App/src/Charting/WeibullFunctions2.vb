@@ -6,7 +6,7 @@ Namespace Charting
 	Partial Module WeibullFunctions2
 
 		Public Sub LoadWeibullRows(ByRef settings As StatisticalRecords.ChartSettings, ByRef factors As StatisticalTypes.FactorType(), ByRef rowTypes As ValueModule.ValueType(), ByRef groupText As String(), ByRef groupValues As Object(), ByRef rows() As StatisticalRecords.WeibullRowType, ByRef rowData As Object(), ByRef errorMessage As String, ByRef panel As BRAVATRO.PanelFrm)
-			' ShowAxis becomes the running number of distinct group values, ShowTitle the number
+			' ShowAxis becomes the running number of distinct group values, RowCount the number
 			' of accepted rows, and AxisScale the largest accepted time.
 			settings.ShowAxis = 0
 			errorMessage = ""
@@ -32,7 +32,7 @@ Namespace Charting
 			groupUpper = 10
 			ReDim groupValues(groupUpper)
 			settings.AxisScale = 0
-			settings.ShowTitle = 0
+			settings.RowCount = 0
 
 			For rw = 1 To numObs
 				If rw Mod 50 = 0 Then
@@ -93,9 +93,9 @@ Namespace Charting
 					End If
 
 					If badRow = 0 Then
-						settings.ShowTitle = settings.ShowTitle + 1
+						settings.RowCount = settings.RowCount + 1
 
-						With rows(settings.ShowTitle)
+						With rows(settings.RowCount)
 							.Row = rw
 							.Censor = matched
 							.Count = count
@@ -109,7 +109,7 @@ Namespace Charting
 						' sorted list.
 						If settings.LegendPosition > 0 Then
 							'find out what the value is for this group-insert into the group values as appropriate
-							rows(settings.ShowTitle).Group = rowData(rowTypes(settings.LegendPosition).VarNo)
+							rows(settings.RowCount).Group = rowData(rowTypes(settings.LegendPosition).VarNo)
 							found = 0
 							For g = 1 To settings.ShowAxis
 								If StatisticsFunctions.AreVariantsEqual(factors(settings.LegendPosition).Var.DataType, rowData(rowTypes(settings.LegendPosition).VarNo), groupValues(g)) Then
@@ -124,11 +124,11 @@ Namespace Charting
 									groupUpper = groupUpper + 10
 									ReDim Preserve groupValues(groupUpper)
 								End If
-								groupValues(settings.ShowAxis) = rows(settings.ShowTitle).Group
+								groupValues(settings.ShowAxis) = rows(settings.RowCount).Group
 							End If
 						Else
 							' Without a grouping factor every row belongs to group 1.
-							rows(settings.ShowTitle).Group = 1
+							rows(settings.RowCount).Group = 1
 							settings.ShowAxis = 1
 							groupValues(1) = 1
 						End If
@@ -137,7 +137,7 @@ Namespace Charting
 			Next rw
 
 			AppHelpers.Tick()
-			If settings.ShowTitle < 3 Then 'must be 3 obs
+			If settings.RowCount < 3 Then 'must be 3 obs
 				errorMessage = StringTable2.GetText(755732) 'Insufficient number of unique values
 				Exit Sub
 			End If
@@ -156,13 +156,13 @@ Namespace Charting
 			End If
 
 			' BuildWeibullGroups needs the rows in time order to merge ties.
-			WeibullFunctions.SortRowsByTime(settings.ShowTitle, rows)
+			WeibullFunctions.SortRowsByTime(settings.RowCount, rows)
 		End Sub
 
 		Public Sub BuildWeibullGroups(ByRef settings As StatisticalRecords.ChartSettings, ByRef factors As StatisticalTypes.FactorType(), ByRef groupValues As Object(), ByRef blocks As StatisticalRecords.NumericBlock(), ByRef rows() As StatisticalRecords.WeibullRowType, ByRef errorMessage As String)
 			errorMessage = ""
 			' Trim to the accepted rows so later GetUpperBound(0) calls see only them.
-			ReDim Preserve rows(settings.ShowTitle)
+			ReDim Preserve rows(settings.RowCount)
 			settings.ShowPoints = 0
 			AppHelpers.Tick()
 			ReDim settings.Groups(settings.ShowAxis)
@@ -201,7 +201,7 @@ Namespace Charting
 				End With
 			Next g
 
-			For r = 1 To settings.ShowTitle
+			For r = 1 To settings.RowCount
 				With rows(r)
 					If settings.LegendPosition > 0 Then
 						For c = 1 To settings.ShowAxis
@@ -245,8 +245,8 @@ Namespace Charting
 				End With
 			Next g
 
-			ArrayHelper2.DimWeibullTable(settings.ShowTitle, merged)
-			For r = 1 To settings.ShowTitle 'merge rows
+			ArrayHelper2.DimWeibullTable(settings.RowCount, merged)
+			For r = 1 To settings.RowCount 'merge rows
 				If r = 1 Then
 					k = r
 					merged(k) = rows(r)
@@ -330,21 +330,21 @@ Namespace Charting
 				Exit Sub
 			End If
 
-			' From here on ShowTitle is the number of merged rows, which is also the length of
+			' From here on RowCount is the number of merged rows, which is also the length of
 			' blocks.
-			settings.ShowTitle = settings.MarginTop
+			settings.RowCount = settings.MarginTop
 			AppHelpers.Tick()
-			ReDim rows(settings.ShowTitle)
-			For r = 1 To settings.ShowTitle
+			ReDim rows(settings.RowCount)
+			For r = 1 To settings.RowCount
 				rows(r) = CType(merged(r).Clone, StatisticalRecords.WeibullRowType)
 			Next r
 			merged = Nothing
 
-			WeibullFunctions.SortRowsByTime(settings.ShowTitle, rows)
+			WeibullFunctions.SortRowsByTime(settings.RowCount, rows)
 		End Sub
 
 		Public Sub FillCurvePlot(ByVal kind As KMPlotHelpers.PlotKind, ByVal column As Integer, ByVal group As Integer, ByRef settings As StatisticalRecords.ChartSettings, ByRef blocks As StatisticalRecords.NumericBlock(), ByRef plot As ChartStructures.LinePlotDataType)
-			If settings.ShowTitle < 1 Then Exit Sub
+			If settings.RowCount < 1 Then Exit Sub
 
 			plot.XMinMax.Min = settings.Height
 			plot.XMinMax.Max = settings.Depth
@@ -372,7 +372,7 @@ Namespace Charting
 			Dim maxEventTime As Double = 0
 			Dim b As Integer
 
-			For b = 1 To settings.ShowTitle
+			For b = 1 To settings.RowCount
 				With blocks(b)
 					If .BlockIndex = group Then
 						If .BlockValues(column) > 0 Then
@@ -437,7 +437,7 @@ Namespace Charting
 
 			Try
 				k = 0
-				NumRows = settings.ShowTitle
+				NumRows = settings.RowCount
 				ReDim ParallelS(NumRows)
 				ReDim C(NumRows)
 				ReDim Grp(NumRows)
@@ -849,7 +849,7 @@ Namespace Charting
 			Dim numGroups As Integer, df As Integer, numTimes As Integer
 			Dim eventsAB As Double
 			Dim atRisk(0) As Double
-			numRows = settings.ShowTitle
+			numRows = settings.RowCount
 			numGroups = settings.ShowAxis
 			df = numGroups - 1
 			Dim riskTotals() As Double
@@ -1033,7 +1033,7 @@ Namespace Charting
 			Dim g As Integer, c As Integer, b As Integer, t As Integer, r As Integer, u As Integer
 
 			Try
-				ReDim allTimes(settings.ShowTitle)
+				ReDim allTimes(settings.RowCount)
 				minTime = 1.7E+308
 				maxTime = -1.7E+308
 				message = ""
@@ -1052,7 +1052,7 @@ Namespace Charting
 					End With
 				Next g
 
-				For b = 1 To settings.ShowTitle
+				For b = 1 To settings.RowCount
 					If blocks(b).BlockWeight >= minTime And blocks(b).BlockWeight <= maxTime Then
 						numAll = numAll + 1
 						allTimes(numAll) = blocks(b).BlockWeight
@@ -1060,7 +1060,7 @@ Namespace Charting
 				Next b
 				RankUtilities.SortValues2(numAll, allTimes)
 
-				ReDim uniqueTimes(settings.ShowTitle)
+				ReDim uniqueTimes(settings.RowCount)
 				' The difference is integrated only up to the smaller of the two groups' largest
 				' times.
 				commonMax = Math.Min(settings.Groups(1).TMax, settings.Groups(2).TMax)
@@ -1086,9 +1086,9 @@ Namespace Charting
 				ReDim Preserve uniqueTimes(numUnique)
 
 				settingsA = CType(settings.Clone, StatisticalRecords.ChartSettings)
-				settingsA.ShowTitle = rows.GetUpperBound(0)
-				ReDim rowsA(settingsA.ShowTitle)
-				For r = 1 To settingsA.ShowTitle
+				settingsA.RowCount = rows.GetUpperBound(0)
+				ReDim rowsA(settingsA.RowCount)
+				For r = 1 To settingsA.RowCount
 					rowsA(r) = CType(rows(r).Clone, StatisticalRecords.WeibullRowType)
 					With rowsA(r)
 						' For curve A the chosen code becomes censored, and every other row,
@@ -1111,9 +1111,9 @@ Namespace Charting
 				Next g
 
 				settingsB = CType(settings.Clone, StatisticalRecords.ChartSettings)
-				settingsB.ShowTitle = rows.GetUpperBound(0)
-				ReDim rowsB(settingsB.ShowTitle)
-				For r = 1 To settingsB.ShowTitle
+				settingsB.RowCount = rows.GetUpperBound(0)
+				ReDim rowsB(settingsB.RowCount)
+				For r = 1 To settingsB.RowCount
 					rowsB(r) = CType(rows(r).Clone, StatisticalRecords.WeibullRowType)
 					With rowsB(r)
 						' For curve C the chosen code becomes 1, other events become 2 and
@@ -1133,12 +1133,12 @@ Namespace Charting
 					AppHelpers.Tick()
 				Next g
 
-				ReDim survA(2, settingsA.ShowTitle)
-				ReDim groupBlocksA(2, settingsA.ShowTitle)
+				ReDim survA(2, settingsA.RowCount)
+				ReDim groupBlocksA(2, settingsA.RowCount)
 				ReDim countA(2)
 				For g = 1 To 2
 					countA(g) = 0
-					For b = 1 To settingsA.ShowTitle
+					For b = 1 To settingsA.RowCount
 						If blocksA(b).BlockIndex = g Then
 							countA(g) = countA(g) + 1
 							groupBlocksA(g, countA(g)) = CType(blocksA(b).Clone, StatisticalRecords.NumericBlock)
@@ -1167,7 +1167,7 @@ Namespace Charting
 					Next t
 				Next g
 
-				ReDim weights(settingsA.ShowTitle)
+				ReDim weights(settingsA.RowCount)
 				For t = 1 To numCommon
 					If survA(1, t) > 0 And survA(2, t) > 0 Then
 						' Weight from the two curves just before t: (nA+nB)·SA·SB/(nA·SA + nB·SB).
@@ -1179,15 +1179,15 @@ Namespace Charting
 					End If
 				Next t
 
-				ReDim curveB(2, settings.ShowTitle)
-				ReDim groupBlocks(2, settings.ShowTitle)
+				ReDim curveB(2, settings.RowCount)
+				ReDim groupBlocks(2, settings.RowCount)
 				ReDim countB(2)
-				ReDim atRiskB(2, settings.ShowTitle)
-				ReDim deathsB(2, settings.ShowTitle)
-				ReDim eventsB(2, settings.ShowTitle)
+				ReDim atRiskB(2, settings.RowCount)
+				ReDim deathsB(2, settings.RowCount)
+				ReDim eventsB(2, settings.RowCount)
 				For g = 1 To 2
 					countB(g) = 0
-					For b = 1 To settings.ShowTitle
+					For b = 1 To settings.RowCount
 						If blocks(b).BlockIndex = g Then
 							countB(g) = countB(g) + 1
 							groupBlocks(g, countB(g)) = CType(blocks(b).Clone, StatisticalRecords.NumericBlock)
@@ -1225,12 +1225,12 @@ Namespace Charting
 					Next t
 				Next g
 
-				ReDim curveC(2, settingsB.ShowTitle)
-				ReDim groupBlocksB(2, settingsB.ShowTitle)
+				ReDim curveC(2, settingsB.RowCount)
+				ReDim groupBlocksB(2, settingsB.RowCount)
 				ReDim countC(2)
 				For g = 1 To 2
 					countC(g) = 0
-					For b = 1 To settingsB.ShowTitle
+					For b = 1 To settingsB.RowCount
 						If blocksB(b).BlockIndex = g Then
 							countC(g) = countC(g) + 1
 							groupBlocksB(g, countC(g)) = CType(blocksB(b).Clone, StatisticalRecords.NumericBlock)
