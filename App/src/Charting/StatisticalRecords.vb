@@ -1259,7 +1259,7 @@ Partial Module StatisticalRecords
 		Public Threshold2 As Double
 		Public Tolerance As Double
 		Public DistributionType As Integer
-		Public ShowAxis As Integer
+		Public GroupCount As Integer
 		Public RowCount As Integer
 		Public ShowSymbols As Integer
 		Public PlottingPositionType As Integer
@@ -1362,7 +1362,7 @@ Partial Module StatisticalRecords
 			TargetClass.Threshold2 = Threshold2
 			TargetClass.Tolerance = Tolerance
 			TargetClass.DistributionType = DistributionType
-			TargetClass.ShowAxis = ShowAxis
+			TargetClass.GroupCount = GroupCount
 			TargetClass.RowCount = RowCount
 			TargetClass.ShowSymbols = ShowSymbols
 			TargetClass.PlottingPositionType = PlottingPositionType

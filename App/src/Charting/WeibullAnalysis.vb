@@ -488,20 +488,20 @@ Namespace Charting
             ' Rows are sorted by time because FitLinearRegression compares each row with the next
             ' one to handle ties.
             WeibullFunctions.SortRowsByTime(ii, Row)
-            vr.ShowAxis = lpp.NumGroups
+            vr.GroupCount = lpp.NumGroups
             vr.ShowPoints = 0
             AppHelpers.Tick()
 
             'allocate memory for the group statistics
-            ReDim vr.Groups(vr.ShowAxis)
+            ReDim vr.Groups(vr.GroupCount)
 
             'initialize the fit structures of the template group
             ArrayHelper2.InitParms(vr.Groups(0).wPP)
-            ' Groups 1 to ShowAxis start as Clone of group 0, which holds the initialised fit
+            ' Groups 1 to GroupCount start as Clone of group 0, which holds the initialised fit
             ' structures.
             ArrayHelper2.InitParms(vr.Groups(0).wMLE)
 
-            For k = 1 To vr.ShowAxis
+            For k = 1 To vr.GroupCount
                 vr.Groups(k) = vr.Groups(0).Clone()
             Next k
 
@@ -511,7 +511,7 @@ Namespace Charting
             'right CENSORED DATA (0),
             'left CENSORED (2),
             'INTERVAL-CENSORED (3)
-            For k = 1 To vr.ShowAxis
+            For k = 1 To vr.GroupCount
                 With vr.Groups(k)
                     .TMax = -1.7E+308
                     .TMin = 1.7E+308
@@ -533,7 +533,7 @@ Namespace Charting
             For i = 1 To ii
                 With Row(i)
                     If vr.LegendPosition > 0 Then
-                        For k = 1 To vr.ShowAxis
+                        For k = 1 To vr.GroupCount
                             If StatisticsFunctions.AreVariantsEqual(Factor(vr.LegendPosition).Var.DataType, .Group, lp(k)) Then
                                 Exit For
                             End If
@@ -590,7 +590,7 @@ Namespace Charting
             Next i
 
             'mark times that were never set
-            For k = 1 To vr.ShowAxis
+            For k = 1 To vr.GroupCount
                 With vr.Groups(k)
                     ' An unused minimum is reset to -1.7E+308 so that both ends of an empty range
                     ' read as -1.7E+308, which EstimateThreshold tests for.

@@ -6,9 +6,9 @@ Namespace Charting
 	Partial Module WeibullFunctions2
 
 		Public Sub LoadWeibullRows(ByRef settings As StatisticalRecords.ChartSettings, ByRef factors As StatisticalTypes.FactorType(), ByRef rowTypes As ValueModule.ValueType(), ByRef groupText As String(), ByRef groupValues As Object(), ByRef rows() As StatisticalRecords.WeibullRowType, ByRef rowData As Object(), ByRef errorMessage As String, ByRef panel As BRAVATRO.PanelFrm)
-			' ShowAxis becomes the running number of distinct group values, RowCount the number
+			' GroupCount becomes the running number of distinct group values, RowCount the number
 			' of accepted rows, and AxisScale the largest accepted time.
-			settings.ShowAxis = 0
+			settings.GroupCount = 0
 			errorMessage = ""
 			Dim count As Double
 			Dim groupString As String
@@ -111,25 +111,25 @@ Namespace Charting
 							'find out what the value is for this group-insert into the group values as appropriate
 							rows(settings.RowCount).Group = rowData(rowTypes(settings.LegendPosition).VarNo)
 							found = 0
-							For g = 1 To settings.ShowAxis
+							For g = 1 To settings.GroupCount
 								If StatisticsFunctions.AreVariantsEqual(factors(settings.LegendPosition).Var.DataType, rowData(rowTypes(settings.LegendPosition).VarNo), groupValues(g)) Then
 									found = -1
 									Exit For
 								End If
 							Next g
 							If found = 0 Then
-								settings.ShowAxis = settings.ShowAxis + 1
+								settings.GroupCount = settings.GroupCount + 1
 								' groupValues grows in steps of 10; slot 0 is unused.
-								If settings.ShowAxis > groupUpper Then
+								If settings.GroupCount > groupUpper Then
 									groupUpper = groupUpper + 10
 									ReDim Preserve groupValues(groupUpper)
 								End If
-								groupValues(settings.ShowAxis) = rows(settings.RowCount).Group
+								groupValues(settings.GroupCount) = rows(settings.RowCount).Group
 							End If
 						Else
 							' Without a grouping factor every row belongs to group 1.
 							rows(settings.RowCount).Group = 1
-							settings.ShowAxis = 1
+							settings.GroupCount = 1
 							groupValues(1) = 1
 						End If
 					End If
@@ -145,10 +145,10 @@ Namespace Charting
 			If settings.LegendPosition > 0 Then
 				' Sorting here fixes the group numbering that BuildWeibullGroups takes from
 				' positions in groupValues.
-				StorageHelper.SortGroupValues(factors(settings.LegendPosition).Var.VarNo, settings.ShowAxis, groupValues)
+				StorageHelper.SortGroupValues(factors(settings.LegendPosition).Var.VarNo, settings.GroupCount, groupValues)
 
-				ReDim groupText(settings.ShowAxis)
-				For gg = 1 To settings.ShowAxis
+				ReDim groupText(settings.GroupCount)
+				For gg = 1 To settings.GroupCount
 					groupText(gg) = ExportHelpers.FormatValue(groupValues(gg), factors(settings.LegendPosition), settings.TickCount, 0, "", formatObject)
 				Next gg
 			Else
@@ -165,7 +165,7 @@ Namespace Charting
 			ReDim Preserve rows(settings.RowCount)
 			settings.ShowPoints = 0
 			AppHelpers.Tick()
-			ReDim settings.Groups(settings.ShowAxis)
+			ReDim settings.Groups(settings.GroupCount)
 			ArrayHelper2.InitParms(settings.Groups(0).wPP)
 			ArrayHelper2.InitParms(settings.Groups(0).wMLE)
 
@@ -179,12 +179,12 @@ Namespace Charting
 			Dim timeMatch As Integer
 			Dim g As Integer, c As Integer, r As Integer
 
-			For g = 1 To settings.ShowAxis
+			For g = 1 To settings.GroupCount
 				' Groups(0) serves only as the template for the per-group records.
 				settings.Groups(g) = CType(settings.Groups(0).Clone, StatisticalRecords.WeibullGroupType) 'assign 0's and null strings
 			Next g
 
-			For g = 1 To settings.ShowAxis
+			For g = 1 To settings.GroupCount
 				With settings.Groups(g)
 					' These arrays are indexed by code: 0 is censored, and 1 to PageWidth are the
 					' event codes matched in LoadWeibullRows.
@@ -204,7 +204,7 @@ Namespace Charting
 			For r = 1 To settings.RowCount
 				With rows(r)
 					If settings.LegendPosition > 0 Then
-						For c = 1 To settings.ShowAxis
+						For c = 1 To settings.GroupCount
 							If StatisticsFunctions.AreVariantsEqual(factors(settings.LegendPosition).Var.DataType, .Group, groupValues(c)) Then
 								groupNum = c
 								Exit For
@@ -233,7 +233,7 @@ Namespace Charting
 				End With
 			Next r
 
-			For g = 1 To settings.ShowAxis
+			For g = 1 To settings.GroupCount
 				With settings.Groups(g)
 					For c = 0 To settings.PageWidth
 						' A minimum still at its starting sentinel means no row had that code. It
@@ -291,7 +291,7 @@ Namespace Charting
 			ReDim blocks(settings.MarginTop)
 			k = 0
 
-			For g = 1 To settings.ShowAxis
+			For g = 1 To settings.GroupCount
 				lastTime = -1
 				total = 0
 				For r = 1 To settings.MarginTop
@@ -427,7 +427,7 @@ Namespace Charting
 			result.Cabs = -1.7E+308
 			result.Chi = -1.7E+308
 			result.PValue = -1.7E+308
-			If settings.ShowAxis <= 1 Then Exit Sub 'need at least 2 groups
+			If settings.GroupCount <= 1 Then Exit Sub 'need at least 2 groups
 
 			Dim C() As Integer, Grp() As Integer
 			Dim NumRows As Integer, NumStrata As Integer, k As Integer
@@ -482,7 +482,7 @@ Namespace Charting
 				ReDim Preserve Grp(k)
 				ReDim Preserve Pbar(k)
 
-				ComputeStrataTest(ParallelS, C, Grp, Pbar, k, power, NumStrata, settings.ShowAxis, result)
+				ComputeStrataTest(ParallelS, C, Grp, Pbar, k, power, NumStrata, settings.GroupCount, result)
 			Catch ex As Exception
 				result.ErrorState = True
 			End Try
@@ -804,7 +804,7 @@ Namespace Charting
 			NR.Cabs = -1.7E+308
 			NR.Chi = -1.7E+308
 			NR.PValue = -1.7E+308
-			If settings.ShowAxis <= 1 Then Exit Sub
+			If settings.GroupCount <= 1 Then Exit Sub
 
 			Dim xMax As Integer
 			Dim Rows() As StatisticalRecords.WeibullRowType
@@ -834,7 +834,7 @@ Namespace Charting
 		End Sub
 
 		Private Sub ComputeHazardTest(ByRef settings As StatisticalRecords.ChartSettings, ByRef rows() As StatisticalRecords.WeibullRowType, ByRef result As EstimateResult)
-			If settings.ShowAxis <= 1 Then Exit Sub
+			If settings.GroupCount <= 1 Then Exit Sub
 
 			Dim found As Integer
 			Dim delta As Double
@@ -850,7 +850,7 @@ Namespace Charting
 			Dim eventsAB As Double
 			Dim atRisk(0) As Double
 			numRows = settings.RowCount
-			numGroups = settings.ShowAxis
+			numGroups = settings.GroupCount
 			df = numGroups - 1
 			Dim riskTotals() As Double
 			Dim timeRows() As Integer
@@ -1009,7 +1009,7 @@ Namespace Charting
 			result.Chi = -1.7E+308
 			result.PValue = -1.7E+308
 			' This test is defined only for exactly two groups.
-			If settings.ShowAxis <> 2 Then Exit Sub
+			If settings.GroupCount <> 2 Then Exit Sub
 
 			Dim survA(,) As Double, deathsB(,) As Double
 			Dim gaps() As Double
@@ -1038,7 +1038,7 @@ Namespace Charting
 				maxTime = -1.7E+308
 				message = ""
 
-				For g = 1 To settings.ShowAxis
+				For g = 1 To settings.GroupCount
 					With settings.Groups(g)
 						For c = 0 To settings.PageWidth
 							' -1.7E+308 marks a code with no rows in that group and is skipped.
@@ -1104,7 +1104,7 @@ Namespace Charting
 				' keeps the original totals.
 				BuildWeibullGroups(settingsA, factors, groupValues, blocksA, rowsA, message)
 				If Len(message) > 0 Then GoTo ErrorHandler
-				For g = 1 To settingsA.ShowAxis
+				For g = 1 To settingsA.GroupCount
 					settingsA.ShowSymbols = g
 					ArrayHelper2.CalcSurvivalTable(settingsA, blocksA)
 					AppHelpers.Tick()
@@ -1127,7 +1127,7 @@ Namespace Charting
 				Next r
 				BuildWeibullGroups(settingsB, factors, groupValues, blocksB, rowsB, message)
 				If Len(message) > 0 Then GoTo ErrorHandler
-				For g = 1 To settingsB.ShowAxis
+				For g = 1 To settingsB.GroupCount
 					settingsB.ShowSymbols = g
 					ArrayHelper2.CalcSurvivalTable(settingsB, blocksB)
 					AppHelpers.Tick()
