@@ -1229,7 +1229,7 @@ Partial Module StatisticalRecords
 		Public LineWidth As Integer
 		Public FontSize As Integer
 		Public TickCount As Integer
-		Public LegendPosition As Integer
+		Public GroupFactorIndex As Integer
 		Public LabelAngle As Integer
 		Public GridLines As Integer
 		Public BarWidth As Double
@@ -1332,7 +1332,7 @@ Partial Module StatisticalRecords
 			TargetClass.LineWidth = LineWidth
 			TargetClass.FontSize = FontSize
 			TargetClass.TickCount = TickCount
-			TargetClass.LegendPosition = LegendPosition
+			TargetClass.GroupFactorIndex = GroupFactorIndex
 			TargetClass.LabelAngle = LabelAngle
 			TargetClass.GridLines = GridLines
 			TargetClass.BarWidth = BarWidth

@@ -431,13 +431,13 @@ Namespace Charting
                         If vr.AxisScale < t Then vr.AxisScale = t
                         If vr.AxisScale < w Then vr.AxisScale = w
                         'look to see if there is a group variable
-                        If vr.LegendPosition > 0 Then
-                            Row(ii).Group = lp0(vptr(vr.LegendPosition).VarNo)
+                        If vr.GroupFactorIndex > 0 Then
+                            Row(ii).Group = lp0(vptr(vr.GroupFactorIndex).VarNo)
                             ' Linear search for the value among the groups found so far. gi
                             ' becomes -1 when it is already present.
                             gi = 0
                             For c = 1 To lpp.NumGroups
-                                If StatisticsFunctions.AreVariantsEqual(Factor(vr.LegendPosition).Var.DataType, lp0(vptr(vr.LegendPosition).VarNo), lp(c)) Then
+                                If StatisticsFunctions.AreVariantsEqual(Factor(vr.GroupFactorIndex).Var.DataType, lp0(vptr(vr.GroupFactorIndex).VarNo), lp(c)) Then
                                     gi = -1
                                     Exit For
                                 End If
@@ -474,13 +474,13 @@ Namespace Charting
             'redim the weibull row
             ReDim Preserve Row(ii)
             'Determine the group names
-            If vr.LegendPosition > 0 Then
+            If vr.GroupFactorIndex > 0 Then
                 ' Group values are sorted before names are formatted, so nd(c) and lp(c) refer to
                 ' the same group. GroupNum below indexes this sorted order.
-                StorageHelper.SortGroupValues(Factor(vr.LegendPosition).Var.VarNo, lpp.NumGroups, lp)
+                StorageHelper.SortGroupValues(Factor(vr.GroupFactorIndex).Var.VarNo, lpp.NumGroups, lp)
                 ReDim nd(lpp.NumGroups)
                 For c = 1 To lpp.NumGroups
-                    nd(c) = ExportHelpers.FormatValue(lp(c), Factor(vr.LegendPosition), vr.TickCount, 0, "", tmpValue)
+                    nd(c) = ExportHelpers.FormatValue(lp(c), Factor(vr.GroupFactorIndex), vr.TickCount, 0, "", tmpValue)
                 Next c
             Else
                 ReDim nd(1)
@@ -532,9 +532,9 @@ Namespace Charting
             Next k
             For i = 1 To ii
                 With Row(i)
-                    If vr.LegendPosition > 0 Then
+                    If vr.GroupFactorIndex > 0 Then
                         For k = 1 To vr.GroupCount
-                            If StatisticsFunctions.AreVariantsEqual(Factor(vr.LegendPosition).Var.DataType, .Group, lp(k)) Then
+                            If StatisticsFunctions.AreVariantsEqual(Factor(vr.GroupFactorIndex).Var.DataType, .Group, lp(k)) Then
                                 Exit For
                             End If
                         Next k

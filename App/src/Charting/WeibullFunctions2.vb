@@ -107,12 +107,12 @@ Namespace Charting
 						' Rows keep the raw group value rather than an index, because groupValues
 						' is sorted after the loop and BuildWeibullGroups assigns numbers from the
 						' sorted list.
-						If settings.LegendPosition > 0 Then
+						If settings.GroupFactorIndex > 0 Then
 							'find out what the value is for this group-insert into the group values as appropriate
-							rows(settings.RowCount).Group = rowData(rowTypes(settings.LegendPosition).VarNo)
+							rows(settings.RowCount).Group = rowData(rowTypes(settings.GroupFactorIndex).VarNo)
 							found = 0
 							For g = 1 To settings.GroupCount
-								If StatisticsFunctions.AreVariantsEqual(factors(settings.LegendPosition).Var.DataType, rowData(rowTypes(settings.LegendPosition).VarNo), groupValues(g)) Then
+								If StatisticsFunctions.AreVariantsEqual(factors(settings.GroupFactorIndex).Var.DataType, rowData(rowTypes(settings.GroupFactorIndex).VarNo), groupValues(g)) Then
 									found = -1
 									Exit For
 								End If
@@ -142,14 +142,14 @@ Namespace Charting
 				Exit Sub
 			End If
 
-			If settings.LegendPosition > 0 Then
+			If settings.GroupFactorIndex > 0 Then
 				' Sorting here fixes the group numbering that BuildWeibullGroups takes from
 				' positions in groupValues.
-				StorageHelper.SortGroupValues(factors(settings.LegendPosition).Var.VarNo, settings.GroupCount, groupValues)
+				StorageHelper.SortGroupValues(factors(settings.GroupFactorIndex).Var.VarNo, settings.GroupCount, groupValues)
 
 				ReDim groupText(settings.GroupCount)
 				For gg = 1 To settings.GroupCount
-					groupText(gg) = ExportHelpers.FormatValue(groupValues(gg), factors(settings.LegendPosition), settings.TickCount, 0, "", formatObject)
+					groupText(gg) = ExportHelpers.FormatValue(groupValues(gg), factors(settings.GroupFactorIndex), settings.TickCount, 0, "", formatObject)
 				Next gg
 			Else
 				ReDim groupText(1)
@@ -203,9 +203,9 @@ Namespace Charting
 
 			For r = 1 To settings.RowCount
 				With rows(r)
-					If settings.LegendPosition > 0 Then
+					If settings.GroupFactorIndex > 0 Then
 						For c = 1 To settings.GroupCount
-							If StatisticsFunctions.AreVariantsEqual(factors(settings.LegendPosition).Var.DataType, .Group, groupValues(c)) Then
+							If StatisticsFunctions.AreVariantsEqual(factors(settings.GroupFactorIndex).Var.DataType, .Group, groupValues(c)) Then
 								groupNum = c
 								Exit For
 							End If
