@@ -1288,7 +1288,7 @@ Partial Module StatisticalRecords
 		''' </summary>
 		Public [Step] As Double
 		Public Width As Double
-		Public Height As Double
+		Public MinTime As Double
 		Public Depth As Double
 		Public Radius As Double
 		Public ShowStats As Integer
@@ -1405,7 +1405,7 @@ Partial Module StatisticalRecords
 			' The brackets are needed on both sides of the assignment because Step is a keyword.
 			TargetClass.[Step] = [Step]
 			TargetClass.Width = Width
-			TargetClass.Height = Height
+			TargetClass.MinTime = MinTime
 			TargetClass.Depth = Depth
 			TargetClass.Radius = Radius
 			TargetClass.ShowStats = ShowStats

@@ -12,7 +12,7 @@ Module SurvivalPlotBuilder
         ' RowCount is the number of rows to scan; below 1 the plot is left unchanged.
         If settings.RowCount < 1 Then Exit Sub
 
-        plot.XMinMax.Min = settings.Height
+        plot.XMinMax.Min = settings.MinTime
         plot.XMinMax.Max = settings.Depth
 
 
@@ -126,7 +126,7 @@ Module SurvivalPlotBuilder
         Select Case kind
             ' Other kinds leave the x range as it was.
             Case KMPlotHelpers.PlotKind.LegendPercentFitBand, KMPlotHelpers.PlotKind.LegendFitCI
-                plot.XMinMax.Min = settings.Height
+                plot.XMinMax.Min = settings.MinTime
                 plot.XMinMax.Max = settings.Depth
             Case KMPlotHelpers.PlotKind.LegendRefCI
                 plot.XMinMax.Min = 0.0#

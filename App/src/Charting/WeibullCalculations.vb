@@ -212,7 +212,7 @@ L5059:
 		Dim y As Integer
 		If settings.RowCount < 1 Then Exit Sub
 		With plotData
-			.XMinMax.Min = settings.Height
+			.XMinMax.Min = settings.MinTime
 			.XMinMax.Max = settings.Depth
 			ReDim Preserve .XYData(0)
 		End With
@@ -258,7 +258,7 @@ L5059:
 	Sub BuildBoundPlotData(ByVal group As Integer, ByRef pointCount As Integer, ByRef settings As StatisticalRecords.ChartSettings, ByRef bounds(,,) As Double, ByRef plotData As ChartStructures.LinePlotDataType)
 		If pointCount < 1 Then Exit Sub
 		With plotData
-			.XMinMax.Min = settings.Height
+			.XMinMax.Min = settings.MinTime
 			.XMinMax.Max = settings.Depth
 			ReDim Preserve .XYData(0)
 		End With

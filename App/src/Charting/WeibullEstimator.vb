@@ -122,7 +122,7 @@ Module WeibullEstimator
             Exit Sub
         End If
 
-        GPLine.XMinMax.Min = inDat.Height
+        GPLine.XMinMax.Min = inDat.MinTime
         GPLine.XMinMax.Max = inDat.Depth
 
         With GPLine
@@ -207,7 +207,7 @@ Module WeibullEstimator
             Exit Sub
         End If
 
-        GPLine.XMinMax.Min = inDat.Height
+        GPLine.XMinMax.Min = inDat.MinTime
         GPLine.XMinMax.Max = inDat.Depth
 
         With GPLine

@@ -922,7 +922,7 @@ Partial Module WeibullFunctions
 		' and largest time over every group passed in.
 		If Weib.ShowStats = 0 Then
 			Weib.ShowStats = 1
-			Weib.Height = 1.7E+308
+			Weib.MinTime = 1.7E+308
 			Weib.Depth = -1.7E+308
 		End If
 		'--Initialize the arrays, then collect the rows of this group
@@ -930,8 +930,8 @@ Partial Module WeibullFunctions
 		For M = 1 To NumRows
 			If Data(M).GroupNum = GroupNum Then
 				N = N + 1
-				If Weib.Height > Data(M).Time Then
-					Weib.Height = Data(M).Time
+				If Weib.MinTime > Data(M).Time Then
+					Weib.MinTime = Data(M).Time
 				End If
 				If Weib.Depth < Data(M).Time Then
 					Weib.Depth = Data(M).Time

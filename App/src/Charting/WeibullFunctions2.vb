@@ -346,7 +346,7 @@ Namespace Charting
 		Public Sub FillCurvePlot(ByVal kind As KMPlotHelpers.PlotKind, ByVal column As Integer, ByVal group As Integer, ByRef settings As StatisticalRecords.ChartSettings, ByRef blocks As StatisticalRecords.NumericBlock(), ByRef plot As ChartStructures.LinePlotDataType)
 			If settings.RowCount < 1 Then Exit Sub
 
-			plot.XMinMax.Min = settings.Height
+			plot.XMinMax.Min = settings.MinTime
 			plot.XMinMax.Max = settings.Depth
 			ReDim Preserve plot.XYData(0)
 
