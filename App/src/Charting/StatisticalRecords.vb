@@ -1289,7 +1289,7 @@ Partial Module StatisticalRecords
 		Public [Step] As Double
 		Public Width As Double
 		Public MinTime As Double
-		Public Depth As Double
+		Public MaxTime As Double
 		Public Radius As Double
 		Public ShowStats As Integer
 		Public ShowPoints As Integer
@@ -1406,7 +1406,7 @@ Partial Module StatisticalRecords
 			TargetClass.[Step] = [Step]
 			TargetClass.Width = Width
 			TargetClass.MinTime = MinTime
-			TargetClass.Depth = Depth
+			TargetClass.MaxTime = MaxTime
 			TargetClass.Radius = Radius
 			TargetClass.ShowStats = ShowStats
 			TargetClass.ShowPoints = ShowPoints

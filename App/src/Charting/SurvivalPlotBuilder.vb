@@ -13,7 +13,7 @@ Module SurvivalPlotBuilder
         If settings.RowCount < 1 Then Exit Sub
 
         plot.XMinMax.Min = settings.MinTime
-        plot.XMinMax.Max = settings.Depth
+        plot.XMinMax.Max = settings.MaxTime
 
 
         ' Drops earlier points but keeps element 0, so the line is rebuilt from scratch.
@@ -127,7 +127,7 @@ Module SurvivalPlotBuilder
             ' Other kinds leave the x range as it was.
             Case KMPlotHelpers.PlotKind.LegendPercentFitBand, KMPlotHelpers.PlotKind.LegendFitCI
                 plot.XMinMax.Min = settings.MinTime
-                plot.XMinMax.Max = settings.Depth
+                plot.XMinMax.Max = settings.MaxTime
             Case KMPlotHelpers.PlotKind.LegendRefCI
                 plot.XMinMax.Min = 0.0#
                 plot.XMinMax.Max = settings.Radius

@@ -213,7 +213,7 @@ L5059:
 		If settings.RowCount < 1 Then Exit Sub
 		With plotData
 			.XMinMax.Min = settings.MinTime
-			.XMinMax.Max = settings.Depth
+			.XMinMax.Max = settings.MaxTime
 			ReDim Preserve .XYData(0)
 		End With
 		Select Case kind
@@ -259,7 +259,7 @@ L5059:
 		If pointCount < 1 Then Exit Sub
 		With plotData
 			.XMinMax.Min = settings.MinTime
-			.XMinMax.Max = settings.Depth
+			.XMinMax.Max = settings.MaxTime
 			ReDim Preserve .XYData(0)
 		End With
 		Dim k As Integer

@@ -123,7 +123,7 @@ Module WeibullEstimator
         End If
 
         GPLine.XMinMax.Min = inDat.MinTime
-        GPLine.XMinMax.Max = inDat.Depth
+        GPLine.XMinMax.Max = inDat.MaxTime
 
         With GPLine
             ' Discards any earlier points above index 0 before the curve is rebuilt.
@@ -208,7 +208,7 @@ Module WeibullEstimator
         End If
 
         GPLine.XMinMax.Min = inDat.MinTime
-        GPLine.XMinMax.Max = inDat.Depth
+        GPLine.XMinMax.Max = inDat.MaxTime
 
         With GPLine
             ReDim Preserve .XYData(0)

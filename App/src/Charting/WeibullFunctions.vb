@@ -923,7 +923,7 @@ Partial Module WeibullFunctions
 		If Weib.ShowStats = 0 Then
 			Weib.ShowStats = 1
 			Weib.MinTime = 1.7E+308
-			Weib.Depth = -1.7E+308
+			Weib.MaxTime = -1.7E+308
 		End If
 		'--Initialize the arrays, then collect the rows of this group
 		ArrayHelper2.DimWeibullTable(NumRows, Group)
@@ -933,8 +933,8 @@ Partial Module WeibullFunctions
 				If Weib.MinTime > Data(M).Time Then
 					Weib.MinTime = Data(M).Time
 				End If
-				If Weib.Depth < Data(M).Time Then
-					Weib.Depth = Data(M).Time
+				If Weib.MaxTime < Data(M).Time Then
+					Weib.MaxTime = Data(M).Time
 				End If
 				If TMin > Data(M).Time Then
 					TMin = Data(M).Time

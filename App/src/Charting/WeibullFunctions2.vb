@@ -347,7 +347,7 @@ Namespace Charting
 			If settings.RowCount < 1 Then Exit Sub
 
 			plot.XMinMax.Min = settings.MinTime
-			plot.XMinMax.Max = settings.Depth
+			plot.XMinMax.Max = settings.MaxTime
 			ReDim Preserve plot.XYData(0)
 
 			Dim lowerLimit As Double, upperLimit As Double, startTime As Double, estimate As Double
