@@ -1282,7 +1282,7 @@ Partial Module StatisticalRecords
 		Public Baseline As Double
 		Public Ceiling As Double
 		Public ShowGroups As Integer
-		Public Floor As Double
+		Public ConvergenceTolerance As Double
 		''' <summary>
 		''' Step is a Visual Basic keyword, so the field name needs brackets wherever it appears.
 		''' </summary>
@@ -1401,7 +1401,7 @@ Partial Module StatisticalRecords
 			TargetClass.Baseline = Baseline
 			TargetClass.Ceiling = Ceiling
 			TargetClass.ShowGroups = ShowGroups
-			TargetClass.Floor = Floor
+			TargetClass.ConvergenceTolerance = ConvergenceTolerance
 			' The brackets are needed on both sides of the assignment because Step is a keyword.
 			TargetClass.[Step] = [Step]
 			TargetClass.Width = Width

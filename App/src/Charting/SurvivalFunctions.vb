@@ -1301,9 +1301,9 @@ Loop1:
                     .wMLE.B(1, i) = Trial
                 Next i
 
-                ' The fit counts as converged once no parameter moves by pr.Floor or more. The
+                ' The fit counts as converged once no parameter moves by pr.ConvergenceTolerance or more. The
                 ' next pass then only recomputes the covariance.
-                If gxMinusB2 < pr.Floor Then which = 1
+                If gxMinusB2 < pr.ConvergenceTolerance Then which = 1
 
                 ' This fires on the last iteration of the last allowed restart. Forcing which = 1
                 ' and stepping Jiter back makes the For loop run once more, so the final Hessian

@@ -25,7 +25,7 @@ Partial Module WeibullCalculations
 		Dim j As Integer
 		Dim L1, L2, L3 As Double
 		Dim M4, zzm, zzv, s1, s2, s3, zValue As Double
-		Dim tol As Double = settings.Floor
+		Dim tol As Double = settings.ConvergenceTolerance
 		Dim Iterations As Integer = settings.ShowGroups
 		Dim group As Integer = settings.ShowSymbols
 		Dim n As Integer

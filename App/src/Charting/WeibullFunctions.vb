@@ -515,7 +515,7 @@ Partial Module WeibullFunctions
 		Dim X As Integer, LogY As Double
 		Dim Times() As Double
 
-		CritVar = G1.Floor
+		CritVar = G1.ConvergenceTolerance
 		T = G1.ShowGroups
 		G = G1.ShowSymbols
 		N = G1.Groups(G).N
