@@ -1281,7 +1281,7 @@ Partial Module StatisticalRecords
 		Public Midpoint As Double
 		Public Baseline As Double
 		Public Ceiling As Double
-		Public ShowGroups As Integer
+		Public MaxIterations As Integer
 		Public ConvergenceTolerance As Double
 		''' <summary>
 		''' Step is a Visual Basic keyword, so the field name needs brackets wherever it appears.
@@ -1400,7 +1400,7 @@ Partial Module StatisticalRecords
 			TargetClass.Midpoint = Midpoint
 			TargetClass.Baseline = Baseline
 			TargetClass.Ceiling = Ceiling
-			TargetClass.ShowGroups = ShowGroups
+			TargetClass.MaxIterations = MaxIterations
 			TargetClass.ConvergenceTolerance = ConvergenceTolerance
 			' The brackets are needed on both sides of the assignment because Step is a keyword.
 			TargetClass.[Step] = [Step]

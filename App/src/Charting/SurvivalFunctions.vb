@@ -1185,8 +1185,8 @@ Loop1:
                 .wMLE.B(0, j) = .wMLE.B(1, j)
                 .wMLE.B(3, j) = .wMLE.B(1, j)
             Next j
-            ' pr.ShowGroups caps the Newton iterations in each run.
-            For Jiter = 1 To pr.ShowGroups
+            ' pr.MaxIterations caps the Newton iterations in each run.
+            For Jiter = 1 To pr.MaxIterations
                 If Jiter Mod 5 = 0 Then
                     RichTextHelper.AppendNote(PanelForm.RichTextBox_Notes, StringTable2.GetText(909008) & Jiter)
                     AppHelpers.Tick()
@@ -1308,7 +1308,7 @@ Loop1:
                 ' This fires on the last iteration of the last allowed restart. Forcing which = 1
                 ' and stepping Jiter back makes the For loop run once more, so the final Hessian
                 ' pass still happens without convergence.
-                If Jiter = pr.ShowGroups And ConvIter >= pr.ColorIndex Then
+                If Jiter = pr.MaxIterations And ConvIter >= pr.ColorIndex Then
                     which = 1
                     Jiter = Jiter - 1
                 End If

@@ -26,7 +26,7 @@ Partial Module WeibullCalculations
 		Dim L1, L2, L3 As Double
 		Dim M4, zzm, zzv, s1, s2, s3, zValue As Double
 		Dim tol As Double = settings.ConvergenceTolerance
-		Dim Iterations As Integer = settings.ShowGroups
+		Dim Iterations As Integer = settings.MaxIterations
 		Dim group As Integer = settings.ShowSymbols
 		Dim n As Integer
 		Dim TtlCount As Double

@@ -516,7 +516,7 @@ Partial Module WeibullFunctions
 		Dim Times() As Double
 
 		CritVar = G1.ConvergenceTolerance
-		T = G1.ShowGroups
+		T = G1.MaxIterations
 		G = G1.ShowSymbols
 		N = G1.Groups(G).N
 
