@@ -1290,7 +1290,7 @@ Partial Module StatisticalRecords
 		Public Width As Double
 		Public MinTime As Double
 		Public MaxTime As Double
-		Public Radius As Double
+		Public MaxEventTime As Double
 		Public ShowStats As Integer
 		Public ShowPoints As Integer
 		Public ShowLabels As Integer
@@ -1407,7 +1407,7 @@ Partial Module StatisticalRecords
 			TargetClass.Width = Width
 			TargetClass.MinTime = MinTime
 			TargetClass.MaxTime = MaxTime
-			TargetClass.Radius = Radius
+			TargetClass.MaxEventTime = MaxEventTime
 			TargetClass.ShowStats = ShowStats
 			TargetClass.ShowPoints = ShowPoints
 			TargetClass.ShowLabels = ShowLabels

@@ -99,7 +99,7 @@ Module SurvivalPlotBuilder
         If count < 1 Then Exit Sub
 
         plot.XMinMax.Min = 0.0#
-        plot.XMinMax.Max = settings.Radius
+        plot.XMinMax.Max = settings.MaxEventTime
 
         ReDim Preserve plot.XYData(0 To 0)
 
@@ -130,7 +130,7 @@ Module SurvivalPlotBuilder
                 plot.XMinMax.Max = settings.MaxTime
             Case KMPlotHelpers.PlotKind.LegendRefCI
                 plot.XMinMax.Min = 0.0#
-                plot.XMinMax.Max = settings.Radius
+                plot.XMinMax.Max = settings.MaxEventTime
         End Select
 
         ReDim Preserve plot.XYData(0 To 0)

@@ -556,9 +556,9 @@ Namespace Charting
                             Case 1
                                 .NumFailCensorRows = .NumFailCensorRows + 1
                                 .SumFailCensorCount = .SumFailCensorCount + x
-                                ' Radius is the largest time among rows that are not right
+                                ' MaxEventTime is the largest time among rows that are not right
                                 ' censored. Hazard curves are evaluated only up to this time.
-                                If vr.Radius < t Then vr.Radius = t
+                                If vr.MaxEventTime < t Then vr.MaxEventTime = t
                                 If .TMaxFCensor < t Then .TMaxFCensor = t
                                 If .TMinFCensor > t Then .TMinFCensor = t
                             Case 0
@@ -571,7 +571,7 @@ Namespace Charting
                                 .SumLeftCensorCount = .SumLeftCensorCount + x
                                 If .TMaxLCensor < t Then .TMaxLCensor = t
                                 If .TMinLCensor > t Then .TMinLCensor = t
-                                If vr.Radius < t Then vr.Radius = t
+                                If vr.MaxEventTime < t Then vr.MaxEventTime = t
                             Case 3
                                 .NumIntCensorRows = .NumIntCensorRows + 1
                                 .SumIntCensorCount = .SumIntCensorCount + x
@@ -583,7 +583,7 @@ Namespace Charting
                                 If .TMinICensor > w Then .TMinICensor = w
                                 If .TMax < w Then .TMax = w
                                 If .TMin > w Then .TMin = w
-                                If vr.Radius < t Then vr.Radius = t
+                                If vr.MaxEventTime < t Then vr.MaxEventTime = t
                         End Select
                     End With
                 End With
@@ -1376,17 +1376,17 @@ Namespace Charting
                 MaxTime = Times(NumDistinctTimes)
 
                 ' ShowValues 0 takes OffsetX as the bandwidth. Otherwise OffsetX is a percent of
-                ' Radius, for example 10 and 500 give 50.
+                ' MaxEventTime, for example 10 and 500 give 50.
                 If vr.ShowValues = 0 Then
                     vr.OffsetY = vr.OffsetX
                 Else
-                    vr.OffsetY = vr.OffsetX / 100.0# * vr.Radius
+                    vr.OffsetY = vr.OffsetX / 100.0# * vr.MaxEventTime
                 End If
                 ' A non-positive bandwidth becomes 1000, and any bandwidth is then capped at
-                ' Radius. The result is stored back in vr.OffsetY.
+                ' MaxEventTime. The result is stored back in vr.OffsetY.
                 If vr.OffsetY <= 0.0# Then vr.OffsetY = 1000.0#
-                If vr.OffsetY > vr.Radius Then
-                    vr.OffsetY = vr.Radius
+                If vr.OffsetY > vr.MaxEventTime Then
+                    vr.OffsetY = vr.MaxEventTime
                 End If
                 Bandwidth = vr.OffsetY
 
@@ -1397,7 +1397,7 @@ Namespace Charting
 
                     tmp = MRR0(0, k)
                     ' Grid times beyond the largest time that is not right censored get -1.7E+308.
-                    If tmp <= vr.Radius Then
+                    If tmp <= vr.MaxEventTime Then
                         Hazard_sum = 0.0#
                         Var_hazard_sum = 0.0#
                         found = 0
