@@ -31,11 +31,11 @@ Module ArrayHelper2
     ''' Kaplan-Meier survival after the time and, for each event code 1..PageWidth, BlockLower(code)
     ''' to the cumulative incidence, BlockUpper(code) to its delta-method variance and
     ''' BlockEstimates(code) / BlockErrors(code) to its upper and lower limits at the two-sided
-    ''' significance level EndAngle (kept in 0..1).</summary>
+    ''' significance level ConfidenceAlpha (kept in 0..1).</summary>
     Public Sub CalcSurvivalTable(ByRef settings As StatisticalRecords.ChartSettings, ByRef blocks() As StatisticalRecords.NumericBlock)
         Dim g As Integer = settings.ShowSymbols
         Dim codes As Integer = settings.PageWidth
-        Dim z As Double = MathHelper2.InverseNormal(1 - settings.EndAngle / 2)
+        Dim z As Double = MathHelper2.InverseNormal(1 - settings.ConfidenceAlpha / 2)
         Dim idx(blocks.GetUpperBound(0)) As Integer
         Dim m As Integer = 0
         Dim b As Integer, j As Integer, c As Integer

@@ -1269,7 +1269,7 @@ Partial Module StatisticalRecords
 		Public Caption As String
 		Public DashStyle As Integer
 		Public StartAngle As Double
-		Public EndAngle As Double
+		Public ConfidenceAlpha As Double
 		Public ShowMarkers As Integer
 		Public TickValues() As Double
 		Public PercentileCount As Integer
@@ -1372,7 +1372,7 @@ Partial Module StatisticalRecords
 			TargetClass.Caption = Caption
 			TargetClass.DashStyle = DashStyle
 			TargetClass.StartAngle = StartAngle
-			TargetClass.EndAngle = EndAngle
+			TargetClass.ConfidenceAlpha = ConfidenceAlpha
 			TargetClass.ShowMarkers = ShowMarkers
 			If TickValues IsNot Nothing Then
 				TargetClass.TickValues = CType(TickValues.Clone, Double())

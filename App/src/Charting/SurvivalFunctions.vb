@@ -1335,7 +1335,7 @@ Loop1:
             pr.Groups(CurGroup).LogLikelihood = .wMLE.LogLikelihood
             ' Zval is the multiplier applied to the standard errors for the confidence limits
             ' below.
-            Zval = Abs(MathHelper2.ToAbsoluteValue(pr.EndAngle / 2))
+            Zval = Abs(MathHelper2.ToAbsoluteValue(pr.ConfidenceAlpha / 2))
 
             Select Case pr.DistributionType
                 Case 4, 8

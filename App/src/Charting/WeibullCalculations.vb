@@ -139,7 +139,7 @@ L5059:
 			.Q.SE = System.Math.Sqrt(System.Math.Abs(.F2Int(2, 2)))
 		End With
 		With settings.Groups(group).wMLE
-			M4 = settings.EndAngle / 2
+			M4 = settings.ConfidenceAlpha / 2
 			zValue = System.Math.Abs(MathHelper2.ToAbsoluteValue(M4))
 			.P.Lower = .P.Value - zValue * .P.SE
 			.P.Upper = .P.Value + zValue * .P.SE

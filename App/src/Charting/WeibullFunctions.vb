@@ -639,8 +639,8 @@ Partial Module WeibullFunctions
 
 		'----Get confidence bounds
 		'--Convert from the two-tail significance level to the one-tail
-		Z = 1 - G1.EndAngle / 2
-		' EndAngle is the two-sided significance level; 0.05 gives 0.975.
+		Z = 1 - G1.ConfidenceAlpha / 2
+		' ConfidenceAlpha is the two-sided significance level; 0.05 gives 0.975.
 		ThresholdVar = MathHelper2.ToAbsoluteValue(Z) ' ThresholdVar is now value of the standardized normal variable
 		Eta = G1.Groups(G1.ShowSymbols).wMLE.Scale.Value
 		Beta = G1.Groups(G1.ShowSymbols).wMLE.Shape.Value
@@ -981,7 +981,7 @@ Partial Module WeibullFunctions
 		VarFail = 0
 		CumHazard = 0
 		HL = 0
-		ZArg = 1 - Weib.EndAngle / 2
+		ZArg = 1 - Weib.ConfidenceAlpha / 2
 		ZValue = MathHelper2.ToAbsoluteValue(ZArg)
 		For M = 1 To N
 			With Group(M)
