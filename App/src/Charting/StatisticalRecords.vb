@@ -1278,7 +1278,7 @@ Partial Module StatisticalRecords
 		Public RefLineValues() As Double
 		Public Groups() As WeibullGroupType
 		Public ReferenceLine As Double
-		Public Midpoint As Double
+		Public HazardMin As Double
 		Public Baseline As Double
 		Public Ceiling As Double
 		Public MaxIterations As Integer
@@ -1397,7 +1397,7 @@ Partial Module StatisticalRecords
 				Next I
 			End If
 			TargetClass.ReferenceLine = ReferenceLine
-			TargetClass.Midpoint = Midpoint
+			TargetClass.HazardMin = HazardMin
 			TargetClass.Baseline = Baseline
 			TargetClass.Ceiling = Ceiling
 			TargetClass.MaxIterations = MaxIterations

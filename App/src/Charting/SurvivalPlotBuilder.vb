@@ -31,7 +31,7 @@ Module SurvivalPlotBuilder
                 currentValue = 0
                 upperValue = 0
                 lowerValue = 0
-                plot.YMinMax.Min = settings.Midpoint
+                plot.YMinMax.Min = settings.HazardMin
                 plot.YMinMax.Max = settings.ReferenceLine
                 plot.CLMinMax.Min = settings.Baseline
                 plot.CLMinMax.Max = settings.Ceiling
