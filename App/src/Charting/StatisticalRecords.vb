@@ -1277,7 +1277,7 @@ Partial Module StatisticalRecords
 		Public ShowRefLines As Integer
 		Public RefLineValues() As Double
 		Public Groups() As WeibullGroupType
-		Public ReferenceLine As Double
+		Public HazardMax As Double
 		Public HazardMin As Double
 		Public Baseline As Double
 		Public Ceiling As Double
@@ -1396,7 +1396,7 @@ Partial Module StatisticalRecords
 					TargetClass.Groups(I) = CType(Groups(I).Clone, WeibullGroupType)
 				Next I
 			End If
-			TargetClass.ReferenceLine = ReferenceLine
+			TargetClass.HazardMax = HazardMax
 			TargetClass.HazardMin = HazardMin
 			TargetClass.Baseline = Baseline
 			TargetClass.Ceiling = Ceiling

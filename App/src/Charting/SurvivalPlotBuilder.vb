@@ -32,7 +32,7 @@ Module SurvivalPlotBuilder
                 upperValue = 0
                 lowerValue = 0
                 plot.YMinMax.Min = settings.HazardMin
-                plot.YMinMax.Max = settings.ReferenceLine
+                plot.YMinMax.Max = settings.HazardMax
                 plot.CLMinMax.Min = settings.Baseline
                 plot.CLMinMax.Max = settings.Ceiling
         End Select

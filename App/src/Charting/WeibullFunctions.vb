@@ -914,7 +914,7 @@ Partial Module WeibullFunctions
 		TMaxFail = -1.7E+308
 		NumFailRows = 0
 		NumCensorRows = 0
-		Weib.ReferenceLine = -1.7E+308
+		Weib.HazardMax = -1.7E+308
 		Weib.HazardMin = -1.7E+308
 		Weib.Ceiling = -1.7E+308
 		Weib.Baseline = -1.7E+308
@@ -1079,7 +1079,7 @@ Partial Module WeibullFunctions
 						.Hazard(3).Lower = KaplanMeierAnalysis.LogLogTransform(.SurvivalCL(3).Upper)
 						For I = 1 To 4
 							' Find max confidence limits for each CI at a given time.
-							MathHelper.UpdateLimits(.Hazard(I).Value, Weib.HazardMin, Weib.ReferenceLine)
+							MathHelper.UpdateLimits(.Hazard(I).Value, Weib.HazardMin, Weib.HazardMax)
 							MathHelper.UpdateLimits(.Hazard(I).Lower, Weib.Baseline, Weib.Ceiling)
 							MathHelper.UpdateLimits(.Hazard(I).Upper, Weib.Baseline, Weib.Ceiling)
 						Next I
