@@ -1279,7 +1279,7 @@ Partial Module StatisticalRecords
 		Public Groups() As WeibullGroupType
 		Public HazardMax As Double
 		Public HazardMin As Double
-		Public Baseline As Double
+		Public HazardBoundMin As Double
 		Public Ceiling As Double
 		Public MaxIterations As Integer
 		Public ConvergenceTolerance As Double
@@ -1398,7 +1398,7 @@ Partial Module StatisticalRecords
 			End If
 			TargetClass.HazardMax = HazardMax
 			TargetClass.HazardMin = HazardMin
-			TargetClass.Baseline = Baseline
+			TargetClass.HazardBoundMin = HazardBoundMin
 			TargetClass.Ceiling = Ceiling
 			TargetClass.MaxIterations = MaxIterations
 			TargetClass.ConvergenceTolerance = ConvergenceTolerance

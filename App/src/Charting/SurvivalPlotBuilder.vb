@@ -33,7 +33,7 @@ Module SurvivalPlotBuilder
                 lowerValue = 0
                 plot.YMinMax.Min = settings.HazardMin
                 plot.YMinMax.Max = settings.HazardMax
-                plot.CLMinMax.Min = settings.Baseline
+                plot.CLMinMax.Min = settings.HazardBoundMin
                 plot.CLMinMax.Max = settings.Ceiling
         End Select
 
