@@ -1280,7 +1280,7 @@ Partial Module StatisticalRecords
 		Public HazardMax As Double
 		Public HazardMin As Double
 		Public HazardBoundMin As Double
-		Public Ceiling As Double
+		Public HazardBoundMax As Double
 		Public MaxIterations As Integer
 		Public ConvergenceTolerance As Double
 		''' <summary>
@@ -1399,7 +1399,7 @@ Partial Module StatisticalRecords
 			TargetClass.HazardMax = HazardMax
 			TargetClass.HazardMin = HazardMin
 			TargetClass.HazardBoundMin = HazardBoundMin
-			TargetClass.Ceiling = Ceiling
+			TargetClass.HazardBoundMax = HazardBoundMax
 			TargetClass.MaxIterations = MaxIterations
 			TargetClass.ConvergenceTolerance = ConvergenceTolerance
 			' The brackets are needed on both sides of the assignment because Step is a keyword.

@@ -34,7 +34,7 @@ Module SurvivalPlotBuilder
                 plot.YMinMax.Min = settings.HazardMin
                 plot.YMinMax.Max = settings.HazardMax
                 plot.CLMinMax.Min = settings.HazardBoundMin
-                plot.CLMinMax.Max = settings.Ceiling
+                plot.CLMinMax.Max = settings.HazardBoundMax
         End Select
 
         'For Hazard plots, the first point will also at zero at the vertical

@@ -916,7 +916,7 @@ Partial Module WeibullFunctions
 		NumCensorRows = 0
 		Weib.HazardMax = -1.7E+308
 		Weib.HazardMin = -1.7E+308
-		Weib.Ceiling = -1.7E+308
+		Weib.HazardBoundMax = -1.7E+308
 		Weib.HazardBoundMin = -1.7E+308
 		' Height and Depth start over only while ShowStats is 0. After that they keep the smallest
 		' and largest time over every group passed in.
@@ -1080,8 +1080,8 @@ Partial Module WeibullFunctions
 						For I = 1 To 4
 							' Find max confidence limits for each CI at a given time.
 							MathHelper.UpdateLimits(.Hazard(I).Value, Weib.HazardMin, Weib.HazardMax)
-							MathHelper.UpdateLimits(.Hazard(I).Lower, Weib.HazardBoundMin, Weib.Ceiling)
-							MathHelper.UpdateLimits(.Hazard(I).Upper, Weib.HazardBoundMin, Weib.Ceiling)
+							MathHelper.UpdateLimits(.Hazard(I).Lower, Weib.HazardBoundMin, Weib.HazardBoundMax)
+							MathHelper.UpdateLimits(.Hazard(I).Upper, Weib.HazardBoundMin, Weib.HazardBoundMax)
 						Next I
 					Else
 						For I = 1 To 4
