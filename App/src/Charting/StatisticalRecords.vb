@@ -1235,7 +1235,7 @@ Partial Module StatisticalRecords
 		Public BarWidth As Double
 		Public ShowBorder As Integer
 		Public ShowGrid As Integer
-		Public AxisScale As Double
+		Public LargestTime As Double
 		Public XAxisTitle As String
 		Public ShowLegend As Integer
 		Public ShowValues As Integer
@@ -1338,7 +1338,7 @@ Partial Module StatisticalRecords
 			TargetClass.BarWidth = BarWidth
 			TargetClass.ShowBorder = ShowBorder
 			TargetClass.ShowGrid = ShowGrid
-			TargetClass.AxisScale = AxisScale
+			TargetClass.LargestTime = LargestTime
 			TargetClass.XAxisTitle = XAxisTitle
 			TargetClass.ShowLegend = ShowLegend
 			TargetClass.ShowValues = ShowValues

@@ -336,7 +336,7 @@ Namespace Charting
             ReDim lp(k)
 
             'Read the data
-            vr.AxisScale = 0.0#
+            vr.LargestTime = 0.0#
             ii = 0
             For i = 1 To NumRows
                 If i Mod 50 = 0 Then
@@ -427,9 +427,9 @@ Namespace Charting
                             .Time = t
                             .Time0 = w
                         End With
-                        ' AxisScale tracks the largest time seen, including interval starts.
-                        If vr.AxisScale < t Then vr.AxisScale = t
-                        If vr.AxisScale < w Then vr.AxisScale = w
+                        ' LargestTime tracks the largest time seen, including interval starts.
+                        If vr.LargestTime < t Then vr.LargestTime = t
+                        If vr.LargestTime < w Then vr.LargestTime = w
                         'look to see if there is a group variable
                         If vr.GroupFactorIndex > 0 Then
                             Row(ii).Group = lp0(vptr(vr.GroupFactorIndex).VarNo)

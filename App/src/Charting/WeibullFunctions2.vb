@@ -7,7 +7,7 @@ Namespace Charting
 
 		Public Sub LoadWeibullRows(ByRef settings As StatisticalRecords.ChartSettings, ByRef factors As StatisticalTypes.FactorType(), ByRef rowTypes As ValueModule.ValueType(), ByRef groupText As String(), ByRef groupValues As Object(), ByRef rows() As StatisticalRecords.WeibullRowType, ByRef rowData As Object(), ByRef errorMessage As String, ByRef panel As BRAVATRO.PanelFrm)
 			' GroupCount becomes the running number of distinct group values, RowCount the number
-			' of accepted rows, and AxisScale the largest accepted time.
+			' of accepted rows, and LargestTime the largest accepted time.
 			settings.GroupCount = 0
 			errorMessage = ""
 			Dim count As Double
@@ -31,7 +31,7 @@ Namespace Charting
 			ArrayHelper2.DimWeibullTable(numObs, rows)
 			groupUpper = 10
 			ReDim groupValues(groupUpper)
-			settings.AxisScale = 0
+			settings.LargestTime = 0
 			settings.RowCount = 0
 
 			For rw = 1 To numObs
@@ -101,8 +101,8 @@ Namespace Charting
 							.Count = count
 							.Time = response
 						End With
-						If settings.AxisScale < response Then settings.AxisScale = response
-						If settings.AxisScale < tMax Then settings.AxisScale = tMax
+						If settings.LargestTime < response Then settings.LargestTime = response
+						If settings.LargestTime < tMax Then settings.LargestTime = tMax
 
 						' Rows keep the raw group value rather than an index, because groupValues
 						' is sorted after the loop and BuildWeibullGroups assigns numbers from the
