@@ -28,13 +28,13 @@ Module ArrayHelper2
     ''' <summary>Survival table of group settings.ShowSymbols over its blocks (one per distinct time, as
     ''' BuildWeibullGroups makes them: BlockWeight the time, BlockMinimum the number at risk,
     ''' BlockVariance the events, BlockValues(code) the events of each code). Sets BlockMaximum to the
-    ''' Kaplan-Meier survival after the time and, for each event code 1..PageWidth, BlockLower(code)
+    ''' Kaplan-Meier survival after the time and, for each event code 1..EventCodeCount, BlockLower(code)
     ''' to the cumulative incidence, BlockUpper(code) to its delta-method variance and
     ''' BlockEstimates(code) / BlockErrors(code) to its upper and lower limits at the two-sided
     ''' significance level ConfidenceAlpha (kept in 0..1).</summary>
     Public Sub CalcSurvivalTable(ByRef settings As StatisticalRecords.ChartSettings, ByRef blocks() As StatisticalRecords.NumericBlock)
         Dim g As Integer = settings.ShowSymbols
-        Dim codes As Integer = settings.PageWidth
+        Dim codes As Integer = settings.EventCodeCount
         Dim z As Double = MathHelper2.InverseNormal(1 - settings.ConfidenceAlpha / 2)
         Dim idx(blocks.GetUpperBound(0)) As Integer
         Dim m As Integer = 0

@@ -1219,7 +1219,7 @@ Partial Module StatisticalRecords
 		Public RowLabels() As String
 		Public ColumnLabels() As String
 		Public GroupLabels() As String
-		Public PageWidth As Integer
+		Public EventCodeCount As Integer
 		Public PageHeight As Integer
 		Public MarginLeft As Integer
 		Public MarginTop As Integer
@@ -1322,7 +1322,7 @@ Partial Module StatisticalRecords
 			If GroupLabels IsNot Nothing Then
 				TargetClass.GroupLabels = CType(GroupLabels.Clone, String())
 			End If
-			TargetClass.PageWidth = PageWidth
+			TargetClass.EventCodeCount = EventCodeCount
 			TargetClass.PageHeight = PageHeight
 			TargetClass.MarginLeft = MarginLeft
 			TargetClass.MarginTop = MarginTop

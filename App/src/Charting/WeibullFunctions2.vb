@@ -64,8 +64,8 @@ Namespace Charting
 					' row.
 					groupString = Trim(CStr(rowData(settings.GridLines)))
 					matched = -1
-					If settings.PageWidth > 0 Then
-						For grp = 1 To settings.PageWidth
+					If settings.EventCodeCount > 0 Then
+						For grp = 1 To settings.EventCodeCount
 							If groupString = settings.RowLabels(grp) Then
 								matched = grp
 								Exit For
@@ -186,13 +186,13 @@ Namespace Charting
 
 			For g = 1 To settings.GroupCount
 				With settings.Groups(g)
-					' These arrays are indexed by code: 0 is censored, and 1 to PageWidth are the
+					' These arrays are indexed by code: 0 is censored, and 1 to EventCodeCount are the
 					' event codes matched in LoadWeibullRows.
-					ReDim .NumRows(settings.PageWidth)
-					ReDim .SumCount(settings.PageWidth)
-					ReDim .TMn(settings.PageWidth)
-					ReDim .TMx(settings.PageWidth)
-					For c = 0 To settings.PageWidth
+					ReDim .NumRows(settings.EventCodeCount)
+					ReDim .SumCount(settings.EventCodeCount)
+					ReDim .TMn(settings.EventCodeCount)
+					ReDim .TMx(settings.EventCodeCount)
+					For c = 0 To settings.EventCodeCount
 						.TMn(c) = 1.7E+308
 						.TMx(c) = -1.7E+308
 					Next c
@@ -235,7 +235,7 @@ Namespace Charting
 
 			For g = 1 To settings.GroupCount
 				With settings.Groups(g)
-					For c = 0 To settings.PageWidth
+					For c = 0 To settings.EventCodeCount
 						' A minimum still at its starting sentinel means no row had that code. It
 						' is set to -1.7E+308 so that "no data" has a single marker, which
 						' CompareTwoGroups tests for.
@@ -306,7 +306,7 @@ Namespace Charting
 							' TCount 10 with counts 3 at time 2 and 2 at time 5 gives 10 at time 2
 							' and 7 at time 5.
 							blocks(k).BlockMinimum = settings.Groups(g).TCount - total
-							ReDim blocks(k).BlockValues(settings.PageWidth)
+							ReDim blocks(k).BlockValues(settings.EventCodeCount)
 						End If
 						censor = merged(r).Censor
 						If censor >= 0 Then
@@ -1040,7 +1040,7 @@ Namespace Charting
 
 				For g = 1 To settings.GroupCount
 					With settings.Groups(g)
-						For c = 0 To settings.PageWidth
+						For c = 0 To settings.EventCodeCount
 							' -1.7E+308 marks a code with no rows in that group and is skipped.
 							If .TMn(c) <> -1.7E+308 AndAlso .TMn(c) < minTime Then
 								minTime = .TMn(c)
