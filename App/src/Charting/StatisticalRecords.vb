@@ -1232,7 +1232,7 @@ Partial Module StatisticalRecords
 		Public GroupFactorIndex As Integer
 		Public LabelAngle As Integer
 		Public GridLines As Integer
-		Public BarWidth As Double
+		Public ZeroTimeValue As Double
 		Public ShowBorder As Integer
 		Public ShowGrid As Integer
 		Public LargestTime As Double
@@ -1335,7 +1335,7 @@ Partial Module StatisticalRecords
 			TargetClass.GroupFactorIndex = GroupFactorIndex
 			TargetClass.LabelAngle = LabelAngle
 			TargetClass.GridLines = GridLines
-			TargetClass.BarWidth = BarWidth
+			TargetClass.ZeroTimeValue = ZeroTimeValue
 			TargetClass.ShowBorder = ShowBorder
 			TargetClass.ShowGrid = ShowGrid
 			TargetClass.LargestTime = LargestTime

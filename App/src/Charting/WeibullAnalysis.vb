@@ -353,9 +353,9 @@ Namespace Charting
                     'used to determine whether missing or not
                     If vptr(1).IsMissing = False Then
                         t = lp0(vptr(1).VarNo)
-                        ' A zero time is replaced by BarWidth, and a time still at or below zero
+                        ' A zero time is replaced by ZeroTimeValue, and a time still at or below zero
                         ' drops the row.
-                        If t = 0.0# Then t = vr.BarWidth
+                        If t = 0.0# Then t = vr.ZeroTimeValue
                         If t <= 0 Then NonMissing = 1
                     Else
                         NonMissing = 1
@@ -390,7 +390,7 @@ Namespace Charting
                             ' -1.7E+308 marks a missing second time, which drops the row.
                             If lp0(vr.ShowFrame) <> -1.7E+308 Then
                                 w = lp0(vr.ShowFrame)
-                                If w = 0.0# Then w = vr.BarWidth
+                                If w = 0.0# Then w = vr.ZeroTimeValue
                                 If w <= 0 Then NonMissing = 1
                                 ' An interval of zero width is recorded as an exact failure.
                                 If w = t Then

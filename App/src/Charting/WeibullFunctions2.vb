@@ -49,10 +49,10 @@ Namespace Charting
 					'check for errors
 					If Not rowTypes(1).IsMissing Then
 						response = CDbl(rowData(rowTypes(1).VarNo))
-						' A zero time takes BarWidth and is still rejected unless BarWidth is
+						' A zero time takes ZeroTimeValue and is still rejected unless ZeroTimeValue is
 						' positive.
 						If response = 0 Then
-							response = settings.BarWidth
+							response = settings.ZeroTimeValue
 						End If
 						If response <= 0 Then badRow = 1
 					Else
