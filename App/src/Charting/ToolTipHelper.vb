@@ -52,27 +52,27 @@ Partial Module ToolTipHelper
    End Sub
 
    ''' <summary>
-   ''' Replaces the text in place with its wrapped lines, each followed by a separator string, then
+   ''' Replaces the text in place with its textBlock lines, each followed by a separator string, then
    ''' appends a closing string. Empty text is left unchanged.
    ''' </summary>
    Public Sub ExpandToolTipText(ByRef ToolTip As String)
-      Dim HereMText As RichTextHelper.LineBlock
+      Dim textBlock As RichTextHelper.LineBlock
       Dim i As Integer
 
       If Len(ToolTip) > 0 Then
          ' Resetting the block clears all its fields, so nothing from an earlier value carries
          ' over.
-         HereMText = Nothing
-         HereMText.Text = ToolTip
+         textBlock = Nothing
+         textBlock.Text = ToolTip
          ToolTip = ""
          ' Numeric text is used as an index into ReportSettings.Messages.
-         If IsNumeric(HereMText.Text) Then
-            HereMText.Text = ReportSettings.Messages(CInt(HereMText.Text))
+         If IsNumeric(textBlock.Text) Then
+            textBlock.Text = ReportSettings.Messages(CInt(textBlock.Text))
          End If
-         RichTextHelper.MTextWrap(HereMText, True)
-         SetMTextWidth(HereMText)
-         For i = 1 To HereMText.Count
-            ToolTip = ToolTip & Trim(HereMText.Lines(i).Text) & StringTable2.GetText(175687)
+         RichTextHelper.MTextWrap(textBlock, True)
+         SetMTextWidth(textBlock)
+         For i = 1 To textBlock.Count
+            ToolTip = ToolTip & Trim(textBlock.Lines(i).Text) & StringTable2.GetText(175687)
          Next i
          ToolTip = ToolTip & StringTable2.GetText(278581)
       End If
