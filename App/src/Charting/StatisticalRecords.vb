@@ -1245,7 +1245,7 @@ Partial Module StatisticalRecords
 		Public Padding As Double
 		Public Orientation As Integer
 		Public Rotation As Double
-		Public Precision As Integer
+		Public MaxGenerations As Integer
 		Public YAxisTitle As String
 		Public FooterText As String
 		Public HeaderText As String
@@ -1348,7 +1348,7 @@ Partial Module StatisticalRecords
 			TargetClass.Padding = Padding
 			TargetClass.Orientation = Orientation
 			TargetClass.Rotation = Rotation
-			TargetClass.Precision = Precision
+			TargetClass.MaxGenerations = MaxGenerations
 			TargetClass.YAxisTitle = YAxisTitle
 			TargetClass.FooterText = FooterText
 			TargetClass.HeaderText = HeaderText

@@ -1080,8 +1080,8 @@ Module SurvivalFunctions
             ' j) in range.
             If Best = 0 Then Best = 1
 
-            ' pr.Precision caps the number of generations, with a progress note every fifth.
-            For Jiter = 1 To pr.Precision
+            ' pr.MaxGenerations caps the number of generations, with a progress note every fifth.
+            For Jiter = 1 To pr.MaxGenerations
                 .wMLE.DeIters = Jiter
                 If Jiter Mod 5 = 0 Then
                     RichTextHelper.AppendNote(PanelForm.RichTextBox_Notes, StringTable2.GetText(908975) & Jiter)

@@ -1043,9 +1043,9 @@ Namespace Charting
                     topvalue = 1
                 End If
 
-                ' At most Precision sweeps. The loop stops early after a sweep with no
+                ' At most MaxGenerations sweeps. The loop stops early after a sweep with no
                 ' improvement.
-                For iterp = 1 To vr.Precision
+                For iterp = 1 To vr.MaxGenerations
                     vr.Groups(vr.ShowSymbols).wPP.DeIters = iterp
                     If iterp Mod 5 = 0 Then
                         With PanelFrm1
