@@ -1252,7 +1252,7 @@ Partial Module StatisticalRecords
 		Public FileName As String
 		Public ShowFrame As Integer
 		Public Scale2 As Double
-		Public ColorIndex As Integer
+		Public MaxRestarts As Integer
 		Public DerivativeStep As Double
 		Public MinValue As Double
 		Public MaxValue As Double
@@ -1355,7 +1355,7 @@ Partial Module StatisticalRecords
 			TargetClass.FileName = FileName
 			TargetClass.ShowFrame = ShowFrame
 			TargetClass.Scale2 = Scale2
-			TargetClass.ColorIndex = ColorIndex
+			TargetClass.MaxRestarts = MaxRestarts
 			TargetClass.DerivativeStep = DerivativeStep
 			TargetClass.MinValue = MinValue
 			TargetClass.MaxValue = MaxValue

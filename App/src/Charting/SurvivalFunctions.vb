@@ -1143,10 +1143,10 @@ Loop1:
             .wMLE.NwRestarts = ConvIter
 
             If ConvIter > 1 Then
-                ' Restarts stop after pr.ColorIndex runs. They also stop at once if no evaluation
+                ' Restarts stop after pr.MaxRestarts runs. They also stop at once if no evaluation
                 ' has ever beaten the -1.7E+308 sentinel, because MxLike.B would then hold no
                 ' scored point.
-                If ConvIter > pr.ColorIndex OrElse Not (.wMLE.MxLike.Likelihood > -1.7E+308) Then GoTo Est_End
+                If ConvIter > pr.MaxRestarts OrElse Not (.wMLE.MxLike.Likelihood > -1.7E+308) Then GoTo Est_End
 
                 ' Each restart multiplies the step by pr.Scale2. Once the step falls below 0.001
                 ' it resets to pr.Tolerance, and the start becomes each best-so-far value times a
@@ -1308,7 +1308,7 @@ Loop1:
                 ' This fires on the last iteration of the last allowed restart. Forcing which = 1
                 ' and stepping Jiter back makes the For loop run once more, so the final Hessian
                 ' pass still happens without convergence.
-                If Jiter = pr.MaxIterations And ConvIter >= pr.ColorIndex Then
+                If Jiter = pr.MaxIterations And ConvIter >= pr.MaxRestarts Then
                     which = 1
                     Jiter = Jiter - 1
                 End If
