@@ -1251,7 +1251,7 @@ Partial Module StatisticalRecords
 		Public HeaderText As String
 		Public FileName As String
 		Public ShowFrame As Integer
-		Public Scale2 As Double
+		Public StepFactor As Double
 		Public MaxRestarts As Integer
 		Public DerivativeStep As Double
 		Public MinValue As Double
@@ -1354,7 +1354,7 @@ Partial Module StatisticalRecords
 			TargetClass.HeaderText = HeaderText
 			TargetClass.FileName = FileName
 			TargetClass.ShowFrame = ShowFrame
-			TargetClass.Scale2 = Scale2
+			TargetClass.StepFactor = StepFactor
 			TargetClass.MaxRestarts = MaxRestarts
 			TargetClass.DerivativeStep = DerivativeStep
 			TargetClass.MinValue = MinValue

@@ -1148,10 +1148,10 @@ Loop1:
                 ' scored point.
                 If ConvIter > pr.MaxRestarts OrElse Not (.wMLE.MxLike.Likelihood > -1.7E+308) Then GoTo Est_End
 
-                ' Each restart multiplies the step by pr.Scale2. Once the step falls below 0.001
+                ' Each restart multiplies the step by pr.StepFactor. Once the step falls below 0.001
                 ' it resets to pr.Tolerance, and the start becomes each best-so-far value times a
                 ' random factor in [0, 1).
-                MxChng = MxChng * pr.Scale2
+                MxChng = MxChng * pr.StepFactor
                 If MxChng < 0.001 Then
                     MxChng = pr.Tolerance
 
@@ -1165,7 +1165,7 @@ Loop1:
                     ' If the best likelihood has not changed since the previous restart, the step
                     ' shrinks a second time before retrying from the best point.
                     If BasBV1 = .wMLE.MxLike.Likelihood Then
-                        MxChng = MxChng * pr.Scale2
+                        MxChng = MxChng * pr.StepFactor
                     End If
                     For j = 1 To cg
                         .wMLE.B(1, j) = .wMLE.MxLike.B(j)
