@@ -1257,7 +1257,7 @@ Partial Module StatisticalRecords
 		Public MinValue As Double
 		Public MaxValue As Double
 		Public Threshold2 As Double
-		Public Tolerance As Double
+		Public InitialStep As Double
 		Public DistributionType As Integer
 		Public GroupCount As Integer
 		Public RowCount As Integer
@@ -1360,7 +1360,7 @@ Partial Module StatisticalRecords
 			TargetClass.MinValue = MinValue
 			TargetClass.MaxValue = MaxValue
 			TargetClass.Threshold2 = Threshold2
-			TargetClass.Tolerance = Tolerance
+			TargetClass.InitialStep = InitialStep
 			TargetClass.DistributionType = DistributionType
 			TargetClass.GroupCount = GroupCount
 			TargetClass.RowCount = RowCount

@@ -1136,7 +1136,7 @@ Module SurvivalFunctions
             BSpread = sd
             ConvIter = 0
             BasBV1 = -1.7E+308
-            MxChng = pr.Tolerance
+            MxChng = pr.InitialStep
             '---------------
 Loop1:
             ConvIter = ConvIter + 1
@@ -1149,11 +1149,11 @@ Loop1:
                 If ConvIter > pr.MaxRestarts OrElse Not (.wMLE.MxLike.Likelihood > -1.7E+308) Then GoTo Est_End
 
                 ' Each restart multiplies the step by pr.StepFactor. Once the step falls below 0.001
-                ' it resets to pr.Tolerance, and the start becomes each best-so-far value times a
+                ' it resets to pr.InitialStep, and the start becomes each best-so-far value times a
                 ' random factor in [0, 1).
                 MxChng = MxChng * pr.StepFactor
                 If MxChng < 0.001 Then
-                    MxChng = pr.Tolerance
+                    MxChng = pr.InitialStep
 
                     'if no improvement found then restart
                     'With a new basic value for each random search.
