@@ -1263,7 +1263,7 @@ Partial Module StatisticalRecords
 		Public RowCount As Integer
 		Public ShowSymbols As Integer
 		Public PlottingPositionType As Integer
-		Public CenterX As Double
+		Public ThresholdTolerance As Double
 		Public MaxBisectionSteps As Integer
 		Public CenterY As Double
 		Public Caption As String
@@ -1366,7 +1366,7 @@ Partial Module StatisticalRecords
 			TargetClass.RowCount = RowCount
 			TargetClass.ShowSymbols = ShowSymbols
 			TargetClass.PlottingPositionType = PlottingPositionType
-			TargetClass.CenterX = CenterX
+			TargetClass.ThresholdTolerance = ThresholdTolerance
 			TargetClass.MaxBisectionSteps = MaxBisectionSteps
 			TargetClass.CenterY = CenterY
 			TargetClass.Caption = Caption

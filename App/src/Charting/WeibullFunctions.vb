@@ -850,11 +850,11 @@ Partial Module WeibullFunctions
 						End If
 						'---test if convergence condition is met
 						If ConvParm > 0 Then
-							' Stops when the interval in SigmaFailedTime units is below CenterX,
+							' Stops when the interval in SigmaFailedTime units is below ThresholdTolerance,
 							' or after MaxBisectionSteps midpoints. wPP then holds the fit at the last
 							' midpoint.
 							ThresholdIncrement = (LowerIntervalEstimate - UpperIntervalEstimate) / .SigmaFailedTime
-							If ThresholdIncrement < Weib.CenterX Then
+							If ThresholdIncrement < Weib.ThresholdTolerance Then
 								ReadyToExit = 1
 							Else
 								ReadyToExit = 0
