@@ -1268,7 +1268,7 @@ Partial Module StatisticalRecords
 		Public CenterY As Double
 		Public Caption As String
 		Public DashStyle As Integer
-		Public StartAngle As Double
+		Public ThresholdFloor As Double
 		Public ConfidenceAlpha As Double
 		Public ShowMarkers As Integer
 		Public TickValues() As Double
@@ -1371,7 +1371,7 @@ Partial Module StatisticalRecords
 			TargetClass.CenterY = CenterY
 			TargetClass.Caption = Caption
 			TargetClass.DashStyle = DashStyle
-			TargetClass.StartAngle = StartAngle
+			TargetClass.ThresholdFloor = ThresholdFloor
 			TargetClass.ConfidenceAlpha = ConfidenceAlpha
 			TargetClass.ShowMarkers = ShowMarkers
 			If TickValues IsNot Nothing Then

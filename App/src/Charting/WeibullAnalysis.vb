@@ -1006,8 +1006,8 @@ Namespace Charting
                 End With
                 ' For example, with MaxVal 120, UpperLimit is 119.9988.
                 UpperLimit = MaxVal * 0.99999
-                LowerLimit = vr.StartAngle
-                MinThreshold = vr.StartAngle
+                LowerLimit = vr.ThresholdFloor
+                MinThreshold = vr.ThresholdFloor
                 ' If the configured minimum is not below the upper limit, 0 is used instead.
                 If LowerLimit > UpperLimit Then LowerLimit = 0.0#
                 If MinThreshold > UpperLimit Then MinThreshold = 0.0#
