@@ -1231,7 +1231,7 @@ Partial Module StatisticalRecords
 		Public TickCount As Integer
 		Public GroupFactorIndex As Integer
 		Public LabelAngle As Integer
-		Public GridLines As Integer
+		Public CensorColumn As Integer
 		Public ZeroTimeValue As Double
 		Public ShowBorder As Integer
 		Public ShowGrid As Integer
@@ -1334,7 +1334,7 @@ Partial Module StatisticalRecords
 			TargetClass.TickCount = TickCount
 			TargetClass.GroupFactorIndex = GroupFactorIndex
 			TargetClass.LabelAngle = LabelAngle
-			TargetClass.GridLines = GridLines
+			TargetClass.CensorColumn = CensorColumn
 			TargetClass.ZeroTimeValue = ZeroTimeValue
 			TargetClass.ShowBorder = ShowBorder
 			TargetClass.ShowGrid = ShowGrid

@@ -361,14 +361,14 @@ Namespace Charting
                         NonMissing = 1
                     End If
                     'determine censor variable
-                    If vr.GridLines = 0 Then
+                    If vr.CensorColumn = 0 Then
                         Censor = 1
                     Else
                         ' The codes are 1 failure, 0 right censored, 2 left censored and 3
                         ' interval censored (see the list further down). A blank or unrecognised
                         ' label counts as a failure. If two labels are equal, the first matching
                         ' Case wins.
-                        Select Case Trim(CStr(lp0(vr.GridLines)))
+                        Select Case Trim(CStr(lp0(vr.CensorColumn)))
                             Case ""
                                 Censor = 1
                             Case vr.YAxisTitle

@@ -62,7 +62,7 @@ Namespace Charting
 					' The group text sets the code. A match in RowLabels gives its index (an event
 					' code), a match in ColumnLabels gives 0 (censored), and no match rejects the
 					' row.
-					groupString = Trim(CStr(rowData(settings.GridLines)))
+					groupString = Trim(CStr(rowData(settings.CensorColumn)))
 					matched = -1
 					If settings.EventCodeCount > 0 Then
 						For grp = 1 To settings.EventCodeCount
