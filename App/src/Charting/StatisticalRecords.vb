@@ -1240,7 +1240,7 @@ Partial Module StatisticalRecords
 		Public ShowLegend As Integer
 		Public ShowValues As Integer
 		Public OffsetX As Double
-		Public OffsetY As Double
+		Public KernelBandwidth As Double
 		Public Spacing As Double
 		Public Padding As Double
 		Public Orientation As Integer
@@ -1343,7 +1343,7 @@ Partial Module StatisticalRecords
 			TargetClass.ShowLegend = ShowLegend
 			TargetClass.ShowValues = ShowValues
 			TargetClass.OffsetX = OffsetX
-			TargetClass.OffsetY = OffsetY
+			TargetClass.KernelBandwidth = KernelBandwidth
 			TargetClass.Spacing = Spacing
 			TargetClass.Padding = Padding
 			TargetClass.Orientation = Orientation

@@ -1378,17 +1378,17 @@ Namespace Charting
                 ' ShowValues 0 takes OffsetX as the bandwidth. Otherwise OffsetX is a percent of
                 ' MaxEventTime, for example 10 and 500 give 50.
                 If vr.ShowValues = 0 Then
-                    vr.OffsetY = vr.OffsetX
+                    vr.KernelBandwidth = vr.OffsetX
                 Else
-                    vr.OffsetY = vr.OffsetX / 100.0# * vr.MaxEventTime
+                    vr.KernelBandwidth = vr.OffsetX / 100.0# * vr.MaxEventTime
                 End If
                 ' A non-positive bandwidth becomes 1000, and any bandwidth is then capped at
-                ' MaxEventTime. The result is stored back in vr.OffsetY.
-                If vr.OffsetY <= 0.0# Then vr.OffsetY = 1000.0#
-                If vr.OffsetY > vr.MaxEventTime Then
-                    vr.OffsetY = vr.MaxEventTime
+                ' MaxEventTime. The result is stored back in vr.KernelBandwidth.
+                If vr.KernelBandwidth <= 0.0# Then vr.KernelBandwidth = 1000.0#
+                If vr.KernelBandwidth > vr.MaxEventTime Then
+                    vr.KernelBandwidth = vr.MaxEventTime
                 End If
-                Bandwidth = vr.OffsetY
+                Bandwidth = vr.KernelBandwidth
 
                 KernelType = vr.ShowLegend
 
