@@ -1239,7 +1239,7 @@ Partial Module StatisticalRecords
 		Public XAxisTitle As String
 		Public ShowLegend As Integer
 		Public ShowValues As Integer
-		Public OffsetX As Double
+		Public BandwidthInput As Double
 		Public KernelBandwidth As Double
 		Public Spacing As Double
 		Public Padding As Double
@@ -1342,7 +1342,7 @@ Partial Module StatisticalRecords
 			TargetClass.XAxisTitle = XAxisTitle
 			TargetClass.ShowLegend = ShowLegend
 			TargetClass.ShowValues = ShowValues
-			TargetClass.OffsetX = OffsetX
+			TargetClass.BandwidthInput = BandwidthInput
 			TargetClass.KernelBandwidth = KernelBandwidth
 			TargetClass.Spacing = Spacing
 			TargetClass.Padding = Padding

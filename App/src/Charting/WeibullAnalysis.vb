@@ -1375,12 +1375,12 @@ Namespace Charting
             If NumDistinctTimes > 1 Then
                 MaxTime = Times(NumDistinctTimes)
 
-                ' ShowValues 0 takes OffsetX as the bandwidth. Otherwise OffsetX is a percent of
+                ' ShowValues 0 takes BandwidthInput as the bandwidth. Otherwise BandwidthInput is a percent of
                 ' MaxEventTime, for example 10 and 500 give 50.
                 If vr.ShowValues = 0 Then
-                    vr.KernelBandwidth = vr.OffsetX
+                    vr.KernelBandwidth = vr.BandwidthInput
                 Else
-                    vr.KernelBandwidth = vr.OffsetX / 100.0# * vr.MaxEventTime
+                    vr.KernelBandwidth = vr.BandwidthInput / 100.0# * vr.MaxEventTime
                 End If
                 ' A non-positive bandwidth becomes 1000, and any bandwidth is then capped at
                 ' MaxEventTime. The result is stored back in vr.KernelBandwidth.
