@@ -1238,7 +1238,7 @@ Partial Module StatisticalRecords
 		Public LargestTime As Double
 		Public XAxisTitle As String
 		Public ShowLegend As Integer
-		Public ShowValues As Integer
+		Public BandwidthInPercent As Integer
 		Public BandwidthInput As Double
 		Public KernelBandwidth As Double
 		Public Spacing As Double
@@ -1341,7 +1341,7 @@ Partial Module StatisticalRecords
 			TargetClass.LargestTime = LargestTime
 			TargetClass.XAxisTitle = XAxisTitle
 			TargetClass.ShowLegend = ShowLegend
-			TargetClass.ShowValues = ShowValues
+			TargetClass.BandwidthInPercent = BandwidthInPercent
 			TargetClass.BandwidthInput = BandwidthInput
 			TargetClass.KernelBandwidth = KernelBandwidth
 			TargetClass.Spacing = Spacing

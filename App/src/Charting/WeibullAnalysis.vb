@@ -1375,9 +1375,9 @@ Namespace Charting
             If NumDistinctTimes > 1 Then
                 MaxTime = Times(NumDistinctTimes)
 
-                ' ShowValues 0 takes BandwidthInput as the bandwidth. Otherwise BandwidthInput is a percent of
+                ' BandwidthInPercent 0 takes BandwidthInput as the bandwidth. Otherwise BandwidthInput is a percent of
                 ' MaxEventTime, for example 10 and 500 give 50.
-                If vr.ShowValues = 0 Then
+                If vr.BandwidthInPercent = 0 Then
                     vr.KernelBandwidth = vr.BandwidthInput
                 Else
                     vr.KernelBandwidth = vr.BandwidthInput / 100.0# * vr.MaxEventTime
