@@ -1298,7 +1298,7 @@ Partial Module StatisticalRecords
 		Public UpperBound As Double
 		Public MeanValue As Double
 		Public StdDev As Double
-		Public ShowErrorBars As Integer
+		Public TimeTransform As Integer
 		Public RegressXOnY As Integer
 		Public LowerLimit As Double
 		Public UpperLimit As Double
@@ -1415,7 +1415,7 @@ Partial Module StatisticalRecords
 			TargetClass.UpperBound = UpperBound
 			TargetClass.MeanValue = MeanValue
 			TargetClass.StdDev = StdDev
-			TargetClass.ShowErrorBars = ShowErrorBars
+			TargetClass.TimeTransform = TimeTransform
 			TargetClass.RegressXOnY = RegressXOnY
 			TargetClass.LowerLimit = LowerLimit
 			TargetClass.UpperLimit = UpperLimit

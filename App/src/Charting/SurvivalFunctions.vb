@@ -951,11 +951,11 @@ Module SurvivalFunctions
                         Select Case .Censor
                             Case 0, 1, 2
                                 Temp = Temp + .Count
-                                ' ShowErrorBars picks the scale of the starting location: 1 is
+                                ' TimeTransform picks the scale of the starting location: 1 is
                                 ' natural log, 2 is log10, anything else is raw time. The start
                                 ' lands near the optimum only when this scale matches the one
                                 ' LogLikelihood uses for the distribution chosen by DistributionType.
-                                Select Case pr.ShowErrorBars
+                                Select Case pr.TimeTransform
                                     Case 1
                                         Ave = Ave + Log(.Time - th) * .Count
                                     Case 2
@@ -968,7 +968,7 @@ Module SurvivalFunctions
                                 If .Time0 > 0 And (.Time + .Time0) / 2 - th > 0 Then
                                     ' Interval rows enter at the midpoint of Time0 and Time.
                                     Diff = (.Time + .Time0) / 2 - th
-                                    Select Case pr.ShowErrorBars
+                                    Select Case pr.TimeTransform
                                         Case 1
                                             Ave = Ave + Log(Diff) * .Count
                                         Case 2
@@ -1009,7 +1009,7 @@ Module SurvivalFunctions
                             If .Count > 0 Then
                                 If th < .Time Then
                                     skw = skw + .Count
-                                    Select Case pr.ShowErrorBars
+                                    Select Case pr.TimeTransform
                                         Case 1
                                             sl = sl + .Count * (Log(.Time - th) - k) ^ 2
                                         Case 2

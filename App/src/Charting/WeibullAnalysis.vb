@@ -238,7 +238,7 @@ Namespace Charting
         End Sub
 
         ''' <summary>
-        ''' Builds the threshold caption. ShowErrorBars selects the same axis transform used in
+        ''' Builds the threshold caption. TimeTransform selects the same axis transform used in
         ''' FitLinearRegression (0 linear, 1 log, otherwise Box-Cox), and DistributionType 4 is treated
         ''' as linear there too.
         ''' </summary>
@@ -247,7 +247,7 @@ Namespace Charting
             ' DashStyle 0 shows a fixed caption with no threshold number, so the numeric branches
             ' below are skipped.
             If vr.DashStyle = 0 Then
-                Select Case vr.ShowErrorBars
+                Select Case vr.TimeTransform
                     Case 0
                         t = StringTable2.GetText(171937)
                     Case 1
@@ -261,7 +261,7 @@ Namespace Charting
                 End Select
                 GoTo 5000
             End If
-            Select Case vr.ShowErrorBars
+            Select Case vr.TimeTransform
                 Case 0
                     ' The sign is carried by the caption text chosen here, so the number is
                     ' printed as an absolute value.
@@ -665,14 +665,14 @@ Namespace Charting
                     If .Censor <> 0 Then
                         'get x and y for each point
                         vr.Groups(Rank).Nxy = vr.Groups(Rank).Nxy + 1
-                        If vr.ShowErrorBars = 0 Or vr.DistributionType = 4 Then
+                        If vr.TimeTransform = 0 Or vr.DistributionType = 4 Then
                             ' Y is the time minus the threshold, taken as is, as its log, or as
                             ' its Box-Cox value.
                             .Y = .Time - vr.Groups(Rank).wPP.Threshold.Value
                         Else
                             t = .Time - vr.Groups(Rank).wPP.Threshold.Value
                             If t > 0.0# Then
-                                If vr.ShowErrorBars = 1 Then
+                                If vr.TimeTransform = 1 Then
                                     .Y = Math.Log(t)
                                 Else
                                     .Y = MathHelper.Boxcox(t)
