@@ -1256,7 +1256,7 @@ Partial Module StatisticalRecords
 		Public DerivativeStep As Double
 		Public MinValue As Double
 		Public MaxValue As Double
-		Public Threshold2 As Double
+		Public FixedSpread As Double
 		Public InitialStep As Double
 		Public DistributionType As Integer
 		Public GroupCount As Integer
@@ -1359,7 +1359,7 @@ Partial Module StatisticalRecords
 			TargetClass.DerivativeStep = DerivativeStep
 			TargetClass.MinValue = MinValue
 			TargetClass.MaxValue = MaxValue
-			TargetClass.Threshold2 = Threshold2
+			TargetClass.FixedSpread = FixedSpread
 			TargetClass.InitialStep = InitialStep
 			TargetClass.DistributionType = DistributionType
 			TargetClass.GroupCount = GroupCount

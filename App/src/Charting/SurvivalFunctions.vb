@@ -998,9 +998,9 @@ Module SurvivalFunctions
             '----------------
             If pr.DistributionType <> 4 Then
                 '----------------
-                If pr.Threshold2 <> 0 Then
-                    ' A nonzero Threshold2 overrides the estimated spread.
-                    sd = pr.Threshold2
+                If pr.FixedSpread <> 0 Then
+                    ' A nonzero FixedSpread overrides the estimated spread.
+                    sd = pr.FixedSpread
                 Else
                     sl = 0
                     skw = 0
