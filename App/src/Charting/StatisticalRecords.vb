@@ -1228,7 +1228,7 @@ Partial Module StatisticalRecords
 		Public YAxisMin As Double
 		Public LineWidth As Integer
 		Public FontSize As Integer
-		Public TickCount As Integer
+		Public GroupLabelMode As Integer
 		Public GroupFactorIndex As Integer
 		Public LabelAngle As Integer
 		Public CensorColumn As Integer
@@ -1331,7 +1331,7 @@ Partial Module StatisticalRecords
 			TargetClass.YAxisMin = YAxisMin
 			TargetClass.LineWidth = LineWidth
 			TargetClass.FontSize = FontSize
-			TargetClass.TickCount = TickCount
+			TargetClass.GroupLabelMode = GroupLabelMode
 			TargetClass.GroupFactorIndex = GroupFactorIndex
 			TargetClass.LabelAngle = LabelAngle
 			TargetClass.CensorColumn = CensorColumn

@@ -480,7 +480,7 @@ Namespace Charting
                 StorageHelper.SortGroupValues(Factor(vr.GroupFactorIndex).Var.VarNo, lpp.NumGroups, lp)
                 ReDim nd(lpp.NumGroups)
                 For c = 1 To lpp.NumGroups
-                    nd(c) = ExportHelpers.FormatValue(lp(c), Factor(vr.GroupFactorIndex), vr.TickCount, 0, "", tmpValue)
+                    nd(c) = ExportHelpers.FormatValue(lp(c), Factor(vr.GroupFactorIndex), vr.GroupLabelMode, 0, "", tmpValue)
                 Next c
             Else
                 ReDim nd(1)

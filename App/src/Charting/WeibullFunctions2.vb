@@ -149,7 +149,7 @@ Namespace Charting
 
 				ReDim groupText(settings.GroupCount)
 				For gg = 1 To settings.GroupCount
-					groupText(gg) = ExportHelpers.FormatValue(groupValues(gg), factors(settings.GroupFactorIndex), settings.TickCount, 0, "", formatObject)
+					groupText(gg) = ExportHelpers.FormatValue(groupValues(gg), factors(settings.GroupFactorIndex), settings.GroupLabelMode, 0, "", formatObject)
 				Next gg
 			Else
 				ReDim groupText(1)
