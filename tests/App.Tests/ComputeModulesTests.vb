@@ -7,7 +7,7 @@ Public Class ComputeModulesTests
         ' quantiles), y = log10(t) = 0, 1, 2. The y-on-x line has intercept 1 (log10 of the median
         ' 10) and slope 1/0.6745 = 1.4826.
         Dim vr As New StatisticalRecords.ChartSettings
-        vr.ShowSymbols = 1 : vr.DistributionType = 5 : vr.TimeTransform = 2 : vr.PlottingPositionType = 2
+        vr.CurrentGroup = 1 : vr.DistributionType = 5 : vr.TimeTransform = 2 : vr.PlottingPositionType = 2
         ReDim vr.Groups(1)
         vr.Groups(1).N = 3 : vr.Groups(1).SumTotalCount = 3
         Dim rows(3) As StatisticalRecords.WeibullRowType
@@ -26,7 +26,7 @@ Public Class ComputeModulesTests
         ' leaves before the failure at 2, so its rank is 1 + (4 - 1) / (4 - 2) = 2.5 and its mean-rank
         ' position 2.5 / 4 = 0.625, normal quantile 0.318639.
         Dim vr As New StatisticalRecords.ChartSettings
-        vr.ShowSymbols = 1 : vr.DistributionType = 5 : vr.TimeTransform = 0 : vr.PlottingPositionType = 2
+        vr.CurrentGroup = 1 : vr.DistributionType = 5 : vr.TimeTransform = 0 : vr.PlottingPositionType = 2
         ReDim vr.Groups(1)
         vr.Groups(1).N = 3 : vr.Groups(1).SumTotalCount = 3
         Dim rows(3) As StatisticalRecords.WeibullRowType

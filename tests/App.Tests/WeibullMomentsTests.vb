@@ -28,7 +28,7 @@ Public Class WeibullMomentsTests
         ' 2 + (5 - 2) / (5 - 3) = 3.5, so its X is ln(-ln(1 - 3.5 / 5)).
         Dim s As New StatisticalRecords.ChartSettings
         ReDim s.Groups(1)
-        s.ShowSymbols = 1 : s.PlottingPositionType = 2
+        s.CurrentGroup = 1 : s.PlottingPositionType = 2
         s.Groups(1).N = 4 : s.Groups(1).SumTotalCount = 4
         Dim rows(4) As StatisticalRecords.WeibullRowType
         For r As Integer = 1 To 4

@@ -25,7 +25,7 @@ Module ArrayHelper2
         parms.MxLike.Likelihood = -1.7E+308
     End Sub
 
-    ''' <summary>Survival table of group settings.ShowSymbols over its blocks (one per distinct time, as
+    ''' <summary>Survival table of group settings.CurrentGroup over its blocks (one per distinct time, as
     ''' BuildWeibullGroups makes them: BlockWeight the time, BlockMinimum the number at risk,
     ''' BlockVariance the events, BlockValues(code) the events of each code). Sets BlockMaximum to the
     ''' Kaplan-Meier survival after the time and, for each event code 1..EventCodeCount, BlockLower(code)
@@ -33,7 +33,7 @@ Module ArrayHelper2
     ''' BlockEstimates(code) / BlockErrors(code) to its upper and lower limits at the two-sided
     ''' significance level ConfidenceAlpha (kept in 0..1).</summary>
     Public Sub CalcSurvivalTable(ByRef settings As StatisticalRecords.ChartSettings, ByRef blocks() As StatisticalRecords.NumericBlock)
-        Dim g As Integer = settings.ShowSymbols
+        Dim g As Integer = settings.CurrentGroup
         Dim codes As Integer = settings.EventCodeCount
         Dim z As Double = MathHelper2.InverseNormal(1 - settings.ConfidenceAlpha / 2)
         Dim idx(blocks.GetUpperBound(0)) As Integer

@@ -1261,7 +1261,7 @@ Partial Module StatisticalRecords
 		Public DistributionType As Integer
 		Public GroupCount As Integer
 		Public RowCount As Integer
-		Public ShowSymbols As Integer
+		Public CurrentGroup As Integer
 		Public PlottingPositionType As Integer
 		Public ThresholdTolerance As Double
 		Public MaxBisectionSteps As Integer
@@ -1364,7 +1364,7 @@ Partial Module StatisticalRecords
 			TargetClass.DistributionType = DistributionType
 			TargetClass.GroupCount = GroupCount
 			TargetClass.RowCount = RowCount
-			TargetClass.ShowSymbols = ShowSymbols
+			TargetClass.CurrentGroup = CurrentGroup
 			TargetClass.PlottingPositionType = PlottingPositionType
 			TargetClass.ThresholdTolerance = ThresholdTolerance
 			TargetClass.MaxBisectionSteps = MaxBisectionSteps

@@ -6,7 +6,7 @@ Imports System.Math
 
 Namespace Charting
 ''' <summary>
-''' These functions work on pr.Groups(pr.ShowSymbols). Fit state, estimates and best-so-far values
+''' These functions work on pr.Groups(pr.CurrentGroup). Fit state, estimates and best-so-far values
 ''' live in its wMLE.
 ''' </summary>
 Module SurvivalFunctions
@@ -179,9 +179,9 @@ Module SurvivalFunctions
     'the bvs in row Which of B.  Returns LL.
     Function LogLikelihood(ByRef Which As Integer, ByRef pr As StatisticalRecords.ChartSettings, ByRef Row() As StatisticalRecords.WeibullRowType) As Double
         Dim j As Integer
-        ' ShowSymbols selects the group and DistributionType the distribution. Which picks the row of
+        ' CurrentGroup selects the group and DistributionType the distribution. Which picks the row of
         ' wMLE.B to evaluate; FitModel passes 1 for the current estimate and 2 for trial points.
-        Dim CurGroup As Integer = pr.ShowSymbols
+        Dim CurGroup As Integer = pr.CurrentGroup
         Dim n As Integer = pr.Groups(CurGroup).N
 
         Dim Temp As Double
@@ -886,7 +886,7 @@ Module SurvivalFunctions
         Dim CrossProb As Double
         Dim Trial As Double
         Dim Change As Double
-        Dim CurGroup As Integer = pr.ShowSymbols
+        Dim CurGroup As Integer = pr.CurrentGroup
         Dim n As Integer = pr.Groups(CurGroup).N
         Dim th As Double
         Dim BasBV1 As Double

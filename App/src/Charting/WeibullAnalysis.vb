@@ -25,7 +25,7 @@ Namespace Charting
             Dim n As Integer
             Dim t As Double
 
-            n = vr.ShowSymbols
+            n = vr.CurrentGroup
 
             Tol = vr.DerivativeStep
             With vr.Groups(n)
@@ -265,28 +265,28 @@ Namespace Charting
                 Case 0
                     ' The sign is carried by the caption text chosen here, so the number is
                     ' printed as an absolute value.
-                    If vr.Groups(vr.ShowSymbols).wPP.Threshold.Value > 0.0# Then
-                        t = StringTable2.GetText(908675) & FormatHelpers.FormatNumber(vr.Groups(vr.ShowSymbols).wPP.Threshold.Value, vr.XAxisTitle)
+                    If vr.Groups(vr.CurrentGroup).wPP.Threshold.Value > 0.0# Then
+                        t = StringTable2.GetText(908675) & FormatHelpers.FormatNumber(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value, vr.XAxisTitle)
                     Else
-                        t = StringTable2.GetText(908686) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.ShowSymbols).wPP.Threshold.Value), vr.XAxisTitle)
+                        t = StringTable2.GetText(908686) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value), vr.XAxisTitle)
                     End If
 
                 Case 1
                     If vr.DistributionType = 4 Then
                         If vr.CenterY > 0.0# Then
-                            t = StringTable2.GetText(908675) & FormatHelpers.FormatNumber(vr.Groups(vr.ShowSymbols).wPP.Threshold.Value, vr.XAxisTitle)
+                            t = StringTable2.GetText(908675) & FormatHelpers.FormatNumber(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value, vr.XAxisTitle)
                         Else
-                            t = StringTable2.GetText(908686) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.ShowSymbols).wPP.Threshold.Value), vr.XAxisTitle)
+                            t = StringTable2.GetText(908686) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value), vr.XAxisTitle)
                         End If
                     Else
-                        If vr.Groups(vr.ShowSymbols).wPP.Threshold.Value > 0.0# Then
-                            t = StringTable2.GetText(908697) & FormatHelpers.FormatNumber(vr.Groups(vr.ShowSymbols).wPP.Threshold.Value, vr.XAxisTitle) & StringTable2.GetText(36886)
+                        If vr.Groups(vr.CurrentGroup).wPP.Threshold.Value > 0.0# Then
+                            t = StringTable2.GetText(908697) & FormatHelpers.FormatNumber(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value, vr.XAxisTitle) & StringTable2.GetText(36886)
                         Else
-                            t = StringTable2.GetText(908714) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.ShowSymbols).wPP.Threshold.Value), vr.XAxisTitle) & StringTable2.GetText(36886)
+                            t = StringTable2.GetText(908714) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value), vr.XAxisTitle) & StringTable2.GetText(36886)
                         End If
                     End If
                 Case Else
-                    If vr.Groups(vr.ShowSymbols).wPP.Threshold.Value > 0.0# Then
+                    If vr.Groups(vr.CurrentGroup).wPP.Threshold.Value > 0.0# Then
                         t = StringTable2.GetText(908731)
                     Else
                         t = StringTable2.GetText(908731)
@@ -621,7 +621,7 @@ Namespace Charting
             'regression initial value unless you have a better
             ' estimate which optimizes the goodness-of-fit
 
-            Dim Rank As Integer = vr.ShowSymbols
+            Dim Rank As Integer = vr.CurrentGroup
             Dim n As Integer 'length of data
             Dim Intensity As Double 'adjusted rank
             Dim meanx As Double 'sum of X
@@ -866,12 +866,12 @@ Namespace Charting
             Dim GrandTotal As Integer 'number of data values
 
             'fit the plot at this threshold
-            vr.Groups(vr.ShowSymbols).wPP.Threshold.Value = Threshold
+            vr.Groups(vr.CurrentGroup).wPP.Threshold.Value = Threshold
             FitLinearRegression(vr, Row)
 
             With vr
                 'put the data in the plotting points arrays
-                GrandTotal = vr.Groups(vr.ShowSymbols).Nxy 'total number of data values
+                GrandTotal = vr.Groups(vr.CurrentGroup).Nxy 'total number of data values
                 ReDim x(GrandTotal) 'x values
                 ReDim y(GrandTotal) 'y values
                 ReDim W(GrandTotal) 'weight variable
@@ -882,7 +882,7 @@ Namespace Charting
                 sumxy = 0.0#
                 sumy2 = 0.0#
                 sumx2 = 0.0#
-                For m = 1 To vr.Groups(vr.ShowSymbols).N
+                For m = 1 To vr.Groups(vr.CurrentGroup).N
                     With Row(m)
                         'only uncensored points with a positive count are used
                         If .Censor <> 0 And .Count > 0.0# Then
@@ -980,7 +980,7 @@ Namespace Charting
             topvalue = 0
             If vr.DashStyle = 2 Then
                 MaxVal = 1.7E+308
-                With vr.Groups(vr.ShowSymbols)
+                With vr.Groups(vr.CurrentGroup)
                     'calculate the maximum limit
                     If .TMinFCensor <> -1.7E+308 Then
                         ' The threshold must stay below the earliest time that is not right
@@ -1046,7 +1046,7 @@ Namespace Charting
                 ' At most MaxGenerations sweeps. The loop stops early after a sweep with no
                 ' improvement.
                 For iterp = 1 To vr.MaxGenerations
-                    vr.Groups(vr.ShowSymbols).wPP.DeIters = iterp
+                    vr.Groups(vr.CurrentGroup).wPP.DeIters = iterp
                     If iterp Mod 5 = 0 Then
                         With PanelFrm1
                             RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(908940) & CStr(iterp))
@@ -1094,8 +1094,8 @@ Namespace Charting
 
                 ' The threshold is set from the best candidate, and the wPP Shape and Scale are
                 ' refitted at that threshold.
-                vr.Groups(vr.ShowSymbols).wPP.Threshold.Value = ThresholdEst(topvalue)
-                vr.Groups(vr.ShowSymbols).wMLE.Threshold.Value = ThresholdEst(topvalue)
+                vr.Groups(vr.CurrentGroup).wPP.Threshold.Value = ThresholdEst(topvalue)
+                vr.Groups(vr.CurrentGroup).wMLE.Threshold.Value = ThresholdEst(topvalue)
             End If
             FitLinearRegression(vr, Row)
         End Sub
@@ -1339,7 +1339,7 @@ Namespace Charting
             Dim var_t As Double
             Dim Var2 As Double
 
-            Rank = vr.ShowSymbols
+            Rank = vr.CurrentGroup
 
             n = vr.Groups(Rank).N
 

@@ -27,7 +27,7 @@ Partial Module WeibullCalculations
 		Dim M4, zzm, zzv, s1, s2, s3, zValue As Double
 		Dim tol As Double = settings.ConvergenceTolerance
 		Dim Iterations As Integer = settings.MaxIterations
-		Dim group As Integer = settings.ShowSymbols
+		Dim group As Integer = settings.CurrentGroup
 		Dim n As Integer
 		Dim TtlCount As Double
 		n = settings.Groups(group).N
@@ -176,7 +176,7 @@ L5059:
 		Dim priorCount As Double
 		Dim tieFlag As Integer
 		Dim increment As Double
-		Dim group As Integer = settings.ShowSymbols
+		Dim group As Integer = settings.CurrentGroup
 		Dim rowCount, j As Integer
 		Dim adjustedRank, p, q As Double
 		rowCount = settings.Groups(group).N

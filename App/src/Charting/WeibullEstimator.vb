@@ -24,7 +24,7 @@ Module WeibullEstimator
         Dim eta As Double
 
         With inDat
-            j = .ShowSymbols
+            j = .CurrentGroup
             N = .Groups(j).N
             SumT = .Groups(j).SumTotalCount
             sumXX = 0.0#

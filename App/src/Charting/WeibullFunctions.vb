@@ -95,7 +95,7 @@ Partial Module WeibullFunctions
 	Public Function ComputeLogLikelihood(ByRef Weib As StatisticalRecords.ChartSettings, ByRef Data() As StatisticalRecords.WeibullRowType) As Double
 		'----Get loglikelihood
 		Dim G As Integer, W1 As StatisticalRecords.WeibullGroupType
-		G = Weib.ShowSymbols
+		G = Weib.CurrentGroup
 		W1 = Weib.Groups(G)
 		' An invalid shape or scale, or any row at or below the threshold, returns the -1.7E+308
 		' sentinel instead of a likelihood.
@@ -156,7 +156,7 @@ Partial Module WeibullFunctions
 		Dim SumXX As Double, Corr As Double
 		Dim N As Integer, X As Double, TempX As Double, TempY As Double
 
-		G = Weib.ShowSymbols
+		G = Weib.CurrentGroup
 		N = Weib.Groups(G).N
 		SumCount = Weib.Groups(G).SumTotalCount
 		SumX = 0
@@ -517,7 +517,7 @@ Partial Module WeibullFunctions
 
 		CritVar = G1.ConvergenceTolerance
 		T = G1.MaxIterations
-		G = G1.ShowSymbols
+		G = G1.CurrentGroup
 		N = G1.Groups(G).N
 
 		ReDim Times(N), C(N), IC(N)
@@ -642,9 +642,9 @@ Partial Module WeibullFunctions
 		Z = 1 - G1.ConfidenceAlpha / 2
 		' ConfidenceAlpha is the two-sided significance level; 0.05 gives 0.975.
 		ThresholdVar = MathHelper2.ToAbsoluteValue(Z) ' ThresholdVar is now value of the standardized normal variable
-		Eta = G1.Groups(G1.ShowSymbols).wMLE.Scale.Value
-		Beta = G1.Groups(G1.ShowSymbols).wMLE.Shape.Value
-		Threshold = G1.Groups(G1.ShowSymbols).wMLE.Threshold.Value
+		Eta = G1.Groups(G1.CurrentGroup).wMLE.Scale.Value
+		Beta = G1.Groups(G1.CurrentGroup).wMLE.Shape.Value
+		Threshold = G1.Groups(G1.CurrentGroup).wMLE.Threshold.Value
 		If (Eta <= 0 Or Beta <= 0) Then
 			Exit Sub
 		End If
@@ -655,7 +655,7 @@ Partial Module WeibullFunctions
 
 		' F22, F33 and F23 are second derivatives of the log-likelihood in eta, in beta, and in
 		' both. Failures add terms that censored rows lack.
-		For R = 1 To G1.Groups(G1.ShowSymbols).N ' cycle through the group data starts here
+		For R = 1 To G1.Groups(G1.CurrentGroup).N ' cycle through the group data starts here
 			X = Data(R).Time - Threshold
 			PDF = Beta / Eta ^ 2
 			CommonTerm = (X / Eta) ^ Beta
@@ -676,21 +676,21 @@ Partial Module WeibullFunctions
 		' [[F22,F23],[F23,F33]] with determinant T1 it is [[-F33,F23],[F23,-F22]]/T1. With T1 = 0
 		' the previous F2Int is kept.
 		If T1 <> 0 Then
-			G1.Groups(G1.ShowSymbols).wMLE.F2Int(1, 1) = -F33 / T1
-			G1.Groups(G1.ShowSymbols).wMLE.F2Int(1, 2) = F23 / T1
-			G1.Groups(G1.ShowSymbols).wMLE.F2Int(2, 1) = F23 / T1
-			G1.Groups(G1.ShowSymbols).wMLE.F2Int(2, 2) = -F22 / T1
-			G1.Groups(G1.ShowSymbols).wMLE.Shape.SE = Sqrt(Abs(G1.Groups(G1.ShowSymbols).wMLE.F2Int(2, 2)))
-			G1.Groups(G1.ShowSymbols).wMLE.Scale.SE = Sqrt(Abs(G1.Groups(G1.ShowSymbols).wMLE.F2Int(1, 1)))
+			G1.Groups(G1.CurrentGroup).wMLE.F2Int(1, 1) = -F33 / T1
+			G1.Groups(G1.CurrentGroup).wMLE.F2Int(1, 2) = F23 / T1
+			G1.Groups(G1.CurrentGroup).wMLE.F2Int(2, 1) = F23 / T1
+			G1.Groups(G1.CurrentGroup).wMLE.F2Int(2, 2) = -F22 / T1
+			G1.Groups(G1.CurrentGroup).wMLE.Shape.SE = Sqrt(Abs(G1.Groups(G1.CurrentGroup).wMLE.F2Int(2, 2)))
+			G1.Groups(G1.CurrentGroup).wMLE.Scale.SE = Sqrt(Abs(G1.Groups(G1.CurrentGroup).wMLE.F2Int(1, 1)))
 		End If
 		' Log-scale bounds stay positive. Example: beta = 2, SE 0.5 and multiplier 2 give exp(0.5)
 		' = 1.649 and bounds 1.213 to 3.297.
-		T6 = Exp(ThresholdVar * Sqrt(G1.Groups(G1.ShowSymbols).wMLE.F2Int(2, 2)) / Beta)
-		G1.Groups(G1.ShowSymbols).wMLE.Shape.Lower = Beta / T6
-		G1.Groups(G1.ShowSymbols).wMLE.Shape.Upper = Beta * T6
-		Dim T7Scale As Double = Exp(ThresholdVar * Sqrt(G1.Groups(G1.ShowSymbols).wMLE.F2Int(1, 1)) / Eta)
-		G1.Groups(G1.ShowSymbols).wMLE.Scale.Lower = Eta / T7Scale
-		G1.Groups(G1.ShowSymbols).wMLE.Scale.Upper = Eta * T7Scale
+		T6 = Exp(ThresholdVar * Sqrt(G1.Groups(G1.CurrentGroup).wMLE.F2Int(2, 2)) / Beta)
+		G1.Groups(G1.CurrentGroup).wMLE.Shape.Lower = Beta / T6
+		G1.Groups(G1.CurrentGroup).wMLE.Shape.Upper = Beta * T6
+		Dim T7Scale As Double = Exp(ThresholdVar * Sqrt(G1.Groups(G1.CurrentGroup).wMLE.F2Int(1, 1)) / Eta)
+		G1.Groups(G1.CurrentGroup).wMLE.Scale.Lower = Eta / T7Scale
+		G1.Groups(G1.CurrentGroup).wMLE.Scale.Upper = Eta * T7Scale
 		' Three-parameter information in the order shape, eta^beta (KD), threshold, inverted in
 		' place. Element (3,3) then holds the threshold variance.
 		If G1.DashStyle = 2 Then   '3 parameters
@@ -704,7 +704,7 @@ Partial Module WeibullFunctions
 			SumF133 = 0
 			SumF233 = 0
 			IsdFail = 0
-			For R = 1 To G1.Groups(G1.ShowSymbols).N
+			For R = 1 To G1.Groups(G1.CurrentGroup).N
 				X = Data(R).Time - Threshold
 				Y = Log(X)
 				SumF11 = SumF11 + Data(R).Count * ((X ^ Beta) * Y * Y)
@@ -719,24 +719,24 @@ Partial Module WeibullFunctions
 					IsdFail = IsdFail + Data(R).Count
 				End If
 			Next R
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(1, 1) = (IsdFail / (Beta * Beta) + SumF11 / KD)
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(2, 2) = (2 / (KD * KD * KD) * SumF22 - IsdFail / (KD * KD))
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(3, 3) = (Beta - 1) * SumF133 + ((Beta * Beta - Beta) / KD * SumF33)
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(1, 2) = (-SumF12 / (KD * KD))
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(1, 3) = (SumF233 - SumF13 / KD - Beta * SumF23 / KD)
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(2, 3) = (Beta * SumF13 / KD / KD)
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(3, 2) = G1.Groups(G1.ShowSymbols).wMLE.F3Int(2, 3)
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(3, 1) = G1.Groups(G1.ShowSymbols).wMLE.F3Int(1, 3)
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(2, 1) = G1.Groups(G1.ShowSymbols).wMLE.F3Int(1, 2)
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(1, 1) = (IsdFail / (Beta * Beta) + SumF11 / KD)
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(2, 2) = (2 / (KD * KD * KD) * SumF22 - IsdFail / (KD * KD))
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(3, 3) = (Beta - 1) * SumF133 + ((Beta * Beta - Beta) / KD * SumF33)
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(1, 2) = (-SumF12 / (KD * KD))
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(1, 3) = (SumF233 - SumF13 / KD - Beta * SumF23 / KD)
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(2, 3) = (Beta * SumF13 / KD / KD)
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(3, 2) = G1.Groups(G1.CurrentGroup).wMLE.F3Int(2, 3)
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(3, 1) = G1.Groups(G1.CurrentGroup).wMLE.F3Int(1, 3)
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(2, 1) = G1.Groups(G1.CurrentGroup).wMLE.F3Int(1, 2)
 
-			MatrixPrinter.InvertGaussJordan(G1.Groups(G1.ShowSymbols).wMLE.F3Int, 3, T1, ReportSettings.Tolerance)
-			G1.Groups(G1.ShowSymbols).wMLE.Threshold.SE = Sqrt(Abs(G1.Groups(G1.ShowSymbols).wMLE.F3Int(3, 3)))
+			MatrixPrinter.InvertGaussJordan(G1.Groups(G1.CurrentGroup).wMLE.F3Int, 3, T1, ReportSettings.Tolerance)
+			G1.Groups(G1.CurrentGroup).wMLE.Threshold.SE = Sqrt(Abs(G1.Groups(G1.CurrentGroup).wMLE.F3Int(3, 3)))
 			' Threshold bounds are symmetric, not log-scale, so they can fall below zero.
-			E = ThresholdVar * G1.Groups(G1.ShowSymbols).wMLE.Threshold.SE
-			G1.Groups(G1.ShowSymbols).wMLE.Threshold.Lower = Threshold - E
-			G1.Groups(G1.ShowSymbols).wMLE.Threshold.Upper = Threshold + E
+			E = ThresholdVar * G1.Groups(G1.CurrentGroup).wMLE.Threshold.SE
+			G1.Groups(G1.CurrentGroup).wMLE.Threshold.Lower = Threshold - E
+			G1.Groups(G1.CurrentGroup).wMLE.Threshold.Upper = Threshold + E
 		End If
-		With G1.Groups(G1.ShowSymbols)
+		With G1.Groups(G1.CurrentGroup)
 
 			'--Calculate bounds on Rt and Ft given time
 			ReDim .wMLE.Reliability(G1.ShowMarkers)
@@ -790,7 +790,7 @@ Partial Module WeibullFunctions
 			Exit Sub
 		End If
 
-		With Weib.Groups(Weib.ShowSymbols)
+		With Weib.Groups(Weib.CurrentGroup)
 			Poly.PolyOrder = 2
 			' LowerIntervalEstimate is the end nearer TMin, the larger value;
 			' UpperIntervalEstimate lies six failure-time sigmas lower.
@@ -878,7 +878,7 @@ Partial Module WeibullFunctions
 
 
 	''' <summary>
-	''' Collects the rows of group ShowSymbols from the first RowCount rows of Data, in Data's
+	''' Collects the rows of group CurrentGroup from the first RowCount rows of Data, in Data's
 	''' order. For each failure row it gives Kaplan-Meier survival with plain (1), log-log (2) and
 	''' arcsine (3) bounds, and Nelson-Aalen hazard with the survival from it (4).
 	''' </summary>
@@ -901,7 +901,7 @@ Partial Module WeibullFunctions
 		Dim ZValue As Double, ZArg As Double
 
 		NumRows = Weib.RowCount
-		GroupNum = Weib.ShowSymbols
+		GroupNum = Weib.CurrentGroup
 		N = 0
 		SumFailCount = 0
 		SumFailTime = 0

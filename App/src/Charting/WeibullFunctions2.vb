@@ -1105,7 +1105,7 @@ Namespace Charting
 				BuildWeibullGroups(settingsA, factors, groupValues, blocksA, rowsA, message)
 				If Len(message) > 0 Then GoTo ErrorHandler
 				For g = 1 To settingsA.GroupCount
-					settingsA.ShowSymbols = g
+					settingsA.CurrentGroup = g
 					ArrayHelper2.CalcSurvivalTable(settingsA, blocksA)
 					AppHelpers.Tick()
 				Next g
@@ -1128,7 +1128,7 @@ Namespace Charting
 				BuildWeibullGroups(settingsB, factors, groupValues, blocksB, rowsB, message)
 				If Len(message) > 0 Then GoTo ErrorHandler
 				For g = 1 To settingsB.GroupCount
-					settingsB.ShowSymbols = g
+					settingsB.CurrentGroup = g
 					ArrayHelper2.CalcSurvivalTable(settingsB, blocksB)
 					AppHelpers.Tick()
 				Next g
