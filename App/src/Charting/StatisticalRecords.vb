@@ -1233,7 +1233,7 @@ Partial Module StatisticalRecords
 		Public LabelAngle As Integer
 		Public CensorColumn As Integer
 		Public ZeroTimeValue As Double
-		Public ShowBorder As Integer
+		Public VariableCount As Integer
 		Public ShowGrid As Integer
 		Public LargestTime As Double
 		Public XAxisTitle As String
@@ -1336,7 +1336,7 @@ Partial Module StatisticalRecords
 			TargetClass.LabelAngle = LabelAngle
 			TargetClass.CensorColumn = CensorColumn
 			TargetClass.ZeroTimeValue = ZeroTimeValue
-			TargetClass.ShowBorder = ShowBorder
+			TargetClass.VariableCount = VariableCount
 			TargetClass.ShowGrid = ShowGrid
 			TargetClass.LargestTime = LargestTime
 			TargetClass.XAxisTitle = XAxisTitle

@@ -346,7 +346,7 @@ Namespace Charting
                     AppHelpers.Tick()
                 End If
                 If ConditionChecker.TryAdvance(i) = True Then
-                    ExportHelpers.ApplyRowValues(i, vr.ShowBorder, vptr, lp0, NonMissing)
+                    ExportHelpers.ApplyRowValues(i, vr.VariableCount, vptr, lp0, NonMissing)
                     ' NonMissing 0 means the row is kept. Any check below that sets it to 1 drops
                     ' the row.
                     NonMissing = 0

@@ -43,7 +43,7 @@ Namespace Charting
 				End If
 
 				If ConditionChecker.TryAdvance(rw) Then
-					ExportHelpers.ApplyRowValues(rw, settings.ShowBorder, rowTypes, rowData, badRow)
+					ExportHelpers.ApplyRowValues(rw, settings.VariableCount, rowTypes, rowData, badRow)
 
 					badRow = 0
 					'check for errors
