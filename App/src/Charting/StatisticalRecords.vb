@@ -1236,7 +1236,7 @@ Partial Module StatisticalRecords
 		Public VariableCount As Integer
 		Public ShowGrid As Integer
 		Public LargestTime As Double
-		Public XAxisTitle As String
+		Public ThresholdFormat As String
 		Public ShowLegend As Integer
 		Public BandwidthInPercent As Integer
 		Public BandwidthInput As Double
@@ -1339,7 +1339,7 @@ Partial Module StatisticalRecords
 			TargetClass.VariableCount = VariableCount
 			TargetClass.ShowGrid = ShowGrid
 			TargetClass.LargestTime = LargestTime
-			TargetClass.XAxisTitle = XAxisTitle
+			TargetClass.ThresholdFormat = ThresholdFormat
 			TargetClass.ShowLegend = ShowLegend
 			TargetClass.BandwidthInPercent = BandwidthInPercent
 			TargetClass.BandwidthInput = BandwidthInput

@@ -266,23 +266,23 @@ Namespace Charting
                     ' The sign is carried by the caption text chosen here, so the number is
                     ' printed as an absolute value.
                     If vr.Groups(vr.CurrentGroup).wPP.Threshold.Value > 0.0# Then
-                        t = StringTable2.GetText(908675) & FormatHelpers.FormatNumber(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value, vr.XAxisTitle)
+                        t = StringTable2.GetText(908675) & FormatHelpers.FormatNumber(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value, vr.ThresholdFormat)
                     Else
-                        t = StringTable2.GetText(908686) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value), vr.XAxisTitle)
+                        t = StringTable2.GetText(908686) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value), vr.ThresholdFormat)
                     End If
 
                 Case 1
                     If vr.DistributionType = 4 Then
                         If vr.CenterY > 0.0# Then
-                            t = StringTable2.GetText(908675) & FormatHelpers.FormatNumber(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value, vr.XAxisTitle)
+                            t = StringTable2.GetText(908675) & FormatHelpers.FormatNumber(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value, vr.ThresholdFormat)
                         Else
-                            t = StringTable2.GetText(908686) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value), vr.XAxisTitle)
+                            t = StringTable2.GetText(908686) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value), vr.ThresholdFormat)
                         End If
                     Else
                         If vr.Groups(vr.CurrentGroup).wPP.Threshold.Value > 0.0# Then
-                            t = StringTable2.GetText(908697) & FormatHelpers.FormatNumber(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value, vr.XAxisTitle) & StringTable2.GetText(36886)
+                            t = StringTable2.GetText(908697) & FormatHelpers.FormatNumber(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value, vr.ThresholdFormat) & StringTable2.GetText(36886)
                         Else
-                            t = StringTable2.GetText(908714) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value), vr.XAxisTitle) & StringTable2.GetText(36886)
+                            t = StringTable2.GetText(908714) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value), vr.ThresholdFormat) & StringTable2.GetText(36886)
                         End If
                     End If
                 Case Else
