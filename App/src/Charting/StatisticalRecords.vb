@@ -1270,7 +1270,7 @@ Partial Module StatisticalRecords
 		Public DashStyle As Integer
 		Public ThresholdFloor As Double
 		Public ConfidenceAlpha As Double
-		Public ShowMarkers As Integer
+		Public ReliabilityCount As Integer
 		Public TickValues() As Double
 		Public PercentileCount As Integer
 		Public PercentileLevels() As Double
@@ -1373,7 +1373,7 @@ Partial Module StatisticalRecords
 			TargetClass.DashStyle = DashStyle
 			TargetClass.ThresholdFloor = ThresholdFloor
 			TargetClass.ConfidenceAlpha = ConfidenceAlpha
-			TargetClass.ShowMarkers = ShowMarkers
+			TargetClass.ReliabilityCount = ReliabilityCount
 			If TickValues IsNot Nothing Then
 				TargetClass.TickValues = CType(TickValues.Clone, Double())
 			End If

@@ -149,9 +149,9 @@ L5059:
 			If .P.Lower <= 0 Then .P.Lower = 0
 			If .Q.Lower <= 0 Then .Q.Lower = 0
 			' Results are 1-based; element 0 is left unused.
-			ReDim .Reliability(settings.ShowMarkers)
+			ReDim .Reliability(settings.ReliabilityCount)
 			ReDim .Percentile(settings.PercentileCount)
-			For j = 1 To settings.ShowMarkers
+			For j = 1 To settings.ReliabilityCount
 				zzv = (settings.TickValues(j) - lowLimit) / zzm
 				.Reliability(j).Value = 1 - MathHelper2.IncompleteBeta(zzv, .P.Value, .Q.Value)
 			Next
@@ -161,9 +161,9 @@ L5059:
 		End With
 		With settings.Groups(group)
 			' Same values from the moment estimates, for comparison with the fit.
-			ReDim .wPP.Reliability(settings.ShowMarkers)
+			ReDim .wPP.Reliability(settings.ReliabilityCount)
 			ReDim .wPP.Percentile(settings.PercentileCount)
-			For j = 1 To settings.ShowMarkers
+			For j = 1 To settings.ReliabilityCount
 				zzv = (settings.TickValues(j) - lowLimit) / zzm
 				.wPP.Reliability(j).Value = 1 - MathHelper2.IncompleteBeta(zzv, .wPP.P.Value, .wPP.Q.Value)
 			Next

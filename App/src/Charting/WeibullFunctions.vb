@@ -739,8 +739,8 @@ Partial Module WeibullFunctions
 		With G1.Groups(G1.CurrentGroup)
 
 			'--Calculate bounds on Rt and Ft given time
-			ReDim .wMLE.Reliability(G1.ShowMarkers)
-			For R = 1 To G1.ShowMarkers
+			ReDim .wMLE.Reliability(G1.ReliabilityCount)
+			For R = 1 To G1.ReliabilityCount
 				'---Calculate the confidence interval on Rt
 				ComputeReliabilityBounds(G1.TickValues(R), ThresholdVar, .wMLE, .wMLE.Reliability(R).Upper, .wMLE.Reliability(R).Lower, .wMLE.Reliability(R).Value)
 			Next R
