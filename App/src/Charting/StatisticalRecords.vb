@@ -1230,7 +1230,7 @@ Partial Module StatisticalRecords
 		Public FontSize As Integer
 		Public GroupLabelMode As Integer
 		Public GroupFactorIndex As Integer
-		Public LabelAngle As Integer
+		Public CountColumn As Integer
 		Public CensorColumn As Integer
 		Public ZeroTimeValue As Double
 		Public VariableCount As Integer
@@ -1333,7 +1333,7 @@ Partial Module StatisticalRecords
 			TargetClass.FontSize = FontSize
 			TargetClass.GroupLabelMode = GroupLabelMode
 			TargetClass.GroupFactorIndex = GroupFactorIndex
-			TargetClass.LabelAngle = LabelAngle
+			TargetClass.CountColumn = CountColumn
 			TargetClass.CensorColumn = CensorColumn
 			TargetClass.ZeroTimeValue = ZeroTimeValue
 			TargetClass.VariableCount = VariableCount

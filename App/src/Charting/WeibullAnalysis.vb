@@ -411,10 +411,10 @@ Namespace Charting
                         End If
                     End If
                     'determine count variable
-                    If vr.LabelAngle = 0 Then
+                    If vr.CountColumn = 0 Then
                         x = 1
                     Else
-                        x = lp0(vr.LabelAngle)
+                        x = lp0(vr.CountColumn)
                         ' Counts below 1 drop the row.
                         If x < 1 Then NonMissing = 1
                     End If

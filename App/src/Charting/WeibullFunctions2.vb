@@ -85,10 +85,10 @@ Namespace Charting
 					If matched = -1 Then badRow = 1
 
 					' Without a count column each row weighs 1; a count below 1 rejects the row.
-					If settings.LabelAngle = 0 Then
+					If settings.CountColumn = 0 Then
 						count = 1
 					Else
-						count = CDbl(rowData(settings.LabelAngle))
+						count = CDbl(rowData(settings.CountColumn))
 						If count < 1 Then badRow = 1
 					End If
 
