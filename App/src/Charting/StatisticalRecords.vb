@@ -1250,7 +1250,7 @@ Partial Module StatisticalRecords
 		Public FooterText As String
 		Public HeaderText As String
 		Public FileName As String
-		Public ShowFrame As Integer
+		Public IntervalEndColumn As Integer
 		Public StepFactor As Double
 		Public MaxRestarts As Integer
 		Public DerivativeStep As Double
@@ -1353,7 +1353,7 @@ Partial Module StatisticalRecords
 			TargetClass.FooterText = FooterText
 			TargetClass.HeaderText = HeaderText
 			TargetClass.FileName = FileName
-			TargetClass.ShowFrame = ShowFrame
+			TargetClass.IntervalEndColumn = IntervalEndColumn
 			TargetClass.StepFactor = StepFactor
 			TargetClass.MaxRestarts = MaxRestarts
 			TargetClass.DerivativeStep = DerivativeStep

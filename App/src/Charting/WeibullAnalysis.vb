@@ -386,10 +386,10 @@ Namespace Charting
                     'determine censor time variable
                     If Censor = 3 Then
                         'get the censor time
-                        If vr.ShowFrame > 0 Then
+                        If vr.IntervalEndColumn > 0 Then
                             ' -1.7E+308 marks a missing second time, which drops the row.
-                            If lp0(vr.ShowFrame) <> -1.7E+308 Then
-                                w = lp0(vr.ShowFrame)
+                            If lp0(vr.IntervalEndColumn) <> -1.7E+308 Then
+                                w = lp0(vr.IntervalEndColumn)
                                 If w = 0.0# Then w = vr.ZeroTimeValue
                                 If w <= 0 Then NonMissing = 1
                                 ' An interval of zero width is recorded as an exact failure.
