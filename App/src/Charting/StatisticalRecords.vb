@@ -1267,7 +1267,7 @@ Partial Module StatisticalRecords
 		Public MaxBisectionSteps As Integer
 		Public CenterY As Double
 		Public Caption As String
-		Public DashStyle As Integer
+		Public ThresholdMode As Integer
 		Public ThresholdFloor As Double
 		Public ConfidenceAlpha As Double
 		Public ReliabilityCount As Integer
@@ -1370,7 +1370,7 @@ Partial Module StatisticalRecords
 			TargetClass.MaxBisectionSteps = MaxBisectionSteps
 			TargetClass.CenterY = CenterY
 			TargetClass.Caption = Caption
-			TargetClass.DashStyle = DashStyle
+			TargetClass.ThresholdMode = ThresholdMode
 			TargetClass.ThresholdFloor = ThresholdFloor
 			TargetClass.ConfidenceAlpha = ConfidenceAlpha
 			TargetClass.ReliabilityCount = ReliabilityCount

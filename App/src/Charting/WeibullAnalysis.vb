@@ -244,9 +244,9 @@ Namespace Charting
         ''' </summary>
         Public Function BuildThresholdLabel(ByRef vr As StatisticalRecords.ChartSettings) As String
             Dim t As String
-            ' DashStyle 0 shows a fixed caption with no threshold number, so the numeric branches
+            ' ThresholdMode 0 shows a fixed caption with no threshold number, so the numeric branches
             ' below are skipped.
-            If vr.DashStyle = 0 Then
+            If vr.ThresholdMode = 0 Then
                 Select Case vr.TimeTransform
                     Case 0
                         t = StringTable2.GetText(171937)
@@ -945,7 +945,7 @@ Namespace Charting
 
         ''' <summary>
         ''' Searches the threshold that maximises plot r^2, using a population of candidates that
-        ''' moves toward the best one. The search runs only when DashStyle is 2. Otherwise the
+        ''' moves toward the best one. The search runs only when ThresholdMode is 2. Otherwise the
         ''' current threshold is refitted as is.
         ''' </summary>
         Public Sub EstimateThreshold(ByRef vr As StatisticalRecords.ChartSettings, ByRef Row() As StatisticalRecords.WeibullRowType, ByRef PanelFrm1 As BRAVATRO.PanelFrm)
@@ -978,7 +978,7 @@ Namespace Charting
             Dim ThresholdEst() As Double 'stores the candidate thresholds
 
             topvalue = 0
-            If vr.DashStyle = 2 Then
+            If vr.ThresholdMode = 2 Then
                 MaxVal = 1.7E+308
                 With vr.Groups(vr.CurrentGroup)
                     'calculate the maximum limit

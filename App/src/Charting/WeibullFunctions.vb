@@ -693,7 +693,7 @@ Partial Module WeibullFunctions
 		G1.Groups(G1.CurrentGroup).wMLE.Scale.Upper = Eta * T7Scale
 		' Three-parameter information in the order shape, eta^beta (KD), threshold, inverted in
 		' place. Element (3,3) then holds the threshold variance.
-		If G1.DashStyle = 2 Then   '3 parameters
+		If G1.ThresholdMode = 2 Then   '3 parameters
 			KD = Eta ^ Beta
 			SumF11 = 0
 			SumF22 = 0
@@ -784,8 +784,8 @@ Partial Module WeibullFunctions
 		Dim Poly As StatisticalRecords.PolynomialData
 		Dim X() As Double, Y() As Double
 
-		' Other than with DashStyle 2, only a rank regression at the current threshold is run.
-		If Weib.DashStyle <> 2 Then
+		' Other than with ThresholdMode 2, only a rank regression at the current threshold is run.
+		If Weib.ThresholdMode <> 2 Then
 			FitRankRegression(Weib, Data)
 			Exit Sub
 		End If
