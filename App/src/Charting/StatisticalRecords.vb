@@ -1243,7 +1243,7 @@ Partial Module StatisticalRecords
 		Public KernelBandwidth As Double
 		Public Spacing As Double
 		Public Padding As Double
-		Public Orientation As Integer
+		Public PopulationSize As Integer
 		Public Rotation As Double
 		Public MaxGenerations As Integer
 		Public YAxisTitle As String
@@ -1346,7 +1346,7 @@ Partial Module StatisticalRecords
 			TargetClass.KernelBandwidth = KernelBandwidth
 			TargetClass.Spacing = Spacing
 			TargetClass.Padding = Padding
-			TargetClass.Orientation = Orientation
+			TargetClass.PopulationSize = PopulationSize
 			TargetClass.Rotation = Rotation
 			TargetClass.MaxGenerations = MaxGenerations
 			TargetClass.YAxisTitle = YAxisTitle

@@ -1042,7 +1042,7 @@ Module SurvivalFunctions
 
             ' The population search takes its settings from these pr fields: Series members,
             ' StepMove spread, DiffWeight blend and CrossProb.
-            Series = pr.Orientation
+            Series = pr.PopulationSize
             StepMove = pr.Rotation
             ReDim Pop(Series, m)
             ReDim PopLL(Series)

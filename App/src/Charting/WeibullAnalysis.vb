@@ -1011,7 +1011,7 @@ Namespace Charting
                 ' If the configured minimum is not below the upper limit, 0 is used instead.
                 If LowerLimit > UpperLimit Then LowerLimit = 0.0#
                 If MinThreshold > UpperLimit Then MinThreshold = 0.0#
-                iterations = vr.Orientation
+                iterations = vr.PopulationSize
                 Bias = (UpperLimit - LowerLimit) / 2.0#
                 ReDim ThresholdEst(iterations)
                 ReDim SqGoodFitStats(iterations)
