@@ -1244,7 +1244,7 @@ Partial Module StatisticalRecords
 		Public Spacing As Double
 		Public Padding As Double
 		Public PopulationSize As Integer
-		Public Rotation As Double
+		Public StepSpread As Double
 		Public MaxGenerations As Integer
 		Public YAxisTitle As String
 		Public FooterText As String
@@ -1347,7 +1347,7 @@ Partial Module StatisticalRecords
 			TargetClass.Spacing = Spacing
 			TargetClass.Padding = Padding
 			TargetClass.PopulationSize = PopulationSize
-			TargetClass.Rotation = Rotation
+			TargetClass.StepSpread = StepSpread
 			TargetClass.MaxGenerations = MaxGenerations
 			TargetClass.YAxisTitle = YAxisTitle
 			TargetClass.FooterText = FooterText

@@ -1043,7 +1043,7 @@ Module SurvivalFunctions
             ' The population search takes its settings from these pr fields: Series members,
             ' StepMove spread, DiffWeight blend and CrossProb.
             Series = pr.PopulationSize
-            StepMove = pr.Rotation
+            StepMove = pr.StepSpread
             ReDim Pop(Series, m)
             ReDim PopLL(Series)
             MaxLL = -1.7E+308
