@@ -1242,7 +1242,7 @@ Partial Module StatisticalRecords
 		Public BandwidthInput As Double
 		Public KernelBandwidth As Double
 		Public Spacing As Double
-		Public Padding As Double
+		Public DifferentialWeight As Double
 		Public PopulationSize As Integer
 		Public StepSpread As Double
 		Public MaxGenerations As Integer
@@ -1345,7 +1345,7 @@ Partial Module StatisticalRecords
 			TargetClass.BandwidthInput = BandwidthInput
 			TargetClass.KernelBandwidth = KernelBandwidth
 			TargetClass.Spacing = Spacing
-			TargetClass.Padding = Padding
+			TargetClass.DifferentialWeight = DifferentialWeight
 			TargetClass.PopulationSize = PopulationSize
 			TargetClass.StepSpread = StepSpread
 			TargetClass.MaxGenerations = MaxGenerations

@@ -1047,7 +1047,7 @@ Module SurvivalFunctions
             ReDim Pop(Series, m)
             ReDim PopLL(Series)
             MaxLL = -1.7E+308
-            DiffWeight = pr.Padding
+            DiffWeight = pr.DifferentialWeight
             CrossProb = pr.Spacing
             AppHelpers.Tick()
 

@@ -1018,7 +1018,7 @@ Namespace Charting
 
                 'random starting candidates
                 TopR2 = -1.7E+308
-                StepWeight = vr.Padding
+                StepWeight = vr.DifferentialWeight
                 CrossoverProb = vr.Spacing
                 For k = 1 To iterations
                     ' NextDouble is in [0, 1), so the start candidates fall in [LowerLimit,
