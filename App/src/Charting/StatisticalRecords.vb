@@ -1241,7 +1241,7 @@ Partial Module StatisticalRecords
 		Public BandwidthInPercent As Integer
 		Public BandwidthInput As Double
 		Public KernelBandwidth As Double
-		Public Spacing As Double
+		Public CrossoverProbability As Double
 		Public DifferentialWeight As Double
 		Public PopulationSize As Integer
 		Public StepSpread As Double
@@ -1344,7 +1344,7 @@ Partial Module StatisticalRecords
 			TargetClass.BandwidthInPercent = BandwidthInPercent
 			TargetClass.BandwidthInput = BandwidthInput
 			TargetClass.KernelBandwidth = KernelBandwidth
-			TargetClass.Spacing = Spacing
+			TargetClass.CrossoverProbability = CrossoverProbability
 			TargetClass.DifferentialWeight = DifferentialWeight
 			TargetClass.PopulationSize = PopulationSize
 			TargetClass.StepSpread = StepSpread

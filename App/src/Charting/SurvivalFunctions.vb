@@ -1048,7 +1048,7 @@ Module SurvivalFunctions
             ReDim PopLL(Series)
             MaxLL = -1.7E+308
             DiffWeight = pr.DifferentialWeight
-            CrossProb = pr.Spacing
+            CrossProb = pr.CrossoverProbability
             AppHelpers.Tick()
 
             'Build the starting population around the basic values.

@@ -1019,7 +1019,7 @@ Namespace Charting
                 'random starting candidates
                 TopR2 = -1.7E+308
                 StepWeight = vr.DifferentialWeight
-                CrossoverProb = vr.Spacing
+                CrossoverProb = vr.CrossoverProbability
                 For k = 1 To iterations
                     ' NextDouble is in [0, 1), so the start candidates fall in [LowerLimit,
                     ' UpperLimit). For example, with limits 0 and 100, candidates fall in [0, 100).
