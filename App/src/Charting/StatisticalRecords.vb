@@ -1237,7 +1237,7 @@ Partial Module StatisticalRecords
 		Public ShowGrid As Integer
 		Public LargestTime As Double
 		Public ThresholdFormat As String
-		Public ShowLegend As Integer
+		Public KernelType As Integer
 		Public BandwidthInPercent As Integer
 		Public BandwidthInput As Double
 		Public KernelBandwidth As Double
@@ -1340,7 +1340,7 @@ Partial Module StatisticalRecords
 			TargetClass.ShowGrid = ShowGrid
 			TargetClass.LargestTime = LargestTime
 			TargetClass.ThresholdFormat = ThresholdFormat
-			TargetClass.ShowLegend = ShowLegend
+			TargetClass.KernelType = KernelType
 			TargetClass.BandwidthInPercent = BandwidthInPercent
 			TargetClass.BandwidthInput = BandwidthInput
 			TargetClass.KernelBandwidth = KernelBandwidth

@@ -1390,7 +1390,7 @@ Namespace Charting
                 End If
                 Bandwidth = vr.KernelBandwidth
 
-                KernelType = vr.ShowLegend
+                KernelType = vr.KernelType
 
                 For k = 1 To ExitCode
                     If k Mod 50 = 0 Then AppHelpers.Tick()
