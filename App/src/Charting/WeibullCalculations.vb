@@ -96,7 +96,7 @@ Partial Module WeibullCalculations
 			If (y2 > 0) Then GoTo L5059
 		End If
 		' Bisection keeps x1 on the positive side and x2 on the negative side. It stops when they
-		' are closer than Floor, after Iterations steps, or when an exact zero collapses both ends
+		' are closer than ConvergenceTolerance, after Iterations steps, or when an exact zero collapses both ends
 		' onto L3.
 		For j = 1 To Iterations
 			L3 = (x1 + x2) / 2

@@ -495,7 +495,7 @@ Partial Module WeibullFunctions
 	''' <summary>
 	''' Newton-Raphson on the shape equation with scale profiled out, on time minus the wMLE
 	''' threshold, so every time must stay above that threshold for the logs. It runs until the
-	''' relative change is at most Floor or ShowGroups steps are used, then sets scale and returns
+	''' relative change is at most ConvergenceTolerance or MaxIterations steps are used, then sets scale and returns
 	''' the negative log-likelihood from ComputeLogLikelihood.
 	''' </summary>
 	Public Function FitMaximumLikelihood(ByRef G1 As StatisticalRecords.ChartSettings, ByRef Data() As StatisticalRecords.WeibullRowType) As Double
@@ -918,7 +918,7 @@ Partial Module WeibullFunctions
 		Weib.HazardMin = -1.7E+308
 		Weib.HazardBoundMax = -1.7E+308
 		Weib.HazardBoundMin = -1.7E+308
-		' Height and Depth start over only while ShowStats is 0. After that they keep the smallest
+		' MinTime and MaxTime start over only while ShowStats is 0. After that they keep the smallest
 		' and largest time over every group passed in.
 		If Weib.ShowStats = 0 Then
 			Weib.ShowStats = 1
