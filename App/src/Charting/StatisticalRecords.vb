@@ -1246,7 +1246,7 @@ Partial Module StatisticalRecords
 		Public PopulationSize As Integer
 		Public StepSpread As Double
 		Public MaxGenerations As Integer
-		Public YAxisTitle As String
+		Public FailureLabel As String
 		Public FooterText As String
 		Public HeaderText As String
 		Public FileName As String
@@ -1349,7 +1349,7 @@ Partial Module StatisticalRecords
 			TargetClass.PopulationSize = PopulationSize
 			TargetClass.StepSpread = StepSpread
 			TargetClass.MaxGenerations = MaxGenerations
-			TargetClass.YAxisTitle = YAxisTitle
+			TargetClass.FailureLabel = FailureLabel
 			TargetClass.FooterText = FooterText
 			TargetClass.HeaderText = HeaderText
 			TargetClass.FileName = FileName

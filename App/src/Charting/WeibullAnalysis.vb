@@ -371,7 +371,7 @@ Namespace Charting
                         Select Case Trim(CStr(lp0(vr.CensorColumn)))
                             Case ""
                                 Censor = 1
-                            Case vr.YAxisTitle
+                            Case vr.FailureLabel
                                 Censor = 1
                             Case vr.FooterText
                                 Censor = 0
