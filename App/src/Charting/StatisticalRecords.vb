@@ -1247,7 +1247,7 @@ Partial Module StatisticalRecords
 		Public StepSpread As Double
 		Public MaxGenerations As Integer
 		Public FailureLabel As String
-		Public FooterText As String
+		Public RightCensoredLabel As String
 		Public HeaderText As String
 		Public FileName As String
 		Public IntervalEndColumn As Integer
@@ -1350,7 +1350,7 @@ Partial Module StatisticalRecords
 			TargetClass.StepSpread = StepSpread
 			TargetClass.MaxGenerations = MaxGenerations
 			TargetClass.FailureLabel = FailureLabel
-			TargetClass.FooterText = FooterText
+			TargetClass.RightCensoredLabel = RightCensoredLabel
 			TargetClass.HeaderText = HeaderText
 			TargetClass.FileName = FileName
 			TargetClass.IntervalEndColumn = IntervalEndColumn

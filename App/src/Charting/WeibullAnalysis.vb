@@ -373,7 +373,7 @@ Namespace Charting
                                 Censor = 1
                             Case vr.FailureLabel
                                 Censor = 1
-                            Case vr.FooterText
+                            Case vr.RightCensoredLabel
                                 Censor = 0
                             Case vr.HeaderText
                                 Censor = 2
