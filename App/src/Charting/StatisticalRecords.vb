@@ -1248,7 +1248,7 @@ Partial Module StatisticalRecords
 		Public MaxGenerations As Integer
 		Public FailureLabel As String
 		Public RightCensoredLabel As String
-		Public HeaderText As String
+		Public LeftCensoredLabel As String
 		Public FileName As String
 		Public IntervalEndColumn As Integer
 		Public StepFactor As Double
@@ -1351,7 +1351,7 @@ Partial Module StatisticalRecords
 			TargetClass.MaxGenerations = MaxGenerations
 			TargetClass.FailureLabel = FailureLabel
 			TargetClass.RightCensoredLabel = RightCensoredLabel
-			TargetClass.HeaderText = HeaderText
+			TargetClass.LeftCensoredLabel = LeftCensoredLabel
 			TargetClass.FileName = FileName
 			TargetClass.IntervalEndColumn = IntervalEndColumn
 			TargetClass.StepFactor = StepFactor

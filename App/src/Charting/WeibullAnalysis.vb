@@ -375,7 +375,7 @@ Namespace Charting
                                 Censor = 1
                             Case vr.RightCensoredLabel
                                 Censor = 0
-                            Case vr.HeaderText
+                            Case vr.LeftCensoredLabel
                                 Censor = 2
                             Case vr.FileName
                                 Censor = 3
