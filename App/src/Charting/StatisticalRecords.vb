@@ -1249,7 +1249,7 @@ Partial Module StatisticalRecords
 		Public FailureLabel As String
 		Public RightCensoredLabel As String
 		Public LeftCensoredLabel As String
-		Public FileName As String
+		Public IntervalCensoredLabel As String
 		Public IntervalEndColumn As Integer
 		Public StepFactor As Double
 		Public MaxRestarts As Integer
@@ -1352,7 +1352,7 @@ Partial Module StatisticalRecords
 			TargetClass.FailureLabel = FailureLabel
 			TargetClass.RightCensoredLabel = RightCensoredLabel
 			TargetClass.LeftCensoredLabel = LeftCensoredLabel
-			TargetClass.FileName = FileName
+			TargetClass.IntervalCensoredLabel = IntervalCensoredLabel
 			TargetClass.IntervalEndColumn = IntervalEndColumn
 			TargetClass.StepFactor = StepFactor
 			TargetClass.MaxRestarts = MaxRestarts

@@ -377,7 +377,7 @@ Namespace Charting
                                 Censor = 0
                             Case vr.LeftCensoredLabel
                                 Censor = 2
-                            Case vr.FileName
+                            Case vr.IntervalCensoredLabel
                                 Censor = 3
                             Case Else
                                 Censor = 1
