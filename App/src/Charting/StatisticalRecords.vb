@@ -1220,7 +1220,7 @@ Partial Module StatisticalRecords
 		Public ColumnLabels() As String
 		Public GroupLabels() As String
 		Public EventCodeCount As Integer
-		Public PageHeight As Integer
+		Public CensoredLabelCount As Integer
 		Public MarginLeft As Integer
 		Public MarginTop As Integer
 		Public XAxisMin As Double
@@ -1323,7 +1323,7 @@ Partial Module StatisticalRecords
 				TargetClass.GroupLabels = CType(GroupLabels.Clone, String())
 			End If
 			TargetClass.EventCodeCount = EventCodeCount
-			TargetClass.PageHeight = PageHeight
+			TargetClass.CensoredLabelCount = CensoredLabelCount
 			TargetClass.MarginLeft = MarginLeft
 			TargetClass.MarginTop = MarginTop
 			TargetClass.XAxisMin = XAxisMin

@@ -74,8 +74,8 @@ Namespace Charting
 					End If
 					' RowLabels is searched first, so a text found in both lists counts as an
 					' event.
-					If settings.PageHeight > 0 And matched = -1 Then
-						For n = 1 To settings.PageHeight
+					If settings.CensoredLabelCount > 0 And matched = -1 Then
+						For n = 1 To settings.CensoredLabelCount
 							If groupString = settings.ColumnLabels(n) Then
 								matched = 0
 								Exit For
