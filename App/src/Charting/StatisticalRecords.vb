@@ -1222,7 +1222,7 @@ Partial Module StatisticalRecords
 		Public EventCodeCount As Integer
 		Public CensoredLabelCount As Integer
 		Public MarginLeft As Integer
-		Public MarginTop As Integer
+		Public BlockCount As Integer
 		Public XAxisMin As Double
 		Public XAxisMax As Double
 		Public YAxisMin As Double
@@ -1325,7 +1325,7 @@ Partial Module StatisticalRecords
 			TargetClass.EventCodeCount = EventCodeCount
 			TargetClass.CensoredLabelCount = CensoredLabelCount
 			TargetClass.MarginLeft = MarginLeft
-			TargetClass.MarginTop = MarginTop
+			TargetClass.BlockCount = BlockCount
 			TargetClass.XAxisMin = XAxisMin
 			TargetClass.XAxisMax = XAxisMax
 			TargetClass.YAxisMin = YAxisMin

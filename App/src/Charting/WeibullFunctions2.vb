@@ -284,17 +284,17 @@ Namespace Charting
 				End If
 			Next r
 
-			settings.MarginTop = k
-			' There is one block per distinct time within a group, so k can end below MarginTop.
+			settings.BlockCount = k
+			' There is one block per distinct time within a group, so k can end below BlockCount.
 			' Trailing blocks keep BlockIndex 0 and no BlockValues, and the loops over blocks here
 			' skip them by filtering on BlockIndex.
-			ReDim blocks(settings.MarginTop)
+			ReDim blocks(settings.BlockCount)
 			k = 0
 
 			For g = 1 To settings.GroupCount
 				lastTime = -1
 				total = 0
-				For r = 1 To settings.MarginTop
+				For r = 1 To settings.BlockCount
 					If merged(r).GroupNum = g Then
 						If merged(r).Time <> lastTime Then
 							k = k + 1
@@ -325,14 +325,14 @@ Namespace Charting
 				Next r
 			Next g
 
-			If settings.MarginTop < 1 Then
+			If settings.BlockCount < 1 Then
 				errorMessage = StringTable2.GetText(755732) 'Insufficient number of unique observations
 				Exit Sub
 			End If
 
 			' From here on RowCount is the number of merged rows, which is also the length of
 			' blocks.
-			settings.RowCount = settings.MarginTop
+			settings.RowCount = settings.BlockCount
 			AppHelpers.Tick()
 			ReDim rows(settings.RowCount)
 			For r = 1 To settings.RowCount
