@@ -1291,7 +1291,7 @@ Partial Module StatisticalRecords
 		Public MinTime As Double
 		Public MaxTime As Double
 		Public MaxEventTime As Double
-		Public ShowStats As Integer
+		Public TimeRangeStarted As Integer
 		Public ShowPoints As Integer
 		Public ShowLabels As Integer
 		Public LowerBound As Double
@@ -1408,7 +1408,7 @@ Partial Module StatisticalRecords
 			TargetClass.MinTime = MinTime
 			TargetClass.MaxTime = MaxTime
 			TargetClass.MaxEventTime = MaxEventTime
-			TargetClass.ShowStats = ShowStats
+			TargetClass.TimeRangeStarted = TimeRangeStarted
 			TargetClass.ShowPoints = ShowPoints
 			TargetClass.ShowLabels = ShowLabels
 			TargetClass.LowerBound = LowerBound

@@ -918,10 +918,10 @@ Partial Module WeibullFunctions
 		Weib.HazardMin = -1.7E+308
 		Weib.HazardBoundMax = -1.7E+308
 		Weib.HazardBoundMin = -1.7E+308
-		' MinTime and MaxTime start over only while ShowStats is 0. After that they keep the smallest
+		' MinTime and MaxTime start over only while TimeRangeStarted is 0. After that they keep the smallest
 		' and largest time over every group passed in.
-		If Weib.ShowStats = 0 Then
-			Weib.ShowStats = 1
+		If Weib.TimeRangeStarted = 0 Then
+			Weib.TimeRangeStarted = 1
 			Weib.MinTime = 1.7E+308
 			Weib.MaxTime = -1.7E+308
 		End If
