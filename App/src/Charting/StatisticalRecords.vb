@@ -1223,7 +1223,7 @@ Partial Module StatisticalRecords
 		Public CensoredLabelCount As Integer
 		Public MarginLeft As Integer
 		Public BlockCount As Integer
-		Public XAxisMin As Double
+		Public HazardZ As Double
 		Public XAxisMax As Double
 		Public YAxisMin As Double
 		Public LineWidth As Integer
@@ -1326,7 +1326,7 @@ Partial Module StatisticalRecords
 			TargetClass.CensoredLabelCount = CensoredLabelCount
 			TargetClass.MarginLeft = MarginLeft
 			TargetClass.BlockCount = BlockCount
-			TargetClass.XAxisMin = XAxisMin
+			TargetClass.HazardZ = HazardZ
 			TargetClass.XAxisMax = XAxisMax
 			TargetClass.YAxisMin = YAxisMin
 			TargetClass.LineWidth = LineWidth

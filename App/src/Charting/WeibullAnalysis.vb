@@ -1422,9 +1422,9 @@ Namespace Charting
                             Var1(Rank, k) = Math.Sqrt(Math.Abs(Var_hazard_sum))
                             If MRR0(Rank, k) <> -1.7E+308 Then
                                 If MRR0(Rank, k) > 0.0# Then
-                                    ' Bounds are h * exp(-/+ XAxisMin * se / h). For example, h
-                                    ' 0.02, se 0.005 and XAxisMin 1.96 give 0.0123 and 0.0326.
-                                    Var2 = vr.XAxisMin * Var1(Rank, k) / MRR0(Rank, k)
+                                    ' Bounds are h * exp(-/+ HazardZ * se / h). For example, h
+                                    ' 0.02, se 0.005 and HazardZ 1.96 give 0.0123 and 0.0326.
+                                    Var2 = vr.HazardZ * Var1(Rank, k) / MRR0(Rank, k)
                                     If -Var2 < 300.0# Then
                                         mrrl(Rank, k) = MRR0(Rank, k) * Math.Exp(-Var2)
                                     Else
