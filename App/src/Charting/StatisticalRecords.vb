@@ -1293,7 +1293,7 @@ Partial Module StatisticalRecords
 		Public MaxEventTime As Double
 		Public TimeRangeStarted As Integer
 		Public ShowPoints As Integer
-		Public ShowLabels As Integer
+		Public EstimateIndex As Integer
 		Public LowerBound As Double
 		Public UpperBound As Double
 		Public MeanValue As Double
@@ -1410,7 +1410,7 @@ Partial Module StatisticalRecords
 			TargetClass.MaxEventTime = MaxEventTime
 			TargetClass.TimeRangeStarted = TimeRangeStarted
 			TargetClass.ShowPoints = ShowPoints
-			TargetClass.ShowLabels = ShowLabels
+			TargetClass.EstimateIndex = EstimateIndex
 			TargetClass.LowerBound = LowerBound
 			TargetClass.UpperBound = UpperBound
 			TargetClass.MeanValue = MeanValue

@@ -66,10 +66,10 @@ Module SurvivalPlotBuilder
                             lowerValue = rows(row).SurvivalCL(1).Lower
 
                         Case KMPlotHelpers.PlotKind.LegendFitCI
-                            ' ShowLabels picks which hazard entry is plotted.
-                            currentValue = rows(row).Hazard(settings.ShowLabels).Value
-                            upperValue = rows(row).Hazard(settings.ShowLabels).Upper
-                            lowerValue = rows(row).Hazard(settings.ShowLabels).Lower
+                            ' EstimateIndex picks which hazard entry is plotted.
+                            currentValue = rows(row).Hazard(settings.EstimateIndex).Value
+                            upperValue = rows(row).Hazard(settings.EstimateIndex).Upper
+                            lowerValue = rows(row).Hazard(settings.EstimateIndex).Lower
                     End Select
                     Call KMPlotHelpers.AddDataPoint(rows(row).Time, currentValue, lowerValue, upperValue, 0, plot)
                 ElseIf rows(row).Time = lastTime Then

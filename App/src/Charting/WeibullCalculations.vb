@@ -236,13 +236,13 @@ L5059:
 					KMPlotHelpers.AddDataPoint(.Time, curveValue, lowerValue, upperValue, 0, plotData)
 					Select Case kind
 						Case KMPlotHelpers.PlotKind.LegendCensorPercent
-							curveValue = .SurvivalCL(settings.ShowLabels).Value
-							upperValue = .SurvivalCL(settings.ShowLabels).Upper
-							lowerValue = .SurvivalCL(settings.ShowLabels).Lower
+							curveValue = .SurvivalCL(settings.EstimateIndex).Value
+							upperValue = .SurvivalCL(settings.EstimateIndex).Upper
+							lowerValue = .SurvivalCL(settings.EstimateIndex).Lower
 						Case KMPlotHelpers.PlotKind.LegendNumberCensor
-							curveValue = .Hazard(settings.ShowLabels).Value
-							upperValue = .Hazard(settings.ShowLabels).Upper
-							lowerValue = .Hazard(settings.ShowLabels).Lower
+							curveValue = .Hazard(settings.EstimateIndex).Value
+							upperValue = .Hazard(settings.EstimateIndex).Upper
+							lowerValue = .Hazard(settings.EstimateIndex).Lower
 					End Select
 					KMPlotHelpers.AddDataPoint(.Time, curveValue, lowerValue, upperValue, 0, plotData)
 				End If

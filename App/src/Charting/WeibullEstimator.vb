@@ -164,14 +164,14 @@ Module WeibullEstimator
                             Call KMPlotHelpers.AddDataPoint(.Time, Surv, LCL, UCL, 0, GPLine)
                             Select Case Request
                                 Case KMPlotHelpers.PlotKind.LegendPercentFitCI
-                                    Surv = .SurvivalCL(inDat.ShowLabels).Value
-                                    UCL = .SurvivalCL(inDat.ShowLabels).Upper
-                                    LCL = .SurvivalCL(inDat.ShowLabels).Lower
+                                    Surv = .SurvivalCL(inDat.EstimateIndex).Value
+                                    UCL = .SurvivalCL(inDat.EstimateIndex).Upper
+                                    LCL = .SurvivalCL(inDat.EstimateIndex).Lower
 
                                 Case KMPlotHelpers.PlotKind.LegendNumberFitBand
-                                    Surv = .Hazard(inDat.ShowLabels).Value
-                                    UCL = .Hazard(inDat.ShowLabels).Upper
-                                    LCL = .Hazard(inDat.ShowLabels).Lower
+                                    Surv = .Hazard(inDat.EstimateIndex).Value
+                                    UCL = .Hazard(inDat.EstimateIndex).Upper
+                                    LCL = .Hazard(inDat.EstimateIndex).Lower
 
                             End Select
 
