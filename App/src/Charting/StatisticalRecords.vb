@@ -1292,7 +1292,7 @@ Partial Module StatisticalRecords
 		Public MaxTime As Double
 		Public MaxEventTime As Double
 		Public TimeRangeStarted As Integer
-		Public ShowPoints As Integer
+		Public AssignedRowCount As Integer
 		Public EstimateIndex As Integer
 		Public LowerBound As Double
 		Public UpperBound As Double
@@ -1409,7 +1409,7 @@ Partial Module StatisticalRecords
 			TargetClass.MaxTime = MaxTime
 			TargetClass.MaxEventTime = MaxEventTime
 			TargetClass.TimeRangeStarted = TimeRangeStarted
-			TargetClass.ShowPoints = ShowPoints
+			TargetClass.AssignedRowCount = AssignedRowCount
 			TargetClass.EstimateIndex = EstimateIndex
 			TargetClass.LowerBound = LowerBound
 			TargetClass.UpperBound = UpperBound

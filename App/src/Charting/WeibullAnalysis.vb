@@ -489,7 +489,7 @@ Namespace Charting
             ' one to handle ties.
             WeibullFunctions.SortRowsByTime(ii, Row)
             vr.GroupCount = lpp.NumGroups
-            vr.ShowPoints = 0
+            vr.AssignedRowCount = 0
             AppHelpers.Tick()
 
             'allocate memory for the group statistics
@@ -547,7 +547,7 @@ Namespace Charting
                     x = .Count
                     t = Row(i).Time
                     w = Row(i).Time0
-                    vr.ShowPoints = vr.ShowPoints + 1
+                    vr.AssignedRowCount = vr.AssignedRowCount + 1
                     With vr.Groups(k)
                         If .TMax < t Then .TMax = t
                         If .TMin > t Then .TMin = t

@@ -163,7 +163,7 @@ Namespace Charting
 			errorMessage = ""
 			' Trim to the accepted rows so later GetUpperBound(0) calls see only them.
 			ReDim Preserve rows(settings.RowCount)
-			settings.ShowPoints = 0
+			settings.AssignedRowCount = 0
 			AppHelpers.Tick()
 			ReDim settings.Groups(settings.GroupCount)
 			ArrayHelper2.InitParms(settings.Groups(0).wPP)
@@ -217,7 +217,7 @@ Namespace Charting
 					censor = .Censor
 					count = .Count
 					time = rows(r).Time
-					settings.ShowPoints = settings.ShowPoints + 1
+					settings.AssignedRowCount = settings.AssignedRowCount + 1
 
 					With settings.Groups(groupNum)
 						If .TMax < time Then .TMax = time
