@@ -115,9 +115,9 @@ Partial Friend NotInheritable Class ControlChartBuilder
             ' Sorting and the spread need more than 2 values, and the tail bins need at least 8.
             If GridLines > 2 Then
                 RankUtilities.SortValues2(GridLines, CapturedValues)
-                ShapiroWilkHelper.ComputeSpread(GridLines, CapturedValues, ShapiroW, ShapiroProb, LabelIndex)
+                ShapiroWilkHelper.ComputeShapiroWilk(GridLines, CapturedValues, ShapiroW, ShapiroProb, LabelIndex)
             End If
-            If GridLines >= 8 Then ShapiroWilkHelper.ComputeTailBins(GridLines, CapturedValues, 2, ScratchA, Height, LabelIndex)
+            If GridLines >= 8 Then ShapiroWilkHelper.ComputeSkewnessTest(GridLines, CapturedValues, 2, ScratchA, Height, LabelIndex)
             AppHelpers.Tick()
             If _parameters.capcount(Phase) > 0 Then
                 ' Turns counts into percentages of the captured values; for example, 5 of 200

@@ -47,7 +47,7 @@ Namespace Charting
         Dim yColumn As Integer
         Dim yVariable As Integer
         Dim xVariableName As String
-        Dim tableIndex As Integer
+        Dim xColumn As Integer
         Dim xVariable As Integer
         Dim needsExtra As Integer
         Dim storageColumn As Integer
@@ -82,7 +82,6 @@ Namespace Charting
         Dim chartIndex1 As Integer
         Dim chartIndex2 As Integer
         Private Sub LoadData()
-            Dim missingMode As Integer
             ReDim rawValues(ReportSettings.SortColumnIndex)
             rowCount = 0
             ReDim xValues(maxRows)
@@ -103,7 +102,7 @@ Namespace Charting
                     If missingCount = 0 Then
                         rowCount = rowCount + 1
                         rowIndices(rowCount) = row
-                        xValues(rowCount) = rawValues(tableIndex)
+                        xValues(rowCount) = rawValues(xColumn)
                         yValues(rowCount) = rawValues(yColumn)
                     Else
                         ' Gives 1, 2 or 3 for options 0, 1 and 2. PrintCorrelationReport uses this
@@ -114,7 +113,7 @@ Namespace Charting
                             ' valueRecords(1) holds the missing flag for X and valueRecords(2)
                             ' holds it for Y.
                             If Not valueRecords(1).IsMissing Then
-                                xValues(rowCount) = rawValues(tableIndex)
+                                xValues(rowCount) = rawValues(xColumn)
                             Else
                                 xValues(rowCount) = -1.7e+308
                                 dropState = 1
@@ -135,11 +134,10 @@ Namespace Charting
             If dropState = 1 Or skipObs = 1 Then
                 For innerLoop = 1 To rowCount
                     If yValues(innerLoop) = -1.7e+308 Then
-                        missingMode = missingOption
                         ' Option 0 uses the average of the nearest known values before and after.
                         ' If only one side exists, both ends take that value. If neither exists,
                         ' the average is the sentinel itself, so the point stays missing.
-                        Select Case missingMode
+                        Select Case missingOption
                             Case 0
                                 prevValue = -1.7e+308
                                 nextValue = -1.7e+308

@@ -20,12 +20,12 @@ Module Solver
         ' from the previous trial.
         Dim h1 As StatTypes.FBIterType() = New StatTypes.FBIterType(0) {}
         ReDim s(Dat.Level)
-        s(1).Beta = New Double(Dat.Row) {}
-        h1(0).Beta = New Double(Dat.Row) {}
+        s(1).Beta = New Double(Dat.BetaCount) {}
+        h1(0).Beta = New Double(Dat.BetaCount) {}
         Dim j, i, iter, UP, LP As Integer
-        Dim bbb As Double
+        Dim bestCriterion As Double
         Dim Optf As Integer  'Were we successful?
-        For j = 1 To Dat.Row
+        For j = 1 To Dat.BetaCount
             s(1).Beta(j) = Dat.Betas(j).Beta
         Next j
         '*********************************************************************************** 
@@ -37,18 +37,18 @@ Module Solver
         With s(1)
             .Obj = EvaluateCriterion(1, Dat, Data, s)
         End With
-        bbb = s(1).Obj
-        Fx(0) = bbb
+        bestCriterion = s(1).Obj
+        Fx(0) = bestCriterion
         AppHelpers.Tick()
 
         '*
         '*  Evaluate the Function at Each Trial Point
         '*
         For i = 2 To Dat.Level
-            s(i).Beta = New Double(Dat.Row) {}
+            s(i).Beta = New Double(Dat.BetaCount) {}
             s(i) = CType(s(1).Clone, StatTypes.FBIterType)
 
-            For j = 1 To Dat.Row
+            For j = 1 To Dat.BetaCount
                 tmp = s(1).Beta(j) + (2 * RandomSource.NextDouble() - 1) * Dat.Bandwidth * _
                              (Dat.Betas(j).UpperBound - Dat.Betas(j).LowerBound)
                 ' An out-of-bounds candidate is dropped, so that coordinate keeps the value copied
@@ -61,18 +61,18 @@ Module Solver
             With s(i)
                 .Obj = EvaluateCriterion(i, Dat, Data, s)
             End With
-            If s(i).Obj < bbb Then
-                bbb = s(i).Obj
+            If s(i).Obj < bestCriterion Then
+                bestCriterion = s(i).Obj
                 Best = i
             End If
         Next i
 
-        Fx(1) = bbb
+        Fx(1) = bestCriterion
 
         For iter = 1 To Dat.Folds
             Dat.Replications = iter
             RichTextHelper.AppendNote(F.RichTextBox_Notes, StringTable2.GetText(971363) & iter & _
-                            StringTable2.GetText(971384) & bbb)
+                            StringTable2.GetText(971384) & bestCriterion)
             AppHelpers.Tick()
 
             Optf = 0
@@ -84,7 +84,7 @@ Module Solver
                 LP = CInt(CSng(RandomSource.NextDouble() * Dat.Level)) + 1
                 If LP > Dat.Level Then LP = Dat.Level
 
-                For j = 1 To Dat.Row
+                For j = 1 To Dat.BetaCount
                     ' This moves toward the current best by Weight. With probability 1 - Tolerance
                     ' it also adds Weight times the difference of two random members.
                     tmp = s(i).Beta(j) * (1 - Dat.Weight) + s(Best).Beta(j) * Dat.Weight
@@ -105,22 +105,22 @@ Module Solver
                 If h1(0).Obj < s(i).Obj Then
                     Optf += 1
                     s(i) = CType(h1(0).Clone, StatTypes.FBIterType)
-                    If s(i).Obj < bbb Then
-                        bbb = s(i).Obj
+                    If s(i).Obj < bestCriterion Then
+                        bestCriterion = s(i).Obj
                         Best = i
                     End If
                 End If
             Next i
-            Fx(iter) = bbb
+            Fx(iter) = bestCriterion
             ' The search ends after a pass with no replacement, or once the best criterion drops
             ' below Variance.
             If Optf = 0 Then Exit For
-            If bbb < Dat.Variance Then Exit For
+            If bestCriterion < Dat.Variance Then Exit For
         Next iter
 
         ' Assign beta from the best point
         With s(Best)
-            For j = 1 To Dat.Row
+            For j = 1 To Dat.BetaCount
                 Dat.Betas(j).Beta = .Beta(j)
             Next j
         End With
@@ -134,9 +134,9 @@ Module Solver
     ''' </summary>
     Public Sub FillBetaValues(ByRef Obs As Integer, ByRef Data(,) As Double, _
                                 ByRef Dat As StatTypes.EstimationSettings, ByRef Values() As Double)
-        ReDim Values(Dat.Row)
+        ReDim Values(Dat.BetaCount)
         Dim j As Integer
-        For j = 1 To Dat.Row
+        For j = 1 To Dat.BetaCount
             With Dat.Betas(j)
                 If .[Type] = 1 Then
                     Values(j) = Data(.VIndex, Obs)
@@ -160,7 +160,7 @@ Module Solver
         ReDim Notes(Dat.Rank)
         Dat.Count = 0
         Dat.Upper = 0
-        Dat.[End] = Dat.Row
+        Dat.[End] = Dat.BetaCount
         Dim OldBeta, Delta, DirDeriv As Double
         Dim k, i As Integer
         Dim HessSave() As Double
@@ -170,7 +170,7 @@ Module Solver
         ' lower bound. End counts parameters with code 0. Any nonzero input first becomes free and
         ' is then clamped.
         Msg = ""
-        For i = 1 To Dat.Row
+        For i = 1 To Dat.BetaCount
             With Dat.Betas(i)
                 If .FixedBound <> 0 Then
                     .FixedBound = 1
@@ -208,13 +208,13 @@ Module Solver
         Next i
         Dat.[Step] = 10
         ' This is the packed lower-triangle size; 4 parameters need 10 cells.
-        Dat.Start = CInt(Dat.Row * (Dat.Row + 1) / 2)
+        Dat.Start = CInt(Dat.BetaCount * (Dat.BetaCount + 1) / 2)
         ReDim Hess(Dat.Start)
         ReDim HessSave(Dat.Start)
         ComputeGradientStats(Dat, F, Data, Resid, FitDummy)
         ' With fewer usable observations (Indices > 0) than parameters, the fit stops with message
         ' 588.
-        If Dat.Group2 < Dat.Row Then
+        If Dat.UsedCount < Dat.BetaCount Then
             Dat.Suffix = ReportSettings.Messages(588)
             Exit Sub
         End If
@@ -222,16 +222,16 @@ Module Solver
 NewIteration:
         ' Each accepted iteration starts by rescaling the damping by Maximum / Mean2.
         Dat.Minimum = Dat.Maximum * Dat.Minimum / Dat.Mean2
-        ' Gamma keeps the criterion at the accepted point, and a trial point is accepted only when
-        ' Center falls below it.
-        Dat.Gamma = Dat.Center
+        ' AcceptedResidualSS keeps the criterion at the accepted point, and a trial point is accepted only when
+        ' ResidualSS falls below it.
+        Dat.AcceptedResidualSS = Dat.ResidualSS
         AppHelpers.Tick()
         ' Count stays within 0..Rank here, because the loop exits once Count passes Rank.
-        History(Dat.Count) = Dat.Gamma
+        History(Dat.Count) = Dat.AcceptedResidualSS
         Notes(Dat.Count) = Msg
         Msg = ""
         ReDim Hess(Dat.Start)
-        For i = 1 To Dat.Row
+        For i = 1 To Dat.BetaCount
             Dat.Betas(i).Gradient = 0
         Next i
         Dat.Threshold = Dat.[Step] * Sqrt(Dat.Intercept2)
@@ -241,15 +241,15 @@ NewIteration:
                                 StringTable2.GetText(971498) & Obs)
                 AppHelpers.Tick()
             End If
-            EvaluateLikelihood(1, Obs, Dat, Data, Fit, Resid)
-            For i = 1 To Dat.Row
+            EvaluateFitAndResidual(1, Obs, Dat, Data, Fit, Resid)
+            For i = 1 To Dat.BetaCount
                 If Dat.Betas(i).FixedBound <> 0 Then
                     OldBeta = Dat.Betas(i).Beta
                     ' With Intercept2 = 1e-8 and Step 10, Threshold is 1e-3, so a beta of 2 gets
                     ' Delta = 1e-3 * 2.001.
                     Delta = Dat.Threshold * (Abs(OldBeta) + Dat.Threshold)
                     Dat.Betas(i).Beta = Dat.Betas(i).Beta + Delta
-                    EvaluateLikelihood(1, Obs, Dat, Data, FitStep, ResidStep)
+                    EvaluateFitAndResidual(1, Obs, Dat, Data, FitStep, ResidStep)
                     If ResidStep <> -1.7E+308 And Resid <> -1.7E+308 Then
                         ' StdErr holds scratch here: the derivative of the fit for this
                         ' observation. Resid - ResidStep equals Fit(beta + Delta) - Fit(beta). For
@@ -261,7 +261,7 @@ NewIteration:
             Next i
             AppHelpers.Tick()
             If Resid <> -1.7E+308 Then
-                For i = 1 To Dat.Row
+                For i = 1 To Dat.BetaCount
                     With Dat.Betas(i)
                         ' Gradient accumulates -J*r, the gradient of half the squared residual
                         ' sum. Hess holds the lower triangle of J'J packed by rows, with element
@@ -283,12 +283,12 @@ NewIteration:
         For i = 1 To Dat.Start
             HessSave(i) = Hess(i)
         Next i
-        For i = 1 To Dat.Row
+        For i = 1 To Dat.BetaCount
             With Dat.Betas(i)
                 .FBeta = .Beta
             End With
         Next i
-        For i = 1 To Dat.Row
+        For i = 1 To Dat.BetaCount
             With Dat.Betas(i)
                 If .FixedBound < 0 Then
                     ' (FixedBound + 1.5) is +0.5 at the upper bound (-1) and -0.5 at the lower
@@ -308,7 +308,7 @@ NewIteration:
         Next i
 
         Do
-            For i = 1 To Dat.Row
+            For i = 1 To Dat.BetaCount
                 With Dat.Betas(i)
                     IJ = CInt(i * (i + 1) / 2)
                     ' Marquardt damping scales the diagonal by 1 + Minimum and adds Offset *
@@ -323,19 +323,19 @@ NewIteration:
                     End If
                 End With
             Next i
-            ' CholeskyFactor sets Version to 1 on a non-positive pivot of a free parameter. A
+            ' CholeskyFactor sets SingularFlag to 1 on a non-positive pivot of a free parameter. A
             ' failed factor then only raises the damping further down.
-            Dat.Version = 0
+            Dat.SingularFlag = 0
             AppHelpers.Tick()
             CholeskyFactor(Dat, Hess)
-            If Dat.Version <> 0 Then
+            If Dat.SingularFlag <> 0 Then
                 If Dat.Flag = 1 Then
                     Msg = Msg & StringTable2.GetText(725700)
                 End If
             Else
-                ApplyInverseScaling(Dat, Hess)
+                SolveWithCholeskyFactor(Dat, Hess)
                 DirDeriv = 0
-                For i = 1 To Dat.Row
+                For i = 1 To Dat.BetaCount
                     With Dat.Betas(i)
                         ' Only free parameters (code 1) move; held and fixed ones get a zero step.
                         ' A positive DirDeriv means the step does not descend, and the damping is
@@ -352,7 +352,7 @@ NewIteration:
                     ' T 0.5 give 0.4.
                     Dat.Upper = 1
                     Dat.Lower = Dat.Upper
-                    For i = 1 To Dat.Row
+                    For i = 1 To Dat.BetaCount
                         With Dat.Betas(i)
                             If .T < 0 Then
                                 StepLen = (.LowerBound - .FBeta) / .T
@@ -370,7 +370,7 @@ NewIteration:
                         Msg = Msg & StringTable2.GetText(971509) & CSng(Dat.Lower) & StringTable2.GetText(824231)
                     End If
                     Dat.Status = 0
-                    For i = 1 To Dat.Row
+                    For i = 1 To Dat.BetaCount
                         With Dat.Betas(i)
                             If .FixedBound <> 0 Then
                                 .Beta = .FBeta + Dat.Lower * .T
@@ -384,10 +384,10 @@ NewIteration:
                             End If
                         End With
                     Next i
-                    ' Status counts free coordinates that did not move, and Row - End is the
+                    ' Status counts free coordinates that did not move, and BetaCount - End is the
                     ' number of non-fixed parameters. Equality means the step changed nothing, so
                     ' after more than Order iterations the fit stops as converged.
-                    If Dat.Status = Dat.Row - Dat.[End] And Dat.Count > Dat.Order Then
+                    If Dat.Status = Dat.BetaCount - Dat.[End] And Dat.Count > Dat.Order Then
                         Msg = StringTable2.GetText(725382)
                         Dat.Count -= 1
                         Exit Do
@@ -398,15 +398,15 @@ NewIteration:
                         Exit Do
                     End If
                     ComputeGradientStats(Dat, F, Data, Resid, FitDummy)
-                    If Dat.Version <> 0 Then
+                    If Dat.SingularFlag <> 0 Then
                         Dat.Suffix = ReportSettings.Messages(590)
                         Exit Sub
                     End If
                     ' A lower criterion accepts the step. Parameters that ended within a relative
                     ' Intercept2 tolerance of a bound are held there (-2 lower, -1 upper) before
                     ' the next iteration.
-                    If Dat.Center < Dat.Gamma Then
-                        For i = 1 To Dat.Row
+                    If Dat.ResidualSS < Dat.AcceptedResidualSS Then
+                        For i = 1 To Dat.BetaCount
                             With Dat.Betas(i)
                                 If .FixedBound > 0 Then
                                     If .Beta - .LowerBound <= Dat.Intercept2 * (Abs(.LowerBound) + Dat.Intercept2) Then
@@ -437,60 +437,60 @@ NewIteration:
         Loop
 
         ' Spread is (sum y)^2 / n, Total is the total minus the residual and mean parts, and
-        ' Deviation is Total / Shift floored at 0. For example, y = 1, 2, 3 gives Sigma 14, Shift
+        ' Deviation is Total / CorrectedSS floored at 0. For example, y = 1, 2, 3 gives SumSquaresY 14, CorrectedSS
         ' 2 and Spread 12; a residual sum of 0.5 then gives Total 1.5 and Deviation 0.75.
-        Dat.Spread = Dat.Sigma - Dat.Shift
-        Dat.Total = Dat.Sigma - Dat.Center - Dat.Spread
-        Dat.Deviation = Dat.Total / Dat.Shift
+        Dat.Spread = Dat.SumSquaresY - Dat.CorrectedSS
+        Dat.Total = Dat.SumSquaresY - Dat.ResidualSS - Dat.Spread
+        Dat.Deviation = Dat.Total / Dat.CorrectedSS
         If Dat.Deviation < 0 Then
             Dat.Deviation = 0
         End If
     End Sub
 
     ''' <summary>
-    ''' Only observations with Indices &gt; 0 are used. Center gets the residual sum of squares,
-    ''' Group2 the count, Epsilon sum y, Sigma sum y^2 and Shift the centered total sum of squares.
+    ''' Only observations with Indices &gt; 0 are used. ResidualSS gets the residual sum of squares,
+    ''' UsedCount the count, SumY sum y, SumSquaresY sum y^2 and CorrectedSS the centered total sum of squares.
     ''' </summary>
     Public Sub ComputeGradientStats(ByRef Dat As StatTypes.EstimationSettings, ByRef F As BRAVATRO.PanelFrm, _
                                 ByRef Data(,) As Double, ByRef Resid As Double, ByRef Fit As Double)
-        Dat.Center = 0
-        Dat.Version = 0
-        Dat.Group2 = 0
-        Dat.Sigma = 0
-        Dat.Epsilon = 0
+        Dat.ResidualSS = 0
+        Dat.SingularFlag = 0
+        Dat.UsedCount = 0
+        Dat.SumSquaresY = 0
+        Dat.SumY = 0
         Dim Obs As Integer
         For Obs = 1 To Dat.Column
             If Obs Mod 100 = 0 Then
                 AppHelpers.Tick()
             End If
-            EvaluateLikelihood(1, Obs, Dat, Data, Fit, Resid)
+            EvaluateFitAndResidual(1, Obs, Dat, Data, Fit, Resid)
             If Dat.Indices(Obs) > 0 Then
-                Dat.Group2 += 1
+                Dat.UsedCount += 1
                 ' Residuals at or beyond 1e150 add their absolute value, so the square cannot
                 ' overflow; 1e150 squared is already 1e300.
                 If Abs(Resid) < 1.0E+150 Then
-                    Dat.Center = Dat.Center + Resid * Resid
+                    Dat.ResidualSS = Dat.ResidualSS + Resid * Resid
                 Else
-                    Dat.Center = Dat.Center + Abs(Resid)
+                    Dat.ResidualSS = Dat.ResidualSS + Abs(Resid)
                 End If
-                Dat.Epsilon = Dat.Epsilon + Data(Dat.Size, Obs)
-                Dat.Sigma = Dat.Sigma + Data(Dat.Size, Obs) * Data(Dat.Size, Obs)
+                Dat.SumY = Dat.SumY + Data(Dat.Size, Obs)
+                Dat.SumSquaresY = Dat.SumSquaresY + Data(Dat.Size, Obs) * Data(Dat.Size, Obs)
             End If
         Next Obs
         AppHelpers.Tick()
-        If Dat.Group2 > 0 Then
-            Dat.Shift = Dat.Sigma - Dat.Epsilon * Dat.Epsilon / Dat.Group2
+        If Dat.UsedCount > 0 Then
+            Dat.CorrectedSS = Dat.SumSquaresY - Dat.SumY * Dat.SumY / Dat.UsedCount
         Else
-            Dat.Shift = 0
+            Dat.CorrectedSS = 0
         End If
     End Sub
 
     '***************************************************************************************************************
-    Public Function EvaluateCriterion(ByRef Ito As Integer, ByRef Dat As StatTypes.EstimationSettings, _
+    Public Function EvaluateCriterion(ByRef TrialIndex As Integer, ByRef Dat As StatTypes.EstimationSettings, _
                             ByRef Data(,) As Double, ByRef Trials() As StatTypes.FBIterType) As Double
         '**************************************************************************************************************
         Dim d2() As Double
-        Dim T, amlmn As Double
+        Dim T, criterion As Double
         Dim tmp As Integer
         Dim Cnt As Double
         Dim JindexN As Integer
@@ -508,7 +508,7 @@ NewIteration:
                 For i = 1 To Dat.Column
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
-                        T = S - ComputeResidualProduct(Ito, i, Dat, Data, Trials)
+                        T = S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials)
                         NO += Abs(T / S)
                         Cnt += 1
                     End If
@@ -516,9 +516,9 @@ NewIteration:
                 ' With fewer than two usable observations the result is 1.7E+308, so this trial
                 ' never becomes best.
                 If Cnt > 1 Then
-                    amlmn = NO / Cnt * 100
+                    criterion = NO / Cnt * 100
                 Else
-                    amlmn = 1.7E+308
+                    criterion = 1.7E+308
                 End If
 
             Case 2
@@ -526,11 +526,11 @@ NewIteration:
                 For i = 1 To Dat.Column
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
-                        T = Abs(S - ComputeResidualProduct(Ito, i, Dat, Data, Trials)) / S * 100
+                        T = Abs(S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials)) / S * 100
                         If T > NO Then NO = T
                     End If
                 Next i
-                amlmn = NO
+                criterion = NO
 
             Case 3
                 NO = -1.7E+308 : tmp = 0
@@ -540,10 +540,10 @@ NewIteration:
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
                         tmp += 1
-                        d2(tmp) = Abs(S - ComputeResidualProduct(Ito, i, Dat, Data, Trials)) / S * 100
+                        d2(tmp) = Abs(S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials)) / S * 100
                     End If
                 Next i
-                If tmp > 0 Then amlmn = StatisticsFunctions.CalculateMedian(tmp, d2) Else amlmn = -1.7E+308
+                If tmp > 0 Then criterion = StatisticsFunctions.CalculateMedian(tmp, d2) Else criterion = -1.7E+308
 
             Case 4
                 NO = -1.7E+308 : tmp = 0
@@ -552,26 +552,26 @@ NewIteration:
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
                         tmp += 1
-                        d2(tmp) = Abs(S - ComputeResidualProduct(Ito, i, Dat, Data, Trials)) / S * 100
+                        d2(tmp) = Abs(S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials)) / S * 100
                     End If
                 Next i
                 If tmp > 0 Then
                     RankUtilities.SortValues2(tmp, d2)
-                    amlmn = Percentiles2.ComputeQuantileDirect(1, Dat.Slope, tmp, d2)
+                    criterion = Percentiles2.ComputeQuantileDirect(1, Dat.Slope, tmp, d2)
                 Else
-                    amlmn = -1.7E+308
+                    criterion = -1.7E+308
                 End If
 
             Case 5
                 For i = 1 To Dat.Column
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
-                        T = S - ComputeResidualProduct(Ito, i, Dat, Data, Trials)
+                        T = S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials)
                         NO = NO + Abs(T)
                         Cnt += 1
                     End If
                 Next i
-                If Cnt > 1 Then amlmn = NO / Cnt Else amlmn = 1.7E+308
+                If Cnt > 1 Then criterion = NO / Cnt Else criterion = 1.7E+308
 
             Case 6
                 NO = -1.7E+308 : tmp = 0
@@ -580,10 +580,10 @@ NewIteration:
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 And S > 0.0# Then
                         tmp += 1
-                        d2(tmp) = Abs(S - ComputeResidualProduct(Ito, i, Dat, Data, Trials))
+                        d2(tmp) = Abs(S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials))
                     End If
                 Next i
-                If tmp > 0 Then amlmn = StatisticsFunctions.CalculateMedian(tmp, d2) Else amlmn = -1.7E+308
+                If tmp > 0 Then criterion = StatisticsFunctions.CalculateMedian(tmp, d2) Else criterion = -1.7E+308
 
             Case 7
                 NO = -1.7E+308 : tmp = 0
@@ -592,19 +592,19 @@ NewIteration:
                     S = Data(JindexN, i)
                     If Dat.Indices(i) > 0 Then
                         tmp += 1
-                        d2(tmp) = Abs(S - ComputeResidualProduct(Ito, i, Dat, Data, Trials))
+                        d2(tmp) = Abs(S - ComputeTrialPrediction(TrialIndex, i, Dat, Data, Trials))
                     End If
                 Next i
                 If tmp > 0 Then
                     RankUtilities.SortValues2(tmp, d2)
-                    amlmn = Percentiles2.ComputeQuantileDirect(1, Dat.Slope, tmp, d2)
+                    criterion = Percentiles2.ComputeQuantileDirect(1, Dat.Slope, tmp, d2)
                 Else
-                    amlmn = -1.7E+308
+                    criterion = -1.7E+308
                 End If
 
         End Select
 
-        Return amlmn
+        Return criterion
     End Function
 
     Public Sub ComputeSummaryStats(ByRef ic As StatTypes.BetaItem)
@@ -657,12 +657,12 @@ NewIteration:
     End Sub
 
     ''' <summary>
-    ''' This is the model prediction for trial Ito. Each group n = 1..Block gives (sum x*beta) *
+    ''' This is the model prediction for trial TrialIndex. Each group n = 1..Block gives (sum x*beta) *
     ''' product of beta^x * product of x^beta. Group 0 only supplies factors applied to the whole
     ''' sum, and groups with a zero location sum drop out. For example, location 2*3 = 6 with
     ''' exponential 1.5^2 = 2.25 gives 13.5.
     ''' </summary>
-    Public Function ComputeResidualProduct(ByRef Ito As Integer, ByRef Obs As Integer, ByRef Dat As StatTypes.EstimationSettings, _
+    Public Function ComputeTrialPrediction(ByRef TrialIndex As Integer, ByRef Obs As Integer, ByRef Dat As StatTypes.EstimationSettings, _
                                 ByRef Data(,) As Double, ByRef Trials() As StatTypes.FBIterType) As Double
         Dim n, k As Integer
         Dim Terms(Dat.Block, 2) As Double
@@ -673,21 +673,21 @@ NewIteration:
             Terms(n, 1) = 1
             Terms(n, 2) = 1
         Next n
-        For k = 1 To Dat.Row
+        For k = 1 To Dat.BetaCount
             FillBetaValues(Obs, Data, Dat, X)
             With Dat.Betas(k)
                 Select Case .[Type]
                     Case 0 'Location
-                        Terms(.Group, 0) = Terms(.Group, 0) + X(k) * Trials(Ito).Beta(k)
+                        Terms(.Group, 0) = Terms(.Group, 0) + X(k) * Trials(TrialIndex).Beta(k)
                     Case 1 'Exponential
                         ' Exponential factors need beta > 0 and a nonzero x, and power factors
                         ' need x > 0. They are skipped otherwise, so no non-real power is taken.
-                        If Trials(Ito).Beta(k) > 0 And X(k) <> 0.0# Then
-                            Terms(.Group, 1) = Terms(.Group, 1) * Trials(Ito).Beta(k) ^ X(k)
+                        If Trials(TrialIndex).Beta(k) > 0 And X(k) <> 0.0# Then
+                            Terms(.Group, 1) = Terms(.Group, 1) * Trials(TrialIndex).Beta(k) ^ X(k)
                         End If
                     Case Else 'Power
                         If X(k) > 0 Then
-                            Terms(.Group, 2) = Terms(.Group, 2) * X(k) ^ Trials(Ito).Beta(k)
+                            Terms(.Group, 2) = Terms(.Group, 2) * X(k) ^ Trials(TrialIndex).Beta(k)
                         End If
                 End Select
             End With
@@ -826,7 +826,7 @@ NewIteration:
     ''' pass and then a backward pass. Parameters with FixedBound &lt;= 0 are multiplied by 0
     ''' instead of divided, so their zeroed pivots are never used as divisors.
     ''' </summary>
-    Public Sub ApplyInverseScaling(ByRef PN As StatTypes.EstimationSettings, ByRef V() As Double)
+    Public Sub SolveWithCholeskyFactor(ByRef PN As StatTypes.EstimationSettings, ByRef V() As Double)
         Dim i, J, IJ, Ibi As Integer
 
         If PN.Betas(1).FixedBound > 0 Then
@@ -835,10 +835,10 @@ NewIteration:
             PN.[Error] = 0
         End If
         PN.Betas(1).T = PN.Betas(1).T * PN.[Error]
-        If PN.Row <> 1 Then
+        If PN.BetaCount <> 1 Then
             ' IJ walks row i of the packed factor and ends on its diagonal, i(i+1)/2.
             IJ = 1
-            For i = 2 To PN.Row
+            For i = 2 To PN.BetaCount
                 With PN.Betas(i)
                     Ibi = i - 1
                     If i Mod 50 = 0 Then
@@ -861,7 +861,7 @@ NewIteration:
         End If
 
         ' PN.Start is the packed index of the last diagonal.
-        With PN.Betas(PN.Row)
+        With PN.Betas(PN.BetaCount)
             If .FixedBound <= 0 Then
                 PN.[Error] = 0
             Else
@@ -869,8 +869,8 @@ NewIteration:
             End If
             .T = .T * PN.[Error]
         End With
-        If PN.Row <> 1 Then
-            For i = PN.Row To 2 Step -1
+        If PN.BetaCount <> 1 Then
+            For i = PN.BetaCount To 2 Step -1
                 Ibi = i - 1
                 If i Mod 50 = 0 Then
                     AppHelpers.Tick()
@@ -902,13 +902,13 @@ NewIteration:
         '  lower part of the matrix; set the singular flag if the matrix
         '  is not positive definite
 
-        For i = 1 To PN.Row
+        For i = 1 To PN.BetaCount
 
             ' SI is the packed diagonal of column i, and SJ is element (j,i).
             SI = CInt(i * (i + 1) / 2)
 
             If i > 1 Then
-                For j = i To PN.Row
+                For j = i To PN.BetaCount
                     SJ = CInt(j * (j - 1) / 2 + i)
                     PN.[Error] = V(SJ)
                     io = i - 1
@@ -924,11 +924,11 @@ NewIteration:
             ElseIf V(SI) > 0 Then
                 PN.[Error] = 1 / Sqrt(V(SI))
             Else
-                PN.Version = 1
+                PN.SingularFlag = 1
                 Exit For
             End If
 
-            For j = i To PN.Row
+            For j = i To PN.BetaCount
                 SJ = CInt(j * (j - 1) / 2 + i)
                 V(SJ) = V(SJ) * PN.[Error]
             Next j
@@ -940,7 +940,7 @@ NewIteration:
     ''' This is the same model built from Dat.Betas through SafePower. With Mode 1 it also returns y
     ''' - Fit, or -1.7E+308 for excluded observations, which callers test for.
     ''' </summary>
-    Public Sub EvaluateLikelihood(ByRef Mode As Integer, ByRef Obs As Integer, ByRef Dat As StatTypes.EstimationSettings, _
+    Public Sub EvaluateFitAndResidual(ByRef Mode As Integer, ByRef Obs As Integer, ByRef Dat As StatTypes.EstimationSettings, _
                                         ByRef Data(,) As Double, ByRef Fit As Double, ByRef Resid As Double)
         Dim Thrshld As Double = 1.0E+50
         Dat.Index = 2
@@ -952,7 +952,7 @@ NewIteration:
             Terms(n, 1) = 1
             Terms(n, 2) = 1
         Next n
-        For k = 1 To Dat.Row
+        For k = 1 To Dat.BetaCount
             FillBetaValues(Obs, Data, Dat, X)
             With Dat.Betas(k)
                 Select Case .[Type]

@@ -482,7 +482,7 @@ Partial Module StatTypes
     Public Structure EstimationSettings
         Implements ICloneable
 
-        Dim Version As Integer
+        Dim SingularFlag As Integer
         Dim Status As Integer
         Dim Tolerance As Double
         Dim Weight As Double
@@ -513,9 +513,9 @@ Partial Module StatTypes
         Dim [End] As Integer
         Dim [Step] As Integer
         Dim Block As Integer
-        Dim Group2 As Integer
+        Dim UsedCount As Integer
         Dim Column As Integer
-        Dim Row As Integer
+        Dim BetaCount As Integer
         Dim Index As Integer
         Dim Size As Integer
         Dim Scale As Double
@@ -527,20 +527,20 @@ Partial Module StatTypes
         Dim Flag As Integer
         Dim Lower As Double
         Dim Upper As Double
-        Dim Center As Double
+        Dim ResidualSS As Double
         Dim Spread As Double
         Dim Total As Double
-        Dim Sigma As Double
-        Dim Shift As Double
-        Dim Gamma As Double
+        Dim SumSquaresY As Double
+        Dim CorrectedSS As Double
+        Dim AcceptedResidualSS As Double
         Dim Betas() As FBBetaType
         Dim Coefficients() As FBBetaType
         Dim Indices() As Integer
-        Dim Epsilon As Double
+        Dim SumY As Double
 
         Friend Function Clone() As Object Implements ICloneable.Clone
             Dim copy As EstimationSettings
-            copy.Version = Version
+            copy.SingularFlag = SingularFlag
             copy.Status = Status
             copy.Tolerance = Tolerance
             copy.Weight = Weight
@@ -573,9 +573,9 @@ Partial Module StatTypes
             copy.End = [End]
             copy.Step = [Step]
             copy.Block = Block
-            copy.Group2 = Group2
+            copy.UsedCount = UsedCount
             copy.Column = Column
-            copy.Row = Row
+            copy.BetaCount = BetaCount
             copy.Index = Index
             copy.Size = Size
             copy.Scale = Scale
@@ -587,12 +587,12 @@ Partial Module StatTypes
             copy.Flag = Flag
             copy.Lower = Lower
             copy.Upper = Upper
-            copy.Center = Center
+            copy.ResidualSS = ResidualSS
             copy.Spread = Spread
             copy.Total = Total
-            copy.Sigma = Sigma
-            copy.Shift = Shift
-            copy.Gamma = Gamma
+            copy.SumSquaresY = SumSquaresY
+            copy.CorrectedSS = CorrectedSS
+            copy.AcceptedResidualSS = AcceptedResidualSS
             ' Each FBBetaType is cloned so that its XVar is cloned too. Array.Clone alone would
             ' not call FBBetaType.Clone. An empty array gives upper bound -1 and stays empty.
             If Betas IsNot Nothing Then
@@ -613,7 +613,7 @@ Partial Module StatTypes
             End If
             ' Indices holds Integers only, so Array.Clone gives a complete copy.
             If Indices IsNot Nothing Then copy.Indices = DirectCast(Indices.Clone(), Integer())
-            copy.Epsilon = Epsilon
+            copy.SumY = SumY
             Return copy
         End Function
     End Structure

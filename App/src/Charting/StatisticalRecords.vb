@@ -1219,87 +1219,87 @@ Partial Module StatisticalRecords
 		Public RowLabels() As String
 		Public ColumnLabels() As String
 		Public GroupLabels() As String
-		Public PageWidth As Integer
-		Public PageHeight As Integer
+		Public EventCodeCount As Integer
+		Public CensoredLabelCount As Integer
 		Public MarginLeft As Integer
-		Public MarginTop As Integer
-		Public XAxisMin As Double
+		Public BlockCount As Integer
+		Public HazardZ As Double
 		Public XAxisMax As Double
 		Public YAxisMin As Double
 		Public LineWidth As Integer
 		Public FontSize As Integer
-		Public TickCount As Integer
-		Public LegendPosition As Integer
-		Public LabelAngle As Integer
-		Public GridLines As Integer
-		Public BarWidth As Double
-		Public ShowBorder As Integer
+		Public GroupLabelMode As Integer
+		Public GroupFactorIndex As Integer
+		Public CountColumn As Integer
+		Public CensorColumn As Integer
+		Public ZeroTimeValue As Double
+		Public VariableCount As Integer
 		Public ShowGrid As Integer
-		Public AxisScale As Double
-		Public XAxisTitle As String
-		Public ShowLegend As Integer
-		Public ShowValues As Integer
-		Public OffsetX As Double
-		Public OffsetY As Double
-		Public Spacing As Double
-		Public Padding As Double
-		Public Orientation As Integer
-		Public Rotation As Double
-		Public Precision As Integer
-		Public YAxisTitle As String
-		Public FooterText As String
-		Public HeaderText As String
-		Public FileName As String
-		Public ShowFrame As Integer
-		Public Scale2 As Double
-		Public ColorIndex As Integer
-		Public Opacity As Double
+		Public LargestTime As Double
+		Public ThresholdFormat As String
+		Public KernelType As Integer
+		Public BandwidthInPercent As Integer
+		Public BandwidthInput As Double
+		Public KernelBandwidth As Double
+		Public CrossoverProbability As Double
+		Public DifferentialWeight As Double
+		Public PopulationSize As Integer
+		Public StepSpread As Double
+		Public MaxGenerations As Integer
+		Public FailureLabel As String
+		Public RightCensoredLabel As String
+		Public LeftCensoredLabel As String
+		Public IntervalCensoredLabel As String
+		Public IntervalEndColumn As Integer
+		Public StepFactor As Double
+		Public MaxRestarts As Integer
+		Public DerivativeStep As Double
 		Public MinValue As Double
 		Public MaxValue As Double
-		Public Threshold2 As Double
-		Public Tolerance As Double
-		Public ShowCaption As Integer
-		Public ShowAxis As Integer
-		Public ShowTitle As Integer
-		Public ShowSymbols As Integer
-		Public ShowBars As Integer
-		Public CenterX As Double
-		Public SymbolStyle As Integer
+		Public FixedSpread As Double
+		Public InitialStep As Double
+		Public DistributionType As Integer
+		Public GroupCount As Integer
+		Public RowCount As Integer
+		Public CurrentGroup As Integer
+		Public PlottingPositionType As Integer
+		Public ThresholdTolerance As Double
+		Public MaxBisectionSteps As Integer
 		Public CenterY As Double
 		Public Caption As String
-		Public DashStyle As Integer
-		Public StartAngle As Double
-		Public EndAngle As Double
-		Public ShowMarkers As Integer
+		Public ThresholdMode As Integer
+		Public ThresholdFloor As Double
+		Public ConfidenceAlpha As Double
+		Public ReliabilityCount As Integer
 		Public TickValues() As Double
-		Public ShowSubTicks As Integer
-		Public LabelPositions() As Double
+		Public PercentileCount As Integer
+		Public PercentileLevels() As Double
 		Public ShowRefLines As Integer
 		Public RefLineValues() As Double
 		Public Groups() As WeibullGroupType
-		Public ReferenceLine As Double
-		Public Midpoint As Double
-		Public Baseline As Double
-		Public Ceiling As Double
-		Public ShowGroups As Integer
-		Public Floor As Double
+		Public HazardMax As Double
+		Public HazardMin As Double
+		Public HazardBoundMin As Double
+		Public HazardBoundMax As Double
+		Public MaxIterations As Integer
+		Public ConvergenceTolerance As Double
 		''' <summary>
 		''' Step is a Visual Basic keyword, so the field name needs brackets wherever it appears.
 		''' </summary>
 		Public [Step] As Double
 		Public Width As Double
-		Public Height As Double
-		Public Depth As Double
-		Public Radius As Double
-		Public ShowStats As Integer
-		Public ShowPoints As Integer
-		Public ShowLabels As Integer
+		Public MinTime As Double
+		Public MaxTime As Double
+		Public MaxEventTime As Double
+		Public TimeRangeStarted As Integer
+		Public AssignedRowCount As Integer
+		Public EstimateIndex As Integer
 		Public LowerBound As Double
 		Public UpperBound As Double
 		Public MeanValue As Double
 		Public StdDev As Double
-		Public ShowErrorBars As Integer
-		Public ShowConfidence As Integer
+		Public TimeTransform As Integer
+		Public RegressXOnY As Integer
 		Public LowerLimit As Double
 		Public UpperLimit As Double
 
@@ -1322,64 +1322,64 @@ Partial Module StatisticalRecords
 			If GroupLabels IsNot Nothing Then
 				TargetClass.GroupLabels = CType(GroupLabels.Clone, String())
 			End If
-			TargetClass.PageWidth = PageWidth
-			TargetClass.PageHeight = PageHeight
+			TargetClass.EventCodeCount = EventCodeCount
+			TargetClass.CensoredLabelCount = CensoredLabelCount
 			TargetClass.MarginLeft = MarginLeft
-			TargetClass.MarginTop = MarginTop
-			TargetClass.XAxisMin = XAxisMin
+			TargetClass.BlockCount = BlockCount
+			TargetClass.HazardZ = HazardZ
 			TargetClass.XAxisMax = XAxisMax
 			TargetClass.YAxisMin = YAxisMin
 			TargetClass.LineWidth = LineWidth
 			TargetClass.FontSize = FontSize
-			TargetClass.TickCount = TickCount
-			TargetClass.LegendPosition = LegendPosition
-			TargetClass.LabelAngle = LabelAngle
-			TargetClass.GridLines = GridLines
-			TargetClass.BarWidth = BarWidth
-			TargetClass.ShowBorder = ShowBorder
+			TargetClass.GroupLabelMode = GroupLabelMode
+			TargetClass.GroupFactorIndex = GroupFactorIndex
+			TargetClass.CountColumn = CountColumn
+			TargetClass.CensorColumn = CensorColumn
+			TargetClass.ZeroTimeValue = ZeroTimeValue
+			TargetClass.VariableCount = VariableCount
 			TargetClass.ShowGrid = ShowGrid
-			TargetClass.AxisScale = AxisScale
-			TargetClass.XAxisTitle = XAxisTitle
-			TargetClass.ShowLegend = ShowLegend
-			TargetClass.ShowValues = ShowValues
-			TargetClass.OffsetX = OffsetX
-			TargetClass.OffsetY = OffsetY
-			TargetClass.Spacing = Spacing
-			TargetClass.Padding = Padding
-			TargetClass.Orientation = Orientation
-			TargetClass.Rotation = Rotation
-			TargetClass.Precision = Precision
-			TargetClass.YAxisTitle = YAxisTitle
-			TargetClass.FooterText = FooterText
-			TargetClass.HeaderText = HeaderText
-			TargetClass.FileName = FileName
-			TargetClass.ShowFrame = ShowFrame
-			TargetClass.Scale2 = Scale2
-			TargetClass.ColorIndex = ColorIndex
-			TargetClass.Opacity = Opacity
+			TargetClass.LargestTime = LargestTime
+			TargetClass.ThresholdFormat = ThresholdFormat
+			TargetClass.KernelType = KernelType
+			TargetClass.BandwidthInPercent = BandwidthInPercent
+			TargetClass.BandwidthInput = BandwidthInput
+			TargetClass.KernelBandwidth = KernelBandwidth
+			TargetClass.CrossoverProbability = CrossoverProbability
+			TargetClass.DifferentialWeight = DifferentialWeight
+			TargetClass.PopulationSize = PopulationSize
+			TargetClass.StepSpread = StepSpread
+			TargetClass.MaxGenerations = MaxGenerations
+			TargetClass.FailureLabel = FailureLabel
+			TargetClass.RightCensoredLabel = RightCensoredLabel
+			TargetClass.LeftCensoredLabel = LeftCensoredLabel
+			TargetClass.IntervalCensoredLabel = IntervalCensoredLabel
+			TargetClass.IntervalEndColumn = IntervalEndColumn
+			TargetClass.StepFactor = StepFactor
+			TargetClass.MaxRestarts = MaxRestarts
+			TargetClass.DerivativeStep = DerivativeStep
 			TargetClass.MinValue = MinValue
 			TargetClass.MaxValue = MaxValue
-			TargetClass.Threshold2 = Threshold2
-			TargetClass.Tolerance = Tolerance
-			TargetClass.ShowCaption = ShowCaption
-			TargetClass.ShowAxis = ShowAxis
-			TargetClass.ShowTitle = ShowTitle
-			TargetClass.ShowSymbols = ShowSymbols
-			TargetClass.ShowBars = ShowBars
-			TargetClass.CenterX = CenterX
-			TargetClass.SymbolStyle = SymbolStyle
+			TargetClass.FixedSpread = FixedSpread
+			TargetClass.InitialStep = InitialStep
+			TargetClass.DistributionType = DistributionType
+			TargetClass.GroupCount = GroupCount
+			TargetClass.RowCount = RowCount
+			TargetClass.CurrentGroup = CurrentGroup
+			TargetClass.PlottingPositionType = PlottingPositionType
+			TargetClass.ThresholdTolerance = ThresholdTolerance
+			TargetClass.MaxBisectionSteps = MaxBisectionSteps
 			TargetClass.CenterY = CenterY
 			TargetClass.Caption = Caption
-			TargetClass.DashStyle = DashStyle
-			TargetClass.StartAngle = StartAngle
-			TargetClass.EndAngle = EndAngle
-			TargetClass.ShowMarkers = ShowMarkers
+			TargetClass.ThresholdMode = ThresholdMode
+			TargetClass.ThresholdFloor = ThresholdFloor
+			TargetClass.ConfidenceAlpha = ConfidenceAlpha
+			TargetClass.ReliabilityCount = ReliabilityCount
 			If TickValues IsNot Nothing Then
 				TargetClass.TickValues = CType(TickValues.Clone, Double())
 			End If
-			TargetClass.ShowSubTicks = ShowSubTicks
-			If LabelPositions IsNot Nothing Then
-				TargetClass.LabelPositions = CType(LabelPositions.Clone, Double())
+			TargetClass.PercentileCount = PercentileCount
+			If PercentileLevels IsNot Nothing Then
+				TargetClass.PercentileLevels = CType(PercentileLevels.Clone, Double())
 			End If
 			TargetClass.ShowRefLines = ShowRefLines
 			If RefLineValues IsNot Nothing Then
@@ -1396,27 +1396,27 @@ Partial Module StatisticalRecords
 					TargetClass.Groups(I) = CType(Groups(I).Clone, WeibullGroupType)
 				Next I
 			End If
-			TargetClass.ReferenceLine = ReferenceLine
-			TargetClass.Midpoint = Midpoint
-			TargetClass.Baseline = Baseline
-			TargetClass.Ceiling = Ceiling
-			TargetClass.ShowGroups = ShowGroups
-			TargetClass.Floor = Floor
+			TargetClass.HazardMax = HazardMax
+			TargetClass.HazardMin = HazardMin
+			TargetClass.HazardBoundMin = HazardBoundMin
+			TargetClass.HazardBoundMax = HazardBoundMax
+			TargetClass.MaxIterations = MaxIterations
+			TargetClass.ConvergenceTolerance = ConvergenceTolerance
 			' The brackets are needed on both sides of the assignment because Step is a keyword.
 			TargetClass.[Step] = [Step]
 			TargetClass.Width = Width
-			TargetClass.Height = Height
-			TargetClass.Depth = Depth
-			TargetClass.Radius = Radius
-			TargetClass.ShowStats = ShowStats
-			TargetClass.ShowPoints = ShowPoints
-			TargetClass.ShowLabels = ShowLabels
+			TargetClass.MinTime = MinTime
+			TargetClass.MaxTime = MaxTime
+			TargetClass.MaxEventTime = MaxEventTime
+			TargetClass.TimeRangeStarted = TimeRangeStarted
+			TargetClass.AssignedRowCount = AssignedRowCount
+			TargetClass.EstimateIndex = EstimateIndex
 			TargetClass.LowerBound = LowerBound
 			TargetClass.UpperBound = UpperBound
 			TargetClass.MeanValue = MeanValue
 			TargetClass.StdDev = StdDev
-			TargetClass.ShowErrorBars = ShowErrorBars
-			TargetClass.ShowConfidence = ShowConfidence
+			TargetClass.TimeTransform = TimeTransform
+			TargetClass.RegressXOnY = RegressXOnY
 			TargetClass.LowerLimit = LowerLimit
 			TargetClass.UpperLimit = UpperLimit
 			Return TargetClass

@@ -7,7 +7,7 @@ Module Statistics2
     ''' be the size by size covariance of orthonormal contrasts. A ggEpsilon of -1.7E+308 marks it
     ''' as undefined.
     ''' </summary>
-    Public Sub ComputeVarianceRatio(ByRef factorCount As Integer, ByRef size As Integer, ByRef sampleCount As Double, ByRef groupCount As Integer, _
+    Public Sub ComputeSphericityEpsilons(ByRef factorCount As Integer, ByRef size As Integer, ByRef sampleCount As Double, ByRef groupCount As Integer, _
           ByRef matrix As Double(,,), ByRef lowerBound As Double, ByRef ggEpsilon As Double, ByRef hfEpsilon As Double)
 Dim denominator, numerator As Double
 Dim diagRow, diagCol, col, row As Integer
@@ -158,7 +158,7 @@ End Sub
 ''' (trace/p)^p, followed by the usual chi-square approximation. A zero trace reports W = 1, and a W
 ''' of zero or less reports a chi-square of 0.
 ''' </summary>
-Public Sub ComputeSignificance(ByRef sampleCount As Double, ByRef groupCount As Integer, ByRef dimension As Integer, ByRef columnCount As Integer, _
+Public Sub ComputeMauchlyTest(ByRef sampleCount As Double, ByRef groupCount As Integer, ByRef dimension As Integer, ByRef columnCount As Integer, _
     ByRef matrix As Double(,,), ByRef wRatio As Double, ByRef chiSquare As Double, ByRef df As Double, ByRef prob As Double)
 Dim determinant As Double
 Dim row As Integer
@@ -217,7 +217,7 @@ End Sub
     ''' then fills the sphericity, epsilon and multivariate fields of stats(term) and sets
     ''' IsRepeated = 1.
     ''' </summary>
-    Public Sub ProcessCodedRecords(ByRef options As StatisticalTypes.Options, ByRef samples() As StatisticalTypes.Sample, ByRef termNames(,) As String, ByRef levelCounts() As Integer, ByRef stats() As StatisticalTypes.SampleStats, ByRef panel As BRAVATRO.PanelFrm)
+    Public Sub AnalyzeRepeatedTerms(ByRef options As StatisticalTypes.Options, ByRef samples() As StatisticalTypes.Sample, ByRef termNames(,) As String, ByRef levelCounts() As Integer, ByRef stats() As StatisticalTypes.SampleStats, ByRef panel As BRAVATRO.PanelFrm)
 ' Replacing stats discards earlier results. Fields of terms not handled below keep their default
 ' values.
 ReDim stats(options.TermCount + 1)
@@ -498,8 +498,8 @@ For term = 1 To options.TermCount
                     ' and does its own centering.
                     BuildTransformMatrix(1, levels, transformRows, transformCols, transform)
                     MatrixRoutines.ComputeTensorContraction(0, 0, options.GroupCount, transformRows, transformCols, transform, crossProducts, transformed)
-                    ComputeSignificance(totalCount, options.GroupCount, transformRows, transformCols, transformed, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
-                    ComputeVarianceRatio(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
+                    ComputeMauchlyTest(totalCount, options.GroupCount, transformRows, transformCols, transformed, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
+                    ComputeSphericityEpsilons(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
                     SequenceStatistics.ComputeSequenceStatistics(cellCount, options.GroupCount, groupCounts, crossProducts, 1, seqA, seqB, seqVector1, seqVector2, seqValue1, seqValue2, seqValue3, failFlag)
                     ' The multivariate statistics are stored only when ComputeSequenceStatistics
                     ' reports failFlag = 0. Otherwise those fields, including ReportedDF, keep
@@ -517,8 +517,8 @@ For term = 1 To options.TermCount
                     ' From here cellCount is the number of contrasts, so the calls below read only
                     ' the leading transformRows rows and columns of crossProducts.
                     cellCount = transformRows
-                    ComputeSignificance(totalCount, options.GroupCount, transformRows, transformCols, crossProducts, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
-                    ComputeVarianceRatio(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
+                    ComputeMauchlyTest(totalCount, options.GroupCount, transformRows, transformCols, crossProducts, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
+                    ComputeSphericityEpsilons(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
                     SequenceStatistics.ComputeSequenceStatistics(cellCount, options.GroupCount, groupCounts, crossProducts, 1, seqA, seqB, seqVector1, seqVector2, seqValue1, seqValue2, seqValue3, failFlag)
                     If failFlag = 0 Then
                         SequenceStatistics.ComputeUpperBound(seqVector1(0), groupCounts(0), options.GroupCount, cellCount, seqValue1, seqValue2, seqValue3, stats(term).FRatio, stats(term).ChiSquare, stats(term).NumeratorDF, stats(term).DenominatorDF, boundFlag1, boundFlag2, stats(term).FProb, stats(term).ChiSquareProb, stats(term).TestValue)
@@ -532,8 +532,8 @@ For term = 1 To options.TermCount
                     BuildTransformMatrix(3, levels, transformRows, transformCols, transform)
                     MatrixRoutines.ComputeTensorContraction(1, 0, options.GroupCount, transformRows, transformCols, transform, crossProducts, transformed)
                     cellCount = transformRows
-                    ComputeSignificance(totalCount, options.GroupCount, transformRows, transformCols, crossProducts, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
-                    ComputeVarianceRatio(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
+                    ComputeMauchlyTest(totalCount, options.GroupCount, transformRows, transformCols, crossProducts, stats(term).MauchlyW, stats(term).MauchlyChiSquare, stats(term).MauchlyDF, stats(term).MauchlyProb)
+                    ComputeSphericityEpsilons(termFactorCount, cellCount, totalCount, options.GroupCount, crossProducts, stats(term).LowerBoundEpsilon, stats(term).GeisserGreenhouseEpsilon, stats(term).HuynhFeldtEpsilon)
                     SequenceStatistics.ComputeSequenceStatistics(cellCount, options.GroupCount, groupCounts, crossProducts, 1, seqA, seqB, seqVector1, seqVector2, seqValue1, seqValue2, seqValue3, failFlag)
                     If failFlag = 0 Then
                         SequenceStatistics.ComputeUpperBound(seqVector1(0), groupCounts(0), options.GroupCount, cellCount, seqValue1, seqValue2, seqValue3, stats(term).FRatio, stats(term).ChiSquare, stats(term).NumeratorDF, stats(term).DenominatorDF, boundFlag1, boundFlag2, stats(term).FProb, stats(term).ChiSquareProb, stats(term).TestValue)

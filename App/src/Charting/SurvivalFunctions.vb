@@ -6,7 +6,7 @@ Imports System.Math
 
 Namespace Charting
 ''' <summary>
-''' These functions work on pr.Groups(pr.ShowSymbols). Fit state, estimates and best-so-far values
+''' These functions work on pr.Groups(pr.CurrentGroup). Fit state, estimates and best-so-far values
 ''' live in its wMLE.
 ''' </summary>
 Module SurvivalFunctions
@@ -179,9 +179,9 @@ Module SurvivalFunctions
     'the bvs in row Which of B.  Returns LL.
     Function LogLikelihood(ByRef Which As Integer, ByRef pr As StatisticalRecords.ChartSettings, ByRef Row() As StatisticalRecords.WeibullRowType) As Double
         Dim j As Integer
-        ' ShowSymbols selects the group and ShowCaption the distribution. Which picks the row of
+        ' CurrentGroup selects the group and DistributionType the distribution. Which picks the row of
         ' wMLE.B to evaluate; FitModel passes 1 for the current estimate and 2 for trial points.
-        Dim CurGroup As Integer = pr.ShowSymbols
+        Dim CurGroup As Integer = pr.CurrentGroup
         Dim n As Integer = pr.Groups(CurGroup).N
 
         Dim Temp As Double
@@ -213,7 +213,7 @@ Module SurvivalFunctions
             ' is an exact failure (log density), 2 is left-censored (log cdf), and 3 is an
             ' interval between Time0 and Time (log of the probability difference). Each row's term
             ' is multiplied by Count, and rows with Count <= 0 are skipped.
-            Select Case pr.ShowCaption
+            Select Case pr.DistributionType
                 Case 4, 8
                     'Exponential - Weibull
                     Temp = 0
@@ -886,7 +886,7 @@ Module SurvivalFunctions
         Dim CrossProb As Double
         Dim Trial As Double
         Dim Change As Double
-        Dim CurGroup As Integer = pr.ShowSymbols
+        Dim CurGroup As Integer = pr.CurrentGroup
         Dim n As Integer = pr.Groups(CurGroup).N
         Dim th As Double
         Dim BasBV1 As Double
@@ -921,10 +921,10 @@ Module SurvivalFunctions
             .wMLE.M = 2
             m = .wMLE.M
 
-            ' The exponential (ShowCaption 4) varies only the location, so cg = 1. The spread in
+            ' The exponential (DistributionType 4) varies only the location, so cg = 1. The spread in
             ' column 2 stays at 1, which turns the Weibull likelihood into its exponential special
             ' case.
-            If pr.ShowCaption = 4 Then cg = 1 Else cg = m
+            If pr.DistributionType = 4 Then cg = 1 Else cg = m
             ' Rows of B: 0 is the Newton basis, 1 the current estimate, 2 the trial point passed
             ' to LogLikelihood, and 3 a copy of the start of each Newton run.
             ReDim .wMLE.B(3, m)
@@ -951,11 +951,11 @@ Module SurvivalFunctions
                         Select Case .Censor
                             Case 0, 1, 2
                                 Temp = Temp + .Count
-                                ' ShowErrorBars picks the scale of the starting location: 1 is
+                                ' TimeTransform picks the scale of the starting location: 1 is
                                 ' natural log, 2 is log10, anything else is raw time. The start
                                 ' lands near the optimum only when this scale matches the one
-                                ' LogLikelihood uses for the distribution chosen by ShowCaption.
-                                Select Case pr.ShowErrorBars
+                                ' LogLikelihood uses for the distribution chosen by DistributionType.
+                                Select Case pr.TimeTransform
                                     Case 1
                                         Ave = Ave + Log(.Time - th) * .Count
                                     Case 2
@@ -968,7 +968,7 @@ Module SurvivalFunctions
                                 If .Time0 > 0 And (.Time + .Time0) / 2 - th > 0 Then
                                     ' Interval rows enter at the midpoint of Time0 and Time.
                                     Diff = (.Time + .Time0) / 2 - th
-                                    Select Case pr.ShowErrorBars
+                                    Select Case pr.TimeTransform
                                         Case 1
                                             Ave = Ave + Log(Diff) * .Count
                                         Case 2
@@ -996,11 +996,11 @@ Module SurvivalFunctions
             'Now compute the standard deviation
 
             '----------------
-            If pr.ShowCaption <> 4 Then
+            If pr.DistributionType <> 4 Then
                 '----------------
-                If pr.Threshold2 <> 0 Then
-                    ' A nonzero Threshold2 overrides the estimated spread.
-                    sd = pr.Threshold2
+                If pr.FixedSpread <> 0 Then
+                    ' A nonzero FixedSpread overrides the estimated spread.
+                    sd = pr.FixedSpread
                 Else
                     sl = 0
                     skw = 0
@@ -1009,7 +1009,7 @@ Module SurvivalFunctions
                             If .Count > 0 Then
                                 If th < .Time Then
                                     skw = skw + .Count
-                                    Select Case pr.ShowErrorBars
+                                    Select Case pr.TimeTransform
                                         Case 1
                                             sl = sl + .Count * (Log(.Time - th) - k) ^ 2
                                         Case 2
@@ -1042,13 +1042,13 @@ Module SurvivalFunctions
 
             ' The population search takes its settings from these pr fields: Series members,
             ' StepMove spread, DiffWeight blend and CrossProb.
-            Series = pr.Orientation
-            StepMove = pr.Rotation
+            Series = pr.PopulationSize
+            StepMove = pr.StepSpread
             ReDim Pop(Series, m)
             ReDim PopLL(Series)
             MaxLL = -1.7E+308
-            DiffWeight = pr.Padding
-            CrossProb = pr.Spacing
+            DiffWeight = pr.DifferentialWeight
+            CrossProb = pr.CrossoverProbability
             AppHelpers.Tick()
 
             'Build the starting population around the basic values.
@@ -1080,8 +1080,8 @@ Module SurvivalFunctions
             ' j) in range.
             If Best = 0 Then Best = 1
 
-            ' pr.Precision caps the number of generations, with a progress note every fifth.
-            For Jiter = 1 To pr.Precision
+            ' pr.MaxGenerations caps the number of generations, with a progress note every fifth.
+            For Jiter = 1 To pr.MaxGenerations
                 .wMLE.DeIters = Jiter
                 If Jiter Mod 5 = 0 Then
                     RichTextHelper.AppendNote(PanelForm.RichTextBox_Notes, StringTable2.GetText(908975) & Jiter)
@@ -1136,24 +1136,24 @@ Module SurvivalFunctions
             BSpread = sd
             ConvIter = 0
             BasBV1 = -1.7E+308
-            MxChng = pr.Tolerance
+            MxChng = pr.InitialStep
             '---------------
 Loop1:
             ConvIter = ConvIter + 1
             .wMLE.NwRestarts = ConvIter
 
             If ConvIter > 1 Then
-                ' Restarts stop after pr.ColorIndex runs. They also stop at once if no evaluation
+                ' Restarts stop after pr.MaxRestarts runs. They also stop at once if no evaluation
                 ' has ever beaten the -1.7E+308 sentinel, because MxLike.B would then hold no
                 ' scored point.
-                If ConvIter > pr.ColorIndex OrElse Not (.wMLE.MxLike.Likelihood > -1.7E+308) Then GoTo Est_End
+                If ConvIter > pr.MaxRestarts OrElse Not (.wMLE.MxLike.Likelihood > -1.7E+308) Then GoTo Est_End
 
-                ' Each restart multiplies the step by pr.Scale2. Once the step falls below 0.001
-                ' it resets to pr.Tolerance, and the start becomes each best-so-far value times a
+                ' Each restart multiplies the step by pr.StepFactor. Once the step falls below 0.001
+                ' it resets to pr.InitialStep, and the start becomes each best-so-far value times a
                 ' random factor in [0, 1).
-                MxChng = MxChng * pr.Scale2
+                MxChng = MxChng * pr.StepFactor
                 If MxChng < 0.001 Then
-                    MxChng = pr.Tolerance
+                    MxChng = pr.InitialStep
 
                     'if no improvement found then restart
                     'With a new basic value for each random search.
@@ -1165,7 +1165,7 @@ Loop1:
                     ' If the best likelihood has not changed since the previous restart, the step
                     ' shrinks a second time before retrying from the best point.
                     If BasBV1 = .wMLE.MxLike.Likelihood Then
-                        MxChng = MxChng * pr.Scale2
+                        MxChng = MxChng * pr.StepFactor
                     End If
                     For j = 1 To cg
                         .wMLE.B(1, j) = .wMLE.MxLike.B(j)
@@ -1185,8 +1185,8 @@ Loop1:
                 .wMLE.B(0, j) = .wMLE.B(1, j)
                 .wMLE.B(3, j) = .wMLE.B(1, j)
             Next j
-            ' pr.ShowGroups caps the Newton iterations in each run.
-            For Jiter = 1 To pr.ShowGroups
+            ' pr.MaxIterations caps the Newton iterations in each run.
+            For Jiter = 1 To pr.MaxIterations
                 If Jiter Mod 5 = 0 Then
                     RichTextHelper.AppendNote(PanelForm.RichTextBox_Notes, StringTable2.GetText(909008) & Jiter)
                     AppHelpers.Tick()
@@ -1212,7 +1212,7 @@ Loop1:
                     .wMLE.B(2, j) = .wMLE.B(1, j)
                 Next j
 
-                BasisInc = pr.Opacity
+                BasisInc = pr.DerivativeStep
                 BasBV = New Double(m) {}
                 Base = New Double(m) {}
 
@@ -1301,14 +1301,14 @@ Loop1:
                     .wMLE.B(1, i) = Trial
                 Next i
 
-                ' The fit counts as converged once no parameter moves by pr.Floor or more. The
+                ' The fit counts as converged once no parameter moves by pr.ConvergenceTolerance or more. The
                 ' next pass then only recomputes the covariance.
-                If gxMinusB2 < pr.Floor Then which = 1
+                If gxMinusB2 < pr.ConvergenceTolerance Then which = 1
 
                 ' This fires on the last iteration of the last allowed restart. Forcing which = 1
                 ' and stepping Jiter back makes the For loop run once more, so the final Hessian
                 ' pass still happens without convergence.
-                If Jiter = pr.ShowGroups And ConvIter >= pr.ColorIndex Then
+                If Jiter = pr.MaxIterations And ConvIter >= pr.MaxRestarts Then
                     which = 1
                     Jiter = Jiter - 1
                 End If
@@ -1335,9 +1335,9 @@ Loop1:
             pr.Groups(CurGroup).LogLikelihood = .wMLE.LogLikelihood
             ' Zval is the multiplier applied to the standard errors for the confidence limits
             ' below.
-            Zval = Abs(MathHelper2.NormalQuantile(pr.EndAngle / 2))
+            Zval = Abs(MathHelper2.NormalQuantile(pr.ConfidenceAlpha / 2))
 
-            Select Case pr.ShowCaption
+            Select Case pr.DistributionType
                 Case 4, 8
                     k = .wMLE.B(1, 1)
                     kk = .wMLE.B(1, 2)

@@ -9,11 +9,11 @@ Module SurvivalPlotBuilder
         Dim currentValue As Double
 
 
-        ' ShowTitle is the number of rows to scan; below 1 the plot is left unchanged.
-        If settings.ShowTitle < 1 Then Exit Sub
+        ' RowCount is the number of rows to scan; below 1 the plot is left unchanged.
+        If settings.RowCount < 1 Then Exit Sub
 
-        plot.XMinMax.Min = settings.Height
-        plot.XMinMax.Max = settings.Depth
+        plot.XMinMax.Min = settings.MinTime
+        plot.XMinMax.Max = settings.MaxTime
 
 
         ' Drops earlier points but keeps element 0, so the line is rebuilt from scratch.
@@ -31,10 +31,10 @@ Module SurvivalPlotBuilder
                 currentValue = 0
                 upperValue = 0
                 lowerValue = 0
-                plot.YMinMax.Min = settings.Midpoint
-                plot.YMinMax.Max = settings.ReferenceLine
-                plot.CLMinMax.Min = settings.Baseline
-                plot.CLMinMax.Max = settings.Ceiling
+                plot.YMinMax.Min = settings.HazardMin
+                plot.YMinMax.Max = settings.HazardMax
+                plot.CLMinMax.Min = settings.HazardBoundMin
+                plot.CLMinMax.Max = settings.HazardBoundMax
         End Select
 
         'For Hazard plots, the first point will also at zero at the vertical
@@ -47,7 +47,7 @@ Module SurvivalPlotBuilder
         lastValue = currentValue
 
         ' Rows are read from index 1, and only the rows for this group are used.
-        For row As Integer = 1 To settings.ShowTitle
+        For row As Integer = 1 To settings.RowCount
             If rows(row).GroupNum = groupNum Then
                 If rows(row).Censor <> 0 Then
                     ' Among tied failure times only the first sets lastValue, so it keeps the
@@ -66,10 +66,10 @@ Module SurvivalPlotBuilder
                             lowerValue = rows(row).SurvivalCL(1).Lower
 
                         Case KMPlotHelpers.PlotKind.LegendFitCI
-                            ' ShowLabels picks which hazard entry is plotted.
-                            currentValue = rows(row).Hazard(settings.ShowLabels).Value
-                            upperValue = rows(row).Hazard(settings.ShowLabels).Upper
-                            lowerValue = rows(row).Hazard(settings.ShowLabels).Lower
+                            ' EstimateIndex picks which hazard entry is plotted.
+                            currentValue = rows(row).Hazard(settings.EstimateIndex).Value
+                            upperValue = rows(row).Hazard(settings.EstimateIndex).Upper
+                            lowerValue = rows(row).Hazard(settings.EstimateIndex).Lower
                     End Select
                     Call KMPlotHelpers.AddDataPoint(rows(row).Time, currentValue, lowerValue, upperValue, 0, plot)
                 ElseIf rows(row).Time = lastTime Then
@@ -99,7 +99,7 @@ Module SurvivalPlotBuilder
         If count < 1 Then Exit Sub
 
         plot.XMinMax.Min = 0.0#
-        plot.XMinMax.Max = settings.Radius
+        plot.XMinMax.Max = settings.MaxEventTime
 
         ReDim Preserve plot.XYData(0 To 0)
 
@@ -126,11 +126,11 @@ Module SurvivalPlotBuilder
         Select Case kind
             ' Other kinds leave the x range as it was.
             Case KMPlotHelpers.PlotKind.LegendPercentFitBand, KMPlotHelpers.PlotKind.LegendFitCI
-                plot.XMinMax.Min = settings.Height
-                plot.XMinMax.Max = settings.Depth
+                plot.XMinMax.Min = settings.MinTime
+                plot.XMinMax.Max = settings.MaxTime
             Case KMPlotHelpers.PlotKind.LegendRefCI
                 plot.XMinMax.Min = 0.0#
-                plot.XMinMax.Max = settings.Radius
+                plot.XMinMax.Max = settings.MaxEventTime
         End Select
 
         ReDim Preserve plot.XYData(0 To 0)

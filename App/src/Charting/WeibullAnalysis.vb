@@ -6,7 +6,7 @@ Namespace Charting
         ''' be at least 2, because Shape and Scale are written into slots 1 and 2. Slot 0 of each
         ''' array is unused.
         ''' </summary>
-        Public Sub ComputeLikelihoodBounds(ByRef UnCensSingle As Double, ByRef Alpha As Double, _
+        Public Sub ComputeDensityBounds(ByRef UnCensSingle As Double, ByRef Alpha As Double, _
                                            ByRef vr As StatisticalRecords.ChartSettings, _
                                            ByRef LowerX As Double, ByRef Estimate As Double, ByRef UpperX As Double)
 
@@ -25,9 +25,9 @@ Namespace Charting
             Dim n As Integer
             Dim t As Double
 
-            n = vr.ShowSymbols
+            n = vr.CurrentGroup
 
-            Tol = vr.Opacity
+            Tol = vr.DerivativeStep
             With vr.Groups(n)
                 ReDim GradEst(.wMLE.M)
                 ' The density is evaluated at the time measured from the MLE threshold, not at the
@@ -45,7 +45,7 @@ Namespace Charting
                 Next
 
                 'function value at the current estimates
-                Estimate = SurvivalFunctions.Density(t, vr.ShowCaption, x)
+                Estimate = SurvivalFunctions.Density(t, vr.DistributionType, x)
 
                 'get the gradient estimate of each parameter
                 For j = 1 To .wMLE.M
@@ -60,9 +60,9 @@ Namespace Charting
                     ' Central difference: evaluate the density at half a step on each side of the
                     ' estimate.
                     xp(j) = x(j) + hh / 2.0#
-                    fx = SurvivalFunctions.Density(t, vr.ShowCaption, xp)
+                    fx = SurvivalFunctions.Density(t, vr.DistributionType, xp)
                     xp(j) = x(j) - hh / 2.0#
-                    fxp = SurvivalFunctions.Density(t, vr.ShowCaption, xp)
+                    fxp = SurvivalFunctions.Density(t, vr.DistributionType, xp)
                     ' If the step rounds to zero, this gradient component keeps the 0 it got from
                     ' ReDim.
                     If hh <> 0.0# Then
@@ -166,7 +166,7 @@ Namespace Charting
         ''' Cumulative hazard -ln(1 - F(z)) at one time, with bounds from moving z by Alpha standard
         ''' errors. MaxValue is only ever raised, so the caller must initialise it.
         ''' </summary>
-        Public Sub ComputeReliabilityBounds(ByRef UnCensSingle As Double, ByRef ProbType As Integer, _
+        Public Sub ComputeCumulativeHazardBounds(ByRef UnCensSingle As Double, ByRef ProbType As Integer, _
                                             ByRef Dist As Integer, ByRef DistParms As Integer, _
                                             ByRef TrueThreshold As Double, ByRef tScale As Double, _
                                             ByRef Vc1(,) As Double, ByRef Alpha As Double, _
@@ -238,20 +238,20 @@ Namespace Charting
         End Sub
 
         ''' <summary>
-        ''' Builds the threshold caption. ShowErrorBars selects the same axis transform used in
-        ''' FitLinearRegression (0 linear, 1 log, otherwise Box-Cox), and ShowCaption 4 is treated
+        ''' Builds the threshold caption. TimeTransform selects the same axis transform used in
+        ''' FitLinearRegression (0 linear, 1 log, otherwise Box-Cox), and DistributionType 4 is treated
         ''' as linear there too.
         ''' </summary>
         Public Function BuildThresholdLabel(ByRef vr As StatisticalRecords.ChartSettings) As String
             Dim t As String
-            ' DashStyle 0 shows a fixed caption with no threshold number, so the numeric branches
+            ' ThresholdMode 0 shows a fixed caption with no threshold number, so the numeric branches
             ' below are skipped.
-            If vr.DashStyle = 0 Then
-                Select Case vr.ShowErrorBars
+            If vr.ThresholdMode = 0 Then
+                Select Case vr.TimeTransform
                     Case 0
                         t = StringTable2.GetText(171937)
                     Case 1
-                        If vr.ShowCaption = 4 Then
+                        If vr.DistributionType = 4 Then
                             t = StringTable2.GetText(171937)
                         Else
                             t = StringTable2.GetText(908635)
@@ -261,32 +261,32 @@ Namespace Charting
                 End Select
                 GoTo 5000
             End If
-            Select Case vr.ShowErrorBars
+            Select Case vr.TimeTransform
                 Case 0
                     ' The sign is carried by the caption text chosen here, so the number is
                     ' printed as an absolute value.
-                    If vr.Groups(vr.ShowSymbols).wPP.Threshold.Value > 0.0# Then
-                        t = StringTable2.GetText(908675) & FormatHelpers.FormatNumber(vr.Groups(vr.ShowSymbols).wPP.Threshold.Value, vr.XAxisTitle)
+                    If vr.Groups(vr.CurrentGroup).wPP.Threshold.Value > 0.0# Then
+                        t = StringTable2.GetText(908675) & FormatHelpers.FormatNumber(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value, vr.ThresholdFormat)
                     Else
-                        t = StringTable2.GetText(908686) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.ShowSymbols).wPP.Threshold.Value), vr.XAxisTitle)
+                        t = StringTable2.GetText(908686) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value), vr.ThresholdFormat)
                     End If
 
                 Case 1
-                    If vr.ShowCaption = 4 Then
+                    If vr.DistributionType = 4 Then
                         If vr.CenterY > 0.0# Then
-                            t = StringTable2.GetText(908675) & FormatHelpers.FormatNumber(vr.Groups(vr.ShowSymbols).wPP.Threshold.Value, vr.XAxisTitle)
+                            t = StringTable2.GetText(908675) & FormatHelpers.FormatNumber(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value, vr.ThresholdFormat)
                         Else
-                            t = StringTable2.GetText(908686) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.ShowSymbols).wPP.Threshold.Value), vr.XAxisTitle)
+                            t = StringTable2.GetText(908686) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value), vr.ThresholdFormat)
                         End If
                     Else
-                        If vr.Groups(vr.ShowSymbols).wPP.Threshold.Value > 0.0# Then
-                            t = StringTable2.GetText(908697) & FormatHelpers.FormatNumber(vr.Groups(vr.ShowSymbols).wPP.Threshold.Value, vr.XAxisTitle) & StringTable2.GetText(36886)
+                        If vr.Groups(vr.CurrentGroup).wPP.Threshold.Value > 0.0# Then
+                            t = StringTable2.GetText(908697) & FormatHelpers.FormatNumber(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value, vr.ThresholdFormat) & StringTable2.GetText(36886)
                         Else
-                            t = StringTable2.GetText(908714) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.ShowSymbols).wPP.Threshold.Value), vr.XAxisTitle) & StringTable2.GetText(36886)
+                            t = StringTable2.GetText(908714) & FormatHelpers.FormatNumber(Math.Abs(vr.Groups(vr.CurrentGroup).wPP.Threshold.Value), vr.ThresholdFormat) & StringTable2.GetText(36886)
                         End If
                     End If
                 Case Else
-                    If vr.Groups(vr.ShowSymbols).wPP.Threshold.Value > 0.0# Then
+                    If vr.Groups(vr.CurrentGroup).wPP.Threshold.Value > 0.0# Then
                         t = StringTable2.GetText(908731)
                     Else
                         t = StringTable2.GetText(908731)
@@ -336,7 +336,7 @@ Namespace Charting
             ReDim lp(k)
 
             'Read the data
-            vr.AxisScale = 0.0#
+            vr.LargestTime = 0.0#
             ii = 0
             For i = 1 To NumRows
                 If i Mod 50 = 0 Then
@@ -346,38 +346,38 @@ Namespace Charting
                     AppHelpers.Tick()
                 End If
                 If ConditionChecker.TryAdvance(i) = True Then
-                    ExportHelpers.ApplyRowValues(i, vr.ShowBorder, vptr, lp0, NonMissing)
+                    ExportHelpers.ApplyRowValues(i, vr.VariableCount, vptr, lp0, NonMissing)
                     ' NonMissing 0 means the row is kept. Any check below that sets it to 1 drops
                     ' the row.
                     NonMissing = 0
                     'used to determine whether missing or not
                     If vptr(1).IsMissing = False Then
                         t = lp0(vptr(1).VarNo)
-                        ' A zero time is replaced by BarWidth, and a time still at or below zero
+                        ' A zero time is replaced by ZeroTimeValue, and a time still at or below zero
                         ' drops the row.
-                        If t = 0.0# Then t = vr.BarWidth
+                        If t = 0.0# Then t = vr.ZeroTimeValue
                         If t <= 0 Then NonMissing = 1
                     Else
                         NonMissing = 1
                     End If
                     'determine censor variable
-                    If vr.GridLines = 0 Then
+                    If vr.CensorColumn = 0 Then
                         Censor = 1
                     Else
                         ' The codes are 1 failure, 0 right censored, 2 left censored and 3
                         ' interval censored (see the list further down). A blank or unrecognised
                         ' label counts as a failure. If two labels are equal, the first matching
                         ' Case wins.
-                        Select Case Trim(CStr(lp0(vr.GridLines)))
+                        Select Case Trim(CStr(lp0(vr.CensorColumn)))
                             Case ""
                                 Censor = 1
-                            Case vr.YAxisTitle
+                            Case vr.FailureLabel
                                 Censor = 1
-                            Case vr.FooterText
+                            Case vr.RightCensoredLabel
                                 Censor = 0
-                            Case vr.HeaderText
+                            Case vr.LeftCensoredLabel
                                 Censor = 2
-                            Case vr.FileName
+                            Case vr.IntervalCensoredLabel
                                 Censor = 3
                             Case Else
                                 Censor = 1
@@ -386,11 +386,11 @@ Namespace Charting
                     'determine censor time variable
                     If Censor = 3 Then
                         'get the censor time
-                        If vr.ShowFrame > 0 Then
+                        If vr.IntervalEndColumn > 0 Then
                             ' -1.7E+308 marks a missing second time, which drops the row.
-                            If lp0(vr.ShowFrame) <> -1.7E+308 Then
-                                w = lp0(vr.ShowFrame)
-                                If w = 0.0# Then w = vr.BarWidth
+                            If lp0(vr.IntervalEndColumn) <> -1.7E+308 Then
+                                w = lp0(vr.IntervalEndColumn)
+                                If w = 0.0# Then w = vr.ZeroTimeValue
                                 If w <= 0 Then NonMissing = 1
                                 ' An interval of zero width is recorded as an exact failure.
                                 If w = t Then
@@ -411,10 +411,10 @@ Namespace Charting
                         End If
                     End If
                     'determine count variable
-                    If vr.LabelAngle = 0 Then
+                    If vr.CountColumn = 0 Then
                         x = 1
                     Else
-                        x = lp0(vr.LabelAngle)
+                        x = lp0(vr.CountColumn)
                         ' Counts below 1 drop the row.
                         If x < 1 Then NonMissing = 1
                     End If
@@ -427,17 +427,17 @@ Namespace Charting
                             .Time = t
                             .Time0 = w
                         End With
-                        ' AxisScale tracks the largest time seen, including interval starts.
-                        If vr.AxisScale < t Then vr.AxisScale = t
-                        If vr.AxisScale < w Then vr.AxisScale = w
+                        ' LargestTime tracks the largest time seen, including interval starts.
+                        If vr.LargestTime < t Then vr.LargestTime = t
+                        If vr.LargestTime < w Then vr.LargestTime = w
                         'look to see if there is a group variable
-                        If vr.LegendPosition > 0 Then
-                            Row(ii).Group = lp0(vptr(vr.LegendPosition).VarNo)
+                        If vr.GroupFactorIndex > 0 Then
+                            Row(ii).Group = lp0(vptr(vr.GroupFactorIndex).VarNo)
                             ' Linear search for the value among the groups found so far. gi
                             ' becomes -1 when it is already present.
                             gi = 0
                             For c = 1 To lpp.NumGroups
-                                If StatisticsFunctions.AreVariantsEqual(Factor(vr.LegendPosition).Var.DataType, lp0(vptr(vr.LegendPosition).VarNo), lp(c)) Then
+                                If StatisticsFunctions.AreVariantsEqual(Factor(vr.GroupFactorIndex).Var.DataType, lp0(vptr(vr.GroupFactorIndex).VarNo), lp(c)) Then
                                     gi = -1
                                     Exit For
                                 End If
@@ -459,8 +459,8 @@ Namespace Charting
                 End If
             Next i
 
-            ' ShowTitle and obscount both hold the number of rows kept.
-            vr.ShowTitle = ii
+            ' RowCount and obscount both hold the number of rows kept.
+            vr.RowCount = ii
             lpp.obscount = ii
 
             AppHelpers.Tick()
@@ -474,13 +474,13 @@ Namespace Charting
             'redim the weibull row
             ReDim Preserve Row(ii)
             'Determine the group names
-            If vr.LegendPosition > 0 Then
+            If vr.GroupFactorIndex > 0 Then
                 ' Group values are sorted before names are formatted, so nd(c) and lp(c) refer to
                 ' the same group. GroupNum below indexes this sorted order.
-                StorageHelper.SortGroupValues(Factor(vr.LegendPosition).Var.VarNo, lpp.NumGroups, lp)
+                StorageHelper.SortGroupValues(Factor(vr.GroupFactorIndex).Var.VarNo, lpp.NumGroups, lp)
                 ReDim nd(lpp.NumGroups)
                 For c = 1 To lpp.NumGroups
-                    nd(c) = ExportHelpers.FormatValue(lp(c), Factor(vr.LegendPosition), vr.TickCount, 0, "", tmpValue)
+                    nd(c) = ExportHelpers.FormatValue(lp(c), Factor(vr.GroupFactorIndex), vr.GroupLabelMode, 0, "", tmpValue)
                 Next c
             Else
                 ReDim nd(1)
@@ -488,20 +488,20 @@ Namespace Charting
             ' Rows are sorted by time because FitLinearRegression compares each row with the next
             ' one to handle ties.
             WeibullFunctions.SortRowsByTime(ii, Row)
-            vr.ShowAxis = lpp.NumGroups
-            vr.ShowPoints = 0
+            vr.GroupCount = lpp.NumGroups
+            vr.AssignedRowCount = 0
             AppHelpers.Tick()
 
             'allocate memory for the group statistics
-            ReDim vr.Groups(vr.ShowAxis)
+            ReDim vr.Groups(vr.GroupCount)
 
             'initialize the fit structures of the template group
             ArrayHelper2.InitParms(vr.Groups(0).wPP)
-            ' Groups 1 to ShowAxis start as Clone of group 0, which holds the initialised fit
+            ' Groups 1 to GroupCount start as Clone of group 0, which holds the initialised fit
             ' structures.
             ArrayHelper2.InitParms(vr.Groups(0).wMLE)
 
-            For k = 1 To vr.ShowAxis
+            For k = 1 To vr.GroupCount
                 vr.Groups(k) = vr.Groups(0).Clone()
             Next k
 
@@ -511,7 +511,7 @@ Namespace Charting
             'right CENSORED DATA (0),
             'left CENSORED (2),
             'INTERVAL-CENSORED (3)
-            For k = 1 To vr.ShowAxis
+            For k = 1 To vr.GroupCount
                 With vr.Groups(k)
                     .TMax = -1.7E+308
                     .TMin = 1.7E+308
@@ -532,9 +532,9 @@ Namespace Charting
             Next k
             For i = 1 To ii
                 With Row(i)
-                    If vr.LegendPosition > 0 Then
-                        For k = 1 To vr.ShowAxis
-                            If StatisticsFunctions.AreVariantsEqual(Factor(vr.LegendPosition).Var.DataType, .Group, lp(k)) Then
+                    If vr.GroupFactorIndex > 0 Then
+                        For k = 1 To vr.GroupCount
+                            If StatisticsFunctions.AreVariantsEqual(Factor(vr.GroupFactorIndex).Var.DataType, .Group, lp(k)) Then
                                 Exit For
                             End If
                         Next k
@@ -547,7 +547,7 @@ Namespace Charting
                     x = .Count
                     t = Row(i).Time
                     w = Row(i).Time0
-                    vr.ShowPoints = vr.ShowPoints + 1
+                    vr.AssignedRowCount = vr.AssignedRowCount + 1
                     With vr.Groups(k)
                         If .TMax < t Then .TMax = t
                         If .TMin > t Then .TMin = t
@@ -556,9 +556,9 @@ Namespace Charting
                             Case 1
                                 .NumFailCensorRows = .NumFailCensorRows + 1
                                 .SumFailCensorCount = .SumFailCensorCount + x
-                                ' Radius is the largest time among rows that are not right
+                                ' MaxEventTime is the largest time among rows that are not right
                                 ' censored. Hazard curves are evaluated only up to this time.
-                                If vr.Radius < t Then vr.Radius = t
+                                If vr.MaxEventTime < t Then vr.MaxEventTime = t
                                 If .TMaxFCensor < t Then .TMaxFCensor = t
                                 If .TMinFCensor > t Then .TMinFCensor = t
                             Case 0
@@ -571,7 +571,7 @@ Namespace Charting
                                 .SumLeftCensorCount = .SumLeftCensorCount + x
                                 If .TMaxLCensor < t Then .TMaxLCensor = t
                                 If .TMinLCensor > t Then .TMinLCensor = t
-                                If vr.Radius < t Then vr.Radius = t
+                                If vr.MaxEventTime < t Then vr.MaxEventTime = t
                             Case 3
                                 .NumIntCensorRows = .NumIntCensorRows + 1
                                 .SumIntCensorCount = .SumIntCensorCount + x
@@ -583,14 +583,14 @@ Namespace Charting
                                 If .TMinICensor > w Then .TMinICensor = w
                                 If .TMax < w Then .TMax = w
                                 If .TMin > w Then .TMin = w
-                                If vr.Radius < t Then vr.Radius = t
+                                If vr.MaxEventTime < t Then vr.MaxEventTime = t
                         End Select
                     End With
                 End With
             Next i
 
             'mark times that were never set
-            For k = 1 To vr.ShowAxis
+            For k = 1 To vr.GroupCount
                 With vr.Groups(k)
                     ' An unused minimum is reset to -1.7E+308 so that both ends of an empty range
                     ' read as -1.7E+308, which EstimateThreshold tests for.
@@ -621,7 +621,7 @@ Namespace Charting
             'regression initial value unless you have a better
             ' estimate which optimizes the goodness-of-fit
 
-            Dim Rank As Integer = vr.ShowSymbols
+            Dim Rank As Integer = vr.CurrentGroup
             Dim n As Integer 'length of data
             Dim Intensity As Double 'adjusted rank
             Dim meanx As Double 'sum of X
@@ -665,14 +665,14 @@ Namespace Charting
                     If .Censor <> 0 Then
                         'get x and y for each point
                         vr.Groups(Rank).Nxy = vr.Groups(Rank).Nxy + 1
-                        If vr.ShowErrorBars = 0 Or vr.ShowCaption = 4 Then
+                        If vr.TimeTransform = 0 Or vr.DistributionType = 4 Then
                             ' Y is the time minus the threshold, taken as is, as its log, or as
                             ' its Box-Cox value.
                             .Y = .Time - vr.Groups(Rank).wPP.Threshold.Value
                         Else
                             t = .Time - vr.Groups(Rank).wPP.Threshold.Value
                             If t > 0.0# Then
-                                If vr.ShowErrorBars = 1 Then
+                                If vr.TimeTransform = 1 Then
                                     .Y = Math.Log(t)
                                 Else
                                     .Y = MathHelper.Boxcox(t)
@@ -701,11 +701,11 @@ Namespace Charting
                         Intensity = Intensity + dify * .Count
 
                         'adjusted for ties and censoring
-                        Diff = WeibullFunctions.ComputePlottingPosition(vr.ShowBars, Intensity, w)
+                        Diff = WeibullFunctions.ComputePlottingPosition(vr.PlottingPositionType, Intensity, w)
 
                         ' The x coordinate is the inverse of the chosen distribution at the
                         ' plotting position.
-                        Select Case vr.ShowCaption
+                        Select Case vr.DistributionType
                             Case 5, 8
                                 .X = MathHelper2.Normal_Inverse(Diff)
                             Case 1, 2, 3
@@ -752,12 +752,12 @@ Namespace Charting
             Next j
 
             With vr.Groups(Rank)
-                ' ShowConfidence 0 regresses Y on X, and any other value regresses X on Y. When a
+                ' RegressXOnY 0 regresses Y on X, and any other value regresses X on Y. When a
                 ' denominator is zero, the previous estimates are kept.
-                Select Case vr.ShowCaption
+                Select Case vr.DistributionType
                     'each distribution uses its own transform
                     Case 8
-                        If vr.ShowConfidence = 0 Then
+                        If vr.RegressXOnY = 0 Then
                             ' Shape is the reciprocal of the Y-on-X slope, and Scale is exp of the
                             ' intercept.
                             If sxy <> 0.0# Then .wPP.Shape.Value = sxx / sxy
@@ -782,7 +782,7 @@ Namespace Charting
                         End If
 
                     Case 4
-                        If vr.ShowConfidence = 0 Then
+                        If vr.RegressXOnY = 0 Then
                             ' Line through the origin: Shape is fixed at 1 and only the slope is
                             ' fitted.
                             .wPP.Shape.Value = 1.0#
@@ -801,7 +801,7 @@ Namespace Charting
                         End If
 
                     Case 1, 2, 3, 5, 6, 7
-                        If vr.ShowConfidence = 0 Then
+                        If vr.RegressXOnY = 0 Then
                             'regression of y on x
                             If sxx > 0.0# Then
                                 b = sxy / sxx
@@ -866,12 +866,12 @@ Namespace Charting
             Dim GrandTotal As Integer 'number of data values
 
             'fit the plot at this threshold
-            vr.Groups(vr.ShowSymbols).wPP.Threshold.Value = Threshold
+            vr.Groups(vr.CurrentGroup).wPP.Threshold.Value = Threshold
             FitLinearRegression(vr, Row)
 
             With vr
                 'put the data in the plotting points arrays
-                GrandTotal = vr.Groups(vr.ShowSymbols).Nxy 'total number of data values
+                GrandTotal = vr.Groups(vr.CurrentGroup).Nxy 'total number of data values
                 ReDim x(GrandTotal) 'x values
                 ReDim y(GrandTotal) 'y values
                 ReDim W(GrandTotal) 'weight variable
@@ -882,7 +882,7 @@ Namespace Charting
                 sumxy = 0.0#
                 sumy2 = 0.0#
                 sumx2 = 0.0#
-                For m = 1 To vr.Groups(vr.ShowSymbols).N
+                For m = 1 To vr.Groups(vr.CurrentGroup).N
                     With Row(m)
                         'only uncensored points with a positive count are used
                         If .Censor <> 0 And .Count > 0.0# Then
@@ -903,9 +903,9 @@ Namespace Charting
                 'determine coefficient of determination (r^2)
 
                 If h > 0.0# And n > 1 Then
-                    ' ShowCaption 4 was fitted through the origin, so r^2 is taken about zero
+                    ' DistributionType 4 was fitted through the origin, so r^2 is taken about zero
                     ' instead of about the means.
-                    If vr.ShowCaption = 4 Then
+                    If vr.DistributionType = 4 Then
                         'correlation through the origin
                         If sumx2 > 0.0# And sumy2 > 0.0# Then
                             Return sumxy * sumxy / sumx2 / sumy2
@@ -945,7 +945,7 @@ Namespace Charting
 
         ''' <summary>
         ''' Searches the threshold that maximises plot r^2, using a population of candidates that
-        ''' moves toward the best one. The search runs only when DashStyle is 2. Otherwise the
+        ''' moves toward the best one. The search runs only when ThresholdMode is 2. Otherwise the
         ''' current threshold is refitted as is.
         ''' </summary>
         Public Sub EstimateThreshold(ByRef vr As StatisticalRecords.ChartSettings, ByRef Row() As StatisticalRecords.WeibullRowType, ByRef PanelFrm1 As BRAVATRO.PanelFrm)
@@ -978,9 +978,9 @@ Namespace Charting
             Dim ThresholdEst() As Double 'stores the candidate thresholds
 
             topvalue = 0
-            If vr.DashStyle = 2 Then
+            If vr.ThresholdMode = 2 Then
                 MaxVal = 1.7E+308
-                With vr.Groups(vr.ShowSymbols)
+                With vr.Groups(vr.CurrentGroup)
                     'calculate the maximum limit
                     If .TMinFCensor <> -1.7E+308 Then
                         ' The threshold must stay below the earliest time that is not right
@@ -1006,20 +1006,20 @@ Namespace Charting
                 End With
                 ' For example, with MaxVal 120, UpperLimit is 119.9988.
                 UpperLimit = MaxVal * 0.99999
-                LowerLimit = vr.StartAngle
-                MinThreshold = vr.StartAngle
+                LowerLimit = vr.ThresholdFloor
+                MinThreshold = vr.ThresholdFloor
                 ' If the configured minimum is not below the upper limit, 0 is used instead.
                 If LowerLimit > UpperLimit Then LowerLimit = 0.0#
                 If MinThreshold > UpperLimit Then MinThreshold = 0.0#
-                iterations = vr.Orientation
+                iterations = vr.PopulationSize
                 Bias = (UpperLimit - LowerLimit) / 2.0#
                 ReDim ThresholdEst(iterations)
                 ReDim SqGoodFitStats(iterations)
 
                 'random starting candidates
                 TopR2 = -1.7E+308
-                StepWeight = vr.Padding
-                CrossoverProb = vr.Spacing
+                StepWeight = vr.DifferentialWeight
+                CrossoverProb = vr.CrossoverProbability
                 For k = 1 To iterations
                     ' NextDouble is in [0, 1), so the start candidates fall in [LowerLimit,
                     ' UpperLimit). For example, with limits 0 and 100, candidates fall in [0, 100).
@@ -1043,10 +1043,10 @@ Namespace Charting
                     topvalue = 1
                 End If
 
-                ' At most Precision sweeps. The loop stops early after a sweep with no
+                ' At most MaxGenerations sweeps. The loop stops early after a sweep with no
                 ' improvement.
-                For iterp = 1 To vr.Precision
-                    vr.Groups(vr.ShowSymbols).wPP.DeIters = iterp
+                For iterp = 1 To vr.MaxGenerations
+                    vr.Groups(vr.CurrentGroup).wPP.DeIters = iterp
                     If iterp Mod 5 = 0 Then
                         With PanelFrm1
                             RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(908940) & CStr(iterp))
@@ -1094,8 +1094,8 @@ Namespace Charting
 
                 ' The threshold is set from the best candidate, and the wPP Shape and Scale are
                 ' refitted at that threshold.
-                vr.Groups(vr.ShowSymbols).wPP.Threshold.Value = ThresholdEst(topvalue)
-                vr.Groups(vr.ShowSymbols).wMLE.Threshold.Value = ThresholdEst(topvalue)
+                vr.Groups(vr.CurrentGroup).wPP.Threshold.Value = ThresholdEst(topvalue)
+                vr.Groups(vr.CurrentGroup).wMLE.Threshold.Value = ThresholdEst(topvalue)
             End If
             FitLinearRegression(vr, Row)
         End Sub
@@ -1269,7 +1269,7 @@ Namespace Charting
                 If tScale > 0 Then
                     'standardized value and its standard error
                     XXO = (XX - TrueThreshold) / tScale
-                    ' Same standard error of z as in ComputeReliabilityBounds.
+                    ' Same standard error of z as in ComputeCumulativeHazardBounds.
                     sampling_error = Math.Sqrt(Math.Abs(Vc1(1, 1) + XXO * XXO * Vc1(2, 2) + 2.0# * XXO * Vc1(1, 2))) / tScale
                     Select Case Dist
                         Case 4, 5, 8
@@ -1339,7 +1339,7 @@ Namespace Charting
             Dim var_t As Double
             Dim Var2 As Double
 
-            Rank = vr.ShowSymbols
+            Rank = vr.CurrentGroup
 
             n = vr.Groups(Rank).N
 
@@ -1375,29 +1375,29 @@ Namespace Charting
             If NumDistinctTimes > 1 Then
                 MaxTime = Times(NumDistinctTimes)
 
-                ' ShowValues 0 takes OffsetX as the bandwidth. Otherwise OffsetX is a percent of
-                ' Radius, for example 10 and 500 give 50.
-                If vr.ShowValues = 0 Then
-                    vr.OffsetY = vr.OffsetX
+                ' BandwidthInPercent 0 takes BandwidthInput as the bandwidth. Otherwise BandwidthInput is a percent of
+                ' MaxEventTime, for example 10 and 500 give 50.
+                If vr.BandwidthInPercent = 0 Then
+                    vr.KernelBandwidth = vr.BandwidthInput
                 Else
-                    vr.OffsetY = vr.OffsetX / 100.0# * vr.Radius
+                    vr.KernelBandwidth = vr.BandwidthInput / 100.0# * vr.MaxEventTime
                 End If
                 ' A non-positive bandwidth becomes 1000, and any bandwidth is then capped at
-                ' Radius. The result is stored back in vr.OffsetY.
-                If vr.OffsetY <= 0.0# Then vr.OffsetY = 1000.0#
-                If vr.OffsetY > vr.Radius Then
-                    vr.OffsetY = vr.Radius
+                ' MaxEventTime. The result is stored back in vr.KernelBandwidth.
+                If vr.KernelBandwidth <= 0.0# Then vr.KernelBandwidth = 1000.0#
+                If vr.KernelBandwidth > vr.MaxEventTime Then
+                    vr.KernelBandwidth = vr.MaxEventTime
                 End If
-                Bandwidth = vr.OffsetY
+                Bandwidth = vr.KernelBandwidth
 
-                KernelType = vr.ShowLegend
+                KernelType = vr.KernelType
 
                 For k = 1 To ExitCode
                     If k Mod 50 = 0 Then AppHelpers.Tick()
 
                     tmp = MRR0(0, k)
                     ' Grid times beyond the largest time that is not right censored get -1.7E+308.
-                    If tmp <= vr.Radius Then
+                    If tmp <= vr.MaxEventTime Then
                         Hazard_sum = 0.0#
                         Var_hazard_sum = 0.0#
                         found = 0
@@ -1422,9 +1422,9 @@ Namespace Charting
                             Var1(Rank, k) = Math.Sqrt(Math.Abs(Var_hazard_sum))
                             If MRR0(Rank, k) <> -1.7E+308 Then
                                 If MRR0(Rank, k) > 0.0# Then
-                                    ' Bounds are h * exp(-/+ XAxisMin * se / h). For example, h
-                                    ' 0.02, se 0.005 and XAxisMin 1.96 give 0.0123 and 0.0326.
-                                    Var2 = vr.XAxisMin * Var1(Rank, k) / MRR0(Rank, k)
+                                    ' Bounds are h * exp(-/+ HazardZ * se / h). For example, h
+                                    ' 0.02, se 0.005 and HazardZ 1.96 give 0.0123 and 0.0326.
+                                    Var2 = vr.HazardZ * Var1(Rank, k) / MRR0(Rank, k)
                                     If -Var2 < 300.0# Then
                                         mrrl(Rank, k) = MRR0(Rank, k) * Math.Exp(-Var2)
                                     Else

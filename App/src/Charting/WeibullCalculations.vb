@@ -25,13 +25,13 @@ Partial Module WeibullCalculations
 		Dim j As Integer
 		Dim L1, L2, L3 As Double
 		Dim M4, zzm, zzv, s1, s2, s3, zValue As Double
-		Dim tol As Double = settings.Floor
-		Dim Iterations As Integer = settings.ShowGroups
-		Dim Algorithm As Integer = settings.ShowSymbols
+		Dim tol As Double = settings.ConvergenceTolerance
+		Dim Iterations As Integer = settings.MaxIterations
+		Dim group As Integer = settings.CurrentGroup
 		Dim n As Integer
 		Dim TtlCount As Double
-		n = settings.Groups(Algorithm).N
-		TtlCount = settings.Groups(Algorithm).SumFailedCount
+		n = settings.Groups(group).N
+		TtlCount = settings.Groups(group).SumFailedCount
 		lowLimit = settings.LowerLimit
 		highLimit = settings.UpperLimit
 		zzm = highLimit - lowLimit
@@ -61,7 +61,7 @@ Partial Module WeibullCalculations
 			End With
 		Next
 		L3 = L3 / (TtlCount - 1)
-		With settings.Groups(Algorithm)
+		With settings.Groups(group)
 			' Moment-estimate start: with m = L1 and v = L3, this Q is one less than the moment
 			' estimate of q; P is derived from that shifted Q, so the +1 must follow. Example m =
 			' 0.4, v = 0.04 gives Q = 2, P = 2, then Q = 3.
@@ -96,7 +96,7 @@ Partial Module WeibullCalculations
 			If (y2 > 0) Then GoTo L5059
 		End If
 		' Bisection keeps x1 on the positive side and x2 on the negative side. It stops when they
-		' are closer than Floor, after Iterations steps, or when an exact zero collapses both ends
+		' are closer than ConvergenceTolerance, after Iterations steps, or when an exact zero collapses both ends
 		' onto L3.
 		For j = 1 To Iterations
 			L3 = (x1 + x2) / 2
@@ -116,13 +116,13 @@ Partial Module WeibullCalculations
 L5059:
 		L1 = BetaScoreFunction(L3, meanLog1, meanLog2, L2)
 		' L2 is set only through BetaScoreFunction and is stored as P.
-		settings.Groups(Algorithm).wMLE.P.Value = L2
-		settings.Groups(Algorithm).wMLE.Q.Value = L3
-		settings.Groups(Algorithm).LogLikelihood = BetaLogLikelihood(L2, L3, zz2, zzv, TtlCount)
+		settings.Groups(group).wMLE.P.Value = L2
+		settings.Groups(group).wMLE.Q.Value = L3
+		settings.Groups(group).LogLikelihood = BetaLogLikelihood(L2, L3, zz2, zzv, TtlCount)
 		s1 = MathHelper2.Trigamma(L2)
 		s2 = MathHelper2.Trigamma(L3)
 		s3 = MathHelper2.Trigamma(L2 + L3)
-		With settings.Groups(Algorithm).wMLE
+		With settings.Groups(group).wMLE
 			' Determinant of the Fisher information matrix divided by n. Its inverse over TtlCount
 			' gives the covariances; a non-positive determinant uses scale 1 instead.
 			M4 = s1 * s2 - s3 * (s1 + s2)
@@ -138,8 +138,8 @@ L5059:
 			.P.SE = System.Math.Sqrt(System.Math.Abs(.F2Int(1, 1)))
 			.Q.SE = System.Math.Sqrt(System.Math.Abs(.F2Int(2, 2)))
 		End With
-		With settings.Groups(Algorithm).wMLE
-			M4 = settings.EndAngle / 2
+		With settings.Groups(group).wMLE
+			M4 = settings.ConfidenceAlpha / 2
 			zValue = System.Math.Abs(MathHelper2.NormalQuantile(M4))
 			.P.Lower = .P.Value - zValue * .P.SE
 			.P.Upper = .P.Value + zValue * .P.SE
@@ -149,26 +149,26 @@ L5059:
 			If .P.Lower <= 0 Then .P.Lower = 0
 			If .Q.Lower <= 0 Then .Q.Lower = 0
 			' Results are 1-based; element 0 is left unused.
-			ReDim .Reliability(settings.ShowMarkers)
-			ReDim .Percentile(settings.ShowSubTicks)
-			For j = 1 To settings.ShowMarkers
+			ReDim .Reliability(settings.ReliabilityCount)
+			ReDim .Percentile(settings.PercentileCount)
+			For j = 1 To settings.ReliabilityCount
 				zzv = (settings.TickValues(j) - lowLimit) / zzm
 				.Reliability(j).Value = 1 - MathHelper2.IncompleteBeta(zzv, .P.Value, .Q.Value)
 			Next
-			For j = 1 To settings.ShowSubTicks
-				.Percentile(j).Value = zzm * MathHelper2.InverseIncompleteBeta(settings.LabelPositions(j), .P.Value, .Q.Value) + lowLimit
+			For j = 1 To settings.PercentileCount
+				.Percentile(j).Value = zzm * MathHelper2.InverseIncompleteBeta(settings.PercentileLevels(j), .P.Value, .Q.Value) + lowLimit
 			Next
 		End With
-		With settings.Groups(Algorithm)
+		With settings.Groups(group)
 			' Same values from the moment estimates, for comparison with the fit.
-			ReDim .wPP.Reliability(settings.ShowMarkers)
-			ReDim .wPP.Percentile(settings.ShowSubTicks)
-			For j = 1 To settings.ShowMarkers
+			ReDim .wPP.Reliability(settings.ReliabilityCount)
+			ReDim .wPP.Percentile(settings.PercentileCount)
+			For j = 1 To settings.ReliabilityCount
 				zzv = (settings.TickValues(j) - lowLimit) / zzm
 				.wPP.Reliability(j).Value = 1 - MathHelper2.IncompleteBeta(zzv, .wPP.P.Value, .wPP.Q.Value)
 			Next
-			For j = 1 To settings.ShowSubTicks
-				.wPP.Percentile(j).Value = zzm * MathHelper2.InverseIncompleteBeta(settings.LabelPositions(j), .wPP.P.Value, .wPP.Q.Value) + lowLimit
+			For j = 1 To settings.PercentileCount
+				.wPP.Percentile(j).Value = zzm * MathHelper2.InverseIncompleteBeta(settings.PercentileLevels(j), .wPP.P.Value, .wPP.Q.Value) + lowLimit
 			Next
 		End With
 	End Function
@@ -176,20 +176,20 @@ L5059:
 		Dim priorCount As Double
 		Dim tieFlag As Integer
 		Dim increment As Double
-		Dim algorithm As Integer = settings.ShowSymbols
+		Dim group As Integer = settings.CurrentGroup
 		Dim rowCount, j As Integer
 		Dim adjustedRank, p, q As Double
-		rowCount = settings.Groups(algorithm).N
-		Dim totalCount As Double = settings.Groups(algorithm).SumTotalCount
+		rowCount = settings.Groups(group).N
+		Dim totalCount As Double = settings.Groups(group).SumTotalCount
 		adjustedRank = 0
 		priorCount = 0
 		tieFlag = 0
-		settings.Groups(algorithm).Nxy = 0
-		p = settings.Groups(algorithm).wMLE.P.Value
-		q = settings.Groups(algorithm).wMLE.Q.Value
+		settings.Groups(group).Nxy = 0
+		p = settings.Groups(group).wMLE.P.Value
+		q = settings.Groups(group).wMLE.Q.Value
 		For j = 1 To rowCount
 			With rows(j)
-				settings.Groups(algorithm).Nxy = settings.Groups(algorithm).Nxy + 1
+				settings.Groups(group).Nxy = settings.Groups(group).Nxy + 1
 				.Y = .Time
 				If (j + 1) <= rowCount Then
 					If (.Time = rows(j + 1).Time) And (rows(j + 1).Censor = 0) Then
@@ -202,7 +202,7 @@ L5059:
 				adjustedRank = adjustedRank + increment * .Count
 				' X is the beta quantile of the plotting position on the 0..1 scale, not mapped
 				' back to time.
-				.X = MathHelper2.InverseIncompleteBeta(WeibullFunctions.ComputePlottingPosition(settings.ShowBars, adjustedRank, totalCount), p, q)
+				.X = MathHelper2.InverseIncompleteBeta(WeibullFunctions.ComputePlottingPosition(settings.PlottingPositionType, adjustedRank, totalCount), p, q)
 				If Not ((j > 1) AndAlso (rows(j - 1).Time = .Time) AndAlso (.Censor = 0)) Then priorCount = priorCount + .Count
 			End With
 		Next
@@ -210,10 +210,10 @@ L5059:
 	Sub BuildCurvePlotData(ByVal kind As KMPlotHelpers.PlotKind, ByVal group As Integer, ByRef settings As StatisticalRecords.ChartSettings, ByRef rows() As StatisticalRecords.WeibullRowType, ByRef plotData As ChartStructures.LinePlotDataType)
 		Dim lowerValue, upperValue, startTime, curveValue As Double
 		Dim y As Integer
-		If settings.ShowTitle < 1 Then Exit Sub
+		If settings.RowCount < 1 Then Exit Sub
 		With plotData
-			.XMinMax.Min = settings.Height
-			.XMinMax.Max = settings.Depth
+			.XMinMax.Min = settings.MinTime
+			.XMinMax.Max = settings.MaxTime
 			ReDim Preserve .XYData(0)
 		End With
 		Select Case kind
@@ -228,7 +228,7 @@ L5059:
 		End Select
 		startTime = 0
 		KMPlotHelpers.AddDataPoint(startTime, curveValue, lowerValue, upperValue, 0, plotData)
-		For y = 1 To settings.ShowTitle
+		For y = 1 To settings.RowCount
 			With rows(y)
 				If (.GroupNum = group) AndAlso (.Censor = 1) Then
 					' Two points at one time, the old value and then the new, draw a vertical
@@ -236,13 +236,13 @@ L5059:
 					KMPlotHelpers.AddDataPoint(.Time, curveValue, lowerValue, upperValue, 0, plotData)
 					Select Case kind
 						Case KMPlotHelpers.PlotKind.LegendCensorPercent
-							curveValue = .SurvivalCL(settings.ShowLabels).Value
-							upperValue = .SurvivalCL(settings.ShowLabels).Upper
-							lowerValue = .SurvivalCL(settings.ShowLabels).Lower
+							curveValue = .SurvivalCL(settings.EstimateIndex).Value
+							upperValue = .SurvivalCL(settings.EstimateIndex).Upper
+							lowerValue = .SurvivalCL(settings.EstimateIndex).Lower
 						Case KMPlotHelpers.PlotKind.LegendNumberCensor
-							curveValue = .Hazard(settings.ShowLabels).Value
-							upperValue = .Hazard(settings.ShowLabels).Upper
-							lowerValue = .Hazard(settings.ShowLabels).Lower
+							curveValue = .Hazard(settings.EstimateIndex).Value
+							upperValue = .Hazard(settings.EstimateIndex).Upper
+							lowerValue = .Hazard(settings.EstimateIndex).Lower
 					End Select
 					KMPlotHelpers.AddDataPoint(.Time, curveValue, lowerValue, upperValue, 0, plotData)
 				End If
@@ -258,8 +258,8 @@ L5059:
 	Sub BuildBoundPlotData(ByVal group As Integer, ByRef pointCount As Integer, ByRef settings As StatisticalRecords.ChartSettings, ByRef bounds(,,) As Double, ByRef plotData As ChartStructures.LinePlotDataType)
 		If pointCount < 1 Then Exit Sub
 		With plotData
-			.XMinMax.Min = settings.Height
-			.XMinMax.Max = settings.Depth
+			.XMinMax.Min = settings.MinTime
+			.XMinMax.Max = settings.MaxTime
 			ReDim Preserve .XYData(0)
 		End With
 		Dim k As Integer

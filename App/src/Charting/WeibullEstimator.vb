@@ -12,8 +12,8 @@ Module WeibullEstimator
         Dim SumT As Double
         Dim I As Integer
         Dim j As Integer
-        Dim TempT As Double
-        Dim sumY As Double
+        Dim countedRows As Double
+        Dim adjustedRank As Double
         Dim sumXY As Double
         Dim sumXX As Double
         Dim Yr As Double
@@ -24,20 +24,20 @@ Module WeibullEstimator
         Dim eta As Double
 
         With inDat
-            j = .ShowSymbols
+            j = .CurrentGroup
             N = .Groups(j).N
             SumT = .Groups(j).SumTotalCount
             sumXX = 0.0#
             sumXY = 0.0#
-            sumY = 0.0#
-            TempT = 0#
+            adjustedRank = 0.0#
+            countedRows = 0#
             flag = 0
             .Groups(j).Nxy = 0
             eta = .Groups(j).wPP.Shape.Value
 
             For I = 1 To N
                 With WRT(I)
-                    ' Only Censor = 1 rows enter the fit. Other rows only raise TempT, which lifts
+                    ' Only Censor = 1 rows enter the fit. Other rows only raise countedRows, which lifts
                     ' the rank increment of later points.
                     If (.Censor = 1) Then
                         inDat.Groups(j).Nxy = inDat.Groups(j).Nxy + 1
@@ -46,23 +46,23 @@ Module WeibullEstimator
                         ' point's rank. The flag then stops that row being counted again on the
                         ' next pass.
                         If ((I < N) AndAlso (.Time = WRT(I + 1).Time And WRT(I + 1).Censor = 0)) Then
-                            TempT = TempT + WRT(I + 1).Count
+                            countedRows = countedRows + WRT(I + 1).Count
                             flag = 1
                         End If
                         ' Rank increment. With SumT = 10, nothing yet summed, and one earlier row
                         ' of count 1 outside the fit, it is (11 - 0) / (11 - 1) = 1.1. With no
                         ' such rows it is 1.
-                        Ckp1 = (SumT + 1.0# - sumY) / (1.0# + SumT - TempT)
+                        Ckp1 = (SumT + 1.0# - adjustedRank) / (1.0# + SumT - countedRows)
                         NTies = NTies + .Count
-                        sumY = sumY + Ckp1 * .Count
-                        Yr = WeibullFunctions.ComputePlottingPosition(inDat.ShowBars, sumY, SumT)
+                        adjustedRank = adjustedRank + Ckp1 * .Count
+                        Yr = WeibullFunctions.ComputePlottingPosition(inDat.PlottingPositionType, adjustedRank, SumT)
                         .X = MathHelper2.FindQuantileWeibull(Yr, eta)
                         sumXY = sumXY + .X * .Y * .Count
                         sumXX = sumXX + .X * .X * .Count
                         sumYY = sumYY + .Y * .Y * .Count
-                        TempT = TempT + .Count
+                        countedRows = countedRows + .Count
                     ElseIf flag = 0 Then
-                        TempT = TempT + .Count
+                        countedRows = countedRows + .Count
                     Else
                         flag = 0
                     End If
@@ -70,7 +70,7 @@ Module WeibullEstimator
             Next
             ' Both branches fit a line through the origin. The first fits Y on X, the second X on
             ' Y. A zero or negative denominator falls back to a scale of 1.
-            If .ShowConfidence = 0 Then
+            If .RegressXOnY = 0 Then
                 If sumXX > 0.0# Then
                     .Groups(j).wPP.Scale.Value = sumXY / sumXX
                 Else
@@ -116,14 +116,14 @@ Module WeibullEstimator
         Dim LCL As Double
         Dim Surv As Double
 
-        NI = inDat.ShowTitle
+        NI = inDat.RowCount
 
         If NI < 1 Then
             Exit Sub
         End If
 
-        GPLine.XMinMax.Min = inDat.Height
-        GPLine.XMinMax.Max = inDat.Depth
+        GPLine.XMinMax.Min = inDat.MinTime
+        GPLine.XMinMax.Max = inDat.MaxTime
 
         With GPLine
             ' Discards any earlier points above index 0 before the curve is rebuilt.
@@ -164,14 +164,14 @@ Module WeibullEstimator
                             Call KMPlotHelpers.AddDataPoint(.Time, Surv, LCL, UCL, 0, GPLine)
                             Select Case Request
                                 Case KMPlotHelpers.PlotKind.LegendPercentFitCI
-                                    Surv = .SurvivalCL(inDat.ShowLabels).Value
-                                    UCL = .SurvivalCL(inDat.ShowLabels).Upper
-                                    LCL = .SurvivalCL(inDat.ShowLabels).Lower
+                                    Surv = .SurvivalCL(inDat.EstimateIndex).Value
+                                    UCL = .SurvivalCL(inDat.EstimateIndex).Upper
+                                    LCL = .SurvivalCL(inDat.EstimateIndex).Lower
 
                                 Case KMPlotHelpers.PlotKind.LegendNumberFitBand
-                                    Surv = .Hazard(inDat.ShowLabels).Value
-                                    UCL = .Hazard(inDat.ShowLabels).Upper
-                                    LCL = .Hazard(inDat.ShowLabels).Lower
+                                    Surv = .Hazard(inDat.EstimateIndex).Value
+                                    UCL = .Hazard(inDat.EstimateIndex).Upper
+                                    LCL = .Hazard(inDat.EstimateIndex).Lower
 
                             End Select
 
@@ -207,8 +207,8 @@ Module WeibullEstimator
             Exit Sub
         End If
 
-        GPLine.XMinMax.Min = inDat.Height
-        GPLine.XMinMax.Max = inDat.Depth
+        GPLine.XMinMax.Min = inDat.MinTime
+        GPLine.XMinMax.Max = inDat.MaxTime
 
         With GPLine
             ReDim Preserve .XYData(0)

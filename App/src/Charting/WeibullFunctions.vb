@@ -95,7 +95,7 @@ Partial Module WeibullFunctions
 	Public Function ComputeLogLikelihood(ByRef Weib As StatisticalRecords.ChartSettings, ByRef Data() As StatisticalRecords.WeibullRowType) As Double
 		'----Get loglikelihood
 		Dim G As Integer, W1 As StatisticalRecords.WeibullGroupType
-		G = Weib.ShowSymbols
+		G = Weib.CurrentGroup
 		W1 = Weib.Groups(G)
 		' An invalid shape or scale, or any row at or below the threshold, returns the -1.7E+308
 		' sentinel instead of a likelihood.
@@ -156,7 +156,7 @@ Partial Module WeibullFunctions
 		Dim SumXX As Double, Corr As Double
 		Dim N As Integer, X As Double, TempX As Double, TempY As Double
 
-		G = Weib.ShowSymbols
+		G = Weib.CurrentGroup
 		N = Weib.Groups(G).N
 		SumCount = Weib.Groups(G).SumTotalCount
 		SumX = 0
@@ -187,7 +187,7 @@ Partial Module WeibullFunctions
 					Theta = (SumCount + 1 - Rank) / (1 + SumCount - PlotVar)
 					VarM = VarM + Data(R).Count
 					Rank = Rank + Theta * Data(R).Count
-					PlotY = ComputePlottingPosition(Weib.ShowBars, Rank, SumCount)
+					PlotY = ComputePlottingPosition(Weib.PlottingPositionType, Rank, SumCount)
 
 					Data(R).X = MathHelper2.InverseCdf(PlotY)
 					SumX = SumX + Data(R).X * Data(R).Count
@@ -227,7 +227,7 @@ Partial Module WeibullFunctions
 
 		With Weib.Groups(G)
 			'--Shape
-			If Weib.ShowConfidence = 0 Then
+			If Weib.RegressXOnY = 0 Then
 				If SumYY <> 0 Then
 					.wPP.Shape.Value = SumSqY / SumYY
 				End If
@@ -339,11 +339,11 @@ Partial Module WeibullFunctions
 	End Function
 
 	''' <summary>
-	''' Least-squares polynomial of Y on X, stored in Weib.TempA, skipping rows where either value
-	''' is the -1.7E+308 sentinel. On every early exit TempA has just been ReDim'd, so callers read
+	''' Least-squares polynomial of Y on X, stored in Polynomial.Coefficients, skipping rows where either value
+	''' is the -1.7E+308 sentinel. On every early exit Coefficients has just been ReDim'd, so callers read
 	''' zeros.
 	''' </summary>
-	Public Sub FitPolynomialLeastSquares(ByRef Weib As StatisticalRecords.PolynomialData, ByRef VarX() As Double, ByRef VarY() As Double)
+	Public Sub FitPolynomialLeastSquares(ByRef Polynomial As StatisticalRecords.PolynomialData, ByRef VarX() As Double, ByRef VarY() As Double)
 		'This subroutine is used to find the coefficients of a least squares polynomial
 		'of order = PolyOrder
 
@@ -357,11 +357,11 @@ Partial Module WeibullFunctions
 
 		Indx = 0
 
-		PolyOrder = Weib.PolyOrder
-		NumFits = Weib.NumFits
+		PolyOrder = Polynomial.PolyOrder
+		NumFits = Polynomial.NumFits
 
 		ReDim C(PolyOrder)
-		ReDim Weib.TempA(PolyOrder)
+		ReDim Polynomial.Coefficients(PolyOrder)
 
 		If PolyOrder > NumFits - 1 Then
 			'---Number of coeff must be lower than number of data points in order to get right stats
@@ -478,10 +478,10 @@ Partial Module WeibullFunctions
 				C(I) = 0
 			End If
 			C(0) = C(0) - Means(I) * C(I)
-			Weib.TempA(I) = C(I)
+			Polynomial.Coefficients(I) = C(I)
 		Next I
 
-		Weib.TempA(0) = C(0)
+		Polynomial.Coefficients(0) = C(0)
 
 
 		Array.Clear(A, 0, A.Length)
@@ -495,7 +495,7 @@ Partial Module WeibullFunctions
 	''' <summary>
 	''' Newton-Raphson on the shape equation with scale profiled out, on time minus the wMLE
 	''' threshold, so every time must stay above that threshold for the logs. It runs until the
-	''' relative change is at most Floor or ShowGroups steps are used, then sets scale and returns
+	''' relative change is at most ConvergenceTolerance or MaxIterations steps are used, then sets scale and returns
 	''' the negative log-likelihood from ComputeLogLikelihood.
 	''' </summary>
 	Public Function FitMaximumLikelihood(ByRef G1 As StatisticalRecords.ChartSettings, ByRef Data() As StatisticalRecords.WeibullRowType) As Double
@@ -515,9 +515,9 @@ Partial Module WeibullFunctions
 		Dim X As Integer, LogY As Double
 		Dim Times() As Double
 
-		CritVar = G1.Floor
-		T = G1.ShowGroups
-		G = G1.ShowSymbols
+		CritVar = G1.ConvergenceTolerance
+		T = G1.MaxIterations
+		G = G1.CurrentGroup
 		N = G1.Groups(G).N
 
 		ReDim Times(N), C(N), IC(N)
@@ -617,7 +617,7 @@ Partial Module WeibullFunctions
 	''' <summary>
 	''' Observed information of the wMLE fit for the shown group, with its inverse stored as the
 	''' (eta, beta) covariance in F2Int. Then come bounds on shape, scale, threshold, reliability at
-	''' TickValues and percentiles at LabelPositions. Nothing changes if eta or beta is not
+	''' TickValues and percentiles at PercentileLevels. Nothing changes if eta or beta is not
 	''' positive.
 	''' </summary>
 	Public Sub ComputeConfidenceLimits(ByRef G1 As StatisticalRecords.ChartSettings, ByRef Data() As StatisticalRecords.WeibullRowType)
@@ -639,12 +639,12 @@ Partial Module WeibullFunctions
 
 		'----Get confidence bounds
 		'--Convert from the two-tail significance level to the one-tail
-		Z = 1 - G1.EndAngle / 2
-		' EndAngle is the two-sided significance level; 0.05 gives 0.975.
+		Z = 1 - G1.ConfidenceAlpha / 2
+		' ConfidenceAlpha is the two-sided significance level; 0.05 gives 0.975.
 		ThresholdVar = MathHelper2.NormalQuantile(Z) ' ThresholdVar is now value of the standardized normal variable
-		Eta = G1.Groups(G1.ShowSymbols).wMLE.Scale.Value
-		Beta = G1.Groups(G1.ShowSymbols).wMLE.Shape.Value
-		Threshold = G1.Groups(G1.ShowSymbols).wMLE.Threshold.Value
+		Eta = G1.Groups(G1.CurrentGroup).wMLE.Scale.Value
+		Beta = G1.Groups(G1.CurrentGroup).wMLE.Shape.Value
+		Threshold = G1.Groups(G1.CurrentGroup).wMLE.Threshold.Value
 		If (Eta <= 0 Or Beta <= 0) Then
 			Exit Sub
 		End If
@@ -655,7 +655,7 @@ Partial Module WeibullFunctions
 
 		' F22, F33 and F23 are second derivatives of the log-likelihood in eta, in beta, and in
 		' both. Failures add terms that censored rows lack.
-		For R = 1 To G1.Groups(G1.ShowSymbols).N ' cycle through the group data starts here
+		For R = 1 To G1.Groups(G1.CurrentGroup).N ' cycle through the group data starts here
 			X = Data(R).Time - Threshold
 			PDF = Beta / Eta ^ 2
 			CommonTerm = (X / Eta) ^ Beta
@@ -676,24 +676,24 @@ Partial Module WeibullFunctions
 		' [[F22,F23],[F23,F33]] with determinant T1 it is [[-F33,F23],[F23,-F22]]/T1. With T1 = 0
 		' the previous F2Int is kept.
 		If T1 <> 0 Then
-			G1.Groups(G1.ShowSymbols).wMLE.F2Int(1, 1) = -F33 / T1
-			G1.Groups(G1.ShowSymbols).wMLE.F2Int(1, 2) = F23 / T1
-			G1.Groups(G1.ShowSymbols).wMLE.F2Int(2, 1) = F23 / T1
-			G1.Groups(G1.ShowSymbols).wMLE.F2Int(2, 2) = -F22 / T1
-			G1.Groups(G1.ShowSymbols).wMLE.Shape.SE = Sqrt(Abs(G1.Groups(G1.ShowSymbols).wMLE.F2Int(2, 2)))
-			G1.Groups(G1.ShowSymbols).wMLE.Scale.SE = Sqrt(Abs(G1.Groups(G1.ShowSymbols).wMLE.F2Int(1, 1)))
+			G1.Groups(G1.CurrentGroup).wMLE.F2Int(1, 1) = -F33 / T1
+			G1.Groups(G1.CurrentGroup).wMLE.F2Int(1, 2) = F23 / T1
+			G1.Groups(G1.CurrentGroup).wMLE.F2Int(2, 1) = F23 / T1
+			G1.Groups(G1.CurrentGroup).wMLE.F2Int(2, 2) = -F22 / T1
+			G1.Groups(G1.CurrentGroup).wMLE.Shape.SE = Sqrt(Abs(G1.Groups(G1.CurrentGroup).wMLE.F2Int(2, 2)))
+			G1.Groups(G1.CurrentGroup).wMLE.Scale.SE = Sqrt(Abs(G1.Groups(G1.CurrentGroup).wMLE.F2Int(1, 1)))
 		End If
 		' Log-scale bounds stay positive. Example: beta = 2, SE 0.5 and multiplier 2 give exp(0.5)
 		' = 1.649 and bounds 1.213 to 3.297.
-		T6 = Exp(ThresholdVar * Sqrt(G1.Groups(G1.ShowSymbols).wMLE.F2Int(2, 2)) / Beta)
-		G1.Groups(G1.ShowSymbols).wMLE.Shape.Lower = Beta / T6
-		G1.Groups(G1.ShowSymbols).wMLE.Shape.Upper = Beta * T6
-		Dim T7Scale As Double = Exp(ThresholdVar * Sqrt(G1.Groups(G1.ShowSymbols).wMLE.F2Int(1, 1)) / Eta)
-		G1.Groups(G1.ShowSymbols).wMLE.Scale.Lower = Eta / T7Scale
-		G1.Groups(G1.ShowSymbols).wMLE.Scale.Upper = Eta * T7Scale
+		T6 = Exp(ThresholdVar * Sqrt(G1.Groups(G1.CurrentGroup).wMLE.F2Int(2, 2)) / Beta)
+		G1.Groups(G1.CurrentGroup).wMLE.Shape.Lower = Beta / T6
+		G1.Groups(G1.CurrentGroup).wMLE.Shape.Upper = Beta * T6
+		Dim T7Scale As Double = Exp(ThresholdVar * Sqrt(G1.Groups(G1.CurrentGroup).wMLE.F2Int(1, 1)) / Eta)
+		G1.Groups(G1.CurrentGroup).wMLE.Scale.Lower = Eta / T7Scale
+		G1.Groups(G1.CurrentGroup).wMLE.Scale.Upper = Eta * T7Scale
 		' Three-parameter information in the order shape, eta^beta (KD), threshold, inverted in
 		' place. Element (3,3) then holds the threshold variance.
-		If G1.DashStyle = 2 Then   '3 parameters
+		If G1.ThresholdMode = 2 Then   '3 parameters
 			KD = Eta ^ Beta
 			SumF11 = 0
 			SumF22 = 0
@@ -704,7 +704,7 @@ Partial Module WeibullFunctions
 			SumF133 = 0
 			SumF233 = 0
 			IsdFail = 0
-			For R = 1 To G1.Groups(G1.ShowSymbols).N
+			For R = 1 To G1.Groups(G1.CurrentGroup).N
 				X = Data(R).Time - Threshold
 				Y = Log(X)
 				SumF11 = SumF11 + Data(R).Count * ((X ^ Beta) * Y * Y)
@@ -719,38 +719,38 @@ Partial Module WeibullFunctions
 					IsdFail = IsdFail + Data(R).Count
 				End If
 			Next R
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(1, 1) = (IsdFail / (Beta * Beta) + SumF11 / KD)
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(2, 2) = (2 / (KD * KD * KD) * SumF22 - IsdFail / (KD * KD))
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(3, 3) = (Beta - 1) * SumF133 + ((Beta * Beta - Beta) / KD * SumF33)
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(1, 2) = (-SumF12 / (KD * KD))
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(1, 3) = (SumF233 - SumF13 / KD - Beta * SumF23 / KD)
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(2, 3) = (Beta * SumF13 / KD / KD)
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(3, 2) = G1.Groups(G1.ShowSymbols).wMLE.F3Int(2, 3)
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(3, 1) = G1.Groups(G1.ShowSymbols).wMLE.F3Int(1, 3)
-			G1.Groups(G1.ShowSymbols).wMLE.F3Int(2, 1) = G1.Groups(G1.ShowSymbols).wMLE.F3Int(1, 2)
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(1, 1) = (IsdFail / (Beta * Beta) + SumF11 / KD)
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(2, 2) = (2 / (KD * KD * KD) * SumF22 - IsdFail / (KD * KD))
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(3, 3) = (Beta - 1) * SumF133 + ((Beta * Beta - Beta) / KD * SumF33)
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(1, 2) = (-SumF12 / (KD * KD))
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(1, 3) = (SumF233 - SumF13 / KD - Beta * SumF23 / KD)
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(2, 3) = (Beta * SumF13 / KD / KD)
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(3, 2) = G1.Groups(G1.CurrentGroup).wMLE.F3Int(2, 3)
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(3, 1) = G1.Groups(G1.CurrentGroup).wMLE.F3Int(1, 3)
+			G1.Groups(G1.CurrentGroup).wMLE.F3Int(2, 1) = G1.Groups(G1.CurrentGroup).wMLE.F3Int(1, 2)
 
-			MatrixPrinter.InvertGaussJordan(G1.Groups(G1.ShowSymbols).wMLE.F3Int, 3, T1, ReportSettings.Tolerance)
-			G1.Groups(G1.ShowSymbols).wMLE.Threshold.SE = Sqrt(Abs(G1.Groups(G1.ShowSymbols).wMLE.F3Int(3, 3)))
+			MatrixPrinter.InvertGaussJordan(G1.Groups(G1.CurrentGroup).wMLE.F3Int, 3, T1, ReportSettings.Tolerance)
+			G1.Groups(G1.CurrentGroup).wMLE.Threshold.SE = Sqrt(Abs(G1.Groups(G1.CurrentGroup).wMLE.F3Int(3, 3)))
 			' Threshold bounds are symmetric, not log-scale, so they can fall below zero.
-			E = ThresholdVar * G1.Groups(G1.ShowSymbols).wMLE.Threshold.SE
-			G1.Groups(G1.ShowSymbols).wMLE.Threshold.Lower = Threshold - E
-			G1.Groups(G1.ShowSymbols).wMLE.Threshold.Upper = Threshold + E
+			E = ThresholdVar * G1.Groups(G1.CurrentGroup).wMLE.Threshold.SE
+			G1.Groups(G1.CurrentGroup).wMLE.Threshold.Lower = Threshold - E
+			G1.Groups(G1.CurrentGroup).wMLE.Threshold.Upper = Threshold + E
 		End If
-		With G1.Groups(G1.ShowSymbols)
+		With G1.Groups(G1.CurrentGroup)
 
 			'--Calculate bounds on Rt and Ft given time
-			ReDim .wMLE.Reliability(G1.ShowMarkers)
-			For R = 1 To G1.ShowMarkers
+			ReDim .wMLE.Reliability(G1.ReliabilityCount)
+			For R = 1 To G1.ReliabilityCount
 				'---Calculate the confidence interval on Rt
 				ComputeReliabilityBounds(G1.TickValues(R), ThresholdVar, .wMLE, .wMLE.Reliability(R).Upper, .wMLE.Reliability(R).Lower, .wMLE.Reliability(R).Value)
 			Next R
 			'--Calculate bounds at given percentiles, bounds calculations follow Nelson-Applied Life Data Analysis
-			ReDim .wMLE.Percentile(G1.ShowSubTicks)
-			For R = 1 To G1.ShowSubTicks
+			ReDim .wMLE.Percentile(G1.PercentileCount)
+			For R = 1 To G1.PercentileCount
 				' Percentile t_p = threshold + eta*(-ln(1-p))^(1/beta). Example: p = 0.5, eta =
 				' 100 and beta = 1 give 69.3 above the threshold.
-				.wMLE.Percentile(R).Value = (Eta * (-Log(1 - G1.LabelPositions(R))) ^ (1 / Beta)) + Threshold
-				Y = MathHelper2.InverseCdf(G1.LabelPositions(R))
+				.wMLE.Percentile(R).Value = (Eta * (-Log(1 - G1.PercentileLevels(R))) ^ (1 / Beta)) + Threshold
+				Y = MathHelper2.InverseCdf(G1.PercentileLevels(R))
 				'--Gamma here is actually the extreme value distribution
 				Gamma = Log(Eta) + (Y / Beta)
 				' Same delta-method variance as in ComputeReliabilityBounds, with Y in place of
@@ -784,13 +784,13 @@ Partial Module WeibullFunctions
 		Dim Poly As StatisticalRecords.PolynomialData
 		Dim X() As Double, Y() As Double
 
-		' Other than with DashStyle 2, only a rank regression at the current threshold is run.
-		If Weib.DashStyle <> 2 Then
+		' Other than with ThresholdMode 2, only a rank regression at the current threshold is run.
+		If Weib.ThresholdMode <> 2 Then
 			FitRankRegression(Weib, Data)
 			Exit Sub
 		End If
 
-		With Weib.Groups(Weib.ShowSymbols)
+		With Weib.Groups(Weib.CurrentGroup)
 			Poly.PolyOrder = 2
 			' LowerIntervalEstimate is the end nearer TMin, the larger value;
 			' UpperIntervalEstimate lies six failure-time sigmas lower.
@@ -817,16 +817,16 @@ Partial Module WeibullFunctions
 				Select Case Stage
 					Case 1
 						'-Calculate D value at the lower end
-						LowD = Poly.TempA(2)
+						LowD = Poly.Coefficients(2)
 						MovePoint = UpperIntervalEstimate
 						Stage = 2
 					Case 2
-						HighD = Poly.TempA(2)
+						HighD = Poly.Coefficients(2)
 						' Bisection runs only when the quadratic term is positive at the TMin end
 						' and negative at the far end. Otherwise the threshold is set just under
 						' TMin, fitted once more, and Case Else exits.
 						If (LowD > 0 And HighD < 0) Then
-							MaxSteps = Weib.SymbolStyle
+							MaxSteps = Weib.MaxBisectionSteps
 							Count = 0
 							ConvParm = Abs(HighD) + Abs(LowD)
 							Count = Count + 1
@@ -841,20 +841,20 @@ Partial Module WeibullFunctions
 					Case 3
 						' A zero term, which is also what a failed polynomial fit leaves, counts
 						' as positive and moves the TMin end.
-						If Poly.TempA(2) < 0 Then
-							HighD = Poly.TempA(2)
+						If Poly.Coefficients(2) < 0 Then
+							HighD = Poly.Coefficients(2)
 							UpperIntervalEstimate = MovePoint
 						Else
-							LowD = Poly.TempA(2)
+							LowD = Poly.Coefficients(2)
 							LowerIntervalEstimate = MovePoint
 						End If
 						'---test if convergence condition is met
 						If ConvParm > 0 Then
-							' Stops when the interval in SigmaFailedTime units is below CenterX,
-							' or after SymbolStyle midpoints. wPP then holds the fit at the last
+							' Stops when the interval in SigmaFailedTime units is below ThresholdTolerance,
+							' or after MaxBisectionSteps midpoints. wPP then holds the fit at the last
 							' midpoint.
 							ThresholdIncrement = (LowerIntervalEstimate - UpperIntervalEstimate) / .SigmaFailedTime
-							If ThresholdIncrement < Weib.CenterX Then
+							If ThresholdIncrement < Weib.ThresholdTolerance Then
 								ReadyToExit = 1
 							Else
 								ReadyToExit = 0
@@ -878,7 +878,7 @@ Partial Module WeibullFunctions
 
 
 	''' <summary>
-	''' Collects the rows of group ShowSymbols from the first ShowTitle rows of Data, in Data's
+	''' Collects the rows of group CurrentGroup from the first RowCount rows of Data, in Data's
 	''' order. For each failure row it gives Kaplan-Meier survival with plain (1), log-log (2) and
 	''' arcsine (3) bounds, and Nelson-Aalen hazard with the survival from it (4).
 	''' </summary>
@@ -900,8 +900,8 @@ Partial Module WeibullFunctions
 		Dim TMinFail As Double, TMaxFail As Double
 		Dim ZValue As Double, ZArg As Double
 
-		NumRows = Weib.ShowTitle
-		GroupNum = Weib.ShowSymbols
+		NumRows = Weib.RowCount
+		GroupNum = Weib.CurrentGroup
 		N = 0
 		SumFailCount = 0
 		SumFailTime = 0
@@ -914,27 +914,27 @@ Partial Module WeibullFunctions
 		TMaxFail = -1.7E+308
 		NumFailRows = 0
 		NumCensorRows = 0
-		Weib.ReferenceLine = -1.7E+308
-		Weib.Midpoint = -1.7E+308
-		Weib.Ceiling = -1.7E+308
-		Weib.Baseline = -1.7E+308
-		' Height and Depth start over only while ShowStats is 0. After that they keep the smallest
+		Weib.HazardMax = -1.7E+308
+		Weib.HazardMin = -1.7E+308
+		Weib.HazardBoundMax = -1.7E+308
+		Weib.HazardBoundMin = -1.7E+308
+		' MinTime and MaxTime start over only while TimeRangeStarted is 0. After that they keep the smallest
 		' and largest time over every group passed in.
-		If Weib.ShowStats = 0 Then
-			Weib.ShowStats = 1
-			Weib.Height = 1.7E+308
-			Weib.Depth = -1.7E+308
+		If Weib.TimeRangeStarted = 0 Then
+			Weib.TimeRangeStarted = 1
+			Weib.MinTime = 1.7E+308
+			Weib.MaxTime = -1.7E+308
 		End If
 		'--Initialize the arrays, then collect the rows of this group
 		ArrayHelper2.DimWeibullTable(NumRows, Group)
 		For M = 1 To NumRows
 			If Data(M).GroupNum = GroupNum Then
 				N = N + 1
-				If Weib.Height > Data(M).Time Then
-					Weib.Height = Data(M).Time
+				If Weib.MinTime > Data(M).Time Then
+					Weib.MinTime = Data(M).Time
 				End If
-				If Weib.Depth < Data(M).Time Then
-					Weib.Depth = Data(M).Time
+				If Weib.MaxTime < Data(M).Time Then
+					Weib.MaxTime = Data(M).Time
 				End If
 				If TMin > Data(M).Time Then
 					TMin = Data(M).Time
@@ -981,7 +981,7 @@ Partial Module WeibullFunctions
 		VarFail = 0
 		CumHazard = 0
 		HL = 0
-		ZArg = 1 - Weib.EndAngle / 2
+		ZArg = 1 - Weib.ConfidenceAlpha / 2
 		ZValue = MathHelper2.NormalQuantile(ZArg)
 		For M = 1 To N
 			With Group(M)
@@ -1079,9 +1079,9 @@ Partial Module WeibullFunctions
 						.Hazard(3).Lower = KaplanMeierAnalysis.HazardFromSurvival(.SurvivalCL(3).Upper)
 						For I = 1 To 4
 							' Find max confidence limits for each CI at a given time.
-							MathHelper.UpdateLimits(.Hazard(I).Value, Weib.Midpoint, Weib.ReferenceLine)
-							MathHelper.UpdateLimits(.Hazard(I).Lower, Weib.Baseline, Weib.Ceiling)
-							MathHelper.UpdateLimits(.Hazard(I).Upper, Weib.Baseline, Weib.Ceiling)
+							MathHelper.UpdateLimits(.Hazard(I).Value, Weib.HazardMin, Weib.HazardMax)
+							MathHelper.UpdateLimits(.Hazard(I).Lower, Weib.HazardBoundMin, Weib.HazardBoundMax)
+							MathHelper.UpdateLimits(.Hazard(I).Upper, Weib.HazardBoundMin, Weib.HazardBoundMax)
 						Next I
 					Else
 						For I = 1 To 4

@@ -6,9 +6,9 @@ Namespace Charting
 	Partial Module WeibullFunctions2
 
 		Public Sub LoadWeibullRows(ByRef settings As StatisticalRecords.ChartSettings, ByRef factors As StatisticalTypes.FactorType(), ByRef rowTypes As ValueModule.ValueType(), ByRef groupText As String(), ByRef groupValues As Object(), ByRef rows() As StatisticalRecords.WeibullRowType, ByRef rowData As Object(), ByRef errorMessage As String, ByRef panel As BRAVATRO.PanelFrm)
-			' ShowAxis becomes the running number of distinct group values, ShowTitle the number
-			' of accepted rows, and AxisScale the largest accepted time.
-			settings.ShowAxis = 0
+			' GroupCount becomes the running number of distinct group values, RowCount the number
+			' of accepted rows, and LargestTime the largest accepted time.
+			settings.GroupCount = 0
 			errorMessage = ""
 			Dim count As Double
 			Dim groupString As String
@@ -31,8 +31,8 @@ Namespace Charting
 			ArrayHelper2.DimWeibullTable(numObs, rows)
 			groupUpper = 10
 			ReDim groupValues(groupUpper)
-			settings.AxisScale = 0
-			settings.ShowTitle = 0
+			settings.LargestTime = 0
+			settings.RowCount = 0
 
 			For rw = 1 To numObs
 				If rw Mod 50 = 0 Then
@@ -43,16 +43,16 @@ Namespace Charting
 				End If
 
 				If ConditionChecker.TryAdvance(rw) Then
-					ExportHelpers.ApplyRowValues(rw, settings.ShowBorder, rowTypes, rowData, badRow)
+					ExportHelpers.ApplyRowValues(rw, settings.VariableCount, rowTypes, rowData, badRow)
 
 					badRow = 0
 					'check for errors
 					If Not rowTypes(1).IsMissing Then
 						response = CDbl(rowData(rowTypes(1).VarNo))
-						' A zero time takes BarWidth and is still rejected unless BarWidth is
+						' A zero time takes ZeroTimeValue and is still rejected unless ZeroTimeValue is
 						' positive.
 						If response = 0 Then
-							response = settings.BarWidth
+							response = settings.ZeroTimeValue
 						End If
 						If response <= 0 Then badRow = 1
 					Else
@@ -62,10 +62,10 @@ Namespace Charting
 					' The group text sets the code. A match in RowLabels gives its index (an event
 					' code), a match in ColumnLabels gives 0 (censored), and no match rejects the
 					' row.
-					groupString = Trim(CStr(rowData(settings.GridLines)))
+					groupString = Trim(CStr(rowData(settings.CensorColumn)))
 					matched = -1
-					If settings.PageWidth > 0 Then
-						For grp = 1 To settings.PageWidth
+					If settings.EventCodeCount > 0 Then
+						For grp = 1 To settings.EventCodeCount
 							If groupString = settings.RowLabels(grp) Then
 								matched = grp
 								Exit For
@@ -74,8 +74,8 @@ Namespace Charting
 					End If
 					' RowLabels is searched first, so a text found in both lists counts as an
 					' event.
-					If settings.PageHeight > 0 And matched = -1 Then
-						For n = 1 To settings.PageHeight
+					If settings.CensoredLabelCount > 0 And matched = -1 Then
+						For n = 1 To settings.CensoredLabelCount
 							If groupString = settings.ColumnLabels(n) Then
 								matched = 0
 								Exit For
@@ -85,51 +85,51 @@ Namespace Charting
 					If matched = -1 Then badRow = 1
 
 					' Without a count column each row weighs 1; a count below 1 rejects the row.
-					If settings.LabelAngle = 0 Then
+					If settings.CountColumn = 0 Then
 						count = 1
 					Else
-						count = CDbl(rowData(settings.LabelAngle))
+						count = CDbl(rowData(settings.CountColumn))
 						If count < 1 Then badRow = 1
 					End If
 
 					If badRow = 0 Then
-						settings.ShowTitle = settings.ShowTitle + 1
+						settings.RowCount = settings.RowCount + 1
 
-						With rows(settings.ShowTitle)
+						With rows(settings.RowCount)
 							.Row = rw
 							.Censor = matched
 							.Count = count
 							.Time = response
 						End With
-						If settings.AxisScale < response Then settings.AxisScale = response
-						If settings.AxisScale < tMax Then settings.AxisScale = tMax
+						If settings.LargestTime < response Then settings.LargestTime = response
+						If settings.LargestTime < tMax Then settings.LargestTime = tMax
 
 						' Rows keep the raw group value rather than an index, because groupValues
 						' is sorted after the loop and BuildWeibullGroups assigns numbers from the
 						' sorted list.
-						If settings.LegendPosition > 0 Then
+						If settings.GroupFactorIndex > 0 Then
 							'find out what the value is for this group-insert into the group values as appropriate
-							rows(settings.ShowTitle).Group = rowData(rowTypes(settings.LegendPosition).VarNo)
+							rows(settings.RowCount).Group = rowData(rowTypes(settings.GroupFactorIndex).VarNo)
 							found = 0
-							For g = 1 To settings.ShowAxis
-								If StatisticsFunctions.AreVariantsEqual(factors(settings.LegendPosition).Var.DataType, rowData(rowTypes(settings.LegendPosition).VarNo), groupValues(g)) Then
+							For g = 1 To settings.GroupCount
+								If StatisticsFunctions.AreVariantsEqual(factors(settings.GroupFactorIndex).Var.DataType, rowData(rowTypes(settings.GroupFactorIndex).VarNo), groupValues(g)) Then
 									found = -1
 									Exit For
 								End If
 							Next g
 							If found = 0 Then
-								settings.ShowAxis = settings.ShowAxis + 1
+								settings.GroupCount = settings.GroupCount + 1
 								' groupValues grows in steps of 10; slot 0 is unused.
-								If settings.ShowAxis > groupUpper Then
+								If settings.GroupCount > groupUpper Then
 									groupUpper = groupUpper + 10
 									ReDim Preserve groupValues(groupUpper)
 								End If
-								groupValues(settings.ShowAxis) = rows(settings.ShowTitle).Group
+								groupValues(settings.GroupCount) = rows(settings.RowCount).Group
 							End If
 						Else
 							' Without a grouping factor every row belongs to group 1.
-							rows(settings.ShowTitle).Group = 1
-							settings.ShowAxis = 1
+							rows(settings.RowCount).Group = 1
+							settings.GroupCount = 1
 							groupValues(1) = 1
 						End If
 					End If
@@ -137,35 +137,35 @@ Namespace Charting
 			Next rw
 
 			AppHelpers.Tick()
-			If settings.ShowTitle < 3 Then 'must be 3 obs
+			If settings.RowCount < 3 Then 'must be 3 obs
 				errorMessage = StringTable2.GetText(755732) 'Insufficient number of unique values
 				Exit Sub
 			End If
 
-			If settings.LegendPosition > 0 Then
+			If settings.GroupFactorIndex > 0 Then
 				' Sorting here fixes the group numbering that BuildWeibullGroups takes from
 				' positions in groupValues.
-				StorageHelper.SortGroupValues(factors(settings.LegendPosition).Var.VarNo, settings.ShowAxis, groupValues)
+				StorageHelper.SortGroupValues(factors(settings.GroupFactorIndex).Var.VarNo, settings.GroupCount, groupValues)
 
-				ReDim groupText(settings.ShowAxis)
-				For gg = 1 To settings.ShowAxis
-					groupText(gg) = ExportHelpers.FormatValue(groupValues(gg), factors(settings.LegendPosition), settings.TickCount, 0, "", formatObject)
+				ReDim groupText(settings.GroupCount)
+				For gg = 1 To settings.GroupCount
+					groupText(gg) = ExportHelpers.FormatValue(groupValues(gg), factors(settings.GroupFactorIndex), settings.GroupLabelMode, 0, "", formatObject)
 				Next gg
 			Else
 				ReDim groupText(1)
 			End If
 
 			' BuildWeibullGroups needs the rows in time order to merge ties.
-			WeibullFunctions.SortRowsByTime(settings.ShowTitle, rows)
+			WeibullFunctions.SortRowsByTime(settings.RowCount, rows)
 		End Sub
 
 		Public Sub BuildWeibullGroups(ByRef settings As StatisticalRecords.ChartSettings, ByRef factors As StatisticalTypes.FactorType(), ByRef groupValues As Object(), ByRef blocks As StatisticalRecords.NumericBlock(), ByRef rows() As StatisticalRecords.WeibullRowType, ByRef errorMessage As String)
 			errorMessage = ""
 			' Trim to the accepted rows so later GetUpperBound(0) calls see only them.
-			ReDim Preserve rows(settings.ShowTitle)
-			settings.ShowPoints = 0
+			ReDim Preserve rows(settings.RowCount)
+			settings.AssignedRowCount = 0
 			AppHelpers.Tick()
-			ReDim settings.Groups(settings.ShowAxis)
+			ReDim settings.Groups(settings.GroupCount)
 			ArrayHelper2.InitParms(settings.Groups(0).wPP)
 			ArrayHelper2.InitParms(settings.Groups(0).wMLE)
 
@@ -179,20 +179,20 @@ Namespace Charting
 			Dim timeMatch As Integer
 			Dim g As Integer, c As Integer, r As Integer
 
-			For g = 1 To settings.ShowAxis
+			For g = 1 To settings.GroupCount
 				' Groups(0) serves only as the template for the per-group records.
 				settings.Groups(g) = CType(settings.Groups(0).Clone, StatisticalRecords.WeibullGroupType) 'assign 0's and null strings
 			Next g
 
-			For g = 1 To settings.ShowAxis
+			For g = 1 To settings.GroupCount
 				With settings.Groups(g)
-					' These arrays are indexed by code: 0 is censored, and 1 to PageWidth are the
+					' These arrays are indexed by code: 0 is censored, and 1 to EventCodeCount are the
 					' event codes matched in LoadWeibullRows.
-					ReDim .NumRows(settings.PageWidth)
-					ReDim .SumCount(settings.PageWidth)
-					ReDim .TMn(settings.PageWidth)
-					ReDim .TMx(settings.PageWidth)
-					For c = 0 To settings.PageWidth
+					ReDim .NumRows(settings.EventCodeCount)
+					ReDim .SumCount(settings.EventCodeCount)
+					ReDim .TMn(settings.EventCodeCount)
+					ReDim .TMx(settings.EventCodeCount)
+					For c = 0 To settings.EventCodeCount
 						.TMn(c) = 1.7E+308
 						.TMx(c) = -1.7E+308
 					Next c
@@ -201,11 +201,11 @@ Namespace Charting
 				End With
 			Next g
 
-			For r = 1 To settings.ShowTitle
+			For r = 1 To settings.RowCount
 				With rows(r)
-					If settings.LegendPosition > 0 Then
-						For c = 1 To settings.ShowAxis
-							If StatisticsFunctions.AreVariantsEqual(factors(settings.LegendPosition).Var.DataType, .Group, groupValues(c)) Then
+					If settings.GroupFactorIndex > 0 Then
+						For c = 1 To settings.GroupCount
+							If StatisticsFunctions.AreVariantsEqual(factors(settings.GroupFactorIndex).Var.DataType, .Group, groupValues(c)) Then
 								groupNum = c
 								Exit For
 							End If
@@ -217,7 +217,7 @@ Namespace Charting
 					censor = .Censor
 					count = .Count
 					time = rows(r).Time
-					settings.ShowPoints = settings.ShowPoints + 1
+					settings.AssignedRowCount = settings.AssignedRowCount + 1
 
 					With settings.Groups(groupNum)
 						If .TMax < time Then .TMax = time
@@ -233,9 +233,9 @@ Namespace Charting
 				End With
 			Next r
 
-			For g = 1 To settings.ShowAxis
+			For g = 1 To settings.GroupCount
 				With settings.Groups(g)
-					For c = 0 To settings.PageWidth
+					For c = 0 To settings.EventCodeCount
 						' A minimum still at its starting sentinel means no row had that code. It
 						' is set to -1.7E+308 so that "no data" has a single marker, which
 						' CompareTwoGroups tests for.
@@ -245,8 +245,8 @@ Namespace Charting
 				End With
 			Next g
 
-			ArrayHelper2.DimWeibullTable(settings.ShowTitle, merged)
-			For r = 1 To settings.ShowTitle 'merge rows
+			ArrayHelper2.DimWeibullTable(settings.RowCount, merged)
+			For r = 1 To settings.RowCount 'merge rows
 				If r = 1 Then
 					k = r
 					merged(k) = rows(r)
@@ -284,17 +284,17 @@ Namespace Charting
 				End If
 			Next r
 
-			settings.MarginTop = k
-			' There is one block per distinct time within a group, so k can end below MarginTop.
+			settings.BlockCount = k
+			' There is one block per distinct time within a group, so k can end below BlockCount.
 			' Trailing blocks keep BlockIndex 0 and no BlockValues, and the loops over blocks here
 			' skip them by filtering on BlockIndex.
-			ReDim blocks(settings.MarginTop)
+			ReDim blocks(settings.BlockCount)
 			k = 0
 
-			For g = 1 To settings.ShowAxis
+			For g = 1 To settings.GroupCount
 				lastTime = -1
 				total = 0
-				For r = 1 To settings.MarginTop
+				For r = 1 To settings.BlockCount
 					If merged(r).GroupNum = g Then
 						If merged(r).Time <> lastTime Then
 							k = k + 1
@@ -306,7 +306,7 @@ Namespace Charting
 							' TCount 10 with counts 3 at time 2 and 2 at time 5 gives 10 at time 2
 							' and 7 at time 5.
 							blocks(k).BlockMinimum = settings.Groups(g).TCount - total
-							ReDim blocks(k).BlockValues(settings.PageWidth)
+							ReDim blocks(k).BlockValues(settings.EventCodeCount)
 						End If
 						censor = merged(r).Censor
 						If censor >= 0 Then
@@ -325,29 +325,29 @@ Namespace Charting
 				Next r
 			Next g
 
-			If settings.MarginTop < 1 Then
+			If settings.BlockCount < 1 Then
 				errorMessage = StringTable2.GetText(755732) 'Insufficient number of unique observations
 				Exit Sub
 			End If
 
-			' From here on ShowTitle is the number of merged rows, which is also the length of
+			' From here on RowCount is the number of merged rows, which is also the length of
 			' blocks.
-			settings.ShowTitle = settings.MarginTop
+			settings.RowCount = settings.BlockCount
 			AppHelpers.Tick()
-			ReDim rows(settings.ShowTitle)
-			For r = 1 To settings.ShowTitle
+			ReDim rows(settings.RowCount)
+			For r = 1 To settings.RowCount
 				rows(r) = CType(merged(r).Clone, StatisticalRecords.WeibullRowType)
 			Next r
 			merged = Nothing
 
-			WeibullFunctions.SortRowsByTime(settings.ShowTitle, rows)
+			WeibullFunctions.SortRowsByTime(settings.RowCount, rows)
 		End Sub
 
 		Public Sub FillCurvePlot(ByVal kind As KMPlotHelpers.PlotKind, ByVal column As Integer, ByVal group As Integer, ByRef settings As StatisticalRecords.ChartSettings, ByRef blocks As StatisticalRecords.NumericBlock(), ByRef plot As ChartStructures.LinePlotDataType)
-			If settings.ShowTitle < 1 Then Exit Sub
+			If settings.RowCount < 1 Then Exit Sub
 
-			plot.XMinMax.Min = settings.Height
-			plot.XMinMax.Max = settings.Depth
+			plot.XMinMax.Min = settings.MinTime
+			plot.XMinMax.Max = settings.MaxTime
 			ReDim Preserve plot.XYData(0)
 
 			Dim lowerLimit As Double, upperLimit As Double, startTime As Double, estimate As Double
@@ -372,7 +372,7 @@ Namespace Charting
 			Dim maxEventTime As Double = 0
 			Dim b As Integer
 
-			For b = 1 To settings.ShowTitle
+			For b = 1 To settings.RowCount
 				With blocks(b)
 					If .BlockIndex = group Then
 						If .BlockValues(column) > 0 Then
@@ -427,7 +427,7 @@ Namespace Charting
 			result.Cabs = -1.7E+308
 			result.Chi = -1.7E+308
 			result.PValue = -1.7E+308
-			If settings.ShowAxis <= 1 Then Exit Sub 'need at least 2 groups
+			If settings.GroupCount <= 1 Then Exit Sub 'need at least 2 groups
 
 			Dim C() As Integer, Grp() As Integer
 			Dim NumRows As Integer, NumStrata As Integer, k As Integer
@@ -437,7 +437,7 @@ Namespace Charting
 
 			Try
 				k = 0
-				NumRows = settings.ShowTitle
+				NumRows = settings.RowCount
 				ReDim ParallelS(NumRows)
 				ReDim C(NumRows)
 				ReDim Grp(NumRows)
@@ -482,7 +482,7 @@ Namespace Charting
 				ReDim Preserve Grp(k)
 				ReDim Preserve Pbar(k)
 
-				ComputeStrataTest(ParallelS, C, Grp, Pbar, k, power, NumStrata, settings.ShowAxis, result)
+				ComputeStrataTest(ParallelS, C, Grp, Pbar, k, power, NumStrata, settings.GroupCount, result)
 			Catch ex As Exception
 				result.ErrorState = True
 			End Try
@@ -804,7 +804,7 @@ Namespace Charting
 			NR.Cabs = -1.7E+308
 			NR.Chi = -1.7E+308
 			NR.PValue = -1.7E+308
-			If settings.ShowAxis <= 1 Then Exit Sub
+			If settings.GroupCount <= 1 Then Exit Sub
 
 			Dim xMax As Integer
 			Dim Rows() As StatisticalRecords.WeibullRowType
@@ -834,7 +834,7 @@ Namespace Charting
 		End Sub
 
 		Private Sub ComputeHazardTest(ByRef settings As StatisticalRecords.ChartSettings, ByRef rows() As StatisticalRecords.WeibullRowType, ByRef result As EstimateResult)
-			If settings.ShowAxis <= 1 Then Exit Sub
+			If settings.GroupCount <= 1 Then Exit Sub
 
 			Dim found As Integer
 			Dim delta As Double
@@ -849,8 +849,8 @@ Namespace Charting
 			Dim numGroups As Integer, df As Integer, numTimes As Integer
 			Dim eventsAB As Double
 			Dim atRisk(0) As Double
-			numRows = settings.ShowTitle
-			numGroups = settings.ShowAxis
+			numRows = settings.RowCount
+			numGroups = settings.GroupCount
 			df = numGroups - 1
 			Dim riskTotals() As Double
 			Dim timeRows() As Integer
@@ -1009,7 +1009,7 @@ Namespace Charting
 			result.Chi = -1.7E+308
 			result.PValue = -1.7E+308
 			' This test is defined only for exactly two groups.
-			If settings.ShowAxis <> 2 Then Exit Sub
+			If settings.GroupCount <> 2 Then Exit Sub
 
 			Dim survA(,) As Double, deathsB(,) As Double
 			Dim gaps() As Double
@@ -1033,14 +1033,14 @@ Namespace Charting
 			Dim g As Integer, c As Integer, b As Integer, t As Integer, r As Integer, u As Integer
 
 			Try
-				ReDim allTimes(settings.ShowTitle)
+				ReDim allTimes(settings.RowCount)
 				minTime = 1.7E+308
 				maxTime = -1.7E+308
 				message = ""
 
-				For g = 1 To settings.ShowAxis
+				For g = 1 To settings.GroupCount
 					With settings.Groups(g)
-						For c = 0 To settings.PageWidth
+						For c = 0 To settings.EventCodeCount
 							' -1.7E+308 marks a code with no rows in that group and is skipped.
 							If .TMn(c) <> -1.7E+308 AndAlso .TMn(c) < minTime Then
 								minTime = .TMn(c)
@@ -1052,7 +1052,7 @@ Namespace Charting
 					End With
 				Next g
 
-				For b = 1 To settings.ShowTitle
+				For b = 1 To settings.RowCount
 					If blocks(b).BlockWeight >= minTime And blocks(b).BlockWeight <= maxTime Then
 						numAll = numAll + 1
 						allTimes(numAll) = blocks(b).BlockWeight
@@ -1060,7 +1060,7 @@ Namespace Charting
 				Next b
 				RankUtilities.SortValues2(numAll, allTimes)
 
-				ReDim uniqueTimes(settings.ShowTitle)
+				ReDim uniqueTimes(settings.RowCount)
 				' The difference is integrated only up to the smaller of the two groups' largest
 				' times.
 				commonMax = Math.Min(settings.Groups(1).TMax, settings.Groups(2).TMax)
@@ -1086,9 +1086,9 @@ Namespace Charting
 				ReDim Preserve uniqueTimes(numUnique)
 
 				settingsA = CType(settings.Clone, StatisticalRecords.ChartSettings)
-				settingsA.ShowTitle = rows.GetUpperBound(0)
-				ReDim rowsA(settingsA.ShowTitle)
-				For r = 1 To settingsA.ShowTitle
+				settingsA.RowCount = rows.GetUpperBound(0)
+				ReDim rowsA(settingsA.RowCount)
+				For r = 1 To settingsA.RowCount
 					rowsA(r) = CType(rows(r).Clone, StatisticalRecords.WeibullRowType)
 					With rowsA(r)
 						' For curve A the chosen code becomes censored, and every other row,
@@ -1104,16 +1104,16 @@ Namespace Charting
 				' keeps the original totals.
 				BuildWeibullGroups(settingsA, factors, groupValues, blocksA, rowsA, message)
 				If Len(message) > 0 Then GoTo ErrorHandler
-				For g = 1 To settingsA.ShowAxis
-					settingsA.ShowSymbols = g
+				For g = 1 To settingsA.GroupCount
+					settingsA.CurrentGroup = g
 					ArrayHelper2.CalcSurvivalTable(settingsA, blocksA)
 					AppHelpers.Tick()
 				Next g
 
 				settingsB = CType(settings.Clone, StatisticalRecords.ChartSettings)
-				settingsB.ShowTitle = rows.GetUpperBound(0)
-				ReDim rowsB(settingsB.ShowTitle)
-				For r = 1 To settingsB.ShowTitle
+				settingsB.RowCount = rows.GetUpperBound(0)
+				ReDim rowsB(settingsB.RowCount)
+				For r = 1 To settingsB.RowCount
 					rowsB(r) = CType(rows(r).Clone, StatisticalRecords.WeibullRowType)
 					With rowsB(r)
 						' For curve C the chosen code becomes 1, other events become 2 and
@@ -1127,18 +1127,18 @@ Namespace Charting
 				Next r
 				BuildWeibullGroups(settingsB, factors, groupValues, blocksB, rowsB, message)
 				If Len(message) > 0 Then GoTo ErrorHandler
-				For g = 1 To settingsB.ShowAxis
-					settingsB.ShowSymbols = g
+				For g = 1 To settingsB.GroupCount
+					settingsB.CurrentGroup = g
 					ArrayHelper2.CalcSurvivalTable(settingsB, blocksB)
 					AppHelpers.Tick()
 				Next g
 
-				ReDim survA(2, settingsA.ShowTitle)
-				ReDim groupBlocksA(2, settingsA.ShowTitle)
+				ReDim survA(2, settingsA.RowCount)
+				ReDim groupBlocksA(2, settingsA.RowCount)
 				ReDim countA(2)
 				For g = 1 To 2
 					countA(g) = 0
-					For b = 1 To settingsA.ShowTitle
+					For b = 1 To settingsA.RowCount
 						If blocksA(b).BlockIndex = g Then
 							countA(g) = countA(g) + 1
 							groupBlocksA(g, countA(g)) = CType(blocksA(b).Clone, StatisticalRecords.NumericBlock)
@@ -1167,7 +1167,7 @@ Namespace Charting
 					Next t
 				Next g
 
-				ReDim weights(settingsA.ShowTitle)
+				ReDim weights(settingsA.RowCount)
 				For t = 1 To numCommon
 					If survA(1, t) > 0 And survA(2, t) > 0 Then
 						' Weight from the two curves just before t: (nA+nB)·SA·SB/(nA·SA + nB·SB).
@@ -1179,15 +1179,15 @@ Namespace Charting
 					End If
 				Next t
 
-				ReDim curveB(2, settings.ShowTitle)
-				ReDim groupBlocks(2, settings.ShowTitle)
+				ReDim curveB(2, settings.RowCount)
+				ReDim groupBlocks(2, settings.RowCount)
 				ReDim countB(2)
-				ReDim atRiskB(2, settings.ShowTitle)
-				ReDim deathsB(2, settings.ShowTitle)
-				ReDim eventsB(2, settings.ShowTitle)
+				ReDim atRiskB(2, settings.RowCount)
+				ReDim deathsB(2, settings.RowCount)
+				ReDim eventsB(2, settings.RowCount)
 				For g = 1 To 2
 					countB(g) = 0
-					For b = 1 To settings.ShowTitle
+					For b = 1 To settings.RowCount
 						If blocks(b).BlockIndex = g Then
 							countB(g) = countB(g) + 1
 							groupBlocks(g, countB(g)) = CType(blocks(b).Clone, StatisticalRecords.NumericBlock)
@@ -1225,12 +1225,12 @@ Namespace Charting
 					Next t
 				Next g
 
-				ReDim curveC(2, settingsB.ShowTitle)
-				ReDim groupBlocksB(2, settingsB.ShowTitle)
+				ReDim curveC(2, settingsB.RowCount)
+				ReDim groupBlocksB(2, settingsB.RowCount)
 				ReDim countC(2)
 				For g = 1 To 2
 					countC(g) = 0
-					For b = 1 To settingsB.ShowTitle
+					For b = 1 To settingsB.RowCount
 						If blocksB(b).BlockIndex = g Then
 							countC(g) = countC(g) + 1
 							groupBlocksB(g, countC(g)) = CType(blocksB(b).Clone, StatisticalRecords.NumericBlock)
