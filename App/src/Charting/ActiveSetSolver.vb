@@ -248,13 +248,13 @@ Partial Friend NotInheritable Class ActiveSetSolver
     End Sub
 
     ''' <summary>
-    ''' Replaces each wrapped row label in FittedModelText with its mean, wrapped by the same two texts.
+    ''' Replaces each wrapped row label in FittedModelText with its parameter value, wrapped by the same two texts.
     ''' Arrays are read from index 1 to ParameterCount. When ParameterCount is 0, FittedModelText is unchanged.
     ''' </summary>
     Private Sub BuildLabelRows()
         For ColumnIndex = 1 To ParameterCount
             CellLabel = StringTable2.GetText(37187) & RowLabels(ColumnIndex) & StringTable2.GetText(36886)
-            ' With Alignment2 = 2 the mean is cut to single precision before it is turned into
+            ' With Alignment2 = 2 the value is cut to single precision before it is turned into
             ' text, so 1/3 appears as 0.3333333 rather than 0.333333333333333.
             If Alignment2 = 2 Then
                 CellText = Trim(CStr(CSng(ParameterValues(ColumnIndex))))

@@ -37,7 +37,7 @@ Module ControlLimitCalculator
         ' negative multiplier is skipped too.
         If (parms.PrimaryMult > 0.0#) Then
             If xMin > xbars(groupIndex).XPriLimits.Lower Then xMin = xbars(groupIndex).XPriLimits.Lower
-            ' Each bound is tested against both ends, so the range holds it even if the clamp or
+            ' Each bound is tested against both ends, so the range holds it even if the zero
             ' floor leaves it outside the center's side.
             If (xMax < xbars(groupIndex).XPriLimits.Lower) Then xMax = xbars(groupIndex).XPriLimits.Lower
             If (xMin > xbars(groupIndex).XPriLimits.Upper) Then xMin = xbars(groupIndex).XPriLimits.Upper
