@@ -187,7 +187,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
             if (leaving >= 0)
             {
                 ratio = sign * dualVector.GetValue(leaving) / normalVector.GetValue(leaving);
-                // Ratios below 1e-14 are passed to amg.O, with the bound at 1.0 as its first
+                // Ratios below 1e-14 are passed to simplexMethod.O, with the bound at 1.0 as its first
                 // argument.
                 if (ratio < 1e-14)
                     ratio = simplexMethod.O(1.0, leaving, ratio);
@@ -364,7 +364,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                 }
             }
 
-            // A noticeably negative ratio means infeasible duals; amg.O is used to adjust it
+            // A noticeably negative ratio means infeasible duals; simplexMethod.O is used to adjust it
             // before the sign is put back.
             if (ratio < -tau)
             {

@@ -1070,7 +1070,7 @@ namespace Extreme
                                                                     {
                                                                         // sqre is always 0 here, so each block is square.
                                                                         // Explicit vectors go to V and the compact form to
-                                                                        // O, with every output offset by start so that each
+                                                                        // DLASDA, with every output offset by start so that each
                                                                         // block writes into its own rows and columns.
                                                                         if (compq == 2) V(subSize, sqre, e.From(start), f.From(start), i.From(start, start), k.From(start, start), smallSize, q, p.From(workStart), out r);
                                                                         else

@@ -383,7 +383,7 @@ namespace Extreme
                                                                      Operations<A>.Multiply(u22Abs, Operations<A>.Add(Operations<A>.Abs(ur11r), Operations<A>.Abs(ui11r)))),
                                               Operations<A>.Add(Operations<A>.Abs(br2), Operations<A>.Abs(bi2)));
                     // Unlike the real branch, the scale is applied here to the eliminated
-                    // right-hand side itself, because V receives br2 and bi2 unscaled by any later
+                    // right-hand side itself, because DLADIV receives br2 and bi2 unscaled by any later
                     // factor.
                     if (Operations<A>.GreaterThan(bound, Operations<A>.One) && Operations<A>.LessThan(u22Abs, Operations<A>.One))
                     {

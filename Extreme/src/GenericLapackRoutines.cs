@@ -208,8 +208,8 @@ namespace Extreme
         }
 
         /// <summary>
-        /// Complex division delegated to V on the real and imaginary parts; the scaling that avoids
-        /// intermediate overflow is in V.
+        /// Complex division delegated to DLADIV on the real and imaginary parts; the scaling that avoids
+        /// intermediate overflow is in DLADIV.
         /// </summary>
         public static Complex<A> O(Complex<A> dividend, Complex<A> divisor) {
             var result = Complex<A>.Zero;

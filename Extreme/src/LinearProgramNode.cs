@@ -134,7 +134,7 @@ namespace Extreme
             {
                 if (ano == null)
                     return false;
-                // Reading this property also sets the branch variable and fractional count that BB
+                // Reading this property also sets the branch variable and fractional count that GetChildren
                 // later uses.
                 double k = LargestFraction(out branchIndex, out fractionalCount);
                 // A largest fraction within 1e-7 of an integer counts as an integral solution.

@@ -115,7 +115,7 @@ namespace Extreme {
             averageNumberOfNonZerosPerColumn = numLZ / basisMatrixLU.BaseMatrix.ColumnCount;
 
             // On a singular factor, the transpose and eta setup are skipped and only the counter
-            // grows. Callers must check get_V before solving.
+            // grows. Callers must check get_IsSingular before solving.
             if (basisMatrixLU.IsSingular()) {
                 singularityCounter++;
                 return;

@@ -811,7 +811,7 @@ namespace Extreme.Mathematics.Generic
             if (ReferenceEquals(matrix, null))
                 throw new ArgumentNullException("matrix");
 
-			// YF may swap matrix and result for other instances, and it returns a value that is
+			// PrepareResult may swap matrix and result for other instances, and it returns a value that is
 			// handed to the second YF call on the core result.
 			var mm = PrepareResult(ref matrix, ref result);
 			// The core operation runs on the possibly replaced matrix, and its result is passed
@@ -1634,7 +1634,7 @@ namespace Extreme.Mathematics.Generic
                 throw new ArgumentNullException("matrix");
 
 			var mm = PrepareResult(ref matrix, ref result);
-			// As with Sin, the value returned by YF is not applied to the result.
+			// As with Sin, the value returned by PrepareResult is not applied to the result.
 			return matrix.CosCore(result);
         }
 
