@@ -179,7 +179,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 		MatPrinter.CornerText1 = Labels(74)
 		RowKeys = New String(RowCount) {}
 		RowTitles = New String(RowCount) {}
-		' Column 1 holds the norm, so basis entries are shifted right by FixedColumn. That needs
+		' Column 1 holds the eigenvalue, so eigenvector entries are shifted right by FixedColumn. That needs
 		' RowCount + 1 columns.
 		ReportMatrix = New Double(RowCount, RowCount + 1) {}
 		For RowIndex2 = 1 To RowCount
@@ -193,7 +193,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 			For ColumnIndex = 1 To RowCount
 				If Eigenvalues(ColumnIndex) > 0.0# Then
 					' This write is transposed: Eigenvectors(r, c) goes to row c, column r + 1. For
-					' example, Eigenvectors(2, 3) lands at (3, 3). Entries whose column norm is not
+					' example, Eigenvectors(2, 3) lands at (3, 3). Entries whose eigenvalue is not
 					' positive stay 0.0.
 					ReportMatrix(ColumnIndex, RowIndex2 + MatPrinter.FixedColumn) = Eigenvectors(RowIndex2, ColumnIndex)
 				End If

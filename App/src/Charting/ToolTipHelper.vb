@@ -52,7 +52,7 @@ Partial Module ToolTipHelper
    End Sub
 
    ''' <summary>
-   ''' Replaces the text in place with its textBlock lines, each followed by a separator string, then
+   ''' Replaces the text in place with its wrapped lines, each followed by a separator string, then
    ''' appends a closing string. Empty text is left unchanged.
    ''' </summary>
    Public Sub ExpandToolTipText(ByRef ToolTip As String)
