@@ -210,7 +210,7 @@ End Sub
         End If
 
         If plot.DataBounds.XMax <> -1.7E+308 Then
-            axisXMax = MathHelper.LargerValue(plot.DataBounds.XMax, plot.Axis(3).Ref.Maximum)
+            axisXMax = MathHelper.Larger(plot.DataBounds.XMax, plot.Axis(3).Ref.Maximum)
             dataXMax = plot.DataBounds.XMax
         Else
             axisXMax = plot.Axis(3).Ref.Maximum
@@ -228,7 +228,7 @@ End Sub
         End If
 
         If plot.DataBounds.YMax <> -1.7E+308 Then
-            axisYMax = MathHelper.LargerValue(plot.DataBounds.YMax, plot.Axis(0).Ref.Maximum)
+            axisYMax = MathHelper.Larger(plot.DataBounds.YMax, plot.Axis(0).Ref.Maximum)
             dataYMax = plot.DataBounds.YMax
         Else
             axisYMax = plot.Axis(0).Ref.Maximum

@@ -160,7 +160,7 @@ Partial Module ChartHelpers
         InFill.Y(1) = Y1
 
         Side = MathHelper.Larger(Width1, Height1)
-        Radius = MathHelper.SmallerNumber(Width1, Height1)
+        Radius = MathHelper.Min(Width1, Height1)
         ' AddEllipse gets Side for both width and height, so the path is a circle. CircleX is half
         ' of Side minus Radius, and it shifts the circle on y when the box is wider and on x
         ' otherwise. If Side is the larger and Radius the smaller dimension, W 30 and H 20 give
@@ -413,12 +413,12 @@ Partial Module ChartHelpers
 
         'Take into account a min line
         If InAxis.Ref.MinLine <> -1.7E+308 And InAxis.Ref.MinLine <> ReportSettings.cConstDEFAULTSPLINTERSECT1 Then
-            MinX = MathHelper.SmallerNumber(InAxis.Ref.DataMinNice, InAxis.Ref.MinLine)
+            MinX = MathHelper.Min(InAxis.Ref.DataMinNice, InAxis.Ref.MinLine)
         End If
 
         'Take into account a min Ref Point
         If InAxis.Ref.MinRefPt <> -1.7E+308 Then
-            MinX = MathHelper.SmallerNumber(MinX, InAxis.Ref.MinRefPt)
+            MinX = MathHelper.Min(MinX, InAxis.Ref.MinRefPt)
         End If
 
         'Major Spacing list option
@@ -428,7 +428,7 @@ Partial Module ChartHelpers
             ListParser.ParseSortedNumbers(InAxis.Ref.MajorList, InAxis.Ref.NMajor, InAxis.Ref.XMajor)
             If InAxis.Ref.NMajor > 0 Then
                 MaxX = MathHelper.Larger(MaxX, InAxis.Ref.XMajor(InAxis.Ref.NMajor))
-                MinX = MathHelper.SmallerNumber(MinX, InAxis.Ref.XMajor(1))
+                MinX = MathHelper.Min(MinX, InAxis.Ref.XMajor(1))
             End If
         End If
 
@@ -437,7 +437,7 @@ Partial Module ChartHelpers
             ListParser.ParseSortedNumbers(InAxis.Ref.MinorList, InAxis.Ref.NMinor, InAxis.Ref.XMinor)
             If InAxis.Ref.NMinor > 0 Then
                 MaxX = MathHelper.Larger(MaxX, InAxis.Ref.XMinor(InAxis.Ref.NMinor))
-                MinX = MathHelper.SmallerNumber(MinX, InAxis.Ref.XMinor(1))
+                MinX = MathHelper.Min(MinX, InAxis.Ref.XMinor(1))
             End If
         End If
 
@@ -502,8 +502,8 @@ Partial Module ChartHelpers
                         ' Maximum 1000 with L 10 gives 1.
                         If InAxis.Ref.Minimum <= 0 Then InAxis.Ref.Minimum = InAxis.Ref.Maximum / (L ^ 3)
 
-                        LogX1 = MathHelper.LogToBase(InAxis.Ref.Maximum, L)
-                        LogX2 = MathHelper.LogToBase(InAxis.Ref.Minimum, L)
+                        LogX1 = MathHelper.Lgb(InAxis.Ref.Maximum, L)
+                        LogX2 = MathHelper.Lgb(InAxis.Ref.Minimum, L)
 
                         If LogX2 < 0 Then
                             ' Int rounds toward minus infinity, so the minimum exponent is rounded

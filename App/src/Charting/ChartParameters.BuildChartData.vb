@@ -221,8 +221,8 @@ Partial Friend NotInheritable Class ChartParameters
 							DefaultValue = CDbl(ExtraValues(SortKey))
 							GroupVariances(SortKey) = DefaultValue
 							'Store the minimum and maximum for the first level SubGroup
-							MathHelper.WidenToInclude(DefaultValue, Shift, Scale)
-							MathHelper.WidenToInclude(DefaultValue, FloorValue, PeakValue)
+							MathHelper.UpdateRange(DefaultValue, Shift, Scale)
+							MathHelper.UpdateRange(DefaultValue, FloorValue, PeakValue)
 							[Step] += GroupVariances(SortKey)
 							LastRow += 1
 							XbarCharts(SubgroupIndex).RawData(LastRow) = DefaultValue
@@ -264,9 +264,9 @@ Partial Friend NotInheritable Class ChartParameters
 						XbarCharts(SubgroupIndex).ErLimits.Lower = -1.7E+308
 					End If
 					'Store the minimum and maximum range values for the selected data
-					MathHelper.WidenToInclude(XbarCharts(SubgroupIndex).Range, LowerControlLimit, UpperControlLimit)
+					MathHelper.UpdateRange(XbarCharts(SubgroupIndex).Range, LowerControlLimit, UpperControlLimit)
 					'Store the minimum and maximum averages for the selected data
-					MathHelper.WidenToInclude(XbarCharts(SubgroupIndex).xbar, AxisLength, AxisOrigin)
+					MathHelper.UpdateRange(XbarCharts(SubgroupIndex).xbar, AxisLength, AxisOrigin)
 					' AndAlso keeps mincount from being indexed for rows outside every segment.
 					' mincount only falls from its NumVars start.
 					If (LastRow > 0 And SegmentIndex > 0) AndAlso LastRow < _chartParams.mincount(SegmentIndex) Then
@@ -317,7 +317,7 @@ Partial Friend NotInheritable Class ChartParameters
 								LeftValues(SegmentIndex) += XbarCharts(SubgroupIndex).StandardDeviation * XbarCharts(SubgroupIndex).StandardDeviation * (LastRow - 1)
 								RightValues(SegmentIndex) += LastRow - 1
 							End If
-							MathHelper.WidenToInclude(XbarCharts(SubgroupIndex).StandardDeviation, KernelWidth, SpanValue)
+							MathHelper.UpdateRange(XbarCharts(SubgroupIndex).StandardDeviation, KernelWidth, SpanValue)
 							If SegmentIndex > 0 Then BoundValues(SegmentIndex) += XbarCharts(SubgroupIndex).StandardDeviation
 						End If
 					ElseIf Not IsMissing(1) AndAlso SegmentIndex > 0 Then
@@ -399,8 +399,8 @@ Partial Friend NotInheritable Class ChartParameters
 									DefaultValue = CDbl(ExtraValues(ValueEntries(SortKey).VarNo))
 									GroupVariances(SortKey) = DefaultValue
 									'Store the minimum and maximum for the first level SubGroup
-									MathHelper.WidenToInclude(DefaultValue, Shift, Scale)
-									MathHelper.WidenToInclude(DefaultValue, FloorValue, PeakValue)
+									MathHelper.UpdateRange(DefaultValue, Shift, Scale)
+									MathHelper.UpdateRange(DefaultValue, FloorValue, PeakValue)
 									[Step] += GroupVariances(SortKey)
 									LastRow += 1
 									XbarCharts(SubgroupIndex).RawData(LastRow) = DefaultValue
@@ -439,9 +439,9 @@ Partial Friend NotInheritable Class ChartParameters
 								XbarCharts(SubgroupIndex).ErLimits.Lower = -1.7E+308
 							End If
 							'Store the minimum and maximum range values for the selected data
-							MathHelper.WidenToInclude(XbarCharts(SubgroupIndex).Range, LowerControlLimit, UpperControlLimit)
+							MathHelper.UpdateRange(XbarCharts(SubgroupIndex).Range, LowerControlLimit, UpperControlLimit)
 							'Store the minimum and maximum averages for the selected data
-							MathHelper.WidenToInclude(XbarCharts(SubgroupIndex).xbar, AxisLength, AxisOrigin)
+							MathHelper.UpdateRange(XbarCharts(SubgroupIndex).xbar, AxisLength, AxisOrigin)
 							If (LastRow > 0 And SegmentIndex > 0) AndAlso LastRow < _chartParams.mincount(SegmentIndex) Then
 								_chartParams.mincount(SegmentIndex) = LastRow
 							End If
@@ -481,7 +481,7 @@ Partial Friend NotInheritable Class ChartParameters
 										LeftValues(SegmentIndex) += XbarCharts(SubgroupIndex).StandardDeviation * XbarCharts(SubgroupIndex).StandardDeviation * (LastRow - 1)
 										RightValues(SegmentIndex) += LastRow - 1
 									End If
-									MathHelper.WidenToInclude(XbarCharts(SubgroupIndex).StandardDeviation, KernelWidth, SpanValue)
+									MathHelper.UpdateRange(XbarCharts(SubgroupIndex).StandardDeviation, KernelWidth, SpanValue)
 									If SegmentIndex > 0 Then BoundValues(SegmentIndex) += XbarCharts(SubgroupIndex).StandardDeviation
 								End If
 							ElseIf Not ValueEntries(1).IsMissing AndAlso SegmentIndex > 0 Then
@@ -597,7 +597,7 @@ Partial Friend NotInheritable Class ChartParameters
 					If PreviousXbar <> -1.7E+308 And CurrentXbar <> -1.7E+308 Then
 						MovingRangeCount += 1
 						XbarCharts(SubgroupIndex).Range = Abs(PreviousXbar - CurrentXbar)
-						MathHelper.WidenToInclude(XbarCharts(SubgroupIndex).Range, LowerControlLimit, UpperControlLimit)
+						MathHelper.UpdateRange(XbarCharts(SubgroupIndex).Range, LowerControlLimit, UpperControlLimit)
 						MovingRangeSum += XbarCharts(SubgroupIndex).Range
 					Else
 						XbarCharts(SubgroupIndex).Range = -1.7E+308

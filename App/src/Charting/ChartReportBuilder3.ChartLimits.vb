@@ -101,10 +101,10 @@ Namespace Charting
         Private Sub ComputeXbarChart()
             If _chartParams.showspecs = 1 Then
                 If _chartParams.UpperSpecFlag = -1 Then
-                    MathHelper.WidenToSpec(_chartParams.UpperSpec, MeanPlotMin, MeanPlotMax)
+                    MathHelper.UpdateRange(_chartParams.UpperSpec, MeanPlotMin, MeanPlotMax)
                 End If
                 If _chartParams.LowerSpecFlag <> 0 Then
-                    MathHelper.WidenToSpec(_chartParams.LowerSpec, MeanPlotMin, MeanPlotMax)
+                    MathHelper.UpdateRange(_chartParams.LowerSpec, MeanPlotMin, MeanPlotMax)
                 End If
             End If
             ' A single divisor serves every subgroup. With MaxCount of 0 it is zero, and XSigma

@@ -16,13 +16,13 @@ Module ControlLimitCalculator
         ' would be -5 and ends up as 0.
         xbars(groupIndex).XPriLimits.Upper = center + parms.PrimaryMult * sd
         xbars(groupIndex).XPriLimits.Lower = center - parms.PrimaryMult * sd
-        MathHelper.WidenToLimits(xbars(groupIndex).XPriLimits.Upper, parms.pBarLow(limitIndex), parms.pBarUp(limitIndex))
-        MathHelper.WidenToLimits(xbars(groupIndex).XPriLimits.Lower, parms.pBarLow(limitIndex), parms.pBarUp(limitIndex))
+        MathHelper.UpdateRange(xbars(groupIndex).XPriLimits.Upper, parms.pBarLow(limitIndex), parms.pBarUp(limitIndex))
+        MathHelper.UpdateRange(xbars(groupIndex).XPriLimits.Lower, parms.pBarLow(limitIndex), parms.pBarUp(limitIndex))
 
-        ' The zero floor is applied after WidenToLimits, so it has the last word and the primary
+        ' The zero floor is applied after UpdateRange, so it has the last word and the primary
         ' lower limit is never negative on return.
         If xbars(groupIndex).XPriLimits.Lower < 0.0# Then xbars(groupIndex).XPriLimits.Lower = 0.0#
-        ' The secondary limits are not passed through WidenToLimits; only the zero floor below
+        ' The secondary limits are not passed through UpdateRange; only the zero floor below
         ' applies to them. Example: center 10, sd 2, SecondaryMult 2 gives 14 and 6.
         xbars(groupIndex).XSecLimits.Upper = center + parms.SecondaryMult * sd
         xbars(groupIndex).XSecLimits.Lower = center - parms.SecondaryMult * sd

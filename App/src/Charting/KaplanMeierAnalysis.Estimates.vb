@@ -174,7 +174,7 @@ Partial Module KaplanMeierAnalysis
             End If
             rows(row).ST.Value = survival
             rows(row).HT.Value = cumHazard
-            MathHelper.WidenRange(rows(row).HT.Value, km.HazardMin, km.HazardMax)
+            MathHelper.UpdateRange(rows(row).HT.Value, km.HazardMin, km.HazardMax)
             If rows(row).Risk >= 1 Then
                 If rows(row).Censor = 1 Then
                     AccumulateSeriesTerm(km.HazardVarType, hazardVariance, rows(row).Count, rows(row).Risk)
@@ -182,8 +182,8 @@ Partial Module KaplanMeierAnalysis
                 hazardSE = Math.Sqrt(Math.Abs(hazardVariance))
                 rows(row).HT.SE = Math.Sqrt(Math.Abs(hazardVariance))
                 SetCumulativeHazardLimits(km.CL_Type, km.ZAlpha, rows(row).HT)
-                MathHelper.WidenRange(rows(row).HT.Lower, km.HazardCLMin, km.HazardCLMax)
-                MathHelper.WidenRange(rows(row).HT.Upper, km.HazardCLMin, km.HazardCLMax)
+                MathHelper.UpdateRange(rows(row).HT.Lower, km.HazardCLMin, km.HazardCLMax)
+                MathHelper.UpdateRange(rows(row).HT.Upper, km.HazardCLMin, km.HazardCLMax)
             End If
             ' Greenwood's term d/(n(n-d)) needs Risk > Count. For example, n=10 and d=2 add 2/80 =
             ' 0.025, and SE = S*Sqrt(sum).

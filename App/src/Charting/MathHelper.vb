@@ -89,11 +89,6 @@ Namespace Charting
         End Sub
 
         ''' <summary>Widens [low, high] to take in value (same as UpdateRange).</summary>
-        Public Sub WidenRange(ByVal value As Double, ByRef low As Double, ByRef high As Double)
-            UpdateRange(value, low, high)
-        End Sub
-
-        ''' <summary>Widens [low, high] to take in value (same as UpdateRange).</summary>
         Public Sub UpdateLimits(ByVal value As Double, ByRef low As Double, ByRef high As Double)
             UpdateRange(value, low, high)
         End Sub
@@ -252,11 +247,6 @@ Namespace Charting
             Return Larger(a, b)
         End Function
 
-        ''' <summary>The larger of two values.</summary>
-        Public Function LargerValue(ByVal a As Double, ByVal b As Double) As Double
-            Return Larger(a, b)
-        End Function
-
         ''' <summary>The larger of two integers.</summary>
         Public Function MaxInt(ByVal a As Integer, ByVal b As Integer) As Integer
             If a > b Then Return a Else Return b
@@ -284,11 +274,6 @@ Namespace Charting
 
         ''' <summary>The smaller of two values.</summary>
         Public Function Smaller(ByVal a As Double, ByVal b As Double) As Double
-            Return Min(a, b)
-        End Function
-
-        ''' <summary>The smaller of two values.</summary>
-        Public Function SmallerNumber(ByVal a As Double, ByVal b As Double) As Double
             Return Min(a, b)
         End Function
 
@@ -388,11 +373,6 @@ Namespace Charting
         End Sub
 
         ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
-        Public Sub WidenToLimits(ByVal value As Double, ByRef low As Double, ByRef high As Double)
-            UpdateRange(value, low, high)
-        End Sub
-
-        ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
         Public Sub CompareWithUSLLSL(ByVal value As Double, ByRef low As Double, ByRef high As Double)
             UpdateRange(value, low, high)
         End Sub
@@ -404,11 +384,6 @@ Namespace Charting
 
         ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
         Public Sub ExtendRange(ByVal value As Double, ByRef low As Double, ByRef high As Double)
-            UpdateRange(value, low, high)
-        End Sub
-
-        ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
-        Public Sub WidenToSpec(ByVal value As Double, ByRef low As Double, ByRef high As Double)
             UpdateRange(value, low, high)
         End Sub
 
@@ -463,11 +438,6 @@ Namespace Charting
             Return Math.Log(x) / Math.Log(logBase)
         End Function
 
-        ''' <summary>Log of a positive x to the given base (same as Lgb).</summary>
-        Public Function LogToBase(ByVal x As Double, ByVal logBase As Double) As Double
-            Return Lgb(x, logBase)
-        End Function
-
         ''' <summary>A value on the base-10 log scale of an axis (same as Log10).</summary>
         Public Function ToLogScale(ByVal x As Double) As Double
             Return Log10(x)
@@ -505,11 +475,6 @@ Namespace Charting
 
         ''' <summary>Widens [low, high] to take in value (same as UpdateRange).</summary>
         Public Sub MinMax(ByVal value As Double, ByRef low As Double, ByRef high As Double)
-            UpdateRange(value, low, high)
-        End Sub
-
-        ''' <summary>Widens [low, high] to take in value (same as UpdateRange).</summary>
-        Public Sub WidenToInclude(ByVal value As Double, ByRef low As Double, ByRef high As Double)
             UpdateRange(value, low, high)
         End Sub
 
