@@ -33,17 +33,17 @@ Partial Module GridCalculator
 		nO = 1 - nA 
 		Select Case iM
 			Case 0
-				nS = NumericConverter.RoundSampleSize(nX(7, iW)) 
+				nS = NumericConverter.RoundValue(nX(7, iW)) 
 				' nS is never below 1 when leaving this block.
 				If nS < 1 Then nS = 1
-				nK = NumericConverter.RoundSampleSize(nX(8, iW)) 
+				nK = NumericConverter.RoundValue(nX(8, iW)) 
 			Case 1
-				nS = NumericConverter.RoundSampleSize(nX(7, iW))
+				nS = NumericConverter.RoundValue(nX(7, iW))
                 If nS < 1 Then nS = 1
-				nK = Math.Abs(NumericConverter.RoundSampleSize(nS * nX(8, iW))) 
+				nK = Math.Abs(NumericConverter.RoundValue(nS * nX(8, iW))) 
 			Case 2
 				' Mode 2 takes nX(8) as a percentage of row 7, and nK gets the rest.
-				nS = Math.Abs(NumericConverter.RoundSampleSize(NumericConverter.RoundSampleSize(nX(7, iW)) * nX(8, iW) / 100)) 
+				nS = Math.Abs(NumericConverter.RoundValue(NumericConverter.RoundValue(nX(7, iW)) * nX(8, iW) / 100)) 
                 If nS < 1 Then nS = 1
                 nK = Math.Abs(nX(7, iW) - nS)
 		End Select

@@ -32,8 +32,8 @@ Partial Public NotInheritable Class GridForm
                 Menu_Edit_PasteRotated.PerformClick()
             Case Context_Edit_PastePointsToVariables.Name, Context_EditVI_PastePointsToVariables.Name
                 ' This entry has no main-menu counterpart. It fakes a single left click at 0,0 on
-                ' FocusedSpread through spr_PreviewMouseDown.
-                spr_PreviewMouseDown(FocusedSpread, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                ' ActiveSpread() through spr_PreviewMouseDown.
+                spr_PreviewMouseDown(ActiveSpread(), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
             Case Context_Edit_Clear.Name, Context_EditVI_Clear.Name
                 Menu_Edit_Clear.PerformClick()
             Case Context_Edit_Find.Name

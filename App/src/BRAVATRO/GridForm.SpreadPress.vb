@@ -3,13 +3,6 @@ Imports Charting
 Namespace BRAVATRO
 Partial Public NotInheritable Class GridForm
 
-    ''' <summary>The spread of the pane that has the focus (the one a context menu item acts on).</summary>
-    Private ReadOnly Property FocusedSpread() As FarPoint.Win.Spread.FpSpread
-        Get
-            Return ActiveSpread()
-        End Get
-    End Property
-
     ''' <summary>
     ''' A press on one of the window's spreads, before the spread takes it: its pane becomes the
     ''' target of the edit commands (the data grid, or the variable information), its cells their

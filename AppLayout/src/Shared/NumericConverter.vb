@@ -48,11 +48,6 @@ Public Module NumericConverter
         Return Math.Round(value, MidpointRounding.AwayFromZero)
     End Function
 
-    ''' <summary>GridCalculator's sample-size rounding; the same rule as RoundValue.</summary>
-    Public Function RoundSampleSize(ByVal value As Double) As Double
-        Return RoundValue(value)
-    End Function
-
     Public Function MinOf(ByVal a As Double, ByVal b As Double) As Double
         Return Math.Min(a, b)
     End Function
