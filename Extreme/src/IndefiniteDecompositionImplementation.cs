@@ -82,10 +82,10 @@ namespace Extreme
             }
             var storage = result.AsDenseVector();
             rightHandSide.CopyTo(storage);
-            Array1D<A> array1D = storage.YF();
+            Array1D<A> array1D = storage.GetRawStorage();
             CoreImplementations<A>.Decompositions.SymmetricSolve(factors.Attributes.StorageTriangle, factors.RowCount, 1,
                 factors.Storage, pivots, array1D.AsArray2DFrom(0, result.Length), out int info);
-            storage.YF(array1D);
+            storage.SetRawStorage(array1D);
             return storage.CopyTo(result);
         }
 
@@ -110,10 +110,10 @@ namespace Extreme
             }
             var storage = result.AsDenseMatrix();
             rightHandSide.CopyTo(storage);
-            Array2D<A> array2D = storage.YF();
+            Array2D<A> array2D = storage.GetRawStorage();
             CoreImplementations<A>.Decompositions.SymmetricSolve(factors.Attributes.StorageTriangle, factors.RowCount,
                 result.ColumnCount, factors.Storage, pivots, array2D, out int info);
-            storage.YF(array2D);
+            storage.SetRawStorage(array2D);
             return storage.CopyTo(result);
         }
 

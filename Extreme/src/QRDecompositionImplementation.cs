@@ -46,7 +46,7 @@ namespace Extreme
                 else
                     O = BaseMatrix.ToDenseMatrix();
             }
-            var storage = O.YF();
+            var storage = O.GetRawStorage();
             // One Householder scalar per reflector, and there are min(rows, columns) reflectors.
             aal = Vector<A>.Create(Math.Min(O.RowCount, O.ColumnCount));
             if (UseColumnPivoting)
@@ -68,7 +68,7 @@ namespace Extreme
             }
             // The storage taken out before the call has to be written back, or the matrix would
             // not show the factored values.
-            O.YF(storage);
+            O.SetRawStorage(storage);
             // A diagonal entry of R whose magnitude is below the threshold marks the matrix as
             // singular, although the factorization still completes.
             if (Operations<A>.LessThan(O.GetDiagonal(0).AbsoluteMin(), aam))
@@ -120,11 +120,11 @@ namespace Extreme
                 if (vector.Length < Math.Min(O.BaseMatrix.ColumnCount, O.BaseMatrix.RowCount))
                     throw Vector<A>.CreateTooShortException("vector");
                 O.Decompose();
-                var storage = vector.YF();
+                var storage = vector.GetRawStorage();
                 CoreImplementations<A>.Decompositions.QROrthogonalMultiply(MatrixOperationSide.Left, operation, vector.Length, 1,
                     Math.Min(O.O.ColumnCount, O.O.RowCount), O.O.Storage, O.aal.Storage.AsArray1D(),
                     storage.AsArray2DFrom(0, vector.Length), out int info);
-                vector.YF(storage);
+                vector.SetRawStorage(storage);
                 return vector;
             }
 

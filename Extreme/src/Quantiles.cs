@@ -523,7 +523,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                         asMatrix.ColumnIndex : asMatrix.RowIndex);
                 }
             }
-            return result.YF(rightMetaData);
+            return result.FinishResult(rightMetaData);
         }
 
         public Vector<T> Solve(Vector<T> rightHandSide)

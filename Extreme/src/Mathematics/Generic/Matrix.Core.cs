@@ -1316,14 +1316,6 @@ namespace Extreme.Mathematics.Generic
         }
 
         /// <summary>
-        /// The same as <see cref="FinishResult"/>.
-        /// </summary>
-        internal Matrix<T> YF(OperatorLabels<T> metaData)
-        {
-            return FinishResult(metaData);
-        }
-
-        /// <summary>
         /// Applies the aggregator to each column: one value per column, labelled with the column
         /// labels.
         /// </summary>

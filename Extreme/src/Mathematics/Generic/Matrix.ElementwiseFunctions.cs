@@ -812,11 +812,11 @@ namespace Extreme.Mathematics.Generic
                 throw new ArgumentNullException("matrix");
 
 			// PrepareResult may swap matrix and result for other instances, and it returns a value that is
-			// handed to the second YF call on the core result.
+			// handed to the FinishResult call on the core result.
 			var mm = PrepareResult(ref matrix, ref result);
 			// The core operation runs on the possibly replaced matrix, and its result is passed
-			// through YF(mm) before being returned.
-			return matrix.ExpCore(result).YF(mm);
+			// through FinishResult(mm) before being returned.
+			return matrix.ExpCore(result).FinishResult(mm);
         }
 
 		/// <summary>
@@ -878,7 +878,7 @@ namespace Extreme.Mathematics.Generic
                 throw new ArgumentNullException("matrix");
 
 			var mm = PrepareResult(ref matrix, ref result);
-			return matrix.LogCore(result).YF(mm);
+			return matrix.LogCore(result).FinishResult(mm);
         }
 
 		/// <summary>
@@ -938,7 +938,7 @@ namespace Extreme.Mathematics.Generic
                 throw new ArgumentNullException("matrix");
 
 			var mm = PrepareResult(ref matrix, ref result);
-			return matrix.Log10Core(result).YF(mm);
+			return matrix.Log10Core(result).FinishResult(mm);
         }
 
 		/// <summary>
@@ -1010,7 +1010,7 @@ namespace Extreme.Mathematics.Generic
                 throw new ArgumentNullException("matrix");
 
 			var mm = PrepareResult(ref matrix, ref result);
-			return matrix.LogCore(newBase, result).YF(mm);
+			return matrix.LogCore(newBase, result).FinishResult(mm);
         }
 
 		/// <summary>
@@ -1205,7 +1205,7 @@ namespace Extreme.Mathematics.Generic
                 throw new ArgumentNullException("matrix");
 
 			var mm = PrepareResult(ref matrix, ref result);
-			return matrix.ElementwisePowCore(exponent, result).YF(mm);
+			return matrix.ElementwisePowCore(exponent, result).FinishResult(mm);
         }
 
         /// <summary>
@@ -1380,7 +1380,7 @@ namespace Extreme.Mathematics.Generic
                 throw new ArgumentNullException("matrix");
 
 			var mm = PrepareResult(ref matrix, ref result);
-			return matrix.ElementwisePowCore(exponent, result).YF(mm);
+			return matrix.ElementwisePowCore(exponent, result).FinishResult(mm);
         }
 
         /// <summary>
@@ -1459,7 +1459,7 @@ namespace Extreme.Mathematics.Generic
                 throw new ArgumentNullException("matrix");
 
 			var mm = PrepareResult(ref matrix, ref result);
-			// Unlike the Exp and Log wrappers, the result here is not passed through YF(mm).
+			// Unlike the Exp and Log wrappers, the result here is not passed through FinishResult(mm).
 			return matrix.SqrtCore(result);
         }
 
@@ -1577,7 +1577,7 @@ namespace Extreme.Mathematics.Generic
                 throw new ArgumentNullException("matrix");
 
 			var mm = PrepareResult(ref matrix, ref result);
-			// The core result is returned directly, without the YF(mm) step used by Exp and Log.
+			// The core result is returned directly, without the FinishResult(mm) step used by Exp and Log.
 			return matrix.SinCore(result);
         }
 
@@ -1691,7 +1691,7 @@ namespace Extreme.Mathematics.Generic
                 throw new ArgumentNullException("matrix");
 
 			var mm = PrepareResult(ref matrix, ref result);
-			// As with Sin and Cos, the core result is returned without a YF(mm) step.
+			// As with Sin and Cos, the core result is returned without a FinishResult(mm) step.
 			return matrix.TanCore(result);
         }
     }

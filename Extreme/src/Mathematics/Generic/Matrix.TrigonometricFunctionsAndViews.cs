@@ -185,7 +185,7 @@ namespace Extreme.Mathematics.Generic
         {
             if (matrix == null) throw new ArgumentNullException("matrix");
             var i = PrepareResult(ref matrix, ref result);
-            return matrix.AcosCore(result).YF(i);
+            return matrix.AcosCore(result).FinishResult(i);
         }
 
         /// <summary>

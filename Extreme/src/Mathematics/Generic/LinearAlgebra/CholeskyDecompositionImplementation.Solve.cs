@@ -54,13 +54,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 triangleMode = triangleMode != MatrixTriangle.Upper ? MatrixTriangle.Upper : MatrixTriangle.Lower;
 
             int info;
-            var storage = denseResult.YF();
+            var storage = denseResult.GetRawStorage();
             CoreImplementations<A>.Decompositions.CholeskySolve(
                 triangleMode, upperFactor.RowCount, 1,
                 upperFactor.Storage,
                 storage.AsArray2DFrom(0, denseResult.Length),
                 out info);
-            denseResult.YF(storage);
+            denseResult.SetRawStorage(storage);
             return denseResult.CopyTo(result);
         }
 
@@ -112,10 +112,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 triangleMode = triangleMode != MatrixTriangle.Upper ? MatrixTriangle.Upper : MatrixTriangle.Lower;
 
             int info;
-            var storage = denseResult.YF();
+            var storage = denseResult.GetRawStorage();
             CoreImplementations<A>.Decompositions.CholeskySolve(triangleMode, upperFactor.RowCount,
                 result.ColumnCount, upperFactor.Storage, storage, out info);
-            denseResult.YF(storage);
+            denseResult.SetRawStorage(storage);
             return denseResult.CopyTo(result);
         }
     }

@@ -118,11 +118,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             int n;
 
-            Array1D<Complex<A>> storage = resultVector.YF();
+            Array1D<Complex<A>> storage = resultVector.GetRawStorage();
             CoreImplementations<A>.Decompositions.BandLUSolve(operation, RowCount, lowerBandwidth, upperBandwidth, 1,
                 factorStorage, pivots.O, storage.AsArray2DFrom(0, result.Length), out n);
 
-            resultVector.YF(storage);
+            resultVector.SetRawStorage(storage);
 
             return resultVector.CopyTo(result);
         }
@@ -150,11 +150,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             DenseMatrix<Complex<A>> resultMatrix = result.AsDenseMatrix();
             int n;
 
-            Array2D<Complex<A>> storage = resultMatrix.YF();
+            Array2D<Complex<A>> storage = resultMatrix.GetRawStorage();
             CoreImplementations<A>.Decompositions.BandLUSolve(operation, RowCount, lowerBandwidth, upperBandwidth, result.ColumnCount,
                 factorStorage, pivots.O, storage, out n);
 
-            resultMatrix.YF(storage);
+            resultMatrix.SetRawStorage(storage);
 
             return resultMatrix.CopyTo(result);
         }

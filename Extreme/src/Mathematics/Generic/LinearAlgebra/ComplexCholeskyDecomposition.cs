@@ -127,13 +127,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             var a = GetTriangularFactor(out mf);
 
             int n;
-            Array1D<Complex<A>> st = to.YF();
+            Array1D<Complex<A>> st = to.GetRawStorage();
             // The operation argument is not passed on; for a Hermitian matrix the conjugate
             // transpose equals the matrix itself.
             CoreImplementations<A>.Decompositions.CholeskySolve(a.TriangleMode, a.RowCount, 1,
                     a.Storage, st.AsArray2DFrom(0, to.Length), out n);
 
-            to.YF(st);
+            to.SetRawStorage(st);
             return to.CopyTo(result);
         }
 
@@ -167,10 +167,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             var m = GetTriangularFactor(out mf);
 
             int index;
-            Array2D<Complex<A>> st = to.YF();
+            Array2D<Complex<A>> st = to.GetRawStorage();
             CoreImplementations<A>.Decompositions.CholeskySolve(m.TriangleMode, m.RowCount, result.ColumnCount,
                     m.Storage, st, out index);
-            to.YF(st);
+            to.SetRawStorage(st);
 
             return to.CopyTo(result);
         }

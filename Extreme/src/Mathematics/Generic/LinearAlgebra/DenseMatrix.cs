@@ -227,18 +227,6 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             elementOrder = MatrixElementOrder.ColumnMajor;
         }
 
-        /// <summary>The same as <see cref="GetRawStorage"/>.</summary>
-        internal Array2D<T> YF()
-        {
-            return GetRawStorage();
-        }
-
-        /// <summary>The same as <see cref="SetRawStorage"/>.</summary>
-        internal void YF(Array2D<T> values)
-        {
-            SetRawStorage(values);
-        }
-
         #region Decompositions
 
         public override LUDecomposition<T> GetLUDecomposition(bool overwriteMatrix)

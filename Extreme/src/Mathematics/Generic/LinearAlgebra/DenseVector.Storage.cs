@@ -23,17 +23,5 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             storage = new ArraySlice<T>(values.Values, values.Offset, 1);
         }
-
-        /// <summary>The same as <see cref="GetRawStorage"/>.</summary>
-        internal Array1D<T> YF()
-        {
-            return GetRawStorage();
-        }
-
-        /// <summary>The same as <see cref="SetRawStorage"/>.</summary>
-        internal void YF(Array1D<T> values)
-        {
-            SetRawStorage(values);
-        }
     }
 }

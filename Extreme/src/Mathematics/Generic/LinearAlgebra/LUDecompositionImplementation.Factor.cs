@@ -47,7 +47,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             //
             // Factor the decomposition or calculate the LU decomposition
             //
-            this.luStorage = this.luMatrix.YF();
+            this.luStorage = this.luMatrix.GetRawStorage();
             // Pivots and the packed factors are written in place into luStorage.
             CoreImplementations<A>.Decompositions.LUDecompose(
                 luMatrix.RowCount, luMatrix.ColumnCount, this.luStorage, this.pivots.O, out info);
@@ -55,7 +55,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // When writeBack is false the storage is not handed back, and the caller must do so
             // after it has used the storage.
             if (writeBack)
-                luMatrix.YF(this.luStorage);
+                luMatrix.SetRawStorage(this.luStorage);
 
             if (info > 0)
                 SetSingular();

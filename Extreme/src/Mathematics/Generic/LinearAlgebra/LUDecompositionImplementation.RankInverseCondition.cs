@@ -73,7 +73,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             bool isReplaced = Factor(false);
             if (!isReplaced)
-                this.luStorage = luMatrix.YF();
+                this.luStorage = luMatrix.GetRawStorage();
 
             int info;
             A rcond;
@@ -81,7 +81,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 MatrixNorm.OneNorm, luMatrix.RowCount, this.luStorage, oneNorm, out rcond, out info);
 
             // The storage is handed back whether or not this call did the factoring.
-            luMatrix.YF(luStorage);
+            luMatrix.SetRawStorage(luStorage);
 
             return Operations<A>.Reciprocal(rcond);
         }

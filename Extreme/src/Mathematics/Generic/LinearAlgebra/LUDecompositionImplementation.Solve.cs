@@ -37,7 +37,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (isReplaced)
                 {
                     if (luMatrix.ElementOrder == MatrixElementOrder.RowMajor)
-                        luMatrix.YF(this.luStorage);
+                        luMatrix.SetRawStorage(this.luStorage);
                 }
                 throw new MatrixSingularException();
             }
@@ -59,14 +59,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             int info = 0;
             // The storage is fetched anew when the factors come from an earlier call.
             if (!isReplaced)
-                this.luStorage = luMatrix.YF();
-            var storage = denseResult.YF();
+                this.luStorage = luMatrix.GetRawStorage();
+            var storage = denseResult.GetRawStorage();
 
             CoreImplementations<A>.Decompositions.LUSolve(
                 operation, RowCount, 1, this.luStorage, pivots.O, storage.AsArray2DFrom(0, result.Length), out info);
             // The storage is always handed back to the matrix after solving.
-            luMatrix.YF(this.luStorage);
-            denseResult.YF(storage);
+            luMatrix.SetRawStorage(this.luStorage);
+            denseResult.SetRawStorage(storage);
 
             // The result's index is taken from the row index for a transposed solve and from the
             // column index otherwise.
@@ -100,7 +100,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (isReplaced)
                 {
                     if (luMatrix.ElementOrder == MatrixElementOrder.RowMajor)
-                        luMatrix.YF(this.luStorage);
+                        luMatrix.SetRawStorage(this.luStorage);
                 }
                 throw new MatrixSingularException();
             }
@@ -126,14 +126,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             int info = 0;
             if (!isReplaced)
-                this.luStorage = luMatrix.YF();
-            var storage = denseResult.YF();
+                this.luStorage = luMatrix.GetRawStorage();
+            var storage = denseResult.GetRawStorage();
 
             CoreImplementations<A>.Decompositions.LUSolve(
                 operation, RowCount, result.ColumnCount, this.luStorage, pivots.O, storage, out info);
 
-            luMatrix.YF(this.luStorage);
-            denseResult.YF(storage);
+            luMatrix.SetRawStorage(this.luStorage);
+            denseResult.SetRawStorage(storage);
             return denseResult.CopyTo(result);
         }
     }

@@ -38,7 +38,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public MatrixView(Matrix<T> matrix, TransposeOperation transposeOperation)
             : this(matrix, 0, 0, 1, 0, 0, 1, transposeOperation)
         {
-            // This check runs only after the chained constructor has read matrix.YF, so a null
+            // This check runs only after the chained constructor has read matrix.Attributes, so a null
             // base matrix fails there first.
             ArgumentCheck.NotNull(matrix, "matrix");
 

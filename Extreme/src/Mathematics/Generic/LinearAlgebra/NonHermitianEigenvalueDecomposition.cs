@@ -13,7 +13,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		{
 			if (object.ReferenceEquals(matrix, null))
 				throw new ArgumentNullException("matrix");
-			matrix.YF();
+			matrix.GetRawStorage();
 			denseMatrix = matrix;
 		}
 
