@@ -41,7 +41,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
             // Starts at the entering variable's own bound range, so -1 is returned when no basic
             // variable limits the step before that range is used up.
             double minArgument = simplexMethod.brh[normalIndex] - simplexMethod.brg[normalIndex];
-            double sign = (((BasisVariableStates)state).GetState(normalIndex) == SimplexVariableStatus.BB ? -1 : +1);
+            double sign = (state.GetState(normalIndex) == SimplexVariableStatus.BB ? -1 : +1);
             double normSquared = simplexMethod.brl.Norm();
 
             foreach (var pair in simplexMethod.brm.NonzeroComponents)

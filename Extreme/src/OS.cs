@@ -17,7 +17,7 @@ namespace Extreme {
             // Compute the quotient test
             newState = SimplexVariableStatus.O;
             var upperMinusLower = simplexMethod.brh[i] - simplexMethod.brg[i];
-            var boundMultiplier = (((BasisVariableStates)basis).GetState(i) == SimplexVariableStatus.BB) ? -1 : 1;
+            var boundMultiplier = (basis.GetState(i) == SimplexVariableStatus.BB) ? -1 : 1;
             var minimumUpperBound = upperMinusLower;
             for (var k = 0; k < rowCount; k++) {
                 var denominator = simplexMethod.brm.GetValue(k) * boundMultiplier;

@@ -484,7 +484,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public virtual Matrix<T> SolveInto(
             TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            CheckNotNull((object)rightHandSide, "rightHandSide");
+            CheckNotNull(rightHandSide, "rightHandSide");
             // A transposed solve needs the right-hand side to have as many columns as this
             // operator, a plain solve as many rows. Result, if given, must match the right-hand
             // side in both dimensions.
