@@ -2977,10 +2977,10 @@ Partial Module RosePlotRenderer
     ''' full turn. With the 0..360 range every caller passes, the angle is unchanged. Direction 0
     ''' negates the angle, and referenceAngle is then subtracted.
     ''' </summary>
-    Public Function ComputeWedgePosition(ByRef offsetX As Single, ByRef offsetY As Single, ByVal value As Single, ByVal radius As Single, ByVal jitter As Single, ByVal rangeMin As Single, ByVal rangeMax As Single, ByVal direction As Integer, ByVal referenceAngle As Integer) As Single
+    Public Sub ComputeWedgePosition(ByRef offsetX As Single, ByRef offsetY As Single, ByVal value As Single, ByVal radius As Single, ByVal jitter As Single, ByVal rangeMin As Single, ByVal rangeMax As Single, ByVal direction As Integer, ByVal referenceAngle As Integer)
         Dim angleRad As Single
         Dim rangeSize As Double
-        Dim result, cosPart, sinPart As Single
+        Dim cosPart, sinPart As Single
         Dim angle As Double
         angle = value
         rangeSize = Math.Abs(rangeMax - rangeMin)
@@ -3030,17 +3030,16 @@ Partial Module RosePlotRenderer
             sinPart = Math.Sin(angleRad) * (radius + jitter)
             offsetY = -sinPart
         End If
-        Return result
-    End Function
+    End Sub
     ''' <summary>
     ''' Same angle handling and quadrant rule as ComputeWedgePosition. It also returns baseX and
     ''' baseY, where the histogram base circle crosses that direction. Mean lines in histogram mode
     ''' can then start at the base instead of the centre.
     ''' </summary>
-    Public Function ComputeHistogramPosition(ByVal plot As ChartStructures.RosePlotType, ByRef offsetX As Single, ByRef offsetY As Single, ByRef baseX As Single, ByRef baseY As Single, ByVal value As Single, ByVal radius As Single, ByVal jitter As Single, ByVal rangeMin As Single, ByVal rangeMax As Single, ByVal direction As Integer, ByVal referenceAngle As Integer) As Single
+    Public Sub ComputeHistogramPosition(ByVal plot As ChartStructures.RosePlotType, ByRef offsetX As Single, ByRef offsetY As Single, ByRef baseX As Single, ByRef baseY As Single, ByVal value As Single, ByVal radius As Single, ByVal jitter As Single, ByVal rangeMin As Single, ByVal rangeMax As Single, ByVal direction As Integer, ByVal referenceAngle As Integer)
         Dim angleRad, baseRadius As Single
         Dim rangeSize As Double
-        Dim result, plotScale, cosPart, sinPart As Single
+        Dim plotScale, cosPart, sinPart As Single
         Dim angle As Double
         angle = value
         plotScale = GetPlotScale(plot.PlotData.DataWidth, plot.PlotData.DataHeight)
@@ -3097,8 +3096,7 @@ Partial Module RosePlotRenderer
             offsetY = -sinPart
             baseY = -Math.Sin(angleRad) * baseRadius
         End If
-        Return result
-    End Function
+    End Sub
     ''' <summary>
     ''' Fills a 0-based array of 16 direction names, in index order 0 to 15, from the string table.
     ''' </summary>
