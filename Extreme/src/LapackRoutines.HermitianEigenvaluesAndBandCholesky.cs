@@ -91,7 +91,7 @@ namespace Extreme
                     }
                     // The optimal size adds order to the tridiagonal reduction's preferred block
                     // workspace, but is never below the minimum.
-                    optimalWork = Math.Max(minWork, order + Ilaenv(1, "ZHETRD", ManagedLapack.ToLapackChar(uplo).ToString(), order,
+                    optimalWork = Math.Max(minWork, order + order * Ilaenv(1, "ZHETRD", ManagedLapack.ToLapackChar(uplo).ToString(), order,
                         -1, -1, -1));
                     optimalRealWork = minRealWork;
                     optimalIntegerWork = minIntegerWork;

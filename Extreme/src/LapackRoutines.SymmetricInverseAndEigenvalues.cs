@@ -615,7 +615,7 @@ namespace Extreme
 						lwmin = 2 * n + 1;
 					}
 
-					lopt = Math.Max(lwmin, 2 * n + Ilaenv(1, "DSYTRD", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1));
+					lopt = Math.Max(lwmin, 2 * n + n * Ilaenv(1, "DSYTRD", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1));
 					liopt = liwmin;
 				}
 				work[0] = lopt;

@@ -144,6 +144,45 @@ namespace Extreme.Tests
         }
     
         [Fact]
+        public void EigenvalueWorkspaceQueryLeavesRoomForTheBlockedReduction()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // K(i,j) = min(i,j) + 1 of order 40 has the eigenvalues 1 / (4 sin^2((2k-1) pi / 162)).
+            // Order 40 is above the crossover 32 of the tridiagonal reduction, whose blocked path
+            // needs n * 32 entries beyond the 2n (symmetric) or n (Hermitian) taken before it.
+            const int n = 40;
+            var query = new Array1D<double>(1);
+            LapackRoutines.Dsyevd('N', MatrixTriangle.Upper, n, new Array2D<double>(n, n), new Array1D<double>(n), query, -1, new Array1D<int>(1), -1, out int info);
+            Assert.Equal(2 * n + n * 32, (int)query[0]);
+            var cquery = new Array1D<DoubleComplex>(1);
+            LapackRoutines.Zheevd('N', MatrixTriangle.Upper, n, new Array2D<DoubleComplex>(n, n), new Array1D<double>(n), cquery, -1, new Array1D<double>(1), -1, new Array1D<int>(1), -1, out info);
+            Assert.Equal(n + n * 32, (int)cquery[0].Re);
+            var a = new Array2D<double>(n, n);
+            var h = new Array2D<DoubleComplex>(n, n);
+            for (int i = 0; i < n; i++)
+                for (int j = 0; j < n; j++)
+                {
+                    a[i, j] = System.Math.Min(i, j) + 1;
+                    // diag(e^(ik)) K diag(e^(-ik)) is Hermitian with the same eigenvalues.
+                    h[i, j] = a[i, j] * new DoubleComplex(System.Math.Cos(i - j), System.Math.Sin(i - j));
+                }
+            int lwork = (int)query[0];
+            var w = new Array1D<double>(n);
+            LapackRoutines.Dsyevd('N', MatrixTriangle.Upper, n, a, w, new Array1D<double>(lwork), lwork, new Array1D<int>(1), 1, out info);
+            Assert.Equal(0, info);
+            lwork = (int)cquery[0].Re;
+            var wh = new Array1D<double>(n);
+            LapackRoutines.Zheevd('N', MatrixTriangle.Upper, n, h, wh, new Array1D<DoubleComplex>(lwork), lwork, new Array1D<double>(n), n, new Array1D<int>(1), 1, out info);
+            Assert.Equal(0, info);
+            for (int k = 1; k <= n; k++)
+            {
+                double s = System.Math.Sin((2 * k - 1) * System.Math.PI / (4 * n + 2)), expected = 1 / (4 * s * s);
+                Assert.Equal(1.0, w[n - k] / expected, 10);
+                Assert.Equal(1.0, wh[n - k] / expected, 10);
+            }
+        }
+    
+        [Fact]
         public void SymmetricEigenvectorsByDivideAndConquerSatisfyTheEigenEquation()
         {
             CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();

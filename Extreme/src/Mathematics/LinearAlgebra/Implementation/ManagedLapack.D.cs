@@ -433,9 +433,9 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 else
                     lwork = 2 * n + 1;
 
-                // The workspace is raised to hold at least 2n plus the DSYTRD block size needed by
-                // the tridiagonal reduction.
-                lwork = Math.Max(lwork, 2 * n + LapackRoutines.Ilaenv(1, "DSYTRD",
+                // The workspace is raised to hold at least 2n plus n times the DSYTRD block size
+                // needed by the tridiagonal reduction.
+                lwork = Math.Max(lwork, 2 * n + n * LapackRoutines.Ilaenv(1, "DSYTRD",
                             ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1));
             }
 

@@ -568,9 +568,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 				{
 					lwork = 2 * n + 1;
 				}
-				// The length is raised, if needed, to 2n plus the DSYTRD block size, so the
-				// tridiagonal reduction has room for its blocked path.
-				lwork = System.Math.Max(lwork, 2 * n + GenericLapackRoutines<T>.Ilaenv(1, "DSYTRD", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1));
+				// The length is raised, if needed, to 2n plus n times the DSYTRD block size, so
+				// the tridiagonal reduction has room for its blocked path.
+				lwork = System.Math.Max(lwork, 2 * n + n * GenericLapackRoutines<T>.Ilaenv(1, "DSYTRD", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1));
 			}
 			Array1D<int> iwork = new Array1D<int>(liwork);
 			Array1D<T> work = new Array1D<T>(lwork);
