@@ -19,7 +19,8 @@ namespace Extreme {
         /// <para>If it is <see cref="MatrixDiagonal.NonUnitDiagonal"/>, the matrix is not unit-triangular, and its diagonal entries are stored.</para>
         /// <para>If <c>diagonal</c> is <see cref="MatrixDiagonal.UnitDiagonal"/>, the matrix is unit-triangular: diagonal entries are not stored, and are assumed to be 1.</para></param>
         /// <param name="norm">
-        /// <para>If it is <see cref="MatrixNorm.OneNorm"/>, the column norms of the off-diagonal part are computed and stored in <paramref name="columnNorms"/>.</para></param>
+        /// <para>If it is <see cref="MatrixNorm.OneNorm"/>, the column norms of the off-diagonal part are computed and stored in <paramref name="columnNorms"/>.</para>
+        /// <para>Any other <see cref="MatrixNorm"/> value means the caller supplies them in <paramref name="columnNorms"/>.</para></param>
         /// <param name="n">The order of the matrix A. n ≥ 0.</param>
         /// <param name="bandwidth">The number of subdiagonals or superdiagonals in the matrix A. ≥ 0.</param>
         /// <param name="matrix">The band matrix <c>A</c>, stored in a band format.</param>
@@ -68,7 +69,7 @@ namespace Extreme {
                 info = -2;
             else if (!nonUnit && diagonal != MatrixDiagonal.UnitDiagonal)
                 info = -3;
-            else if (norm != MatrixNorm.OneNorm && norm != MatrixNorm.OneNorm) info = -4; else if (n < 0) info = -5; else if (bandwidth < 0) info = -6; else if (leadingDimension < bandwidth + 1) info = -8;
+            else if (!Enum.IsDefined(typeof(MatrixNorm), norm)) info = -4; else if (n < 0) info = -5; else if (bandwidth < 0) info = -6; else if (leadingDimension < bandwidth + 1) info = -8;
             if (info != 0) {
                 CoreImplementations<A>.Blas.XERBLA("DLATBS", -info);
                 return;

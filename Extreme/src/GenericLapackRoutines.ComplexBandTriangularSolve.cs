@@ -16,8 +16,8 @@ namespace Extreme
         /// where A is an upper or lower triangular band matrix with kd super- or subdiagonals
         /// (the diagonal in row kd of ab for Upper, row 0 for Lower). cnorm holds the 1-norms of
         /// the off-diagonal parts of the columns; MatrixNorm.OneNorm for normin has them computed
-        /// here. On return scale (at most 1) is the factor s; a zero diagonal gives scale 0 and a
-        /// solution of A*x = 0.
+        /// here, any other MatrixNorm value means they are given. On return scale (at most 1) is
+        /// the factor s; a zero diagonal gives scale 0 and a solution of A*x = 0.
         /// </summary>
         public static void ZLATBS(MatrixTriangle uplo, TransposeOperation trans, MatrixDiagonal diag, MatrixNorm normin, int n, int kd,
             Array2D<Complex<A>> ab, Array1D<Complex<A>> x, out A scale, Array1D<A> cnorm, out int info)
@@ -38,7 +38,7 @@ namespace Extreme
             if (!(upper || uplo == MatrixTriangle.Lower)) info = -1;
             else if (!(notran || trans == TransposeOperation.Transpose || trans == TransposeOperation.ConjugateTranspose)) info = -2;
             else if (!(nounit || diag == MatrixDiagonal.UnitDiagonal)) info = -3;
-            else if (normin != MatrixNorm.OneNorm) info = -4;
+            else if (!Enum.IsDefined(typeof(MatrixNorm), normin)) info = -4;
             else if (n < 0) info = -5;
             else if (kd < 0) info = -6;
             else if (ab.LeadingDimension < kd + 1) info = -8;

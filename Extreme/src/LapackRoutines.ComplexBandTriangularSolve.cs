@@ -15,7 +15,7 @@ namespace Extreme
         /// overflow, where A is an upper or lower triangular band matrix with kd super- or
         /// subdiagonals (the diagonal in row kd of ab for Upper, row 0 for Lower). cnorm holds the
         /// 1-norms of the off-diagonal parts of the columns; MatrixNorm.OneNorm for normin has
-        /// them computed here.
+        /// them computed here, any other MatrixNorm value means they are given.
         /// </summary>
         public static void ZLATBS(MatrixTriangle uplo, TransposeOperation trans, MatrixDiagonal diag, MatrixNorm normin, int n, int kd, Array2D<DoubleComplex> ab, Array1D<DoubleComplex> x, out double scale, Array1D<double> cnorm, out int info) {
             scale = 0d;
@@ -67,7 +67,7 @@ namespace Extreme
                 info = -2;
             } else if (!(nounit || diag == MatrixDiagonal.UnitDiagonal)) {
                 info = -3;
-            } else if (!(normin == MatrixNorm.OneNorm || normin == MatrixNorm.OneNorm)) {
+            } else if (!Enum.IsDefined(typeof(MatrixNorm), normin)) {
                 info = -4;
             } else if (n < 0) {
                 info = -5;

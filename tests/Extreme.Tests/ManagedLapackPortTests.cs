@@ -183,6 +183,28 @@ namespace Extreme.Tests
         }
     
         [Fact]
+        public void ScaledTriangularSolvesTakeTheColumnNormsTheCallerSupplies()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // A = [2 1 0; 0 4 1; 0 0 5] with the 1 above the first diagonal i, as a band with the
+            // diagonal in row 1, and b = A [1 1 1] = [2+i 5 5]. The off-diagonal column norms
+            // [0 1 1] are passed in: any flag but OneNorm.
+            const MatrixNorm supplied = MatrixNorm.InfinityNorm;
+            System.Func<Array1D<double>> norms = () => new Array1D<double>(new double[] { 0, 1, 1 });
+            System.Action<int, double, double[]> check = (info, scale, x) =>
+            {
+                Assert.Equal(0, info);
+                Assert.Equal(1.0, scale);
+                foreach (var xi in x) Assert.Equal(1.0, xi, 12);
+            };
+            var z = new Array1D<DoubleComplex>(new DoubleComplex[] { new DoubleComplex(2, 1), 5, 5 });
+            var i1 = new DoubleComplex(0, 1);
+            LapackRoutines.ZLATBS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, supplied, 3, 1,
+                new Array2D<DoubleComplex>(new DoubleComplex[] { 0, 2, i1, 4, 1, 5 }, 0, 2), z, out double s, norms(), out int info);
+            check(info, s, new[] { z[0].Re, z[1].Re, z[2].Re, z[0].Im + 1, z[1].Im + 1, z[2].Im + 1 });
+        }
+    
+        [Fact]
         public void SymmetricEigenvectorsByDivideAndConquerSatisfyTheEigenEquation()
         {
             CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
