@@ -235,7 +235,7 @@ namespace Extreme
             {
                 info = -3;
             }
-            else if (!(normin == MatrixNorm.OneNorm || normin == MatrixNorm.OneNorm))
+            else if (!Enum.IsDefined(typeof(MatrixNorm), normin))
             {
                 info = -4;
             }

@@ -87,9 +87,9 @@ namespace Extreme
                     else
                     {
 
-                        // Only OneNorm passes this check, so the flag always selects computing the
-                        // column norms here and a caller-supplied CNORM is never kept.
-                        cond = normin == MatrixNorm.OneNorm || normin == MatrixNorm.OneNorm;
+                        // OneNorm has the column norms computed here; any other MatrixNorm value
+                        // keeps the ones the caller supplied in CNORM.
+                        cond = Enum.IsDefined(typeof(MatrixNorm), normin);
                         if (!cond)
                         {
                             info = -4;

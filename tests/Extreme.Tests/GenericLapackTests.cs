@@ -60,9 +60,9 @@ namespace Extreme.Tests
         public void ScaledTriangularSolvesTakeTheColumnNormsTheCallerSupplies()
         {
             CoreImplementations<double>.Blas = new GenericBlas<double>();
-            // A = [2 1 0; 0 4 1; 0 0 5] and b = A [1 1 1] = [3 5 5], as a band with the diagonal in
-            // row 1; in the complex A the 1 above the first diagonal is i, so b(0) = 2 + i. The
-            // off-diagonal column norms [0 1 1] are passed in: any flag but OneNorm.
+            // A = [2 1 0; 0 4 1; 0 0 5] and b = A [1 1 1] = [3 5 5], full and as a band with the
+            // diagonal in row 1; in the complex A the 1 above the first diagonal is i, so b(0) =
+            // 2 + i. The off-diagonal column norms [0 1 1] are passed in: any flag but OneNorm.
             const MatrixNorm supplied = MatrixNorm.InfinityNorm;
             Func<Array1D<double>> norms = () => new Array1D<double>(new double[] { 0, 1, 1 });
             Action<int, double, double[]> check = (info, scale, x) =>
@@ -72,10 +72,18 @@ namespace Extreme.Tests
                 foreach (var xi in x) Assert.Equal(1.0, xi, 12);
             };
             var b = new Array1D<double>(new double[] { 3, 5, 5 });
+            GenericLapackRoutines<double>.DLATRS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, supplied, 3,
+                new Array2D<double>(new double[] { 2, 0, 0, 1, 4, 0, 0, 1, 5 }, 0, 3), b, out double s, norms(), out int info);
+            check(info, s, new[] { b[0], b[1], b[2] });
+            b = new Array1D<double>(new double[] { 3, 5, 5 });
             GenericLapackRoutines<double>.O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, supplied, 3, 1,
-                new Array2D<double>(new double[] { 0, 2, 1, 4, 1, 5 }, 0, 2), b, out double s, norms(), out int info);
+                new Array2D<double>(new double[] { 0, 2, 1, 4, 1, 5 }, 0, 2), b, out s, norms(), out info);
             check(info, s, new[] { b[0], b[1], b[2] });
             var z = new Array1D<C>(new C[] { new C(2, 1), 5, 5 });
+            GenericLapackRoutines<double>.O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, supplied, 3,
+                new Array2D<C>(new C[] { 2, 0, 0, I, 4, 0, 0, 1, 5 }, 0, 3), z, out s, norms(), out info);
+            check(info, s, new[] { z[0].Re, z[1].Re, z[2].Re, z[0].Im + 1, z[1].Im + 1, z[2].Im + 1 });
+            z = new Array1D<C>(new C[] { new C(2, 1), 5, 5 });
             GenericLapackRoutines<double>.ZLATBS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, supplied, 3, 1,
                 new Array2D<C>(new C[] { 0, 2, I, 4, 1, 5 }, 0, 2), z, out s, norms(), out info);
             check(info, s, new[] { z[0].Re, z[1].Re, z[2].Re, z[0].Im + 1, z[1].Im + 1, z[2].Im + 1 });

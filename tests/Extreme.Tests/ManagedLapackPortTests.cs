@@ -186,9 +186,9 @@ namespace Extreme.Tests
         public void ScaledTriangularSolvesTakeTheColumnNormsTheCallerSupplies()
         {
             CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
-            // A = [2 1 0; 0 4 1; 0 0 5] with the 1 above the first diagonal i, as a band with the
-            // diagonal in row 1, and b = A [1 1 1] = [2+i 5 5]. The off-diagonal column norms
-            // [0 1 1] are passed in: any flag but OneNorm.
+            // A = [2 1 0; 0 4 1; 0 0 5] and b = A [1 1 1] = [3 5 5]; in the complex A the 1 above
+            // the first diagonal is i, so b(0) = 2 + i, and the band form has the diagonal in row
+            // 1. The off-diagonal column norms [0 1 1] are passed in: any flag but OneNorm.
             const MatrixNorm supplied = MatrixNorm.InfinityNorm;
             System.Func<Array1D<double>> norms = () => new Array1D<double>(new double[] { 0, 1, 1 });
             System.Action<int, double, double[]> check = (info, scale, x) =>
@@ -197,10 +197,18 @@ namespace Extreme.Tests
                 Assert.Equal(1.0, scale);
                 foreach (var xi in x) Assert.Equal(1.0, xi, 12);
             };
+            var b = new Array1D<double>(new double[] { 3, 5, 5 });
+            LapackRoutines.DLATRS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, supplied, 3,
+                new Array2D<double>(new double[] { 2, 0, 0, 1, 4, 0, 0, 1, 5 }, 0, 3), b, out double s, norms(), out int info);
+            check(info, s, new[] { b[0], b[1], b[2] });
             var z = new Array1D<DoubleComplex>(new DoubleComplex[] { new DoubleComplex(2, 1), 5, 5 });
             var i1 = new DoubleComplex(0, 1);
+            ManagedLapack.ZLATRS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, supplied, 3,
+                new Array2D<DoubleComplex>(new DoubleComplex[] { 2, 0, 0, i1, 4, 0, 0, 1, 5 }, 0, 3), z, out s, norms(), out info);
+            check(info, s, new[] { z[0].Re, z[1].Re, z[2].Re, z[0].Im + 1, z[1].Im + 1, z[2].Im + 1 });
+            z = new Array1D<DoubleComplex>(new DoubleComplex[] { new DoubleComplex(2, 1), 5, 5 });
             LapackRoutines.ZLATBS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, supplied, 3, 1,
-                new Array2D<DoubleComplex>(new DoubleComplex[] { 0, 2, i1, 4, 1, 5 }, 0, 2), z, out double s, norms(), out int info);
+                new Array2D<DoubleComplex>(new DoubleComplex[] { 0, 2, i1, 4, 1, 5 }, 0, 2), z, out s, norms(), out info);
             check(info, s, new[] { z[0].Re, z[1].Re, z[2].Re, z[0].Im + 1, z[1].Im + 1, z[2].Im + 1 });
         }
     

@@ -276,7 +276,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 info = -2;
             } else if (!(nounit || diag == MatrixDiagonal.UnitDiagonal)) {
                 info = -3;
-            } else if (!(normin == MatrixNorm.OneNorm || normin == MatrixNorm.OneNorm)) {
+            } else if (!Enum.IsDefined(typeof(MatrixNorm), normin)) {
                 info = -4;
             } else if (n < 0) {
                 info = -5;
