@@ -114,10 +114,10 @@ public abstract class ComplexCholeskyDecomposition : ComplexDecomposition
 			result = (ComplexDenseVector)result.Clone();
 
 		ComplexMatrix factor = this.LowerTriangularFactor;
-		// The transposed solve with the factor runs first and the plain solve second, applied in
+		// The plain solve with the factor runs first and the transposed solve second, applied in
 		// place to result.
-		factor.SolveTranspose(result, true);
 		factor.Solve(result, true);
+		factor.SolveTranspose(result, true);
 
 		return result;
 	}
@@ -141,8 +141,8 @@ public abstract class ComplexCholeskyDecomposition : ComplexDecomposition
 			result = result.ToDenseMatrix();
 
 		ComplexMatrix factor = this.LowerTriangularFactor;
-		factor.SolveTranspose(result, true);
 		factor.Solve(result, true);
+		factor.SolveTranspose(result, true);
 
 		return result;
 	}
