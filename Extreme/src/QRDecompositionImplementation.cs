@@ -173,11 +173,11 @@ namespace Extreme
             protected override Vector<A> MultiplyAsLeftCore(TransposeOperation transpose, Vector<A> right,
                                                             Vector<A> result)
             {
-                // Works in the result's dense storage when it has one; otherwise the right
-                // operand's dense form is overwritten in place.
-                var storage = result.AsDenseVector();
+                // Works in the result's dense storage when it has one; otherwise in a dense copy
+                // of the right operand, which is left unchanged.
+                var storage = result as DenseVector<A>;
                 if (object.ReferenceEquals(storage, null))
-                    storage = right.AsDenseVector();
+                    storage = right.ToDenseVector();
                 else
                     right.CopyTo(storage);
                 var product = ApplyToVector(transpose, storage);

@@ -120,6 +120,28 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void QTimesAVectorLeavesTheVectorAlone()
+        {
+            // Q e0 is the first column of Q, ±[0.6 0.8] for A = [3 1; 4 2]; e0 stays as it was.
+            var c = Matrix<Complex<double>>.Create(2, 2,
+                new[] { new Complex<double>(3, 0), new Complex<double>(4, 0), new Complex<double>(1, 0), new Complex<double>(2, 0) },
+                MatrixElementOrder.ColumnMajor).GetQRDecomposition().OrthogonalFactor;
+            var ce = Vector<Complex<double>>.Create(new Complex<double>(1, 0), new Complex<double>(0, 0));
+            var cq = c.Multiply(ce);
+            Assert.Equal(0.6, cq[0].Magnitude, 12);
+            Assert.Equal(0.8, cq[1].Magnitude, 12);
+            Assert.Equal(new Complex<double>(1, 0), ce[0]);
+            Assert.Equal(new Complex<double>(0, 0), ce[1]);
+
+            var q = Matrix<double>.Create(new double[,] { { 3, 1 }, { 4, 2 } }).GetQRDecomposition().OrthogonalFactor;
+            var e = Vector<double>.Create(1.0, 0.0);
+            var product = q.Multiply(e);
+            Assert.Equal(0.6, System.Math.Abs(product[0]), 12);
+            Assert.Equal(0.8, System.Math.Abs(product[1]), 12);
+            Assert.Equal(new double[] { 1, 0 }, e.ToArray());
+        }
+
+        [Fact]
         public void DiagonalMatrixRowMajorArrayAndRank()
         {
             // diag(1, 2, 3) as 3 by 4, row by row.

@@ -226,11 +226,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             protected override Vector<Complex<A>> MultiplyAsLeftCore(TransposeOperation transpose, Vector<Complex<A>> right, Vector<Complex<A>> result)
             {
-                DenseVector<Complex<A>> workVector = result.AsDenseVector();
-                // With no dense result vector, the right-hand side's dense form is the work
-                // vector, so it may be transformed in place.
+                DenseVector<Complex<A>> workVector = result as DenseVector<Complex<A>>;
+                // With no dense result vector, a dense copy of the right-hand side is the work
+                // vector, so the caller's vector is left unchanged.
                 if (ReferenceEquals(workVector, null))
-                    workVector = right.AsDenseVector();
+                    workVector = right.ToDenseVector();
                 else
                     right.CopyTo(workVector);
                 DenseVector<Complex<A>> x = MultiplyAsLeft(transpose, workVector);
