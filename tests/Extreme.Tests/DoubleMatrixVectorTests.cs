@@ -98,6 +98,16 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void TransposedTriangularSolveRejectsARightHandSideOfTheWrongHeight()
+        {
+            // A 2 by 2 triangle cannot take a right-hand side of 1 row; without the check only the
+            // corner element was solved with.
+            var u = new TriangularMatrix(MatrixTriangle.Upper, 2, 2);
+            u[0, 0] = 1; u[0, 1] = 2; u[1, 1] = 3;
+            Assert.Throws<DimensionMismatchException>(() => u.SolveTranspose(Matrix.Create(1, 1), false));
+        }
+
+        [Fact]
         public void SymmetricSwapOfRowsAndColumnsKeepsTheOtherCells()
         {
 #pragma warning disable 618

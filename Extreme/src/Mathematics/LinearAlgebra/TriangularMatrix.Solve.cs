@@ -139,6 +139,10 @@ partial class TriangularMatrix {
 		if (rightHandSide is null)
 			throw new ArgumentNullException(nameof(rightHandSide));
 
+		// The rows of the right-hand side must match the column count.
+		if (ColumnCount != rightHandSide.RowCount)
+			throw new DimensionMismatchException(DimensionType.Row, nameof(rightHandSide), DimensionType.Column);
+
 		// Only square matrices are accepted for transposed solves with several right-hand sides.
 		if (RowCount != ColumnCount)
 			throw new DimensionMismatchException(StringResources.GetString("matrixNotSquare"));
