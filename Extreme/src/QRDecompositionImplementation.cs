@@ -93,15 +93,11 @@ namespace Extreme
             Decompose();
             var res = O.GetDiagonal(0).Product();
             var count = Math.Min(O.RowCount, O.ColumnCount);
-            // The sign of det(Q) depends on the parity of the reflector count, so an even count
-            // flips the sign of the product of R's diagonal.
-            if ((count & 1) == 0)
-                res = Operations<A>.Negate(res);
-            // A last scalar equal to 2 changes the sign once more; this assumes count is at least
-            // 1.
-            if (Operations<A>.EqualTo(aal[count - 1],
-                Operations<A>.FromInt32(2)))
-                res = Operations<A>.Negate(res);
+            // det(Q) is the product of the reflectors' determinants: -1 for each nonzero scalar,
+            // while a zero scalar is the identity.
+            for (int i = 0; i < count; i++)
+                if (!Operations<A>.IsZero(aal[i]))
+                    res = Operations<A>.Negate(res);
             return res;
         }
 
@@ -223,7 +219,13 @@ namespace Extreme
 
             public override A GetDeterminant()
             {
-                return Operations<A>.One;
+                // Each reflector with a nonzero scalar has determinant -1.
+                O.Decompose();
+                A result = Operations<A>.One;
+                for (int i = 0; i < O.aal.Length; i++)
+                    if (!Operations<A>.IsZero(O.aal[i]))
+                        result = Operations<A>.Negate(result);
+                return result;
             }
 
             public override Matrix<A> GetInverse(bool overwrite)

@@ -142,6 +142,28 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void QRDeterminantCountsOnlyTheReflectorsInUse()
+        {
+            // diag(2, 3) needs no reflection, so det = 6; [3 1; 4 2] needs one, so det(Q) = -1
+            // and det = 2.
+            Assert.Equal(6.0, Matrix<double>.Create(new double[,] { { 2, 0 }, { 0, 3 } }).GetQRDecomposition().GetDeterminant(), 12);
+            var qr = Matrix<double>.Create(new double[,] { { 3, 1 }, { 4, 2 } }).GetQRDecomposition();
+            Assert.Equal(2.0, qr.GetDeterminant(), 12);
+            Assert.Equal(-1.0, qr.OrthogonalFactor.GetDeterminant());
+
+            // The complex diag(i, 1) has det i, and [3 1; 4 2] has det 2 with |det(Q)| = 1.
+            var ci = Matrix<Complex<double>>.CreateDiagonal(Vector<Complex<double>>.Create(new Complex<double>(0, 1), new Complex<double>(1, 0))).ToDenseMatrix();
+            var d = ci.GetQRDecomposition().GetDeterminant();
+            Assert.Equal(0.0, d.Re, 12);
+            Assert.Equal(1.0, d.Im, 12);
+            var cqr = Matrix<Complex<double>>.Create(2, 2,
+                new[] { new Complex<double>(3, 0), new Complex<double>(4, 0), new Complex<double>(1, 0), new Complex<double>(2, 0) },
+                MatrixElementOrder.ColumnMajor).GetQRDecomposition();
+            Assert.Equal(2.0, cqr.GetDeterminant().Re, 12);
+            Assert.Equal(-1.0, cqr.OrthogonalFactor.GetDeterminant().Re, 12);
+        }
+
+        [Fact]
         public void DiagonalMatrixRowMajorArrayAndRank()
         {
             // diag(1, 2, 3) as 3 by 4, row by row.

@@ -103,14 +103,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             Decompose();
 
             Decompose();
-            // det(R) is the product of R's diagonal; the two sign tests that follow stand in for
-            // det(Q).
+            // det(R) is the product of R's diagonal; det(Q) is the product of the reflectors'
+            // determinants, -tau/conj(tau) for a nonzero tau, while a zero tau is the identity.
             Complex<A> result = leftFactor.GetDiagonal(0).Product();
             int resultDimension = Math.Min(leftFactor.RowCount, leftFactor.ColumnCount);
-            if ((resultDimension & 0x1) == 0)
-                result = -result;
-            if (this.tau[resultDimension - 1] == Operations<Complex<A>>.FromInt32.Invoke(2))
-                result = -result;
+            for (int i = 0; i < resultDimension; i++)
+                if (!this.tau[i].IsZero)
+                    result = -result * this.tau[i] / Complex<A>.Conjugate(this.tau[i]);
             return result;
         }
 
@@ -286,9 +285,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             public override Complex<A> GetDeterminant()
             {
-                // Q is a product of elementary reflectors,
-                // so its determinant is always 1.
-                return Operations<Complex<A>>.One;
+                // Q is a product of elementary reflectors, each with determinant -tau/conj(tau),
+                // or 1 for a zero tau.
+                decomposition.Decompose();
+                Complex<A> result = Operations<Complex<A>>.One;
+                for (int i = 0; i < decomposition.tau.Length; i++)
+                    if (!decomposition.tau[i].IsZero)
+                        result = -result * decomposition.tau[i] / Complex<A>.Conjugate(decomposition.tau[i]);
+                return result;
             }
 
             public override Matrix<Complex<A>> GetInverse(bool overwrite)
