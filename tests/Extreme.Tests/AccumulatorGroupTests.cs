@@ -53,5 +53,16 @@ namespace Extreme.Tests
             Assert.Equal(20.0, covariance.CurrentValue, 12);
             Assert.Equal(1.0, correlation.CurrentValue, 12);
         }
+
+        [Fact]
+        public void WeightedMeanOfDecimalsIsTheMeanItself()
+        {
+            // 2 with weight 1 and 4 with weight 3: (2 + 12) / 4 = 3.5.
+            var values = Extreme.Mathematics.Generic.Vector<decimal>.Create(2m, 4m);
+            var weights = Extreme.Mathematics.Generic.Vector<decimal>.Create(1m, 3m);
+            double mean;
+            Assert.True(Extreme.Collections.Aggregators.WeightedMean.TryAggregate<decimal>(values, weights, out mean));
+            Assert.Equal(3.5, mean, 12);
+        }
     }
 }

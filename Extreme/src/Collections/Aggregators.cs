@@ -3029,11 +3029,11 @@ namespace Extreme.Collections
                     case TypeCode.Decimal:
                         if (_fd == null)
                         {
-                            Func<double, double> f = z => Math.Sqrt((double) z);
+                            Func<double, double> f = z => z;
                             _fd = f;
                         }
-                        // Decimal input uses its own accumulator together with a square-root
-                        // delegate.
+                        // Decimal input uses its own accumulator, whose mean is passed on
+                        // unchanged.
                         aggregator = new DelegateAggregator2<decimal, double, Accumulators.DecimalWeightedMean>(_fd);
                         break;
                     default:
