@@ -90,4 +90,14 @@ public class CurveFitTests
         lorentz.FillNumericalPartialDerivatives(2.5, derivatives);
         Assert.Equal(1.0, derivatives[0], 6);
     }
+
+    [Fact]
+    public void LogisticCurveHasNoValueBelowZero()
+    {
+        // 2x/(4 + x) is 1 at its center x = 4, and is not defined for a negative dose.
+        var logistic = new FourParameterLogisticCurve();
+        logistic.Parameters[0] = 0; logistic.Parameters[1] = 2; logistic.Parameters[2] = 4; logistic.Parameters[3] = 1;
+        Assert.Equal(1.0, logistic.ValueAt(4), 12);
+        Assert.True(double.IsNaN(logistic.ValueAt(-1)));
+    }
 }

@@ -27,9 +27,9 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 		/// <returns>Value at x.</returns>
 		public override double ValueAt(double x)
 		{
-			// Negative x returns x itself, so the curve has no value below zero.
+			// NaN and negative x give NaN, as the curve has no value below zero.
 			if (Elementary.IsNaN(x) || x < 0)
-				return x;
+				return double.NaN;
 
 			double a = Parameters[0];
 			double b = Parameters[1];
