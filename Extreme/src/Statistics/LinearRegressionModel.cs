@@ -286,10 +286,11 @@ namespace Extreme.Statistics
 
         /// <summary>
         /// Returns the selected variable indexes in parameter order. If there is an intercept, -1
-        /// comes first and stands for it. The correlation matrix is swept in place, and on return
-        /// its bottom right entry is the fraction of response variance left unexplained.
+        /// comes first and stands for it. The correlation matrix is swept, and on return the
+        /// caller's reference holds the swept matrix, whose bottom right entry is the fraction of
+        /// response variance left unexplained.
         /// </summary>
-        private List<int> SelectVariables(DenseMatrix correlations, StepwiseRegressionMethod method)
+        private List<int> SelectVariables(ref DenseMatrix correlations, StepwiseRegressionMethod method)
         {
             int responseIndex = IndependentVariables.Count;
             int observationCount = DependentVariable.Length;
@@ -488,7 +489,7 @@ namespace Extreme.Statistics
 
             ComputeCorrelations(x, means, standardDeviations, correlations, out responseStandardDeviation);
 
-            List<int> selected = SelectVariables(correlations, method);
+            List<int> selected = SelectVariables(ref correlations, method);
 
             int selectedCount = selected.Count;
 
