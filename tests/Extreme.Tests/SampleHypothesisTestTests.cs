@@ -97,4 +97,20 @@ public class SampleHypothesisTestTests
     {
         Assert.Equal(FTest.GetUpperTailProbability(2, 4, 9), new FTest(4, 2, 9, 1).PValue, 12);
     }
+
+    [Fact]
+    public void OneSampleZTestRecomputesWhenItsValuesChange()
+    {
+        // z = (x̄ - μ0) / (σ / √n): 52, 50, 6, 36 give 2 / 1 = 2.
+        var z = new OneSampleZTest(52, 36, 50, 6);
+        Assert.Equal(2.0, z.Statistic, 12);
+        z.PopulationMean = 51;
+        Assert.Equal(1.0, z.Statistic, 12);
+        z.PopulationStandardDeviation = 3;
+        Assert.Equal(2.0, z.Statistic, 12);
+        z.SampleMean = 53;
+        Assert.Equal(4.0, z.Statistic, 12);
+        z.SampleSize = 4;
+        Assert.Equal(4.0 / 3, z.Statistic, 12);
+    }
 }

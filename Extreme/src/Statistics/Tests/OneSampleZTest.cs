@@ -176,6 +176,7 @@ namespace Extreme.Statistics.Tests
                 // Zero passes this check and then produces a zero denominator in the statistic.
                 if (value < 0)
                     throw new ArgumentOutOfRangeException("value");
+                Reset();
                 populationStandardDeviation = value;
             }
         }
@@ -191,6 +192,7 @@ namespace Extreme.Statistics.Tests
             {
                 if (Sample is not null)
                     throw NotSettableDueToSample("SampleMean");
+                Reset();
                 sampleMean = value;
             }
         }
@@ -211,6 +213,7 @@ namespace Extreme.Statistics.Tests
                     throw NotSettableDueToSample("SampleSize");
                 if (value < 1)
                     throw new ArgumentOutOfRangeException("value");
+                Reset();
                 sampleSize = value;
             }
         }
