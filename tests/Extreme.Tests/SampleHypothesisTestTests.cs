@@ -99,7 +99,7 @@ public class SampleHypothesisTestTests
     }
 
     [Fact]
-    public void OneSampleZTestRecomputesWhenItsValuesChange()
+    public void OneSampleTestsRecomputeWhenTheirValuesChange()
     {
         // z = (x̄ - μ0) / (σ / √n): 52, 50, 6, 36 give 2 / 1 = 2.
         var z = new OneSampleZTest(52, 36, 50, 6);
@@ -112,5 +112,14 @@ public class SampleHypothesisTestTests
         Assert.Equal(4.0, z.Statistic, 12);
         z.SampleSize = 4;
         Assert.Equal(4.0 / 3, z.Statistic, 12);
+        // t = (x̄ - μ0) / (s / √n): 5, 3, 3, 5 give 2 √5 / 3 as in OneSampleTTestFromFiveNumbers.
+        var t = new OneSampleTTest(5, 3, 5, 3);
+        Assert.Equal(2 * Math.Sqrt(5) / 3, t.Statistic, 12);
+        t.SampleMean = 6;
+        Assert.Equal(Math.Sqrt(5), t.Statistic, 12);
+        t.SampleStandardDeviation = 1;
+        Assert.Equal(3 * Math.Sqrt(5), t.Statistic, 12);
+        t.SampleSize = 4;
+        Assert.Equal(6.0, t.Statistic, 12);
     }
 }

@@ -175,6 +175,7 @@ namespace Extreme.Statistics.Tests
             {
                 if (Sample is not null)
                     throw NotSettableDueToSample("SampleMean");
+                Reset();
                 sampleMean = value;
             }
         }
@@ -196,6 +197,7 @@ namespace Extreme.Statistics.Tests
                 // negative values are rejected.
                 if (value < 0)
                     throw new ArgumentOutOfRangeException("value");
+                Reset();
                 sampleStandardDeviation = value;
             }
         }
@@ -216,6 +218,7 @@ namespace Extreme.Statistics.Tests
                 // At least one observation is required, but n = 1 gives zero degrees of freedom.
                 if (value < 1)
                     throw new ArgumentOutOfRangeException("value");
+                Reset();
                 sampleSize = value;
             }
         }
