@@ -358,7 +358,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             transpose &= Operations<T>.TransposeMask;
 
             if (result == null) {
-                result = Matrix<T>.Create(RowCount, right.ColumnCount);
+                result = Matrix<T>.Create(
+                    (transpose & TransposeOperation.Transpose) == 0 ? RowCount : ColumnCount, right.ColumnCount);
             } else {
                 // Without transposition the result must have this operator's rows; with it, this
                 // operator's columns. In both cases it needs the columns of right.

@@ -120,6 +120,16 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void TransposeOfATallMatrixTimesAMatrixHasItsColumnCountOfRows()
+        {
+            // [1 2; 3 4; 5 6]' [1 1 1]' = [9 12]'.
+            var a = Matrix<double>.Create(new double[,] { { 1, 2 }, { 3, 4 }, { 5, 6 } });
+            var product = a.MultiplyTranspose(Matrix<double>.Create(new double[,] { { 1 }, { 1 }, { 1 } }));
+            Assert.Equal(2, product.RowCount);
+            Assert.Equal(new double[] { 9, 12 }, product.ToArray());
+        }
+
+        [Fact]
         public void DiagonalMatrixRowMajorArrayAndRank()
         {
             // diag(1, 2, 3) as 3 by 4, row by row.
