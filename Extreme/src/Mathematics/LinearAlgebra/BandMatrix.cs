@@ -230,8 +230,8 @@ namespace Extreme.Mathematics.LinearAlgebra
 			triangleMode = (MatrixTriangle)info.GetInt32("uplo");
 			diagonalMode = (MatrixDiagonal)info.GetInt32("diag");
 
-			int lowerBandwidth = info.GetInt32("kl");
-			int upperBandwidth = info.GetInt32("ku");
+			lowerBandwidth = info.GetInt32("kl");
+			upperBandwidth = info.GetInt32("ku");
 			structure = (MatrixStructure)info.GetInt32("structure");
 			int offset = info.GetInt32("offset");
 

@@ -192,6 +192,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		{
 			int lowerB = info.GetInt32("kl");
 			int upperB = info.GetInt32("ku");
+			lowerBandwidth = lowerB;
+			upperBandwidth = upperB;
 			int offset = info.GetInt32("offset");
 			int ld;
 			// The leading dimension is not serialized and is rebuilt from the bandwidths.
