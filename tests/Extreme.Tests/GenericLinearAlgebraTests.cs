@@ -28,6 +28,33 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void GenericTallDiagonalProductScalesAllOfY()
+        {
+            // diag(2, 3) as 3 by 2: y = A [1 1] + 2 [1 1 1] = [4 5 2].
+            var operations = new GenericSparseLinearAlgebraOperations<double>();
+            int[] rows = { 0, 1 }, begin = { 0, 1 }, end = { 1, 2 };
+            var y = new double[] { 1, 1, 1 };
+            operations.MultiplyAndAddInPlace(TransposeOperation.None, 3, 2, 1.0, MatrixStructure.Diagonal, MatrixTriangle.Both,
+                MatrixDiagonal.NonUnitDiagonal, new double[] { 2, 3 }, rows, begin, end,
+                new ArraySlice<double>(new double[] { 1, 1 }), 2.0, new ArraySlice<double>(y));
+            Assert.Equal(new double[] { 4, 5, 2 }, y);
+
+            // The unit diagonal of a 2 by 3 matrix: y = A [1 2 3] + 2 [1 1] = [3 4].
+            var w = new double[] { 1, 1 };
+            operations.MultiplyAndAddInPlace(TransposeOperation.None, 2, 3, 1.0, MatrixStructure.Diagonal, MatrixTriangle.Both,
+                MatrixDiagonal.UnitDiagonal, new double[0], new int[0], new int[3], new int[3],
+                new ArraySlice<double>(new double[] { 1, 2, 3 }), 2.0, new ArraySlice<double>(w));
+            Assert.Equal(new double[] { 3, 4 }, w);
+
+            var one = new Complex<double>(1, 0);
+            var z = new[] { one, one, one };
+            operations.MultiplyAndAddInPlace(TransposeOperation.None, 3, 2, one, MatrixStructure.Diagonal, MatrixTriangle.Both,
+                MatrixDiagonal.NonUnitDiagonal, new[] { new Complex<double>(2, 0), new Complex<double>(3, 0) }, rows, begin, end,
+                new ArraySlice<Complex<double>>(new[] { one, one }), new Complex<double>(2, 0), new ArraySlice<Complex<double>>(z));
+            Assert.Equal(new[] { new Complex<double>(4, 0), new Complex<double>(5, 0), new Complex<double>(2, 0) }, z);
+        }
+
+        [Fact]
         public void SparseLUSolvesWithARowInterchange()
         {
             // [1 2 0; 3 4 0; 0 0 2] x = [5 11 4] has x = [1 2 2]; column 0 pivots on row 1.

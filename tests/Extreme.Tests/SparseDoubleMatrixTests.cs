@@ -1,5 +1,7 @@
 using Extreme.Mathematics;
+using Extreme.Collections;
 using Extreme.Mathematics.LinearAlgebra;
+using Extreme.Mathematics.LinearAlgebra.Implementation;
 using Xunit;
 
 namespace Extreme.Tests
@@ -59,6 +61,32 @@ namespace Extreme.Tests
             Assert.Equal(9.0, sum[0, 2]);
             Assert.Equal(6.0, sum[0, 0]);
             Assert.Equal(1.0, a.Add(TransposeOperation.None, TransposeOperation.None, 0.0, Sample().Transpose())[0, 2]);
+        }
+
+        [Fact]
+        public void TallDiagonalProductScalesAllOfY()
+        {
+            // diag(2, 3) as 3 by 2: y = A [1 1] + 2 [1 1 1] = [4 5 2].
+            var operations = new ManagedSparseLinearAlgebraOperations();
+            int[] rows = { 0, 1 }, begin = { 0, 1 }, end = { 1, 2 };
+            var y = new double[] { 1, 1, 1 };
+            operations.MultiplyAndAddInPlace(TransposeOperation.None, 3, 2, 1.0, MatrixStructure.Diagonal, MatrixTriangle.Both,
+                MatrixDiagonal.NonUnitDiagonal, new double[] { 2, 3 }, rows, begin, end,
+                new ArraySlice<double>(new double[] { 1, 1 }), 2.0, new ArraySlice<double>(y));
+            Assert.Equal(new double[] { 4, 5, 2 }, y);
+
+            // The unit diagonal of a 2 by 3 matrix: y = A [1 2 3] + 2 [1 1] = [3 4].
+            var w = new double[] { 1, 1 };
+            operations.MultiplyAndAddInPlace(TransposeOperation.None, 2, 3, 1.0, MatrixStructure.Diagonal, MatrixTriangle.Both,
+                MatrixDiagonal.UnitDiagonal, new double[0], new int[0], new int[3], new int[3],
+                new ArraySlice<double>(new double[] { 1, 2, 3 }), 2.0, new ArraySlice<double>(w));
+            Assert.Equal(new double[] { 3, 4 }, w);
+
+            var z = new[] { new DoubleComplex(1), new DoubleComplex(1), new DoubleComplex(1) };
+            operations.MultiplyAndAddInPlace(TransposeOperation.None, 3, 2, new DoubleComplex(1), MatrixStructure.Diagonal, MatrixTriangle.Both,
+                MatrixDiagonal.NonUnitDiagonal, new[] { new DoubleComplex(2), new DoubleComplex(3) }, rows, begin, end,
+                new ArraySlice<DoubleComplex>(new[] { new DoubleComplex(1), new DoubleComplex(1) }), new DoubleComplex(2), new ArraySlice<DoubleComplex>(z));
+            Assert.Equal(new[] { new DoubleComplex(4), new DoubleComplex(5), new DoubleComplex(2) }, z);
         }
     }
 }

@@ -357,11 +357,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                         this.MultiplySymmetricLower(m, k, alpha, matrixDiagonal, a, aRows, aPointerB, aPointerE, x, beta, y);
                     return;
                 case MatrixStructure.Diagonal:
-                    // In the diagonal case, y is scaled by beta over k entries first. The
-                    // additions below then accumulate into the already-scaled values.
-                    ArrayKernels.O(k, beta, y);
+                    // In the diagonal case, all of y is scaled by beta first: m entries, or k when A
+                    // is transposed. The additions below then accumulate into the already-scaled
+                    // values, and only the first min(m, k) lie on the diagonal.
+                    ArrayKernels.O((transA == TransposeOperation.None || transA == TransposeOperation.Conjugate) ? m : k, beta, y);
                     if (matrixDiagonal == MatrixDiagonal.UnitDiagonal)
-                        ArrayKernels.V(k, y, alpha, x);
+                        ArrayKernels.V(Math.Min(m, k), y, alpha, x);
                     else
                     {
                         for (int i = 0; i < k; i++)
@@ -1137,16 +1138,19 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                         this.MultiplySymmetricLower(m, k, alpha, matrixDiagonal, a, aRows, aPointerB, aPointerE, x, beta, y);
                     return;
                 case MatrixStructure.Diagonal:
-                    // Beta is folded into each update, so no separate scaling pass over y is
-                    // needed.
+                    // Beta is folded into each update of the first min(m, k) entries, the length of
+                    // the diagonal. The rest of y, m entries in all or k when A is transposed, is
+                    // only scaled.
+                    for (int i = Math.Min(m, k); i < ((transA == TransposeOperation.None || transA == TransposeOperation.Conjugate) ? m : k); i++)
+                        y[i] = beta * y[i];
                     if (matrixDiagonal == MatrixDiagonal.UnitDiagonal)
                     {
-                        for (int i = 0; i < k; i++)
+                        for (int i = 0; i < Math.Min(m, k); i++)
                             y[i] = beta * y[i] + alpha * x[i];
                     }
                     else
                     {
-                        for (int i = 0; i < k; i++)
+                        for (int i = 0; i < Math.Min(m, k); i++)
                         {
                             // y[i] is scaled even when no diagonal entry is found for i, so it
                             // always ends as beta*y[i] plus any diagonal term.

@@ -826,13 +826,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                     this.MultiplyGeneral(transA, m, k, alpha, a, aRows, aPointerB, aPointerE, x, beta, y);
                     break;
                 case MatrixStructure.Diagonal:
-                    // The diagonal case scales the first k elements of y, rather than m as the
-                    // other cases do.
-                    BlasKernels<T>.Scale(k, beta, y);
-                    // With a unit diagonal, alpha times the first k elements of x is added to y,
-                    // and a is not read.
+                    // The diagonal case scales all of y: m elements, or k when A is transposed.
+                    BlasKernels<T>.Scale((transA == TransposeOperation.None || transA == TransposeOperation.Conjugate) ? m : k, beta, y);
+                    // With a unit diagonal, alpha times the first min(m, k) elements of x, the
+                    // length of the diagonal, is added to y, and a is not read.
                     if (matrixDiagonal == MatrixDiagonal.UnitDiagonal)
-                        BlasKernels<T>.AddScaled(k, y, alpha, x);
+                        BlasKernels<T>.AddScaled(Math.Min(m, k), y, alpha, x);
                     else
                     {
                         // Each diagonal value is found by searching column i for row i. Columns
@@ -2555,19 +2554,22 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                     this.MultiplyGeneral(transA, m, k, alpha, a, aRows, aPointerB, aPointerE, x, beta, y);
                     break;
                 case MatrixStructure.Diagonal:
-                    // The complex diagonal case scales y inline, one element at a time, and covers
-                    // k elements, not m.
+                    // The complex diagonal case scales y inline, one element at a time, over the
+                    // first min(m, k) elements, the length of the diagonal. The rest of y, m
+                    // elements in all or k when A is transposed, is only scaled.
+                    for (int i = Math.Min(m, k); i < ((transA == TransposeOperation.None || transA == TransposeOperation.Conjugate) ? m : k); i++)
+                        y[i] = beta * y[i];
                     if (matrixDiagonal == MatrixDiagonal.UnitDiagonal)
                     {
                         // Unit diagonal: y[i] = beta*y[i] + alpha*x[i] in a single pass.
-                        for (int i = 0; i < k; i++)
+                        for (int i = 0; i < Math.Min(m, k); i++)
                             y[i] = beta * y[i] + alpha * x[i];
                     }
                     else
                     {
                         // For a non-unit diagonal, every y[i] is scaled first. The diagonal term
                         // is added only when column i stores row i.
-                        for (int i = 0; i < k; i++)
+                        for (int i = 0; i < Math.Min(m, k); i++)
                         {
                             // Here beta is multiplied in, even when it is zero. This differs from
                             // ScaleByBeta, which stores zeros.
