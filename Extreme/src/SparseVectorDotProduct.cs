@@ -37,6 +37,11 @@ namespace Extreme
                 return DotProductBySearch(b, a);
             }
 
+            // An empty vector gives a zero product, and this check keeps the first index reads
+            // below in range.
+            if (vind1 == vind2 || uind1 == uind2)
+                return Extreme.Mathematics.Operations<A>.Zero;
+
             int[] vind = aData.Indexes;
             A[] v = aData.Values;
             int[] uind = bData.Indexes;

@@ -40,6 +40,10 @@ namespace Extreme.Tests
             Assert.Equal(14.0, SparseArrayOperations.DotProduct(single, new Sparse(many, manyValues)));
             Assert.Equal(14.0, SparseArrayOperations.DotProduct(new Sparse(many, manyValues), single));
             Assert.Equal(0.0, SparseArrayOperations.DotProduct(new Sparse(new[] { 20 }, new double[] { 2 }), new Sparse(many, manyValues)));
+
+            // Two vectors with no stored entries have a zero product.
+            var empty = new Sparse(new int[0], new double[0]);
+            Assert.Equal(0.0, SparseVectorDotProduct<double>.DotProduct(empty, empty));
         }
 
         [Fact]
