@@ -98,6 +98,16 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void BandMatrixTimesAVector()
+        {
+            // [1 3 0; 2 4 6; 0 5 7] [1 1 1] = [4 12 12].
+            var a = Matrix.CreateBanded(3, 3, 1, 1);
+            a[0, 0] = 1; a[1, 0] = 2; a[0, 1] = 3; a[1, 1] = 4; a[2, 1] = 5; a[1, 2] = 6; a[2, 2] = 7;
+            var ax = a * Vector.Create(1.0, 1.0, 1.0);
+            Assert.Equal(new[] { 4.0, 12.0, 12.0 }, new[] { ax[0], ax[1], ax[2] });
+        }
+
+        [Fact]
         public void SymmetricSwapOfRowsAndColumnsKeepsTheOtherCells()
         {
 #pragma warning disable 618

@@ -1144,6 +1144,8 @@ namespace Extreme.Mathematics.LinearAlgebra
 			double beta, DenseVector resultVector)
 		{
 			ThrowHelper.CheckProductDimensions(this, vector, trans, resultVector);
+			if (object.ReferenceEquals(resultVector, null))
+				resultVector = Vector.Create(trans.IsTransposed() ? columnCount : rowCount);
 
 			// With alpha 0 the matrix is never read. With beta 0 the result is zeroed instead of
 			// scaled, so NaN or infinity already in it does not survive as 0 * NaN.
