@@ -105,6 +105,12 @@ namespace Extreme.Tests
             a[0, 0] = 1; a[1, 0] = 2; a[0, 1] = 3; a[1, 1] = 4; a[2, 1] = 5; a[1, 2] = 6; a[2, 2] = 7;
             var ax = a * Vector.Create(1.0, 1.0, 1.0);
             Assert.Equal(new[] { 4.0, 12.0, 12.0 }, new[] { ax[0], ax[1], ax[2] });
+
+            // An upper band [1 3; 0 4] times [1 1], doubled, replaces y: 2 [4 4] = [8 8].
+            var u = Matrix.CreateUpperBanded(2, 2, 1, MatrixDiagonal.NonUnitDiagonal);
+            u[0, 0] = 1; u[0, 1] = 3; u[1, 1] = 4;
+            var y = u.AddProductToVector(2.0, Vector.Create(1.0, 1.0), TransposeOperation.None, 0.0, Vector.Create(5.0, 5.0));
+            Assert.Equal(new[] { 8.0, 8.0 }, new[] { y[0], y[1] });
         }
 
         [Fact]

@@ -1184,7 +1184,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 				structure == MatrixStructure.UpperTriangular)
 			{
 				// The triangular kernel overwrites its vector argument. When beta is 0, the input
-				// is copied into the result and transformed there.
+				// is copied into the result, transformed there and then scaled by alpha.
 				if (beta == 0d)
 				{
 					vector.CopyTo(resultVector);
@@ -1206,6 +1206,8 @@ namespace Extreme.Mathematics.LinearAlgebra
 
 				if (beta != 0d)
 					resultVector.AddScaledInPlace(alpha, denseVector);
+				else if (alpha != 1d)
+					resultVector.MultiplyInPlace(alpha);
 			}
 			else if (structure == MatrixStructure.Symmetric)
 			{
