@@ -114,6 +114,19 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void BandMatrixWithTooManyDiagonalsKeepsItsRowsAndColumns()
+        {
+            // Five upper diagonals of a 3 by 3 matrix are cut to two: [1 3 8; 2 4 6; 0 5 7].
+            var a = Matrix.CreateBanded(3, 3, 1, 5);
+            a[0, 0] = 1; a[1, 0] = 2; a[0, 1] = 3; a[1, 1] = 4; a[2, 1] = 5; a[0, 2] = 8; a[1, 2] = 6; a[2, 2] = 7;
+            Assert.Equal(2, a.UpperBandwidth);
+            var column = a.GetColumn(1);
+            var row = a.GetRow(1);
+            Assert.Equal(new[] { 3.0, 4.0, 5.0 }, new[] { column[0], column[1], column[2] });
+            Assert.Equal(new[] { 2.0, 4.0, 6.0 }, new[] { row[0], row[1], row[2] });
+        }
+
+        [Fact]
         public void SymmetricSwapOfRowsAndColumnsKeepsTheOtherCells()
         {
 #pragma warning disable 618

@@ -82,7 +82,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 			this.lowerBandwidth = Math.Min(rowCount - 1, lowerBandwidth);
 			this.upperBandwidth = Math.Min(columnCount - 1, upperBandwidth);
 			storage = new Extreme.Mathematics.Generic.LinearAlgebra.BandStorage<double>(columnCount, 
-				lowerBandwidth, upperBandwidth, allocateForLUDecomposition);
+				this.lowerBandwidth, this.upperBandwidth, allocateForLUDecomposition);
 
 			// The structure is derived from the clamped bandwidths, so this call must come after
 			// they are set.
