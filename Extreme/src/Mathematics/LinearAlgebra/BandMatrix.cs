@@ -82,7 +82,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 			this.lowerBandwidth = Math.Min(rowCount - 1, lowerBandwidth);
 			this.upperBandwidth = Math.Min(columnCount - 1, upperBandwidth);
 			storage = new Extreme.Mathematics.Generic.LinearAlgebra.BandStorage<double>(columnCount, 
-				lowerBandwidth, upperBandwidth, allocateForLUDecomposition);
+				this.lowerBandwidth, this.upperBandwidth, allocateForLUDecomposition);
 
 			// The structure is derived from the clamped bandwidths, so this call must come after
 			// they are set.
@@ -230,8 +230,8 @@ namespace Extreme.Mathematics.LinearAlgebra
 			triangleMode = (MatrixTriangle)info.GetInt32("uplo");
 			diagonalMode = (MatrixDiagonal)info.GetInt32("diag");
 
-			int lowerBandwidth = info.GetInt32("kl");
-			int upperBandwidth = info.GetInt32("ku");
+			lowerBandwidth = info.GetInt32("kl");
+			upperBandwidth = info.GetInt32("ku");
 			structure = (MatrixStructure)info.GetInt32("structure");
 			int offset = info.GetInt32("offset");
 
@@ -1144,6 +1144,8 @@ namespace Extreme.Mathematics.LinearAlgebra
 			double beta, DenseVector resultVector)
 		{
 			ThrowHelper.CheckProductDimensions(this, vector, trans, resultVector);
+			if (object.ReferenceEquals(resultVector, null))
+				resultVector = Vector.Create(trans.IsTransposed() ? columnCount : rowCount);
 
 			// With alpha 0 the matrix is never read. With beta 0 the result is zeroed instead of
 			// scaled, so NaN or infinity already in it does not survive as 0 * NaN.
@@ -1182,7 +1184,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 				structure == MatrixStructure.UpperTriangular)
 			{
 				// The triangular kernel overwrites its vector argument. When beta is 0, the input
-				// is copied into the result and transformed there.
+				// is copied into the result, transformed there and then scaled by alpha.
 				if (beta == 0d)
 				{
 					vector.CopyTo(resultVector);
@@ -1204,6 +1206,8 @@ namespace Extreme.Mathematics.LinearAlgebra
 
 				if (beta != 0d)
 					resultVector.AddScaledInPlace(alpha, denseVector);
+				else if (alpha != 1d)
+					resultVector.MultiplyInPlace(alpha);
 			}
 			else if (structure == MatrixStructure.Symmetric)
 			{
