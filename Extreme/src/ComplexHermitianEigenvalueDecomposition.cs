@@ -31,7 +31,9 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 			matrix = (HermitianMatrix<Complex<T>>)BaseMatrix.Clone();
 
 		int n = matrix.RowCount;
-		var eigenvectors = Matrix<Complex<T>>.Create(n, n);
+		// The routine called with 'V' returns the eigenvectors in place of the input, so the
+		// eigenvector matrix is built over that same storage.
+		var eigenvectors = Matrix<Complex<T>>.Create(n, n, matrix.Storage, MatrixElementOrder.ColumnMajor);
 		var eigenvalues = Vector<T>.Create(n);
 
 		int i;

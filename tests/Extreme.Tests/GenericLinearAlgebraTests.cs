@@ -154,6 +154,31 @@ namespace Extreme.Tests
                     Assert.Equal(new Complex<double>(1, 0), lower[i, j]);
         }
 
+        static HermitianMatrix<Complex<double>> TwoByTwoHermitian()
+        {
+            // H = [2 i; -i 3] has the eigenvalues (5 -+ sqrt 5) / 2.
+            var h = Matrix<Complex<double>>.CreateHermitian(2);
+            h[0, 0] = new Complex<double>(2, 0);
+            h[1, 1] = new Complex<double>(3, 0);
+            h[0, 1] = new Complex<double>(0, 1);
+            return h;
+        }
+
+        [Fact]
+        public void HermitianEigenvectorsSatisfyTheEigenEquation()
+        {
+            var eig = TwoByTwoHermitian().GetEigenvalueDecomposition(true);
+            var h = TwoByTwoHermitian();
+            for (int k = 0; k < 2; k++)
+            {
+                var v = eig.Eigenvectors.GetColumn(k);
+                var hv = LinearOperator<Complex<double>>.MultiplyInto(h, TransposeOperation.None, v, null);
+                Assert.Equal(1.0, v.Norm().Re, 12);
+                for (int i = 0; i < 2; i++)
+                    Assert.True((hv[i] - eig.Eigenvalues[k] * v[i]).Magnitude < 1e-12);
+            }
+        }
+
         [Fact]
         public void HermitianMatrixSwapsAndScalesRowsAndColumns()
         {
