@@ -26,9 +26,11 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 			return;
 
 		var matrix = BaseMatrix as HermitianMatrix<Complex<T>>;
-		// Without Overwrite the routine works on a clone, so the caller's matrix stays intact.
+		// Without Overwrite the routine works on a copy of the stored triangle, so the caller's
+		// matrix stays intact.
 		if (!Overwrite)
-			matrix = (HermitianMatrix<Complex<T>>)BaseMatrix.Clone();
+			matrix = new HermitianMatrix<Complex<T>>(matrix.RowCount, matrix.Storage.Values, matrix.triangleMode,
+				matrix.Storage.Offset, matrix.Storage.LeadingDimension, false);
 
 		int n = matrix.RowCount;
 		// The routine called with 'V' returns the eigenvectors in place of the input, so the

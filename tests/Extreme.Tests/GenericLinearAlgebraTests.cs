@@ -180,6 +180,23 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void EigenvalueDecompositionsOfSymmetricAndHermitianMatricesLeaveTheMatrixAlone()
+        {
+            var h = TwoByTwoHermitian();
+            var eig = h.GetEigenvalueDecomposition();
+            Assert.Equal((5 - System.Math.Sqrt(5)) / 2, eig.Eigenvalues[0].Re, 12);
+            Assert.Equal((5 + System.Math.Sqrt(5)) / 2, eig.Eigenvalues[1].Re, 12);
+            Assert.Equal(new Complex<double>(0, 1), h[0, 1]);
+
+            // [2 1; 1 2] has the eigenvalues 1 and 3.
+            var s = Matrix<double>.CreateSymmetric(2, new double[] { 2, 1, 1, 2 }, MatrixTriangle.Upper, false);
+            var seig = s.GetEigenvalueDecomposition();
+            Assert.Equal(1.0, seig.Eigenvalues[0], 12);
+            Assert.Equal(3.0, seig.Eigenvalues[1], 12);
+            Assert.Equal(1.0, s[1, 0]);
+        }
+
+        [Fact]
         public void HermitianMatrixSwapsAndScalesRowsAndColumns()
         {
             // Element (i, j) of the lower-stored A is 10 i + j below the diagonal; swapping 0 and 2

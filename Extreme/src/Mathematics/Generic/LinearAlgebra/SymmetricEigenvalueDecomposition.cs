@@ -48,7 +48,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (this.Overwrite)
                 matrix = (SymmetricMatrix<A>)BaseMatrix;
             else
-                matrix = (SymmetricMatrix<A>)BaseMatrix.Clone();
+                // A copy of the stored triangle: Clone gives a dense matrix.
+                matrix = new SymmetricMatrix<A>(matrix.RowCount, matrix.Storage.Values, matrix.StorageTriangle,
+                    matrix.Storage.Offset, matrix.Storage.LeadingDimension, false);
 
             var order = matrix.RowCount;
             // The eigenvectors matrix shares the matrix storage in column-major order, because the
