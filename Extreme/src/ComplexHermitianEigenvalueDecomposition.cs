@@ -117,7 +117,11 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 		var eigenvalues = Eigenvalues;
 		var vectors = Eigenvectors;
 
-		// Computes x = Q Λ⁻¹ Q^H b as three steps on the same result buffer.
+		// Computes x = Q Λ⁻¹ Q^H b as three steps on the same result buffer. The matrix equals its
+		// conjugate transpose, so an operation that does not transpose is swapped for the one that
+		// does; the first product then applies Q^H (Q^T for the transposed system).
+		if ((operation & TransposeOperation.Transpose) == 0)
+			operation ^= TransposeOperation.ConjugateTranspose;
 		result = LinearOperator<Complex<T>>.MultiplyInto(vectors, operation, rightHandSide, result);
 		result.ElementwiseDivideInPlace(eigenvalues);
 		// The second product uses the adjoint of the operation used in the first.
@@ -138,6 +142,9 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 		var eigenvalues = Eigenvalues;
 		var vectors = Eigenvectors;
 
+		// As in the vector overload, the first product applies Q^H (Q^T for the transposed system).
+		if ((operation & TransposeOperation.Transpose) == 0)
+			operation ^= TransposeOperation.ConjugateTranspose;
 		result = LinearOperator<Complex<T>>.MultiplyInto(vectors, operation, rightHandSide, result);
 		// Divides row i by λi, one division per eigenvalue across all columns.
 		result.UnscaleRowsInPlace(eigenvalues);

@@ -197,6 +197,28 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void SymmetricAndHermitianEigenvalueDecompositionsSolve()
+        {
+            // [2 i; -i 3] x = [1 0] has x = [3 i] / 5; the transposed system has x = [3 -i] / 5.
+            var eig = TwoByTwoHermitian().GetEigenvalueDecomposition();
+            var b = Vector<Complex<double>>.Create(new Complex<double>(1, 0), new Complex<double>(0, 0));
+            var x = eig.Solve(b);
+            var xt = eig.SolveInto(TransposeOperation.Transpose, b, null);
+            var xm = eig.Solve(Matrix<Complex<double>>.Create(2, 1, new[] { b[0], b[1] }, MatrixElementOrder.ColumnMajor));
+            Assert.True((x[1] - new Complex<double>(0, 0.2)).Magnitude < 1e-12);
+            Assert.True((xm[1, 0] - new Complex<double>(0, 0.2)).Magnitude < 1e-12);
+            Assert.True((xt[1] - new Complex<double>(0, -0.2)).Magnitude < 1e-12);
+            Assert.Equal(0.6, x[0].Re, 12);
+
+            var s = Matrix<double>.CreateSymmetric(3, new double[] { 4, 1, 0.5, 1, 3, 1, 0.5, 1, 2 }, MatrixTriangle.Upper, false);
+            var rb = Vector<double>.Create(1.0, 2.0, 3.0);
+            var expected = Matrix.Create(new double[,] { { 4, 1, 0.5 }, { 1, 3, 1 }, { 0.5, 1, 2 } }).Solve(Vector.Create(1.0, 2.0, 3.0));
+            var sx = s.GetEigenvalueDecomposition().Solve(rb);
+            for (int i = 0; i < 3; i++)
+                Assert.Equal(expected[i], sx[i], 12);
+        }
+
+        [Fact]
         public void HermitianMatrixSwapsAndScalesRowsAndColumns()
         {
             // Element (i, j) of the lower-stored A is 10 i + j below the diagonal; swapping 0 and 2

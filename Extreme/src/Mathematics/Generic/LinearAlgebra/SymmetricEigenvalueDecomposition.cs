@@ -167,6 +167,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             var eigenvalues = Eigenvalues;
             var eigenvectors = Eigenvectors;
+            // The matrix equals its transpose, so an operation that does not transpose is swapped
+            // for the one that does; the first product then projects onto the eigenvectors.
+            if ((operation & TransposeOperation.Transpose) == 0)
+                operation ^= TransposeOperation.ConjugateTranspose;
             result = LinearOperator<A>.MultiplyInto(eigenvectors, operation, rightHandSide, result);
             result = result.ElementwiseDivideInPlace(eigenvalues);
             return LinearOperator<A>.MultiplyInto(eigenvectors, operation ^ TransposeOperation.ConjugateTranspose, result, result);
@@ -191,6 +195,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             var eigenvalues = this.Eigenvalues;
             var eigenvectors = this.Eigenvectors;
+            if ((operation & TransposeOperation.Transpose) == 0)
+                operation ^= TransposeOperation.ConjugateTranspose;
             result = LinearOperator<A>.MultiplyInto(eigenvectors, operation, rightHandSide, result);
             // Row k of the projected right-hand sides is divided by eigenvalue k, the matrix form
             // of the elementwise division in the vector overload.
