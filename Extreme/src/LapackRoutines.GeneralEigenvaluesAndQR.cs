@@ -785,8 +785,13 @@ namespace Extreme
             {
                 if (wantvl || wantvr)
                 {
-                    // Compute left and/or right eigenvectors.
-                    O(side, 'B', select, n, a, vl, vr, n, out nout, work.From(iwrk), out ierr);
+                    // Compute left and/or right eigenvectors. Side Left also computes the right
+                    // vectors, so a copy of the Schur vectors takes them when only the left ones
+                    // are wanted.
+                    var right = wantvr ? vr : new Array2D<double>(n, n);
+                    if (!wantvr)
+                        V(MatrixTriangle.Both, n, n, vl, right);
+                    O(side, 'B', select, n, a, vl, right, n, out nout, work.From(iwrk), out ierr);
                 }
 
                 if (wantvl)

@@ -276,6 +276,37 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void LeftEigenvectorsAloneNeedNoRightArray()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Real eigenvalues (5 -+ sqrt 5) / 2 and 5; y^T A = w y^T for each column y of vl.
+            double[,] av = { { 2, 1, 0 }, { 1, 3, 1 }, { 0, 0, 5 } };
+            for (int pass = 0; pass < 2; pass++)
+            {
+                var a = new Array2D<double>(3, 3);
+                for (int i = 0; i < 3; i++)
+                    for (int j = 0; j < 3; j++)
+                        a[i, j] = av[i, j];
+                var wr = new Array1D<double>(3);
+                var wi = new Array1D<double>(3);
+                var vl = new Array2D<double>(3, 3);
+                int info;
+                if (pass == 0)
+                    LapackRoutines.Dgeev('V', 'N', 3, a, wr, wi, vl, new Array2D<double>(1, 1), new Array1D<double>(64), 64, out info);
+                else
+                    GenericLapackRoutines<double>.Geev('V', 'N', 3, a, wr, wi, vl, new Array2D<double>(1, 1), new Array1D<double>(64), 64, out info);
+                Assert.Equal(0, info);
+                for (int k = 0; k < 3; k++)
+                    for (int i = 0; i < 3; i++)
+                    {
+                        double ya = 0;
+                        for (int j = 0; j < 3; j++) ya += vl[j, k] * av[j, i];
+                        Assert.Equal(wr[k] * vl[i, k], ya, 12);
+                    }
+            }
+        }
+
+        [Fact]
         public void QrFactorizationReproducesTheMatrix()
         {
             CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
