@@ -26,12 +26,16 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 			return;
 
 		var matrix = BaseMatrix as HermitianMatrix<Complex<T>>;
-		// Without Overwrite the routine works on a clone, so the caller's matrix stays intact.
+		// Without Overwrite the routine works on a copy of the stored triangle, so the caller's
+		// matrix stays intact.
 		if (!Overwrite)
-			matrix = (HermitianMatrix<Complex<T>>)BaseMatrix.Clone();
+			matrix = new HermitianMatrix<Complex<T>>(matrix.RowCount, matrix.Storage.Values, matrix.triangleMode,
+				matrix.Storage.Offset, matrix.Storage.LeadingDimension, false);
 
 		int n = matrix.RowCount;
-		var eigenvectors = Matrix<Complex<T>>.Create(n, n);
+		// The routine called with 'V' returns the eigenvectors in place of the input, so the
+		// eigenvector matrix is built over that same storage.
+		var eigenvectors = Matrix<Complex<T>>.Create(n, n, matrix.Storage, MatrixElementOrder.ColumnMajor);
 		var eigenvalues = Vector<T>.Create(n);
 
 		int i;
@@ -113,7 +117,11 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 		var eigenvalues = Eigenvalues;
 		var vectors = Eigenvectors;
 
-		// Computes x = Q Λ⁻¹ Q^H b as three steps on the same result buffer.
+		// Computes x = Q Λ⁻¹ Q^H b as three steps on the same result buffer. The matrix equals its
+		// conjugate transpose, so an operation that does not transpose is swapped for the one that
+		// does; the first product then applies Q^H (Q^T for the transposed system).
+		if ((operation & TransposeOperation.Transpose) == 0)
+			operation ^= TransposeOperation.ConjugateTranspose;
 		result = LinearOperator<Complex<T>>.MultiplyInto(vectors, operation, rightHandSide, result);
 		result.ElementwiseDivideInPlace(eigenvalues);
 		// The second product uses the adjoint of the operation used in the first.
@@ -134,6 +142,9 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 		var eigenvalues = Eigenvalues;
 		var vectors = Eigenvectors;
 
+		// As in the vector overload, the first product applies Q^H (Q^T for the transposed system).
+		if ((operation & TransposeOperation.Transpose) == 0)
+			operation ^= TransposeOperation.ConjugateTranspose;
 		result = LinearOperator<Complex<T>>.MultiplyInto(vectors, operation, rightHandSide, result);
 		// Divides row i by λi, one division per eigenvalue across all columns.
 		result.UnscaleRowsInPlace(eigenvalues);

@@ -235,6 +235,70 @@ namespace Extreme.Tests
                     Assert.Equal(new Complex<double>(1, 0), lower[i, j]);
         }
 
+        static HermitianMatrix<Complex<double>> TwoByTwoHermitian()
+        {
+            // H = [2 i; -i 3] has the eigenvalues (5 -+ sqrt 5) / 2.
+            var h = Matrix<Complex<double>>.CreateHermitian(2);
+            h[0, 0] = new Complex<double>(2, 0);
+            h[1, 1] = new Complex<double>(3, 0);
+            h[0, 1] = new Complex<double>(0, 1);
+            return h;
+        }
+
+        [Fact]
+        public void HermitianEigenvectorsSatisfyTheEigenEquation()
+        {
+            var eig = TwoByTwoHermitian().GetEigenvalueDecomposition(true);
+            var h = TwoByTwoHermitian();
+            for (int k = 0; k < 2; k++)
+            {
+                var v = eig.Eigenvectors.GetColumn(k);
+                var hv = LinearOperator<Complex<double>>.MultiplyInto(h, TransposeOperation.None, v, null);
+                Assert.Equal(1.0, v.Norm().Re, 12);
+                for (int i = 0; i < 2; i++)
+                    Assert.True((hv[i] - eig.Eigenvalues[k] * v[i]).Magnitude < 1e-12);
+            }
+        }
+
+        [Fact]
+        public void EigenvalueDecompositionsOfSymmetricAndHermitianMatricesLeaveTheMatrixAlone()
+        {
+            var h = TwoByTwoHermitian();
+            var eig = h.GetEigenvalueDecomposition();
+            Assert.Equal((5 - System.Math.Sqrt(5)) / 2, eig.Eigenvalues[0].Re, 12);
+            Assert.Equal((5 + System.Math.Sqrt(5)) / 2, eig.Eigenvalues[1].Re, 12);
+            Assert.Equal(new Complex<double>(0, 1), h[0, 1]);
+
+            // [2 1; 1 2] has the eigenvalues 1 and 3.
+            var s = Matrix<double>.CreateSymmetric(2, new double[] { 2, 1, 1, 2 }, MatrixTriangle.Upper, false);
+            var seig = s.GetEigenvalueDecomposition();
+            Assert.Equal(1.0, seig.Eigenvalues[0], 12);
+            Assert.Equal(3.0, seig.Eigenvalues[1], 12);
+            Assert.Equal(1.0, s[1, 0]);
+        }
+
+        [Fact]
+        public void SymmetricAndHermitianEigenvalueDecompositionsSolve()
+        {
+            // [2 i; -i 3] x = [1 0] has x = [3 i] / 5; the transposed system has x = [3 -i] / 5.
+            var eig = TwoByTwoHermitian().GetEigenvalueDecomposition();
+            var b = Vector<Complex<double>>.Create(new Complex<double>(1, 0), new Complex<double>(0, 0));
+            var x = eig.Solve(b);
+            var xt = eig.SolveInto(TransposeOperation.Transpose, b, null);
+            var xm = eig.Solve(Matrix<Complex<double>>.Create(2, 1, new[] { b[0], b[1] }, MatrixElementOrder.ColumnMajor));
+            Assert.True((x[1] - new Complex<double>(0, 0.2)).Magnitude < 1e-12);
+            Assert.True((xm[1, 0] - new Complex<double>(0, 0.2)).Magnitude < 1e-12);
+            Assert.True((xt[1] - new Complex<double>(0, -0.2)).Magnitude < 1e-12);
+            Assert.Equal(0.6, x[0].Re, 12);
+
+            var s = Matrix<double>.CreateSymmetric(3, new double[] { 4, 1, 0.5, 1, 3, 1, 0.5, 1, 2 }, MatrixTriangle.Upper, false);
+            var rb = Vector<double>.Create(1.0, 2.0, 3.0);
+            var expected = Matrix.Create(new double[,] { { 4, 1, 0.5 }, { 1, 3, 1 }, { 0.5, 1, 2 } }).Solve(Vector.Create(1.0, 2.0, 3.0));
+            var sx = s.GetEigenvalueDecomposition().Solve(rb);
+            for (int i = 0; i < 3; i++)
+                Assert.Equal(expected[i], sx[i], 12);
+        }
+
         [Fact]
         public void HermitianMatrixSwapsAndScalesRowsAndColumns()
         {

@@ -48,7 +48,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (this.Overwrite)
                 matrix = (SymmetricMatrix<A>)BaseMatrix;
             else
-                matrix = (SymmetricMatrix<A>)BaseMatrix.Clone();
+                // A copy of the stored triangle: Clone gives a dense matrix.
+                matrix = new SymmetricMatrix<A>(matrix.RowCount, matrix.Storage.Values, matrix.StorageTriangle,
+                    matrix.Storage.Offset, matrix.Storage.LeadingDimension, false);
 
             var order = matrix.RowCount;
             // The eigenvectors matrix shares the matrix storage in column-major order, because the
@@ -165,6 +167,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             var eigenvalues = Eigenvalues;
             var eigenvectors = Eigenvectors;
+            // The matrix equals its transpose, so an operation that does not transpose is swapped
+            // for the one that does; the first product then projects onto the eigenvectors.
+            if ((operation & TransposeOperation.Transpose) == 0)
+                operation ^= TransposeOperation.ConjugateTranspose;
             result = LinearOperator<A>.MultiplyInto(eigenvectors, operation, rightHandSide, result);
             result = result.ElementwiseDivideInPlace(eigenvalues);
             return LinearOperator<A>.MultiplyInto(eigenvectors, operation ^ TransposeOperation.ConjugateTranspose, result, result);
@@ -189,6 +195,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             var eigenvalues = this.Eigenvalues;
             var eigenvectors = this.Eigenvectors;
+            if ((operation & TransposeOperation.Transpose) == 0)
+                operation ^= TransposeOperation.ConjugateTranspose;
             result = LinearOperator<A>.MultiplyInto(eigenvectors, operation, rightHandSide, result);
             // Row k of the projected right-hand sides is divided by eigenvalue k, the matrix form
             // of the elementwise division in the vector overload.
