@@ -124,6 +124,27 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void DiagonalConstantAndTriangularMatricesTimesAVector()
+        {
+            // Without a result vector given, each product makes its own.
+            var x = Vector.Create(1.0, 2.0);
+            var dx = Matrix.CreateDiagonal(Vector.Create(3.0, 4.0)) * x;
+            Assert.Equal(new[] { 3.0, 8.0 }, new[] { dx[0], dx[1] });
+            var cx = Matrix.CreateConstant(2, 2, 2.0) * x;
+            Assert.Equal(new[] { 6.0, 6.0 }, new[] { cx[0], cx[1] });
+            var u = new TriangularMatrix(MatrixTriangle.Upper, 2, 2);
+            u[0, 0] = 1; u[0, 1] = 2; u[1, 1] = 3;
+            var ux = u * x;
+            Assert.Equal(new[] { 5.0, 6.0 }, new[] { ux[0], ux[1] });
+            var z = Extreme.Mathematics.LinearAlgebra.Complex.ComplexVector.Create(new DoubleComplex(1, 1), new DoubleComplex(2, 0));
+            var dz = Extreme.Mathematics.LinearAlgebra.Complex.ComplexMatrix.CreateDiagonal(
+                Extreme.Mathematics.LinearAlgebra.Complex.ComplexVector.Create(new DoubleComplex(3, 0), new DoubleComplex(0, 1))) * z;
+            Assert.Equal(new[] { new DoubleComplex(3, 3), new DoubleComplex(0, 2) }, new[] { dz[0], dz[1] });
+            var cz = Extreme.Mathematics.LinearAlgebra.Complex.ComplexMatrix.CreateConstant(2, 2, new DoubleComplex(2, 0)) * z;
+            Assert.Equal(new[] { new DoubleComplex(6, 2), new DoubleComplex(6, 2) }, new[] { cz[0], cz[1] });
+        }
+
+        [Fact]
         public void BandMatrixWithTooManyDiagonalsKeepsItsRowsAndColumns()
         {
             // Five upper diagonals of a 3 by 3 matrix are cut to two: [1 3 8; 2 4 6; 0 5 7].

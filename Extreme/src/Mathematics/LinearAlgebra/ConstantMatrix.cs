@@ -82,6 +82,8 @@ namespace Extreme.Mathematics.LinearAlgebra
 			Vector vector, TransposeOperation trans, double beta, DenseVector resultVector)
 		{
 			ThrowHelper.CheckProductDimensions(this, vector, trans, resultVector);
+			if (object.ReferenceEquals(resultVector, null))
+				resultVector = Vector.Create(trans.IsTransposed() ? ColumnCount : RowCount);
 
 			// Scale the y vector if beta is not 1
 			if (beta == 0)

@@ -185,6 +185,8 @@ namespace Extreme.Mathematics.LinearAlgebra
             double beta, DenseVector resultVector)
         {
             ThrowHelper.CheckProductDimensions(this, vector, trans, resultVector);
+            if (object.ReferenceEquals(resultVector, null))
+                resultVector = Vector.Create(trans.IsTransposed() ? ColumnCount : RowCount);
 
             // When beta is zero the result is cleared instead of multiplied, so NaN or infinity
             // already in resultVector does not carry over.

@@ -614,6 +614,8 @@ public sealed partial class TriangularMatrix : Matrix, ITriangularStorage, IDoub
 		// Checks the dimensions before any work is done; resultVector is scaled
 		// below, so it must not be the input vector.
 		ThrowHelper.CheckProductDimensions(this, vector, trans, resultVector);
+		if (object.ReferenceEquals(resultVector, null))
+			resultVector = Vector.Create(trans.IsTransposed() ? ColumnCount : RowCount);
 
 		DenseVector denseVector = vector as DenseVector;
 

@@ -43,6 +43,8 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 			DoubleComplex beta, ComplexDenseVector resultVector)
 		{
 			CheckProductDimensions(vector, trans, resultVector);
+			if (ReferenceEquals(resultVector, null))
+				resultVector = ComplexVector.Create(trans.IsTransposed() ? ColumnCount : RowCount);
 
 			// BLAS-style update: result = beta*result + alpha*op(A)*x. When beta is 0 the result
 			// is cleared rather than scaled, so values in it are not carried into the output.

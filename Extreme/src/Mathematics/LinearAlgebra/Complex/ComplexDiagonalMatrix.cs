@@ -211,6 +211,8 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex {
   public override ComplexDenseVector AddProductToVector(DoubleComplex alpha, ComplexVector vector, TransposeOperation trans,
    DoubleComplex beta, ComplexDenseVector resultVector) {
    CheckProductDimensions(vector, trans, resultVector);
+   if (ReferenceEquals(resultVector, null))
+    resultVector = ComplexVector.Create(trans.IsTransposed() ? ColumnCount : RowCount);
 
    // Beta is applied first so that the result is beta*y before alpha*A*x is added; beta == 0
    // clears the vector instead of scaling, so values such as NaN already in it do not carry
