@@ -1338,8 +1338,8 @@ namespace Extreme
 				{
 					// Multiply by inv(U**H).
 					O(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, rwork, out info);
-					// After the first solve the scaling norms in rwork are already filled in, so
-					// the second solve can reuse them.
+					// The second solve is given OneNorm too, so it computes the column norms in
+					// rwork again.
 					normin = MatrixNorm.OneNorm;
 
 					// Multiply by inv(U).
@@ -1773,8 +1773,8 @@ namespace Extreme
                 if (upper)
                 {
                         ZLATBS(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleL, realWork, out info);
-                    // The first solve may use the caller's norm type to set up column norms in
-                    // realWork. Later solves reuse them by passing OneNorm.
+                    // Every solve is given OneNorm, so each computes the column norms in realWork
+                    // again.
                     normType = MatrixNorm.OneNorm;
                         ZLATBS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normType, order, bandwidth, matrix, work, out scaleU, realWork, out info);
                 }

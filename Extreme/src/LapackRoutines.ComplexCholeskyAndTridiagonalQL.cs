@@ -107,8 +107,8 @@ namespace Extreme
 				if (upper) {
 					// Multiply by inv(U**H).
 					ZLATRS(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, rwork, out info);
-					// After the first solve the scaling norms in rwork are already filled in, so
-					// the second solve can reuse them.
+					// The second solve is given OneNorm too, so it computes the column norms in
+					// rwork again.
 					normin = MatrixNorm.OneNorm;
 
 					// Multiply by inv(U).

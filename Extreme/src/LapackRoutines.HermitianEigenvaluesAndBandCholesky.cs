@@ -316,8 +316,8 @@ namespace Extreme
                         MatrixDiagonal.NonUnitDiagonal, normType,
                         order, bandwidth, matrix, work, out scaleL,
                         realWork, out info);
-                    // The first solve may use the caller's norm type to set up column norms in
-                    // realWork. Later solves reuse them by passing OneNorm.
+                    // Every solve is given OneNorm, so each computes the column norms in realWork
+                    // again.
                     normType = MatrixNorm.OneNorm;
                     LapackRoutines.ZLATBS(MatrixTriangle.Upper,
                         TransposeOperation.None,

@@ -3,7 +3,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     partial class NonsymmetricEigenvalueDecomposition<T>
     {
         /// <summary>
-        /// Does not call Decompose, so the decomposition must already have been run. Complex
+        /// HasComplexEigenvalues runs the decomposition first if it has not run yet. Complex
         /// eigenvalues are compared by their magnitude.
         /// </summary>
         public override int Rank(T tolerance)
