@@ -91,14 +91,8 @@ namespace Extreme
         {
             CheckSquare();
             Decompose();
-            var res = O.GetDiagonal(0).Product();
-            var count = Math.Min(O.RowCount, O.ColumnCount);
-            // det(Q) is the product of the reflectors' determinants: -1 for each nonzero scalar,
-            // while a zero scalar is the identity.
-            for (int i = 0; i < count; i++)
-                if (!Operations<A>.IsZero(aal[i]))
-                    res = Operations<A>.Negate(res);
-            return res;
+            // det(R) is the product of R's diagonal, and Q gives its own determinant.
+            return Operations<A>.Multiply(O.GetDiagonal(0).Product(), OrthogonalFactor.GetDeterminant());
         }
 
         #endregion

@@ -103,14 +103,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             Decompose();
 
             Decompose();
-            // det(R) is the product of R's diagonal; det(Q) is the product of the reflectors'
-            // determinants, -tau/conj(tau) for a nonzero tau, while a zero tau is the identity.
-            Complex<A> result = leftFactor.GetDiagonal(0).Product();
-            int resultDimension = Math.Min(leftFactor.RowCount, leftFactor.ColumnCount);
-            for (int i = 0; i < resultDimension; i++)
-                if (!this.tau[i].IsZero)
-                    result = -result * this.tau[i] / Complex<A>.Conjugate(this.tau[i]);
-            return result;
+            // det(R) is the product of R's diagonal, and Q gives its own determinant.
+            return leftFactor.GetDiagonal(0).Product() * OrthogonalFactor.GetDeterminant();
         }
 
         #region Internal classes
