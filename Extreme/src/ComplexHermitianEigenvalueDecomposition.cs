@@ -120,7 +120,7 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 		// Computes x = Q Λ⁻¹ Q^H b as three steps on the same result buffer. The matrix equals its
 		// conjugate transpose, so an operation that does not transpose is swapped for the one that
 		// does; the first product then applies Q^H (Q^T for the transposed system).
-		if ((operation & TransposeOperation.Transpose) == 0)
+		if (!operation.IsTransposed())
 			operation ^= TransposeOperation.ConjugateTranspose;
 		result = LinearOperator<Complex<T>>.MultiplyInto(vectors, operation, rightHandSide, result);
 		result.ElementwiseDivideInPlace(eigenvalues);
@@ -143,7 +143,7 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 		var vectors = Eigenvectors;
 
 		// As in the vector overload, the first product applies Q^H (Q^T for the transposed system).
-		if ((operation & TransposeOperation.Transpose) == 0)
+		if (!operation.IsTransposed())
 			operation ^= TransposeOperation.ConjugateTranspose;
 		result = LinearOperator<Complex<T>>.MultiplyInto(vectors, operation, rightHandSide, result);
 		// Divides row i by λi, one division per eigenvalue across all columns.

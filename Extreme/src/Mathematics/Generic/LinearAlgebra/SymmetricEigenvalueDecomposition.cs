@@ -169,7 +169,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             var eigenvectors = Eigenvectors;
             // The matrix equals its transpose, so an operation that does not transpose is swapped
             // for the one that does; the first product then projects onto the eigenvectors.
-            if ((operation & TransposeOperation.Transpose) == 0)
+            if (!operation.IsTransposed())
                 operation ^= TransposeOperation.ConjugateTranspose;
             result = LinearOperator<A>.MultiplyInto(eigenvectors, operation, rightHandSide, result);
             result = result.ElementwiseDivideInPlace(eigenvalues);
@@ -195,7 +195,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             var eigenvalues = this.Eigenvalues;
             var eigenvectors = this.Eigenvectors;
-            if ((operation & TransposeOperation.Transpose) == 0)
+            if (!operation.IsTransposed())
                 operation ^= TransposeOperation.ConjugateTranspose;
             result = LinearOperator<A>.MultiplyInto(eigenvectors, operation, rightHandSide, result);
             // Row k of the projected right-hand sides is divided by eigenvalue k, the matrix form

@@ -360,7 +360,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                     // In the diagonal case, all of y is scaled by beta first: m entries, or k when A
                     // is transposed. The additions below then accumulate into the already-scaled
                     // values, and only the first min(m, k) lie on the diagonal.
-                    ArrayKernels.O((transA == TransposeOperation.None || transA == TransposeOperation.Conjugate) ? m : k, beta, y);
+                    ArrayKernels.O(transA.IsTransposed() ? k : m, beta, y);
                     if (matrixDiagonal == MatrixDiagonal.UnitDiagonal)
                         ArrayKernels.V(Math.Min(m, k), y, alpha, x);
                     else
@@ -1141,7 +1141,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                     // Beta is folded into each update of the first min(m, k) entries, the length of
                     // the diagonal. The rest of y, m entries in all or k when A is transposed, is
                     // only scaled.
-                    for (int i = Math.Min(m, k); i < ((transA == TransposeOperation.None || transA == TransposeOperation.Conjugate) ? m : k); i++)
+                    for (int i = Math.Min(m, k); i < (transA.IsTransposed() ? k : m); i++)
                         y[i] = beta * y[i];
                     if (matrixDiagonal == MatrixDiagonal.UnitDiagonal)
                     {

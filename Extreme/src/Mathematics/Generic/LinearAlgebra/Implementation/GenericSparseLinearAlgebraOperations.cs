@@ -827,7 +827,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                     break;
                 case MatrixStructure.Diagonal:
                     // The diagonal case scales all of y: m elements, or k when A is transposed.
-                    BlasKernels<T>.Scale((transA == TransposeOperation.None || transA == TransposeOperation.Conjugate) ? m : k, beta, y);
+                    BlasKernels<T>.Scale(transA.IsTransposed() ? k : m, beta, y);
                     // With a unit diagonal, alpha times the first min(m, k) elements of x, the
                     // length of the diagonal, is added to y, and a is not read.
                     if (matrixDiagonal == MatrixDiagonal.UnitDiagonal)
@@ -2557,7 +2557,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                     // The complex diagonal case scales y inline, one element at a time, over the
                     // first min(m, k) elements, the length of the diagonal. The rest of y, m
                     // elements in all or k when A is transposed, is only scaled.
-                    for (int i = Math.Min(m, k); i < ((transA == TransposeOperation.None || transA == TransposeOperation.Conjugate) ? m : k); i++)
+                    for (int i = Math.Min(m, k); i < (transA.IsTransposed() ? k : m); i++)
                         y[i] = beta * y[i];
                     if (matrixDiagonal == MatrixDiagonal.UnitDiagonal)
                     {
