@@ -98,7 +98,7 @@ namespace Extreme {
 
 			// Bound constraints have unit normals, so their scale is 1. An upper bound shares the
 			// slot MNNLS+j with its lower bound.
-			ArrayKernels.O(N, 1.0, U.From(MNNLS + 1));
+			CoreImplementations.ArrayFunctions.SetValue(N, 1.0, U.From(MNNLS + 1));
 			for (int j = 1; j <= N; j++) {
 				// A variable that is free on both sides gets a negative flag, so QP_SELECT never
 				// picks its bounds.

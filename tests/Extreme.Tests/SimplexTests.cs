@@ -100,6 +100,23 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void DualActiveSetQuadraticProgramKeepsTheVariablesInTheirBounds()
+        {
+            // min (x - 2)^2 + (y - 1)^2 with 0 <= x <= 1, 0 <= y <= 0.5: the free minimum (2, 1)
+            // lies outside the box, so the optimum is the corner (1, 0.5), where 1/2 x'Qx + c'x
+            // = 1.25 - 5 = -3.75.
+            var qp = new QuadraticProgram(Matrix.Create(new double[,] { { 2, 0 }, { 0, 2 } }));
+            qp.AddVariable("x", -4, 0, 1);
+            qp.AddVariable("y", -2, 0, 0.5);
+            var solver = new DualActiveSetQuadraticProgramSolver(qp);
+            solver.BB();
+            var report = (OptimizationSolutionReport)solver.SolutionReport;
+            Assert.Equal(1, report.Result[0], 9);
+            Assert.Equal(0.5, report.Result[1], 9);
+            Assert.Equal(-3.75, report.OptimalValue, 9);
+        }
+
+        [Fact]
         public void PowerOfTwoScalingOfTheModelIsUndoneWithTheSolution()
         {
             // A = [4 1; 2 16]: every row spreads less than the tightest column (ratio 2), so the
