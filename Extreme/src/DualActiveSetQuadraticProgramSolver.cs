@@ -330,7 +330,7 @@ namespace Extreme {
 			RMAT = new Array2D<double>(NMAX, NMAX + 1).From(-1, -1);
 			// ZMAT, ZI, WS1, WD, WX and U are consecutive views into the single workspace S. Their
 			// sizes must add up to no more than the length allocated in BB.
-			ZMAT = S.AsArray2DFrom(NMAX, NMAX).From(-1, -1);
+			ZMAT = S.AsArray2DFrom(NMAX + 1, NMAX).From(-1, -1);
 			ZI = S.From(NMAX + NMAX*NMAX);
 			WS1 = ZI.From(NMAX*(NMAX + 3)/2);
 			WD = WS1.From(NMAX);

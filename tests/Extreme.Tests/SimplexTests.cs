@@ -117,6 +117,25 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void DualActiveSetQuadraticProgramReachesAVertexOfTwoConstraints()
+        {
+            // min 5x^2 + 6xy + 3y^2 - 9x - y with x <= -2, y >= 1 and x + 2y <= -2: on the way
+            // both variables and the row are active at once; the optimum is (-4, 1) on y = 1 and
+            // the row, where the objective is 80 - 24 + 3 + 36 - 1 = 94.
+            var qp = new QuadraticProgram(Matrix.Create(new double[,] { { 10, 6 }, { 6, 6 } }));
+            qp.AddVariable("x", -9, double.NegativeInfinity, -2);
+            qp.AddVariable("y", -1, 1, double.PositiveInfinity);
+            qp.AddLinearConstraint("c", Vector.Create(1.0, 2.0), ConstraintType.LessThanOrEqual, -2);
+            var solver = new DualActiveSetQuadraticProgramSolver(qp);
+            solver.BB();
+            var report = (OptimizationSolutionReport)solver.SolutionReport;
+            Assert.Equal(OptimizationModelStatus.Optimal, report.ModelStatus);
+            Assert.Equal(-4, report.Result[0], 9);
+            Assert.Equal(1, report.Result[1], 9);
+            Assert.Equal(94, report.OptimalValue, 9);
+        }
+
+        [Fact]
         public void PowerOfTwoScalingOfTheModelIsUndoneWithTheSolution()
         {
             // A = [4 1; 2 16]: every row spreads less than the tightest column (ratio 2), so the
