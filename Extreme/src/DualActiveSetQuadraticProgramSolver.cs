@@ -737,10 +737,10 @@ namespace Extreme {
 							index -= MNNLS;
 							term = 0.0;
 							if (index == k)
-								term = WS1[index];
+								term = WS1[n];
 							index -= N;
 							if (index == k)
-								term = -WS1[index];
+								term = -WS1[n];
 						}
 						sum -= term;
 						absSum += Math.Abs(term);
@@ -766,10 +766,10 @@ namespace Extreme {
 							index -= MNNLS;
 							term = 0.0;
 							if (index == k)
-								term = WS1[index];
+								term = WS1[n];
 							index -= N;
 							if (index == k)
-								term = -WS1[index];
+								term = -WS1[n];
 						}
 						sum -= term;
 						absSum += Math.Abs(term);
