@@ -606,7 +606,7 @@ namespace Extreme
 			{
 				F0.CopyTo(r);
 
-				DenseVector r0 = cholesky.Solve(r, true);
+				DenseVector r0 = choleskyUsable ? cholesky.Solve(r, true) : QF.Solve(r, true);
 				r.MultiplyInPlace(-1);
 			}
 			else
