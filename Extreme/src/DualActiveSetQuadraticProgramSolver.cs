@@ -793,14 +793,17 @@ namespace Extreme {
 		/// </summary>
 		private int QP_CCHOSE(double residual, ref double ratio) {
 			int IZ = 0;
+			// A direction under DELTA times the largest one is rounding left from a dependent normal.
+			double small = DELTA*Math.Abs(WS1[1 + CoreImplementations.LinearAlgebra.AbsoluteMaxIndex(NACTIV, WS1.From(1))]);
 
 			for (int I = 1; I <= NACTIV; I++) {
 				if (IACT[I] <= MA)
 					continue;
 				double ALPHA = WS1[I];
-				// Only multipliers that decrease along the step can reach zero and are considered.
-				// Ties keep the earlier index, because the comparison is not strict.
-				if (residual*ALPHA >= 0.0)
+				// Only multipliers that decrease along the step can reach zero and are considered;
+				// a direction of rounding size counts as zero. Ties keep the earlier index, because
+				// the comparison is not strict.
+				if (residual*ALPHA >= 0.0 || Math.Abs(ALPHA) <= small)
 					continue;
 				double DTEMP = S[I]/ALPHA;
 				if (IZ == 0 || !(Math.Abs(DTEMP) >= Math.Abs(ratio))) {

@@ -136,6 +136,21 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void DualActiveSetQuadraticProgramReportsARowAgainstABoundInfeasible()
+        {
+            // x <= 1 and the row x >= 2 cannot both hold: their normals are opposite, so only
+            // rounding in the other multipliers' directions could make one give way.
+            var qp = new QuadraticProgram(Matrix.Create(new double[,] { { 2, 1, 0 }, { 1, 2, -1 }, { 0, -1, 2 } }));
+            qp.AddVariable("x", 0, 0, 1);
+            qp.AddVariable("y", 0, 1, double.PositiveInfinity);
+            qp.AddVariable("z", 0, double.NegativeInfinity, 1);
+            qp.AddLinearConstraint("c", Vector.Create(1.0, 0.0, 0.0), ConstraintType.GreaterThanOrEqual, 2);
+            var solver = new DualActiveSetQuadraticProgramSolver(qp);
+            solver.BB();
+            Assert.Equal(OptimizationModelStatus.Infeasible, ((OptimizationSolutionReport)solver.SolutionReport).ModelStatus);
+        }
+
+        [Fact]
         public void PowerOfTwoScalingOfTheModelIsUndoneWithTheSolution()
         {
             // A = [4 1; 2 16]: every row spreads less than the tightest column (ratio 2), so the
