@@ -301,6 +301,23 @@ Public Class DataDialogJobsTests
     End Sub
 
     <Fact>
+    Public Sub CancellingTheFilterEditorIsNotAnAcceptedEdit()
+        Dim grid = NewWorkbookNamed("Weight")
+        Dim t As New Windows.Forms.Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               Dim editor = Windows.Forms.Application.OpenForms.OfType(Of BRAVATRO.FilterEditFrmNew)().FirstOrDefault(Function(f) f.Visible)
+                               If editor IsNot Nothing Then editor.DialogResult = Windows.Forms.DialogResult.Cancel
+                           End Sub
+        t.Start()
+        Try
+            Assert.False(AppContext.ChartFormFactory.FilterOpt.EditFilter(grid.Context.Filter, 0))
+        Finally
+            t.Dispose()
+            grid.ResetWorkbook()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ClearingTheFiltersEmptiesTheColumnsFilter()
         Dim grid = NewWorkbookNamed("Weight")
         For r = 1 To 3 : ExportHelpers.SetCellValueSafe(grid.DataSheet, r, 1, r * 10.0 + 50) : Next

@@ -22,7 +22,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
         ' A form shown with ShowDialog is only hidden when it closes, so it is released here and
         ' this instance cannot be shown again.
         Me.Dispose()
-        Return DRes
+        Return DRes = System.Windows.Forms.DialogResult.OK
     End Function
 
     Friend Function EditStatement(ByRef pForm As Form, ByVal FStatement As String) As String
