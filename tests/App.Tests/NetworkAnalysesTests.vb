@@ -157,4 +157,26 @@ Public Class NetworkAnalysesTests
         End Try
         Assert.Contains(vbTab & "10" & vbTab & "1.7449" & vbTab, text)
     End Sub
+
+    <Fact>
+    Public Sub GrubbsWithAGroupVariableOfMoreThan20Values()
+        ' Values in column 61 grouped by column 60 (records 5 and 4 of layout 311): 21 groups,
+        ' one past the group table's first 20 columns.
+        Dim records = Cells(50, "")
+        records(3).Values(0) = "61" : records(4).Values(0) = "60" : records(5).Values(0) = "61"
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.SortColumnIndex = 100
+        Dim groups(41) As Double, values(41) As Double
+        For r As Integer = 0 To 41
+            groups(r) = 1 + r \ 2 : values(r) = r
+        Next
+        Dim text As String = ""
+        Try
+            WithColumn(60, groups, Sub() WithColumn(61, values, Sub() text = ReportText(Sub(panel) Call New BRAVATRO.OutlierTests().Run(311, records, panel))))
+        Finally
+            ReportSettings.SortColumnIndex = columns
+        End Try
+        ' Group 21 holds rows 41 and 42 (values 40 and 41): s = Sqrt(0.5), G = 0.5 / s.
+        Assert.Contains(vbLf & "21" & vbTab & "40" & vbTab & "0.7071" & vbTab, text)
+    End Sub
 End Class

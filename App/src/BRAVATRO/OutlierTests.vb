@@ -226,6 +226,7 @@ Public NotInheritable Class OutlierTests
         pairValues = New Object(2) {}
 
         maxSpecialValues = 20
+        specialRows = 1
 
         specialValues = New Object(1, maxSpecialValues) {}
 
