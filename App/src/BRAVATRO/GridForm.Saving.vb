@@ -55,15 +55,16 @@ Partial Public NotInheritable Class GridForm
 
         Catch exk As Exception
 
-            ' An exception returns 0 but sets _isLocked, so the message below is still shown.
-            SaveCurrentFile = 0
+            ' An exception sets _isLocked, so the message below is shown and -2 is returned.
+            SaveCurrentFile = -2
             _isLocked = True
 
 
         End Try
 
-        ' Error handler
+        ' Error handler: a failed write or an exception returns -2, as SaveFileAs does.
         If _isLocked = True Then
+            SaveCurrentFile = -2
             ExportHelpers.ShowStatus(StringTable2.GetText(270267), False, False)
             MessageBox.Show(StringTable2.GetText(270368), StringTable2.GetText(270498), MessageBoxButtons.OK, MessageBoxIcon.Stop)
         End If
