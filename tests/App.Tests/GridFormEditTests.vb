@@ -111,4 +111,29 @@ Public Class GridFormEditTests
             grid.DataSheet.SetValue(0, 5, Nothing)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub AfterAnEditTheToolbarUndoButtonIsEnabled()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetFileInfo()
+        grid.ResetWorkbook()
+        ' Typing 4 in cell A1 of the data grid and leaving the editor: an undo entry, no redo entry.
+        grid.FpSpread1.UndoManager.PerformUndoAction(New CellEditUndoAction(grid.DataSheet, 0, 0, "4"))
+        Dim editEnd = GetType(BRAVATRO.GridForm).GetMethod("HandleEditEndPrimary", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        editEnd.Invoke(grid, {grid.FpSpread1, EventArgs.Empty})
+        Try
+            Assert.Equal(0, grid.FpSpread1.UndoManager.RedoList.Count)
+            Assert.True(grid.Toolbar_Undo.Enabled)
+        Finally
+            grid.DataSheet.SetValue(0, 0, Nothing)
+            ReportSettings.DataEntryMode = 0
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AClickOnTheDatasetNameDoesNotThrow()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        Dim click = GetType(BRAVATRO.GridForm).GetMethod("OnMenuButtonClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        click.Invoke(grid, {grid.TXT_DatasetName, EventArgs.Empty})
+    End Sub
 End Class
