@@ -56,4 +56,35 @@ Public Class GridFormSaveReadTests
             IO.Directory.Delete(folder, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub AnEditKeptUnsavedByAFailedSaveStillAsksToBeSaved()
+        Dim grid As BRAVATRO.GridForm = Charting.AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetFileInfo()
+        grid.ResetWorkbook()
+        ' An edited sheet of the program's own file, whose name is taken by a folder.
+        Dim folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
+        Dim file As String = IO.Path.Combine(folder, "data" & Charting.StringTable2.GetText(172067) & Charting.StringTable2.GetText(173115))
+        IO.Directory.CreateDirectory(file)
+        Charting.ReportSettings.DataEntryMode = 1
+        ' Answers Yes to the save question and closes the error boxes.
+        Dim t As New Windows.Forms.Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each f In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().Where(Function(b) b.Visible).ToList()
+                                   If f.Text = Charting.StringTable2.GetText(271882) Then f.DialogResult = Windows.Forms.DialogResult.Yes
+                                   If f.Text = Charting.StringTable2.GetText(265176) OrElse f.Text = Charting.StringTable2.GetText(270498) Then f.DialogResult = Windows.Forms.DialogResult.OK
+                               Next
+                           End Sub
+        Try
+            Charting.ExportHelpers.FillFileInfo(file, Charting.ReportSettings.ReportLayout, "")
+            t.Start()
+            Assert.NotEqual(0S, grid.SaveMaybe())
+            Assert.Equal(1, Charting.ReportSettings.DataEntryMode)
+        Finally
+            t.Dispose()
+            Charting.ReportSettings.DataEntryMode = 0
+            grid.ResetFileInfo()
+            IO.Directory.Delete(folder, True)
+        End Try
+    End Sub
 End Class

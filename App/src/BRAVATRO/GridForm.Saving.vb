@@ -323,9 +323,12 @@ DoLoop1:
                 Case System.Windows.Forms.DialogResult.Yes
 
                     SaveMaybe = CShort(SaveCurrentFile())
-                    ReportSettings.DataEntryMode = 0
-                    Context.ProcessRefreshFlag = False
-                    WorkbookState.IsTruncated = False
+                    ' A failed or cancelled save keeps the flags, so the next New, Open or Exit asks again.
+                    If SaveMaybe = 0 Then
+                        ReportSettings.DataEntryMode = 0
+                        Context.ProcessRefreshFlag = False
+                        WorkbookState.IsTruncated = False
+                    End If
                     Exit Function
 
                 Case System.Windows.Forms.DialogResult.No
