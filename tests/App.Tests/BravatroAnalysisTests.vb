@@ -26,6 +26,21 @@ Public Class BravatroAnalysisTests
         Assert.Equal(2.0, options.Hypotheses(1).Ts, 9)
     End Sub
 
+    <Theory>
+    <InlineData("Opt71", 1.0, 0.0, 0.0)>
+    <InlineData("Opt74", 0.0, 1.0, 0.0)>
+    <InlineData("Opt146", 0.0, 1.0, 0.0)>
+    Public Sub OneOptionOfAnEightBlockSetsTheFlagOfItsPosition(optionName As String, group21 As Double, group22 As Double, group23 As Double)
+        ' In each eight-option block positions 1-3 set Group21, 4-6 Group22 and 7-8 Group23.
+        Dim options As System.ValueType = New Statistics.AnalysisInput()
+        GetType(Statistics.AnalysisInput).GetField(optionName).SetValue(options, 1)
+        Dim analysis As New BRAVATRO.Prop2Inference2014()
+        SetField(analysis, "_options", options)
+        RunStep(analysis, "ComputeFlags")
+        Dim flags = CType(GetField(analysis, "_options"), Statistics.AnalysisInput)
+        Assert.Equal({group21, group22, group23}, {flags.Group21, flags.Group22, flags.Group23})
+    End Sub
+
     Private Shared Function Record(ParamArray values() As Double) As Context.DataRecord2
         Return New Context.DataRecord2 With {.Values = values, .X = values}
     End Function
