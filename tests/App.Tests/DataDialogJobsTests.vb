@@ -193,6 +193,30 @@ Public Class DataDialogJobsTests
     End Sub
 
     <Fact>
+    Public Sub APickerItemDrawnSelectedWithoutFocusKeepsItsGridColumn()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetWorkbook()
+        grid.GrdFrmLoadedFlag = True
+        Try
+            grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Height")
+            Using picker As New BRAVATRO.VarSelFrm("0", True, True, "", "", grid, True, ImportSettings.VariableField.Header2)
+                picker.SetVarListBoxViewState(False, False, False, False)
+                Dim names = DirectCast(GetField(picker, "_VarsListBox"), Windows.Forms.ListBox)
+                Dim index As Integer = names.FindString("Height")
+                picker.fpunit_Sheet2.Models.Selection.AddSelection(-1, 0, -1, 1)
+                ' Selected alone, without Focus: a selected item while the list has no focus.
+                Using g = names.CreateGraphics()
+                    Press(picker, "DrawFirstListItem", names, New Windows.Forms.DrawItemEventArgs(g, names.Font, names.GetItemRectangle(index), index, Windows.Forms.DrawItemState.Selected))
+                End Using
+                Assert.True(picker.fpunit_Sheet2.Models.Selection.IsSelected(0, 0))
+            End Using
+        Finally
+            grid.GrdFrmLoadedFlag = False
+            ReportSettings.DataEntryMode = 0
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ANameDialogRenameMadeUniqueShowsInTheVariableSheet()
         Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
         grid.ResetWorkbook()

@@ -36,7 +36,7 @@ Namespace BRAVATRO
             ' A name not found in ColumnNames gives -2.
             Dim vnum As Integer = Array.IndexOf(ColumnNames, varname) - 1
             Dim searchIndex As Integer = PreviousSearchIndex(VarsListBox)
-            Dim itemSelected As Boolean = (String.Compare(e.State.ToString, DrawItemState.Selected.ToString) > 0)
+            Dim itemSelected As Boolean = ((e.State And DrawItemState.Selected) = DrawItemState.Selected)
 
             If itemSelected Then
                 If textBrush.Color = Drawing.Color.Black Then
@@ -221,7 +221,7 @@ Namespace BRAVATRO
             Dim r As Rectangle
             Dim vnum As Integer = Array.IndexOf(ColumnNames, varname) - 1
             Dim searchIndex As Integer = PreviousSearchIndex(SelectedVarsListBox)
-            Dim itemSelected As Boolean = (String.Compare(e.State.ToString, DrawItemState.Selected.ToString) > 0)
+            Dim itemSelected As Boolean = ((e.State And DrawItemState.Selected) = DrawItemState.Selected)
 
             If itemSelected Then
                 If textBrush.Color = Drawing.Color.Black Then
