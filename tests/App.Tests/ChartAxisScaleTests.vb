@@ -40,4 +40,25 @@ Public Class ChartAxisScaleTests
         Assert.Equal(400, AxisGeometry.AxisLineLoc("", 1, 8, 400, 100, intercept, slope))
         Assert.Equal(100, AxisGeometry.AxisLineLoc("80", 1, 8, 400, 100, intercept, slope))
     End Sub
+
+    <Fact>
+    Public Sub SeparateAxesMoveDataOntoAnAxisOnlyShiftedFromIt()
+        ' A control chart on separate axes: X data 0..10 on an X axis 10..20 (same width), Y data on its own 0..10.
+        Dim plot As New AxisLayoutModule.QCPlotType
+        plot.Axis = New ChartStructures.AxisParmsType(3) {}
+        plot.Axis(3).Ref.Minimum = 10 : plot.Axis(3).Ref.Maximum = 20 : plot.Axis(3).Ref.DataMaxNice = 10
+        plot.Axis(0).Ref.Maximum = 10 : plot.Axis(0).Ref.DataMaxNice = 10
+        plot.DataBounds.XMin = -1.7E+308 : plot.DataBounds.XMax = -1.7E+308
+        plot.DataBounds.YMin = -1.7E+308 : plot.DataBounds.YMax = -1.7E+308
+        plot.MaxDataIndex = 1 : plot.ActiveLines = {1} : plot.PD.NumGroups = 1
+        Dim lines(1) As AxisLayoutModule.QCPlotLineDataType
+        lines(1).Groups = New AxisLayoutModule.QCPlotPointArrayType(1) {}
+        lines(1).Groups(1).NumDataPoints = 1
+        lines(1).Groups(1).XYData = {Nothing, New AxisLayoutModule.QCPointType With {.X = 5, .Y = 5, .Lower = -1.7E+308, .Upper = -1.7E+308}}
+        Dim args() As Object = {plot, lines}
+        GetType(AxisLayoutModule).GetMethod("RescaleLineData", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, args)
+        lines = CType(args(1), AxisLayoutModule.QCPlotLineDataType())
+        Assert.Equal(15.0, lines(1).Groups(1).XYData(1).X)
+        Assert.Equal(5.0, lines(1).Groups(1).XYData(1).Y)
+    End Sub
 End Class

@@ -240,9 +240,9 @@ End Sub
         ' infinity or NaN rather than an exception.
         Dim xScale As Double = (axisXMax - axisXMin) / (dataXMax - dataXMin)
         Dim yScale As Double = (axisYMax - axisYMin) / (dataYMax - dataYMin)
-        ' Returns when both scale factors are 1 even if the offsets differ (axisXMin <> dataXMin or axisYMin <> dataYMin), so
-        ' a range that is only shifted is left as it is.
-        If xScale = 1 And yScale = 1 Then Return
+        ' Returns only when the map is the identity: both scale factors 1 and both offsets equal. A range that is
+        ' only shifted is still moved onto the axis.
+        If xScale = 1 And yScale = 1 And axisXMin = dataXMin And axisYMin = dataYMin Then Return
         For L = 0 To plot.MaxDataIndex
             If plot.ActiveLines.Contains(L) Then
                 For P = 1 To plot.PD.NumGroups
