@@ -31,33 +31,6 @@ Public Class GridFormSaveReadTests
     End Sub
 
     <Fact>
-    Public Sub AFailedSaveInPlaceIsNotReportedAsSaved()
-        Dim grid As BRAVATRO.GridForm = Charting.AppContext.ChartFormFactory.GetMainForm()
-        grid.ResetFileInfo()
-        grid.ResetWorkbook()
-        ' The program's own data file, whose name is now taken by a folder, so it cannot be written.
-        Dim folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
-        Dim file As String = IO.Path.Combine(folder, "data" & Charting.StringTable2.GetText(172067) & Charting.StringTable2.GetText(173115))
-        IO.Directory.CreateDirectory(file)
-        ' Closes the error boxes of the failed open and of the failed save.
-        Dim t As New Windows.Forms.Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               Dim box = Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().FirstOrDefault(Function(f) f.Visible AndAlso (f.Text = Charting.StringTable2.GetText(265176) OrElse f.Text = Charting.StringTable2.GetText(270498)))
-                               If box IsNot Nothing Then box.DialogResult = Windows.Forms.DialogResult.OK
-                           End Sub
-        Try
-            Charting.ExportHelpers.FillFileInfo(file, Charting.ReportSettings.ReportLayout, "")
-            t.Start()
-            Dim result = GetType(BRAVATRO.GridForm).GetMethod("SaveCurrentFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, Nothing)
-            Assert.Equal(-2, CInt(result))
-        Finally
-            t.Dispose()
-            grid.ResetFileInfo()
-            IO.Directory.Delete(folder, True)
-        End Try
-    End Sub
-
-    <Fact>
     Public Sub AnEditKeptUnsavedByAFailedSaveStillAsksToBeSaved()
         Dim grid As BRAVATRO.GridForm = Charting.AppContext.ChartFormFactory.GetMainForm()
         grid.ResetFileInfo()
@@ -78,7 +51,8 @@ Public Class GridFormSaveReadTests
         Try
             Charting.ExportHelpers.FillFileInfo(file, Charting.ReportSettings.ReportLayout, "")
             t.Start()
-            Assert.NotEqual(0S, grid.SaveMaybe())
+            ' The failed save returns -2 (not 0, saved) and keeps the edited flag.
+            Assert.Equal(-2S, grid.SaveMaybe())
             Assert.Equal(1, Charting.ReportSettings.DataEntryMode)
         Finally
             t.Dispose()

@@ -55,8 +55,7 @@ Partial Public NotInheritable Class GridForm
 
         Catch exk As Exception
 
-            ' An exception sets _isLocked, so the message below is shown and -2 is returned.
-            SaveCurrentFile = -2
+            ' An exception sets _isLocked, so the handler below shows the message and returns -2.
             _isLocked = True
 
 
