@@ -70,10 +70,10 @@ Partial Module BootstrapRegression
 
         For linReg.BT.j = 1 To N
 
-            ' The indices are drawn once per replicate, before the retry loop, so every retry
-            ' refits this same draw.
-            Call AppHelpers.DrawResampleIndices(linReg.BT.N, Xv)
+            ' The indices are drawn anew for each retry, so a draw that cannot be fitted is
+            ' replaced by another.
             For j0 = 1 To linReg.BT.Redos
+                Call AppHelpers.DrawResampleIndices(linReg.BT.N, Xv)
                 FitBootstrapSample(xData, yData, weights, SR, Xv, linReg.BT)
                 If linReg.BT.Trouble = 0 Then
                     Exit For
