@@ -422,6 +422,7 @@ Partial Module BoxPlotModule
                                                     legendText.Color = plot.Legend.TLab(1).TxT.Color
                                                 Case 1
                                                     'Specific color of line segment
+                                                    lineFormat = LineRenderer.GetLineFormat(groupIndex, connector.Line, plot.Box.Side(0).BoxFill)
                                                     legendText.Color = ChartAxisHelpers.GetFillArgb(lineFormat.Fill)
                                                     legendText.Transparency = lineFormat.Transparency
                                             End Select
