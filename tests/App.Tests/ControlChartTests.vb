@@ -67,4 +67,29 @@ Public Class ControlChartTests
         Assert.Equal((10 / 3.0) / (3 * sigma), p.cpk(1), 2)
         Assert.Contains("8.6506", text)
     End Sub
+    <Fact>
+    Public Sub CusumHeadStartIsGivenToEverySegment()
+        ' Two segments, one subgroup each, on their centre (z = 0): with H 5, K 0.5 and the head
+        ' start, each upper sum is 0 - 0.5 + 5 / 2 = 2.
+        Dim analyzer As New CapabilityAnalyzer()
+        Dim p As New ChartDataModule.QCXbarParmsType
+        p.showCusum = 1 : p.CusumH = 5 : p.CuSumK = 0.5 : p.CuSumStart = 1 : p.CuSumRestart = 0
+        p.obscount = 2
+        p.XCenter = New Double() {0, 10, 20} : p.XSigma = New Double() {0, 1, 1}
+        Dim obs(2) As ChartDataModule.Xbartype
+        For i = 1 To 2
+            obs(i).Count = 3 : obs(i).Segment = i : obs(i).Row = i : obs(i).xbar = 10 * i
+        Next
+        SetField(analyzer, "_chartParams", p)
+        SetField(analyzer, "_observations", obs)
+        SetField(analyzer, "_segmentCount2", 2)
+        SetField(analyzer, "_captions", Texts(200))
+        Using panel As New BRAVATRO.PanelFrm()
+            SetField(analyzer, "_panelForm", panel)
+            RunStep(analyzer, "ComputeCusumStatistics")
+        End Using
+        obs = CType(GetField(analyzer, "_observations"), ChartDataModule.Xbartype())
+        Assert.Equal(2.0, obs(1).Cusum.Upper, 9)
+        Assert.Equal(2.0, obs(2).Cusum.Upper, 9)
+    End Sub
 End Class

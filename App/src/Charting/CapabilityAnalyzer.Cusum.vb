@@ -12,6 +12,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 	''' the next.
 	''' </summary>
 	Private Sub ComputeCusumStatistics()
+		Dim firstPoint As Boolean
 
 		_cusumHLimit = _chartParams.CusumH
 		_negativeCusumHLimit = -_chartParams.CusumH
@@ -22,6 +23,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captions(120))
 				_upperCusum = 0
 				_lowerCusum = 0
+				firstPoint = True
 
 				' First find which subgroups are in the selected segment.
 				For _obsIndex = 1 To _chartParams.obscount Step 1
@@ -43,13 +45,14 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 							_observations(_obsIndex).Cusum.Lower = -1.7E+308
 						Else
 							' Start cusum
-							If _obsIndex = 1 Then
+							If firstPoint Then
 								' The head start of H/2 (for example 2.5 when H is 5) is applied
-								' only at the first observation.
+								' once per segment, at its first non-empty subgroup.
 								If _chartParams.CuSumStart <> 0 Then
 									_upperCusum = _chartParams.CusumH / 2
 									_lowerCusum = _chartParams.CusumH / 2
 								End If
+								firstPoint = False
 							End If
 
 							' The division is guarded by the XSigma > 0 test above. For example,
