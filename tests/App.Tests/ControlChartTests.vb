@@ -68,6 +68,28 @@ Public Class ControlChartTests
         Assert.Contains("8.6506", text)
     End Sub
     <Fact>
+    Public Sub CapabilityChiSquareCountsTheUpperTailOnce_InputsNoFileReads()
+        ' The same nine values: observed 3, 4 and 2 in the classes -1.5..-0.5, -0.5..0.5 and
+        ' 1.5..2.5 sigma. The classes up to 0.5 sigma expect 9 * 0.6915 = 6.2232 and hold 7; the
+        ' rest, where the remainder is pooled once the 0.95 point is passed, expect 2.7768 and
+        ' hold 2: chi-square 0.7768^2 / 6.2232 + 0.7768^2 / 2.7768 = 0.3143.
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim column() As Double = {1, 2, 3, 2, 4, 6, 3, 3, 6}
+        For r As Integer = 1 To 9
+            ExportHelpers.SetCellValueSafe(sheet, r, 45, column(r - 1))
+        Next
+        Dim analyzer As New CapabilityAnalyzer()
+        Dim p As New ChartDataModule.QCXbarParmsType
+        p.InputType = 0 : p.RespVar = 45 : p.SubgroupType = 1 : p.SubgroupSize = 3 : p.RowStop = 9
+        p.PrimaryMult = 3 : p.showCap = 1
+        SetField(analyzer, "_chartParams", p)
+        SetField(analyzer, "_alpha", 0.05)
+        ReportText(Sub(panel) analyzer.Run(187, Cells(203), panel))
+        Dim e1 As Double = 9 * (MathHelper2.NormalCdf(0.5))
+        Dim e2 As Double = 9 - e1
+        Assert.Equal((7 - e1) ^ 2 / e1 + (2 - e2) ^ 2 / e2, CDbl(GetField(analyzer, "_originX")), 6)
+    End Sub
+    <Fact>
     Public Sub CusumHeadStartIsGivenToEverySegment()
         ' Two segments, one subgroup each, on their centre (z = 0): with H 5, K 0.5 and the head
         ' start, each upper sum is 0 - 0.5 + 5 / 2 = 2.

@@ -130,11 +130,12 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                         _breakCount = 1
                     End If
 
-                    ' The open pool is closed only when its expected count is above 5, or at the
-                    ' last class. For example, with capcount 100 the lower tail expects about
+                    ' The open pool is closed only when its expected count is above 5, at the
+                    ' last class, or once it has taken the remainder, which already holds the
+                    ' later classes. For example, with capcount 100 the lower tail expects about
                     ' 0.62, so it is merged with the next class. After the pool that took the
                     ' remainder is closed, _breakCount is 2 and later classes add nothing.
-                    If ((_pooledExpected > 5) Or (_bucket = 8)) And (_breakCount < 2) Then
+                    If ((_pooledExpected > 5) Or (_bucket = 8) Or (_breakCount = 1)) And (_breakCount < 2) Then
                         _pointIndex = _pointIndex + 1
                         ' This is the chi-square term (observed minus expected) squared over
                         ' expected. For example, observed 12 and expected 10 give 4/10 = 0.4.

@@ -155,9 +155,10 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 End If
 
                 ' Bins are pooled until the pooled expected count is over 5, and the last bin
-                ' always closes a group. With PointCount at 2, no later group closes, and those
-                ' rows get a zero contribution.
-                If (PooledExpected > 5 Or Bucket = 8) And PointCount < 2 Then
+                ' always closes a group, as does the group that took the remainder, which
+                ' already holds the later bins. With PointCount at 2, no later group closes, and
+                ' those rows get a zero contribution.
+                If (PooledExpected > 5 Or Bucket = 8 Or PointCount = 1) And PointCount < 2 Then
                     TickCount = TickCount + 1
                     ' Contribution is (O - E)^2 / E for the pooled group. With E = 6.68 and O = 9
                     ' it is 5.3824 / 6.68, about 0.806.
