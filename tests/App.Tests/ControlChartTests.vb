@@ -90,6 +90,31 @@ Public Class ControlChartTests
         Assert.Equal((7 - e1) ^ 2 / e1 + (2 - e2) ^ 2 / e2, CDbl(GetField(analyzer, "_originX")), 6)
     End Sub
     <Fact>
+    Public Sub CapabilityNormalityTestOfASegmentUsesOnlyItsValues_InputsNoFileReads()
+        ' Rows 1-9 and 10-18 are two segments of three subgroups of three. The last segment's
+        ' Shapiro-Wilk W is that of its own nine values.
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim column() As Double = {1, 2, 3, 2, 4, 6, 3, 3, 6, 5, 7, 6, 8, 9, 7, 6, 8, 10}
+        For r As Integer = 1 To 18
+            ExportHelpers.SetCellValueSafe(sheet, r, 45, column(r - 1))
+        Next
+        Dim analyzer As New CapabilityAnalyzer()
+        Dim p As New ChartDataModule.QCXbarParmsType
+        p.InputType = 0 : p.RespVar = 45 : p.SubgroupType = 1 : p.SubgroupSize = 3 : p.RowStop = 18
+        p.PrimaryMult = 3 : p.showCap = 1
+        p.CalcRows.Method = 4
+        p.CalcRows.rowList = "1" & StringTable2.GetText(328418) & "9" & StringTable2.GetText(37146) & "10" & StringTable2.GetText(328418) & "18"
+        SetField(analyzer, "_chartParams", p)
+        SetField(analyzer, "_alpha", 0.05)
+        ReportText(Sub(panel) analyzer.Run(187, Cells(203), panel))
+        p = CType(GetField(analyzer, "_chartParams"), ChartDataModule.QCXbarParmsType)
+        Assert.Equal(9, p.capcount(2))
+        Dim second() As Double = {0, 5, 6, 6, 7, 7, 8, 8, 9, 10}
+        Dim w, prob As Double, err As Integer
+        ShapiroWilkHelper.ComputeShapiroWilk(9, second, w, prob, err)
+        Assert.Equal(w, CDbl(GetField(analyzer, "_shapiroW")), 9)
+    End Sub
+    <Fact>
     Public Sub CusumHeadStartIsGivenToEverySegment()
         ' Two segments, one subgroup each, on their centre (z = 0): with H 5, K 0.5 and the head
         ' start, each upper sum is 0 - 0.5 + 5 / 2 = 2.

@@ -43,6 +43,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 			_chartParams.cl4lower(_segmentIndex) = _chartParams.Mean(_segmentIndex) - 4 * _chartParams.Sigma(_segmentIndex)
 			_chartParams.cl4upper(_segmentIndex) = _chartParams.Mean(_segmentIndex) + 4 * _chartParams.Sigma(_segmentIndex)
 			_chartParams.capcount(_segmentIndex) = 0
+			_cycleCount = 0
 			
 			For _obsIndex = 1 To _chartParams.obscount
 				

@@ -29,6 +29,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
             _parameters.cl4lower(Phase) = _parameters.Mean(Phase) - 4 * _parameters.Sigma(Phase)  '4 sigma limits
             _parameters.cl4upper(Phase) = _parameters.Mean(Phase) + 4 * _parameters.Sigma(Phase)  '4 Sigma limits
             _parameters.capcount(Phase) = 0
+            GridLines = 0
             'Sigma histogram
             For _pointIndex = 1 To _parameters.obscount
                 ' Every 1000 points this ticks and posts a progress note.
