@@ -67,4 +67,76 @@ Public Class ControlChartTests
         Assert.Equal((10 / 3.0) / (3 * sigma), p.cpk(1), 2)
         Assert.Contains("8.6506", text)
     End Sub
+    <Fact>
+    Public Sub CapabilityChiSquareCountsTheUpperTailOnce_InputsNoFileReads()
+        ' The same nine values: observed 3, 4 and 2 in the classes -1.5..-0.5, -0.5..0.5 and
+        ' 1.5..2.5 sigma. The classes up to 0.5 sigma expect 9 * 0.6915 = 6.2232 and hold 7; the
+        ' rest, where the remainder is pooled once the 0.95 point is passed, expect 2.7768 and
+        ' hold 2: chi-square 0.7768^2 / 6.2232 + 0.7768^2 / 2.7768 = 0.3143.
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim column() As Double = {1, 2, 3, 2, 4, 6, 3, 3, 6}
+        For r As Integer = 1 To 9
+            ExportHelpers.SetCellValueSafe(sheet, r, 45, column(r - 1))
+        Next
+        Dim analyzer As New CapabilityAnalyzer()
+        Dim p As New ChartDataModule.QCXbarParmsType
+        p.InputType = 0 : p.RespVar = 45 : p.SubgroupType = 1 : p.SubgroupSize = 3 : p.RowStop = 9
+        p.PrimaryMult = 3 : p.showCap = 1
+        SetField(analyzer, "_chartParams", p)
+        SetField(analyzer, "_alpha", 0.05)
+        ReportText(Sub(panel) analyzer.Run(187, Cells(203), panel))
+        Dim e1 As Double = 9 * (MathHelper2.NormalCdf(0.5))
+        Dim e2 As Double = 9 - e1
+        Assert.Equal((7 - e1) ^ 2 / e1 + (2 - e2) ^ 2 / e2, CDbl(GetField(analyzer, "_originX")), 6)
+    End Sub
+    <Fact>
+    Public Sub CapabilityNormalityTestOfASegmentUsesOnlyItsValues_InputsNoFileReads()
+        ' Rows 1-9 and 10-18 are two segments of three subgroups of three. The last segment's
+        ' Shapiro-Wilk W is that of its own nine values.
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim column() As Double = {1, 2, 3, 2, 4, 6, 3, 3, 6, 5, 7, 6, 8, 9, 7, 6, 8, 10}
+        For r As Integer = 1 To 18
+            ExportHelpers.SetCellValueSafe(sheet, r, 45, column(r - 1))
+        Next
+        Dim analyzer As New CapabilityAnalyzer()
+        Dim p As New ChartDataModule.QCXbarParmsType
+        p.InputType = 0 : p.RespVar = 45 : p.SubgroupType = 1 : p.SubgroupSize = 3 : p.RowStop = 18
+        p.PrimaryMult = 3 : p.showCap = 1
+        p.CalcRows.Method = 4
+        p.CalcRows.rowList = "1" & StringTable2.GetText(328418) & "9" & StringTable2.GetText(37146) & "10" & StringTable2.GetText(328418) & "18"
+        SetField(analyzer, "_chartParams", p)
+        SetField(analyzer, "_alpha", 0.05)
+        ReportText(Sub(panel) analyzer.Run(187, Cells(203), panel))
+        p = CType(GetField(analyzer, "_chartParams"), ChartDataModule.QCXbarParmsType)
+        Assert.Equal(9, p.capcount(2))
+        Dim second() As Double = {0, 5, 6, 6, 7, 7, 8, 8, 9, 10}
+        Dim w, prob As Double, err As Integer
+        ShapiroWilkHelper.ComputeShapiroWilk(9, second, w, prob, err)
+        Assert.Equal(w, CDbl(GetField(analyzer, "_shapiroW")), 9)
+    End Sub
+    <Fact>
+    Public Sub CusumHeadStartIsGivenToEverySegment()
+        ' Two segments, one subgroup each, on their centre (z = 0): with H 5, K 0.5 and the head
+        ' start, each upper sum is 0 - 0.5 + 5 / 2 = 2.
+        Dim analyzer As New CapabilityAnalyzer()
+        Dim p As New ChartDataModule.QCXbarParmsType
+        p.showCusum = 1 : p.CusumH = 5 : p.CuSumK = 0.5 : p.CuSumStart = 1 : p.CuSumRestart = 0
+        p.obscount = 2
+        p.XCenter = New Double() {0, 10, 20} : p.XSigma = New Double() {0, 1, 1}
+        Dim obs(2) As ChartDataModule.Xbartype
+        For i = 1 To 2
+            obs(i).Count = 3 : obs(i).Segment = i : obs(i).Row = i : obs(i).xbar = 10 * i
+        Next
+        SetField(analyzer, "_chartParams", p)
+        SetField(analyzer, "_observations", obs)
+        SetField(analyzer, "_segmentCount2", 2)
+        SetField(analyzer, "_captions", Texts(200))
+        Using panel As New BRAVATRO.PanelFrm()
+            SetField(analyzer, "_panelForm", panel)
+            RunStep(analyzer, "ComputeCusumStatistics")
+        End Using
+        obs = CType(GetField(analyzer, "_observations"), ChartDataModule.Xbartype())
+        Assert.Equal(2.0, obs(1).Cusum.Upper, 9)
+        Assert.Equal(2.0, obs(2).Cusum.Upper, 9)
+    End Sub
 End Class
