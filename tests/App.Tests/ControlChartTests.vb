@@ -67,4 +67,20 @@ Public Class ControlChartTests
         Assert.Equal((10 / 3.0) / (3 * sigma), p.cpk(1), 2)
         Assert.Contains("8.6506", text)
     End Sub
+    <Fact>
+    Public Sub FixedMeanGivenAsTrueIsTheCentreTheReportPrints_InputsNoFileReads()
+        ' A fixed mean of 5 whose flag holds -1 (True): the limits are centred on 5, so the report's
+        ' centre row is the fixed one with 5, not the grand mean 10/3.
+        Dim chart As New ChartData()
+        Dim p As New ChartDataModule.QCXbarParmsType
+        p.InputType = 1 : p.NumVars = 3 : p.RowStop = 3 : p.PrimaryMult = 3 : p.PrimaryFlag = 1
+        p.FixedMeanInt = -1 : p.fixedxbar = 5
+        SetField(chart, "_parameters", p)
+        SetField(chart, "_valueEntries", SubgroupColumns())
+        SetField(chart, "_labelIndex", 3) : SetField(chart, "_binCount", 42) : SetField(chart, "_columnSpan", 1)
+        Dim text = ReportText(Sub(panel) chart.Run(328, Cells(203), panel))
+        p = CType(GetField(chart, "_parameters"), ChartDataModule.QCXbarParmsType)
+        Assert.Equal(5.0, p.XCenter(1), 9)
+        Assert.Contains(StringTable2.GetText(874950) & vbTab & "5", text)
+    End Sub
 End Class

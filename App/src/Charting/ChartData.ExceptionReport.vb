@@ -52,9 +52,9 @@ Namespace Charting
             ReportPrinter.SetPosition(_heType, 1, 1)
             ReportPrinter.WriteCell(StringTable2.GetText(874897), 0, StringTable2.GetText(318728), 0, _heType)
             ReportPrinter.SetPosition(_heType, 0, 0)
-            ' A FixedMeanInt of 1 takes the center from column 0 of _centerMatrix, and any other
-            ' value takes it from column 1.
-            If _parameters.FixedMeanInt = 1 Then
+            ' A nonzero FixedMeanInt takes the center from column 0 of _centerMatrix, as the limits
+            ' do; 0 takes it from column 1.
+            If _parameters.FixedMeanInt <> 0 Then
                 ReportPrinter.WriteCell(StringTable2.GetText(874950), 0, _centerMatrix(_chartIndex2, 0), _subgroupSize, _heType)
             Else
                 ReportPrinter.WriteCell(StringTable2.GetText(875005), 0, _centerMatrix(_chartIndex2, 1), _subgroupSize, _heType)
