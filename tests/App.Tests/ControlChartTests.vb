@@ -67,20 +67,37 @@ Public Class ControlChartTests
         Assert.Equal((10 / 3.0) / (3 * sigma), p.cpk(1), 2)
         Assert.Contains("8.6506", text)
     End Sub
-    <Fact>
-    Public Sub FixedMeanGivenAsTrueIsTheCentreTheReportPrints_InputsNoFileReads()
-        ' A fixed mean of 5 whose flag holds -1 (True): the limits are centred on 5, so the report's
-        ' centre row is the fixed one with 5, not the grand mean 10/3.
-        Dim chart As New ChartData()
+    <Theory>
+    <InlineData(322, 820311)>
+    <InlineData(326, 874950)>
+    <InlineData(327, 874950)>
+    <InlineData(328, 874950)>
+    <InlineData(329, 820311)>
+    <InlineData(330, 820311)>
+    Public Sub FixedMeanGivenAsTrueIsTheCentreTheReportPrints_InputsNoFileReads(procedure As Integer, fixedRow As Integer)
+        ' A fixed mean of 5 whose flag holds -1 (True): the limits are centred on 5, so the report
+        ' prints the fixed centre 5, beside or in place of the grand mean 10/3.
         Dim p As New ChartDataModule.QCXbarParmsType
         p.InputType = 1 : p.NumVars = 3 : p.RowStop = 3 : p.PrimaryMult = 3 : p.PrimaryFlag = 1
         p.FixedMeanInt = -1 : p.fixedxbar = 5
-        SetField(chart, "_parameters", p)
-        SetField(chart, "_valueEntries", SubgroupColumns())
-        SetField(chart, "_labelIndex", 3) : SetField(chart, "_binCount", 42) : SetField(chart, "_columnSpan", 1)
-        Dim text = ReportText(Sub(panel) chart.Run(328, Cells(203), panel))
-        p = CType(GetField(chart, "_parameters"), ChartDataModule.QCXbarParmsType)
-        Assert.Equal(5.0, p.XCenter(1), 9)
-        Assert.Contains(StringTable2.GetText(874950) & vbTab & "5", text)
+        Dim chart As Object, fields() As Object
+        Select Case procedure
+            Case 322 : chart = New ChartDataBuilder() : fields = {"_parameters", p, "_valueRecords", 0, "_labelIndex", 3, "_ruleNumber", 42, "_layoutColumns", 1}
+            Case 326 : chart = New ControlChartBuilder() : fields = {"_parameters", p, "SampleValues", 0, "Gap", 3, "Degree", 42, "Layer", 1}
+            Case 327 : chart = New ControlChartBuilder2() : fields = {"_barParams", p, "_valueSetA", 0, "_anchorCol", 3, "_sampleSize", 42, "_hasDetailRows", 1}
+            Case 328 : chart = New ChartData() : fields = {"_parameters", p, "_valueEntries", 0, "_labelIndex", 3, "_binCount", 42, "_columnSpan", 1}
+            Case 329 : chart = New ChartReportBuilder3() : fields = {"_chartParams", p, "ValueRecords", 0, "MaxCount", 3, "PageNumber", 42, "SectionIndex", 1}
+            Case Else
+                p.showCap = 1
+                chart = New ReportBuilder13() : fields = {"_chartParams", p, "_valueItems", 0, "_focusIndex", 3, "_dataStart", 42, "_lastSection", 1}
+        End Select
+        fields(3) = SubgroupColumns()
+        For f As Integer = 0 To fields.Length - 1 Step 2
+            SetField(chart, CStr(fields(f)), fields(f + 1))
+        Next
+        Dim text = ReportText(Sub(panel) chart.Run(procedure, Cells(250), panel))
+        Assert.Contains(StringTable2.GetText(fixedRow) & vbTab & "5", text)
+        ' The capability page labels the mean it prints as the fixed one.
+        If procedure = 330 Then Assert.Contains(ResourceStrings.GetString(820768) & vbTab & "5", text)
     End Sub
 End Class

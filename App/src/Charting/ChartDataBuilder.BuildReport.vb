@@ -51,9 +51,9 @@ Partial Friend NotInheritable Class ChartDataBuilder
 
         ReportPrinter.SetPosition(_entryType, 0, 0)
         ReportPrinter.WriteCell(StringTable2.GetText(1210728), 0, CenterTable(Index, 1), _decimalPlaces, _entryType)
-        ' The fixed centre row appears only when FixedMeanInt = 1, beside the estimated centre
-        ' from column 1.
-        If _parameters.FixedMeanInt = 1 Then ReportPrinter.WriteCell(StringTable2.GetText(820311), 0, CenterTable(Index, 0), _decimalPlaces, _entryType)
+        ' The fixed centre row appears only when FixedMeanInt is nonzero, beside the estimated
+        ' centre from column 1.
+        If _parameters.FixedMeanInt <> 0 Then ReportPrinter.WriteCell(StringTable2.GetText(820311), 0, CenterTable(Index, 0), _decimalPlaces, _entryType)
 
         ' _chartKind and ColumnIndex or RangeChart pick which table and column supply the printed
         ' dispersion value.

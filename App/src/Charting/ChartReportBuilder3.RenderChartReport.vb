@@ -61,9 +61,9 @@ Namespace Charting
             ReportPrinter.SetPosition(HeKind, 0, 0)
 
             ReportPrinter.WriteCell(StringTable2.GetText(820264), 0, Mesh(_currentIndex, 1), RowIndex, HeKind)
-            ' The target mean row appears only when FixedMeanInt is 1. Otherwise only the column-1
-            ' value of Mesh is shown.
-            If _chartParams.FixedMeanInt = 1 Then
+            ' The target mean row appears only when FixedMeanInt is nonzero. Otherwise only the
+            ' column-1 value of Mesh is shown.
+            If _chartParams.FixedMeanInt <> 0 Then
                 ReportPrinter.WriteCell(StringTable2.GetText(820311), 0, Mesh(_currentIndex, 0), RowIndex, HeKind)
             End If
 

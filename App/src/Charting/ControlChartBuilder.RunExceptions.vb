@@ -105,9 +105,9 @@ Namespace Charting
             Call ReportPrinter.SetPosition(Header, 1, 1)
             Call ReportPrinter.WriteCell(StringTable2.GetText(874897), 0, StringTable2.GetText(318728), 0, Header)
             Call ReportPrinter.SetPosition(Header, 0, 0)
-            ' FixedMeanInt 1 shows the target mean from column 0; otherwise the mean from column 1
-            ' is shown.
-            If _parameters.FixedMeanInt = 1 Then
+            ' A nonzero FixedMeanInt shows the target mean from column 0, as the limits take it;
+            ' otherwise the mean from column 1 is shown.
+            If _parameters.FixedMeanInt <> 0 Then
                 Call ReportPrinter.WriteCell(StringTable2.GetText(874950), 0, MeanTable(Phase, 0), SampleSize, Header)
             Else
                 Call ReportPrinter.WriteCell(StringTable2.GetText(875005), 0, MeanTable(Phase, 1), SampleSize, Header)

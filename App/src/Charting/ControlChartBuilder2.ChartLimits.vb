@@ -44,9 +44,9 @@ Namespace Charting
             ReportPrinter.SetPosition(_heParms, 1, 1)
             ReportPrinter.WriteCell(StringTable2.GetText(874897), 0, StringTable2.GetText(318728), 0, _heParms)
             ReportPrinter.SetPosition(_heParms, 0, 0)
-            ' A FixedMeanInt of 1 prints column 0 of the centre table. Any other value prints
-            ' column 1.
-            If _barParams.FixedMeanInt = 1 Then
+            ' A nonzero FixedMeanInt prints column 0 of the centre table, as the limits take it.
+            ' 0 prints column 1.
+            If _barParams.FixedMeanInt <> 0 Then
                 ReportPrinter.WriteCell(StringTable2.GetText(874950), 0, _centerTable(_chartIndex, 0), _alignment, _heParms)
             Else
                 ReportPrinter.WriteCell(StringTable2.GetText(875005), 0, _centerTable(_chartIndex, 1), _alignment, _heParms)

@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class ReportBuilder13
             ReportPrinter.SetPosition(Report, 0, 0)
             ReportPrinter.WriteCell(StringTable2.GetText(820264), 0, _centerTable(_segmentNumber, 1), _decimalPlaces2, Report)
             ' If Fixed Mean then Enter, Else Skip
-            If _chartParams.FixedMeanInt = 1 Then
+            If _chartParams.FixedMeanInt <> 0 Then
                 ReportPrinter.WriteCell(StringTable2.GetText(820311), 0, _centerTable(_segmentNumber, 0), _decimalPlaces2, Report)
             End If
             ReportPrinter.Commit(Report)

@@ -44,7 +44,7 @@ Namespace Charting
 
             ' Only the label depends on whether the mean is fixed. The value is always the segment
             ' mean.
-            If _chartParams.FixedMeanInt = 1 Then
+            If _chartParams.FixedMeanInt <> 0 Then
                 ReportPrinter.WriteCell(ResourceStrings.GetString(820768), 0, _chartParams.Mean(_segmentNumber), _decimalPlaces2, Report)
             Else
                 ReportPrinter.WriteCell(ResourceStrings.GetString(820811), 0, _chartParams.Mean(_segmentNumber), _decimalPlaces2, Report)
