@@ -183,8 +183,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             ' The trend runs from x = 1 (a + b) to x = obscount (a + b * obscount). Each end takes
             ' its coefficients from that observation's own segment. With a = 2, b = 0.5 and 20
             ' observations the ends are 2.5 and 12.
-            LinearTrend(1) = _chartParams.arbar(_observations(1).Segment) + _chartParams.brbar(_observations(1).Segment)
-            LinearTrend(2) = _chartParams.arbar(_observations(_chartParams.obscount).Segment) + _chartParams.brbar(_observations(_chartParams.obscount).Segment) * _chartParams.obscount
+            LinearTrend(1) = _chartParams.arbar(Math.Abs(_observations(1).Segment)) + _chartParams.brbar(Math.Abs(_observations(1).Segment))
+            LinearTrend(2) = _chartParams.arbar(Math.Abs(_observations(_chartParams.obscount).Segment)) + _chartParams.brbar(Math.Abs(_observations(_chartParams.obscount).Segment)) * _chartParams.obscount
             AxisLayoutModule.AddPoint(1, LinearTrend(1), QCDat(3).Groups(1))
             AxisLayoutModule.AddPoint(_chartParams.obscount, LinearTrend(2), QCDat(3).Groups(1))
             Dim LabelSub As ChartStructures.LabelSubstitutesType

@@ -304,10 +304,10 @@ Partial Friend NotInheritable Class ChartDataBuilder
 				'You need to scale this because the line segments are 
 				' scaled for time.
 
-				rLine(1) = _parameters.arbar(XbarTypes(firstIndex).Segment) + _parameters.brbar(XbarTypes(firstIndex).Segment) * _dataRowCount
+				rLine(1) = _parameters.arbar(Math.Abs(XbarTypes(firstIndex).Segment)) + _parameters.brbar(Math.Abs(XbarTypes(firstIndex).Segment)) * _dataRowCount
 				' The line starts at firstIndex, so it begins at the same point as the plotted
 				' data when the first point is skipped.
-				rLine(2) = _parameters.arbar(XbarTypes(_parameters.obscount).Segment) + _parameters.brbar(XbarTypes(_parameters.obscount).Segment) * _rowEnd
+				rLine(2) = _parameters.arbar(Math.Abs(XbarTypes(_parameters.obscount).Segment)) + _parameters.brbar(Math.Abs(XbarTypes(_parameters.obscount).Segment)) * _rowEnd
 
 				AxisLayoutModule.AddPoint(firstIndex, rLine(1), arg(3).Groups(1))
 				AxisLayoutModule.AddPoint(_parameters.obscount, rLine(2), arg(3).Groups(1))

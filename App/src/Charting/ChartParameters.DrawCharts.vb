@@ -255,8 +255,8 @@ Namespace Charting
         ReDim XX(2)
         ' The trend line starts at subgroup i2, not 1, so it lines up with the first plotted range
         ' point.
-        XX(1) = _chartParams.arbar(XbarCharts(i2).Segment) + _chartParams.brbar(XbarCharts(i2).Segment) * CategoryCount
-        XX(2) = _chartParams.arbar(XbarCharts(_chartParams.obscount).Segment) + _chartParams.brbar(XbarCharts(_chartParams.obscount).Segment) * FillStyle
+        XX(1) = _chartParams.arbar(System.Math.Abs(XbarCharts(i2).Segment)) + _chartParams.brbar(System.Math.Abs(XbarCharts(i2).Segment)) * CategoryCount
+        XX(2) = _chartParams.arbar(System.Math.Abs(XbarCharts(_chartParams.obscount).Segment)) + _chartParams.brbar(System.Math.Abs(XbarCharts(_chartParams.obscount).Segment)) * FillStyle
         AxisLayoutModule.AddPoint(CDbl(i2), XX(1), AllLines(3).Groups(1))
         AxisLayoutModule.AddPoint(CDbl(_chartParams.obscount), XX(2), AllLines(3).Groups(1))
         If _chartParams.RangeChart = 0 Then

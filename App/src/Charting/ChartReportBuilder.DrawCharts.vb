@@ -282,8 +282,8 @@ Namespace Charting
                 ReDim sdcap(2)
                 ' The trend line begins at the first plotted subgroup, obsmaxrs, using that
                 ' subgroup's segment, so it starts at the same x position as the data.
-                sdcap(1) = Parameters.arbar(Bars(obsmaxrs).Segment) + (Parameters.brbar(Bars(obsmaxrs).Segment) * FirstRowIndex)
-                sdcap(2) = Parameters.arbar(Bars(Parameters.obscount).Segment) + (Parameters.brbar(Bars(Parameters.obscount).Segment) * LastRowIndex)
+                sdcap(1) = Parameters.arbar(Math.Abs(Bars(obsmaxrs).Segment)) + (Parameters.brbar(Math.Abs(Bars(obsmaxrs).Segment)) * FirstRowIndex)
+                sdcap(2) = Parameters.arbar(Math.Abs(Bars(Parameters.obscount).Segment)) + (Parameters.brbar(Math.Abs(Bars(Parameters.obscount).Segment)) * LastRowIndex)
                 AxisLayoutModule.AddPoint(obsmaxrs, sdcap(1), ochartgrpr(3).Groups(1))
                 AxisLayoutModule.AddPoint(Parameters.obscount, sdcap(2), ochartgrpr(3).Groups(1))
 

@@ -279,8 +279,8 @@ Namespace Charting
 
                 ' The trend line starts at mylim2, not 1, so it begins at the first subgroup that
                 ' was plotted.
-                mycal(1) = _chartParams.arbar(_xbarRecords(mylim2).Segment) + _chartParams.brbar(_xbarRecords(mylim2).Segment) * PanelWidth
-                mycal(2) = _chartParams.arbar(_xbarRecords(_chartParams.obscount).Segment) + _chartParams.brbar(_xbarRecords(_chartParams.obscount).Segment) * AxisType
+                mycal(1) = _chartParams.arbar(Abs(_xbarRecords(mylim2).Segment)) + _chartParams.brbar(Abs(_xbarRecords(mylim2).Segment)) * PanelWidth
+                mycal(2) = _chartParams.arbar(Abs(_xbarRecords(_chartParams.obscount).Segment)) + _chartParams.brbar(Abs(_xbarRecords(_chartParams.obscount).Segment)) * AxisType
 
                 AxisLayoutModule.AddPoint(mylim2, mycal(1), myplot(3).Groups(1))
                 AxisLayoutModule.AddPoint(_chartParams.obscount, mycal(2), myplot(3).Groups(1))

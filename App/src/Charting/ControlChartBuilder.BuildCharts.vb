@@ -172,8 +172,8 @@ Namespace Charting
                 ' The trend line runs from a + b * row at the first row to the same at the last
                 ' row, each end using its own segment's coefficients. Example: a = 2, b = 0.5 and
                 ' rows 1 to 20 give 2.5 and 12.
-                Yarray(1) = _parameters.arbar(_points(1).Segment) + _parameters.brbar(_points(1).Segment) * _firstRow
-                Yarray(2) = _parameters.arbar(_points(_parameters.obscount).Segment) + _parameters.brbar(_points(_parameters.obscount).Segment) * _lastRow
+                Yarray(1) = _parameters.arbar(Math.Abs(_points(1).Segment)) + _parameters.brbar(Math.Abs(_points(1).Segment)) * _firstRow
+                Yarray(2) = _parameters.arbar(Math.Abs(_points(_parameters.obscount).Segment)) + _parameters.brbar(Math.Abs(_points(_parameters.obscount).Segment)) * _lastRow
                 Call AxisLayoutModule.AddPoint(1, Yarray(1), PLines(3).Groups(1))
                 Call AxisLayoutModule.AddPoint(_parameters.obscount, Yarray(2), PLines(3).Groups(1))
 

@@ -320,8 +320,8 @@ Partial Friend NotInheritable Class ControlChartCalculator
 
             ' The start uses subgroup q's segment and is placed at x = q, so a skipped first
             ' subgroup is skipped here as well.
-            w(1) = _chartParams.arbar(_subgroups(q).Segment) + _chartParams.brbar(_subgroups(q).Segment) * Me.Precision
-            w(2) = _chartParams.arbar(_subgroups(_chartParams.obscount).Segment) + _chartParams.brbar(_subgroups(_chartParams.obscount).Segment) * Me.SelectionStart
+            w(1) = _chartParams.arbar(System.Math.Abs(_subgroups(q).Segment)) + _chartParams.brbar(System.Math.Abs(_subgroups(q).Segment)) * Me.Precision
+            w(2) = _chartParams.arbar(System.Math.Abs(_subgroups(_chartParams.obscount).Segment)) + _chartParams.brbar(System.Math.Abs(_subgroups(_chartParams.obscount).Segment)) * Me.SelectionStart
             AxisLayoutModule.AddPoint(q, w(1), s(3).Groups(1))
             AxisLayoutModule.AddPoint(_chartParams.obscount, w(2), s(3).Groups(1))
 
