@@ -139,4 +139,37 @@ Public Class ControlChartTests
         Assert.Equal(2.0, obs(1).Cusum.Upper, 9)
         Assert.Equal(2.0, obs(2).Cusum.Upper, 9)
     End Sub
+    <Theory>
+    <InlineData(322, 820311)>
+    <InlineData(326, 874950)>
+    <InlineData(327, 874950)>
+    <InlineData(328, 874950)>
+    <InlineData(329, 820311)>
+    <InlineData(330, 820311)>
+    Public Sub FixedMeanGivenAsTrueIsTheCentreTheReportPrints_InputsNoFileReads(procedure As Integer, fixedRow As Integer)
+        ' A fixed mean of 5 whose flag holds -1 (True): the limits are centred on 5, so the report
+        ' prints the fixed centre 5, beside or in place of the grand mean 10/3.
+        Dim p As New ChartDataModule.QCXbarParmsType
+        p.InputType = 1 : p.NumVars = 3 : p.RowStop = 3 : p.PrimaryMult = 3 : p.PrimaryFlag = 1
+        p.FixedMeanInt = -1 : p.fixedxbar = 5
+        Dim chart As Object, fields() As Object
+        Select Case procedure
+            Case 322 : chart = New ChartDataBuilder() : fields = {"_parameters", p, "_valueRecords", 0, "_labelIndex", 3, "_ruleNumber", 42, "_layoutColumns", 1}
+            Case 326 : chart = New ControlChartBuilder() : fields = {"_parameters", p, "SampleValues", 0, "Gap", 3, "Degree", 42, "Layer", 1}
+            Case 327 : chart = New ControlChartBuilder2() : fields = {"_barParams", p, "_valueSetA", 0, "_anchorCol", 3, "_sampleSize", 42, "_hasDetailRows", 1}
+            Case 328 : chart = New ChartData() : fields = {"_parameters", p, "_valueEntries", 0, "_labelIndex", 3, "_binCount", 42, "_columnSpan", 1}
+            Case 329 : chart = New ChartReportBuilder3() : fields = {"_chartParams", p, "ValueRecords", 0, "MaxCount", 3, "PageNumber", 42, "SectionIndex", 1}
+            Case Else
+                p.showCap = 1
+                chart = New ReportBuilder13() : fields = {"_chartParams", p, "_valueItems", 0, "_focusIndex", 3, "_dataStart", 42, "_lastSection", 1}
+        End Select
+        fields(3) = SubgroupColumns()
+        For f As Integer = 0 To fields.Length - 1 Step 2
+            SetField(chart, CStr(fields(f)), fields(f + 1))
+        Next
+        Dim text = ReportText(Sub(panel) chart.Run(procedure, Cells(250), panel))
+        Assert.Contains(StringTable2.GetText(fixedRow) & vbTab & "5", text)
+        ' The capability page labels the mean it prints as the fixed one.
+        If procedure = 330 Then Assert.Contains(ResourceStrings.GetString(820768) & vbTab & "5", text)
+    End Sub
 End Class
