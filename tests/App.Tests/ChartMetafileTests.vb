@@ -62,8 +62,9 @@ Public Class ChartMetafileTests
         Return e.Axis(e.Meta.LoNum).Ref.DataMax
     End Function
 
-    ' The same for a bar chart, drawn as BarChartRenderer.FinishGraphics draws it.
-    Private Shared Function BarChartTop(ByVal values() As Double, ByVal file As String) As Double
+    ' The same for a bar chart, drawn as BarChartRenderer.FinishGraphics draws it (stack 2: stacked bars), with the
+    ' bottom of its value axis.
+    Private Shared Function BarChartTop(ByVal values() As Double, ByVal file As String, Optional ByVal stack As Integer = 0, Optional ByRef bottom As Double = 0) As Double
         Dim d As BoxPlotModule.BoxPlotInStructure = TwoGroups(values, file)
         d.SPL.Formtype = BRAVATRO.Enums._FormType.BarChartFrm1
         Dim chart As BarChartRenderer.BarChartStructure
@@ -73,8 +74,10 @@ Public Class ChartMetafileTests
         ' The bars' base line at 0, given as the chart's own line (the default one is hidden string 5584).
         chart.CustomExtendLine = True
         chart.BarExtendLine.Txt = "0"
+        chart.BarS.Stack = stack
         BarChartRenderer.RenderBarChart(d, chart, New System.ComponentModel.BackgroundWorker)
         Assert.True(IO.File.Exists(file))
+        bottom = chart.Axis(0).Ref.DataMin
         Return chart.Axis(0).Ref.DataMax
     End Function
 
@@ -138,6 +141,12 @@ Public Class ChartMetafileTests
             Assert.Equal(90.0, BoxPlotTop({1, 2, 3, 4, 20, 30, 40, 90}, IO.Path.Combine(folder, "b.emf")))
             Assert.Equal(7.0, BarChartTop({3, 7}, IO.Path.Combine(folder, "c.emf")))
             Assert.Equal(12.0, BarChartTop({3, 12}, IO.Path.Combine(folder, "d.emf")))
+            ' Negative values reach the value axis, one by one and as a stack's negative sum.
+            Dim bottom As Double
+            BarChartTop({-5, 3}, IO.Path.Combine(folder, "e.emf"), 0, bottom)
+            Assert.Equal(-5.0, bottom)
+            BarChartTop({-5, -4, 3, 2}, IO.Path.Combine(folder, "f.emf"), 2, bottom)
+            Assert.Equal(-9.0, bottom)
         Finally
             IO.Directory.Delete(folder, True)
         End Try

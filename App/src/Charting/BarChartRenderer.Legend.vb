@@ -596,9 +596,8 @@ Namespace Charting
             Dim j = 1
             ' ybMat is read from index 1 to n0, and Y is overwritten in place.
             For i2 = j To n0
-                ' Only values of zero or more are rescaled and counted; negative Y values are left
-                ' unchanged and do not affect the range.
-                If ybMat(i2).Y >= 0 Then
+                ' Only missing values (-1.7E+308) are left unchanged and do not affect the range.
+                If ybMat(i2).Y <> -1.7E+308 Then
                     ybMat(i2).Y = ((ybMat(i2).Y - Ref_Min_Nice) * PctScale) + Ref_Min
 
                     If (ChartType <> 2) Then
