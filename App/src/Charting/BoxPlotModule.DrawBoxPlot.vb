@@ -620,12 +620,12 @@ Namespace Charting
                                 ' minor grid active.
                                 If plot.Axis(plot.Meta.HiHort).GridMajor.Active Then drawHoriz = True
                                 If plot.Axis(plot.Meta.HiHort).GridMinor.Active Then drawHoriz = True
-                                If drawHoriz Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesHMajor, plot.Axis(plot.Meta.HiHort), plot.Meta, ghPlot)
+                                If drawHoriz Then Call LineRenderer.DrawAxisPart(2, plot.Axis(plot.Meta.HiHort), plot.Meta, ghPlot)
 
                                 If drawHoriz = False Then
                                     If plot.Axis(plot.Meta.LoHort).GridMajor.Active Then drawHoriz = True
                                     If plot.Axis(plot.Meta.LoHort).GridMinor.Active Then drawHoriz = True
-                                    If drawHoriz Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesHMajor, plot.Axis(plot.Meta.LoHort), plot.Meta, ghPlot)
+                                    If drawHoriz Then Call LineRenderer.DrawAxisPart(2, plot.Axis(plot.Meta.LoHort), plot.Meta, ghPlot)
                                 End If
                                 'Draws Extra lines that are on the X data
                                 Call LineRenderer.DrawRotatedExtraLines(0, plot.Meta, plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.Axis(plot.Meta.LoVert), plot.Axis(plot.Meta.HiHort), ghPlot)
@@ -638,19 +638,19 @@ Namespace Charting
                                 ' axis taking priority over the high one.
                                 If plot.Axis(plot.Meta.LoVert).GridMajor.Active Then drawVert = True
                                 If plot.Axis(plot.Meta.LoVert).GridMinor.Active Then drawVert = True
-                                If drawVert Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesNMajor, plot.Axis(plot.Meta.LoVert), plot.Meta, ghPlot)
+                                If drawVert Then Call LineRenderer.DrawAxisPart(3, plot.Axis(plot.Meta.LoVert), plot.Meta, ghPlot)
 
                                 If drawVert = False Then
                                     If plot.Axis(plot.Meta.HiVert).GridMajor.Active Then drawVert = True
                                     If plot.Axis(plot.Meta.HiVert).GridMinor.Active Then drawVert = True
-                                    If drawVert Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesNMajor, plot.Axis(plot.Meta.HiVert), plot.Meta, ghPlot)
+                                    If drawVert Then Call LineRenderer.DrawAxisPart(3, plot.Axis(plot.Meta.HiVert), plot.Meta, ghPlot)
                                 End If
                                 'Draws Extra lines that are on the Y data
                                 Call LineRenderer.DrawRotatedExtraLines(1, plot.Meta, plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.Axis(plot.Meta.LoVert), plot.Axis(plot.Meta.HiHort), ghPlot)
                             Case _POrder.NumAxisHMajor
                                 'Draws the 0% and 100% on the Horizontal Categorical axis
-                                If plot.Axis(plot.Meta.HiHort).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHMajor, plot.Axis(plot.Meta.HiHort), plot.Meta, ghPlot)
-                                If plot.Axis(plot.Meta.LoHort).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHMajor, plot.Axis(plot.Meta.LoHort), plot.Meta, ghPlot)
+                                If plot.Axis(plot.Meta.HiHort).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(4, plot.Axis(plot.Meta.HiHort), plot.Meta, ghPlot)
+                                If plot.Axis(plot.Meta.LoHort).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(4, plot.Axis(plot.Meta.LoHort), plot.Meta, ghPlot)
                             Case _POrder.NumAxisNMajor
                                 'Draws the 0% and 100% on the Vertical Numerical Axis
                                 If plot.Axis(plot.Meta.HiHort).Ref.Active Then AxisGeometry.DrawTickLabels(plot.Axis(plot.Meta.HiHort), ghPlot)
@@ -662,7 +662,7 @@ Namespace Charting
                                 If plot.Axis(plot.Meta.HiHort).TickMajor.Active Then drawHTicks = True
                                 If plot.Axis(plot.Meta.HiHort).TickMinor.Active Then drawHTicks = True
                                 If drawHTicks Then
-                                    Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorH, plot.Axis(plot.Meta.HiHort), plot.Meta, ghPlot)
+                                    Call LineRenderer.DrawAxisPart(6, plot.Axis(plot.Meta.HiHort), plot.Meta, ghPlot)
                                 End If
 
                                 drawHTicks = False
@@ -671,11 +671,11 @@ Namespace Charting
                                 If plot.Axis(plot.Meta.LoHort).TickMajor.Active Then drawHTicks = True
                                 If plot.Axis(plot.Meta.LoHort).TickMinor.Active Then drawHTicks = True
 
-                                Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorH, plot.Axis(plot.Meta.LoHort), plot.Meta, ghPlot)
+                                Call LineRenderer.DrawAxisPart(6, plot.Axis(plot.Meta.LoHort), plot.Meta, ghPlot)
                             Case _POrder.NumAxisHNumAxisN
                                 'Draws the vertical axis lines
-                                If plot.Axis(plot.Meta.LoVert).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHNumAxisN, plot.Axis(plot.Meta.LoVert), plot.Meta, ghPlot)
-                                If plot.Axis(plot.Meta.HiVert).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHNumAxisN, plot.Axis(plot.Meta.HiVert), plot.Meta, ghPlot)
+                                If plot.Axis(plot.Meta.LoVert).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(7, plot.Axis(plot.Meta.LoVert), plot.Meta, ghPlot)
+                                If plot.Axis(plot.Meta.HiVert).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(7, plot.Axis(plot.Meta.HiVert), plot.Meta, ghPlot)
                             Case _POrder.AxisHRef
                                 If plot.Axis(plot.Meta.LoVert).Ref.Active Then AxisGeometry.DrawTickLabels(plot.Axis(plot.Meta.LoVert), ghPlot)
                                 If plot.Axis(plot.Meta.HiVert).Ref.Active Then AxisGeometry.DrawTickLabels(plot.Axis(plot.Meta.HiVert), ghPlot)
@@ -686,14 +686,14 @@ Namespace Charting
                                 If plot.Axis(plot.Meta.LoVert).TickMajor.Active Then drawVTicks = True
                                 If plot.Axis(plot.Meta.LoVert).TickMinor.Active Then drawVTicks = True
                                 If drawVTicks Then
-                                    Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorN, plot.Axis(plot.Meta.LoVert), plot.Meta, ghPlot)
+                                    Call LineRenderer.DrawAxisPart(9, plot.Axis(plot.Meta.LoVert), plot.Meta, ghPlot)
                                 End If
                                 drawVTicks = False
                                 'Left
                                 If plot.Axis(plot.Meta.HiVert).TickMajor.Active Then drawVTicks = True
                                 If plot.Axis(plot.Meta.HiVert).TickMinor.Active Then drawVTicks = True
                                 If drawVTicks Then
-                                    Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorN, plot.Axis(plot.Meta.HiVert), plot.Meta, ghPlot)
+                                    Call LineRenderer.DrawAxisPart(9, plot.Axis(plot.Meta.HiVert), plot.Meta, ghPlot)
                                 End If
                             Case _POrder.Curve
                                 Call DrawCurvePartsBP(_POrder.Curve, plot, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
