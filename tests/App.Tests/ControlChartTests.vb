@@ -140,7 +140,10 @@ Public Class ControlChartTests
         Assert.Equal(2.0, obs(2).Cusum.Upper, 9)
     End Sub
     <Theory>
+    <InlineData(187, 820311)>
+    <InlineData(321, 820311)>
     <InlineData(322, 820311)>
+    <InlineData(323, 820311)>
     <InlineData(326, 874950)>
     <InlineData(327, 874950)>
     <InlineData(328, 874950)>
@@ -159,6 +162,9 @@ Public Class ControlChartTests
             Case 327 : chart = New ControlChartBuilder2() : fields = {"_barParams", p, "_valueSetA", 0, "_anchorCol", 3, "_sampleSize", 42, "_hasDetailRows", 1}
             Case 328 : chart = New ChartData() : fields = {"_parameters", p, "_valueEntries", 0, "_labelIndex", 3, "_binCount", 42, "_columnSpan", 1}
             Case 329 : chart = New ChartReportBuilder3() : fields = {"_chartParams", p, "ValueRecords", 0, "MaxCount", 3, "PageNumber", 42, "SectionIndex", 1}
+            Case 321 : chart = New ChartReportBuilder() : fields = {"Parameters", p, "_valueTypesPrimary", 0, "LabelVarIndex", 3, "_zoneIndex", 42, "_sectionEnd", 1}
+            Case 323 : chart = New ChartBuilder() : fields = {"_chartParams", p, "_valuesA", 0, "_labelVarIndex", 3, "_gridSpacingX", 42, "_hasXbarSection", 1}
+            Case 187 : chart = New CapabilityAnalyzer() : fields = {"_chartParams", p, "_valueItems", 0, "_labelIndex", 3, "_decimalPlaces", 42, "_sectionOffset", 1, "_alpha", 0.05}
             Case Else
                 p.showCap = 1
                 chart = New ReportBuilder13() : fields = {"_chartParams", p, "_valueItems", 0, "_focusIndex", 3, "_dataStart", 42, "_lastSection", 1}

@@ -51,7 +51,7 @@ Namespace Charting
             ReportPrinter.SetPosition(_heType, 0, 0)
             ReportPrinter.WriteCell(StringTable2.GetText(1210728), 0, _segmentCenters(_segmentIndex, 1), _decimalDigits, _heType)
             ' A fixed mean adds a second row, taken from column 0, beneath the column 1 value.
-            If _chartParams.FixedMeanInt = 1 Then
+            If _chartParams.FixedMeanInt <> 0 Then
                 ReportPrinter.WriteCell(StringTable2.GetText(820311), 0, _segmentCenters(_segmentIndex, 0), _decimalDigits, _heType)
             End If
 

@@ -61,9 +61,9 @@ Partial Friend NotInheritable Class ChartBuilder
 
         ReportPrinter.WriteCell(StringTable2.GetText(1210728), 0, ReferenceCenters(Index, 1), _cellAlignment, _currentCell)
 
-        ' The second centre-line row is written only when FixedMeanInt is 1; otherwise only column
-        ' 1 of ReferenceCenters is reported.
-        If _chartParams.FixedMeanInt = 1 Then
+        ' The second centre-line row is written only when FixedMeanInt is nonzero; otherwise only
+        ' column 1 of ReferenceCenters is reported.
+        If _chartParams.FixedMeanInt <> 0 Then
             ReportPrinter.WriteCell(StringTable2.GetText(820311), 0, ReferenceCenters(Index, 0), _cellAlignment, _currentCell)
         End If
 

@@ -63,8 +63,8 @@ Namespace Charting
             ReportPrinter.SetPosition(Report, 0, 0)
             ReportPrinter.WriteCell(ResourceStrings.GetString(1210728), 0, _centerTable(GroupIndex, 1), _groupCount, Report)
             ' Column 1 of _centerTable is always printed. Column 0 is added only when FixedMeanInt
-            ' is exactly 1.
-            If Parameters.FixedMeanInt = 1 Then
+            ' is nonzero.
+            If Parameters.FixedMeanInt <> 0 Then
                 ReportPrinter.WriteCell(ResourceStrings.GetString(820311), 0, _centerTable(GroupIndex, 0), _groupCount, Report)
             End If
 
