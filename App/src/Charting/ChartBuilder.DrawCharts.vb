@@ -206,8 +206,8 @@ Partial NotInheritable Friend Class ChartBuilder
             Dim TmpYY(2) As Double
             ' Same end rows as the averages chart, using the range fit coefficients arbar and
             ' brbar.
-            TmpYY(1) = _chartParams.arbar(RuleFlags(1).Segment) + _chartParams.brbar(RuleFlags(1).Segment) * _rowStart
-            TmpYY(2) = _chartParams.arbar(RuleFlags(_chartParams.obscount).Segment) + _chartParams.brbar(RuleFlags(_chartParams.obscount).Segment) * _digitCount
+            TmpYY(1) = _chartParams.arbar(System.Math.Abs(RuleFlags(1).Segment)) + _chartParams.brbar(System.Math.Abs(RuleFlags(1).Segment)) * _rowStart
+            TmpYY(2) = _chartParams.arbar(System.Math.Abs(RuleFlags(_chartParams.obscount).Segment)) + _chartParams.brbar(System.Math.Abs(RuleFlags(_chartParams.obscount).Segment)) * _digitCount
             AxisLayoutModule.AddPoint(1, TmpYY(1), TwoPVs(3).Groups(1))
             AxisLayoutModule.AddPoint(_chartParams.obscount, TmpYY(2), TwoPVs(3).Groups(1))
             If _chartParams.RangeChart = 0 Then
