@@ -287,7 +287,7 @@ Partial Public NotInheritable Class ValuesFrm
 
                     For j = 1 To 100
 
-                        ValueGroups.Group(j).Value = VariableValue
+                        ValueGroups.Group(j).Value = X3
 
                         _spinBoxes(j).Value = ValueGroups.Group(j).Value
 

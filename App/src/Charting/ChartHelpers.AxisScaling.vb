@@ -65,7 +65,7 @@ Partial Module ChartHelpers
             cCex = cOCex
         Else
             cVarChangedFlag = False
-            cUnitNumber = X.CValue
+            cValue = X.CValue
             cTop = X.cTop
             cLeft = X.cLeft
             cBottom = X.cBottom
